@@ -1,0 +1,5 @@
+Partial Class DBReportTable
+  Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+
+  End Sub
+End Class

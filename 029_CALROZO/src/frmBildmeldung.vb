@@ -1,0 +1,49 @@
+Public Class frmBildmeldung
+
+    Public Sub New()
+        'Diese Methode wird vom Windows Form-Designer benötigt.
+        InitializeComponent()
+    End Sub
+
+    Private m_strBilddatei As String
+    Public Property Bilddatei() As String
+        Get
+            Return m_strBilddatei
+        End Get
+        Set(ByVal Value As String)
+            m_strBilddatei = Value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Any click on the picture closes the notice.
+    ''' </summary>
+    Private Sub pbBildmeldung_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles pbBildmeldung.Click
+        Close()
+    End Sub
+
+    Private Sub pbBildmeldung_ParentChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles pbBildmeldung.ParentChanged
+        pbBildmeldung.Image = Image.FromFile(Bilddatei)
+    End Sub
+
+    Private Sub frmBildmeldung_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' The timer closes the form on its first tick, so the notice stays open for about 250 ms
+        ' unless clicked sooner.
+        VonAussenSchliessenUeberwachung.Interval = 250
+        VonAussenSchliessenUeberwachung.Start()
+    End Sub
+
+    ''' <summary>
+    ''' Drops non-client double-clicks, so double-clicking the title bar cannot maximize or restore
+    ''' the notice.
+    ''' </summary>
+    Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
+        Const WM_NCLBUTTONDBLCLK As Int32 = &HA3
+        If m.Msg <> WM_NCLBUTTONDBLCLK Then MyBase.WndProc(m)
+    End Sub
+
+    Private Sub VonAussenSchliessenUeberwachung_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles VonAussenSchliessenUeberwachung.Tick
+        Me.Close()
+    End Sub
+
+End Class

@@ -1,0 +1,56 @@
+namespace Microsoft.Reporting.Chart.WebForms;
+
+/// <summary>
+/// Values follow position, PointName 0 through LabelBackColor 46; inserting or reordering a member
+/// renumbers every later one, so new names belong at the end.
+/// </summary>
+internal enum CommonAttributes
+{
+	PointName,
+	Label,
+	AxisLabel,
+	LabelFormat,
+	ShowLabelAsValue,
+	Color,
+	BorderColor,
+	BorderDashStyle,
+	BorderWidth,
+	BackImage,
+	BackImageMode,
+	BackImageAlign,
+	BackImageTransparentColor,
+	BackGradientType,
+	BackGradientEndColor,
+	BackHatchStyle,
+	Font,
+	FontColor,
+	FontAngle,
+	MarkerStyle,
+	MarkerSize,
+	MarkerImage,
+	MarkerImageTransparentColor,
+	MarkerColor,
+	MarkerBorderColor,
+	MarkerBorderWidth,
+	MapAreaAttributes,
+	MapAreaID,
+	ElementID,
+	EmptyX,
+	MapAreaType,
+	LegendMapAreaType,
+	LabelMapAreaType,
+	Href,
+	ToolTip,
+	LegendHref,
+	LegendToolTip,
+	LegendText,
+	LegendMapAreaAttributes,
+	ShowInLegend,
+	LabelHref,
+	LabelToolTip,
+	LabelMapAreaAttributes,
+	LabelBorderColor,
+	LabelBorderDashStyle,
+	LabelBorderWidth,
+	LabelBackColor
+}

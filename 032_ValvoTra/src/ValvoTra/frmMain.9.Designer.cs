@@ -1,0 +1,6 @@
+namespace ValvoTra
+{
+	public partial class frmMain : global::System.Windows.Forms.Form
+	{
+	}
+}

@@ -1,0 +1,62 @@
+''' <summary>
+''' Each member is atomic on its own, but Count followed by Item or RemoveAt is not, since another
+''' thread may change the list between the calls.
+''' </summary>
+Public NotInheritable Class ThreadSafeList(Of T)
+    ''' <summary>
+    ''' Private, so only this class can lock on it.
+    ''' </summary>
+    Private _list As New List(Of T)()
+    Public ReadOnly Property Count() As Integer
+        Get
+            SyncLock _list
+                Return _list.Count
+            End SyncLock
+        End Get
+    End Property
+    Default Public Property Item(ByVal index As Integer) As T
+        Get
+            SyncLock _list
+                Return _list.Item(index)
+            End SyncLock
+        End Get
+        Set(ByVal value As T)
+            SyncLock _list
+                _list.Item(index) = value
+            End SyncLock
+        End Set
+    End Property
+    Public Sub Add(ByVal item As T)
+        SyncLock _list
+            _list.Add(item)
+        End SyncLock
+    End Sub
+    Public Sub RemoveRange(ByVal index As Integer, ByVal count As Integer)
+        SyncLock _list
+            _list.RemoveRange(index, count)
+        End SyncLock
+    End Sub
+    Public Function Remove(ByVal item As T) As Boolean
+        SyncLock _list
+            Return _list.Remove(item)
+        End SyncLock
+    End Function
+    Public Sub RemoveAt(ByVal index As Integer)
+        SyncLock _list
+            _list.RemoveAt(index)
+        End SyncLock
+    End Sub
+    ''' <summary>
+    ''' Returns a snapshot, so callers can enumerate it without holding the lock.
+    ''' </summary>
+    Public Function ToArray() As T()
+        SyncLock _list
+            Return _list.ToArray()
+        End SyncLock
+    End Function
+    Public Sub Clear()
+        SyncLock _list
+            _list.Clear()
+        End SyncLock
+    End Sub
+End Class
