@@ -5,7 +5,7 @@
 ''' changing one here does not change calls in code that is already built. Renaming a parameter
 ''' breaks callers that pass it by name.
 ''' </summary>
-Public Interface IVOK
+Public Partial Interface IVOK
 #Region "Benutzerverwaltung"
     ''' <summary>
     ''' Name is ByRef, so an implementation may assign to the caller's variable. Pass a variable if
