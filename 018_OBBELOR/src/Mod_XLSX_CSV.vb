@@ -534,8 +534,8 @@ Module Mod_XLSX_CSV
         ' If the worksheet does not contain a row with the specified row index, insert one.
         Dim row As Row
 
-        If sheetData.Elements(Of Row)().Where(Function(r) r.RowIndex = rowIndex).Count() <> 0 Then
-            row = sheetData.Elements(Of Row)().Where(Function(r) r.RowIndex = rowIndex).First()
+        If sheetData.Elements(Of Row)().Where(Function(r) r.RowIndex.Value = rowIndex).Count() <> 0 Then
+            row = sheetData.Elements(Of Row)().Where(Function(r) r.RowIndex.Value = rowIndex).First()
         Else
             ' A new row is appended at the end of SheetData, whatever its index.
             row = New Row()

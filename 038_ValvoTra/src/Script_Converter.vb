@@ -2066,7 +2066,7 @@ Public Class Script_Converter
             ' and to _OUTPUT.txt otherwise.
             If SkriptKompilieren(Code_As_String, strZieldatei, Ergebnis, temporär) = False Then
                 Dim strOutputWriter As System.IO.TextWriter
-                strOutputWriter = System.IO.File.CreateText(Application.StartupPath & "\skriptdbg.txt")
+                strOutputWriter = System.IO.File.CreateText(IO.Path.Combine(Application.StartupPath, "skriptdbg.txt"))
                 strOutputWriter.Write(Code_As_String)
                 strOutputWriter.Close()
 
@@ -2151,7 +2151,7 @@ Public Class Script_Converter
 
             ' The VB provider compiles with the options set below. No standard references are
             ' added for it.
-            codeDOM = System.CodeDom.Compiler.CodeDomProvider.CreateProvider("VisualBasic")
+            codeDOM = New VBCodeDom.VBCodeProvider()
 
             cp = New System.CodeDom.Compiler.CompilerParameters
 
@@ -2208,7 +2208,7 @@ Public Class Script_Converter
             End If
 
             ' ScriptingInterfaces.dll is always referenced from the startup folder.
-            cp.ReferencedAssemblies.Add(strZielpfad & "\ScriptingInterfaces.dll")
+            cp.ReferencedAssemblies.Add(IO.Path.Combine(strZielpfad, "ScriptingInterfaces.dll"))
 
             If DLL_List.Count > 0 Then
                 For I As Integer = 0 To DLL_List.Count - 1
@@ -2329,7 +2329,7 @@ Public Class Script_Converter
                 Dim DotNetFolder As String = ""
                 ' Stripping the extension twice drops two suffixes. For example, name.scr.dll
                 ' gives name.SCC in the DotNet folder.
-                DotNetFolder = Path & "\DotNet\" & System.IO.Path.GetFileNameWithoutExtension(FileWithoutExt) & ".SCC"
+                DotNetFolder = System.IO.Path.Combine(Path, "DotNet", System.IO.Path.GetFileNameWithoutExtension(FileWithoutExt) & ".SCC")
 
                 Dim SCC_File As String = ""
                 ' This names the compiled file only when Zielpfad was given without the .dll
@@ -2338,7 +2338,7 @@ Public Class Script_Converter
 
                 ' When a DotNet folder sits beside the target, the result is moved into it or
                 ' deleted. Otherwise the output is renamed in place from .dll to .scc.
-                If System.IO.Directory.Exists(Path & "\DotNet") Then
+                If System.IO.Directory.Exists(System.IO.Path.Combine(Path, "DotNet")) Then
 
                     If System.IO.File.Exists(DotNetFolder) Then
                         System.IO.File.Delete(DotNetFolder)
@@ -2357,7 +2357,7 @@ Public Class Script_Converter
                         End Try
 
                         Try
-                            Dim delPath As String = Path & "\DotNet\"
+                            Dim delPath As String = System.IO.Path.Combine(Path, "DotNet")
                             ' Leftover tmp___*.SCC files in the DotNet folder are removed after a
                             ' normal compile. Failures there are ignored.
                             Dim scrFiles() As String = IO.Directory.GetFiles(delPath, "tmp___*.SCC")

@@ -44,8 +44,8 @@ namespace SetCompatibility {
             }
 
             // last char must be slash
-            if (Strings.Right(strPathpvt, 1) != @"\") {
-                strPathpvt = strPathpvt + @"\";
+            if (Strings.Right(strPathpvt, 1) != Path.DirectorySeparatorChar.ToString()) {
+                strPathpvt = strPathpvt + Path.DirectorySeparatorChar;
             }
 
             // This runs after the trailing slash is added, so "\delete C:\App" becomes "C:\APP\"
