@@ -17,7 +17,7 @@ Partial Public Class JalneLia
     ''' Exports groups startGrp to endGrp from VDF, indexed as (group, variable), into filepath with
     ''' one worksheet per group.
     ''' </summary>
-    Public Sub CreateSpreadsheetFromScratch(ByVal filepath As String, ByVal VDF(,) As Structs.PV_Struct, ByVal rows As Integer, _
+    Public Sub WriteData(ByVal filepath As String, ByVal VDF(,) As Structs.PV_Struct, ByVal rows As Integer, _
                                                                                            ByVal headers As List(Of String), ByVal grpName As String, ByVal startGrp As Integer, ByVal endGrp As Integer, ByVal GroupNames_Bu As String(), ByVal GroupReserved As Byte())
         Dim temp As Integer
         'tauscht startgrp und endgrp, falls startgrp>endgrp

@@ -220,6 +220,67 @@ Partial Public Class JalneLia
         sheets.Append(sheet)
 
     End Sub
+    ''' <summary>
+    ''' Adds the worksheet of the next group: the sheets already listed count on from startGrp, and
+    ''' the name is grpName and the group number (e.g. "Gr.5"), as GetData reads it back.
+    ''' </summary>
+    Public Sub InsertWorksheet(ByVal docName As String, ByVal grpName As String, ByVal startGrp As Integer, ByVal endGrp As Integer)
+        Dim newWorksheetPart As WorksheetPart = spreadSheet.WorkbookPart.AddNewPart(Of WorksheetPart)()
+        newWorksheetPart.Worksheet = New Worksheet(New SheetData())
+        Dim sheets As Sheets = spreadSheet.WorkbookPart.Workbook.GetFirstChild(Of Sheets)()
+        Dim anzahl As Integer = sheets.Elements(Of Sheet)().Count()
+
+        Dim sheet As Sheet = New Sheet()
+        sheet.Id = spreadSheet.WorkbookPart.GetIdOfPart(newWorksheetPart)
+        sheet.SheetId = CUInt(anzahl + 1)
+        sheet.Name = grpName & (startGrp + anzahl).ToString
+        sheets.Append(sheet)
+    End Sub
+
+    ''' <summary>
+    ''' Writes text into cell columnName/rowIndex of the worksheet part at sheetIndex (the same
+    ''' position the rows are appended to). As a shared string the text becomes entry stringIndex of
+    ''' the SharedStringTable; the callers count that index up by one per call.
+    ''' </summary>
+    Public Sub InsertText(ByVal docName As String, ByVal text As String, ByVal columnName As String, ByVal rowIndex As UInteger, ByVal sheetIndex As Integer, ByVal sharedString As Boolean, ByVal stringIndex As Integer)
+        Dim wsPart As WorksheetPart = spreadSheet.WorkbookPart.GetPartsOfType(Of WorksheetPart)().ElementAt(sheetIndex)
+        Dim sheetData As SheetData = wsPart.Worksheet.GetFirstChild(Of SheetData)()
+        Dim row As Row = sheetData.Elements(Of Row)().FirstOrDefault(Function(r) r.RowIndex IsNot Nothing AndAlso r.RowIndex.Value = rowIndex)
+        If row Is Nothing Then
+            row = New Row()
+            row.RowIndex = rowIndex
+            sheetData.Append(row)
+        End If
+        Dim cell As New Cell()
+        cell.CellReference = columnName & rowIndex
+        row.Append(cell)
+
+        If sharedString Then
+            Dim sstPart As SharedStringTablePart = spreadSheet.WorkbookPart.GetPartsOfType(Of SharedStringTablePart)().FirstOrDefault()
+            If sstPart Is Nothing Then
+                sstPart = spreadSheet.WorkbookPart.AddNewPart(Of SharedStringTablePart)()
+                sstPart.SharedStringTable = New SharedStringTable()
+            End If
+            sstPart.SharedStringTable.AppendChild(New SharedStringItem(New Text(text)))
+            cell.CellValue = New CellValue(stringIndex.ToString)
+            cell.DataType = CellValues.SharedString
+        Else
+            cell.CellValue = New CellValue(text)
+            cell.DataType = CellValues.String
+        End If
+    End Sub
+
+    ''' <summary>True if the file exists and cannot be opened exclusively, e.g. while Excel holds it.</summary>
+    Public Function IsFileInUse(ByVal filepath As String) As Boolean
+        If Not File.Exists(filepath) Then Return False
+        Try
+            Using fs As New FileStream(filepath, FileMode.Open, FileAccess.Read, FileShare.None)
+            End Using
+            Return False
+        Catch ex As IOException
+            Return True
+        End Try
+    End Function
 #End Region
 
 #Region "Import Feldtexte"

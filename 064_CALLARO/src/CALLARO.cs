@@ -24,6 +24,16 @@ namespace CALLARO
         }
 
         /// <summary>
+        /// The argument of a MediaExecute command, the text after the first "=": "set_width=640"
+        /// gives "640". A command without "=" has none.
+        /// </summary>
+        private string getNetto(string sString)
+        {
+            int pos = sString.IndexOf('=');
+            return pos < 0 ? "" : sString.Substring(pos + 1);
+        }
+
+        /// <summary>
         /// Runs on the background thread from Init, so construction does not block while the camera
         /// opens. IsInited is set only after StartCapture succeeds; if opening fails the exception
         /// is swallowed and IsInited stays false.
@@ -146,7 +156,7 @@ namespace CALLARO
                                 // last argument is the size in bytes, so 4 * ROIpx is passed.
                                 // Example: a 640x512 sensor gives 327680 pixels, 327681 ints and a
                                 // byte size of 1310720.
-                                m_camera.GetFrame(global::Talnezo.Xeneth.FrameType.FT_32_BPP_BGRA, global::Talnezo.Xeneth.XGetFrameFlags.XGF_Blocking, arrRoi, 4 * ROIpx);
+                                m_camera.GetFrame(global::Talnezo.Xeneth.FrameType.Bgra32Bpp, global::Talnezo.Xeneth.XGetFrameFlags.Blocking, arrRoi, 4 * ROIpx);
                                 var bit = value;
                                 var recta = new System.Drawing.Rectangle(0, 0, Width, Height);
                                 var bmpdata = bit.LockBits(recta, System.Drawing.Imaging.ImageLockMode.ReadWrite, System.Drawing.Imaging.PixelFormat.Format32bppRgb);
@@ -176,7 +186,7 @@ namespace CALLARO
                                 {
                                     if ((m_camera.GetFrameCount() > 0))
                                     {
-                                        m_camera.GetFrame(global::Talnezo.Xeneth.FrameType.FT_NATIVE, default(global::Talnezo.Xeneth.XGetFrameFlags), IntPtr.Zero, 0);
+                                        m_camera.GetFrame(global::Talnezo.Xeneth.FrameType.Native, default(global::Talnezo.Xeneth.XGetFrameFlags), IntPtr.Zero, 0);
                                     }
 
                                     else
@@ -190,7 +200,7 @@ namespace CALLARO
                                     // E_NO_FRAME ends the draining loop. Any other XenethException
                                     // is swallowed and the loop retries while GetFrameCount stays
                                     // above zero.
-                                    if ((int)ex.ErrorCode == (int)Talnezo.Xeneth.ErrCodes.E_NO_FRAME) //This error will be given when a frame request times out -> not a fatal error
+                                    if ((int)ex.ErrorCode == (int)Talnezo.Xeneth.XErrorCodes.NoFrame) //This error will be given when a frame request times out -> not a fatal error
                                     {
                                         WaitForPossibleNextFrame = true;
                                     }
@@ -389,7 +399,7 @@ namespace CALLARO
                     m_camera.LoadColourProfile(PathOfFileToLoad);
                     // The profile is loaded before the mode is switched so that profile mode has
                     // data to use.
-                    m_camera.SetColourMode(global::Talnezo.Xeneth.ColourMode.ColourMode_Profile);
+                    m_camera.SetColourMode(global::Talnezo.Xeneth.ColourMode.Profile);
                     returnValue = "true";
                     return returnValue;
                 }

@@ -345,6 +345,70 @@ namespace BACnetRuntime
         }
 
         /// <summary>
+        /// Works off the devices queued by I-Am or ScanDeviceProperties: reads each device's object
+        /// list (the structured view first where preferred), keeps it in ldicAdressSpace and
+        /// ldtDevicesObjects with the object names (the device's name also in ldtDevices), and, with
+        /// properties or for a single scan, the object name, present value and status flags of each
+        /// object in ldtDevicesObjectsProperty.
+        /// </summary>
+        private void HandleQueue()
+        {
+            while (lbcComm != null)
+            {
+                IpAdressAndDeviceId item;
+                lock (lqScanDevices)
+                {
+                    if (lqScanDevices.Count == 0) return;
+                    item = lqScanDevices.Dequeue();
+                }
+                BacnetAddress adr;
+                lock (ldicDevices)
+                {
+                    if (!ldicDevices.TryGetValue(item.DeviceID, out adr)) adr = new BacnetAddress(BacnetAddressTypes.IP, item.IpAdress);
+                }
+                IList<BacnetValue> values = lbDefaultPreferStructuredView ? FetchStructuredObjects(lbcComm, adr, item.DeviceID) : null;
+                if (values == null && !lbcComm.ReadPropertyRequest(adr, new BacnetObjectId(BacnetObjectTypes.OBJECT_DEVICE, item.DeviceID), BacnetPropertyIds.PROP_OBJECT_LIST, out values))
+                {
+                    continue;
+                }
+                List<BacnetObjectId> objects = SortBacnetObjects(values);
+                lock (ldicAdressSpace)
+                {
+                    ldicAdressSpace[item.DeviceID] = objects;
+                }
+                foreach (BacnetObjectId obj in objects)
+                {
+                    string name = "";
+                    if (lbcComm.ReadPropertyRequest(adr, obj, BacnetPropertyIds.PROP_OBJECT_NAME, out values)) name = ConvertToText(values);
+                    if (obj.type == BacnetObjectTypes.OBJECT_DEVICE)
+                    {
+                        lock (ldtDevices)
+                        {
+                            DataRow device = ldtDevices.Rows.Find(obj.instance);
+                            if (device != null) device["DeviceDescription"] = name;
+                        }
+                    }
+                    lock (ldtDevicesObjects)
+                    {
+                        ldtDevicesObjects.LoadDataRow(new object[] { item.DeviceID, (uint)obj.type, GetNiceName(obj.type.ToString()), (int)obj.instance, name }, true);
+                    }
+                    if (!lbScanWithProperties && !item.IsSingleScan) continue;
+                    foreach (BacnetPropertyIds prop in new[] { BacnetPropertyIds.PROP_OBJECT_NAME, BacnetPropertyIds.PROP_PRESENT_VALUE, BacnetPropertyIds.PROP_STATUS_FLAGS })
+                    {
+                        if (!lbcComm.ReadPropertyRequest(adr, obj, prop, out values) || values.Count == 0) continue;
+                        BacnetApplicationTags tag = values[0].Tag;
+                        string enumText = tag == BacnetApplicationTags.BACNET_APPLICATION_TAG_ENUMERATED ? GetEnumerationsValueString((int)prop, Convert.ToInt32(values[0].Value)) : "";
+                        lock (ldtDevicesObjectsProperty)
+                        {
+                            ldtDevicesObjectsProperty.LoadDataRow(new object[] { item.DeviceID, (uint)obj.type, GetNiceName(obj.type.ToString()), (int)obj.instance, (int)prop, GetNiceName(prop.ToString()), ConvertToText(values), (int)tag, GetNiceName(tag.ToString()), enumText }, true);
+                        }
+                        lbDevicesObjectsPropertyHasChanged = true;
+                    }
+                }
+            }
+        }
+
+        /// <summary>
         /// Returns null for a failed read, an empty list, or any exception. Retries are lowered to
         /// 1 for this probe and then restored in finally, even when the read throws.
         /// </summary>

@@ -19,7 +19,7 @@ Partial Public Class frm_main
                     Dim response As HttpResponseMessage
                     Dim contentString As String
 
-                    client.BaseAddress = New Uri("https://" & IP & "/")
+                    client.BaseAddress = New Uri("https://" & IP & ":" & PortREST & "/")
                     client.DefaultRequestHeaders.Accept.Clear()
                     client.DefaultRequestHeaders.Accept.Add(New System.Net.Http.Headers.MediaTypeWithQualityHeaderValue("application/json"))
                     client.DefaultRequestHeaders.Authorization = New System.Net.Http.Headers.AuthenticationHeaderValue("Bearer", Token)
@@ -56,9 +56,9 @@ Partial Public Class frm_main
                                             Using request As New HttpRequestMessage
                                                 request.Method = HttpMethod.Put
                                                 If auftrag.ID = 301 Then    ' general
-                                                    request.RequestUri = New Uri("https://" & IP & "/rest/v1/zones/" & auftrag.Zone & "/services/scene")
+                                                    request.RequestUri = New Uri("https://" & IP & ":" & PortREST & "/rest/v1/zones/" & auftrag.Zone & "/services/scene")
                                                 ElseIf auftrag.ID = 401 Then    ' device
-                                                    request.RequestUri = New Uri("https://" & IP & "/rest/v1/zones/" & auftrag.Zone & "/devices/" & auftrag.Device & "/services/scene")
+                                                    request.RequestUri = New Uri("https://" & IP & ":" & PortREST & "/rest/v1/zones/" & auftrag.Zone & "/devices/" & auftrag.Device & "/services/scene")
                                                 End If
                                                 request.Content = New StringContent(requestData, Encoding.UTF8, "application/json")
                                                 response = Await client.SendAsync(request)
@@ -74,9 +74,9 @@ Partial Public Class frm_main
                                                 request.Method = HttpMethod.Put
 
                                                 If auftrag.ID = 302 Then
-                                                    request.RequestUri = New Uri("https://" & IP & "/rest/v1/zones/" & auftrag.Zone & "/services/lighting")
+                                                    request.RequestUri = New Uri("https://" & IP & ":" & PortREST & "/rest/v1/zones/" & auftrag.Zone & "/services/lighting")
                                                 ElseIf auftrag.ID = 402 Then
-                                                    request.RequestUri = New Uri("https://" & IP & "/rest/v1/zones/" & auftrag.Zone & "/devices/" & auftrag.Device & "/services/lighting")
+                                                    request.RequestUri = New Uri("https://" & IP & ":" & PortREST & "/rest/v1/zones/" & auftrag.Zone & "/devices/" & auftrag.Device & "/services/lighting")
                                                 End If
 
                                                 request.Content = New StringContent(requestData, Encoding.UTF8, "application/json")
@@ -93,9 +93,9 @@ Partial Public Class frm_main
                                             Using request As New HttpRequestMessage
                                                 request.Method = HttpMethod.Put
                                                 If auftrag.ID = 303 Then
-                                                    request.RequestUri = New Uri("https://" & IP & "/rest/v1/zones/" & auftrag.Zone & "/services/tunablewhite")
+                                                    request.RequestUri = New Uri("https://" & IP & ":" & PortREST & "/rest/v1/zones/" & auftrag.Zone & "/services/tunablewhite")
                                                 ElseIf auftrag.ID = 403 Then
-                                                    request.RequestUri = New Uri("https://" & IP & "/rest/v1/zones/" & auftrag.Zone & "/devices/" & auftrag.Device & "/services/tunablewhite")
+                                                    request.RequestUri = New Uri("https://" & IP & ":" & PortREST & "/rest/v1/zones/" & auftrag.Zone & "/devices/" & auftrag.Device & "/services/tunablewhite")
                                                 End If
                                                 request.Content = New StringContent(requestData, Encoding.UTF8, "application/json")
                                                 response = Await client.SendAsync(request)
@@ -110,9 +110,9 @@ Partial Public Class frm_main
                                             Using request As New HttpRequestMessage
                                                 request.Method = HttpMethod.Put
                                                 If auftrag.ID = 304 Then
-                                                    request.RequestUri = New Uri("https://" & IP & "/rest/v1/zones/" & auftrag.Zone & "/services/rgb")
+                                                    request.RequestUri = New Uri("https://" & IP & ":" & PortREST & "/rest/v1/zones/" & auftrag.Zone & "/services/rgb")
                                                 ElseIf auftrag.ID = 404 Then
-                                                    request.RequestUri = New Uri("https://" & IP & "/rest/v1/zones/" & auftrag.Zone & "/devices/" & auftrag.Device & "/services/rgb")
+                                                    request.RequestUri = New Uri("https://" & IP & ":" & PortREST & "/rest/v1/zones/" & auftrag.Zone & "/devices/" & auftrag.Device & "/services/rgb")
                                                 End If
                                                 request.Content = New StringContent(requestData, Encoding.UTF8, "application/json")
                                                 response = Await client.SendAsync(request)

@@ -14,7 +14,7 @@ Partial Public Class frm_main
     Dim beendenFlag As Boolean = False
     Dim beendenFlagHTTP As Boolean = False
     Dim ProjectPath As String = ""
-    Dim IP As String = "10.10.40.254"
+    Dim IP As String = My.Settings.IP
     Dim PortREST As Integer = 443
     Dim PortMQTT As Integer = 8883
     Dim Token As String = ""

@@ -1,0 +1,52 @@
+using System;
+using System.IO.BACnet;
+using System.Threading;
+using BACnetRuntime;
+using Xunit;
+
+namespace Libs.CSharp.Tests
+{
+    // 128_BACnetRuntime against the device stand-in (stubs/BACnet) on loopback: the device at 127.0.0.2, the runtime at 127.0.0.1.
+    public class BACnetRuntimeTests
+    {
+        private static void Warten(Func<bool> bedingung)
+        {
+            for (int i = 0; i < 100 && !bedingung(); i++) Thread.Sleep(50);
+            Assert.True(bedingung());
+        }
+
+        [Fact]
+        public void Suchen_Lesen_Schreiben_Abonnieren()
+        {
+            var ai = new BacnetObjectId(BacnetObjectTypes.OBJECT_ANALOG_INPUT, 1);
+            using (var geraet = new BacnetDeviceStandIn(1234, "Regler", "127.0.0.2"))
+            {
+                geraet.Setzen(ai, "Temperatur", 21.5f);
+                var rt = claBACnetRuntime.getInstance();
+                rt.SetWithDeviceScan(true);
+                rt.SetWithProperties(true);
+                Assert.True(rt.StartClient("127.0.0.1"));
+                try
+                {
+                    // The scan reads the objects sorted by type, so the device object (its name) comes after the input.
+                    Warten(() => rt.GetDeviceNames().Rows.Find(1234u)?["DeviceDescription"] as string == "Regler");
+                    var objekt = rt.GetDevicesObjectNames().Rows.Find(new object[] { 1234u, 0u, 1 });
+                    Assert.Equal("Temperatur", objekt["ObjectUserDescription"]);
+                    Assert.Equal(21.5f, rt.ReadValue(1234, ai, BacnetPropertyIds.PROP_PRESENT_VALUE).Value);
+
+                    Assert.True(rt.WriteValue(1234, ai, BacnetPropertyIds.PROP_PRESENT_VALUE, "23.5", 8));
+                    Assert.Equal(23.5f, geraet.Objekte[ai][BacnetPropertyIds.PROP_PRESENT_VALUE][0].Value);
+
+                    Assert.True(rt.Subscribe(new BacnetAddress(BacnetAddressTypes.IP, "127.0.0.2"), 1234, ai));
+                    Assert.True(rt.WriteValue(1234, ai, BacnetPropertyIds.PROP_PRESENT_VALUE, "24", 8));
+                    Warten(() => (string)rt.GetDevicesObjectPropertyValues().Rows.Find(new object[] { 1234u, 0u, 1, 85 })["PropertyValue"] == "24");
+                    Assert.False(rt.WriteValue(1234, new BacnetObjectId(BacnetObjectTypes.OBJECT_ANALOG_INPUT, 9), BacnetPropertyIds.PROP_PRESENT_VALUE, "1", 8));
+                }
+                finally
+                {
+                    rt.StopClient();
+                }
+            }
+        }
+    }
+}
