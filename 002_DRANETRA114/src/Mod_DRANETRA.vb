@@ -259,8 +259,8 @@ Module Mod_DRANETRA
             IntKanalNR = CInt(strKanalNR) + 1
         End If
         strProjektDotNetPfad = strProjektPfad
-        Dim VDFDatei As String = strProjektDotNetPfad & "\" & "VDF" & ".bin"
-        Dim VDFDateiGN As String = strProjektDotNetPfad & "\" & "VDF_Globalnamen.txt"
+        Dim VDFDatei As String = IO.Path.Combine(strProjektDotNetPfad, "VDF" & ".bin")
+        Dim VDFDateiGN As String = IO.Path.Combine(strProjektDotNetPfad, "VDF_Globalnamen.txt")
         LoadVDF(VDFDatei, VDFDateiGN)
 
         BearbeitungsThread = New Thread(AddressOf Bearbeiten)

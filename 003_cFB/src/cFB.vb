@@ -85,14 +85,14 @@ Public Class cFB
 
     Private m_MainForm As Object
 
-    Property FB_Paused As Integer
+    Property FB_Paused As Integer Implements IFB.FB_Paused
         Get
         End Get
         Set(ByVal value As Integer)
         End Set
     End Property
 
-    ReadOnly Property FB_Threaded As Integer
+    ReadOnly Property FB_Threaded As Integer Implements IFB.FB_Threaded
         Get
             Return 0
         End Get
@@ -592,7 +592,7 @@ Public Class cFB
         End Set
     End Property
 
-    Public Property VDF As IVDF
+    Public Property VDF As IVDF Implements IFB.VDF
         Set(ByVal Value As IVDF)
             m_VDF = Value
         End Set
@@ -601,7 +601,7 @@ Public Class cFB
         End Get
     End Property
 
-    Public Property CALROZO As IVOK
+    Public Property CALROZO As IVOK Implements IFB.CALROZO
         Set(ByVal Value As IVOK)
             m_CALROZO = Value
         End Set
@@ -610,7 +610,7 @@ Public Class cFB
         End Get
     End Property
 
-    Public Property DEBUG As IDEBUG
+    Public Property DEBUG As IDEBUG Implements IFB.DEBUG
         Set(ByVal Value As IDEBUG)
             m_DEBUG = Value
         End Set
@@ -619,7 +619,7 @@ Public Class cFB
         End Get
     End Property
 
-    Public Property VISAMVB As IVISAMVB
+    Public Property VISAMVB As IVISAMVB Implements IFB.VISAMVB
         Set(ByVal Value As IVISAMVB)
             m_VISAMVB = Value
         End Set

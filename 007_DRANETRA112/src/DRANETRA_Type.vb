@@ -1873,7 +1873,7 @@ Public Class DRANETRA_Type : Implements Schnittstellen.iDRANETRA_Type
     ''' <summary>
     ''' Konvertiert 2 Bytes in Short Integer Wert
     ''' </summary>
-    Public Function B2I(ByVal Byte1 As Byte, ByVal Byte2 As Byte) As Short Implements Schnittstellen.iDRANETRA_Type.B2I
+    Public Function B2I(ByVal Byte1 As Byte, ByVal Byte2 As Byte) As Short
         Dim aBytes(2) As Byte
         Dim sValue As Short
 
@@ -1887,7 +1887,7 @@ Public Class DRANETRA_Type : Implements Schnittstellen.iDRANETRA_Type
     ''' <summary>
     ''' Konvertiert 4 Bytes in Integer Wert
     ''' </summary>
-    Public Function B2L(ByVal Byte1 As Byte, ByVal Byte2 As Byte, ByVal Byte3 As Byte, ByVal Byte4 As Byte) As Integer Implements Schnittstellen.iDRANETRA_Type.B2L
+    Public Function B2L(ByVal Byte1 As Byte, ByVal Byte2 As Byte, ByVal Byte3 As Byte, ByVal Byte4 As Byte) As Integer
         Dim aBytes(3) As Byte
         Dim Wert As Integer
         aBytes(0) = Byte1
@@ -1903,7 +1903,7 @@ Public Class DRANETRA_Type : Implements Schnittstellen.iDRANETRA_Type
     ''' <summary>
     ''' Konvertiert 4 Bytes in Single Wert
     ''' </summary>
-    Public Function B2F(ByVal Byte1 As Byte, ByVal Byte2 As Byte, ByVal Byte3 As Byte, ByVal Byte4 As Byte) As Single Implements Schnittstellen.iDRANETRA_Type.B2F
+    Public Function B2F(ByVal Byte1 As Byte, ByVal Byte2 As Byte, ByVal Byte3 As Byte, ByVal Byte4 As Byte) As Single
         Dim aBytes(3) As Byte
         Dim sValue As Single
         aBytes(0) = Byte1
@@ -1919,7 +1919,7 @@ Public Class DRANETRA_Type : Implements Schnittstellen.iDRANETRA_Type
     ''' <summary>
     ''' Konvertiert 8 Bytes in Double Wert
     ''' </summary>
-    Public Function B2D(ByVal Byte1 As Byte, ByVal Byte2 As Byte, ByVal Byte3 As Byte, ByVal Byte4 As Byte, ByVal Byte5 As Byte, ByVal Byte6 As Byte, ByVal Byte7 As Byte, ByVal Byte8 As Byte) As Single Implements Schnittstellen.iDRANETRA_Type.B2D
+    Public Function B2D(ByVal Byte1 As Byte, ByVal Byte2 As Byte, ByVal Byte3 As Byte, ByVal Byte4 As Byte, ByVal Byte5 As Byte, ByVal Byte6 As Byte, ByVal Byte7 As Byte, ByVal Byte8 As Byte) As Single
         Dim aBytes(7) As Byte
         Dim sValue As Single
         aBytes(0) = Byte1
@@ -1939,7 +1939,7 @@ Public Class DRANETRA_Type : Implements Schnittstellen.iDRANETRA_Type
     ''' <summary>
     ''' Konvertiert ein Short Wert in 2 Bytes
     ''' </summary>
-    Public Sub I2B(ByRef iWert As Short, ByRef bWert1 As Byte, ByRef bWert2 As Byte) Implements Schnittstellen.iDRANETRA_Type.I2B
+    Public Sub I2B(ByRef iWert As Short, ByRef bWert1 As Byte, ByRef bWert2 As Byte)
         Dim bArray(2) As Byte
         bArray = BitConverter.GetBytes(iWert)
         bWert1 = bArray(0)
@@ -1949,7 +1949,7 @@ Public Class DRANETRA_Type : Implements Schnittstellen.iDRANETRA_Type
     ''' <summary>
     ''' Konvertiert ein Integer (int32) Wert in 2 short (int16) Werte
     ''' </summary>
-    Public Sub Int32ToInt16(ByVal s As Integer, ByRef w1 As Short, ByRef w2 As Short) Implements Schnittstellen.iDRANETRA_Type.Int32ToInt16
+    Public Sub Int32ToInt16(ByVal s As Integer, ByRef w1 As Short, ByRef w2 As Short)
         Try
             Dim bArray(3) As Byte
             bArray = BitConverter.GetBytes(s)
@@ -1962,7 +1962,7 @@ Public Class DRANETRA_Type : Implements Schnittstellen.iDRANETRA_Type
     ''' <summary>
     ''' Konvertiert ein Single (Real) Wert in 2 Short (Int16) Werte
     ''' </summary>
-    Public Sub RealToInt16(ByVal s As Single, ByRef w1 As Short, ByRef w2 As Short) Implements Schnittstellen.iDRANETRA_Type.RealToInt16
+    Public Sub RealToInt16(ByVal s As Single, ByRef w1 As Short, ByRef w2 As Short)
         Try
             Dim bArray(3) As Byte
             bArray = BitConverter.GetBytes(s)
@@ -1975,7 +1975,7 @@ Public Class DRANETRA_Type : Implements Schnittstellen.iDRANETRA_Type
     ''' <summary>
     ''' Konvertiert 2 Shorts in 1 Int32 Wert
     ''' </summary>
-    Public Function Int16ToInt32(ByRef s As Integer, ByVal w1 As Short, ByVal w2 As Short) As Integer Implements Schnittstellen.iDRANETRA_Type.Int16ToInt32
+    Public Function Int16ToInt32(ByRef s As Integer, ByVal w1 As Short, ByVal w2 As Short) As Integer
         Dim bArray1() As Byte = BitConverter.GetBytes(w1)
         Dim bArray2() As Byte = BitConverter.GetBytes(w2)
 

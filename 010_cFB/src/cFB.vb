@@ -1,6 +1,5 @@
 Imports FB_Interfaces
 Imports FB_Interfaces.Lannetec
-Imports FB_Interfaces.Lannetec.IFB
 
 
 Public Class cFB
@@ -301,7 +300,7 @@ Public Class cFB
         End If
     End Function
 #End Region
-    Public Function FB_Execute(ByRef IN_P() As PV_Struct, ByRef Out_P() As PV_Struct, ByRef Fehlerstring As String) As Integer
+    Public Function FB_Execute(ByRef IN_P() As PV_Struct, ByRef Out_P() As PV_Struct, ByRef Fehlerstring As String) As Integer Implements Visam.IFB.FB_Execute
         'Not used in FB
     End Function
 
@@ -394,7 +393,7 @@ Public Class cFB
     End Property
 
     'Length
-    Public ReadOnly Property IN_Parameter_Length() As Int32 Implements Visam.IFB.IN_Parameter_Anzahl
+    Public ReadOnly Property IN_Parameter_Length() As Int32 Implements Visam.IFB.IN_Parameter_Length
         Get
             IN_Parameter_Length = m_IN_Parameter_Length
         End Get
@@ -432,7 +431,7 @@ Public Class cFB
             End Select
         End Get
     End Property
-    Public ReadOnly Property Out_Parameter_Length() As Int32 Implements Visam.IFB.OUT_Parameter_Anzahl
+    Public ReadOnly Property Out_Parameter_Length() As Int32 Implements Visam.IFB.Out_Parameter_Length
         Get
             Out_Parameter_Length = m_Out_Parameter_Length
         End Get
@@ -452,7 +451,7 @@ Public Class cFB
         End Get
     End Property
 
-    Public Property FB_LanguageID() As Int32 Implements Visam.IFB.FB_LangID
+    Public Property FB_LanguageID() As Int32 Implements Visam.IFB.FB_LanguageID
         Get
             FB_LanguageID = m_LanguageID
         End Get

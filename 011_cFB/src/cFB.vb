@@ -543,7 +543,7 @@ Public Class cFB
         End Get
     End Property
 
-    Public Property FB_MainForm(ByVal Form As Object) As Object
+    Public Property FB_MainForm(ByVal Form As Object) As Object Implements FB_Interfaces.Lannetec.IFB.FB_MainForm
         Get
             Return m_MainForm
         End Get

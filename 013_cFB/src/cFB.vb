@@ -545,7 +545,7 @@ Public Class cFB
     End Property
 
 
-    Public ReadOnly Property FB_IsLicensed As Integer
+    Public ReadOnly Property FB_IsLicensed As Integer Implements FB_Interfaces.Lannetec.IFB.FB_IsLicensed
         Get
             Return 1
         End Get
@@ -557,7 +557,7 @@ Public Class cFB
     ''' 65 + 66 = 131, whose square root is about 11.45, so the result is "11". Empty input returns
     ''' "".
     ''' </summary>
-    Public Function FB_CRC(ByVal t As String) As String
+    Public Function FB_CRC(ByVal t As String) As String Implements FB_Interfaces.Lannetec.IFB.FB_CRC
 
         If t.Length = 0 Then Return ""
 

@@ -138,9 +138,9 @@ namespace DRANETRA_86
                 strThisExeFilePath = System.Reflection.Assembly.GetExecutingAssembly().GetModules()[0].FullyQualifiedName;
                 InitDatei = Path.GetDirectoryName(strThisExeFilePath);
 
-                if (!InitDatei.EndsWith("\\"))
+                if (!InitDatei.EndsWith(Path.DirectorySeparatorChar.ToString()))
                 {
-                    InitDatei = InitDatei + "\\";
+                    InitDatei = InitDatei + Path.DirectorySeparatorChar;
                 }
 
                 int i = 0;

@@ -1297,19 +1297,19 @@ Public Class cFB
         End Set
     End Property
 
-    ReadOnly Property FB_Available_in_CE() As Boolean
+    ReadOnly Property FB_Available_in_CE() As Boolean Implements FB_Interfaces.Lannetec.IFB.FB_Available_in_CE
         Get
             Return True
         End Get
     End Property
 
 
-    ReadOnly Property FB_Available_in_Win32() As Boolean
+    ReadOnly Property FB_Available_in_Win32() As Boolean Implements FB_Interfaces.Lannetec.IFB.FB_Available_in_Win32
         Get
             Return True
         End Get
     End Property
-    ReadOnly Property FB_64BitNeeded() As Boolean
+    ReadOnly Property FB_64BitNeeded() As Boolean Implements FB_Interfaces.Lannetec.IFB.FB_64BitNeeded
         Get
             Return False
         End Get

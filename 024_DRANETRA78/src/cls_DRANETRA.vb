@@ -67,12 +67,12 @@ Public Class DRANETRA_Type
     Private BinNochDran As Boolean   'Blockierung, da 2 atomare Schnittstellen 
     Private EVENT_THREAD As Thread
     Private EVENT_THREAD_beenden As Boolean = False
-    Public ReadOnly Property DRANETRA_Version() As String
+    Public ReadOnly Property DRANETRA_Version() As String Implements Schnittstellen.iDRANETRA_Type.DRANETRA_Version
         Get
             Return Version
         End Get
     End Property
-    Public Sub DRANETRA_INIT(ByVal KanalNR As Short, ByRef iVKKInit() As Short)
+    Public Sub DRANETRA_INIT(ByVal KanalNR As Short, ByRef iVKKInit() As Short) Implements Schnittstellen.iDRANETRA_Type.DRANETRA_INIT
         Try
             m_KanalNR = KanalNR
             ' Bit 0 of iVKKInit(19) switches debug messages on. It is never cleared here.
@@ -94,7 +94,7 @@ Public Class DRANETRA_Type
     ''' <summary>
     ''' Copies one host order into gAuftrag and MyArray, then executes it in GoForGold.
     ''' </summary>
-    Public Sub DRANETRA_Auftrag(ByVal AuftragNR As Short, ByRef iVKKDat() As Short, ByVal sServerName As String, ByVal sTopicName As String, ByVal sGlobalName As String)
+    Public Sub DRANETRA_Auftrag(ByVal AuftragNR As Short, ByRef iVKKDat() As Short, ByVal sServerName As String, ByVal sTopicName As String, ByVal sGlobalName As String) Implements Schnittstellen.iDRANETRA_Type.DRANETRA_Auftrag
         Dim i As Short
         Try
             ' An order that arrives while another is in progress is dropped, not queued, and the
@@ -147,7 +147,7 @@ Public Class DRANETRA_Type
     End Sub
 
 
-    Public Sub DRANETRA_Beenden(ByRef iVKKInit() As Short)
+    Public Sub DRANETRA_Beenden(ByRef iVKKInit() As Short) Implements Schnittstellen.iDRANETRA_Type.DRANETRA_Beenden
         Try
             GFDigitalIO.Close_GF()
             EVENT_THREAD_beenden = True

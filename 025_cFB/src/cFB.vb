@@ -117,7 +117,7 @@ Public Class cFB
     '#================================================================================================
     Private m_MainForm As Object
 
-    Public Function FB_Execute() As Integer
+    Public Function FB_Execute() As Integer Implements Visam.IFB.FB_Execute
 
         Try
 

@@ -47,7 +47,7 @@ Partial Public Class cFB
     ' Property FB_Paused - internal value holding the Pause flag
     ' -1 - FB is paused
     '  0 - FB is not paused. This is the default value
-    Public Property FB_Paused() As Integer
+    Public Property FB_Paused() As Integer Implements FB_Interfaces.Lannetec.IFB.FB_Paused
         Get
 
         End Get
@@ -56,7 +56,7 @@ Partial Public Class cFB
         End Set
     End Property
 
-    Public ReadOnly Property FB_Threaded() As Integer
+    Public ReadOnly Property FB_Threaded() As Integer Implements FB_Interfaces.Lannetec.IFB.FB_Threaded
         Get
             Return 0
         End Get

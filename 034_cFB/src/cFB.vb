@@ -220,8 +220,7 @@ Public Class cFB
         End Try
 
     End Function
-    Public Function FB_Execute(ByRef IN_P() As IFB.PV_Struct) As Integer _
-        Implements IFB.FB_Execute
+    Public Function FB_Execute(ByRef IN_P() As IFB.PV_Struct) As Integer
     End Function
     Public Function FB_Execute(ByRef IN_P() As IFB.PV_Struct, ByRef Out_P() As IFB.PV_Struct, ByRef Fehlerstring As String) As Integer Implements IFB.FB_Execute
     End Function

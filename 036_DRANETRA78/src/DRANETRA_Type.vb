@@ -104,7 +104,7 @@ Public Class DRANETRA_Type
 
 #Region "DRANETRA_GroupeCommand"
 
-    Public Property HostCallBack() As SCHNITTSTELLEN.iDRANETRA_Status
+    Public Property HostCallBack() As SCHNITTSTELLEN.iDRANETRA_Status Implements SCHNITTSTELLEN.iDRANETRA_Type.HostCallBack
         Get
             HostCallBack = m_DRANETRA_Status
         End Get
@@ -150,7 +150,7 @@ Public Class DRANETRA_Type
 
             OrgFileName = Path.GetDirectoryName(Path1)
             '----- kein "\" serviert: wird noch angehangen
-            If Not OrgFileName.EndsWith("\") Then OrgFileName &= "\"
+            If Not OrgFileName.EndsWith(IO.Path.DirectorySeparatorChar) Then OrgFileName &= IO.Path.DirectorySeparatorChar
             FileName = OrgFileName & "RAYONIC.INI"
 
             If File.Exists(FileName) = True Then

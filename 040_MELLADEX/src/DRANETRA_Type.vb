@@ -155,7 +155,7 @@ Public Class DRANETRA_Type
         End Set
     End Property
 
-    Public ReadOnly Property DRANETRA_Version() As String
+    Public ReadOnly Property DRANETRA_Version() As String Implements Schnittstellen.iDRANETRA_Type.DRANETRA_Version
 
         Get
             Return Version
@@ -1163,11 +1163,11 @@ Retry:
         Return s
     End Function
 
-    Public Sub Sleep(ByVal ms As Integer) Implements Schnittstellen.iDRANETRA_Type.Sleep
+    Public Sub Sleep(ByVal ms As Integer)
         Thread.Sleep(ms)
     End Sub
 
-    Public Sub Doevents() Implements Schnittstellen.iDRANETRA_Type.Doevents
+    Public Sub Doevents()
         System.Windows.Forms.Application.DoEvents()
     End Sub
 

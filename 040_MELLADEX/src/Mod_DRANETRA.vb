@@ -312,7 +312,7 @@ Module Mod_DRANETRA
         Dim VDF_Zeichen As Integer
         Dim AnzahlKanäle As Short = 8
         Try
-            vdf_pfad = strProjektDotNetPfad & "\" & "VDF.bin"
+            vdf_pfad = IO.Path.Combine(strProjektDotNetPfad, "VDF.bin")
             If System.IO.File.Exists(vdf_pfad) Then
                 'VDF öffnen
                 Dim fs As New System.IO.FileStream(vdf_pfad, IO.FileMode.Open, IO.FileAccess.Read)
@@ -376,7 +376,7 @@ Module Mod_DRANETRA
                         End Try
                     Next
                 Next
-                Dim VDF_Globalnamen_Datei As String = strProjektDotNetPfad & "\" & "VDF_Globalnamen.txt"
+                Dim VDF_Globalnamen_Datei As String = IO.Path.Combine(strProjektDotNetPfad, "VDF_Globalnamen.txt")
                 '"GR PV Anz Globalname" -> "00003 00022 00001 GlitzerLicht1"
                 If File.Exists(VDF_Globalnamen_Datei) Then
                     Dim Reader As IO.StreamReader
@@ -2956,7 +2956,7 @@ Module Mod_DRANETRA
         Dim ini_pfad As String
 
         ' Channel 1 gives "MELLADEX_1.ini".
-        ini_pfad = strProjektDotNetPfad & "\" & "MELLADEX_" & IntKanalNR & ".ini"
+        ini_pfad = IO.Path.Combine(strProjektDotNetPfad, "MELLADEX_" & IntKanalNR & ".ini")
         SharedMemoryDataTask = Task.Run(Sub() LoadINI(ini_pfad))
         Await VDF_Task
         Await SharedMemoryDataTask

@@ -74,13 +74,13 @@ Public Class DRANETRA_Type
         End Set
     End Property
 
-    Public ReadOnly Property DRANETRA_Version() As String
+    Public ReadOnly Property DRANETRA_Version() As String Implements iDRANETRA_Type.DRANETRA_Version
         Get
             DRANETRA_Version = Version
         End Get
     End Property
 
-    Public Sub DRANETRA_INIT(ByVal KanalNR As Short, ByRef iVKKInit() As Short)
+    Public Sub DRANETRA_INIT(ByVal KanalNR As Short, ByRef iVKKInit() As Short) Implements iDRANETRA_Type.DRANETRA_INIT
         Try
             m_KanalNR = KanalNR
             If (iVKKInit(19) And &H1) <> 0 Then DebugMode = True
@@ -176,7 +176,7 @@ Public Class DRANETRA_Type
 
     Dim Aufrufe As Integer
     Dim Beschaeftigt As Boolean
-    Public Sub DRANETRA_Auftrag(ByVal AuftragNR As Short, ByRef iVKKDat() As Short, ByVal sServerName As String, ByVal sTopicName As String, ByVal sGlobalName As String)
+    Public Sub DRANETRA_Auftrag(ByVal AuftragNR As Short, ByRef iVKKDat() As Short, ByVal sServerName As String, ByVal sTopicName As String, ByVal sGlobalName As String) Implements iDRANETRA_Type.DRANETRA_Auftrag
         Dim BytCount As Short
         Static AuftragAktiv As Boolean
 
@@ -239,7 +239,7 @@ Public Class DRANETRA_Type
         AuftragAktiv = False
     End Sub
 
-    Public Sub DRANETRA_Beenden(ByRef iVKKInit() As Short)
+    Public Sub DRANETRA_Beenden(ByRef iVKKInit() As Short) Implements iDRANETRA_Type.DRANETRA_Beenden
         Try
             If SerialPort.IsOpen Then
                 SerialPort.Close()

@@ -512,7 +512,7 @@ Public Class cFB
         End Get
     End Property
 
-    Public ReadOnly Property FB_IsLicensed() As Integer
+    Public ReadOnly Property FB_IsLicensed() As Integer Implements FB_Interfaces.Lannetec.IFB.FB_IsLicensed
         Get
             Return 1
         End Get
@@ -672,7 +672,7 @@ Public Class cFB
 
     End Function
 
-    Public Function FB_Execute() As Integer
+    Public Function FB_Execute() As Integer Implements FB_Interfaces.Lannetec.IFB.FB_Execute
         Static LetzteSekunde As Integer
         Dim Sekunde As Integer
         Dim Eingangswert As Double

@@ -228,7 +228,7 @@ Public Class DRANETRA_Type
     Private m_AuftragNR As Short
     Private gAuftrag As Auftrag_Structure
 
-    Public Sub Doevents() Implements iDRANETRA_Type.Doevents
+    Public Sub Doevents()
         System.Windows.Forms.Application.DoEvents()
     End Sub
     ''' <summary>

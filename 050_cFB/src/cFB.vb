@@ -411,7 +411,7 @@ Public Class cFB
             ' set.
             If m_IN(k).Konstante IsNot Nothing AndAlso m_IN(k).Konstante.Length > 0 Then
                 Dim inpKonst As Object = m_IN(k).Konstante
-                Breite = DezFormat(VB.CStr(inpKonst))
+                Breite = DezFormat(CStr(inpKonst))
             ElseIf m_IN(k).Anzahl = 32 Then
                 Breite = VDF.ReadReal(m_IN(k).GR, m_IN(k).PV)
             End If
@@ -419,7 +419,7 @@ Public Class cFB
             k = 2
             If m_IN(k).Konstante IsNot Nothing AndAlso m_IN(k).Konstante.Length > 0 Then
                 Dim inpKonst As Object = m_IN(k).Konstante
-                Laenge = DezFormat(VB.CStr(inpKonst))
+                Laenge = DezFormat(CStr(inpKonst))
             ElseIf m_IN(k).Anzahl > 31 Then
                 Laenge = VDF.ReadReal(m_IN(k).GR, m_IN(k).PV)
             End If

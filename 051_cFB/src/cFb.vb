@@ -203,7 +203,7 @@ Public Class cFB
                     bEnable = 1
                 End If
             ElseIf m_IN(Index).Anzahl > 0 Then
-                bEnable = VDF.ReadBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset)
+                bEnable = VDF.ReadBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset, 1)
             End If
             ' While disabled, only the "DB active" output is cleared; the other outputs keep their
             ' last values. Every output write in this block first reads the current value and
@@ -213,7 +213,7 @@ Public Class cFB
                 Index = 1
                 If m_Out(Index).Anzahl > 0 Then
                     Dim b1 As Integer = 0
-                    Dim b2 As Integer = VDF.ReadBitB(m_Out(Index).GR, m_Out(Index).PV, m_Out(Index).Offset)
+                    Dim b2 As Integer = VDF.ReadBitB(m_Out(Index).GR, m_Out(Index).PV, m_Out(Index).Offset, 1)
                     If b1 <> b2 Then
                         VDF.WriteBitB(m_Out(Index).GR, m_Out(Index).PV, m_Out(Index).Offset, 1, b1)
                     End If
@@ -274,7 +274,7 @@ Public Class cFB
 
             Index = 4
             If m_IN(Index).Anzahl > 0 Then
-                PlayFW = VDF.ReadBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset)
+                PlayFW = VDF.ReadBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset, 1)
                 If PlayFW = True Then
                     ' Starting one play direction clears the other play input and switches
                     ' Playmodus (2 for slot 4, 1 for slot 3). Only one direction can then be
@@ -284,7 +284,7 @@ Public Class cFB
                         Index = 3
                         ' Input Play Stop Taster löschen
                         If m_IN(Index).Anzahl > 0 Then
-                            VDF.WriteBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset, , 0)
+                            VDF.WriteBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset, 1, 0)
 
                         End If
                     End If
@@ -295,14 +295,14 @@ Public Class cFB
 
             Index = 3
             If m_IN(Index).Anzahl > 0 Then
-                PlayRW = VDF.ReadBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset)
+                PlayRW = VDF.ReadBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset, 1)
                 If PlayRW = True Then
                     If Playmodus = 0 Or Playmodus = 2 Then
                         Playmodus = 1
                         Index = 4
                         ' Input Play Stop Taster löschen
                         If m_IN(Index).Anzahl > 0 Then
-                            VDF.WriteBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset, , 0)
+                            VDF.WriteBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset, 1, 0)
 
                         End If
                     End If
@@ -372,10 +372,10 @@ Public Class cFB
             'Eingang rewind/first
             Index = 5
             If m_IN(Index).Anzahl > 0 Then
-                Rewind = VDF.ReadBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset)
+                Rewind = VDF.ReadBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset, 1)
                 If Rewind Then
                     ' Input Rewind Taster löschen
-                    VDF.WriteBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset, , 0)
+                    VDF.WriteBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset, 1, 0)
 
 
                 End If
@@ -383,11 +383,11 @@ Public Class cFB
             'Eingang Last 
             Index = 6
             If m_IN(Index).Anzahl > 0 Then
-                Close = VDF.ReadBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset)
+                Close = VDF.ReadBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset, 1)
 
                 If Close Then
                     ' Input fw Taster löschen
-                    VDF.WriteBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset, , 0)
+                    VDF.WriteBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset, 1, 0)
 
                 End If
             End If
@@ -395,33 +395,33 @@ Public Class cFB
             Index = 7
 
             If m_IN(Index).Anzahl > 0 Then
-                Aktivieren = VDF.ReadBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset)
+                Aktivieren = VDF.ReadBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset, 1)
 
                 If Aktivieren Then
                     ' Input fw Taster löschen
-                    VDF.WriteBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset, , 0)
+                    VDF.WriteBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset, 1, 0)
 
                 End If
             End If
             'Eingang Next
             Index = 8
             If m_IN(Index).Anzahl > 0 Then
-                Forward = VDF.ReadBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset)
+                Forward = VDF.ReadBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset, 1)
 
                 If Forward Then
                     ' Input fw Taster löschen
-                    VDF.WriteBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset, , 0)
+                    VDF.WriteBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset, 1, 0)
 
                 End If
             End If
             'eingang rw
             Index = 9
             If m_IN(Index).Anzahl > 0 Then
-                rwSteps = VDF.ReadBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset)
+                rwSteps = VDF.ReadBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset, 1)
 
                 If rwSteps Then
                     ' Input rw Taster löschen
-                    VDF.WriteBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset, , 0)
+                    VDF.WriteBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset, 1, 0)
 
                 End If
             End If
@@ -429,11 +429,11 @@ Public Class cFB
             'eingang fw
             Index = 10
             If m_IN(Index).Anzahl > 0 Then
-                fwSteps = VDF.ReadBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset)
+                fwSteps = VDF.ReadBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset, 1)
 
                 If fwSteps Then
                     ' Input fw Taster löschen
-                    VDF.WriteBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset, , 0)
+                    VDF.WriteBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset, 1, 0)
 
                 End If
             End If
@@ -510,9 +510,9 @@ Public Class cFB
                     Index = 2
                     If m_Out(Index).Anzahl > 0 Then
                         MLWert = 0
-                        MLLWert = VDF.ReadBitB(m_Out(Index).GR, m_Out(Index).PV, m_Out(Index).Offset)
+                        MLLWert = VDF.ReadBitB(m_Out(Index).GR, m_Out(Index).PV, m_Out(Index).Offset, 1)
                         If MLWert <> MLLWert Then
-                            VDF.WriteBitB(m_Out(Index).GR, m_Out(Index).PV, m_Out(Index).Offset, , MLWert)
+                            VDF.WriteBitB(m_Out(Index).GR, m_Out(Index).PV, m_Out(Index).Offset, 1, MLWert)
                         End If
                     End If
                 Catch ex As Exception
@@ -546,16 +546,16 @@ Public Class cFB
                 Index = 3
 
                 If m_IN(Index).Anzahl > 0 Then
-                    VDF.WriteBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset, , 0)
+                    VDF.WriteBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset, 1, 0)
 
 
                 End If
                 Index = 2
                 If m_Out(Index).Anzahl > 0 Then
                     MLWert = 1
-                    MLLWert = VDF.ReadBitB(m_Out(Index).GR, m_Out(Index).PV, m_Out(Index).Offset)
+                    MLLWert = VDF.ReadBitB(m_Out(Index).GR, m_Out(Index).PV, m_Out(Index).Offset, 1)
                     If MLWert <> MLLWert Then
-                        VDF.WriteBitB(m_Out(Index).GR, m_Out(Index).PV, m_Out(Index).Offset, , MLWert)
+                        VDF.WriteBitB(m_Out(Index).GR, m_Out(Index).PV, m_Out(Index).Offset, 1, MLWert)
 
                     End If
                 End If
@@ -566,15 +566,15 @@ Public Class cFB
                 Index = 4
 
                 If m_IN(Index).Anzahl > 0 Then
-                    VDF.WriteBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset, , 0)
+                    VDF.WriteBitB(m_IN(Index).GR, m_IN(Index).PV, m_IN(Index).Offset, 1, 0)
 
                 End If
                 Index = 2
                 If m_Out(Index).Anzahl > 0 Then
                     MLWert = 1
-                    MLLWert = VDF.ReadBitB(m_Out(Index).GR, m_Out(Index).PV, m_Out(Index).Offset)
+                    MLLWert = VDF.ReadBitB(m_Out(Index).GR, m_Out(Index).PV, m_Out(Index).Offset, 1)
                     If MLWert <> MLLWert Then
-                        VDF.WriteBitB(m_Out(Index).GR, m_Out(Index).PV, m_Out(Index).Offset, , MLWert)
+                        VDF.WriteBitB(m_Out(Index).GR, m_Out(Index).PV, m_Out(Index).Offset, 1, MLWert)
 
                     End If
                 End If
@@ -635,8 +635,8 @@ Public Class cFB
             If m_Out(Index).Anzahl > 0 Then
                 Dim mvorgang As Integer = 0
                 If Initflag = True Then mvorgang = 1
-                Dim DB_Out_1_OL As Integer = VDF.ReadBitB(m_Out(Index).GR, m_Out(Index).PV, m_Out(Index).Offset)
-                If mvorgang <> DB_Out_1_OL Then VDF.WriteBitB(m_Out(Index).GR, m_Out(Index).PV, m_Out(Index).Offset, , mvorgang)
+                Dim DB_Out_1_OL As Integer = VDF.ReadBitB(m_Out(Index).GR, m_Out(Index).PV, m_Out(Index).Offset, 1)
+                If mvorgang <> DB_Out_1_OL Then VDF.WriteBitB(m_Out(Index).GR, m_Out(Index).PV, m_Out(Index).Offset, 1, mvorgang)
 
             End If
 
@@ -646,8 +646,8 @@ Public Class cFB
             If m_Out(Index).Anzahl > 0 Then
                 Dim mvorgang As Integer = 0
                 If bBusy = True Then mvorgang = 1
-                Dim DB_Out_2_OL As Integer = VDF.ReadBitB(m_Out(Index).GR, m_Out(Index).PV, m_Out(Index).Offset)
-                If mvorgang <> DB_Out_2_OL Then VDF.WriteBitB(m_Out(Index).GR, m_Out(Index).PV, m_Out(Index).Offset, , mvorgang)
+                Dim DB_Out_2_OL As Integer = VDF.ReadBitB(m_Out(Index).GR, m_Out(Index).PV, m_Out(Index).Offset, 1)
+                If mvorgang <> DB_Out_2_OL Then VDF.WriteBitB(m_Out(Index).GR, m_Out(Index).PV, m_Out(Index).Offset, 1, mvorgang)
 
             End If
             'Ausgang RecordCount

@@ -33,8 +33,23 @@ Public Class TinyClient
     Dim Beenden As Boolean = False
     Dim _BytesReceived As Integer = 0
     Dim _data() As Byte
+    Dim _NeueDaten As NeueDaten
 
     Public Event AfterReceive As EventHandler
+
+    ''' <summary>
+    ''' The station this client serves; handed to NeueDaten with each packet.
+    ''' </summary>
+    Public Property Station As Integer
+
+    ''' <summary>
+    ''' Use this constructor to have NeueDaten called with the station after each received packet.
+    ''' </summary>
+    Public Sub New(ByVal Station As Integer, ByVal NeueDaten As NeueDaten)
+        Me.New()
+        Me.Station = Station
+        _NeueDaten = NeueDaten
+    End Sub
 
     Public Sub New(ByVal Container As IContainer)
         Me.New()
@@ -165,6 +180,7 @@ Public Class TinyClient
                     ' Windows Forms handlers must marshal before touching controls. GetBytes,
                     ' BytesReceived and Server are replaced by the next packet.
                     RaiseEvent AfterReceive(Me, New EventArgs)
+                    If _NeueDaten IsNot Nothing Then _NeueDaten(Station)
 
                 End If
 
@@ -205,6 +221,13 @@ Public Class TinyClient
         End Try
     End Sub
 
+    ''' <summary>
+    ''' True from Start until Stop.
+    ''' </summary>
+    Public Function IsConntected() As Boolean
+        Return _UDPClient IsNot Nothing
+    End Function
+
     Public Sub Start()
         Try
             ' The flag is cleared before the thread starts so that a previous Stop does not
@@ -237,6 +260,11 @@ Public Class TinyClient
 
 
 End Class
+
+''' <summary>
+''' Called on the receive thread with the client's station after each packet.
+''' </summary>
+Public Delegate Sub NeueDaten(ByVal Station As Integer)
 
 ''' <summary>
 ''' Default is listed first, so it is value 0 and the value of any unset EncodingType.

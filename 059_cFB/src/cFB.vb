@@ -472,7 +472,7 @@ Public Class cFB
     ''' Sums the character codes and returns the rounded square root as text. "AB" gives 65 + 66
     ''' = 131, root about 11.45, result "11". An empty string gives "".
     ''' </summary>
-    Public Function FB_CRC(ByVal t As String) As String
+    Public Function FB_CRC(ByVal t As String) As String Implements FB_Interfaces.Lannetec.IFB.FB_CRC
 
         If t.Length = 0 Then Return ""
 

@@ -279,7 +279,7 @@ Implements Visam.IFB
     ''' 131, and the square root of 131, about 11.45, becomes "11". An empty string returns ""
     ''' without calculating.
     ''' </summary>
-    Function FB_CRC(ByVal t As String) As String
+    Function FB_CRC(ByVal t As String) As String Implements FB_Interfaces.Lannetec.IFB.FB_CRC
         'bildet eine 16-Bit Hash-Summe
         'Dient dem Kopierschutz
         '**********************************

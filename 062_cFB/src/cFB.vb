@@ -118,14 +118,14 @@ Public Class cFB
 
 #Region "Paused"
 
-    Public Property FB_Paused() As Integer
+    Public Property FB_Paused() As Integer Implements IFB.FB_Paused
         Get
         End Get
         Set(ByVal value As Integer)
         End Set
     End Property
 
-    Public ReadOnly Property FB_Threaded() As Integer
+    Public ReadOnly Property FB_Threaded() As Integer Implements IFB.FB_Threaded
         Get
             Return 0
         End Get
@@ -136,7 +136,7 @@ Public Class cFB
     ''' <summary>
     ''' Copies the host's parameter descriptors. Bedingung is not used.
     ''' </summary>
-    Public Sub FB_Init(ByRef IN_P() As FB_Interfaces.Lannetec.IFB.PV_Struct, ByRef Out_P() As FB_Interfaces.Lannetec.IFB.PV_Struct, ByVal Bedingung As Integer)
+    Public Sub FB_Init(ByRef IN_P() As FB_Interfaces.Lannetec.IFB.PV_Struct, ByRef Out_P() As FB_Interfaces.Lannetec.IFB.PV_Struct, ByVal Bedingung As Integer) Implements IFB.FB_Init
 
         Dim i As Integer
 
@@ -150,11 +150,11 @@ Public Class cFB
 
     End Sub
 
-    Public Sub FB_Close()
+    Public Sub FB_Close() Implements IFB.FB_Close
 
     End Sub
 
-    Public Function FB_Reset() As Integer
+    Public Function FB_Reset() As Integer Implements IFB.FB_Reset
 
     End Function
 
@@ -163,7 +163,7 @@ Public Class cFB
     ''' only recorded in p_ErrorString, which FB_ErrorText reads. On any early exit or exception
     ''' the done bits stay unwritten.
     ''' </summary>
-    Public Function FB_Execute() As Integer
+    Public Function FB_Execute() As Integer Implements IFB.FB_Execute
 
         Dim Eingang As Object
 
@@ -590,7 +590,7 @@ Public Class cFB
         End If
 
     End Function
-    Public Function FB_Execute(ByRef IN_P() As FB_Interfaces.Lannetec.IFB.PV_Struct, ByRef Out_P() As FB_Interfaces.Lannetec.IFB.PV_Struct, ByRef Fehlerstring As String) As Integer
+    Public Function FB_Execute(ByRef IN_P() As FB_Interfaces.Lannetec.IFB.PV_Struct, ByRef Out_P() As FB_Interfaces.Lannetec.IFB.PV_Struct, ByRef Fehlerstring As String) As Integer Implements IFB.FB_Execute
 
     End Function
 
@@ -702,7 +702,7 @@ Public Class cFB
         End Get
     End Property
 
-    Public ReadOnly Property IN_Parameter_Length() As Integer
+    Public ReadOnly Property IN_Parameter_Length() As Integer Implements IFB.IN_Parameter_Length
         Get
             Return m_IN_Parameter_Length
         End Get
@@ -762,7 +762,7 @@ Public Class cFB
     End Property
 
 
-    Public ReadOnly Property Out_Parameter_Length() As Integer
+    Public ReadOnly Property Out_Parameter_Length() As Integer Implements IFB.Out_Parameter_Length
         Get
             Return m_Out_Parameter_Length
         End Get
@@ -832,19 +832,19 @@ Public Class cFB
         End Set
     End Property
 
-    Public ReadOnly Property FB_Available_in_CE() As Boolean
+    Public ReadOnly Property FB_Available_in_CE() As Boolean Implements IFB.FB_Available_in_CE
         Get
             Return True
         End Get
     End Property
 
-    Public ReadOnly Property FB_Available_in_Win32() As Boolean
+    Public ReadOnly Property FB_Available_in_Win32() As Boolean Implements IFB.FB_Available_in_Win32
         Get
             Return True
         End Get
     End Property
 
-    Public ReadOnly Property FB_64BitNeeded() As Boolean
+    Public ReadOnly Property FB_64BitNeeded() As Boolean Implements IFB.FB_64BitNeeded
         Get
             Return False
         End Get

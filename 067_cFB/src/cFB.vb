@@ -983,13 +983,13 @@ Public Class cFB
             Return "2019.08.22"
         End Get
     End Property
-    Public ReadOnly Property FB_IsLicensed As Integer
+    Public ReadOnly Property FB_IsLicensed As Integer Implements FB_Interfaces.Lannetec.IFB.FB_IsLicensed
         Get
             '0=no licencecheck,1=ready to run,-1=not licenced,-2=licence time over
             Return 1
         End Get
     End Property
-    Function FB_CRC(t As String) As String
+    Function FB_CRC(t As String) As String Implements FB_Interfaces.Lannetec.IFB.FB_CRC
         If t.Length = 0 Then Return ""
         Dim CRC As Integer
         For i As Integer = 0 To t.Length - 1

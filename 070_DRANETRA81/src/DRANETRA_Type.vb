@@ -144,7 +144,7 @@ Public Class DRANETRA_Type
             Dim directoryname$
             filename = System.Reflection.[Assembly].GetExecutingAssembly().GetModules()(0).FullyQualifiedName
             directoryname = System.IO.Path.GetDirectoryName(filename)
-            If Not directoryname.EndsWith("\") Then directoryname += "\"
+            If Not directoryname.EndsWith(IO.Path.DirectorySeparatorChar) Then directoryname += IO.Path.DirectorySeparatorChar
             Dim isl_file$
             isl_file = directoryname + "KNX.INI"
             If System.IO.File.Exists(isl_file) Then

@@ -39,7 +39,7 @@ Public Class DRANETRA_Type
     Dim m_iLetzter As Integer = 0
 
     ' Aufruf des *.dranetra-Kerns
-    Public Sub DRANETRA_Auftrag(ByVal AuftragNR As Short, ByRef iVKKDat() As Short, ByVal sServerName As String, ByVal sTopicName As String, ByVal sGloVarName As String)
+    Public Sub DRANETRA_Auftrag(ByVal AuftragNR As Short, ByRef iVKKDat() As Short, ByVal sServerName As String, ByVal sTopicName As String, ByVal sGloVarName As String) Implements Schnittstellen.iDRANETRA_Type.DRANETRA_Auftrag
         Dim bTimeOut As Boolean = False
         Try
             ' A call made while the previous job is still marked unfinished returns without
@@ -183,7 +183,7 @@ Public Class DRANETRA_Type
             Exit Sub
         End If
         ' An unregistered ProgID gives Nothing here, and CreateInstance then throws to the caller.
-        tDRANETRA = Type.GetTypeFromProgID(sProgID)
+        tDRANETRA = TypVonProgID(sProgID)
         ' A second INIT reuses the existing object even if the driver number has changed.
         If oDRANETRA Is Nothing Then
             oDRANETRA = Activator.CreateInstance(tDRANETRA)
@@ -191,6 +191,22 @@ Public Class DRANETRA_Type
 
         tDRANETRA.InvokeMember("DRANETRA_Init", Reflection.BindingFlags.InvokeMethod, Nothing, oDRANETRA, ParaArray)
     End Sub
+
+    ''' <summary>
+    ''' There is no COM: the ProgID names the class of the program whose ProgId attribute or full name
+    ''' fits, from the assemblies loaded or from the library "&lt;library&gt;.dll" beside this driver.
+    ''' </summary>
+    Private Function TypVonProgID(ByVal sProgID As String) As System.Type
+        Dim sDatei As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(DRANETRA_Type).Assembly.Location), sProgID.Split("."c)(0) & ".dll")
+        If IO.File.Exists(sDatei) Then Assembly.LoadFrom(sDatei)
+        For Each a As Assembly In AppDomain.CurrentDomain.GetAssemblies().Where(Function(x) Not x.IsDynamic)
+            For Each t As System.Type In a.GetExportedTypes()
+                Dim p As ProgIdAttribute = t.GetCustomAttribute(Of ProgIdAttribute)()
+                If t.FullName = sProgID OrElse (p IsNot Nothing AndAlso p.Value = sProgID) Then Return t
+            Next
+        Next
+        Return Nothing
+    End Function
 
     Private Sub MakeCALROZODummy()
 

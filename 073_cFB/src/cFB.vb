@@ -74,7 +74,7 @@ Public Class cFB
 
 #Region "Enumeration"
 
-        Public Property FB_ErrorText() As String
+        Public Property FB_ErrorText() As String Implements IFB.FB_ErrorText
             Get
                 Return p_ErrorString
             End Get

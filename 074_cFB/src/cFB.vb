@@ -275,7 +275,7 @@ Public Class cFB
     ''' Example: "AB" gives 65 + 66 = 131, square root about 11.45, result "11". An empty string
     ''' gives "", and Nothing throws.
     ''' </summary>
-    Public Function FB_CRC(t As String) As String
+    Public Function FB_CRC(t As String) As String Implements IFB.FB_CRC
         ' Berechnung einer CRC einer Zeichenfolge
         If t.Length = 0 Then Return ""
         Dim i As Integer, crc As Integer

@@ -382,7 +382,7 @@ Public Class DRANETRA_Type
     ''' all failure kinds (exception answer, wrong CRC, timeout), so at most Fehlertoleranz resends
     ''' happen in total.
     ''' </summary>
-    Sub GoForGold() Implements Schnittstellen.iDRANETRA_Type.GoForGold
+    Sub GoForGold()
         Static AufrufZaehler As Integer
         AufrufZaehler = AufrufZaehler + 1
         Timer1.Enabled = False

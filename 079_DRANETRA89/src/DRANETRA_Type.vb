@@ -149,7 +149,7 @@ Public Class DRANETRA_Type
 
 #Region "Externe Variablen"
 
-    Public ReadOnly Property DRANETRA_Version() As String
+    Public ReadOnly Property DRANETRA_Version() As String Implements Schnittstellen.iDRANETRA_Type.DRANETRA_Version
         Get
             Return Version
         End Get
@@ -554,8 +554,8 @@ Public Class DRANETRA_Type
 
             Dim path As String = ""
             path = System.IO.Path.GetDirectoryName(fullpath)
-            If (Not path.EndsWith("\")) Then
-                path += "\"
+            If (Not path.EndsWith(IO.Path.DirectorySeparatorChar)) Then
+                path += IO.Path.DirectorySeparatorChar
             End If
 
             Dim reader As New StreamReader(path & "DRANETRA_89.INI")

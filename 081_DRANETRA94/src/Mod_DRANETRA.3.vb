@@ -13,7 +13,7 @@ Partial Module Mod_DRANETRA
     ''' </summary>
     Public Sub DRANETRA_Auftrag(ByVal AuftragNR As Int16, ByRef iVKKDat As Int16(), ByVal sServerName As String, ByVal sTopicName As String, ByVal sGlobalName As String)
         Try
-            Dim Data As Int16() = VKKInit(14)
+            Dim Data As Int16 = VKKInit(14)
 
             gAuftrag.AuftragNR = AuftragNR
             gAuftrag.Station = iVKKDat(22)          ' MeldeNR für DRANETRA

@@ -12,7 +12,7 @@ Partial Module Mod_DRANETRA
 
             Select Case packettype
 
-                Case MQTTMessageControlTypes.CONNACK
+                Case MQTT.ControlPacketType.CONNACK
 
                     ' A CONNACK has a two-byte fixed header and exactly two payload bytes;
                     ' anything else is logged as malformed.
@@ -54,7 +54,7 @@ Partial Module Mod_DRANETRA
                     Else
                         writeStatusMessage("Error reading, malformed connack", 409)
                     End If
-                Case MQTTMessageControlTypes.PUBLISH
+                Case MQTT.ControlPacketType.PUBLISH
 
                     ' The topic is preceded by a two-byte length, high byte first.
                     Dim TopicLength As Integer = CInt(buffer(endOfHeader + 1) + buffer(endOfHeader) * &H80)
@@ -109,7 +109,7 @@ Partial Module Mod_DRANETRA
 
                     End Select
 
-                Case MQTTMessageControlTypes.PUBACK 'QoS1
+                Case MQTT.ControlPacketType.PUBACK 'QoS1
                     Dim rec_ID As Integer = buffer(endOfHeader + 1) + buffer(endOfHeader) * &H100
                     writeStatusMessage("RECEIVED PUBACK ID: " & rec_ID, 0)
                     If MQTTClient.QoSMessageState.ContainsKey(rec_ID) Then
@@ -118,7 +118,7 @@ Partial Module Mod_DRANETRA
 
                 ' In the QoS 2 handshake a PUBREC marks the stored message as state 1 and is
                 ' answered with PUBREL; PUBCOMP then removes it.
-                Case MQTTMessageControlTypes.PUBREC 'QoS2
+                Case MQTT.ControlPacketType.PUBREC 'QoS2
                     Dim rec_ID As Integer = buffer(endOfHeader + 1) + buffer(endOfHeader) * &H100
                     Dim rec_message As MQTT.QoSMessage = Nothing
                     writeStatusMessage("RECEIVED PUBREC ID: " & rec_ID, 0)
@@ -131,7 +131,7 @@ Partial Module Mod_DRANETRA
                     End If
 
                 ' An incoming PUBREL completes the receiver side of QoS 2 with a PUBCOMP.
-                Case MQTTMessageControlTypes.PUBREL
+                Case MQTT.ControlPacketType.PUBREL
                     Dim rec_ID As Integer = buffer(endOfHeader + 1) + buffer(endOfHeader) * &H100
                     writeStatusMessage("RECEIVED PUBREL ID: " & rec_ID, 0)
                     If rec_ID > 0 Then
@@ -139,14 +139,14 @@ Partial Module Mod_DRANETRA
                         MQTTClient.CommandQ.Enqueue(pc)
                     End If
 
-                Case MQTTMessageControlTypes.PUBCOMP
+                Case MQTT.ControlPacketType.PUBCOMP
                     Dim rec_ID As Integer = buffer(endOfHeader + 1) + buffer(endOfHeader) * &H100
                     writeStatusMessage("RECEIVED PUBCOMP ID: " & rec_ID, 0)
                     If MQTTClient.QoSMessageState.ContainsKey(rec_ID) Then
                         MQTTClient.QoSMessageState.Remove(rec_ID)
                     End If
 
-                Case MQTTMessageControlTypes.SUBACK
+                Case MQTT.ControlPacketType.SUBACK
                     ' The value logged is the packet identifier of the SUBACK, not a topic. Codes
                     ' 0 to 2 are granted QoS levels; any other code is treated as failure.
                     Dim rec_ID As Integer = buffer(endOfHeader + 1) + buffer(endOfHeader) * &H100
@@ -160,10 +160,10 @@ Partial Module Mod_DRANETRA
                             writeStatusMessage("error subscribing to topic: " & rec_ID, 100)
                     End Select
 
-                Case MQTTMessageControlTypes.PINGRESP
+                Case MQTT.ControlPacketType.PINGRESP
                     writeStatusMessage(System.DateTime.Now.ToLongTimeString & " - RECEIVED PINGRESP", 0)
 
-                Case MQTTMessageControlTypes.UNSUBACK
+                Case MQTT.ControlPacketType.UNSUBACK
 
                 Case Else
                     writeStatusMessage("Error reading, unknown ControlPacketType: " & packettype, 99)
@@ -459,7 +459,7 @@ Partial Module Mod_DRANETRA
     ''' <summary>
     ''' Same rule as the HTTP callback, but the certificate details go to the status log.
     ''' </summary>
-    Private Function CertValidationMQTTThread(Stream As System.Net.Security.SslStream,
+    Private Function CertValidationMQTTThread(Stream As Object,
                                               certificate As System.Security.Cryptography.X509Certificates.X509Certificate2,
                                               chain As System.Security.Cryptography.X509Certificates.X509Chain,
                                               sslErrors As System.Net.Security.SslPolicyErrors) As Boolean

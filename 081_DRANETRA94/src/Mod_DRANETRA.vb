@@ -201,8 +201,8 @@ Partial Module Mod_DRANETRA
         strProjektDotNetPfad = strProjektPfad
 
         ' Both data files are expected directly in the project folder given on the command line.
-        Dim FilenameB As String = strProjektDotNetPfad + "\VDF.bin"
-        Dim Filename_GN As String = strProjektDotNetPfad + "\VDF_Globalnamen.txt"
+        Dim FilenameB As String = IO.Path.Combine(strProjektDotNetPfad, "VDF.bin")
+        Dim Filename_GN As String = IO.Path.Combine(strProjektDotNetPfad, "VDF_Globalnamen.txt")
         LoadVDF(FilenameB, Filename_GN)
 
         ' Processing starts only after the variable table and names are loaded, so the worker

@@ -45,3 +45,10 @@ Public Class Service
     Public Property active As String
     Public Property links As New List(Of Link)
 End Class
+
+''' <summary>
+''' Reply of rest/v1/zones/{zone}; only the error flag is read.
+''' </summary>
+Public Class Zone
+    Public Property anyError As Boolean
+End Class

@@ -201,8 +201,8 @@ Public Class DRANETRA_Type
             mypath = _
             System.Reflection.Assembly.GetExecutingAssembly().GetModules()(0).FullyQualifiedName
             mypath = System.IO.Path.GetDirectoryName(mypath)
-            If Not (mypath.EndsWith("\")) Then
-                mypath = mypath & "\"
+            If Not (mypath.EndsWith(IO.Path.DirectorySeparatorChar)) Then
+                mypath = mypath & IO.Path.DirectorySeparatorChar
             End If
             ' The settings file is looked up in the folder of this assembly.
             mypath = mypath & "Dranetra_IBHNET.INI"

@@ -661,7 +661,7 @@ HOCHLAUFABSCHLUSZ:
         End Get
     End Property
 
-    Public ReadOnly Property IN_Parameter_Length() As Integer Implements FB_Interfaces.Lannetec.IFB.IN_Parameter_Count
+    Public ReadOnly Property IN_Parameter_Length() As Integer Implements FB_Interfaces.Lannetec.IFB.IN_Parameter_Length
         Get
             Return m_IN_Parameter_Length
         End Get
@@ -756,7 +756,7 @@ HOCHLAUFABSCHLUSZ:
         End Get
     End Property
 
-    Public ReadOnly Property Out_Parameter_Length() As Integer Implements FB_Interfaces.Lannetec.IFB.Out_Parameter_Count
+    Public ReadOnly Property Out_Parameter_Length() As Integer Implements FB_Interfaces.Lannetec.IFB.Out_Parameter_Length
         Get
             Return m_Out_Parameter_Length
         End Get

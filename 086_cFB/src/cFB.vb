@@ -1152,7 +1152,7 @@ loeschen:
 
     ' --- Document trough a Function because of Compatility with VB6 ---
     ' CRC purpose: make sure that the document is 100% the same as from the FB developer
-    Public Function FB_CRC(t As String) As String
+    Public Function FB_CRC(t As String) As String Implements FB_Interfaces.Lannetec.IFB.FB_CRC
         If t.Length = 0 Then Return ""
         Dim myCRC As Integer
         For i = 0 To t.Length - 1
@@ -1432,7 +1432,7 @@ loeschen:
     End Property
 
     Dim m_MainForm As Object
-    Public Property FB_MainForm(Form) As Object
+    Public Property FB_MainForm(Form) As Object Implements FB_Interfaces.Lannetec.IFB.FB_MainForm
         Get
             Return m_MainForm
         End Get

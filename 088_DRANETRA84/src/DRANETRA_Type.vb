@@ -8,7 +8,7 @@ Imports System.IO.Ports
 ''' 25 holds the word count and decoded data starts at word 30.
 ''' </summary>
 Public Class DRANETRA_Type
-    Inherits Schnittstellen.iDRANETRA_Type
+    Implements Schnittstellen.iDRANETRA_Type
 
     Private Fertig As Boolean = False
     Private m_DRANETRA_Status As Schnittstellen.iDRANETRA_Status
@@ -59,7 +59,7 @@ Public Class DRANETRA_Type
     Private Const NAK As Byte = 21
 
 #Region "Links"
-    Public Property HostCallBack() As Schnittstellen.iDRANETRA_Status
+    Public Property HostCallBack() As Schnittstellen.iDRANETRA_Status Implements Schnittstellen.iDRANETRA_Type.HostCallBack
         Get
             Return Me.m_DRANETRA_Status
         End Get
@@ -67,7 +67,7 @@ Public Class DRANETRA_Type
             Me.m_DRANETRA_Status = Value
         End Set
     End Property
-    Public ReadOnly Property DRANETRA_Version() As String
+    Public ReadOnly Property DRANETRA_Version() As String Implements Schnittstellen.iDRANETRA_Type.DRANETRA_Version
         Get
             Return Version
         End Get
@@ -76,7 +76,7 @@ Public Class DRANETRA_Type
     ''' Word 1 holds the COM number (1..99), word 4 plus 1 gives Fehlertoleranz, word 5 holds the
     ''' baud code, word 19 bit 0 turns on debug mode, and word 9 returns the result code.
     ''' </summary>
-    Public Sub DRANETRA_INIT(ByVal KanalNR As Int16, ByRef iVKKInit() As Int16)
+    Public Sub DRANETRA_INIT(ByVal KanalNR As Int16, ByRef iVKKInit() As Int16) Implements Schnittstellen.iDRANETRA_Type.DRANETRA_INIT
         Try
             Me.m_KanalNR = KanalNR
             If (iVKKInit(19) And 1) Then
@@ -159,7 +159,7 @@ Public Class DRANETRA_Type
     ''' Without it the error report also throws, and the exception is swallowed here with no answer
     ''' to the host.
     ''' </summary>
-    Public Sub DRANETRA_Auftrag(ByVal AuftragNR As Int16, ByRef iVKKDat() As Int16, ByVal sServerName As String, ByVal sTopicName As String, ByVal sGlobalName As String)
+    Public Sub DRANETRA_Auftrag(ByVal AuftragNR As Int16, ByRef iVKKDat() As Int16, ByVal sServerName As String, ByVal sTopicName As String, ByVal sGlobalName As String) Implements Schnittstellen.iDRANETRA_Type.DRANETRA_Auftrag
         ' Static means one flag per instance. An order that arrives while another is running on
         ' this instance is dropped without any callback.
         Static AuftragInProgress As Boolean
@@ -219,7 +219,7 @@ Public Class DRANETRA_Type
         End Try
     End Sub
 
-    Public Sub DRANETRA_Beenden(ByRef iVKKInit() As Int16)
+    Public Sub DRANETRA_Beenden(ByRef iVKKInit() As Int16) Implements Schnittstellen.iDRANETRA_Type.DRANETRA_Beenden
         Try
             If Me.SerialPort.IsOpen Then
                 Me.SerialPort.Close()

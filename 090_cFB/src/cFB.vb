@@ -642,7 +642,7 @@ Public Class cFB
                     VDF.WriteReal(m_Out(4).GR, m_Out(4).PV, Sequence, 0)
                 End If
                 If m_Out(5).Anzahl > 31 Then
-                    Credit = CALROZO.MSG_GetCredit("")
+                    Credit = CALROZO.MSG_GetCredit()
                     VDF.WriteReal(m_Out(5).GR, m_Out(5).PV, Credit, 0)
                 End If
             End If

@@ -803,7 +803,7 @@ Public Class cFB
     ''' FB_ConditionMust
     ''' </summary>
     ''' <remarks></remarks>
-    Public ReadOnly Property FB_ConditionMust() As Integer
+    Public ReadOnly Property FB_ConditionMust() As Integer Implements Visam.IFB.FB_ConditionMust
         ' ***********************************************************
         ' Wird hier eine "-1" zurückgegeben so ist die "VDF_Bedingung"
         ' auch automatisch gesetzt

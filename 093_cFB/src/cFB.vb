@@ -765,7 +765,7 @@ Public Class cFB
         End Get
     End Property
 
-    Public ReadOnly Property FB_IsLicensed() As Integer
+    Public ReadOnly Property FB_IsLicensed() As Integer Implements IFB.FB_IsLicensed
         Get
             Return 1
         End Get

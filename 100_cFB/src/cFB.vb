@@ -369,12 +369,12 @@ Public Class cFB
             Return "2019.06.26"
         End Get
     End Property
-    Public ReadOnly Property FB_IsLicensed() As Integer
+    Public ReadOnly Property FB_IsLicensed() As Integer Implements Visam.IFB.FB_IsLicensed
         Get
             Return 1
         End Get
     End Property
-    Public Function FB_CRC(ByVal t As String) As String
+    Public Function FB_CRC(ByVal t As String) As String Implements Visam.IFB.FB_CRC
         Dim countAsc As Integer
         Dim i As Integer
 

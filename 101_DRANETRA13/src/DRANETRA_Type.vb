@@ -106,7 +106,7 @@ Partial Public Class DRANETRA_Type
         End Set
     End Property
 
-    ReadOnly Property DRANETRA_Version() As String
+    ReadOnly Property DRANETRA_Version() As String Implements Schnittstellen.iDRANETRA_Type.DRANETRA_Version
         Get
             DRANETRA_Version = Version
         End Get
@@ -117,7 +117,7 @@ Partial Public Class DRANETRA_Type
     ''' value selects serial mode and gives the baud rate divided by 10, e.g. 960 for 9600.
     ''' HostCallBack has to be set first, because status messages go out through it right away.
     ''' </summary>
-    Sub DRANETRA_INIT(ByVal KanalNR As Int16, ByRef iVKKInit() As Int16)
+    Sub DRANETRA_INIT(ByVal KanalNR As Int16, ByRef iVKKInit() As Int16) Implements Schnittstellen.iDRANETRA_Type.DRANETRA_INIT
 
         Dim ErrorNumber As Integer
         Dim FQN As String
@@ -164,7 +164,7 @@ Partial Public Class DRANETRA_Type
                 ' directory.
                 FQN = System.Reflection.Assembly.GetExecutingAssembly.GetModules()(0).FullyQualifiedName
                 Verzeichnis = IO.Path.GetDirectoryName(FQN)
-                If Not Verzeichnis.EndsWith("\") Then Verzeichnis += "\"
+                If Not Verzeichnis.EndsWith(IO.Path.DirectorySeparatorChar) Then Verzeichnis += IO.Path.DirectorySeparatorChar
 
                 IniFile = Verzeichnis & "DRANETRA_SAIA.INI"
 
@@ -298,7 +298,7 @@ Partial Public Class DRANETRA_Type
     End Sub
 
 
-    Sub DRANETRA_Auftrag(ByVal AuftragNR As Int16, ByRef iVKKDat() As Int16, ByVal sServerName As String, ByVal sTopicName As String, ByVal sGlobalName As String)
+    Sub DRANETRA_Auftrag(ByVal AuftragNR As Int16, ByRef iVKKDat() As Int16, ByVal sServerName As String, ByVal sTopicName As String, ByVal sGlobalName As String) Implements Schnittstellen.iDRANETRA_Type.DRANETRA_Auftrag
         ' bFrei blocks reentry while a job runs. A call that arrives meanwhile returns at once,
         ' and its job is neither executed nor reported.
         Static bFrei As Boolean

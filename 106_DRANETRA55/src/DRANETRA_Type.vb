@@ -11,7 +11,7 @@ Public Class DRANETRA_Type
 
     Dim m_DRANETRA_Status As Schnittstellen.iDRANETRA_Status
 
-    Public Function DRANETRA_Beginn(ByVal KanalNR As Short, ByVal InitCom As Short, ByVal RecOwner As System.Windows.Forms.Control, ByVal RecDM As Schnittstellen.iDataManager) As Boolean Implements Schnittstellen.iDRANETRA_Type.DRANETRA_Beginn
+    Public Function DRANETRA_Beginn(ByVal KanalNR As Short, ByVal InitCom As Short, ByVal RecOwner As System.Windows.Forms.Control, ByVal RecDM As Schnittstellen.iDataManager) As Boolean
 
 
     End Function
@@ -250,7 +250,7 @@ Public Class DRANETRA_Type
         Dim z As Integer = 0
         Dim i3 As Integer
         Dim bEnde As Boolean
-        Dim hEx As String
+        Dim sHex As String
         Dim typeparam As Integer
         Dim rc2 As Integer
         Dim j As Integer
@@ -521,17 +521,17 @@ asdf:
                         SendString = Chr(EOT) & hex1 & hex2 & Chr(ENQ)
 
                         If DebugMode Then
-                            hEx = ""
+                            sHex = ""
 
                             For typeparam = 2 To (SendString.Length - 1)
                                 If Asc(Mid(SendString, typeparam, 1)) < 48 Then
-                                    hEx = hEx & "[" & Asc(Mid(SendString, typeparam, 1)) & "]"
+                                    sHex = sHex & "[" & Asc(Mid(SendString, typeparam, 1)) & "]"
                                 Else
-                                    hEx = hEx & Mid(SendString, typeparam, 1)
+                                    sHex = sHex & Mid(SendString, typeparam, 1)
                                 End If
                             Next
 
-                            m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "R-> " & hEx, -2, MyArray)
+                            m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "R-> " & sHex, -2, MyArray)
                         End If
 
 fgh:
@@ -716,16 +716,16 @@ adasdf:
                             LeereBuffer()
 
                             If DebugMode Then
-                                hEx = ""
+                                sHex = ""
                                 For typeparam = 1 To (SendString.Length)
                                     If Asc(Mid(SendString, typeparam, 1)) < 48 Then
-                                        hEx = hEx & "[" & Asc(Mid(SendString, typeparam, 1)) & "]"
+                                        sHex = sHex & "[" & Asc(Mid(SendString, typeparam, 1)) & "]"
                                     Else
-                                        hEx = hEx & Mid(SendString, typeparam, 1)
+                                        sHex = sHex & Mid(SendString, typeparam, 1)
                                     End If
                                 Next
                                 Durchlauf = Durchlauf + 1
-                                m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, Durchlauf.ToString & "dW-> " & hEx, -2, MyArray)
+                                m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, Durchlauf.ToString & "dW-> " & sHex, -2, MyArray)
                             End If
 
                             bEnde = False
@@ -864,16 +864,16 @@ afsf:
                                 i1 = 0
 
                                 If DebugMode Then
-                                    hEx = ""
+                                    sHex = ""
                                     For l2 = 2 To SendString.Length - 1
                                         If Asc(Mid(SendString, l2, 1)) < 48 Then
-                                            hEx = hEx & "[" & Asc(Mid(SendString, l2, 1)) & "]"
+                                            sHex = sHex & "[" & Asc(Mid(SendString, l2, 1)) & "]"
                                         Else
-                                            hEx = hEx & Mid(SendString, l2, 1)
+                                            sHex = sHex & Mid(SendString, l2, 1)
                                         End If
                                     Next
 
-                                    m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "W-> " & hEx, -2, MyArray)
+                                    m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "W-> " & sHex, -2, MyArray)
                                 End If
 
                                 SerialPort.Write(SendString)

@@ -1,7 +1,6 @@
 Imports System
 Imports System.String
 Imports FB_Interfaces.Lannetec
-Imports FB_Interfaces.Lannetec.IFB
 
 Public Class cFB
     Implements IFB

@@ -186,6 +186,8 @@ Module ModSharedMemory
         Dim MemoryLength As Integer
         Dim intMapHandle As Integer
         Dim objMapViewPointer As IntPtr
+        Dim objMapDatei As IO.MemoryMappedFiles.MemoryMappedFile    'ohne kernel32 (Mono): Datei-Map im Temp-Ordner, die beide Prozesse teilen
+        Dim objMapView As IO.MemoryMappedFiles.MemoryMappedViewAccessor
     End Structure
     Private MemoryMap_VDF As MemoryMap
     Private MemoryMap_Sonstiges As MemoryMap
@@ -388,6 +390,8 @@ Module ModSharedMemory
                 Return False
             End If
             Return True
+        Catch ex As Exception When TypeOf ex Is DllNotFoundException OrElse TypeOf ex Is EntryPointNotFoundException
+            Return OpenMemoryDatei(pMemoryMap)
         Catch ex As Exception
             DebugMeldung("Error OpenMemory" & ex.ToString)
         End Try
@@ -395,8 +399,27 @@ Module ModSharedMemory
 
     End Function
 
+    Private Function OpenMemoryDatei(ByRef pMemoryMap As MemoryMap) As Boolean
+        Try
+            Dim Datei As String = Path.Combine(Path.GetTempPath(), pMemoryMap.strName)
+            pMemoryMap.objMapDatei = IO.MemoryMappedFiles.MemoryMappedFile.CreateFromFile(Datei, FileMode.OpenOrCreate, Nothing, pMemoryMap.MemoryLength)
+            pMemoryMap.objMapView = pMemoryMap.objMapDatei.CreateViewAccessor(0, pMemoryMap.MemoryLength)
+            pMemoryMap.objMapViewPointer = pMemoryMap.objMapView.SafeMemoryMappedViewHandle.DangerousGetHandle() + CInt(pMemoryMap.objMapView.PointerOffset)
+            Return True
+        Catch ex As Exception
+            DebugMeldung("Error OpenMemory" & ex.ToString)
+        End Try
+    End Function
+
     Sub CloseMemory(ByRef pMemoryMap As MemoryMap)
         Try
+            If pMemoryMap.objMapView IsNot Nothing Then
+                pMemoryMap.objMapView.Dispose()
+                pMemoryMap.objMapDatei.Dispose()
+                pMemoryMap.objMapView = Nothing
+                pMemoryMap.objMapViewPointer = IntPtr.Zero
+                Exit Sub
+            End If
             APIHelper.CloseHandle(New System.IntPtr(pMemoryMap.intMapHandle))
             If Not Equals(pMemoryMap.objMapViewPointer, IntPtr.Zero) Then
                 APIHelper.UnmapViewOfFile(pMemoryMap.objMapViewPointer)
@@ -415,12 +438,12 @@ Module ModSharedMemory
 
         Try
 
-            If pMemoryMap.objMapViewPointer.ToInt32 = 0 Then Exit Sub
-            System.Runtime.InteropServices.Marshal.Copy(New IntPtr(pMemoryMap.objMapViewPointer.ToInt32 + (Offset * 2)), iArray, Offset, Length)
+            If pMemoryMap.objMapViewPointer = IntPtr.Zero Then Exit Sub
+            System.Runtime.InteropServices.Marshal.Copy(pMemoryMap.objMapViewPointer + (Offset * 2), iArray, Offset, Length)
 
         Catch ex As Exception
             Dim Text As String = ""
-            Text = Text & (pMemoryMap.objMapViewPointer.ToInt32 + (Offset * 2)).ToString
+            Text = Text & (pMemoryMap.objMapViewPointer + (Offset * 2)).ToString
             Text = Text & " "
             Text = Text & Offset.ToString
             Text = Text & " "
@@ -437,13 +460,13 @@ Module ModSharedMemory
         Busy = True
         Try
 
-            If pMemoryMap.objMapViewPointer.ToInt32 = 0 Then Exit Sub
+            If pMemoryMap.objMapViewPointer = IntPtr.Zero Then Exit Sub
             ' Write data to shared memory
-            System.Runtime.InteropServices.Marshal.Copy(iArray, Offset, New IntPtr(pMemoryMap.objMapViewPointer.ToInt32 + (Offset * 2)), Length)
+            System.Runtime.InteropServices.Marshal.Copy(iArray, Offset, pMemoryMap.objMapViewPointer + (Offset * 2), Length)
 
         Catch ex As Exception
             Dim Text As String = ""
-            Text = Text & (pMemoryMap.objMapViewPointer.ToInt32 + (Offset * 2)).ToString
+            Text = Text & (pMemoryMap.objMapViewPointer + (Offset * 2)).ToString
             Text = Text & " "
             Text = Text & Offset.ToString
             Text = Text & " "

@@ -173,6 +173,9 @@ Module Mod_DRANETRA
         Public Timestamp As DateTime
         Public counter As Integer
         Public Values As List(Of IDOCVALUES)
+        Enum IDOCTypen
+            ControlRecord
+        End Enum
     End Structure
 
     ''' <summary>
@@ -184,6 +187,9 @@ Module Mod_DRANETRA
         Public values As List(Of String)
         Public GR As Integer
         Public PV As Integer
+        Enum IDOCValues
+            SEGMENT
+        End Enum
     End Structure
 
     ''' <summary>
@@ -478,10 +484,10 @@ Module Mod_DRANETRA
         ' Must run after the channel is parsed, because LoadVDF registers only variables whose
         ' Kopplung matches IntKanalNR. It must also run before the threads start, since they use
         ' the address lists.
-        LoadVDF(strProjektDotNetPfad & "\VDF.bin")
+        LoadVDF(IO.Path.Combine(strProjektDotNetPfad, "VDF.bin"))
 
         Dim Path As String
-        Path = strProjektDotNetPfad & "\TALLAVEL.ini"
+        Path = IO.Path.Combine(strProjektDotNetPfad, "TALLAVEL.ini")
 
         DEBUG_Infos = "read ini -> " & Path & vbCrLf & DEBUG_Infos
         ' A missing or unreadable INI is only logged; the threads still start with whatever

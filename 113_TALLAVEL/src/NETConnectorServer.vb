@@ -159,6 +159,12 @@ Partial Public Class NETConnectorServer
         End Try
     End Sub
 
+    Private Shared Sub OnServerStateChanged(server As Object, stateEventData As SAP.Middleware.Connector.RfcServerStateChangedEventArgs)
+        ' für CALROZO ("serverstate") merken
+        ServerState = stateEventData.NewState.ToString
+        ServerStateInt = CShort(stateEventData.NewState)
+    End Sub
+
     Private Shared Sub OnRfcServerError(server As Object, errorEventData As SAP.Middleware.Connector.RfcServerErrorEventArgs)
         ' tell that an error has occured, write it to a log file or to the event viewer, etc.
     End Sub

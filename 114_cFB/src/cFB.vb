@@ -1217,7 +1217,7 @@ Public Class cFB
             End Select
         End Get
     End Property
-    ReadOnly Property OUT_Parameter_Optional(Index As Integer) As Integer
+    ReadOnly Property OUT_Parameter_Optional(Index As Integer) As Integer Implements IFB.OUT_Parameter_Optional
 
         Get
             Select Case Index

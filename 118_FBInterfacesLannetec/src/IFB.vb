@@ -64,6 +64,44 @@ Public Interface IFB
         VDF_ARRAY_OF_DOUBLE
     End Enum
 
+    'Aufzählungen, die Bausteine älterer und neuerer Generationen unter IFB nennen (nur die benutzten Werte).
+    'Pause wie FB_Paused = -1 (003); Sprache 0 = Deutsch, 1 = Englisch wie m_LanguageID;
+    'Parameter optional 0 = nicht optional, 1 = optional, 2 = Konstante (051), ConditionMust alle = -1 (137).
+    Enum enumStatus
+        Paused = -1
+    End Enum
+
+    Enum ELanguage
+        German = 0
+        English = 1
+    End Enum
+
+    Enum OPTIONAL_VALUES
+        OPTIONAL__KONSTANTE_OR_ANLAGE = 1
+        OPTIONAL__KONSTANTE = 2
+    End Enum
+
+    Enum fbenOptional
+        fbenOptRequired = 0
+        fbenOptOptional = 1
+        fbenOptOptional_Constant_allowed = 2
+    End Enum
+
+    Enum E_Optional
+        NO = 0
+        ConstAllowed = 2
+    End Enum
+
+    Enum IFB_Parameter_Optional
+        Fest = 0
+        [Optional] = 1
+        Variable = 2
+    End Enum
+
+    Enum IFB_Parameter_Must
+        MUSS = -1
+    End Enum
+
 
     'Procedure/Sub/Function Declarations, die an den VDF weitergeleitet werden sollen
     Sub FB_Init(ByRef IN_Parameter() As PV_Struct, ByRef Out_Parameter() As PV_Struct, ByVal Bedingung As Integer)

@@ -51,4 +51,10 @@ Public Interface IVISAMVB
     Sub VBAppActivate(ByVal TiTel As String)
     Sub VBAppActivate(ByVal PID As Integer)
 
+    'Sprachcodes wie m_LanguageID der Bausteine (031)
+    Enum LngCodes
+        Deutsch = 0
+        English = 1
+    End Enum
+
 End Interface

@@ -3,4 +3,7 @@
 ''' </summary>
 Public Enum THREADED
     NonThreaded = 0
+    'Namen anderer Bausteingenerationen (eTHREADED in 028, VThreadApi in 154), dort per Projekt-Import auf THREADED gelegt
+    EnableIfExecute = 0
+    notThreaded = 0
 End Enum

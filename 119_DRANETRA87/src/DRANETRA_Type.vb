@@ -18,6 +18,8 @@ Public Class DRANETRA_Type : Implements iDRANETRA_Type
 
     Private m_AuftragNR As Short
     Private Const Version As String = "V1.10 SNMP Client"
+    Private Const DRANETRA_DATBLOCKPOS As Short = 30 ' erstes Datenwort im Auftrag
+    Private Const NUMVKMPARAS As Short = 300 ' letztes Wort im Auftrag
     Private m_KanalNR As Short
 
     Private useplainvb As Boolean = False
@@ -84,7 +86,7 @@ Public Class DRANETRA_Type : Implements iDRANETRA_Type
         'Load INI OF DLL or EXE
         scTemp = System.Reflection.Assembly.GetExecutingAssembly().GetModules()(0).FullyQualifiedName
         FullpathAndName = System.IO.Path.GetDirectoryName(scTemp)
-        If FullpathAndName.EndsWith("\") = False Then FullpathAndName = FullpathAndName & "\"
+        If FullpathAndName.EndsWith(IO.Path.DirectorySeparatorChar) = False Then FullpathAndName = FullpathAndName & IO.Path.DirectorySeparatorChar
 
         For n = 0 To 255
             GETSET_Security(n).Adresse = ""
@@ -2301,7 +2303,7 @@ SendError:
     End Function
     Public Function HexToString(ByVal strData As String) As String
         While (Len(strData)) >= 2
-            HexToString = HexToString + Chr$("&H" + Left(strData, 2))
+            HexToString = HexToString + Chr("&H" + Left(strData, 2))
             strData = Right$(strData, ((Len(strData)) - 2))
         End While
 

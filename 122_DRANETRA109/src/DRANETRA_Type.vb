@@ -53,7 +53,7 @@ Partial Public Class DRANETRA_Type
 
 #Region "Publics"
 #Region "Eigenschaft: DRANETRA_Version"
-    ReadOnly Property DRANETRA_Version() As String
+    ReadOnly Property DRANETRA_Version() As String Implements Schnittstellen.iDRANETRA_Type.DRANETRA_Version
         Get
             Return Version
         End Get
@@ -63,7 +63,7 @@ Partial Public Class DRANETRA_Type
 #Region "Eigenschaft: HostCalBack"
     ' Diese Eigenschaft wird von der Driverklasse bereitgestellt und enthält die Collection-Klasse (Spracheigenschaft "Friend" )
     ' Diese Collection enthält dann alle verwalteten Host-Instanzen
-    Property HostCallBack() As Schnittstellen.iDRANETRA_Status
+    Property HostCallBack() As Schnittstellen.iDRANETRA_Status Implements Schnittstellen.iDRANETRA_Type.HostCallBack
         Get
             Return Me.m_DRANETRA_Status
         End Get

@@ -216,7 +216,7 @@ Public Module Mod_DRANETRA
         strProjektDotNetPfad = strProjektPfad
         ' The VDF must be loaded before the worker thread starts, because job handling and polling
         ' rely on the four dictionaries.
-        LoadVDF(strProjektDotNetPfad & "\VDF.bin")
+        LoadVDF(IO.Path.Combine(strProjektDotNetPfad, "VDF.bin"))
         BearbeitungsThread = New System.Threading.Thread(AddressOf Bearbeiten)
         BearbeitungsThread.Start()
     End Sub

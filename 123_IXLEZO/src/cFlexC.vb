@@ -24,6 +24,11 @@ Public Class cFlexC
         NACK = 255
     End Enum
 
+    ' ServerState 3: Verbindung steht und Nachrichten werden ausgetauscht
+    Public Enum eServerState As Integer
+        Play = 3
+    End Enum
+
     Private m_Server As TCP_Server
     Private activeConnection As Connection
     Private activeConnectionLock As New Object
@@ -1416,3 +1421,19 @@ nextPacket:
     End Function
 
 End Class
+
+' Nachrichtentypen für SendMessage, Nummern wie in FleXML.Get_XML_CMD_String
+Public Enum FleXCMessageTypes As Integer
+    Panel_Status = 0
+    Area_status = 1
+    Zone_Status = 2
+    Door_Status = 3
+    Message_Groups_Status = 4
+End Enum
+
+Public Enum REQUESTTYPE As Integer
+    REQ_AREA_STATUS = FleXCMessageTypes.Area_status
+    REQ_ZONE_STATUS = FleXCMessageTypes.Zone_Status
+    REQ_DOOR_STATUS = FleXCMessageTypes.Door_Status
+    REQ_MG_STATUS = FleXCMessageTypes.Message_Groups_Status
+End Enum

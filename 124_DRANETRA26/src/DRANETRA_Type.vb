@@ -40,7 +40,7 @@ Public Class DRANETRA_Type
     Public FehlerStation(256) As FehlerStationType
     Public Verbindung(255) As VerbindungType
 
-    Property HostCallBack() As Schnittstellen.iDRANETRA_Status
+    Property HostCallBack() As Schnittstellen.iDRANETRA_Status Implements Schnittstellen.iDRANETRA_Type.HostCallBack
         Get
             HostCallBack = Me.m_DRANETRA_Status
         End Get
@@ -50,7 +50,7 @@ Public Class DRANETRA_Type
     End Property
 
     Private Const Version As String = "V1.3.1 MITSU/TCPIP"
-    ReadOnly Property DRANETRA_Version() As String
+    ReadOnly Property DRANETRA_Version() As String Implements Schnittstellen.iDRANETRA_Type.DRANETRA_Version
         Get
             If MTCPTyp = 0 Then
                 DRANETRA_Version = "V1.3.1 MITSU/TCPIP A-1E Frame"
@@ -64,7 +64,7 @@ Public Class DRANETRA_Type
     ''' Bit 0 of iVKKInit(19) turns debug output on, and iVKKInit(4) + 1 becomes the repeat
     ''' tolerance. Result word 9 is cleared for the host.
     ''' </summary>
-    Public Sub DRANETRA_INIT(ByVal KanalNR As Short, ByRef iVKKInit() As Short)
+    Public Sub DRANETRA_INIT(ByVal KanalNR As Short, ByRef iVKKInit() As Short) Implements Schnittstellen.iDRANETRA_Type.DRANETRA_INIT
 
         m_KanalNR = KanalNR
         If (iVKKInit(19) And 1) Then
@@ -87,7 +87,7 @@ Public Class DRANETRA_Type
     ''' <summary>
     ''' A job arriving while another is running is dropped, not queued.
     ''' </summary>
-    Public Sub DRANETRA_Auftrag(ByVal AuftragNR As Short, ByRef iVKKDat() As Short, ByVal sServerName As String, ByVal sTopicName As String, ByVal sGlobalName As String)
+    Public Sub DRANETRA_Auftrag(ByVal AuftragNR As Short, ByRef iVKKDat() As Short, ByVal sServerName As String, ByVal sTopicName As String, ByVal sGlobalName As String) Implements Schnittstellen.iDRANETRA_Type.DRANETRA_Auftrag
 
         If BinNochDran = True Then
             Exit Sub
@@ -140,7 +140,7 @@ Public Class DRANETRA_Type
     ''' <summary>
     ''' Closes the clients of stations 1 to 255 that were created. Errors while closing are ignored.
     ''' </summary>
-    Public Sub DRANETRA_Beenden(ByRef iVKKInit() As Short)
+    Public Sub DRANETRA_Beenden(ByRef iVKKInit() As Short) Implements Schnittstellen.iDRANETRA_Type.DRANETRA_Beenden
         Dim iCount As Short
         Try
             For iCount = 1 To 255

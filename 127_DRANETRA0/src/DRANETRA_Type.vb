@@ -157,8 +157,8 @@ Partial Public Class DRANETRA_Type
             sSKFile = System.Reflection.Assembly.GetExecutingAssembly.GetModules()(0).FullyQualifiedName
             sPath = IO.Path.GetDirectoryName(sSKFile)
 
-            If (Not sPath.EndsWith("\")) Then
-                sPath += "\"
+            If (Not sPath.EndsWith(IO.Path.DirectorySeparatorChar)) Then
+                sPath += IO.Path.DirectorySeparatorChar
             End If
 
             ' The file sits beside the module of this assembly. Each line has the form

@@ -46,7 +46,7 @@ Public Class cFB
     Dim strMessageboxtext As String = ""
     Private p_ErrorString As String = ""
 
-    Public Function FB_Execute() As Integer
+    Public Function FB_Execute() As Integer Implements FB_Interfaces.Lannetec.IFB.FB_Execute
         Try
             If FB_Paused() = -1 Then
                 Exit Function

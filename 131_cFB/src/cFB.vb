@@ -1,6 +1,5 @@
 Imports FB_Interfaces.Lannetec.IFB.RUNTIMESTATI
 Imports FB_Interfaces.Lannetec.IFB.VisamTagParameter
-Imports FB_Interfaces.Lannetec.IFB
 Imports FB_Interfaces.Lannetec
 
 ''' <summary>

@@ -1,5 +1,4 @@
 Imports FB_Interfaces.Lannetec
-Imports FB_Interfaces.Lannetec.IFB
 
 Public Class cFB
     Implements IFB

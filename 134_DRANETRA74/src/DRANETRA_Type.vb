@@ -132,8 +132,8 @@ Public Class DRANETRA_Type
             pfad_dll = System.Reflection.Assembly.GetExecutingAssembly.GetModules()(0).FullyQualifiedName()
             pfad_verz = System.IO.Path.GetDirectoryName(pfad_dll)
 
-            If Not pfad_verz.EndsWith("\") Then
-                pfad_verz = pfad_verz & "\"
+            If Not pfad_verz.EndsWith(IO.Path.DirectorySeparatorChar) Then
+                pfad_verz = pfad_verz & IO.Path.DirectorySeparatorChar
             End If
             Dim pfad_ini As String = pfad_verz & "Dranetra_74.INI"
             If System.IO.File.Exists(pfad_ini) Then

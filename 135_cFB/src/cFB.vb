@@ -1,6 +1,5 @@
 Imports FB_Interfaces.Lannetec.Tools
 
-Imports FB_Interfaces.Lannetec.IFB
 
 Public Class cFB
     Implements FB_Interfaces.Lannetec.IFB

@@ -1,6 +1,5 @@
 Imports FB_Interfaces
 Imports FB_Interfaces.Lannetec
-Imports FB_Interfaces.Lannetec.IFB
 Imports System.Management
 
 Public Class cFB

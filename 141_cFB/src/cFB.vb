@@ -177,7 +177,7 @@ Public Class cFB
 
     End Function
 
-    Public Function FB_Execute() As Integer Implements FB_Interfaces.Lannetec.IFB.FB_Execute, FB_Interfaces.Lannetec.IFB.FB_Execute_THREADED
+    Public Function FB_Execute() As Integer Implements FB_Interfaces.Lannetec.IFB.FB_Execute
 
         Dim ChipNo, UCheck, UName, Eingupw, RFID_Code, CheckRFID, Fehlerstr As String
         Dim Test, exc As Integer
@@ -590,7 +590,7 @@ Public Class cFB
         End Try
     End Function
 
-    Public Function FB_Execute(ByRef IN_P() As FB_Interfaces.Lannetec.IFB.PV_Struct, ByRef Out_P() As FB_Interfaces.Lannetec.IFB.PV_Struct, ByRef Fehlerstring As String) As Integer Implements FB_Interfaces.Lannetec.IFB.FB_Execute_NEW
+    Public Function FB_Execute(ByRef IN_P() As FB_Interfaces.Lannetec.IFB.PV_Struct, ByRef Out_P() As FB_Interfaces.Lannetec.IFB.PV_Struct, ByRef Fehlerstring As String) As Integer Implements FB_Interfaces.Lannetec.IFB.FB_Execute
 
     End Function
 

@@ -83,7 +83,7 @@ Public Class DRANETRA_Type
       Next
 
       Path = IO.Path.GetDirectoryName(sAss)
-      If Not Path.EndsWith("\") Then Path = Path + "\"
+      If Not Path.EndsWith(IO.Path.DirectorySeparatorChar) Then Path = Path + IO.Path.DirectorySeparatorChar
       IniDatei = Path + "S7_ISO_ON_TCP.INI"
       If IO.File.Exists(IniDatei) Then
         Dim filStream As New System.IO.StreamReader(IniDatei)

@@ -419,7 +419,7 @@ Public Class cFB
         End Get
     End Property
 
-    Public ReadOnly Property Out_Parameter_Description(ByVal Index As Integer) As String Implements IFB.OUT_Paramater_Description
+    Public ReadOnly Property Out_Parameter_Description(ByVal Index As Integer) As String Implements IFB.Out_Parameter_Description
         Get
             Select Case Index
                 Case 0

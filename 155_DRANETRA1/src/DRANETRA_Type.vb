@@ -664,7 +664,7 @@ Wieder_Raus:
             iCalrozoAuftrPuffer(14) = gAuftrag.PV
             IsRunning = False
             m_DRANETRA_Status.DRANETRA_AuftragFertig(m_KanalNR, m_AuftragNR, iCalrozoAuftrPuffer)
-            Auftragfertig = True
+            Me.Auftragfertig = True
         End If
 
 
@@ -815,7 +815,7 @@ Wieder_Raus:
             Dim h As Integer = (iDranetraInDat(5) * iDranetraInDat(8)) + iDranetraInDat(10)
             For i = l To h
                 iWert = Int(iCalrozoAuftrPuffer(29 + i))
-                sString = Hex(iWert)
+                sString = Hex(CShort(iWert))
                 iLength = Len(sString)
                 If iLength < 4 Then
                     sString = StrDup(4 - iLength, "0"c) & sString

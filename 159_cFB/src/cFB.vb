@@ -88,7 +88,7 @@ Public Class cFB
 
     End Sub
 
-    Public Property FB_Paused As Integer 'Dynamic and System
+    Public Property FB_Paused As Integer Implements IFB.FB_Paused 'Dynamic and System
         Get
 
         End Get
@@ -97,7 +97,7 @@ Public Class cFB
         End Set
     End Property
 
-    Public ReadOnly Property FB_Threaded() As Integer
+    Public ReadOnly Property FB_Threaded() As Integer Implements IFB.FB_Threaded
         Get
             Return 0
         End Get
@@ -110,7 +110,7 @@ Public Class cFB
     ''' would throw. Change times start at now, and the copy test needs the clock to be strictly
     ''' later.
     ''' </summary>
-    Public Sub FB_Init(ByRef IN_P() As PV_Struct, ByRef Out_P() As PV_Struct, ByVal Bedingung As Integer)  'Dynamic
+    Public Sub FB_Init(ByRef IN_P() As PV_Struct, ByRef Out_P() As PV_Struct, ByVal Bedingung As Integer) Implements IFB.FB_Init  'Dynamic
         Dim i As Integer
         Dim index As Integer
         Dim TimeNow As DateTime
@@ -142,11 +142,11 @@ Public Class cFB
 
     ' Bedingung = Condition for executing the FB
 
-    Public Sub FB_Close()
+    Public Sub FB_Close() Implements IFB.FB_Close
 
     End Sub
 
-    Public Property FB_ErrorText() As String 'Implement this method according to the FB, allow VDF to use it
+    Public Property FB_ErrorText() As String Implements IFB.FB_ErrorText 'Implement this method according to the FB, allow VDF to use it
         Get
             Return p_ErrorString
         End Get
@@ -156,11 +156,11 @@ Public Class cFB
     End Property
 
 
-    Public Function FB_Reset() As Integer 'Dynamic
+    Public Function FB_Reset() As Integer Implements IFB.FB_Reset 'Dynamic
 
     End Function
 
-    Public Function FB_Execute() As Integer 'Dynamic
+    Public Function FB_Execute() As Integer Implements IFB.FB_Execute 'Dynamic
 
         Try
             'not necessary for VDF new way
@@ -276,7 +276,7 @@ MyExit:
 
     ' Out_P = PV Structure for all OUT parameters
 
-    Public Function FB_Execute(ByRef IN_P() As PV_Struct, ByRef Out_P() As PV_Struct, ByRef Fehlerstring As String) As Integer 'Dynamic, planned but not implemented yet
+    Public Function FB_Execute(ByRef IN_P() As PV_Struct, ByRef Out_P() As PV_Struct, ByRef Fehlerstring As String) As Integer Implements IFB.FB_Execute 'Dynamic, planned but not implemented yet
 
 
     End Function
@@ -350,7 +350,7 @@ MyExit:
         End Get
     End Property
 
-    Public ReadOnly Property FB_IsLicensed() As Integer
+    Public ReadOnly Property FB_IsLicensed() As Integer Implements IFB.FB_IsLicensed
         Get
             FB_IsLicensed = 1 'Wird derzeit nicht genutzt.
         End Get
@@ -502,7 +502,7 @@ MyExit:
     End Property
 
 
-    Public ReadOnly Property FB_ConditionMust() As Integer
+    Public ReadOnly Property FB_ConditionMust() As Integer Implements IFB.FB_ConditionMust
         Get
             Return -1
         End Get

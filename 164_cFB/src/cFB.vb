@@ -260,7 +260,7 @@ Public Class cFB
 		End Try
 	End Function
 	
-	Public Function FB_Execute(ByRef IN_P() As FB_Interfaces.Lannetec.IFB.PV_Struct, ByRef Out_P() As FB_Interfaces.Lannetec.IFB.PV_Struct, ByRef Fehlerstring As String) As Integer Implements FB_Interfaces.Lannetec.IFB.FB_Execute_Old
+	Public Function FB_Execute(ByRef IN_P() As FB_Interfaces.Lannetec.IFB.PV_Struct, ByRef Out_P() As FB_Interfaces.Lannetec.IFB.PV_Struct, ByRef Fehlerstring As String) As Integer Implements FB_Interfaces.Lannetec.IFB.FB_Execute
 		
 	End Function
 	
@@ -292,13 +292,13 @@ Public Class cFB
 		End Get
 	End Property
 	
-	Public ReadOnly Property FB_IsLicensed() As Integer
+	Public ReadOnly Property FB_IsLicensed() As Integer Implements FB_Interfaces.Lannetec.IFB.FB_IsLicensed
 		Get
 			FB_IsLicensed = 1
 		End Get
 	End Property
 	
-	Public Function FB_CRC(ByVal t As String) As String
+	Public Function FB_CRC(ByVal t As String) As String Implements FB_Interfaces.Lannetec.IFB.FB_CRC
 		' Camouflage -> Es wird zumindest fomal der CRC-Algorithmus verwendet
 		If t.Length = 0 Then
 			FB_CRC = ""
@@ -323,7 +323,7 @@ Public Class cFB
 		
 	End Function
 	
-	Public ReadOnly Property FB_RunningTime() As Long
+	Public ReadOnly Property FB_RunningTime() As Long Implements FB_Interfaces.Lannetec.IFB.FB_RunningTime
 		Get
 			FB_RunningTime = m_FB_RunningTime
 		End Get
@@ -460,14 +460,14 @@ Public Class cFB
 		End Set
 	End Property
 	
-	Public ReadOnly Property FB_ConditionMust() As Integer
+	Public ReadOnly Property FB_ConditionMust() As Integer Implements FB_Interfaces.Lannetec.IFB.FB_ConditionMust
 		Get
 			'FB_Condition_Must, FB_Condition_Default, FB_Condition_Marked
 			FB_ConditionMust = 3
 		End Get
 	End Property
 	
-	Public Property FB_LanguageID() As Integer
+	Public Property FB_LanguageID() As Integer Implements FB_Interfaces.Lannetec.IFB.FB_LanguageID
 		Get
 			FB_LanguageID = m_LanguageID
 		End Get
@@ -476,7 +476,7 @@ Public Class cFB
 		End Set
 	End Property
 	
-	Public ReadOnly Property FB_Description() As String
+	Public ReadOnly Property FB_Description() As String Implements FB_Interfaces.Lannetec.IFB.FB_Description
 		Get
 			' Kurzbeschreibung für die Editierliste und den Editors
 			Select Case m_LanguageID
@@ -509,7 +509,7 @@ Public Class cFB
 		End Set
 	End Property
 	
-	Public Property FB_Timeout() As Integer
+	Public Property FB_Timeout() As Integer Implements FB_Interfaces.Lannetec.IFB.FB_Timeout
 		Get
 			' Diese Informationen dem Editor übergeben. nicht löschen falls ein Fehler auftritt.
 			FB_Timeout = m_Timeout
@@ -521,21 +521,21 @@ Public Class cFB
 	
 	' Lauffähig auf:
 	
-	Public ReadOnly Property FB_Available_in_CE() As Boolean
+	Public ReadOnly Property FB_Available_in_CE() As Boolean Implements FB_Interfaces.Lannetec.IFB.FB_Available_in_CE
 		Get
 			' Microsoft Windows CE  lauffähig?
 			FB_Available_in_CE = False
 		End Get
 	End Property
 	
-	Public ReadOnly Property FB_Available_in_Win32() As Boolean
+	Public ReadOnly Property FB_Available_in_Win32() As Boolean Implements FB_Interfaces.Lannetec.IFB.FB_Available_in_Win32
 		Get
 			' Microsoft Windows 32 lauffähig?
 			FB_Available_in_Win32 = True
 		End Get
 	End Property
 	
-	Public ReadOnly Property FB_64BitNeeded() As Boolean
+	Public ReadOnly Property FB_64BitNeeded() As Boolean Implements FB_Interfaces.Lannetec.IFB.FB_64BitNeeded
 		Get
 			' muss auf 64 Bit Rechner laufen?
 			' Diese Abfrage wird als letzte Sicherheit erneut kurz vor dem Scharfschalten des Editors für den Favoriten durchgeführt.
@@ -544,7 +544,7 @@ Public Class cFB
 	End Property
 	
 	'Kann dieses FB auch auf einem Ohne-GUI PC (Blockmode) ausgeführt werden?
-	Public ReadOnly Property FB_GUI() As Boolean
+	Public ReadOnly Property FB_GUI() As Boolean Implements FB_Interfaces.Lannetec.IFB.FB_GUI
 		Get
 			FB_GUI = False
 		End Get
@@ -552,7 +552,7 @@ Public Class cFB
 	
 	' Zugriff auf die Thinclient "Mainform"
 	Dim m_MainForm As Object
-	Public Property FB_MainForm(ByVal Form As Object) As Object
+	Public Property FB_MainForm(ByVal Form As Object) As Object Implements FB_Interfaces.Lannetec.IFB.FB_MainForm
 		Get
 			FB_MainForm = m_MainForm
 		End Get

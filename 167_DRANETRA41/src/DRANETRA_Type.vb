@@ -128,7 +128,7 @@ Public Class DRANETRA_Type
         FileToConsider = ""
         FileToConsider = System.Reflection.Assembly.GetExecutingAssembly.GetModules()(0).FullyQualifiedName
         DirectoryToConsider = System.IO.Path.GetDirectoryName(FileToConsider)
-        If DirectoryToConsider.EndsWith("\") = False Then DirectoryToConsider = DirectoryToConsider & "\"
+        If DirectoryToConsider.EndsWith(IO.Path.DirectorySeparatorChar) = False Then DirectoryToConsider = DirectoryToConsider & IO.Path.DirectorySeparatorChar
         For z = 0 To 255
             Verbindung(z).StationName = ""
             Verbindung(z).UNIT_ID = 1

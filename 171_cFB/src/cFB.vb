@@ -122,7 +122,7 @@ Public Class cFB
             ' With neither a constant nor a single-bit input, VorhWert keeps its previous value,
             ' which is 0 after construction.
             If m_IN(1).Anzahl = 1 Then
-                VorhWert = VDF.ReadBitB(m_IN(1).GR, m_IN(1).PV, m_IN(1).Offset)         ' **** Offset bezieht sich immer auf Bit ****
+                VorhWert = VDF.ReadBitB(m_IN(1).GR, m_IN(1).PV, m_IN(1).Offset, 1)         ' **** Offset bezieht sich immer auf Bit ****
             End If
         End If
     End Sub
@@ -160,7 +160,7 @@ Public Class cFB
                 aktWert = CInt(m_IN(1).Konstante)
             Else
                 If m_IN(1).Anzahl = 1 Then
-                    aktWert = VDF.ReadBitB(m_IN(1).GR, m_IN(1).PV, m_IN(1).Offset)      ' **** Offset bezieht sich immer auf Bit ****
+                    aktWert = VDF.ReadBitB(m_IN(1).GR, m_IN(1).PV, m_IN(1).Offset, 1)      ' **** Offset bezieht sich immer auf Bit ****
                 Else
                     ' With no constant and no single-bit input, nothing is read or written and
                     ' VorhWert keeps its value.

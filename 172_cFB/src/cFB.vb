@@ -143,7 +143,7 @@ Public Class cFB
 '-13 not enough source elements
 '-----------------------------------------------------------
 
-    Public Function FB_Execute() As Integer
+    Public Function FB_Execute() As Integer Implements FB_Interfaces.Lannetec.IFB.FB_Execute
         Try
 
             ' A paused block writes no outputs at all, so the done bits keep their last values.
@@ -342,7 +342,7 @@ Public Class cFB
     ''' assignment. For "AB": 65 + 66 = 131, whose root 11.45 becomes "11". Empty input returns "".
     ''' A very long string can overflow the Integer sum.
     ''' </summary>
-    Function FB_CRC(ByVal t As String) As String
+    Function FB_CRC(ByVal t As String) As String Implements FB_Interfaces.Lannetec.IFB.FB_CRC
         If t.Length = 0 Then Return ""
         Dim s As Integer
         Dim i As Integer

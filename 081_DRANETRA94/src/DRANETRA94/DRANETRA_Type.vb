@@ -2892,11 +2892,11 @@ Public Class DRANETRA_Type
 
 #End Region
 
-    Public Sub DRANETRA_Fehler(ByVal Anzahl As System.Int32, ByVal iVKKFehler() As Schnittstellen.DRANETRA_FehlerType) Implements Schnittstellen.iDRANETRA_Type.DRANETRA_Fehler
+    Public Sub DRANETRA_Fehler(ByVal Anzahl As System.Int32, ByVal iVKKFehler() As Schnittstellen.DRANETRA_FehlerType)
 
     End Sub
 
-    Public Sub DRANETRA_IO(ByVal Anzahl As System.Int32, ByVal VKMRAT() As Schnittstellen.DRANETRA_RATType, ByRef Status() As Boolean) Implements Schnittstellen.iDRANETRA_Type.DRANETRA_IO
+    Public Sub DRANETRA_IO(ByVal Anzahl As System.Int32, ByVal VKMRAT() As Schnittstellen.DRANETRA_RATType, ByRef Status() As Boolean)
 
     End Sub
 End Class
