@@ -121,7 +121,7 @@ Public Class CBenutzer
     ''' <summary>
     ''' Default property, so user(5) reads or writes permission 5 directly.
     ''' </summary>
-    Default Public Property Berechtigungen(ByVal index As Integer) As Boolean
+    Default Public Property Item(ByVal index As Integer) As Boolean
         Get
             Return m_Berechtigungen(index)
         End Get

@@ -153,7 +153,7 @@ Public Class CCallBack
                     Kanal_Info(KanalNR).FehlerStehtAn = True
 
                     If Kanal_Info(KanalNR).NeustartNötigBackuptime = 0 Then
-                        Kanal_Info(KanalNR).NeustartNötigBackuptime = Timer
+                        Kanal_Info(KanalNR).NeustartNötigBackuptime = DateAndTime.Timer
 
                     End If
                     ' Timer counts seconds since midnight and restarts at 0. A start time in the
@@ -162,7 +162,7 @@ Public Class CCallBack
                     ' once Timer exceeds 21.
                     If Kanal_Info(KanalNR).NeustartNötigBackuptime > 86390 Then Kanal_Info(KanalNR).NeustartNötigBackuptime = 1
 
-                    If Timer > Kanal_Info(KanalNR).NeustartNötigBackuptime + 20 Then
+                    If DateAndTime.Timer > Kanal_Info(KanalNR).NeustartNötigBackuptime + 20 Then
                         Kanal_Info(KanalNR).NeustartNötig = True
                         Kanal_Info(KanalNR).NeustartNötigFehler = 0
                         Kanal_Info(KanalNR).NeustartNötigBackuptime = 0
@@ -171,7 +171,7 @@ Public Class CCallBack
                 Else
                     Kanal_Info(KanalNR).FehlerStehtAn = False
                 End If
-                If Kanal_Info(KanalNR).NeustartNötigFehler > 2 And Timer > Kanal_Info(KanalNR).NeustartNötigBackuptime + 60 Then
+                If Kanal_Info(KanalNR).NeustartNötigFehler > 2 And DateAndTime.Timer > Kanal_Info(KanalNR).NeustartNötigBackuptime + 60 Then
                     Kanal_Info(KanalNR).NeustartNötigFehler = 0
                     Kanal_Info(KanalNR).NeustartNötigBackuptime = 0
 

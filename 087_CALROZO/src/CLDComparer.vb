@@ -8,10 +8,10 @@ Public Class CLDComparer
     Implements IComparer
     Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IComparer.Compare
         Dim ResultIcomparable As Integer
-        Dim xAsCLD As Global.CControl
-        Dim yAsCLD As Global.CControl
-        xAsCLD = CType(x, Global.CControl)
-        yAsCLD = CType(y, Global.CControl)
+        Dim xAsCLD As [Global].CControl
+        Dim yAsCLD As [Global].CControl
+        xAsCLD = CType(x, [Global].CControl)
+        yAsCLD = CType(y, [Global].CControl)
         ' Nothing on either side compares equal to everything, so null items keep no defined place
         ' in the sort.
         If (IsNothing(xAsCLD)) Or (IsNothing(yAsCLD)) Then

@@ -52,6 +52,13 @@ Public Class CMediaFeld
             Invalidate()
         End Set
     End Property
+    ''' <summary>
+    ''' Modus des Medienfelds (Type, aus dem Projekt-Editor); 8 = Bild.
+    ''' </summary>
+    Public Enum MediaTypeEnum
+        Bild = 8
+    End Enum
+
     Public Property Type() As Integer
         Get
             Return m_Type

@@ -909,7 +909,7 @@ Partial Public Class CMeldeSystem
             ' The HTML table is rewritten only when an alarm or acknowledgement word changed
             ' during this pass.
             If HTML_AktualisierenFlag = True Then
-                If httpServer IsNot Nothing Then generate_HTML_Meldeliste("")
+                If ModGlobal.httpServer IsNot Nothing Then generate_HTML_Meldeliste("")
                 HTML_AktualisierenFlag = False
             End If
 
@@ -926,19 +926,19 @@ Partial Public Class CMeldeSystem
     ''' </summary>
     Sub generate_HTML_Meldeliste(Optional ByVal Filename As String = "")
         Try
-            If httpServer Is Nothing Then
+            If ModGlobal.httpServer Is Nothing Then
                 Exit Sub
             End If
-            If httpServer.RootDirectory Is Nothing Then
+            If ModGlobal.httpServer.RootDirectory Is Nothing Then
                 Exit Sub
             End If
-            If httpServer.RootDirectory.Length < 1 Then
+            If ModGlobal.httpServer.RootDirectory.Length < 1 Then
                 Exit Sub
             End If
 
 
             If Filename.Length = 0 Then
-                Filename = httpServer.RootDirectory
+                Filename = ModGlobal.httpServer.RootDirectory
                 If Right(Filename, 1) <> "\" Then Filename &= "\"
                 Filename &= "alarms_table.html"
             End If
@@ -1208,6 +1208,16 @@ Partial Public Class CMeldeSystem
             End If
         Next
     End Function
+
+    Private Sub priv_Meldungen()
+        Exit Sub
+
+    End Sub
+
+    Private Sub priv_MSEntwarnung(ByVal gValue As Boolean)
+        Exit Sub
+
+    End Sub
 
     Private Sub PrüfeMeldebits_Bild()
         Try
@@ -1648,6 +1658,22 @@ Partial Public Class CMeldeSystem
             End SyncLock
         End Try
 
+    End Sub
+
+    ''' <summary>
+    ''' Schreibt die gepufferten Zeilen in die Tabelle der Datenbankverbindung.
+    ''' </summary>
+    Private Sub InsertIntoTable()
+        Dim rows As List(Of DBParamCollection)
+        SyncLock m_lock
+            If m_params Is Nothing OrElse m_params.Count = 0 Then Exit Sub
+            rows = New List(Of DBParamCollection)(m_params)
+        End SyncLock
+        If m_dbConnection.InsertRows(rows) Then
+            SyncLock m_lock
+                m_params.RemoveRange(0, Math.Min(rows.Count, m_params.Count))
+            End SyncLock
+        End If
     End Sub
 
     ''' <summary>

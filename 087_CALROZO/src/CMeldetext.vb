@@ -448,7 +448,7 @@ Public Class CMeldetext
       End If
       If Transparent Then
       Else
-        If Me.Effects = ModRegion.FieldEffect.Kein_Effekt Then
+        If Me.Effects = ModRegion.FieldEffect.None Then
           Call ModRegion.DrawEffect(g, CType(Me.Effects, ModRegion.FieldEffect), Me.Left, Me.Top, Me.Width, Me.Height, Me.BackColor, Me.BackColor)
         Else
           Call ModRegion.DrawEffect(g, CType(Me.Effects, ModRegion.FieldEffect), Me.Left, Me.Top, Me.Width, Me.Height, Me.ForeColor, Me.BackColor)

@@ -7,6 +7,8 @@ Imports System.ComponentModel
 ''' </summary>
 Public Class CMenü
     Inherits CSchalter
+    ' Busy-Anzeige: ungültige Werte, der Rahmen ist gesperrt
+    Private m_bUngültigeWerte As Boolean
 
     Public Event MenüClick(ByVal sender As CMenü, ByVal e As CMenüKlickEventArgs)
 
@@ -148,7 +150,7 @@ Public Class CMenü
             ' Bit 0 of the process word drives m_bGesperrt and PVWert. Bit 1 is the click trigger.
             Dim wVal As Int16 = LesePVA(PVADResse), bRet As Boolean
             Dim bitNummer As Byte = 0
-            bRet = Global.CALROZO.ModGlobal.IsBit16(wVal, bitNummer)
+            bRet = Global.CALROZO.[Global].IsBit16(wVal, bitNummer)
             If bRet Then
                 Me.PVWert = 1
             Else
@@ -163,7 +165,7 @@ Public Class CMenü
             End If
 
             bitNummer = 1
-            bRet = Global.CALROZO.ModGlobal.IsBit16(wVal, bitNummer)
+            bRet = Global.CALROZO.[Global].IsBit16(wVal, bitNummer)
             ' Only a change of bit 1 counts. A click fires on the 0 to 1 edge, never while the bit
             ' stays at 1.
             If bRet <> m_bAufruf Then

@@ -329,9 +329,9 @@ Public Class CProtokollierung
                     For Each feld As Control In Me.Bilder(slot).Felder
                         If Not feld Is Nothing Then
 
-                            If TypeOf feld Is CALROZO.ModGlobal.CDezimal Then
+                            If TypeOf feld Is CDezimal Then
 
-                                Dim myD As CALROZO.ModGlobal.CDezimal = CType(feld, CALROZO.ModGlobal.CDezimal)
+                                Dim myD As CDezimal = CType(feld, CDezimal)
                                 Me.m_headers(slot).Add(myD.GetProtokollHeader)
                                 Me.m_columnSizes(slot).Add(0)
                                 ' Darstellung 1 with a 32-bit address gives a Double column,
@@ -359,8 +359,8 @@ Public Class CProtokollierung
                                 End If
                                 myD = Nothing
 
-                            ElseIf TypeOf feld Is CALROZO.ModGlobal.CSchalter AndAlso Not TypeOf feld Is CALROZO.ModGlobal.CMenü Then
-                                Dim myS As CALROZO.ModGlobal.CSchalter = CType(feld, CALROZO.ModGlobal.CSchalter)
+                            ElseIf TypeOf feld Is CSchalter AndAlso Not TypeOf feld Is CMenü Then
+                                Dim myS As CSchalter = CType(feld, CSchalter)
                                 Me.m_headers(slot).Add(myS.GetProtokollHeader)
                                 If myS.AlsSymbol Then
                                     Me.m_dataTypes(slot).Add(DBDataTypes.DB_Byte)
@@ -373,15 +373,15 @@ Public Class CProtokollierung
 
                                 myS = Nothing
 
-                            ElseIf TypeOf feld Is CALROZO.ModGlobal.CMeldetext Then
-                                Dim myF As CALROZO.ModGlobal.CMeldetext = CType(feld, CALROZO.ModGlobal.CMeldetext)
+                            ElseIf TypeOf feld Is CMeldetext Then
+                                Dim myF As CMeldetext = CType(feld, CMeldetext)
                                 Me.m_headers(slot).Add(myF.GetProtokollHeader)
                                 Me.m_columnSizes(slot).Add(255)
                                 Me.m_dataTypes(slot).Add(DBDataTypes.DB_Text)
                                 myF = Nothing
 
-                            ElseIf TypeOf feld Is CALROZO.ModGlobal.CASCIIZeichenkette Then
-                                Dim myD As CALROZO.ModGlobal.CASCIIZeichenkette = CType(feld, CALROZO.ModGlobal.CASCIIZeichenkette)
+                            ElseIf TypeOf feld Is CASCIIZeichenkette Then
+                                Dim myD As CASCIIZeichenkette = CType(feld, CASCIIZeichenkette)
                                 ' One character per 8 address bits. Example: BitAnzahl 160 gives a
                                 ' 20-character column.
                                 Dim Laenge As Integer = CInt((myD.PVADResse.BitAnzahl / 8))
@@ -390,22 +390,22 @@ Public Class CProtokollierung
                                 Me.m_dataTypes(slot).Add(DBDataTypes.DB_Text)
                                 myD = Nothing
 
-                            ElseIf TypeOf feld Is CALROZO.ModGlobal.CDatum Then
-                                Dim myD As CALROZO.ModGlobal.CDatum = CType(feld, CALROZO.ModGlobal.CDatum)
+                            ElseIf TypeOf feld Is CDatum Then
+                                Dim myD As CDatum = CType(feld, CDatum)
                                 Me.m_headers(slot).Add(myD.GetProtokollHeader)
                                 Me.m_columnSizes(slot).Add(5)
                                 Me.m_dataTypes(slot).Add(DBDataTypes.DB_Text)
                                 myD = Nothing
 
-                            ElseIf TypeOf feld Is CALROZO.ModGlobal.CZeit Then
-                                Dim myZ As CALROZO.ModGlobal.CZeit = CType(feld, CALROZO.ModGlobal.CZeit)
+                            ElseIf TypeOf feld Is CZeit Then
+                                Dim myZ As CZeit = CType(feld, CZeit)
                                 Me.m_headers(slot).Add(myZ.GetProtokollHeader)
                                 Me.m_columnSizes(slot).Add(10)
                                 Me.m_dataTypes(slot).Add(DBDataTypes.DB_Text)
                                 myZ = Nothing
 
-                            ElseIf TypeOf feld Is CALROZO.ModGlobal.CProFormat Then
-                                Dim PF1 As CALROZO.ModGlobal.CProFormat = CType(feld, CALROZO.ModGlobal.CProFormat)
+                            ElseIf TypeOf feld Is CProFormat Then
+                                Dim PF1 As CProFormat = CType(feld, CProFormat)
                                 PF1.MyDate = Me.m_MyDate
                                 Me.m_headers(slot).Add(PF1.GetProtokollHeader)
                                 Select Case UCase(PF1.Zeichenkette)
@@ -437,9 +437,9 @@ Public Class CProtokollierung
 
 
                                 ' P-Blöcke
-                            ElseIf TypeOf feld Is CALROZO.ModGlobal.cProtokollBlock Then
+                            ElseIf TypeOf feld Is cProtokollBlock Then
 
-                                Dim pblock As CALROZO.ModGlobal.cProtokollBlock = CType(feld, CALROZO.ModGlobal.cProtokollBlock)
+                                Dim pblock As cProtokollBlock = CType(feld, cProtokollBlock)
                                 Dim pblocksize As Integer = 0
                                 Me.m_headers(slot).Add(pblock.GetProtokollHeader)
                                 Select Case VDF(pblock.PVADResse.GR, pblock.PVADResse.PV).VariablenTyp
@@ -489,18 +489,18 @@ Public Class CProtokollierung
                             For Each feld As Control In Me.Bilder(slot).Felder
                                 If Not feld Is Nothing Then
 
-                                    If TypeOf feld Is CALROZO.ModGlobal.CDezimal Then
+                                    If TypeOf feld Is CDezimal Then
 
-                                        Dim myD As CALROZO.ModGlobal.CDezimal = CType(feld, CALROZO.ModGlobal.CDezimal)
+                                        Dim myD As CDezimal = CType(feld, CDezimal)
                                         myD.Aktualisieren()
                                         param.Add(New FbParameter("@param" & ix.ToString, myD.Wert))
                                         myD = Nothing
                                         ix += 1
 
 
-                                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CSchalter AndAlso Not TypeOf feld Is CALROZO.ModGlobal.CMenü Then
+                                    ElseIf TypeOf feld Is CSchalter AndAlso Not TypeOf feld Is CMenü Then
 
-                                        Dim myS As CALROZO.ModGlobal.CSchalter = CType(feld, CALROZO.ModGlobal.CSchalter)
+                                        Dim myS As CSchalter = CType(feld, CSchalter)
                                         myS.Aktualisieren()
                                         If myS.AlsSymbol Then
                                             param.Add(New FbParameter("@param" & ix.ToString, myS.PVWert))
@@ -509,33 +509,33 @@ Public Class CProtokollierung
                                         End If
                                         myS = Nothing
                                         ix += 1
-                                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CMeldetext Then
+                                    ElseIf TypeOf feld Is CMeldetext Then
 
-                                        Dim myM As CALROZO.ModGlobal.CMeldetext = CType(feld, CALROZO.ModGlobal.CMeldetext)
+                                        Dim myM As CMeldetext = CType(feld, CMeldetext)
                                         myM.Aktualisieren()
                                         param.Add(New FbParameter("@param" & ix.ToString, myM.Text))
                                         myM = Nothing
                                         ix += 1
-                                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CASCIIZeichenkette Then
-                                        Dim myC As CALROZO.ModGlobal.CASCIIZeichenkette = CType(feld, CALROZO.ModGlobal.CASCIIZeichenkette)
+                                    ElseIf TypeOf feld Is CASCIIZeichenkette Then
+                                        Dim myC As CASCIIZeichenkette = CType(feld, CASCIIZeichenkette)
                                         myC.Aktualisieren()
                                         param.Add(New FbParameter("@param" & ix.ToString, myC.Text))
                                         myC = Nothing
                                         ix += 1
-                                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CDatum Then
-                                        Dim myD As CALROZO.ModGlobal.CDatum = CType(feld, CALROZO.ModGlobal.CDatum)
+                                    ElseIf TypeOf feld Is CDatum Then
+                                        Dim myD As CDatum = CType(feld, CDatum)
                                         myD.Aktualisieren()
                                         param.Add(New FbParameter("@param" & ix.ToString, myD.Text))
                                         myD = Nothing
                                         ix += 1
-                                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CZeit Then
-                                        Dim myZ As CALROZO.ModGlobal.CZeit = CType(feld, CALROZO.ModGlobal.CZeit)
+                                    ElseIf TypeOf feld Is CZeit Then
+                                        Dim myZ As CZeit = CType(feld, CZeit)
                                         myZ.Aktualisieren()
                                         param.Add(New FbParameter("@param" & ix.ToString, myZ.Text))
                                         myZ = Nothing
                                         ix += 1
-                                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CProFormat Then
-                                        Dim PF1 As CALROZO.ModGlobal.CProFormat = CType(feld, CALROZO.ModGlobal.CProFormat)
+                                    ElseIf TypeOf feld Is CProFormat Then
+                                        Dim PF1 As CProFormat = CType(feld, CProFormat)
                                         PF1.MyDate = Me.m_MyDate
                                         Select Case UCase(PF1.Zeichenkette)
                                             Case "@DB_DATE", "@DB_TIME", "@DBDATE_TIME"
@@ -552,10 +552,10 @@ Public Class CProtokollierung
                                         End Select
                                         PF1 = Nothing
                                         ix += 1
-                                    ElseIf TypeOf feld Is CALROZO.ModGlobal.cProtokollBlock Then
+                                    ElseIf TypeOf feld Is cProtokollBlock Then
                                         ' P-Blöcke
 
-                                        Dim pblock As CALROZO.ModGlobal.cProtokollBlock = CType(feld, CALROZO.ModGlobal.cProtokollBlock)
+                                        Dim pblock As cProtokollBlock = CType(feld, cProtokollBlock)
                                         Dim BlockAdr As String = Format(pblock.PVADResse.GR, "000") & Format(pblock.PVADResse.PV, "000")
                                         Dim _value As Object = Nothing
                                         Dim _valueSet As Boolean = False
@@ -624,18 +624,18 @@ Public Class CProtokollierung
                             For Each feld As Control In Me.Bilder(slot).Felder
                                 If Not feld Is Nothing Then
 
-                                    If TypeOf feld Is CALROZO.ModGlobal.CDezimal Then
+                                    If TypeOf feld Is CDezimal Then
 
-                                        Dim myD As CALROZO.ModGlobal.CDezimal = CType(feld, CALROZO.ModGlobal.CDezimal)
+                                        Dim myD As CDezimal = CType(feld, CDezimal)
                                         myD.Aktualisieren()
                                         param.Add(New SqlParameter("@param" & ix.ToString, myD.Wert))
                                         myD = Nothing
                                         ix += 1
 
 
-                                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CSchalter AndAlso Not TypeOf feld Is CALROZO.ModGlobal.CMenü Then
+                                    ElseIf TypeOf feld Is CSchalter AndAlso Not TypeOf feld Is CMenü Then
 
-                                        Dim myS As CALROZO.ModGlobal.CSchalter = CType(feld, CALROZO.ModGlobal.CSchalter)
+                                        Dim myS As CSchalter = CType(feld, CSchalter)
                                         myS.Aktualisieren()
                                         If myS.AlsSymbol Then
                                             param.Add(New SqlParameter("@param" & ix.ToString, myS.PVWert))
@@ -644,33 +644,33 @@ Public Class CProtokollierung
                                         End If
                                         myS = Nothing
                                         ix += 1
-                                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CMeldetext Then
+                                    ElseIf TypeOf feld Is CMeldetext Then
 
-                                        Dim myM As CALROZO.ModGlobal.CMeldetext = CType(feld, CALROZO.ModGlobal.CMeldetext)
+                                        Dim myM As CMeldetext = CType(feld, CMeldetext)
                                         myM.Aktualisieren()
                                         param.Add(New SqlParameter("@param" & ix.ToString, myM.Text))
                                         myM = Nothing
                                         ix += 1
-                                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CASCIIZeichenkette Then
-                                        Dim myC As CALROZO.ModGlobal.CASCIIZeichenkette = CType(feld, CALROZO.ModGlobal.CASCIIZeichenkette)
+                                    ElseIf TypeOf feld Is CASCIIZeichenkette Then
+                                        Dim myC As CASCIIZeichenkette = CType(feld, CASCIIZeichenkette)
                                         myC.Aktualisieren()
                                         param.Add(New SqlParameter("@param" & ix.ToString, myC.Text))
                                         myC = Nothing
                                         ix += 1
-                                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CDatum Then
-                                        Dim myD As CALROZO.ModGlobal.CDatum = CType(feld, CALROZO.ModGlobal.CDatum)
+                                    ElseIf TypeOf feld Is CDatum Then
+                                        Dim myD As CDatum = CType(feld, CDatum)
                                         myD.Aktualisieren()
                                         param.Add(New SqlParameter("@param" & ix.ToString, myD.Text))
                                         myD = Nothing
                                         ix += 1
-                                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CZeit Then
-                                        Dim myZ As CALROZO.ModGlobal.CZeit = CType(feld, CALROZO.ModGlobal.CZeit)
+                                    ElseIf TypeOf feld Is CZeit Then
+                                        Dim myZ As CZeit = CType(feld, CZeit)
                                         myZ.Aktualisieren()
                                         param.Add(New SqlParameter("@param" & ix.ToString, myZ.Text))
                                         myZ = Nothing
                                         ix += 1
-                                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CProFormat Then
-                                        Dim PF1 As CALROZO.ModGlobal.CProFormat = CType(feld, CALROZO.ModGlobal.CProFormat)
+                                    ElseIf TypeOf feld Is CProFormat Then
+                                        Dim PF1 As CProFormat = CType(feld, CProFormat)
                                         PF1.MyDate = Me.m_MyDate
                                         Select Case UCase(PF1.Zeichenkette)
                                             Case "@DB_DATE", "@DB_TIME", "@DBDATE_TIME"
@@ -683,10 +683,10 @@ Public Class CProtokollierung
                                         End Select
                                         PF1 = Nothing
                                         ix += 1
-                                    ElseIf TypeOf feld Is CALROZO.ModGlobal.cProtokollBlock Then
+                                    ElseIf TypeOf feld Is cProtokollBlock Then
                                         ' P-Blöcke
 
-                                        Dim pblock As CALROZO.ModGlobal.cProtokollBlock = CType(feld, CALROZO.ModGlobal.cProtokollBlock)
+                                        Dim pblock As cProtokollBlock = CType(feld, cProtokollBlock)
                                         Dim BlockAdr As String = Format(pblock.PVADResse.GR, "000") & Format(pblock.PVADResse.PV, "000")
                                         Dim _value As Object = Nothing
                                         Dim _valueSet As Boolean = False
@@ -745,18 +745,18 @@ Public Class CProtokollierung
                             For Each feld As Control In Me.Bilder(slot).Felder
                                 If Not feld Is Nothing Then
 
-                                    If TypeOf feld Is CALROZO.ModGlobal.CDezimal Then
+                                    If TypeOf feld Is CDezimal Then
 
-                                        Dim myD As CALROZO.ModGlobal.CDezimal = CType(feld, CALROZO.ModGlobal.CDezimal)
+                                        Dim myD As CDezimal = CType(feld, CDezimal)
                                         myD.Aktualisieren()
                                         param.Add(New MySqlParameter("@param" & ix.ToString, myD.Wert))
                                         myD = Nothing
                                         ix += 1
 
 
-                                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CSchalter AndAlso Not TypeOf feld Is CALROZO.ModGlobal.CMenü Then
+                                    ElseIf TypeOf feld Is CSchalter AndAlso Not TypeOf feld Is CMenü Then
 
-                                        Dim myS As CALROZO.ModGlobal.CSchalter = CType(feld, CALROZO.ModGlobal.CSchalter)
+                                        Dim myS As CSchalter = CType(feld, CSchalter)
                                         myS.Aktualisieren()
                                         If myS.AlsSymbol Then
                                             param.Add(New MySqlParameter("@param" & ix.ToString, myS.PVWert))
@@ -765,33 +765,33 @@ Public Class CProtokollierung
                                         End If
                                         myS = Nothing
                                         ix += 1
-                                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CMeldetext Then
+                                    ElseIf TypeOf feld Is CMeldetext Then
 
-                                        Dim myM As CALROZO.ModGlobal.CMeldetext = CType(feld, CALROZO.ModGlobal.CMeldetext)
+                                        Dim myM As CMeldetext = CType(feld, CMeldetext)
                                         myM.Aktualisieren()
                                         param.Add(New MySqlParameter("@param" & ix.ToString, myM.Text))
                                         myM = Nothing
                                         ix += 1
-                                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CASCIIZeichenkette Then
-                                        Dim myC As CALROZO.ModGlobal.CASCIIZeichenkette = CType(feld, CALROZO.ModGlobal.CASCIIZeichenkette)
+                                    ElseIf TypeOf feld Is CASCIIZeichenkette Then
+                                        Dim myC As CASCIIZeichenkette = CType(feld, CASCIIZeichenkette)
                                         myC.Aktualisieren()
                                         param.Add(New MySqlParameter("@param" & ix.ToString, myC.Text))
                                         myC = Nothing
                                         ix += 1
-                                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CDatum Then
-                                        Dim myD As CALROZO.ModGlobal.CDatum = CType(feld, CALROZO.ModGlobal.CDatum)
+                                    ElseIf TypeOf feld Is CDatum Then
+                                        Dim myD As CDatum = CType(feld, CDatum)
                                         myD.Aktualisieren()
                                         param.Add(New MySqlParameter("@param" & ix.ToString, myD.Text))
                                         myD = Nothing
                                         ix += 1
-                                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CZeit Then
-                                        Dim myZ As CALROZO.ModGlobal.CZeit = CType(feld, CALROZO.ModGlobal.CZeit)
+                                    ElseIf TypeOf feld Is CZeit Then
+                                        Dim myZ As CZeit = CType(feld, CZeit)
                                         myZ.Aktualisieren()
                                         param.Add(New MySqlParameter("@param" & ix.ToString, myZ.Text))
                                         myZ = Nothing
                                         ix += 1
-                                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CProFormat Then
-                                        Dim PF1 As CALROZO.ModGlobal.CProFormat = CType(feld, CALROZO.ModGlobal.CProFormat)
+                                    ElseIf TypeOf feld Is CProFormat Then
+                                        Dim PF1 As CProFormat = CType(feld, CProFormat)
                                         PF1.MyDate = Me.m_MyDate
                                         Select Case UCase(PF1.Zeichenkette)
                                             Case "@DB_DATE", "@DB_TIME", "@DBDATE_TIME"
@@ -804,10 +804,10 @@ Public Class CProtokollierung
                                         End Select
                                         PF1 = Nothing
                                         ix += 1
-                                    ElseIf TypeOf feld Is CALROZO.ModGlobal.cProtokollBlock Then
+                                    ElseIf TypeOf feld Is cProtokollBlock Then
                                         ' P-Blöcke
 
-                                        Dim pblock As CALROZO.ModGlobal.cProtokollBlock = CType(feld, CALROZO.ModGlobal.cProtokollBlock)
+                                        Dim pblock As cProtokollBlock = CType(feld, cProtokollBlock)
                                         Dim BlockAdr As String = Format(pblock.PVADResse.GR, "000") & Format(pblock.PVADResse.PV, "000")
                                         Dim _value As Object = Nothing
                                         Dim _valueSet As Boolean = False
@@ -1016,6 +1016,22 @@ Public Class CProtokollierung
         End Try
 
     End Sub
+
+    ''' <summary>
+    ''' Schreibt die gepufferten Zeilen des Segments in seine Tabelle; True, wenn alle geschrieben sind.
+    ''' </summary>
+    Private Function InsertIntoTable(ByVal slot As Integer) As Boolean
+        Dim rows As List(Of DBParamCollection)
+        SyncLock Me.m_lock(slot)
+            rows = New List(Of DBParamCollection)(Me.m_params(slot))
+        End SyncLock
+        If rows.Count = 0 Then Return True
+        If Not Me.m_DBProtokollsegmente(slot).InsertRows(rows) Then Return False
+        SyncLock Me.m_lock(slot)
+            Me.m_params(slot).RemoveRange(0, Math.Min(rows.Count, Me.m_params(slot).Count))
+        End SyncLock
+        Return True
+    End Function
 
     ''' <summary>
     ''' Creates the slot's table or adds missing columns. Names come from the protocol headers;
@@ -1669,13 +1685,13 @@ Public Class CProtokollierung
                 Dim feld As Control = Me.Bilder(Slot).Felder(FC)
                 If Not feld Is Nothing Then
 
-                    If TypeOf feld Is CALROZO.ModGlobal.CDezimal Then
-                        Dim myD As CALROZO.ModGlobal.CDezimal = CType(feld, CALROZO.ModGlobal.CDezimal)
+                    If TypeOf feld Is CDezimal Then
+                        Dim myD As CDezimal = CType(feld, CDezimal)
                         myD.Aktualisieren()
                         Temp &= myD.Anzeige.ToString
                         myD = Nothing
-                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CSchalter And Not TypeOf feld Is CALROZO.ModGlobal.CMenü Then
-                        Dim myS As CALROZO.ModGlobal.CSchalter = CType(feld, CALROZO.ModGlobal.CSchalter)
+                    ElseIf TypeOf feld Is CSchalter And Not TypeOf feld Is CMenü Then
+                        Dim myS As CSchalter = CType(feld, CSchalter)
                         myS.Aktualisieren()
                         If myS.AlsSymbol Then
                             Temp &= myS.PVWert.ToString
@@ -1683,29 +1699,29 @@ Public Class CProtokollierung
                             Temp &= myS.Text
                         End If
                         myS = Nothing
-                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CMeldetext Then
-                        Dim myF As CALROZO.ModGlobal.CMeldetext = CType(feld, CALROZO.ModGlobal.CMeldetext)
+                    ElseIf TypeOf feld Is CMeldetext Then
+                        Dim myF As CMeldetext = CType(feld, CMeldetext)
                         myF.Aktualisieren()
                         Temp &= myF.Meldung
                         myF = Nothing
-                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CASCIIZeichenkette Then
-                        Dim myD As CALROZO.ModGlobal.CASCIIZeichenkette = CType(feld, CALROZO.ModGlobal.CASCIIZeichenkette)
+                    ElseIf TypeOf feld Is CASCIIZeichenkette Then
+                        Dim myD As CASCIIZeichenkette = CType(feld, CASCIIZeichenkette)
                         myD.Aktualisieren()
                         Temp &= myD.Text
                         myD = Nothing
-                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CDatum Then
-                        Dim myD As CALROZO.ModGlobal.CDatum = CType(feld, CALROZO.ModGlobal.CDatum)
+                    ElseIf TypeOf feld Is CDatum Then
+                        Dim myD As CDatum = CType(feld, CDatum)
                         myD.Aktualisieren()
                         Temp &= myD.Text
                         myD = Nothing
-                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CZeit Then
-                        Dim myZ As CALROZO.ModGlobal.CZeit = CType(feld, CALROZO.ModGlobal.CZeit)
+                    ElseIf TypeOf feld Is CZeit Then
+                        Dim myZ As CZeit = CType(feld, CZeit)
                         myZ.Aktualisieren()
                         Temp &= myZ.Text
                         myZ = Nothing
-                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CProFormat Then
+                    ElseIf TypeOf feld Is CProFormat Then
 
-                        Dim PF1 As CALROZO.ModGlobal.CProFormat = CType(feld, CALROZO.ModGlobal.CProFormat)
+                        Dim PF1 As CProFormat = CType(feld, CProFormat)
                         PF1.MyDate = Me.m_MyDate
                         ' DB placeholder fields print nothing. @DBDATE_TIME is not listed here and
                         ' falls through to Case Else like ordinary text.
@@ -1816,8 +1832,8 @@ Public Class CProtokollierung
     Private Function GetPrintername(ByVal slot As Integer) As String
         GetPrintername = ""
         For Each feld As Control In Me.Bilder(slot).Felder
-            If TypeOf feld Is CALROZO.ModGlobal.CProFormat Then
-                Dim PF1 As CALROZO.ModGlobal.CProFormat = CType(feld, CALROZO.ModGlobal.CProFormat)
+            If TypeOf feld Is CProFormat Then
+                Dim PF1 As CProFormat = CType(feld, CProFormat)
                 Dim T1 As String
                 T1 = PF1.Zeichenkette.ToUpper
                 If InStr(1, T1, "@DRUCKER=") > 0 Then
@@ -1842,8 +1858,8 @@ Public Class CProtokollierung
         IsPrinter_LPT = False
         Dim LptPrinter As String = ""
         For Each feld As Control In Me.Bilder(slot).Felder
-            If TypeOf feld Is CALROZO.ModGlobal.CProFormat Then
-                Dim PF1 As CALROZO.ModGlobal.CProFormat = CType(feld, CALROZO.ModGlobal.CProFormat)
+            If TypeOf feld Is CProFormat Then
+                Dim PF1 As CProFormat = CType(feld, CProFormat)
                 Dim T1 As String
                 T1 = PF1.Zeichenkette.ToUpper
                 If InStr(1, T1, "@DRUCKER=") > 0 Then
@@ -1961,12 +1977,12 @@ Public Class CProtokollierung
         For Each feld As Control In Me.Bilder(Slot).Felder
 
             Try
-                If TypeOf feld Is ModGlobal.CSteuerelement Then
-                    ST1 = CType(feld, ModGlobal.CSteuerelement)
+                If TypeOf feld Is CSteuerelement Then
+                    ST1 = CType(feld, CSteuerelement)
                     Name = ST1.Feldname
                     i = ST1.Feldnummer
-                ElseIf TypeOf feld Is ModGlobal.CProFormat Then
-                    PF1 = CType(feld, ModGlobal.CProFormat)
+                ElseIf TypeOf feld Is CProFormat Then
+                    PF1 = CType(feld, CProFormat)
                     Name = PF1.Feldname
                     i = PF1.Feldnummer
                 Else
@@ -2000,12 +2016,12 @@ Public Class CProtokollierung
         For Each feld As Control In Me.Bilder(Slot).Felder
             If Not feld Is Nothing Then
                 'Vom Typ CSteuerelement
-                If TypeOf feld Is CALROZO.ModGlobal.CSteuerelement Then
+                If TypeOf feld Is CSteuerelement Then
 
                     ' Liegt ein Adresse vor ?
-                    If CType(feld, CALROZO.ModGlobal.CSteuerelement).PVADResse.BitAnzahl > 0 Then
-                        VDF_Aufgefrischt_Reset(CType(feld, CALROZO.ModGlobal.CSteuerelement).PVADResse.GR, _
-                                               CType(feld, CALROZO.ModGlobal.CSteuerelement).PVADResse.PV)
+                    If CType(feld, CSteuerelement).PVADResse.BitAnzahl > 0 Then
+                        VDF_Aufgefrischt_Reset(CType(feld, CSteuerelement).PVADResse.GR, _
+                                               CType(feld, CSteuerelement).PVADResse.PV)
                     End If
                 End If
             End If
@@ -2024,12 +2040,12 @@ Public Class CProtokollierung
         For Each feld As Control In Me.Bilder(Slot).Felder
             If Not feld Is Nothing Then
                 ' Vom Typ CSteuerelement
-                If TypeOf feld Is CALROZO.ModGlobal.CSteuerelement Then
+                If TypeOf feld Is CSteuerelement Then
                     ' Liegt ein Adresse vor ?
-                    If CType(feld, CALROZO.ModGlobal.CSteuerelement).PVADResse.BitAnzahl > 0 Then
+                    If CType(feld, CSteuerelement).PVADResse.BitAnzahl > 0 Then
 
-                        i1 = CType(feld, CALROZO.ModGlobal.CSteuerelement).PVADResse.GR
-                        j1 = CType(feld, CALROZO.ModGlobal.CSteuerelement).PVADResse.PV
+                        i1 = CType(feld, CSteuerelement).PVADResse.GR
+                        j1 = CType(feld, CSteuerelement).PVADResse.PV
                         If VDF_Aufgefrischt_Status(i1, j1) = False Then Return False
                     End If
                 End If
@@ -2061,39 +2077,39 @@ Public Class CProtokollierung
                     Dim Temp_Wert As String = ""
                     Dim FT As String = ";"
 
-                    If TypeOf feld Is CALROZO.ModGlobal.CDezimal Then
-                        Dim myD As CALROZO.ModGlobal.CDezimal = CType(feld, CALROZO.ModGlobal.CDezimal)
+                    If TypeOf feld Is CDezimal Then
+                        Dim myD As CDezimal = CType(feld, CDezimal)
                         myD.Aktualisieren()
                         Temp_Wert = myD.AnzeigeProtokoll
-                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CProFormat Then
-                        Dim myPF As CALROZO.ModGlobal.CProFormat = CType(feld, CALROZO.ModGlobal.CProFormat)
+                    ElseIf TypeOf feld Is CProFormat Then
+                        Dim myPF As CProFormat = CType(feld, CProFormat)
                         Temp_Wert = myPF.ZeichenketteAusgeben
-                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CSchalter And Not TypeOf feld Is CALROZO.ModGlobal.CMenü Then
-                        Dim myS As CALROZO.ModGlobal.CSchalter = CType(feld, CALROZO.ModGlobal.CSchalter)
+                    ElseIf TypeOf feld Is CSchalter And Not TypeOf feld Is CMenü Then
+                        Dim myS As CSchalter = CType(feld, CSchalter)
                         myS.Aktualisieren()
                         If myS.AlsSymbol Then
                             Temp_Wert = myS.PVWert.ToString
                         Else
                             Temp_Wert = myS.Text
                         End If
-                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CMeldetext Then
-                        Dim myF As CALROZO.ModGlobal.CMeldetext = CType(feld, CALROZO.ModGlobal.CMeldetext)
+                    ElseIf TypeOf feld Is CMeldetext Then
+                        Dim myF As CMeldetext = CType(feld, CMeldetext)
                         myF.Aktualisieren()
                         Temp_Wert = myF.Meldung
-                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CASCIIZeichenkette Then
-                        Dim myD As CALROZO.ModGlobal.CASCIIZeichenkette = CType(feld, CALROZO.ModGlobal.CASCIIZeichenkette)
+                    ElseIf TypeOf feld Is CASCIIZeichenkette Then
+                        Dim myD As CASCIIZeichenkette = CType(feld, CASCIIZeichenkette)
                         myD.Aktualisieren()
                         Temp_Wert = myD.TextProtokoll
-                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CDatum Then
-                        Dim myD As CALROZO.ModGlobal.CDatum = CType(feld, CALROZO.ModGlobal.CDatum)
+                    ElseIf TypeOf feld Is CDatum Then
+                        Dim myD As CDatum = CType(feld, CDatum)
                         myD.Aktualisieren()
                         Temp_Wert = myD.Text
-                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CZeit Then
-                        Dim myZ As CALROZO.ModGlobal.CZeit = CType(feld, CALROZO.ModGlobal.CZeit)
+                    ElseIf TypeOf feld Is CZeit Then
+                        Dim myZ As CZeit = CType(feld, CZeit)
                         myZ.Aktualisieren()
                         Temp_Wert = myZ.Text
-                    ElseIf TypeOf feld Is CALROZO.ModGlobal.cProtokollBlock Then
-                        Dim myZ As CALROZO.ModGlobal.cProtokollBlock = CType(feld, CALROZO.ModGlobal.cProtokollBlock)
+                    ElseIf TypeOf feld Is cProtokollBlock Then
+                        Dim myZ As cProtokollBlock = CType(feld, cProtokollBlock)
                         Dim temp_anzahl As Integer = 0
                         ' Anzahl der Elemente Bestimmen
                         temp_anzahl = CInt(myZ.PVADResse.BitAnzahl / 16)
@@ -2182,40 +2198,40 @@ Public Class CProtokollierung
                     Dim Temp_Wert As String = ""
                     Dim FT As String = ";"
 
-                    If TypeOf feld Is CALROZO.ModGlobal.CDezimal Then
-                        Dim myD As CALROZO.ModGlobal.CDezimal = CType(feld, CALROZO.ModGlobal.CDezimal)
+                    If TypeOf feld Is CDezimal Then
+                        Dim myD As CDezimal = CType(feld, CDezimal)
                         myD.Aktualisieren()
                         Temp_Wert = myD.AnzeigeProtokoll
-                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CProFormat Then
-                        Dim myPF As CALROZO.ModGlobal.CProFormat = CType(feld, CALROZO.ModGlobal.CProFormat)
+                    ElseIf TypeOf feld Is CProFormat Then
+                        Dim myPF As CProFormat = CType(feld, CProFormat)
                         myPF.MyDate = Me.m_MyDate
                         Temp_Wert = myPF.ZeichenketteAusgeben
-                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CSchalter And Not TypeOf feld Is CALROZO.ModGlobal.CMenü Then
-                        Dim myS As CALROZO.ModGlobal.CSchalter = CType(feld, CALROZO.ModGlobal.CSchalter)
+                    ElseIf TypeOf feld Is CSchalter And Not TypeOf feld Is CMenü Then
+                        Dim myS As CSchalter = CType(feld, CSchalter)
                         myS.Aktualisieren()
                         If myS.AlsSymbol Then
                             Temp_Wert = myS.PVWert.ToString
                         Else
                             Temp_Wert = myS.Text
                         End If
-                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CMeldetext Then
-                        Dim myF As CALROZO.ModGlobal.CMeldetext = CType(feld, CALROZO.ModGlobal.CMeldetext)
+                    ElseIf TypeOf feld Is CMeldetext Then
+                        Dim myF As CMeldetext = CType(feld, CMeldetext)
                         myF.Aktualisieren()
                         Temp_Wert = myF.Meldung
-                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CASCIIZeichenkette Then
-                        Dim myD As CALROZO.ModGlobal.CASCIIZeichenkette = CType(feld, CALROZO.ModGlobal.CASCIIZeichenkette)
+                    ElseIf TypeOf feld Is CASCIIZeichenkette Then
+                        Dim myD As CASCIIZeichenkette = CType(feld, CASCIIZeichenkette)
                         myD.Aktualisieren()
                         Temp_Wert = myD.TextProtokoll
-                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CDatum Then
-                        Dim myD As CALROZO.ModGlobal.CDatum = CType(feld, CALROZO.ModGlobal.CDatum)
+                    ElseIf TypeOf feld Is CDatum Then
+                        Dim myD As CDatum = CType(feld, CDatum)
                         myD.Aktualisieren()
                         Temp_Wert = myD.Text
-                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CZeit Then
-                        Dim myZ As CALROZO.ModGlobal.CZeit = CType(feld, CALROZO.ModGlobal.CZeit)
+                    ElseIf TypeOf feld Is CZeit Then
+                        Dim myZ As CZeit = CType(feld, CZeit)
                         myZ.Aktualisieren()
                         Temp_Wert = myZ.Text
-                    ElseIf TypeOf feld Is CALROZO.ModGlobal.cProtokollBlock Then
-                        Dim myZ As CALROZO.ModGlobal.cProtokollBlock = CType(feld, CALROZO.ModGlobal.cProtokollBlock)
+                    ElseIf TypeOf feld Is cProtokollBlock Then
+                        Dim myZ As cProtokollBlock = CType(feld, cProtokollBlock)
                         Dim temp_anzahl As Integer = 0
                         ' Anzahl der Elemente Bestimmen
                         temp_anzahl = CInt(myZ.PVADResse.BitAnzahl / 16)
@@ -2291,40 +2307,40 @@ Public Class CProtokollierung
                     Dim FT As String = ";"
 
                     ' Wert generieren
-                    If TypeOf feld Is CALROZO.ModGlobal.CDezimal Then
-                        Dim myD As CALROZO.ModGlobal.CDezimal = CType(feld, CALROZO.ModGlobal.CDezimal)
+                    If TypeOf feld Is CDezimal Then
+                        Dim myD As CDezimal = CType(feld, CDezimal)
                         myD.Aktualisieren()
                         Temp_Wert = myD.Anzeige & Me.m_chrCSVTrennzeichen
-                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CProFormat Then
-                        Dim myPF As CALROZO.ModGlobal.CProFormat = CType(feld, CALROZO.ModGlobal.CProFormat)
+                    ElseIf TypeOf feld Is CProFormat Then
+                        Dim myPF As CProFormat = CType(feld, CProFormat)
                         myPF.MyDate = Me.m_MyDate
                         Temp_Wert = myPF.ZeichenketteAusgeben & Me.m_chrCSVTrennzeichen
-                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CSchalter And Not TypeOf feld Is CALROZO.ModGlobal.CMenü Then
-                        Dim myS As CALROZO.ModGlobal.CSchalter = CType(feld, CALROZO.ModGlobal.CSchalter)
+                    ElseIf TypeOf feld Is CSchalter And Not TypeOf feld Is CMenü Then
+                        Dim myS As CSchalter = CType(feld, CSchalter)
                         myS.Aktualisieren()
                         If myS.AlsSymbol Then
                             Temp_Wert = myS.PVWert.ToString & Me.m_chrCSVTrennzeichen
                         Else
                             Temp_Wert = myS.Text & Me.m_chrCSVTrennzeichen
                         End If
-                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CMeldetext Then
-                        Dim myF As CALROZO.ModGlobal.CMeldetext = CType(feld, CALROZO.ModGlobal.CMeldetext)
+                    ElseIf TypeOf feld Is CMeldetext Then
+                        Dim myF As CMeldetext = CType(feld, CMeldetext)
                         myF.Aktualisieren()
                         Temp_Wert = myF.Meldung & Me.m_chrCSVTrennzeichen
-                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CASCIIZeichenkette Then
-                        Dim myD As CALROZO.ModGlobal.CASCIIZeichenkette = CType(feld, CALROZO.ModGlobal.CASCIIZeichenkette)
+                    ElseIf TypeOf feld Is CASCIIZeichenkette Then
+                        Dim myD As CASCIIZeichenkette = CType(feld, CASCIIZeichenkette)
                         myD.Aktualisieren()
                         Temp_Wert = myD.Text & Me.m_chrCSVTrennzeichen
-                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CDatum Then
-                        Dim myDT As CALROZO.ModGlobal.CDatum = CType(feld, CALROZO.ModGlobal.CDatum)
+                    ElseIf TypeOf feld Is CDatum Then
+                        Dim myDT As CDatum = CType(feld, CDatum)
                         myDT.Aktualisieren()
                         Temp_Wert = myDT.Text & Me.m_chrCSVTrennzeichen
-                    ElseIf TypeOf feld Is CALROZO.ModGlobal.CZeit Then
-                        Dim myZe As CALROZO.ModGlobal.CZeit = CType(feld, CALROZO.ModGlobal.CZeit)
+                    ElseIf TypeOf feld Is CZeit Then
+                        Dim myZe As CZeit = CType(feld, CZeit)
                         myZe.Aktualisieren()
                         Temp_Wert = myZe.Text & Me.m_chrCSVTrennzeichen
-                    ElseIf TypeOf feld Is CALROZO.ModGlobal.cProtokollBlock Then
-                        Dim myPB As CALROZO.ModGlobal.cProtokollBlock = CType(feld, CALROZO.ModGlobal.cProtokollBlock)
+                    ElseIf TypeOf feld Is cProtokollBlock Then
+                        Dim myPB As cProtokollBlock = CType(feld, cProtokollBlock)
 
                         ' Position aufzeichnen
                         PVAL.Add(myPB.PVADResse)

@@ -958,6 +958,73 @@ Partial Public Class CRezeptur
     End Sub
 
     ''' <summary>
+    ''' Rezeptschalter bei SQL-Rezepten: RezeptSchalter_Threaded führt die Aktion in einem eigenen
+    ''' Thread aus und liest den Auftrag aus dem Thread-Namen.
+    ''' </summary>
+    Public Sub RezeptSchalterClick_SQL(ByVal rezeptFunktion As CRezeptSchalter.SchalterFunktion, ByVal segment As Integer, ByVal bildIndex As Integer,
+                                       ByVal feldNummer As Integer, ByVal feldName As String, ByVal overwriteMode As OverwriteRecipeMode)
+        Dim t As New Thread(AddressOf RezeptSchalter_Threaded)
+        t.Name = "RezeptSchalter_" & CInt(rezeptFunktion).ToString & "_" & segment.ToString & "_" & bildIndex.ToString & "_" &
+                 feldNummer.ToString & "_" & CInt(overwriteMode).ToString & "_" & feldName
+        t.IsBackground = True
+        t.Start()
+    End Sub
+
+    ''' <summary>
+    ''' Schreibt die von RezeptSQL vorbereiteten Werte (m_params) des Segments und der mit ihm
+    ''' verketteten Segmente; eine vorhandene Zeile mit Name und Segment wird ersetzt.
+    ''' </summary>
+    Private Sub SaveSQL(ByVal Rezeptname As String, ByVal Segment As Integer)
+        If m_dbConnection Is Nothing OrElse Segment < 1 OrElse Segment > 16 Then Exit Sub
+        Dim prefix As String = """", suffix As String = """"
+        Dim con As IDbConnection
+        Select Case m_dbConnection.DBMS
+            Case DBMS.Microsoft_SQL_Server
+                prefix = "[" : suffix = "]"
+                con = New SqlConnection(m_dbConnection.getConnectString())
+            Case DBMS.MySQL
+                prefix = "`" : suffix = "`"
+                con = New MySqlConnection(m_dbConnection.getConnectString())
+            Case Else
+                con = New FbConnection(m_dbConnection.getConnectString())
+        End Select
+        Dim tabelle As String = prefix & m_dbConnection.Table & suffix
+        Try
+            con.Open()
+            Dim segmentIndex As Integer = Segment - 1
+            Do
+                Dim werte As List(Of IDbDataParameter)
+                SyncLock m_lock
+                    werte = m_params(segmentIndex)
+                    m_params(segmentIndex) = Nothing
+                End SyncLock
+                If werte IsNot Nothing AndAlso werte.Count > 0 Then
+                    Using cmd As IDbCommand = con.CreateCommand
+                        cmd.CommandText = "DELETE FROM " & tabelle & " WHERE UPPER(" & prefix & "Name" & suffix & ") = @name AND " & prefix & "Segment" & suffix & " = @segment"
+                        Dim pName As IDbDataParameter = cmd.CreateParameter : pName.ParameterName = "@name" : pName.Value = Rezeptname.ToUpper : cmd.Parameters.Add(pName)
+                        Dim pSeg As IDbDataParameter = cmd.CreateParameter : pSeg.ParameterName = "@segment" : pSeg.Value = segmentIndex + 1 : cmd.Parameters.Add(pSeg)
+                        cmd.ExecuteNonQuery()
+                    End Using
+                    Using cmd As IDbCommand = con.CreateCommand
+                        cmd.CommandText = "INSERT INTO " & tabelle & " VALUES (" & String.Join(", ", werte.Select(Function(p) p.ParameterName)) & ")"
+                        For Each p As IDbDataParameter In werte
+                            cmd.Parameters.Add(p)
+                        Next
+                        cmd.ExecuteNonQuery()
+                    End Using
+                End If
+                segmentIndex += 1
+            Loop While segmentIndex <= 15 AndAlso m_Segmente(segmentIndex - 1).Verkettet
+            m_dbConnection.SetStatus(0, "SaveSQL() OK")
+        Catch ex As Exception
+            Call DB_Logging("Recipe:SaveSQL()", ex.Message)
+            m_dbConnection.SetStatus(-1, ex.Message)
+        Finally
+            con.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Reads one row per segment, starting at Segment and following the panel's current chain
     ''' flags, and writes the word columns into the PVs. A missing row only skips that segment. Any
     ''' exception ends the whole load and is reported through connection.SetStatus.

@@ -74,6 +74,8 @@ Public Class CSchalter
             Dim iFT As Integer
             Dim iIndex As Integer
             Dim sText As String = ""
+            ' Mono fragt Text schon im Konstruktor von Control ab, vor den Feldern dieser Klasse.
+            If iFeldtexte Is Nothing Then Return sText
 
             If Not (AlsSymbol) Then
                 'Text-Schalter

@@ -87,6 +87,16 @@ Public Class CTabelle
     End Property
 #End Region
 
+    ''' <summary>
+    ''' Modus aus TabInit: 0 normale Tabelle, 1 Auswahlliste (wird erst auf Abruf gezeigt und
+    ''' mit ESC oder Doppelklick geschlossen).
+    ''' </summary>
+    Public Enum Modes
+        [READONLY] = 0
+        Anzeige = 1
+        Bedienen = 1
+    End Enum
+
 #Region "Readonly Properties"
     ''' <summary>
     ''' 1 makes the control act as a selection list: each press raises AuswahllisteMouseDown, and a
@@ -318,7 +328,7 @@ Public Class CTabelle
                 Dim iColCount As Int32 = 0
 
                 Dim liPosX As Int32 = 0
-                Dim liColWidth As Int32 = Me.ColumnWidths.Item(0)
+                Dim liColWidth As Int32 = Me.ColumnWidths(0)
 
                 While x < Me.HScrollBar.Value + Me.ColDrawCount And x < Me.ColCount
 
@@ -419,9 +429,9 @@ Public Class CTabelle
                     ' The header column advances by ColumnWidths(0), the others by their own
                     ' width.
                     If iColCount > 0 Then
-                        liPosX += Me.ColumnWidths.Item(x)
+                        liPosX += Me.ColumnWidths(x)
                     Else
-                        liPosX += Me.ColumnWidths.Item(0)
+                        liPosX += Me.ColumnWidths(0)
                     End If
 
                     x += 1
@@ -1064,7 +1074,7 @@ Public Class CTabelle
                 ' widths 30 and 50 and X = 40: the sum reaches 80 after two columns, so
                 ' SelectedCol = 1. X = 0 gives -1.
                 While e.X > cntPos
-                    cntPos += Me.ColumnWidths.Item(curCol)
+                    cntPos += Me.ColumnWidths(curCol)
                     curCol += 1
                 End While
 

@@ -8,7 +8,10 @@ Partial Public Class DBReportPro
     Inherits CSteuerelement
 
 #Region "Members"
-
+    ' Blättern nach Schlüssel (SQL Server): Orientierung bei absteigender Sortierung gemerkt (kx),
+    ' letzte Blätterrichtung (ku)
+    Private kx As Boolean
+    Private ku As Integer
 
 #End Region
 

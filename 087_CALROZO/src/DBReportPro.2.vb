@@ -64,6 +64,19 @@ Partial Public Class DBReportPro
     Private _columnClickBusy As Boolean
     Private _mouseMoveBusy As Boolean
 
+    ' Startpunkt des Zoom-Rechtecks, das DBReportPro_MouseMove zieht
+    Private Sub DBReportPro_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If e.Button = MouseButtons.Left AndAlso _zoomMode <> ZoomMode.NoZoom Then _mouseDownPoint = e.Location
+    End Sub
+
+    Private Sub DBReportPro_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        _mouseDownPoint = Point.Empty
+    End Sub
+
+    Private Sub ReadValue(ByVal line() As String)
+
+    End Sub
+
     Private Sub DBReportPro_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs)
         Dim crossPos As Integer
         Dim xDistance As Double

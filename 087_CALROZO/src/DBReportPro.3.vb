@@ -290,6 +290,10 @@ Partial Public Class DBReportPro
     End Property
 #End Region
 
+    Public Overrides Sub Aktualisieren()
+
+    End Sub
+
 #Region "private"
 
     ''' <summary>

@@ -148,7 +148,7 @@ Partial Public Class DBReportPro
         Dim sDay As String = Format(d.Day, "00")
         Dim sMonth As String = Format(d.Month, "00")
         ' Keeps the last two year digits, giving "dd_MM_yy".
-        Dim sYear As String = Right(Format(d.Year, "00"), 2)
+        Dim sYear As String = Strings.Right(Format(d.Year, "00"), 2)
         Return sDay & sDelimiter & sMonth & sDelimiter & sYear
     End Function
 #End Region

@@ -5,12 +5,6 @@ Imports CALROZO.ModGlobal
 Partial Public Class DBReportPro
 	Inherits CSteuerelement
 
-	''' <summary>
-	''' Upper bound for variable indices. Every index taken from pr_displayValues or pr_xMarking
-	''' must lie in 0 to MAX_ABSOLUT - 1 before it is used on pr_pvHashKeys, pr_values or
-	''' pr_minValues.
-	''' </summary>
-	Private Const MAX_ABSOLUT As Int32 = 4096
 
 	''Hier sind alle die Members, die mit LoadDataVDF befüllt werden
 

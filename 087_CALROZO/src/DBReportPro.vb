@@ -753,6 +753,21 @@ Partial Public Class DBReportPro
     End Sub
 
     ''' <summary>
+    ''' mode ist die Darstellung aus dem Bildfeld (0 = Tabelle, 1 = Balken, 2 = Linie).
+    ''' </summary>
+    Public Sub New(ByVal mode As Byte)
+        MyBase.New()
+        init()
+        resetConfig()
+        pr_mode = CType(mode, DBReportMode)
+        AddHandler MouseDown, AddressOf DBReportPro_MouseDown
+        AddHandler MouseMove, AddressOf DBReportPro_MouseMove
+        AddHandler MouseUp, AddressOf DBReportPro_MouseUp
+        AddHandler ParentChanged, AddressOf DBReportPro_ParentChanged
+        AddHandler KeyDown, AddressOf DBReportPro_KeyDown
+    End Sub
+
+    ''' <summary>
     ''' Allocates storage for up to MAX_ABSOLUT (4096) columns. Every slot gets an empty list, so
     ''' readers never find Nothing in pr_values or pr_stringValues.
     ''' </summary>

@@ -665,6 +665,11 @@ Partial Public Class DBReportProMenu
         End If
     End Sub
 
+    ' Greifpunkt zum Verschieben des Menüs (DBReportProMenu_MouseMove)
+    Private Sub DBReportProMenu_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If e.Button = MouseButtons.Left Then _pt = e.Location
+    End Sub
+
     Private Sub DBReportProMenu_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         If e.Button = MouseButtons.Left Then
             If _dbReport IsNot Nothing Then

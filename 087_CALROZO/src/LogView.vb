@@ -3414,6 +3414,52 @@ Partial Public Class LogView
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Liest, was SaveSettings in LOGVIEW_Bild_Feld.ini schreibt: Menüposition, sichtbare Protokolle
+    ''' und Meldungsansicht. Die Spaltenbreiten setzen die Tabellen selbst.
+    ''' </summary>
+    Private Sub LoadSettings()
+        Try
+            If m_ProjectFolder Is Nothing Then Exit Sub
+            Dim iniStr As String = Path.Combine(m_ProjectFolder, "LOGVIEW_" & Bildnummer.ToString & "_" & Feldnummer.ToString & ".ini")
+            If Not File.Exists(iniStr) Then Exit Sub
+            For Each zeile As String In File.ReadAllLines(iniStr)
+                Dim pos As Integer = zeile.IndexOf("="c)
+                If pos < 1 Then Continue For
+                Dim wert As String = zeile.Substring(pos + 1).Trim
+                Select Case zeile.Substring(0, pos).Trim
+                    Case "MenuLocation"
+                        Dim xy() As String = wert.Split(";"c)
+                        If xy.Length = 2 Then _extMenuLocation = New Point(CInt(xy(0)), CInt(xy(1)))
+                    Case "SysLogEnabled"
+                        _showSysLog = (CInt(wert) <> 0)
+                    Case "UserLogEnabled"
+                        _showUserLog = (CInt(wert) <> 0)
+                    Case "NotificationView"
+                        _notificationView = CType(CInt(wert), NotificationView)
+                    Case "NotificationDetails"
+                        _notificationStatisticDetails = (CInt(wert) <> 0)
+                End Select
+            Next
+        Catch ex As Exception
+            DB_Logging(GetErrorSourceString() & ":LoadSettings()", ex.Message)
+        End Try
+    End Sub
+
+    ' Greifpunkt zum Verschieben des externen Menüs
+    Private Sub extMenu_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
+        If e.Button = Windows.Forms.MouseButtons.Left Then
+            _pt = e.Location
+        End If
+    End Sub
+
+    Private Sub extMenu_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs)
+        If e.Button = Windows.Forms.MouseButtons.Left AndAlso _pt <> Point.Empty AndAlso _frmExternalMenu IsNot Nothing Then
+            _frmExternalMenu.Location = New Point(_frmExternalMenu.Left + e.X - _pt.X, _frmExternalMenu.Top + e.Y - _pt.Y)
+            _extMenuLocation = _frmExternalMenu.Location
+        End If
+    End Sub
+
     Private Sub extMenu_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs)
         If e.Button = Windows.Forms.MouseButtons.Left Then
             _pt = Point.Empty

@@ -1,6 +1,6 @@
 Option Strict On
 
-Module ModCRC32_Adler
+Partial Module ModCRC32_Adler
     Private ft1(255) As Integer
     Private ft0() As Integer
     Private FTable() As Integer

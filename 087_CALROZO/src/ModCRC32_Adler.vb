@@ -1,4 +1,4 @@
-Module ModCRC32_Adler
+Partial Module ModCRC32_Adler
 
 
 #Region "DeclareStuff"

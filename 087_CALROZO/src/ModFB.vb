@@ -1,5 +1,4 @@
 Imports System.Xml
-Imports FB_Interfaces.Lannetec.IFB
 Module ModFB
     Private FB_LIST As New ArrayList
     Private FB_LIST_ZYKLISCH As New ArrayList
@@ -1172,7 +1171,7 @@ Module ModFB
 
         Try
             Property_Name = ""
-            Property_Name = m_ProjectFolder & "\FB.XML"
+            Property_Name = IO.Path.Combine(m_ProjectFolder, "FB.XML")
             If System.IO.File.Exists(Property_Name) Then
                 Dim doc As XmlDocument = New XmlDocument()
                 ' With no XmlResolver, external entities and DTD references in FB.XML are not
@@ -1199,8 +1198,8 @@ Module ModFB
                             Dim newItem As structFB
                             ' 256 slots, 0..255. Slot 0 is never filled, because parameter numbers
                             ' are stored at NR + 1.
-                            newItem.In_Parameter = New PV_Struct(255) {}
-                            newItem.Out_Parameter = New PV_Struct(255) {}
+                            newItem.In_Parameter = New FB_Interfaces.Lannetec.IFB.PV_Struct(255) {}
+                            newItem.Out_Parameter = New FB_Interfaces.Lannetec.IFB.PV_Struct(255) {}
                             If nl.Count > 0 Then
                                 Dim node As XmlNode
                                 For Each node In nl
@@ -1247,7 +1246,7 @@ Module ModFB
                                                         ' PV, OFF, ANZ, VAR or PRE keeps that field from the
                                                         ' P before it.
                                                         Dim Counter As Integer
-                                                        Dim newP As PV_Struct
+                                                        Dim newP As FB_Interfaces.Lannetec.IFB.PV_Struct
                                                         Dim node3 As XmlNode
                                                         For Each node3 In nl3
                                                             Select Case node3.Name.ToUpper
@@ -1467,7 +1466,7 @@ Module ModFB
             FB_LIST_ZYKLISCH.Clear()
             FB_LIST_SEKÜNDLICH.Clear()
             Property_Name = ""
-            Property_Name = m_ProjectFolder & "\FB.XML"
+            Property_Name = IO.Path.Combine(m_ProjectFolder, "FB.XML")
             If System.IO.File.Exists(Property_Name) Then
                 ' The settings keep the default DtdProcessing of Prohibit, so an FB.XML containing
                 ' a DOCTYPE fails to load and ends in the Catch below.
@@ -1492,8 +1491,8 @@ Module ModFB
                             ' previous FB's value, and the two length counters go on counting
                             ' across FBs.
                             Dim newItem As structFB
-                            newItem.In_Parameter = New PV_Struct(255) {}
-                            newItem.Out_Parameter = New PV_Struct(255) {}
+                            newItem.In_Parameter = New FB_Interfaces.Lannetec.IFB.PV_Struct(255) {}
+                            newItem.Out_Parameter = New FB_Interfaces.Lannetec.IFB.PV_Struct(255) {}
 
                             If nl.Count > 0 Then
                                 Dim node As XmlNode
@@ -1541,7 +1540,7 @@ Module ModFB
                                                         ' A P lacking any field keeps that field from the P
                                                         ' before it.
                                                         Dim Counter As Integer
-                                                        Dim newP As PV_Struct
+                                                        Dim newP As FB_Interfaces.Lannetec.IFB.PV_Struct
                                                         Dim node3 As XmlNode
                                                         For Each node3 In nl3
                                                             Select Case node3.Name.ToUpper
@@ -1663,10 +1662,10 @@ Module ModFB
 
             ' Surrounding spaces in TYP do not matter. An FB with no TYP at all has Nothing here,
             ' and Trim throws.
-            FBFullpath = m_ProjectFolder & "FB\" & FB.Typ.Trim
+            FBFullpath = IO.Path.Combine(m_ProjectFolder, "FB", FB.Typ.Trim)
 
             If Not IO.File.Exists(FBFullpath) Then
-                FBFullpath = visampfad & "FB\" & FB.Typ.Trim
+                FBFullpath = IO.Path.Combine(visampfad, "FB", FB.Typ.Trim)
             End If
 
             If System.IO.File.Exists(FBFullpath) Then
@@ -1914,8 +1913,8 @@ Module ModFB
         Public IsRunning As Boolean
         Public Paused As Boolean
         Public Timeout As Integer
-        Public In_Parameter As PV_Struct()
-        Public Out_Parameter As PV_Struct()
+        Public In_Parameter As FB_Interfaces.Lannetec.IFB.PV_Struct()
+        Public Out_Parameter As FB_Interfaces.Lannetec.IFB.PV_Struct()
         Public In_ParameterLength As Integer
         Public Out_ParameterLength As Integer
         Public Description As String

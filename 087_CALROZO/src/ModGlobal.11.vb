@@ -104,7 +104,7 @@ End Function
                         Enden = VB.InStr(Pos + 4, Dummy.ToUpper, ")")
                         If Enden > Pos Then
                             Inhalt = ""
-                            Inhalt = Mid(Dummy, Pos + 4, Enden - Pos - 4)
+                            Inhalt = Mid(Dummy, Pos + 9, Enden - Pos - 9)
                             If Inhalt.Length > 0 Then
                                 Try
                                     ' The number in DRANETRA(n) counts from 1 and the filter array from
@@ -577,6 +577,11 @@ End Function
         GSM_Receive
         SNMP
         SNMP_Trap_Receiver
+        LANNETEC_TCP_IP = VISAM_TCP_IP
+        TCP_IP_Server = VISAM_TCP_IP
+        ISO_on_TCP = ISO_TCP
+        Modbus_TCPIP = MODBUS_TCP
+        WebServer = WebRemote
     End Enum
     Public Structure Schreibauftrag_Type
         Dim VDF As PVADR

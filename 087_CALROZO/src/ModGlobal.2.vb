@@ -327,7 +327,7 @@ Partial Public Module ModGlobal
                             If ObjectType.IsAbstract = True Then Continue For
                             If ObjectType.IsPublic = False Then Continue For
                             ' Suchen  nach DRANETRA_Type Objekten    
-                            If Right(ObjectType.ToString, 8) = "DRANETRA_Type" Then
+                            If Right(ObjectType.ToString, 13) = "DRANETRA_Type" Then
 
                                 RemoteKanal(8) = CType(Activator.CreateInstance(myAssembly.GetType(ObjectType.ToString)), Schnittstellen.iDRANETRA_Type)
                                 RemoteKanal(8).HostCallBack = CCallback
@@ -503,8 +503,20 @@ Partial Public Module ModGlobal
                     End If
                     If System.IO.File.Exists(m_appPath & "DRANETRA_" & kan.ToString & ".EXE") Then
                         b = m_appPath & "DRANETRA_" & kan.ToString & ".EXE"
-
-
+                        ' Ein EXE-Treiber läuft als eigener Prozess: DRANETRA_Type_EXE startet ihn und tauscht die Aufträge über Shared Memory aus
+                        Kanal_Info(I).DLLName = b
+                        RemoteKanal(I) = New DRANETRA_Type_EXE
+                        RemoteKanal(I).HostCallBack = CCallback
+                        For v = 0 To 19
+                            KanalUT(v) = Projekt.Kanal(I, v)
+                        Next
+                        Kanal_Info(I).InBearbeitung = False
+                        RemoteKanal(I).DRANETRA_INIT(I, KanalUT)
+                        If KanalUT(9) = 0 Then
+                            Kanal_Info(I).Aktiv = True
+                            Kanal_Info(I).NeustartNötig = False
+                        End If
+                        Exit Sub
                     End If
 
 
@@ -523,7 +535,7 @@ Partial Public Module ModGlobal
                         If ObjectType.IsAbstract = True Then Continue For
                         If ObjectType.IsPublic = False Then Continue For
                         ' Suchen  nach DRANETRA_Type Objekten    
-                        If Right(ObjectType.ToString, 8) = "DRANETRA_Type" Then
+                        If Right(ObjectType.ToString, 13) = "DRANETRA_Type" Then
 
 
                             If Write_DRANETRA_Init_LOG_Flag = True Then Write_DRANETRA_Init_LOG(I + 1, " Init Kanäle Stage 2, DLL , create instance")
@@ -643,7 +655,8 @@ Partial Public Module ModGlobal
         Dim ScriptName As String = ""
 
         Try
-            Dim Scriptliste() As String = Directory.GetFiles(m_ProjectFolder, "*.scc")
+            ' der Konverter schreibt Name.SCC: Endung ohne Groß-/Kleinschreibung
+            Dim Scriptliste() As String = Array.FindAll(Directory.GetFiles(m_ProjectFolder), Function(d) LCase(Path.GetExtension(d)) = ".scc")
             Dim cnt As Integer
             Dim cntabbruch As Boolean
 
@@ -680,6 +693,8 @@ Partial Public Module ModGlobal
 
             Next
 
+            ' Projekt.Scripte (Skripte ein) zählt ab hier die geladenen Skripte
+            If Projekt.Scripte > 0 Then Projekt.Scripte = cnt
             Return cnt
 
         Catch ex As Exception

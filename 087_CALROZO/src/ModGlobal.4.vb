@@ -370,7 +370,7 @@ Partial Public Module ModGlobal
                             If str.StartsWith("®LANNETEC") Then
                                 str = Right(str, str.Length - Len("®LANNETEC"))
                             End If
-                            Dim myCrypt As New Schnittstellen.cCrypt
+                            Dim myCrypt As New cCrypt
                             myCrypt.Decrypt(str, pw_GLB)
                             If myCrypt.DecryptedString <> "Ungültiges Passwort!" Then
                                 Projekt.PassWort(8) = myCrypt.DecryptedString

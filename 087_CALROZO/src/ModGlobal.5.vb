@@ -695,7 +695,17 @@ Partial Public Module ModGlobal
 
     End Sub
 
+    ''' <summary>
+    ''' Ende des Laufzeitsystems: Kanäle beenden (Treiber entladen), VDF sichern.
+    ''' </summary>
     Public Sub MainEnde()
+        BeendenFlag = True
+        If RemoteKanal IsNot Nothing Then
+            For i As Integer = 0 To RemoteKanal.Length - 1
+                EndKanäle(i)
+            Next
+        End If
+        VDF_Speichern()
     End Sub
 
 End Module

@@ -41,6 +41,7 @@ Partial Public Module ModGlobal
             ' When shutting down, the timer is stopped and no further step of the pass runs.
             If BeendenFlag Then
                 MainTimer.Enabled = False
+                fr.Close()
                 Exit Sub
             End If
 

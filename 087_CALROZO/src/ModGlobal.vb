@@ -154,15 +154,6 @@ Partial Public Module ModGlobal
 
 #Region "DeklarationDesktop"
 
-    Public Structure structBildWechsel
-        Dim Kanal As Integer
-        Dim Bild As Short
-        Dim VDWechsel As Boolean
-        Dim TäglichEin As String
-        Dim TäglichAus As String
-        Dim TäglichEinTime As Date
-        Dim FensterBildLeisteLayer As Integer
-    End Structure
 
     ''' <summary>
     ''' Value-type global. Fields assigned through Bildwechsel change the shared instance, but a
@@ -301,7 +292,6 @@ Partial Public Module ModGlobal
     Public constMaxChannels As Integer = 10
     Public Const MaxBilder As Integer = 256
     Public Const MaxGROnline As Integer = 256
-    Public Const ScriptAnzahlMax As Integer = 255
     Public Const MaxKanäleOnline As Integer = 8
 
     Public glb_BildOffset_GR As Integer = 0
@@ -434,7 +424,7 @@ Partial Public Module ModGlobal
     Friend WithEvents cScriptCALROZO As New SCRIPTHost.CVOK
     Public cScriptVdf As New SCRIPTHost.CVDF
     Public cScriptDebug As New SCRIPTHost.CDEBUG()
-    Public cScriptVISAMVB As New SCRIPTHost.CLannetecVB
+    Public cScriptVISAMVB As New SCRIPTHost.CVisamVB
     Public ScriptMeldeBox As frmMeldeBox = New frmMeldeBox()
     Public StatusleisteOnTop As Boolean = True
     Public KleineStatusLeiste_Xpos As Integer
@@ -467,24 +457,6 @@ Partial Public Module ModGlobal
     Public MainTimerTick_Fehler As Boolean = False
     Public glbMeldeListeFontSize As Single
     Public Projekt As Projekt_Type
-    Public Structure PV_Struct
-        Public SList As String
-        Public StateList As String
-        Public ValueList As String
-        Public Vdf_ID As Integer
-        Public Vdf_NR As Integer
-        Public Vdf_Group_ID As Integer
-        Public Vdf_Group_NR As Integer
-        Public HostName As String
-        Public Mask As String
-        Public VollerName As String
-        Public ClassType As String
-        Public SubClassType As String
-        Public EinheitText As String
-        Public FormatText As String
-        Public SubType As String
-        Public AdvancedParamsText As String
-    End Structure
 
     Public Structure Cmd_Type
         Public A_ID As Integer
@@ -546,14 +518,13 @@ Partial Public Module ModGlobal
 
     Public Const NeustartNötigFehlerZeit As Integer = 30
     Public Const NeustartNötigFehlerAnzahl As Integer = 2
-    Public Const KanalKeinAuftragZurück As Integer = 60 * 1
 
     ''' <summary>
     ''' Declared without bounds: Schreibauftrag, kAuftraege and kAuftraegeAll are Nothing until
     ''' ReDim'd, and each element stays Nothing until assigned.
     ''' </summary>
     Public Schreibauftrag() As Queue(Of Schreibauftrag_Type)
-    Public BildVDFListe As ArrayList
+    Public BildVDFListe As New ArrayList
     Public kAuftraege() As ArrayList
     Public kAuftraegeAll() As ArrayList
     Public DRANETRAMeldungen As New Queue
@@ -564,21 +535,11 @@ Partial Public Module ModGlobal
     Public frmDebug As frm_ScriptDebug
     Public frmDebugScript As frm_ScriptDebug
 
-    Public Structure Script_Struct
-        Public Name As String
-        Public Id As Integer
-        Public SRC As String
-    End Structure
 
     Public Scripte() As Script_Struct
     Private pTimerseconds As Integer
 
 
-    Public Structure StructSystemTimer
-        Public IsEnabled As Boolean
-        Public Duration As Integer
-        Public TimerStartDate As Date
-    End Structure
     ''' <summary>
     ''' MaxSLocale - 1 as the bound gives 100 timers, 0 to 99.
     ''' </summary>
@@ -603,34 +564,6 @@ Partial Public Module ModGlobal
     ''' </summary>
     Public CALROZO_TICK As CALROZO_Timerticks_Struct
 
-    Public Structure CALROZO_Timerticks_Struct
-        Dim Protokoll_delay As Integer
-        Dim Script_delay As Integer
-        Dim Visu_delay As Integer
-        Dim UserLogin_delay As Integer
-        Dim Meldung_delay As Integer
-        Dim Online_delay As Integer
-        Dim Server_delay As Integer
-        Dim LinienSchreiber_delay As Integer
-    End Structure
-    Public Structure frmNumerisch_Struct
-        Dim GRName As String
-        Dim PVName As String
-        Dim MaxValue As Single
-        Dim MinValue As Single
-        Dim Vorkommastellen As Integer
-        Dim Nachkommastellen As Integer
-        Dim Formfarbschalter As Integer
-        Dim sAktValue As String
-        Dim sEinheit As String
-        Dim Eingabe As Decimal
-        Dim vorzeichen As String
-        Dim Punkt As Integer
-        Dim Bildtastatur As Integer
-        Dim VDewert As Integer
-        Dim Modus As Integer
-        Dim TastAn As Integer
-    End Structure
     ''' <summary>
     ''' Value type, so edits to a copy of stfrmNumerisch do not reach the global.
     ''' </summary>
@@ -652,17 +585,6 @@ Partial Public Module ModGlobal
     Public glb_Idletimer_Value As Integer
 
 #Region "Server"
-    Public Structure Server_Features
-        Public Protokol_Server As Boolean
-        Public TCP_Server As Boolean
-        Public ISO_Tcp_Server As Boolean
-        Public MODBUS_Tcp_Server As Boolean
-        Public SNMP_Server As Boolean
-        Public SNMP_Trap_Server As Boolean
-        Public WEB_Server As Boolean
-        Public WEBSOCKET_Server As Boolean
-
-    End Structure
 
     Public glbServer_Features As Server_Features
     Public glbServer_Features_ON_OFF As Boolean

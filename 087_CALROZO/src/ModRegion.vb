@@ -511,6 +511,27 @@ Friend Module ModRegion
                     g.DrawImage(bmp, destRect, sourceRect, GraphicsUnit.Pixel)
                     sourceRect = Nothing
                     destRect = Nothing
+                ElseIf Environment.OSVersion.Platform = PlatformID.Unix Then
+                    ' Ohne gdi32 (Mono): verwaltet strecken, Pixel ohne Überblendung wie StretchBlt.
+                    ' GetHdc bliebe sonst ohne ReleaseHdc und sperrte g.
+                    Dim streifen As Bitmap = TryCast(bmp, Bitmap)
+                    If streifen IsNot Nothing AndAlso streifen.Width = 1 AndAlso height > 0 Then
+                        ' libgdiplus streckt eine 1 Pixel breite Quelle nicht (nur die erste
+                        ' Spalte); der Effektstreifen wird daher zeilenweise gefüllt.
+                        For zeile As Integer = 0 To height - 1
+                            Using b As New SolidBrush(streifen.GetPixel(0, Math.Min(streifen.Height - 1, zeile * streifen.Height \ height)))
+                                g.FillRectangle(b, x, y + zeile, width, 1)
+                            End Using
+                        Next
+                        Exit Sub
+                    End If
+                    Dim altInterpolation As Drawing2D.InterpolationMode = g.InterpolationMode
+                    Dim altOffset As Drawing2D.PixelOffsetMode = g.PixelOffsetMode
+                    g.InterpolationMode = Drawing2D.InterpolationMode.NearestNeighbor
+                    g.PixelOffsetMode = Drawing2D.PixelOffsetMode.Half
+                    g.DrawImage(bmp, New Rectangle(x, y, width, height), New Rectangle(0, 0, bmp.Width, bmp.Height), GraphicsUnit.Pixel)
+                    g.InterpolationMode = altInterpolation
+                    g.PixelOffsetMode = altOffset
                 Else
                     Dim hBitmap As IntPtr = DirectCast(bmp, Bitmap).GetHbitmap()
                     ' The HDC stays locked to GDI until ReleaseHdc. g must not be drawn on in
@@ -537,7 +558,10 @@ Friend Module ModRegion
 
     Public Sub BltImage(ByVal g As Graphics, ByVal bmp As Bitmap, ByVal srcX As Integer, ByVal srcY As Integer, ByVal destX As Integer, ByVal destY As Integer, ByVal width As Integer, ByVal height As Integer)
         Try
-            If Not (g Is Nothing) AndAlso Not (bmp Is Nothing) Then
+            If Not (g Is Nothing) AndAlso Not (bmp Is Nothing) AndAlso Environment.OSVersion.Platform = PlatformID.Unix Then
+                ' Ohne gdi32 (Mono): verwaltet kopieren, 1:1 wie StretchBlt hier
+                g.DrawImage(bmp, New Rectangle(destX, destY, width, height), New Rectangle(srcX, srcY, width, height), GraphicsUnit.Pixel)
+            ElseIf Not (g Is Nothing) AndAlso Not (bmp Is Nothing) Then
                 Dim hBitmap As IntPtr = bmp.GetHbitmap()
                 Dim graphicsHdc As IntPtr = g.GetHdc()
                 Dim compatableHDC As IntPtr = CreateCompatibleDC(graphicsHdc)

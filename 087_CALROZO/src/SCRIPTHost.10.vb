@@ -9,6 +9,8 @@ Public Class SCRIPTHost
         Public Printype As Integer = 0
         Private FileHandles As New Hashtable
         Private HandleCounter As Integer = 0
+        ' Datei ohne Handle-Nummer (Handle -1)
+        Private ActualHandle As structFilehandle
 
         ''' <summary>
         ''' Encoder codes 0, 3, 6 and unknown values write UTF-16 little-endian. Code 1 writes the
@@ -144,7 +146,14 @@ Public Class SCRIPTHost
 
         End Function
 
-        Sub WriteSpMsg(ByVal SpMsgNr As Integer, ByVal SpMsgText As String, ByRef SpStatus As Integer)
+        ''' <summary>
+        ''' Schaltet die PV aus: schreibt 0 wie WriteInt.
+        ''' </summary>
+        Sub ABSCHALTEN(ByVal vaGruppe As Integer, ByVal vaPVNR As Integer) Implements ScriptingInterfaces.Lannetec.IVOK.ABSCHALTEN, FB_Interfaces.Lannetec.IVOK.ABSCHALTEN
+            cScriptVdf.WriteInt(vaGruppe, vaPVNR, 0)
+        End Sub
+
+        Sub WriteSpMsg(ByVal SpMsgNr As Integer, ByVal SpMsgText As String, ByRef SpStatus As Integer) Implements ScriptingInterfaces.Lannetec.IVOK.WriteSpMsg, FB_Interfaces.Lannetec.IVOK.WriteSpMsg
 
             Try
                 Dim key As String
@@ -373,7 +382,7 @@ Public Class SCRIPTHost
 
         End Sub
 
-        Sub GetAFL_Msg(ByRef vaktiv As Integer, ByRef vaFMsg As Integer, ByRef vaLMSG As Integer)
+        Sub GetAFL_Msg(ByRef vaktiv As Integer, ByRef vaFMsg As Integer, ByRef vaLMSG As Integer) Implements ScriptingInterfaces.Lannetec.IVOK.GetAFL_Msg, FB_Interfaces.Lannetec.IVOK.GetAFL_Msg
             Try
                 MeldeSystem.GetAFL_Msg(vaktiv, vaFMsg, vaLMSG)
 
@@ -417,7 +426,7 @@ Public Class SCRIPTHost
             End Try
         End Sub
 
-        Sub GetLocalTime(ByRef Jahr As Integer, ByRef Monat As Integer, ByRef Tag As Integer, ByRef Stunde As Integer, ByRef Minute As Integer, ByRef Sekunde As Integer, ByRef WochenTag As Integer)
+        Sub GetLocalTime(ByRef Jahr As Integer, ByRef Monat As Integer, ByRef Tag As Integer, ByRef Stunde As Integer, ByRef Minute As Integer, ByRef Sekunde As Integer, ByRef WochenTag As Integer) Implements ScriptingInterfaces.Lannetec.IVOK.GetLocalTime, FB_Interfaces.Lannetec.IVOK.GetLocalTime
             Try
                 Dim tServerTime As ModAPIWrapper.SYSTEMTIME
                 ' On failure the ByRef arguments keep the values the caller passed in.

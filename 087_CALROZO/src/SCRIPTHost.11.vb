@@ -33,10 +33,9 @@ Partial Public Class SCRIPTHost
 
         End Sub
         ''' <summary>
-        ''' The argument is passed ByRef but only read; it is stored in glbCursorArt. This method is
-        ''' not part of either IVOK interface.
+        ''' The argument is passed ByRef but only read; it is stored in glbCursorArt.
         ''' </summary>
-        Sub FCursor(ByRef vaFCurs As Integer)
+        Sub FCursor(ByRef vaFCurs As Integer) Implements ScriptingInterfaces.Lannetec.IVOK.FCursor, FB_Interfaces.Lannetec.IVOK.FCursor
             glbCursorArt = vaFCurs
         End Sub
         ''' <summary>
@@ -82,7 +81,7 @@ Partial Public Class SCRIPTHost
         ''' </summary>
         Function DG_ReadFattr(ByVal FeldNR As Integer, ByVal AttribNR As Integer) As Integer
             Dim st As CSteuerelement
-            Dim Komponent As Global.CControl
+            Dim Komponent As [Global].CControl
             Dim found As Boolean
 
             Dim Ix As Integer
@@ -91,13 +90,13 @@ Partial Public Class SCRIPTHost
             Try
                 ' Labels are searched before controls, so for attribute 99 a label that shares its
                 ' field number with a control wins. Every entry of labelliste must be a
-                ' Global.CControl. Any other entry makes DirectCast throw, the Catch ends the
+                ' [Global].CControl. Any other entry makes DirectCast throw, the Catch ends the
                 ' whole read before the controls are searched, and the result is 0.
                 If fr.labelliste.Count > 0 Then
                     Komponent = Nothing
                     found = False
                     For Ix = 0 To fr.labelliste.Count - 1
-                        Komponent = DirectCast(fr.labelliste(Ix), Global.CControl)
+                        Komponent = DirectCast(fr.labelliste(Ix), [Global].CControl)
                         If Komponent.FeldNum = FeldNR Then
                             Select Case AttribNR
                                 Case 99

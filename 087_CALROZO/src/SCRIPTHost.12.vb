@@ -26,7 +26,7 @@ Partial Public Class SCRIPTHost
             ' enabled state, redraw, click, password and input mode are 99-105, and report
             ' settings are 200-233. Unknown numbers are ignored for the field's type.
             Dim s As CSteuerelement
-            Dim c As Global.Global.CControl
+            Dim c As [Global].CControl
             Dim changed As Boolean
             Dim myctrl As System.Windows.Forms.Control
 

@@ -92,7 +92,7 @@ Partial Public Class SCRIPTHost
             End Try
         End Sub
 
-        Public Sub GetMousePos(ByRef XPos As Integer, ByRef YPos As Integer, Optional ByRef bm As Integer = 0)
+        Public Sub GetMousePos(ByRef XPos As Integer, ByRef YPos As Integer, Optional ByRef bm As Integer = 0) Implements ScriptingInterfaces.Lannetec.IVOK.GetMousePos, FB_Interfaces.Lannetec.IVOK.GetMousePos
             Try
                 XPos = glbMouseX
                 YPos = glbMouseY
@@ -120,7 +120,7 @@ Partial Public Class SCRIPTHost
             End Try
         End Sub
 
-        Public Sub GetMousePosAbsolute(ByRef XPos As Integer, ByRef YPos As Integer, ByRef MouseButtonLeft As Integer, ByRef MouseButtonMiddle As Integer, ByRef MouseButtonRight As Integer)
+        Public Sub GetMousePosAbsolute(ByRef XPos As Integer, ByRef YPos As Integer, ByRef MouseButtonLeft As Integer, ByRef MouseButtonMiddle As Integer, ByRef MouseButtonRight As Integer) Implements ScriptingInterfaces.Lannetec.IVOK.GetMousePosAbsolute, FB_Interfaces.Lannetec.IVOK.GetMousePosAbsolute
             Try
                 ' These values are read from process variables in group 999, not from the
                 ' cursor itself.
@@ -150,7 +150,7 @@ Partial Public Class SCRIPTHost
             End Try
         End Sub
 
-        Public Sub GetPicturePos(ByRef XPos As Integer, ByRef YPos As Integer)
+        Public Sub GetPicturePos(ByRef XPos As Integer, ByRef YPos As Integer) Implements ScriptingInterfaces.Lannetec.IVOK.GetPicturePos, FB_Interfaces.Lannetec.IVOK.GetPicturePos
             Try
                 XPos = cScriptVdf.ReadInt(999, 981)
                 YPos = cScriptVdf.ReadInt(999, 982)
@@ -158,7 +158,7 @@ Partial Public Class SCRIPTHost
             End Try
         End Sub
 
-        Public Sub GetPictureDimension(ByRef w As Integer, ByRef h As Integer)
+        Public Sub GetPictureDimension(ByRef w As Integer, ByRef h As Integer) Implements ScriptingInterfaces.Lannetec.IVOK.GetPictureDimension, FB_Interfaces.Lannetec.IVOK.GetPictureDimension
             Try
                 w = cScriptVdf.ReadInt(999, 983)
                 h = cScriptVdf.ReadInt(999, 984)
@@ -238,7 +238,7 @@ Partial Public Class SCRIPTHost
         End Sub
 
 
-        Public Sub Changepicture(ByVal BName As String, ByRef Vstatus As Integer)
+        Public Sub Changepicture(ByVal BName As String, ByRef Vstatus As Integer) Implements ScriptingInterfaces.Lannetec.IVOK.Changepicture, FB_Interfaces.Lannetec.IVOK.Changepicture
             ' The call is always queued with BeginInvoke, so this returns at once. Vstatus is
             ' handed over inside the argument array, and any value written to it later does
             ' not reach the caller.
@@ -437,7 +437,7 @@ Partial Public Class SCRIPTHost
 
 #Region "User..."
 
-        Public Sub LogOnUserName(ByRef Name As String, Optional ByVal Anmeldezeit As Integer = 32567)
+        Public Sub LogOnUserName(ByRef Name As String, Optional ByVal Anmeldezeit As Integer = 32567) Implements ScriptingInterfaces.Lannetec.IVOK.LogOnUserName, FB_Interfaces.Lannetec.IVOK.LogOnUserName
             ' The user is logged on without a password. Both success and failure are logged
             ' with the name.
             If BenutzerVerwaltung.AnmeldenOhnePW(Name) Then
@@ -455,7 +455,7 @@ Partial Public Class SCRIPTHost
             End If
         End Sub
 
-        Public Sub LogOnUserNr(ByRef vaUserNo As Integer, Optional ByVal Anmeldezeit As Integer = 32567)
+        Public Sub LogOnUserNr(ByRef vaUserNo As Integer, Optional ByVal Anmeldezeit As Integer = 32567) Implements ScriptingInterfaces.Lannetec.IVOK.LogOnUserNR, FB_Interfaces.Lannetec.IVOK.LogOnUserNR
             ' Users 0..32 are accepted by number. The name at that index goes through the same
             ' password-free logon as LogOnUserName.
             If vaUserNo > -1 And vaUserNo <= 32 Then

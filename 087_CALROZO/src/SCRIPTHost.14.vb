@@ -10,7 +10,7 @@ Partial Public Class SCRIPTHost
 
                 ' If Item throws, the assignment never happens and the current user stays
                 ' unchanged.
-                Global.BenutzerVerwaltung.Akt_Benutzer = Global.BenutzerVerwaltung.Item(UserNR)
+                [Global].BenutzerVerwaltung.Akt_Benutzer = [Global].BenutzerVerwaltung(UserNR)
 
             Catch ex As System.Exception
 
@@ -22,7 +22,7 @@ Partial Public Class SCRIPTHost
 #Region "AktUserAddr"
         Public Sub AktUserAdr(ByVal VDFGruppe As Integer, ByVal VDFPV As Integer) Implements ScriptingInterfaces.Lannetec.IVOK.AktUserAdr, FB_Interfaces.Lannetec.IVOK.AktUserAdr
             Try
-                Global.BenutzerVerwaltung.AktUserAdr(VDFGruppe, VDFPV)
+                [Global].BenutzerVerwaltung.AktUserAdr(VDFGruppe, VDFPV)
             Catch
             End Try
         End Sub
@@ -31,7 +31,7 @@ Partial Public Class SCRIPTHost
 #Region "SaveUserLogin/LogoutBlock"
         Public Function SaveUserLogin(ByVal status As Integer, ByVal Zeit As Integer) As Integer Implements ScriptingInterfaces.Lannetec.IVOK.SaveUserLogin, FB_Interfaces.Lannetec.IVOK.SaveUserLogin
             Try
-                Global.BenutzerVerwaltung.SaveUserLogin(status, Zeit)
+                [Global].BenutzerVerwaltung.SaveUserLogin(status, Zeit)
                 ' Convert.ToInt32 turns True into 1 and False into 0, so scripts get 1 on success
                 ' and 0 on an exception.
                 SaveUserLogin = System.Convert.ToInt32(True)
@@ -49,11 +49,11 @@ Partial Public Class SCRIPTHost
                 ' Item(0). Any other number, or any exception, gives an empty string.
                 Select Case UserNo
                     Case 0
-                        Return Global.BenutzerVerwaltung.Akt_Benutzer.Benutzername
+                        Return [Global].BenutzerVerwaltung.Akt_Benutzer.Benutzername
                     Case 1 To 128
-                        Return Global.BenutzerVerwaltung.Item(UserNo).Benutzername
+                        Return [Global].BenutzerVerwaltung(UserNo).Benutzername
                     Case 129
-                        Return Global.BenutzerVerwaltung.Item(0).Benutzername
+                        Return [Global].BenutzerVerwaltung(0).Benutzername
                     Case Else
                         Return String.Empty
                 End Select
@@ -70,7 +70,7 @@ Partial Public Class SCRIPTHost
                 ' Every comma becomes Chr(255), so no comma from the script text reaches SysLog.
                 ' For example, "a,b" is logged with Chr(255) between a and b.
                 Text = Replace(Text, ",", Chr(255))
-                Call SysLog(90, Text, 0, 0, Global.BenutzerVerwaltung.Akt_Benutzer.Benutzername, "", "", "")
+                Call SysLog(90, Text, 0, 0, [Global].BenutzerVerwaltung.Akt_Benutzer.Benutzername, "", "", "")
             Catch ex As System.Exception
 
             End Try

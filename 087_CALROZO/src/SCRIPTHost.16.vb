@@ -6,6 +6,8 @@ Partial Public Class SCRIPTHost
     Partial Public Class CVOK
         Implements ScriptingInterfaces.Lannetec.IVOK
         Implements FB_Interfaces.Lannetec.IVOK
+        ' Fenster Online-Status (kn) und Info (kp) werden gerade geöffnet
+        Private kn, kp As Boolean
 
 #Region "Tabelle()"
 
@@ -200,7 +202,7 @@ Partial Public Class SCRIPTHost
 
 #Region "FELD()"
 
-        Private Function GetFieldNRbyFieldName(ByVal Fieldname As String, Optional ByVal ContainerName As String = "") As Integer
+        Private Function GetFieldNRbyFieldName(ByVal Fieldname As String, Optional ByVal ContainerName As String = "") As Integer Implements ScriptingInterfaces.Lannetec.IVOK.GetFieldNRByFieldName, FB_Interfaces.Lannetec.IVOK.GetFieldNRByFieldName
             ' The result stays -1 when no field matches, when there is no container list, when the
             ' container name is unknown, or when an exception is logged.
             GetFieldNRbyFieldName = -1
@@ -210,13 +212,13 @@ Partial Public Class SCRIPTHost
                     ' controls are not found.
                     For Each iControl As Control In fr.Controls
                         If TypeOf iControl Is CSteuerelement Then
-                            If CType(iControl, Schnittstellen.CSteuerelement).Feldname IsNot Nothing Then
-                                If CType(iControl, Schnittstellen.CSteuerelement).Feldname.Length > 0 Then
+                            If CType(iControl, CSteuerelement).Feldname IsNot Nothing Then
+                                If CType(iControl, CSteuerelement).Feldname.Length > 0 Then
                                     ' The control's name is trimmed and lowercased, but the
                                     ' argument is only lowercased. A name passed with surrounding
                                     ' spaces therefore never matches a field.
-                                    If CType(iControl, Schnittstellen.CSteuerelement).Feldname.Trim.ToLower = Fieldname.ToLower Then
-                                        Return CType(iControl, Schnittstellen.CSteuerelement).Feldnummer
+                                    If CType(iControl, CSteuerelement).Feldname.Trim.ToLower = Fieldname.ToLower Then
+                                        Return CType(iControl, CSteuerelement).Feldnummer
                                     End If
                                 End If
                             End If
@@ -247,16 +249,16 @@ Partial Public Class SCRIPTHost
                                 ' Field numbers from 10000 up belong to plugin containers. The
                                 ' container number is (Feldnummer - 10000) \ 100, so 10305 gives
                                 ' 305 \ 100 = 3, and 10000 to 10099 give container 0.
-                                If CType(iControl, Schnittstellen.CSteuerelement).Feldnummer >= 10000 AndAlso
-                                   CType(iControl, Schnittstellen.CSteuerelement).Feldname.Trim.ToLower = Fieldname.ToLower Then
+                                If CType(iControl, CSteuerelement).Feldnummer >= 10000 AndAlso
+                                   CType(iControl, CSteuerelement).Feldname.Trim.ToLower = Fieldname.ToLower Then
                                     Dim tmp As Integer = 0
-                                    tmp = CType(iControl, Schnittstellen.CSteuerelement).Feldnummer - 10000
+                                    tmp = CType(iControl, CSteuerelement).Feldnummer - 10000
                                     If tmp > 0 Then tmp = tmp \ 100
                                     ' The name alone is not enough, because the same field name
                                     ' may exist in several containers. Only the field whose number
                                     ' falls in the block of the found container is returned.
                                     If tmp = iPlugIN_Nr Then
-                                        Return CType(iControl, Schnittstellen.CSteuerelement).Feldnummer
+                                        Return CType(iControl, CSteuerelement).Feldnummer
                                     End If
                                 End If
                             End If
@@ -274,8 +276,8 @@ Partial Public Class SCRIPTHost
             For Each iControl As Control In fr.Controls
 
                 If TypeOf iControl Is CSteuerelement Then
-                    If CType(iControl, Schnittstellen.CSteuerelement).Feldnummer = FieldNumber Then
-                        Return CType(iControl, Schnittstellen.CSteuerelement).Feldname
+                    If CType(iControl, CSteuerelement).Feldnummer = FieldNumber Then
+                        Return CType(iControl, CSteuerelement).Feldname
                     End If
                 End If
             Next
@@ -288,8 +290,8 @@ Partial Public Class SCRIPTHost
             For Each iControl As Control In fr.Controls
 
                 If TypeOf iControl Is CSteuerelement Then
-                    If CType(iControl, Schnittstellen.CSteuerelement).Feldnummer = FieldNumber Then
-                        CType(iControl, Schnittstellen.CSteuerelement).Feldname = FieldName
+                    If CType(iControl, CSteuerelement).Feldnummer = FieldNumber Then
+                        CType(iControl, CSteuerelement).Feldname = FieldName
                         Exit For
                     End If
                 End If

@@ -8,6 +8,9 @@ Partial Public Class SCRIPTHost
     Partial Public Class CVOK
         Implements ScriptingInterfaces.Lannetec.IVOK, FB_Interfaces.Lannetec.IVOK
 
+        ' TCP-Kanäle der Skripte, Kanal n auf Index n-1
+        Private SK_TCP() As TcpClient
+        Private SK_UDP As UdpClient
 
         Public Sub ServerStop(ByVal ServerNR As Integer) Implements ScriptingInterfaces.Lannetec.IVOK.ServerStop, FB_Interfaces.Lannetec.IVOK.ServerStop
             ' The flag is cleared for every server number. For the listed numbers only the

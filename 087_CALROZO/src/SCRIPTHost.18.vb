@@ -36,7 +36,7 @@ Partial Public Class SCRIPTHost
         ''' Invoke is synchronous, so the script thread blocks until the grid has been filled on the
         ''' UI thread and receives the real return code.
         ''' </summary>
-        Public Function TABImport_Stringarray(fieldNr As Integer, ByRef TT As String(,), Optional rowHeight As Integer = 20, Optional rowHeaderWidth As Integer = 30, Optional columnWidth As Integer = 50, Optional fontName As String = "", Optional fontSize As Integer = 0, Optional alignment As Integer = 0, Optional fontStyle As Integer = 0, Optional UseHeaders As Boolean = True) As Integer
+        Public Function TABImport_Stringarray(fieldNr As Integer, ByRef TT As String(,), Optional rowHeight As Integer = 20, Optional rowHeaderWidth As Integer = 30, Optional columnWidth As Integer = 50, Optional fontName As String = "", Optional fontSize As Integer = 0, Optional alignment As Integer = 0, Optional fontStyle As Integer = 0, Optional UseHeaders As Boolean = True) As Integer Implements ScriptingInterfaces.Lannetec.IVOK.TABImport_StringArray, FB_Interfaces.Lannetec.IVOK.TABImport_StringArray
             ' außerhalb Centrl .NET-Formular UI-Thread ausführen
             ' Invoke any functionality dependent on the Windows command
             Return fr.Invoke(New DG_TYPE_TABImport_Stringarray(AddressOf DG_TABImport_Stringarray), fieldNr, TT, rowHeight, rowHeaderWidth, columnWidth, fontName, fontSize, alignment, fontStyle, UseHeaders)

@@ -99,7 +99,7 @@ Partial Public Class SCRIPTHost
             Try
                 DBRep = GetDBRepByFieldNo(fieldNo)
                 If DBRep IsNot Nothing Then
-                    DBRep.SetGridSize(gridWidth, gridHeight)
+                    DBRep.GridSize = New Size(gridWidth, gridHeight)
                 End If
             Catch ex As Exception
 

@@ -9,6 +9,8 @@ Partial Public Class SCRIPTHost
     Partial Class CVOK
         Implements ScriptingInterfaces.Lannetec.IVOK
         Implements FB_Interfaces.Lannetec.IVOK
+        ' Nachrichten-Server gestartet
+        Private ko As Boolean
 
 #Region "ReportPro"
 
@@ -445,6 +447,30 @@ Partial Public Class SCRIPTHost
 #End Region
 
 #Region "Folder"
+
+        ''' <summary>
+        ''' Verzeichnis anlegen; 0 = angelegt oder vorhanden, 1 = Fehler
+        ''' </summary>
+        Public Function CreateFolder(ByVal SourceDir As String) As Integer Implements ScriptingInterfaces.Lannetec.IVOK.CreateFolder, FB_Interfaces.Lannetec.IVOK.CreateFolder
+            Try
+                Directory.CreateDirectory(SourceDir)
+                Return 0
+            Catch ex As Exception
+                Return 1
+            End Try
+        End Function
+
+        ''' <summary>
+        ''' Verzeichnis mit Inhalt löschen; 0 = gelöscht oder nicht vorhanden, 1 = Fehler
+        ''' </summary>
+        Public Function DeleteFolder(ByVal SourceDir As String) As Integer Implements ScriptingInterfaces.Lannetec.IVOK.DeleteFolder, FB_Interfaces.Lannetec.IVOK.DeleteFolder
+            Try
+                If Directory.Exists(SourceDir) Then Directory.Delete(SourceDir, True)
+                Return 0
+            Catch ex As Exception
+                Return 1
+            End Try
+        End Function
 
         Public Function MoveFolder(ByVal SourceDir As String, ByVal DestDir As String) As Integer Implements ScriptingInterfaces.Lannetec.IVOK.MoveFolder, FB_Interfaces.Lannetec.IVOK.MoveFolder
             ' The source folder is deleted only when CopyFolder_ returns True.

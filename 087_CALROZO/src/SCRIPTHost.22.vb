@@ -392,7 +392,7 @@ Partial Public Class SCRIPTHost
             Return ret
         End Function
 
-        Public Function DB_GetStatus(ByVal dbConnection As String, ByRef statusNr As Integer, ByRef statusText As String) As Integer
+        Public Function DB_GetStatus(ByVal dbConnection As String, ByRef statusNr As Integer, ByRef statusText As String) As Integer Implements ScriptingInterfaces.Lannetec.IVOK.DB_GetStatus, FB_Interfaces.Lannetec.IVOK.DB_GetStatus
 
             Dim myDBConn As DBConnection
             Dim ret As Integer = 0
@@ -400,14 +400,12 @@ Partial Public Class SCRIPTHost
             ' On failure, statusNr also receives the error code, and statusText is left unchanged.
             If myDBConn Is Nothing Then ret = -1 : statusNr = ret : Return ret
             If myDBConn.DBBusy Then ret = -2 : statusNr = ret : Return ret
-            ' Unlike DB_SetStatus, this method does not implement the interface, so scripts reach
-            ' it only through the class.
             myDBConn.GetStatus(statusNr, statusText)
             myDBConn = Nothing
             Return ret
         End Function
 
-        Private Function DB_Export_StringArray(ByVal dbConnection As String, Optional ByVal SQL As String = "") As String(,)
+        Private Function DB_Export_StringArray(ByVal dbConnection As String, Optional ByVal SQL As String = "") As String(,) Implements ScriptingInterfaces.Lannetec.IVOK.DB_Export_StringArray, FB_Interfaces.Lannetec.IVOK.DB_Export_StringArray
             ' Wrapper that always includes the header row.
             Return DB_Export_StringArray_H(dbConnection, SQL, True)
         End Function
@@ -629,7 +627,7 @@ Partial Public Class SCRIPTHost
             Return Nothing
         End Function
 
-        Public Function GetLastGestureInformation(ByRef id As Integer, ByRef startX As Integer, ByRef startY As Integer, ByRef endX As Integer, ByRef endY As Integer) As Boolean
+        Public Function GetLastGestureInformation(ByRef id As Integer, ByRef startX As Integer, ByRef startY As Integer, ByRef endX As Integer, ByRef endY As Integer) As Boolean Implements ScriptingInterfaces.Lannetec.IVOK.GetLastGestureInformation, FB_Interfaces.Lannetec.IVOK.GetLastGestureInformation
             Dim result As Boolean = False
             Try
                 ' The ByRef outputs change only when a gesture is complete. Reading does not clear

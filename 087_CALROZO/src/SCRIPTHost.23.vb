@@ -169,10 +169,9 @@ Partial Class SCRIPTHost
 
         ''' <summary>
         ''' Returns one group of project settings, chosen by Index, through the ByRef arguments.
-        ''' Only the arguments a case assigns change; the rest keep the caller's values. This method
-        ''' is not part of either IVOK interface.
+        ''' Only the arguments a case assigns change; the rest keep the caller's values.
         ''' </summary>
-        Public Sub GetPVAdress(Index As Integer, ByRef Gr As Integer, ByRef PV As Integer, ByRef Offset As Integer, ByRef Anzahl As Integer, Optional ByRef String1 As String = "", Optional ByRef String2 As String = "")
+        Public Sub GetPVAdress(Index As Integer, ByRef Gr As Integer, ByRef PV As Integer, ByRef Offset As Integer, ByRef Anzahl As Integer, Optional ByRef String1 As String = "", Optional ByRef String2 As String = "") Implements ScriptingInterfaces.Lannetec.IVOK.GetPVAdr, FB_Interfaces.Lannetec.IVOK.GetPVAdr
             Dim UA As Integer
             Try
                 ' Index aufschlüsseln Systeminfos
@@ -399,10 +398,9 @@ Partial Class SCRIPTHost
         End Sub
 
         ''' <summary>
-        ''' Reports the settings of channel vkkNR, which is 1-based. This method is not part of
-        ''' either IVOK interface.
+        ''' Reports the settings of channel vkkNR, which is 1-based.
         ''' </summary>
-        Public Sub GetVkkInfo(ByVal vkkNR As Integer, ByRef vkkName As String, ByRef Name1 As String, ByRef Name2 As String, ByRef name3 As String, ByRef DllName As String, ByRef extended() As Integer)
+        Public Sub GetVkkInfo(ByVal vkkNR As Integer, ByRef vkkName As String, ByRef Name1 As String, ByRef Name2 As String, ByRef name3 As String, ByRef DllName As String, ByRef extended() As Integer) Implements ScriptingInterfaces.Lannetec.IVOK.GetVkkInfo, FB_Interfaces.Lannetec.IVOK.GetVkkInfo
             Try
                 Dim i, J As Integer
                 Dim ALiasname As String

@@ -261,7 +261,7 @@ Partial Public Class SCRIPTHost
             End Try
         End Function
 
-        Public Sub LoadDosRez(ByVal DosRezPfad As String, ByVal DosRezName As String, ByVal ZielVdfGruppe As Integer, ByRef RStatus As Integer)
+        Public Sub LoadDosRez(ByVal DosRezPfad As String, ByVal DosRezName As String, ByVal ZielVdfGruppe As Integer, ByRef RStatus As Integer) Implements ScriptingInterfaces.Lannetec.IVDF.LoadDosRez, FB_Interfaces.Lannetec.IVDF.LoadDosRez
 
         End Sub
 
@@ -277,7 +277,7 @@ Partial Public Class SCRIPTHost
         '' ENN:        status - INT16
         '' Beschreibung: Speichert den BufferContent aller Ports in Datei
         ''************************************************************* 
-        Public Sub SaveBuf(ByVal Pfad As String, ByRef status As Integer)
+        Public Sub SaveBuf(ByVal Pfad As String, ByRef status As Integer) Implements ScriptingInterfaces.Lannetec.IVDF.SaveBuf, FB_Interfaces.Lannetec.IVDF.SaveBuf
 
             Try
 
@@ -301,7 +301,7 @@ Partial Public Class SCRIPTHost
         '' Beschreibung: Ladet Datei in Buffer aller Ports
         ''************************************************************* 
 
-        Public Sub LoadBuf(ByVal Pfad As String, ByRef status As Integer)
+        Public Sub LoadBuf(ByVal Pfad As String, ByRef status As Integer) Implements ScriptingInterfaces.Lannetec.IVDF.LoadBuf, FB_Interfaces.Lannetec.IVDF.LoadBuf
             Try
                 ' Buffer 1 is always used. If the call throws, status keeps the value the caller
                 ' passed in.
@@ -312,11 +312,11 @@ Partial Public Class SCRIPTHost
             End Try
         End Sub
 
-        Public Sub SaveExBuf(ByVal Bufnr As Integer, ByVal Filename As String, ByRef status As Integer)
+        Public Sub SaveExBuf(ByVal Bufnr As Integer, ByVal Filename As String, ByRef status As Integer) Implements ScriptingInterfaces.Lannetec.IVDF.SaveExBuf, FB_Interfaces.Lannetec.IVDF.SaveExBuf
 
         End Sub
 
-        Public Sub LoadExBuf(ByVal Bufnr As Integer, ByVal Filename As String, ByRef status As Integer)
+        Public Sub LoadExBuf(ByVal Bufnr As Integer, ByVal Filename As String, ByRef status As Integer) Implements ScriptingInterfaces.Lannetec.IVDF.LoadExBuf, FB_Interfaces.Lannetec.IVDF.LoadExBuf
 
         End Sub
 

@@ -283,7 +283,7 @@ Partial Public Class SCRIPTHost
             Return [Global].Int16ToInt32(result, CShort(iZahl1), CShort(iZahl2))
         End Function
 
-        Public Sub Dint2Int(ByRef iZahl0 As Integer, ByRef iZahl1 As Integer, ByRef iZahl2 As Integer)
+        Public Sub Dint2Int(ByRef iZahl0 As Integer, ByRef iZahl1 As Integer, ByRef iZahl2 As Integer) Implements ScriptingInterfaces.Lannetec.IVDF.Dint2Int, FB_Interfaces.Lannetec.IVDF.Dint2Int
             [Global].Int32ToInt16(iZahl0, iZahl1, iZahl2)
         End Sub
 
@@ -305,7 +305,7 @@ Partial Public Class SCRIPTHost
             Return [Global].Int16ToSingle(CShort(iZahl1), CShort(iZahl2))
         End Function
 
-        Public Sub Real2Int(ByRef iZahl0 As Single, ByRef iZahl1 As Integer, ByRef iZahl2 As Integer)
+        Public Sub Real2Int(ByRef iZahl0 As Single, ByRef iZahl1 As Integer, ByRef iZahl2 As Integer) Implements ScriptingInterfaces.Lannetec.IVDF.Real2Int, FB_Interfaces.Lannetec.IVDF.Real2Int
             [Global].SingleToInt16(iZahl0, iZahl1, iZahl2)
         End Sub
 

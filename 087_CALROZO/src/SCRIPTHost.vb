@@ -151,11 +151,11 @@ Partial Public Class SCRIPTHost
     ''' Debug output for scripts. Text is made printable before it is passed on.
     ''' </summary>
     Public Class CDEBUG
-        Implements ScriptingInterfaces.Lannetec.IDEBUG, fb_interfaces.visam.idebug
-        Public Sub DPrint(ByVal DebugWert As String) Implements ScriptingInterfaces.Lannetec.IDEBUG.DPrint, fb_interfaces.visam.idebug.DPrint
+        Implements ScriptingInterfaces.Lannetec.IDEBUG, FB_Interfaces.Lannetec.idebug
+        Public Sub DPrint(ByVal DebugWert As String) Implements ScriptingInterfaces.Lannetec.IDEBUG.DPrint, FB_Interfaces.Lannetec.idebug.DPrint
             DebugMeldung(CleanString(DebugWert), 1)
         End Sub
-        Public Sub DClS() Implements ScriptingInterfaces.Lannetec.IDEBUG.DClS, fb_interfaces.visam.idebug.DClS
+        Public Sub DClS() Implements ScriptingInterfaces.Lannetec.IDEBUG.DClS, FB_Interfaces.Lannetec.idebug.DClS
             ' Exceptions while clearing are ignored, so a failed clear leaves the messages in
             ' place.
             Try
@@ -185,27 +185,27 @@ Partial Public Class SCRIPTHost
     End Class
 
     Partial Public Class CVDF
-        Implements ScriptingInterfaces.Lannetec.IVDF, fb_interfaces.visam.ivdf
+        Implements ScriptingInterfaces.Lannetec.IVDF, FB_Interfaces.Lannetec.ivdf
         ''' <summary>
         ''' The overloads route each value type to its own writer, with Writemode passed through
         ''' unchanged.
         ''' </summary>
-        Public Sub Write(ByVal GlobalName As String, ByVal Wert As Integer, Optional ByVal Writemode As Integer = 0) Implements ScriptingInterfaces.Lannetec.IVDF.Write, fb_interfaces.visam.ivdf.Write
+        Public Sub Write(ByVal GlobalName As String, ByVal Wert As Integer, Optional ByVal Writemode As Integer = 0) Implements ScriptingInterfaces.Lannetec.IVDF.Write, FB_Interfaces.Lannetec.ivdf.Write
             WriteInt(GlobalName, Wert, Writemode)
         End Sub
-        Public Sub Write(ByVal GlobalName As String, ByVal Wert As String, Optional ByVal Writemode As Integer = 0) Implements ScriptingInterfaces.Lannetec.IVDF.Write, fb_interfaces.visam.ivdf.Write
+        Public Sub Write(ByVal GlobalName As String, ByVal Wert As String, Optional ByVal Writemode As Integer = 0) Implements ScriptingInterfaces.Lannetec.IVDF.Write, FB_Interfaces.Lannetec.ivdf.Write
             WriteASCII(GlobalName, Wert, Writemode, -1)
         End Sub
-        Public Sub Write(ByVal GlobalName As String, ByVal Wert As Single, Optional ByVal Writemode As Integer = 0) Implements ScriptingInterfaces.Lannetec.IVDF.Write, fb_interfaces.visam.ivdf.Write
+        Public Sub Write(ByVal GlobalName As String, ByVal Wert As Single, Optional ByVal Writemode As Integer = 0) Implements ScriptingInterfaces.Lannetec.IVDF.Write, FB_Interfaces.Lannetec.ivdf.Write
             WriteReal(GlobalName, Wert, Writemode)
         End Sub
-        Public Sub Write(ByVal GlobalName As String, ByVal Wert As Double, Optional ByVal Writemode As Integer = 0) Implements ScriptingInterfaces.Lannetec.IVDF.Write, fb_interfaces.visam.ivdf.Write
+        Public Sub Write(ByVal GlobalName As String, ByVal Wert As Double, Optional ByVal Writemode As Integer = 0) Implements ScriptingInterfaces.Lannetec.IVDF.Write, FB_Interfaces.Lannetec.ivdf.Write
             WriteDouble(GlobalName, Wert, Writemode)
         End Sub
-        Public Sub Write(ByVal GlobalName As String, ByVal Wert As Long, Optional ByVal Writemode As Integer = 0) Implements ScriptingInterfaces.Lannetec.IVDF.Write, fb_interfaces.visam.ivdf.Write
+        Public Sub Write(ByVal GlobalName As String, ByVal Wert As Long, Optional ByVal Writemode As Integer = 0) Implements ScriptingInterfaces.Lannetec.IVDF.Write, FB_Interfaces.Lannetec.ivdf.Write
             WriteQuad(GlobalName, Wert, Writemode)
         End Sub
-        Public Sub PVCopy(ByVal VonGruppe As Integer, ByVal VonPV As Integer, ByVal NaGR As Integer, ByVal NaPV As Integer, ByVal Anzahl As Integer, Optional ByVal Writemode As Integer = 0) Implements ScriptingInterfaces.Lannetec.IVDF.PVCopy, fb_interfaces.visam.ivdf.PVCopy
+        Public Sub PVCopy(ByVal VonGruppe As Integer, ByVal VonPV As Integer, ByVal NaGR As Integer, ByVal NaPV As Integer, ByVal Anzahl As Integer, Optional ByVal Writemode As Integer = 0) Implements ScriptingInterfaces.Lannetec.IVDF.PVCopy, FB_Interfaces.Lannetec.ivdf.PVCopy
             ' Any exception ends the copy silently. Cells changed before it keep their new values
             ' and flags.
             Try
@@ -424,7 +424,7 @@ Partial Public Class SCRIPTHost
             End Try
 
         End Sub
-        Public Sub WriteInt(ByVal GlobalName As String, ByVal Wert As Integer, Optional ByVal Writemode As Integer = 0) Implements ScriptingInterfaces.Lannetec.IVDF.WriteInt, fb_interfaces.visam.ivdf.WriteInt
+        Public Sub WriteInt(ByVal GlobalName As String, ByVal Wert As Integer, Optional ByVal Writemode As Integer = 0) Implements ScriptingInterfaces.Lannetec.IVDF.WriteInt, FB_Interfaces.Lannetec.ivdf.WriteInt
         End Sub
 
 

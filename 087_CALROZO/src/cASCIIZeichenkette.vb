@@ -67,20 +67,20 @@ Public Class CASCIIZeichenkette
             Dim anzahl As Integer = CType((PVADResse.BitAnzahl / 8), Integer)
             Select Case m_iAusrichtung
                 Case 0 'Linksbündig
-                    Return Left(m_ascii & Space(anzahl), anzahl)
+                    Return Strings.Left(m_ascii & Space(anzahl), anzahl)
                 Case 1 'Zentriert
                     ' Padding is rounded on each side and Left cuts the overflow. Width 10 and
                     ' "ABC" give l = 7 and 4 spaces per side, which yields "    ABC   ".
                     Dim l As Integer = anzahl - m_ascii.Length
                     If l > 0 Then
-                        Return Left(Space(CType((l / 2), Integer)) & m_ascii & Space(CType((l / 2), Integer)), anzahl)
+                        Return Strings.Left(Space(CType((l / 2), Integer)) & m_ascii & Space(CType((l / 2), Integer)), anzahl)
                     Else
                         ' Text at or over the field width keeps its first anzahl characters.
-                        Return Left(m_ascii & Space(anzahl), anzahl)
+                        Return Strings.Left(m_ascii & Space(anzahl), anzahl)
                     End If
                 Case 2 'Rechtsbündig
                     ' Right alignment keeps the last anzahl characters.
-                    Return Right(Space(anzahl) & m_ascii, anzahl)
+                    Return Strings.Right(Space(anzahl) & m_ascii, anzahl)
             End Select
             ' Any Ausrichtung other than 0, 1 or 2 yields an empty string.
             Return ""
@@ -400,7 +400,7 @@ Public Class CASCIIZeichenkette
             If Me.Transparent Then
 
             Else
-                If Effects = FieldEffect.Flat Then
+                If Effects = FieldEffect.None Then
                     DrawEffect(m_grafics, Effects, Left, Top, Width, Height, Me.BackColor, Me.BackColor)
                 Else
                     DrawEffect(m_grafics, Effects, Left, Top, Width, Height, Me.ForeColor, Me.BackColor)

@@ -418,7 +418,7 @@ Partial Public Class cTastenTransfer
                 If (Me.Eingabefeld And (Not bMouseDown)) Then
                     Draw3DBorder(Me, gr, 1)
                 Else
-                    Draw3DBorder(Me, gr)
+                    Draw3DBorder(Me, gr, 0)
                 End If
 
             Else
@@ -505,7 +505,7 @@ Partial Public Class cTastenTransfer
                     If (Me.Eingabefeld And (Not bMouseDown)) Then
                         Draw3DBorder(Me, gr, 1)
                     Else
-                        Draw3DBorder(Me, gr)
+                        Draw3DBorder(Me, gr, 0)
                     End If
                 Else
                 End If

@@ -21,6 +21,27 @@ Partial Public Class frmAlpha
     Dim Table3 As String
     Dim cShiftFontsize As Single
 
+    Public Sub New()
+        MyBase.New()
+        'This call is required by the Windows Form Designer.
+        InitializeComponent()
+    End Sub
+
+    Sub New(ByVal Text As String, ByVal MaxLänge As Integer)
+        MyBase.New()
+        InitializeComponent()
+        m_Text = Text
+        m_MaxLänge = MaxLänge
+    End Sub
+
+    Sub New(ByVal Text As String, ByVal MaxLänge As Integer, ByVal Passwort As Boolean)
+        MyBase.New()
+        InitializeComponent()
+        m_Text = Text
+        m_MaxLänge = MaxLänge
+        m_Passwort = Passwort
+    End Sub
+
     Dim Inputpanel1 As Microsoft.WindowsCE.Forms.InputPanel
     Private Sub TextAnzeige_GotFocus(sender As Object, e As EventArgs) Handles TextAnzeige.GotFocus
         Inputpanel1.Enabled = False
@@ -199,6 +220,8 @@ Partial Public Class frmAlpha
     ''' point.
     ''' </summary>
     Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
+        TastenErstellen()
+        MyBase.OnLoad(e)
         Timer1.Enabled = False
         ' ShowCursor(0) lowers the system cursor display count, hiding the pointer when
         ' MouseUnsichtbar is set.
@@ -1559,7 +1582,7 @@ Partial Public Class frmAlpha
     ''' Saves RemoteBildSteuerungAus and forces it True while the dialog is open. The closing
     ''' handler writes the saved value back.
     ''' </summary>
-    Private Sub frmAlpha_Load(sender As Object, e As EventArgs)
+    Private Sub frmAlpha_Load(sender As Object, e As EventArgs) Handles Me.Load
         m_RemoteBildSteuerungAus = RemoteBildSteuerungAus
         RemoteBildSteuerungAus = True
         VonAussenSchliessenUeberwachung.Interval = 100

@@ -11,6 +11,17 @@ Public Class frmAlphaCode
     ''' keyboard dialog is open.
     ''' </summary>
     Public Shared Sichtbar As Boolean = False
+
+    Public Sub New(ByVal Username As String, ByVal Passwort As String)
+        MyBase.New()
+        'This call is required by the Windows Form Designer.
+        InitializeComponent()
+        ' The values are only stored here; frmAlphaCode_Load copies the password into the text
+        ' box.
+        m_Passwort = Passwort
+        m_Username = Username
+        FertischGeladen = False
+    End Sub
     Dim m_bIsTopLevel As Boolean
     Dim FertischGeladen As Boolean
     Dim m_Passwort As String
@@ -395,6 +406,7 @@ Public Class frmAlphaCode
     End Sub
 
     Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
+        MyBase.OnLoad(e)
         If MouseUnsichtbar Then ModAPIWrapper.ShowCursor(0)
 
         ' Centres the form on the desktop area and keeps it at least 1 pixel in from the
@@ -487,6 +499,27 @@ Public Class frmAlphaCode
     'UPGRADE_NOTE: Das Objekt e konnte nicht gelöscht werden. Klicken Sie hier, um weitere Informationen zu erhalten: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
     Public Overridable Overloads Sub ProcessUpEvent(ByVal e As System.Windows.Forms.MouseEventArgs)
         frmAlpha_MouseUp(Nothing, e)
+    End Sub
+
+    ''' <summary>
+    ''' Merkt sich die Taste unter dem Mauszeiger (Zelle im Raster der Tasten unter Name und
+    ''' Passwort, wie OnPaint sie zeichnet); frmAlpha_MouseUp gibt sie dann ein.
+    ''' </summary>
+    Private Sub frmAlpha_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        Try
+            _pressedButtonText = String.Empty
+            _clickedButtonRect = Drawing.Rectangle.Empty
+            Dim zelle As Integer = Me.TasteHeight
+            If zelle <= 0 OrElse e.X < 0 OrElse e.Y < 2 * zelle Then Exit Sub
+            Dim spalte As Integer = e.X \ zelle, zeile As Integer = (e.Y - 2 * zelle) \ zelle
+            If spalte >= buttonsPerRow OrElse zeile >= buttonsPerColumn Then Exit Sub
+            _pressedButtonText = GetButtonLabelFromIndex(zeile * buttonsPerRow + spalte)
+            _clickedButtonRect = New Drawing.Rectangle(spalte * zelle, (zeile + 2) * zelle, zelle, zelle)
+            Me.Invalidate(_clickedButtonRect)
+        Catch ex As Exception
+            _clickedButtonRect = Drawing.Rectangle.Empty
+            _pressedButtonText = String.Empty
+        End Try
     End Sub
 
     Private Sub frmAlpha_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
@@ -1632,7 +1665,28 @@ Public Class frmAlphaCode
         End If
     End Sub
 
-    Private Sub frmAlphaCode_Load(ByVal sender As Object, ByVal e As System.EventArgs)
-
+    ''' <summary>
+    ''' Kopiert das Passwort in die Anzeige, baut Felder und Tasten (TastenErstellen) und hängt
+    ''' Tastatur, Maus und die beiden Timer an.
+    ''' </summary>
+    Private Sub frmAlphaCode_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        m_Text = If(m_Passwort, "")
+        TasteHeight = 30
+        Table1 = "FUNC1"
+        Table2 = "FUNC2"
+        Table3 = "FUNC3"
+        cShiftFontsize = 8
+        TastenErstellen()
+        Me.KeyPreview = True
+        AddHandler Me.KeyPress, AddressOf frmAlpha_KeyPress
+        AddHandler Me.KeyUp, AddressOf frmAlpha_KeyUp
+        AddHandler Me.MouseDown, AddressOf frmAlpha_MouseDown
+        AddHandler Me.MouseUp, AddressOf frmAlpha_MouseUp
+        AddHandler Me.Activated, AddressOf frmAlphaCode_Activated
+        AddHandler Me.Paint, AddressOf frmAlphaCode_Paint
+        VonAussenSchliessenUeberwachung = New System.Windows.Forms.Timer
+        TimerToFront = New System.Windows.Forms.Timer
+        TimerToFront.Interval = 1000
+        TimerToFront.Enabled = True
     End Sub
 End Class

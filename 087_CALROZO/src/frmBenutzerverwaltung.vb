@@ -1011,7 +1011,7 @@ Partial Class frmBenutzerverwaltung
         ' Turns the message system off while the dialog is open. The previous value is restored at
         ' the end of Closing, whatever the result of the password check.
         oMeldesystem = Projekt.Melde
-        Projekt.Melde = Meldesystem.Aus
+        Projekt.Melde = 0
         ' Insertion order fixes the ImageIndex values used throughout. 0 and 1 are SYSTEM_UHR, 2
         ' SYSTEM_INFO, 3 SYSTEM_BENUTZER, 4 SYSTEM_KEY, 5 SYSTEM_Werkzeug, 6 SYSTEM_KREUZ (flag
         ' off), 7 SYSTEM_HAKEN (flag on), 8 SYSTEM_PARAGRAPH, 9 SYSTEM_PROTOKOLLIERUNG and 10

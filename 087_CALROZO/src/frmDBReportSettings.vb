@@ -117,7 +117,7 @@ Public Class frmDBReportSettings
                         ' MaxLines check keeps the index inside the line arrays.
                         If IntegerTryParse(lbl.Name.Substring(lbl.Name.Length - 1, 1), Index) Then
                             If Index >= 0 AndAlso Index < _DBRep.MaxLines Then
-                                _DBRep.DiagramColors(Index) = dlg.SelectedColor
+                                _DBRep.LineColors(Index) = dlg.SelectedColor
                                 _DBRep.UpdateBrush(Index)
                             End If
                         End If
@@ -422,7 +422,7 @@ Public Class frmDBReportSettings
                             Case Ctl.Name.StartsWith("lblColor", StringComparison.InvariantCultureIgnoreCase)
                                 If TypeOf Ctl Is Panel Then
                                     Dim lbl As Panel = DirectCast(Ctl, Panel)
-                                    lbl.BackColor = _DBRep.DiagramColors(Index)
+                                    lbl.BackColor = _DBRep.LineColors(Index)
                                     lbl = Nothing
                                 End If
                             Case Ctl.Name.StartsWith("chkMode", StringComparison.InvariantCultureIgnoreCase)

@@ -133,6 +133,45 @@ Partial Public Class frmDBReport_Filter
         End Set
     End Property
 
+    Private Sub frmDBReport_Filter_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        SetTitle()
+
+        If _dataSource = DataSource.SQL Then
+            GetDateTimeFields_SQL()
+            cmbDateTimeFields.Refresh()
+        End If
+
+        ' An unset Date equals Nothing, which is Date.MinValue, so an unset start leaves both
+        ' pickers at their defaults.
+        If Not _startDate = Nothing Then
+            dtStartDate.Value = _startDate
+            ' The same value feeds the date picker and the time picker, each showing its own part.
+            dtStartTime.Value = _startDate
+        End If
+
+        If Not _endDate = Nothing Then
+            dtEndDate.Value = _endDate
+            dtEndTime.Value = _endDate
+        End If
+    End Sub
+
+    ' Datum aus dem Datums-, Uhrzeit aus dem Zeit-Picker; btnSetFilter übergibt sie dem Bericht.
+    Private Sub dtStartDate_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        _startDate = dtStartDate.Value.Date + dtStartTime.Value.TimeOfDay
+    End Sub
+
+    Private Sub dtEndDate_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        _endDate = dtEndDate.Value.Date + dtEndTime.Value.TimeOfDay
+    End Sub
+
+    Private Sub dtStartTime_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        _startDate = dtStartDate.Value.Date + dtStartTime.Value.TimeOfDay
+    End Sub
+
+    Private Sub dtEndTime_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        _endDate = dtEndDate.Value.Date + dtEndTime.Value.TimeOfDay
+    End Sub
+
     ''' <summary>
     ''' References are released so the closed form no longer holds the report or the connection.
     ''' </summary>

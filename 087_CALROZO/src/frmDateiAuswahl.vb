@@ -60,6 +60,11 @@ Public Class frmDateiAuswahl
 
     End Sub
 
+    ''' <summary> Auswahl ohne vorgegebene Position. </summary>
+    Public Sub New(ByVal SearchDirectory As String, ByVal Suffix As String, ByVal Beschriftung As String)
+        Me.New(SearchDirectory, Suffix, Beschriftung, Point.Empty)
+    End Sub
+
     ''' <summary> Display all told names in the list box. </summary>
     Public Sub New(ByVal title As String, ByVal recipeNames() As String)
         ' This call is required by the Windows Form Designer.

@@ -33,7 +33,7 @@ Public Class frmLadePrj
                     'Only one:
                     m_ProjectFile = m_appPath & (System.IO.Path.GetFileName(DirName(0)))
                     ' For "\Prog\Site.prj" this gives "\Prog\Site\".
-                    m_ProjectFolder = m_appPath & (System.IO.Path.GetFileNameWithoutExtension(DirName(0))) & "\"
+                    m_ProjectFolder = m_appPath & (System.IO.Path.GetFileNameWithoutExtension(DirName(0))) & IO.Path.DirectorySeparatorChar
                     DialogResult = System.Windows.Forms.DialogResult.OK
                     ' Closing inside Load returns OK without ever showing the list.
                     Close()
@@ -68,7 +68,7 @@ Public Class frmLadePrj
             ' dialog stays open and the stored values are unchanged.
             m_Project = lvPrj.Items(lvPrj.SelectedIndices(0)).Text
             m_ProjectFile = m_appPath & lvPrj.Items(lvPrj.SelectedIndices(0)).Text & ".prj"
-            m_ProjectFolder = m_appPath & lvPrj.Items(lvPrj.SelectedIndices(0)).Text & "\"
+            m_ProjectFolder = m_appPath & lvPrj.Items(lvPrj.SelectedIndices(0)).Text & IO.Path.DirectorySeparatorChar
             DialogResult = System.Windows.Forms.DialogResult.OK
         Catch 
         End Try
@@ -78,7 +78,7 @@ Public Class frmLadePrj
             If e.KeyChar = vbCr Then
                 m_Project = lvPrj.Items(lvPrj.SelectedIndices(0)).Text
                 m_ProjectFile = m_appPath & lvPrj.Items(lvPrj.SelectedIndices(0)).Text & ".prj"
-                m_ProjectFolder = m_appPath & lvPrj.Items(lvPrj.SelectedIndices(0)).Text & "\"
+                m_ProjectFolder = m_appPath & lvPrj.Items(lvPrj.SelectedIndices(0)).Text & IO.Path.DirectorySeparatorChar
                 DialogResult = System.Windows.Forms.DialogResult.OK
             End If
         Catch 

@@ -20,6 +20,32 @@ Public Class frmNumerisch
 
     Private WithEvents VonAussenSchliessenUeberwachung As System.Windows.Forms.Timer
     Private _pressedButtonText As String
+
+    Public Sub New()
+        MyBase.New()
+        'Dieser Aufruf ist für den Windows Form-Designer erforderlich.
+        InitializeComponent()
+    End Sub
+
+    Public Sub New(ByVal tRectangle As Rectangle, ByVal Rectdesktop As System.Drawing.Rectangle)
+        MyBase.New()
+        'Dieser Aufruf ist für den Windows Form-Designer erforderlich.
+        InitializeComponent()
+        Me.StartPosition = FormStartPosition.Manual
+        Me.Left = Rectdesktop.Right + 1
+        Me.Top = 0
+        m_Rectangle = tRectangle
+        m_Desktop = Rectdesktop
+    End Sub
+
+    Public Sub New(ByVal Zeit As Boolean, ByVal Datum As Boolean, ByVal Teilung As ZeitfeldTeilung, ByVal tRectangle As Rectangle, ByVal Rectdesktop As System.Drawing.Rectangle)
+        Me.New(tRectangle, Rectdesktop)
+        m_bZeit = Zeit
+        m_bDatum = Datum
+        m_Teilung = Teilung
+        Me.BringToFront()
+        Me.TopMost = True
+    End Sub
     ''' <summary>
     ''' Set after a successful range check in time mode: hours*divisor+minutes, or -1 for a negative
     ''' entry with divisor 100.
@@ -870,6 +896,9 @@ Public Class frmNumerisch
                         End If
                     End If
                     graphicsDisplay.DrawImage(clickedButtonBitmap, _clickedButtonRect.X, _clickedButtonRect.Y)
+                    ' Graphics vor seiner Bitmap freigeben (Mono wirft sonst beim späteren Dispose)
+                    gr.Dispose()
+                    gr = Nothing
                     clickedButtonBitmap.Dispose()
                     clickedButtonBitmap = Nothing
                     ModRegion.Draw3DBorder(graphicsDisplay, _clickedButtonRect.X, _clickedButtonRect.Y, _clickedButtonRect.Width, _clickedButtonRect.Height, 0)
@@ -879,6 +908,15 @@ Public Class frmNumerisch
             End If
         Catch ex As Exception
         Finally
+            ' Graphics vor ihren Bitmaps freigeben
+            If gr IsNot Nothing Then
+                gr.Dispose()
+                gr = Nothing
+            End If
+            If graphicsDisplay IsNot Nothing Then
+                graphicsDisplay.Dispose()
+                graphicsDisplay = Nothing
+            End If
             If bmpDisplay IsNot Nothing Then
                 bmpDisplay.Dispose()
                 bmpDisplay = Nothing
@@ -894,14 +932,6 @@ Public Class frmNumerisch
             If bmpOK IsNot Nothing Then
                 bmpOK.Dispose()
                 bmpOK = Nothing
-            End If
-            If gr IsNot Nothing Then
-                gr.Dispose()
-                gr = Nothing
-            End If
-            If graphicsDisplay IsNot Nothing Then
-                graphicsDisplay.Dispose()
-                graphicsDisplay = Nothing
             End If
             If numFont IsNot Nothing Then
                 numFont.Dispose()

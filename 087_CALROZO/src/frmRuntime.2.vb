@@ -37,7 +37,7 @@ Partial Public Class frmRuntime
                             'Geöffnete Tabelle schliesen
                             If CType(ctl, CTabelle).Feldnummer = Me.AktuellesEingabeFeld Then
                                 If CType(ctl, CTabelle).Visible Then
-                                    If CType(ctl, CTabelle).Modus = TabellenModus.Anzeige Then
+                                    If CType(ctl, CTabelle).Modus = CTabelle.Modes.Anzeige Then
                                         CType(ctl, CTabelle).Visible = False
                                         CType(ctl, CTabelle).Invalidate()
                                         CType(ctl, CTabelle).Update()
@@ -96,7 +96,7 @@ Partial Public Class frmRuntime
                             'Geöffnete Tabelle schliesen
                             If CType(ctl3, CTabelle).Feldnummer = Me.AktuellesEingabeFeld Then
                                 If CType(ctl3, CTabelle).Visible Then
-                                    If CType(ctl3, CTabelle).Modus = TabellenModus.Anzeige Then
+                                    If CType(ctl3, CTabelle).Modus = CTabelle.Modes.Anzeige Then
                                         CType(ctl3, CTabelle).Visible = False
                                         CType(ctl3, CTabelle).Invalidate()
                                         CType(ctl3, CTabelle).Update()
@@ -683,8 +683,8 @@ Partial Public Class frmRuntime
                                     If Not frLB Is Nothing Then frLB.Close()
                                     ' Field types not listed here leave their slot in pb.Felder at
                                     ' Nothing.
-                                    Select Case ctl.Feldtyp
-                                        Case FeldTypen.Mldtext
+                                    Select Case CInt(ctl.Feldtyp)
+                                        Case FeldTypen.ASCIIZeichenkette
                                             pb.Felder(idx) = ASCIIZeichenketteHinzufügen(ctl, True)
                                         Case FeldTypen.Dezimal
                                             pb.Felder(idx) = DezimalfeldHinzufügen(ctl, True)
@@ -698,7 +698,7 @@ Partial Public Class frmRuntime
                                             pb.Felder(idx) = ZeitHinzufügen(ctl, True)
                                         Case FeldTypen.Datum
                                             pb.Felder(idx) = DatumHinzufügen(ctl, False)
-                                        Case FeldTypen.Protokoll
+                                        Case FeldTypen.ProtokollBlock
                                             pb.Felder(idx) = ProtokollBlockHinzuFügen(ctl, False)
                                     End Select
 

@@ -155,7 +155,7 @@ Partial Public Class frmRuntime
                                     Dim tabX = CType(ctr, CTabelle)
                                     If tabX.isInited Then
                                         If Not tabX.Visible Then
-                                            If tabX.Modus <> enuTabellenModus.Bedienen Then
+                                            If tabX.Modus <> CTabelle.Modes.Bedienen Then
                                                 tabX.Visible = True
                                             End If
                                         End If

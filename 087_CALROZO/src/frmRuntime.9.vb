@@ -397,7 +397,7 @@ Partial Public Class frmRuntime
                             End If
                             xf.Dispose()
                         Else
-                            Dim regionStackman As List(Of Rectangle) = RegionStack
+                            Dim regionStackman As Integer = RegionStack
                         End If
                     End If
                 Next

@@ -127,6 +127,17 @@ Partial Class frm_Timeline_input_single
         End Set
     End Property
 
+    ' Texte der acht Schaltzustände aus dem Zeitfeld (CTimeLine.Feldtexte)
+    Private m_SchalterText(7) As String
+    Public Property SchalterText(ByVal index As Integer) As String
+        Get
+            Return m_SchalterText(index)
+        End Get
+        Set(ByVal Value As String)
+            m_SchalterText(index) = Value
+        End Set
+    End Property
+
     Public Property SchalterVordergrundfarbe(ByVal index As Integer) As System.Drawing.Color
         Get
             Return m_Colors_Front(index)

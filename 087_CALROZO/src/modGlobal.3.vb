@@ -6,7 +6,6 @@ Imports System.Text
 
 Partial Public Module ModGlobal
 
-    Public Const KanalKeinAuftragZurück As Integer = 60
 
     Function LoadFieldtextOld(ByVal Filename As String) As Long
         Dim tr As System.IO.TextReader

@@ -5,7 +5,7 @@ Partial Public Class DRANETRA_Type_EXE
     Implements Schnittstellen.iDRANETRA_Type, System.IDisposable
 
     ''' <summary>
-    ''' These values are compared with the Int32 at byte offset 0 of the status map. Changing a
+    ''' Word indices (Int16) of the status map, as the EXE drivers read and write them. Changing a
     ''' number changes what that shared word means.
     ''' </summary>
     Private Enum SM_DRANETRA_Status As Integer
@@ -19,6 +19,14 @@ Partial Public Class DRANETRA_Type_EXE
         DebugMode = 8
         Fehlercode = 9
 
+    End Enum
+
+    ''' <summary>
+    ''' What the host is waiting for: Init until the driver has taken the start request.
+    ''' </summary>
+    Private Enum DRANETRA_Status
+        DRANETRA_Status_Idle
+        DRANETRA_Status_Init
     End Enum
     Private MemoryMap_DRANETRA_Job_Read As ModSharedMemory.MemoryMap
     Private MemoryMap_DRANETRA_Job_Write As ModSharedMemory.MemoryMap
@@ -41,7 +49,8 @@ Partial Public Class DRANETRA_Type_EXE
     Private m_iDRANETRA_Kennung As Integer
     Private m_Fehlertoleranz As Integer
 
-    Private m_DRANETRA_Status As iDRANETRA_Status
+    Private m_DRANETRA_Status As DRANETRA_Status
+    Private m_HostCallBack As iDRANETRA_Status
 
     ''' <summary>
     ''' DRANETRA_INIT waits until this counter is 0 before it sends new init data.
@@ -65,39 +74,22 @@ Partial Public Class DRANETRA_Type_EXE
     Sub DRANETRA_Auftrag(ByVal AuftragNR As Short, ByRef iVKKDat() As Short, ByVal sServerName As String, ByVal sTopicName As String, ByVal sGloVarName As String) Implements Schnittstellen.iDRANETRA_Type.DRANETRA_Auftrag
         '-------------------------------------------------------------------------------------
         '-------------------------------------------------------------------------------------
-        Dim neuAUFTRAG(3) As Short
-        Dim KanalStruktur() As Short
-        Dim SchrittStruktur(,) As Short
+        Dim neuAUFTRAG(0) As Short
+        Dim KanalStruktur(2047) As Short
 
-        neuAUFTRAG(BI_ID_AUFTRAG_NEU) = AuftragNR
-        neuAUFTRAG(BI_ID_KENNUNG) = m_iDRANETRA_Kennung
-        neuAUFTRAG(BI_ID_DRIVER_NR) = CShort(m_iKanalNr)
+        neuAUFTRAG(0) = AuftragNR
 
-        ReDim SchrittStruktur(m_iVKKDat.GetUpperBound(0), KanalTableInfo.Step_Anz_StepInfos + PublicModule.StepSize - 1)
-        ReDim KanalStruktur(KanalTableInfo.CALROZO_Kopf_SizeInfo)
+        Array.Copy(iVKKDat, KanalStruktur, Math.Min(iVKKDat.Length, 300))
+        ' Server name, topic and global name follow from words 1024, 1280 and 1536, 256 words each,
+        ' two characters per word, low byte first.
+        Kopiere_Text(KanalStruktur, 1024, sServerName)
+        Kopiere_Text(KanalStruktur, 1280, sTopicName)
+        Kopiere_Text(KanalStruktur, 1536, sGloVarName)
 
-        Array.Copy(m_iVKKDat, SchrittStruktur, m_iVKKDat.Length)
-
-        'Setzen des Kanaltypes
-        iVKKDat(KanalTableInfo.AnzahlSchritte) = CShort(PublicModule.iAnzGestepptSchritte)
-        ' iVKKDat is ByRef, so the caller's array also gets the step count and the channel type.
-        iVKKDat(KanalTableInfo.KanalTyp) = CShort(Kanal_TYP_NR)
-        ' This copies CALROZO_Kopf_SizeInfo + 1 elements. iVKKDat must be at least that long, or
-        ' Array.Copy throws.
-        Array.Copy(iVKKDat, KanalStruktur, KanalStruktur.Length)
-
-        ' Rounds up to whole blocks of direkt_Array_Groesse shorts. For example, 33 elements with
-        ' a block size of 16 give (33 + 15) \ 16 = 3.
-        neuAUFTRAG(BI_ID_KANAL_BLOCK_COUNT) = CShort((KanalStruktur.Length + PublicModule.direkt_Array_Groesse - 1) \ PublicModule.direkt_Array_Groesse)
-        neuAUFTRAG(BI_ID_STEP_BLOCK_COUNT) = CShort((PublicModule.StepSize * PublicModule.iAnzGestepptSchritte + PublicModule.direkt_Array_Groesse - 1) \ PublicModule.direkt_Array_Groesse)
-
-        PublicModule.Kopiere_Array_in_SharedMemory(MemoryMap_DRANETRA_Job_Write, 0, KanalStruktur, 0, KanalStruktur.Length)
-        ' The step data starts right after the channel header. It is taken from m_iVKKDat in
-        ' row-major order, StepSize shorts per step.
-        PublicModule.Kopiere_Array_in_SharedMemory(MemoryMap_DRANETRA_Job_Write, KanalStruktur.Length, m_iVKKDat, 0, PublicModule.StepSize * PublicModule.iAnzGestepptSchritte)
-        ' The job header is written last and at element 0, so it replaces the first four shorts of
-        ' the channel header. Its job number is the last value to change.
-        PublicModule.Kopiere_Array_in_SharedMemory(MemoryMap_DRANETRA_Job_Write, 0, neuAUFTRAG, 0, neuAUFTRAG.Length)
+        PublicModule.Kopiere_Array_in_SharedMemory(MemoryMap_DRANETRA_Job_Read, 4, KanalStruktur, 4, KanalStruktur.Length - 4)
+        PublicModule.Kopiere_Array_in_SharedMemory(MemoryMap_DRANETRA_Job_Read, 0, KanalStruktur, 0, 3)
+        ' The job number is written last, into word 3: the driver takes a job when that word changes.
+        PublicModule.Kopiere_Array_in_SharedMemory(MemoryMap_DRANETRA_Job_Read, 3, neuAUFTRAG, 0, neuAUFTRAG.Length)
 
     End Sub
 
@@ -107,16 +99,34 @@ Partial Public Class DRANETRA_Type_EXE
 
     End Sub
 
+    Private Shared Sub Kopiere_Text(ByVal iArray() As Short, ByVal iStartElement As Integer, ByVal sText As String)
+        Dim b(511) As Byte
+        For i As Integer = 0 To Math.Min(Len(sText), 512) - 1
+            b(i) = CByte(Asc(sText(i)) And &HFF)
+        Next
+        Buffer.BlockCopy(b, 0, iArray, iStartElement * 2, 512)
+    End Sub
+
+    Private Function Oeffne_SharedMemory(ByRef MemoryMap As ModSharedMemory.MemoryMap, ByVal strName As String, ByVal iLaenge As Integer) As Boolean
+        'Namen wie im Treiber: /NR=<Kanal> öffnet DRANETRA_..._<Kanal + 1>
+        MemoryMap.strName = strName & (m_iKanalNr + 1).ToString
+        MemoryMap.MemoryLength = iLaenge
+        If Not ModSharedMemory.OpenMemory(MemoryMap) Then Return False
+        Dim Leer(iLaenge \ 2 - 1) As Short
+        Kopiere_Array_in_SharedMemory(MemoryMap, 0, Leer, 0, Leer.Length)
+        Return True
+    End Function
+
 
 
     '-------------------------------------------------------------------------------------
     Public Property HostCallBack() As iDRANETRA_Status Implements iDRANETRA_Type.HostCallBack
         '-------------------------------------------------------------------------------------
         Get
-            Return m_DRANETRA_Status
+            Return m_HostCallBack
         End Get
         Set(ByVal Value As iDRANETRA_Status)
-            m_DRANETRA_Status = Value
+            m_HostCallBack = Value
         End Set
     End Property
 
@@ -124,6 +134,7 @@ Partial Public Class DRANETRA_Type_EXE
     Sub Bearbeiten()
         '-------------------------------------------------------------------------------------
         BearbeitungsThread = New System.Threading.Thread(AddressOf Thread_Bearbeiten)
+        BearbeitungsThread.IsBackground = True
         ' Each call starts another polling thread.
         BearbeitungsThread.Start()
     End Sub
@@ -138,55 +149,19 @@ Partial Public Class DRANETRA_Type_EXE
     Sub DRANETRA_INIT(ByVal KanalNR As Short, ByRef iVKK_INIT() As Short) Implements iDRANETRA_Type.DRANETRA_INIT
         '-------------------------------------------------------------------------------------
         Dim iTick As Integer
-        Dim Hilf() As Short
-        Dim firstADR As IntPtr
-        Dim iAnzSchritte As Integer
-        Dim Fehlertext As String
-        Dim bNoData As Boolean
-        Dim gQuellAddress As IntPtr
 
         Try
-            iTick = Environment.TickCount
-            m_DRANETRA_Status = iDRANETRA_Status.DRANETRA_Status_End
-            ' After 30 s an error is logged on every 10 ms pass. The loop ends only when the
-            ' status is Idle and no remanent jobs are left.
-            Do Until m_DRANETRA_Status = iDRANETRA_Status.DRANETRA_Status_Idle And m_iRemAuftrZähler = 0
-                System.Threading.Thread.CurrentThread.Sleep(10)
-
-                If Environment.TickCount - iTick > 30000 Then
-
-                    LogError("DRANETRA_Type_EXE:DRANETRA_INIT ", 6, VBErrChannel)
-
-                End If
-            Loop
-
-            iAnzSchritte = iVKK_INIT(KanalTableInfo.AnzahlSchritte)
-            If iAnzSchritte = 0 Then
-                Fehlertext = "Anzahl Schritte 0"
-                LogError("DRANETRA_Type_EXE:DRANETRA_INIT" & Fehlertext, 8, VBErrChannel)
-            End If
+            m_iKanalNr = KanalNR
+            m_InitVKK = iVKK_INIT
 
             'Shared Memory
-            firstADR = MemoryMap_DRANETRA_Init.m_globalData
+            bMemoryMap_DRANETRA_Job_Read = Oeffne_SharedMemory(MemoryMap_DRANETRA_Job_Read, "DRANETRA_JOB_R_", 4096)
+            bMemoryMap_DRANETRA_Job_Write = Oeffne_SharedMemory(MemoryMap_DRANETRA_Job_Write, "DRANETRA_JOB_W_", 4096)
+            bMemoryMap_DRANETRA_CB = Oeffne_SharedMemory(MemoryMap_DRANETRA_CB, "DRANETRA_CB_", 8192)
+            bMemoryMap_DRANETRA_Status = Oeffne_SharedMemory(MemoryMap_DRANETRA_Status, "DRANETRA_STATUS_", 2048)
+            bMemoryMap_DRANETRA_Init = Oeffne_SharedMemory(MemoryMap_DRANETRA_Init, "DRANETRA_INIT_", 1024)
 
-            ' Writes 10 + steps × Step_Anz_StepInfos shorts. For example, 5 steps with 20 infos
-            ' give 110 shorts, so iVKK_INIT must hold at least that many.
-            Kopiere_Array_in_SharedMemory(MemoryMap_DRANETRA_Init, 0, iVKK_INIT, 0, 10 + iAnzSchritte * KanalTableInfo.Step_Anz_StepInfos)
-
-            ReDim Hilf(21)
-
-            ' The first 22 shorts are 44 bytes. Byte offsets 40 and 42 are short indexes 20 and
-            ' 21, so they must stay in step with the MAI_Checksumme and MAI_Fehlertoleranz index
-            ' constants.
-            Marshal.Copy(firstADR, Hilf, 0, 22)
-            If Hilf(KanalTableInfo.CALROZO_Kopf_SizeInfo_MAI_Checksumme) <> MAI_CKS Then
-                Marshal.WriteInt16(firstADR + 40, MAI_CKS)
-            End If
-            If Hilf(KanalTableInfo.CALROZO_Kopf_SizeInfo_MAI_Fehlertoleranz) <> m_Fehlertoleranz Then
-                Marshal.WriteInt16(firstADR + 42, m_Fehlertoleranz)
-            End If
-
-            Marshal.Copy(firstADR, Hilf, 0, 22)
+            Kopiere_Array_in_SharedMemory(MemoryMap_DRANETRA_Init, 0, iVKK_INIT, 0, iVKK_INIT.Length)
 
             Dim Fehler As Integer
 
@@ -199,98 +174,48 @@ Partial Public Class DRANETRA_Type_EXE
 
                     m_iKanalNr = KanalNR
                     DRANETRA_BeendenFlag = False
-                    ' The status must be set before the driver starts so that Thread_Bearbeiten
-                    ' passes it on as the command word.
-                    m_DRANETRA_Status = iDRANETRA_Status.DRANETRA_Status_Init
-                    bMemoryMap_DRANETRA_Init = True
+                    ' The start request must be in the status map before the driver starts: it
+                    ' reads the init data when it sees it and then clears the word.
+                    m_DRANETRA_Status = DRANETRA_Status.DRANETRA_Status_Init
+                    Marshal.WriteInt16(MemoryMap_DRANETRA_Status.objMapViewPointer, SM_DRANETRA_Status.Starting * 2, 1)
 
                     If Neustart_DRANETRA_Exe(KanalNR) = False Then
                         Fehler = Fehler + 1
                         If Fehler > 3 Then
                             ' After the fourth failed start, End terminates the whole application
                             ' process, not only this channel.
-                            LogError("DRANETRA Kanal " & KanalNR & " konnte nicht neu gestartet werden!", 0, VBErrProg)
+                            DebugMeldung("DRANETRA Kanal " & KanalNR & " konnte nicht neu gestartet werden!", 0)
                             End
                         End If
                     End If
 
 
                 Catch ex As Exception
-                    LogError(, 8, VBErrProg)
+                    DebugMeldung("DRANETRA_Type_EXE:DRANETRA_INIT " & ex.Message, 0)
                     NeustartFehler = True
                 End Try
             Loop While NeustartFehler
 
+            If BearbeitungsThread Is Nothing Then Bearbeiten()
+
             iTick = Environment.TickCount
-            ' Thread_Bearbeiten sets the local status back to Idle as soon as it has written a
-            ' request to the status map.
-            Do Until m_DRANETRA_Status = iDRANETRA_Status.DRANETRA_Status_Idle
+            ' Thread_Bearbeiten sets the local status back to Idle as soon as the driver has taken
+            ' the start request.
+            Do Until m_DRANETRA_Status = DRANETRA_Status.DRANETRA_Status_Idle
 
                 System.Threading.Thread.CurrentThread.Sleep(10)
                 If Environment.TickCount - iTick > 20000 Then
 
-                    LogError("DRANETRA_Type_EXE:DRANETRA_INIT ", 7, VBErrChannel)
+                    DebugMeldung("DRANETRA_Type_EXE:DRANETRA_INIT Timeout", 0)
+                    iVKK_INIT(9) = 7
+                    Exit Do
 
                 End If
             Loop
 
-            ' iVKK_INIT must already have at least 22 elements here, or Marshal.Copy throws.
-            Marshal.Copy(firstADR, iVKK_INIT, 0, 22)
-            If iVKK_INIT(0) <> 2 Or iVKK_INIT(1) <> 0 Then
-
-                Do While iVKK_INIT.Length < 22
-                    ' The length doubles until it reaches 22, for example 8 → 16 → 32.
-                    ReDim Preserve iVKK_INIT(iVKK_INIT.Length * 2 - 1)
-                Loop
-
-            End If
-
-            'Init Array neuberechnen (falls Anzahl Schritte verändert wurde)
-            iAnzSchritte = iVKK_INIT(KanalTableInfo.AnzahlSchritte)
-
-            'Shared Memory
-            ReDim Hilf(21)
-            bNoData = False
-
-
-            Marshal.Copy(firstADR, Hilf, 0, 22)
-
-            ' The steps are only read back if all three sizes in the header match the host's
-            ' constants. On any mismatch the array keeps only the header read above.
-            If Hilf(KanalTableInfo.CALROZO_Kopf_SizeInfo) <> KanalTableInfo.CALROZO_Kopf_SizeInfo Then bNoData = True
-            If Hilf(KanalTableInfo.CALROZO_Kopf_SizeInfo_KMX) <> KOPF_SizeInfo_KMX Then bNoData = True
-            If Hilf(KanalTableInfo.CALROZO_Kopf_SizeInfo_SCH) <> KanalTableInfo.Step_Anz_StepInfos Then bNoData = True
-
-            If bNoData = False Then ' wenn Sizes später neu ermittelt werden dann das Array vergößern
-
-                ' The new length is the header plus the steps. For example, a header of 22 and 5
-                ' steps × 20 infos give 122 elements, upper bound 121.
-                ReDim Preserve iVKK_INIT(KanalTableInfo.CALROZO_Kopf_SizeInfo + iAnzSchritte * KanalTableInfo.Step_Anz_StepInfos - 1)
-
-                iTick = Environment.TickCount
-                ' End is passed on to the driver by the polling thread. This wait allows only 1 s
-                ' before logging on every pass.
-                m_DRANETRA_Status = iDRANETRA_Status.DRANETRA_Status_End
-                Do Until m_DRANETRA_Status = iDRANETRA_Status.DRANETRA_Status_Idle
-                    System.Threading.Thread.CurrentThread.Sleep(1)
-                    If Environment.TickCount - iTick > 1000 Then
-
-                        LogError("DRANETRA_Type_EXE:DRANETRA_INIT ", 1, VBErrChannel)
-
-                    End If
-                Loop
-
-                gQuellAddress = firstADR
-                Marshal.Copy(gQuellAddress, iVKK_INIT, 0, KanalTableInfo.CALROZO_Kopf_SizeInfo)
-                ' Each element is a 2-byte Short, so the step data begins CALROZO_Kopf_SizeInfo * 2
-                ' bytes after the start of the map.
-                gQuellAddress = New IntPtr(firstADR.ToInt32 + KanalTableInfo.CALROZO_Kopf_SizeInfo * 2)
-                Marshal.Copy(gQuellAddress, iVKK_INIT, KanalTableInfo.CALROZO_Kopf_SizeInfo, iAnzSchritte * KanalTableInfo.Step_Anz_StepInfos)
-            Else
-            End If
-
         Catch ex As Exception
-            LogError(, 9, VBErrChannel)
+            DebugMeldung("DRANETRA_Type_EXE:DRANETRA_INIT " & ex.Message, 0)
+            iVKK_INIT(9) = 9
         End Try
 
     End Sub
@@ -318,7 +243,7 @@ Partial Public Class DRANETRA_Type_EXE
 
 
             Catch ex As Exception
-                LogError(, 0, VBErrChannel)
+                DebugMeldung("DRANETRA_Type_EXE:Neustart " & ex.Message, 0)
                 System.Threading.Thread.CurrentThread.Sleep(400)
             End Try
         Loop
@@ -336,9 +261,8 @@ Partial Public Class DRANETRA_Type_EXE
                 'Nachfolgender Code wirft Exceptions, wenn Exe nicht mehr läuft
             End Try
 
-            ' Arguments are "DRANETRA", the channel number and EXE_Endung, separated by spaces. The
-            ' working folder is Exe_Path\DRANETRA.
-            DRANETRA_Exe = PublicModule.Start_DRANETRA_EXE("DRANETRA " & CStr(KanalNR) & " " & PublicModule.EXE_Endung, PublicModule.Exe_Path & "\DRANETRA")
+            ' The driver takes "<project path> /NR=<channel>", as its Main parses it.
+            DRANETRA_Exe = PublicModule.Start_DRANETRA_EXE(Kanal_Info(KanalNR).DLLName, m_ProjectFolder & " /NR=" & CStr(KanalNR))
 
             If DRANETRA_Exe Is Nothing Then
                 Return False
@@ -358,7 +282,9 @@ Partial Public Class DRANETRA_Type_EXE
         '-------------------------------------------------------------------------------------
         Get
             Try
-                Return MemoryMap_DRANETRA_Status.DRANETRA_Version(&H80000000, Marshal.PtrToStringAnsi(MemoryMap_DRANETRA_Status.m_globalData, 4))
+                ' The driver writes its name into words 768..1023, high byte first.
+                Dim Name() As Short = PublicModule.Kopiere_SharedMemory(MemoryMap_DRANETRA_Status, 768, 256)
+                Return String.Concat(Name.Select(Function(w) ChrW((w >> 8) And &HFF) & ChrW(w And &HFF))).Trim(" "c, ChrW(0))
             Catch ex As Exception
                 Return "0.0.0.0"
             End Try
@@ -369,121 +295,57 @@ Partial Public Class DRANETRA_Type_EXE
     Private Sub Thread_Bearbeiten()
         '-------------------------------------------------------------------------------------
         Dim iTick As Integer
-        Dim iLastLebensZeichen_DRANETRA As Integer
-        Dim iLokalStatus As Integer
         Dim PublicArray() As Short
         Dim iCB As Integer
-        Dim PublicIndex As Integer
-        Dim PublicAuftragID As Integer
-        Dim RecipeSwitching As Boolean
+        Dim Status As IntPtr
 
         iTick = Environment.TickCount
-        iLastLebensZeichen_DRANETRA = Environment.TickCount
-        iLokalStatus = 0
-        iCB = 0
-        PublicIndex = 0
-        PublicAuftragID = 0
-        RecipeSwitching = False
-
-        DRANETRA_Beenden_FIXED()
-
-        ' Debug.Assert only takes effect in debug builds.
-        Debug.Assert(MemoryMap_DRANETRA_Status.bInit = False)
-
+        Status = MemoryMap_DRANETRA_Status.objMapViewPointer
 
         Do While Not DRANETRA_BeendenFlag
 
-            If MemoryMap_DRANETRA_Status IsNot Nothing Then
+            Try
+            If bMemoryMap_DRANETRA_Status Then
 
-                ' A host request is passed on by writing m_DRANETRA_Status as the command word. The
-                ' local value goes back to Idle at once, and that is what the waits in DRANETRA_INIT
-                ' poll for.
-                If m_DRANETRA_Status <> 0 Then
-                    If Not m_DRANETRA_Status = iDRANETRA_Status.DRANETRA_Status_Idle Then
+                ' The driver clears the Starting word once it has read the init data.
+                If m_DRANETRA_Status = DRANETRA_Status.DRANETRA_Status_Init AndAlso Marshal.ReadInt16(Status, SM_DRANETRA_Status.Starting * 2) = 0 Then
+                    m_DRANETRA_Status = DRANETRA_Status.DRANETRA_Status_Idle
+                End If
 
-                        Marshal.WriteInt32(MemoryMap_DRANETRA_Status.m_globalData, 0, CType(m_DRANETRA_Status, Integer))
-                        m_DRANETRA_Status = iDRANETRA_Status.DRANETRA_Status_Idle
+                ' Life counters: the driver ends itself when CALROZO's counter stops changing.
+                If Environment.TickCount - iTick > 500 Then
+                    iTick = Environment.TickCount
+                    m_Lebenscounter_CALROZO = m_Lebenscounter_CALROZO Mod 32767 + 1
+                    Marshal.WriteInt16(Status, SM_DRANETRA_Status.Lebenscounter_CALROZO * 2, CShort(m_Lebenscounter_CALROZO))
+                    m_Lebenscounter_EXE = Marshal.ReadInt16(Status, SM_DRANETRA_Status.Lebenscounter_EXE * 2)
+                End If
 
+                ' Callback map layout: word 0 the length, then GR, PV, count (an offset for array
+                ' types) and the values, as DRANETRA_Ereignis reads them. The CallBack word holds
+                ' the number of entries; clearing it lets the driver send the next batch.
+                iCB = Marshal.ReadInt16(Status, SM_DRANETRA_Status.CallBack * 2)
+                If iCB <> 0 Then
+                    PublicArray = PublicModule.Kopiere_SharedMemory(MemoryMap_DRANETRA_CB, 0, 4096)
+                    Marshal.WriteInt16(Status, SM_DRANETRA_Status.CallBack * 2, 0)
+                    m_HostCallBack.DRANETRA_Ereignis(CShort(m_iKanalNr), PublicArray)
+                End If
+
+                ' The driver answers a job in the job write map: word 7 the job number, word 8 an
+                ' error code. Both are cleared once the answer is taken.
+                PublicArray = PublicModule.Kopiere_SharedMemory(MemoryMap_DRANETRA_Job_Write, 0, 301)
+                If PublicArray(7) <> 0 Or PublicArray(8) <> 0 Then
+                    PublicModule.Kopiere_Array_in_SharedMemory(MemoryMap_DRANETRA_Job_Write, 7, New Short() {0, 0}, 0, 2)
+                    If PublicArray(8) <> 0 Then
+                        m_HostCallBack.DRANETRA_Fehler(CShort(m_iKanalNr), "DRANETRA_Type_EXE", PublicArray(8), PublicArray)
+                    Else
+                        m_HostCallBack.DRANETRA_AuftragFertig(CShort(m_iKanalNr), PublicArray(7), PublicArray)
                     End If
                 End If
 
-                ' The code acts only when the word differs from the last value seen. Writing 0
-                ' after handling makes the next read differ, so a repeated command is noticed
-                ' again.
-                If Marshal.ReadInt32(MemoryMap_DRANETRA_Status.m_globalData, 0) <> iLokalStatus Then
-
-                    iLokalStatus = Marshal.ReadInt32(MemoryMap_DRANETRA_Status.m_globalData, 0)
-
-                    Select Case iLokalStatus
-
-                        Case CType(SM_DRANETRA_Status.Starting, Integer)
-
-                            Marshal.WriteInt32(MemoryMap_DRANETRA_Status.m_globalData, 0, 0)
-
-                        Case CType(SM_DRANETRA_Status.Working, Integer)
-
-                            If m_DRANETRA_Status = iDRANETRA_Status.DRANETRA_Status_Init Then
-                                PublicArray = PublicModule.Kopiere_SharedMemory(MemoryMap_DRANETRA_Init, 0, 0)
-                                m_Fehlertoleranz = PublicArray(KanalTableInfo.CALROZO_Kopf_SizeInfo_MAI_Fehlertoleranz)
-
-                            ElseIf m_DRANETRA_Status = iDRANETRA_Status.DRANETRA_Status_Processing Then
-
-                                m_iVKKDat = PublicModule.Kopiere_SharedMemory(MemoryMap_DRANETRA_Job_Read)
-
-
-
-                            ElseIf m_DRANETRA_Status = iDRANETRA_Status.DRANETRA_Status_End Then
-
-                                PublicModule.Kopiere_SharedMemory(MemoryMap_DRANETRA_Init, PublicArray, 0, 0, PublicModule.StepSize * PublicModule.iAnzGestepptSchritte + 10)
-
-                            Else
-                            End If
-                            Marshal.WriteInt32(MemoryMap_DRANETRA_Status.m_globalData, 0, 0)
-                            m_DRANETRA_Status = iDRANETRA_Status.DRANETRA_Status_Idle
-
-                        Case CType(SM_DRANETRA_Status.CallBack, Integer)
-
-                            ' The command is acknowledged before the callback data is read.
-                            Marshal.WriteInt32(MemoryMap_DRANETRA_Status.m_globalData, 0, 0)
-
-                            ' Callback map layout: Int16 index at byte 0, Int16 job ID at byte 2,
-                            ' payload from byte 4.
-                            PublicIndex = Marshal.ReadInt16(MemoryMap_DRANETRA_CB.m_globalData, 0)
-                            PublicAuftragID = Marshal.ReadInt16(MemoryMap_DRANETRA_CB.m_globalData, 2)
-
-                            PublicArray = PublicModule.Kopiere_SharedMemory(MemoryMap_DRANETRA_CB, 4, 6)
-
-
-                            ' This reads bytes 0–3 as one Int32. On little-endian x86 the index is
-                            ' the low half, for example index 3 with job 1 gives 65539.
-                            iCB = Marshal.ReadInt32(MemoryMap_DRANETRA_CB.m_globalData, 0)
-
-                            m_DRANETRA_Status = iDRANETRA_Status.DRANETRA_Status_Idle
-
-                        Case CType(SM_DRANETRA_Status.StringInfo, Integer)
-
-                        Case CType(SM_DRANETRA_Status.Lebenscounter_EXE, Integer)
-
-                            ' The counter value sits at byte offset 4 of the status map, after the
-                            ' command word.
-                            m_Lebenscounter_EXE = Marshal.ReadInt32(MemoryMap_DRANETRA_Status.m_globalData, 4)
-
-                            Marshal.WriteInt32(MemoryMap_DRANETRA_Status.m_globalData, 0, 0)
-
-                        Case CType(SM_DRANETRA_Status.Lebenscounter_CALROZO, Integer)
-                            m_Lebenscounter_CALROZO = Marshal.ReadInt32(MemoryMap_DRANETRA_Status.m_globalData, 4)
-                            Marshal.WriteInt32(MemoryMap_DRANETRA_Status.m_globalData, 0, 0)
-
-                            ' Records the tick of the last CALROZO counter received.
-                            iLastLebensZeichen_DRANETRA = Environment.TickCount
-                        Case Else
-
-
-                    End Select
-
-                End If
-
             End If
+            Catch ex As Exception
+                DebugMeldung("DRANETRA_Type_EXE:Thread_Bearbeiten " & ex.Message, 0)
+            End Try
 
             Threading.Thread.Sleep(1)
 
@@ -491,6 +353,14 @@ Partial Public Class DRANETRA_Type_EXE
 
         DRANETRA_Beenden_FIXED()
 
+    End Sub
+
+    ''' <summary>
+    ''' Tells the driver through the Ending word to end itself.
+    ''' </summary>
+    Private Sub DRANETRA_Beenden_FIXED()
+        Marshal.WriteInt16(MemoryMap_DRANETRA_Status.objMapViewPointer, SM_DRANETRA_Status.Ending * 2, 1)
+        BearbeitungsThread = Nothing
     End Sub
 
 #End Region
@@ -508,18 +378,17 @@ Partial Public Class DRANETRA_Type_EXE
 
 
     ''' <summary>
-    ''' All five maps must be assigned. A Nothing map throws here and leaves the maps after it
-    ''' undisposed.
+    ''' Closes the five maps.
     ''' </summary>
     Public Sub Dispose() Implements System.IDisposable.Dispose
 
 
-        MemoryMap_DRANETRA_Job_Read.Dispose()
-        MemoryMap_DRANETRA_Job_Write.Dispose()
+        ModSharedMemory.CloseMemory(MemoryMap_DRANETRA_Job_Read)
+        ModSharedMemory.CloseMemory(MemoryMap_DRANETRA_Job_Write)
 
-        MemoryMap_DRANETRA_CB.Dispose()
-        MemoryMap_DRANETRA_Status.Dispose()
-        MemoryMap_DRANETRA_Init.Dispose()
+        ModSharedMemory.CloseMemory(MemoryMap_DRANETRA_CB)
+        ModSharedMemory.CloseMemory(MemoryMap_DRANETRA_Status)
+        ModSharedMemory.CloseMemory(MemoryMap_DRANETRA_Init)
 
 
     End Sub

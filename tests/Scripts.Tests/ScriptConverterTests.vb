@@ -9,9 +9,9 @@ Imports ScriptingInterfaces.Lannetec
 Public Class ScriptConverterTests
 
     ' Kopf wie ihn der Editor schreibt: Zeile 2-6 Timeout, Modus, Gruppe, PV, Offset; ab Zeile 17 das Skript.
-    Private Shared Function SkriptSchreiben(ByVal Ordner As String, ByVal Name As String, ByVal Skript As String) As String
+    Private Shared Function SkriptSchreiben(ByVal Ordner As String, ByVal Name As String, ByVal Skript As String, Optional ByVal Werte As String = "1500,0,0,0,0") As String
         Dim Datei As String = Path.Combine(Ordner, Name & ".sci")
-        Dim Kopf As String = "(c) Test" & vbCrLf & "1500" & vbCrLf & "0" & vbCrLf & "0" & vbCrLf & "0" & vbCrLf & "0" & vbCrLf
+        Dim Kopf As String = "(c) Test" & vbCrLf & Werte.Replace(",", vbCrLf) & vbCrLf
         For i As Integer = 7 To 16
             Kopf &= "Reserved" & vbCrLf
         Next

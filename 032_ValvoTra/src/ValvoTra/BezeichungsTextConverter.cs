@@ -25,7 +25,7 @@ namespace ValvoTra
             {
                 int nr = Conversions.ToInteger(value);
                 // Same key rule as the info texts: language index plus one, as a string.
-                TextKey key = new TextKey(nr, Conversions.ToString((GlobalFile.glbProject.AktuelleSprache + 1)));
+                TextKey key = new TextKey(nr, GlobalFile.glbProject.AktuelleSprache + 1);
                 if (GlobalFile.glbProject.FieldTextList.Contains(key))
                 {
                     return GlobalFile.glbProject.FieldTextList[key];

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Data;
 using System.Drawing.Design;
 using System.Linq;
-using BACnetRuntime;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 using ValvoTra.CustomPropertyGrid;
@@ -16,6 +15,12 @@ namespace ValvoTra
 {
     public class Channel
     {
+        // Treibernummern, für die beim Senden Zusatzdateien gebraucht werden.
+        public enum DRANETRA_TYPE
+        {
+            DRANETRA_15CE = 15
+        }
+
         /// <summary>
         /// Builds the view of one channel from row channelNr of the packed record. Many properties
         /// read the same cell because each driver gives the shared slots its own meaning. Only the

@@ -17,6 +17,16 @@ namespace ValvoTra
     /// </summary>
     public class ContainerData
     {
+        // Lädt Container nr (Felder und Bilder); w x h ist die Größe, wenn er noch kein Bild hat.
+        public ContainerData(int nr, int w, int h)
+        {
+            _nr = nr;
+            _size = new Size(Math.Max(1, w), Math.Max(1, h));
+            _fieldList = new List<Feld>();
+            if (_usedList == null) _usedList = new List<int>();
+            if (!_usedList.Contains(nr)) _usedList.Add(nr);
+            LoadData(nr);
+        }
         private int _nr;
         private Size _size;
         private Image _BackgrndImg;

@@ -1,7 +1,6 @@
 using System;
 using System.Text;
 using Microsoft.VisualBasic.CompilerServices;
-using LanneTec;
 
 namespace ValvoTra
 {

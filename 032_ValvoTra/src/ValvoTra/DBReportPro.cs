@@ -1618,5 +1618,35 @@ namespace ValvoTra
 				base.OnPaint(pe);
 			}
 		}
+	
+		public override void setViewSettings(Feld tmp, bool existingField = false)
+		{
+			try
+			{
+				if (tmp != null && tmp is DBReportPro)
+				{
+					DBReportPro quelle = (DBReportPro)tmp;
+					if (!existingField)
+					{
+						Width = quelle.Width;
+						Height = quelle.Height;
+					}
+					pr_Mode3D = quelle.pr_Mode3D;
+					pr_transparent = quelle.pr_transparent;
+					pr_antialiasing = quelle.pr_antialiasing;
+					pr_showGrid = quelle.pr_showGrid;
+					pr_backColor = quelle.pr_backColor;
+					pr_axisColor = quelle.pr_axisColor;
+					quelle = null;
+				}
+			}
+			catch (Exception e1)
+			{
+				ProjectData.SetProjectError(e1);
+				Exception ex = e1;
+				GlobalFile.WriteToErrorLog(ex.ToString());
+				ProjectData.ClearProjectError();
+			}
+		}
 	}
 }

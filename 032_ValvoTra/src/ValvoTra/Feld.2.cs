@@ -7,20 +7,6 @@ using System.Windows.Forms.Design;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 using JalneLia;
-using ValvoTra.Rezept_Menü;
-using ValvoTra.Schalter_Menü;
-using BACnetRuntime.AnalogInputObject;
-using BACnetRuntime.AnalogOutputObject;
-using BACnetRuntime.AnalogValueObject;
-using BACnetRuntime.BearhPane;
-using BACnetRuntime.BinaryInputObject;
-using BACnetRuntime.BinaryOutputObject;
-using BACnetRuntime.BinaryValueObject;
-using BACnetRuntime.MultistateInputObject;
-using BACnetRuntime.MultistateOutputObject;
-using BACnetRuntime.MultistateValueObject;
-using BACnetRuntime.Schedule;
-using BACnetRuntime.Trendlog;
 using FB_Interfaces;
 
 namespace ValvoTra

@@ -1,6 +1,7 @@
 using System;
 using System.Drawing.Drawing2D;
 using System.Windows.Forms;
+using Microsoft.VisualBasic.CompilerServices;
 using Microsoft.VisualBasic;
 
 namespace ValvoTra
@@ -61,7 +62,7 @@ namespace ValvoTra
                 Array.Copy(BitConverter.GetBytes(pr_statusAdresse.ArrayIndex), 0, bytData, i, k);
                 // Replaced by the two-byte write of BildOffsetVerwenden near the end of the
                 // method.
-                bytData[9] = StatusAdresse.ArrayIndexOffset_Verwenden;
+                bytData[9] = Conversions.ToByte(StatusAdresse.ArrayIndexOffset_Verwenden);
                 // Only the first matching type is written, because these are else-if tests on
                 // "is". A class deriving from a type tested earlier would take that earlier
                 // branch.
@@ -80,11 +81,11 @@ namespace ValvoTra
                     Array.Copy(BitConverter.GetBytes(objFeld_Dezimal.MaxGWAdresse.ArrayIndex), 0, bytData, checked(i + 4 * k), k);
                     // Usage flags run downward from byte 14: Adresse at 14, MinWert at 13, MaxWert
                     // at 12, MinGW at 11, MaxGW at 10.
-                    bytData[14] = objFeld_Dezimal.Adresse.ArrayIndexOffset_Verwenden;
-                    bytData[13] = objFeld_Dezimal.MinWertAdresse.ArrayIndexOffset_Verwenden;
-                    bytData[12] = objFeld_Dezimal.MaxWertAdresse.ArrayIndexOffset_Verwenden;
-                    bytData[11] = objFeld_Dezimal.MinGWAdresse.ArrayIndexOffset_Verwenden;
-                    bytData[10] = objFeld_Dezimal.MaxGWAdresse.ArrayIndexOffset_Verwenden;
+                    bytData[14] = Conversions.ToByte(objFeld_Dezimal.Adresse.ArrayIndexOffset_Verwenden);
+                    bytData[13] = Conversions.ToByte(objFeld_Dezimal.MinWertAdresse.ArrayIndexOffset_Verwenden);
+                    bytData[12] = Conversions.ToByte(objFeld_Dezimal.MaxWertAdresse.ArrayIndexOffset_Verwenden);
+                    bytData[11] = Conversions.ToByte(objFeld_Dezimal.MinGWAdresse.ArrayIndexOffset_Verwenden);
+                    bytData[10] = Conversions.ToByte(objFeld_Dezimal.MaxGWAdresse.ArrayIndexOffset_Verwenden);
                 }
                 else if (this is Feld_Menü)
                 {
@@ -93,7 +94,7 @@ namespace ValvoTra
                     // unlike the MinWert/MaxWert order of the other types.
                     Array.Copy(BitConverter.GetBytes(objFeld_Menü.Adresse.ArrayIndex), 0, bytData, checked(i + k), k);
                     Array.Copy(BitConverter.GetBytes(objFeld_Menü.Offset_Array), 0, bytData, checked(i + 2 * k), k);
-                    bytData[14] = objFeld_Menü.Adresse.ArrayIndexOffset_Verwenden;
+                    bytData[14] = Conversions.ToByte(objFeld_Menü.Adresse.ArrayIndexOffset_Verwenden);
                 }
                 else if (this is Feld_MenüSchalter)
                 {
@@ -102,7 +103,7 @@ namespace ValvoTra
                     // this branch, so bytes 13 to 16 take whatever it held before.
                     objFeld_MenüSchalter.Offset_Array = objFeld_MenüSchalter.Adresse.ArrayIndex;
                     Array.Copy(BitConverter.GetBytes(objFeld_MenüSchalter.Adresse.ArrayIndex), 0, bytData, checked(i + k), k);
-                    bytData[14] = objFeld_MenüSchalter.Adresse.ArrayIndexOffset_Verwenden;
+                    bytData[14] = Conversions.ToByte(objFeld_MenüSchalter.Adresse.ArrayIndexOffset_Verwenden);
                 }
                 else if (this is Feld_Schalter)
                 {
@@ -113,9 +114,9 @@ namespace ValvoTra
                     // The third slot (32) holds DarstellungAdresse here, but its usage flag is not
                     // written.
                     Array.Copy(BitConverter.GetBytes(objFeld_Schalter.DarstellungAdresse.ArrayIndex), 0, bytData, checked(i + 3 * k), k);
-                    bytData[14] = objFeld_Schalter.Adresse.ArrayIndexOffset_Verwenden;
-                    bytData[13] = objFeld_Schalter.MinWertAdresse.ArrayIndexOffset_Verwenden;
-                    bytData[12] = objFeld_Schalter.MaxWertAdresse.ArrayIndexOffset_Verwenden;
+                    bytData[14] = Conversions.ToByte(objFeld_Schalter.Adresse.ArrayIndexOffset_Verwenden);
+                    bytData[13] = Conversions.ToByte(objFeld_Schalter.MinWertAdresse.ArrayIndexOffset_Verwenden);
+                    bytData[12] = Conversions.ToByte(objFeld_Schalter.MaxWertAdresse.ArrayIndexOffset_Verwenden);
                 }
                 else if (this is Feld_AnalogBalken)
                 {
@@ -125,11 +126,11 @@ namespace ValvoTra
                     Array.Copy(BitConverter.GetBytes(objFeld_AnalogBalken.MaxWertAdresse.ArrayIndex), 0, bytData, checked(i + 2 * k), k);
                     Array.Copy(BitConverter.GetBytes(objFeld_AnalogBalken.MinGWAdresse.ArrayIndex), 0, bytData, checked(i + 3 * k), k);
                     Array.Copy(BitConverter.GetBytes(objFeld_AnalogBalken.MaxGWAdresse.ArrayIndex), 0, bytData, checked(i + 4 * k), k);
-                    bytData[14] = objFeld_AnalogBalken.Adresse.ArrayIndexOffset_Verwenden;
-                    bytData[13] = objFeld_AnalogBalken.MinWertAdresse.ArrayIndexOffset_Verwenden;
-                    bytData[12] = objFeld_AnalogBalken.MaxWertAdresse.ArrayIndexOffset_Verwenden;
-                    bytData[11] = objFeld_AnalogBalken.MinGWAdresse.ArrayIndexOffset_Verwenden;
-                    bytData[10] = objFeld_AnalogBalken.MaxGWAdresse.ArrayIndexOffset_Verwenden;
+                    bytData[14] = Conversions.ToByte(objFeld_AnalogBalken.Adresse.ArrayIndexOffset_Verwenden);
+                    bytData[13] = Conversions.ToByte(objFeld_AnalogBalken.MinWertAdresse.ArrayIndexOffset_Verwenden);
+                    bytData[12] = Conversions.ToByte(objFeld_AnalogBalken.MaxWertAdresse.ArrayIndexOffset_Verwenden);
+                    bytData[11] = Conversions.ToByte(objFeld_AnalogBalken.MinGWAdresse.ArrayIndexOffset_Verwenden);
+                    bytData[10] = Conversions.ToByte(objFeld_AnalogBalken.MaxGWAdresse.ArrayIndexOffset_Verwenden);
                 }
                 else if (this is Feld_Zeit)
                 {
@@ -137,9 +138,9 @@ namespace ValvoTra
                     pr_Offset_Array = objFeld_Zeit.Adresse.ArrayIndex;
                     Array.Copy(BitConverter.GetBytes(objFeld_Zeit.MinWertAdresse.ArrayIndex), 0, bytData, checked(i + k), k);
                     Array.Copy(BitConverter.GetBytes(objFeld_Zeit.MaxWertAdresse.ArrayIndex), 0, bytData, checked(i + 2 * k), k);
-                    bytData[14] = objFeld_Zeit.Adresse.ArrayIndexOffset_Verwenden;
-                    bytData[13] = objFeld_Zeit.MinWertAdresse.ArrayIndexOffset_Verwenden;
-                    bytData[12] = objFeld_Zeit.MaxWertAdresse.ArrayIndexOffset_Verwenden;
+                    bytData[14] = Conversions.ToByte(objFeld_Zeit.Adresse.ArrayIndexOffset_Verwenden);
+                    bytData[13] = Conversions.ToByte(objFeld_Zeit.MinWertAdresse.ArrayIndexOffset_Verwenden);
+                    bytData[12] = Conversions.ToByte(objFeld_Zeit.MaxWertAdresse.ArrayIndexOffset_Verwenden);
                 }
                 else if (this is Feld_Datum)
                 {
@@ -147,9 +148,9 @@ namespace ValvoTra
                     pr_Offset_Array = objFeld_Datum.Adresse.ArrayIndex;
                     Array.Copy(BitConverter.GetBytes(objFeld_Datum.MinWertAdresse.ArrayIndex), 0, bytData, checked(i + k), k);
                     Array.Copy(BitConverter.GetBytes(objFeld_Datum.MaxWertAdresse.ArrayIndex), 0, bytData, checked(i + 2 * k), k);
-                    bytData[14] = objFeld_Datum.Adresse.ArrayIndexOffset_Verwenden;
-                    bytData[13] = objFeld_Datum.MinWertAdresse.ArrayIndexOffset_Verwenden;
-                    bytData[12] = objFeld_Datum.MaxWertAdresse.ArrayIndexOffset_Verwenden;
+                    bytData[14] = Conversions.ToByte(objFeld_Datum.Adresse.ArrayIndexOffset_Verwenden);
+                    bytData[13] = Conversions.ToByte(objFeld_Datum.MinWertAdresse.ArrayIndexOffset_Verwenden);
+                    bytData[12] = Conversions.ToByte(objFeld_Datum.MaxWertAdresse.ArrayIndexOffset_Verwenden);
                 }
                 else if (this is Feld_LinienDiagramm)
                 {
@@ -159,10 +160,10 @@ namespace ValvoTra
                     Array.Copy(BitConverter.GetBytes(objFeld_LinienDiagramm.MaxWertAdresse.ArrayIndex), 0, bytData, checked(i + 2 * k), k);
                     // The fourth slot (32) holds the index of AnzahlMesswerte for this type.
                     Array.Copy(BitConverter.GetBytes(objFeld_LinienDiagramm.AnzahlMesswerte.ArrayIndex), 0, bytData, checked(i + 3 * k), k);
-                    bytData[14] = objFeld_LinienDiagramm.Adresse.ArrayIndexOffset_Verwenden;
-                    bytData[13] = objFeld_LinienDiagramm.MinWertAdresse.ArrayIndexOffset_Verwenden;
-                    bytData[12] = objFeld_LinienDiagramm.MaxWertAdresse.ArrayIndexOffset_Verwenden;
-                    bytData[11] = objFeld_LinienDiagramm.AnzahlMesswerte.ArrayIndexOffset_Verwenden;
+                    bytData[14] = Conversions.ToByte(objFeld_LinienDiagramm.Adresse.ArrayIndexOffset_Verwenden);
+                    bytData[13] = Conversions.ToByte(objFeld_LinienDiagramm.MinWertAdresse.ArrayIndexOffset_Verwenden);
+                    bytData[12] = Conversions.ToByte(objFeld_LinienDiagramm.MaxWertAdresse.ArrayIndexOffset_Verwenden);
+                    bytData[11] = Conversions.ToByte(objFeld_LinienDiagramm.AnzahlMesswerte.ArrayIndexOffset_Verwenden);
                 }
                 else if (this is Feld_LinienAnimation)
                 {
@@ -175,7 +176,7 @@ namespace ValvoTra
                 {
                     var objFeld_MeldeStatistik = (Feld_MeldeStatistik)this;
                     pr_Offset_Array = objFeld_MeldeStatistik.Adresse.ArrayIndex;
-                    bytData[14] = objFeld_MeldeStatistik.Adresse.ArrayIndexOffset_Verwenden;
+                    bytData[14] = Conversions.ToByte(objFeld_MeldeStatistik.Adresse.ArrayIndexOffset_Verwenden);
                 }
                 else if (this is Feld_BitSchalter)
                 {
@@ -183,9 +184,9 @@ namespace ValvoTra
                     pr_Offset_Array = objFeld_BitSchalter.Adresse.ArrayIndex;
                     Array.Copy(BitConverter.GetBytes(objFeld_BitSchalter.MinWertAdresse.ArrayIndex), 0, bytData, checked(i + k), k);
                     Array.Copy(BitConverter.GetBytes(objFeld_BitSchalter.MaxWertAdresse.ArrayIndex), 0, bytData, checked(i + 2 * k), k);
-                    bytData[14] = objFeld_BitSchalter.Adresse.ArrayIndexOffset_Verwenden;
-                    bytData[13] = objFeld_BitSchalter.MinWertAdresse.ArrayIndexOffset_Verwenden;
-                    bytData[12] = objFeld_BitSchalter.MaxWertAdresse.ArrayIndexOffset_Verwenden;
+                    bytData[14] = Conversions.ToByte(objFeld_BitSchalter.Adresse.ArrayIndexOffset_Verwenden);
+                    bytData[13] = Conversions.ToByte(objFeld_BitSchalter.MinWertAdresse.ArrayIndexOffset_Verwenden);
+                    bytData[12] = Conversions.ToByte(objFeld_BitSchalter.MaxWertAdresse.ArrayIndexOffset_Verwenden);
                 }
                 else if (this is Feld_Taster)
                 {
@@ -195,9 +196,9 @@ namespace ValvoTra
                     // For this type the second slot (28) holds DarstellungAdresse, not
                     // MaxWertAdresse.
                     Array.Copy(BitConverter.GetBytes(objFeld_Taster.DarstellungAdresse.ArrayIndex), 0, bytData, checked(i + 2 * k), k);
-                    bytData[14] = objFeld_Taster.Adresse.ArrayIndexOffset_Verwenden;
-                    bytData[13] = objFeld_Taster.MinWertAdresse.ArrayIndexOffset_Verwenden;
-                    bytData[12] = objFeld_Taster.DarstellungAdresse.ArrayIndexOffset_Verwenden;
+                    bytData[14] = Conversions.ToByte(objFeld_Taster.Adresse.ArrayIndexOffset_Verwenden);
+                    bytData[13] = Conversions.ToByte(objFeld_Taster.MinWertAdresse.ArrayIndexOffset_Verwenden);
+                    bytData[12] = Conversions.ToByte(objFeld_Taster.DarstellungAdresse.ArrayIndexOffset_Verwenden);
                 }
                 else if (this is Feld_FormFarbSchalter)
                 {
@@ -205,9 +206,9 @@ namespace ValvoTra
                     pr_Offset_Array = objFeldFormFarbSchalter.Adresse.ArrayIndex;
                     Array.Copy(BitConverter.GetBytes(objFeldFormFarbSchalter.MinWertAdresse.ArrayIndex), 0, bytData, checked(i + k), k);
                     Array.Copy(BitConverter.GetBytes(objFeldFormFarbSchalter.MaxWertAdresse.ArrayIndex), 0, bytData, checked(i + 2 * k), k);
-                    bytData[14] = objFeldFormFarbSchalter.Adresse.ArrayIndexOffset_Verwenden;
-                    bytData[13] = objFeldFormFarbSchalter.MinWertAdresse.ArrayIndexOffset_Verwenden;
-                    bytData[12] = objFeldFormFarbSchalter.MaxWertAdresse.ArrayIndexOffset_Verwenden;
+                    bytData[14] = Conversions.ToByte(objFeldFormFarbSchalter.Adresse.ArrayIndexOffset_Verwenden);
+                    bytData[13] = Conversions.ToByte(objFeldFormFarbSchalter.MinWertAdresse.ArrayIndexOffset_Verwenden);
+                    bytData[12] = Conversions.ToByte(objFeldFormFarbSchalter.MaxWertAdresse.ArrayIndexOffset_Verwenden);
                 }
                 else if (this is Feld_KreisZeiger)
                 {
@@ -215,9 +216,9 @@ namespace ValvoTra
                     pr_Offset_Array = objFeld_KreisZeiger.Adresse.ArrayIndex;
                     Array.Copy(BitConverter.GetBytes(objFeld_KreisZeiger.MinWertAdresse.ArrayIndex), 0, bytData, checked(i + k), k);
                     Array.Copy(BitConverter.GetBytes(objFeld_KreisZeiger.MaxWertAdresse.ArrayIndex), 0, bytData, checked(i + 2 * k), k);
-                    bytData[14] = objFeld_KreisZeiger.Adresse.ArrayIndexOffset_Verwenden;
-                    bytData[13] = objFeld_KreisZeiger.MinWertAdresse.ArrayIndexOffset_Verwenden;
-                    bytData[12] = objFeld_KreisZeiger.MaxWertAdresse.ArrayIndexOffset_Verwenden;
+                    bytData[14] = Conversions.ToByte(objFeld_KreisZeiger.Adresse.ArrayIndexOffset_Verwenden);
+                    bytData[13] = Conversions.ToByte(objFeld_KreisZeiger.MinWertAdresse.ArrayIndexOffset_Verwenden);
+                    bytData[12] = Conversions.ToByte(objFeld_KreisZeiger.MaxWertAdresse.ArrayIndexOffset_Verwenden);
                 }
                 else if (this is Feld_MeldeText)
                 {
@@ -227,17 +228,17 @@ namespace ValvoTra
                     Array.Copy(BitConverter.GetBytes(objFeld_MeldeText.MaxWertAdresse.ArrayIndex), 0, bytData, checked(i + 2 * k), k);
                     Array.Copy(BitConverter.GetBytes(objFeld_MeldeText.MinGWAdresse.ArrayIndex), 0, bytData, checked(i + 3 * k), k);
                     Array.Copy(BitConverter.GetBytes(objFeld_MeldeText.MaxGWAdresse.ArrayIndex), 0, bytData, checked(i + 4 * k), k);
-                    bytData[14] = objFeld_MeldeText.Adresse.ArrayIndexOffset_Verwenden;
-                    bytData[13] = objFeld_MeldeText.MinWertAdresse.ArrayIndexOffset_Verwenden;
-                    bytData[12] = objFeld_MeldeText.MaxWertAdresse.ArrayIndexOffset_Verwenden;
-                    bytData[11] = objFeld_MeldeText.MinGWAdresse.ArrayIndexOffset_Verwenden;
-                    bytData[10] = objFeld_MeldeText.MaxGWAdresse.ArrayIndexOffset_Verwenden;
+                    bytData[14] = Conversions.ToByte(objFeld_MeldeText.Adresse.ArrayIndexOffset_Verwenden);
+                    bytData[13] = Conversions.ToByte(objFeld_MeldeText.MinWertAdresse.ArrayIndexOffset_Verwenden);
+                    bytData[12] = Conversions.ToByte(objFeld_MeldeText.MaxWertAdresse.ArrayIndexOffset_Verwenden);
+                    bytData[11] = Conversions.ToByte(objFeld_MeldeText.MinGWAdresse.ArrayIndexOffset_Verwenden);
+                    bytData[10] = Conversions.ToByte(objFeld_MeldeText.MaxGWAdresse.ArrayIndexOffset_Verwenden);
                 }
                 else if (this is Feld_ASCII)
                 {
                     var objFeld_ASCII = (Feld_ASCII)this;
                     pr_Offset_Array = objFeld_ASCII.Adresse.ArrayIndex;
-                    bytData[14] = objFeld_ASCII.Adresse.ArrayIndexOffset_Verwenden;
+                    bytData[14] = Conversions.ToByte(objFeld_ASCII.Adresse.ArrayIndexOffset_Verwenden);
                 }
                 else if (this is Skala)
                 {
@@ -247,11 +248,11 @@ namespace ValvoTra
                     Array.Copy(BitConverter.GetBytes(objSkala.MaxWertAdresse.ArrayIndex), 0, bytData, checked(i + 2 * k), k);
                     Array.Copy(BitConverter.GetBytes(objSkala.MinGWAdresse.ArrayIndex), 0, bytData, checked(i + 3 * k), k);
                     Array.Copy(BitConverter.GetBytes(objSkala.MaxGWAdresse.ArrayIndex), 0, bytData, checked(i + 4 * k), k);
-                    bytData[14] = objSkala.Adresse.ArrayIndexOffset_Verwenden;
-                    bytData[13] = objSkala.MinWertAdresse.ArrayIndexOffset_Verwenden;
-                    bytData[12] = objSkala.MaxWertAdresse.ArrayIndexOffset_Verwenden;
-                    bytData[11] = objSkala.MinGWAdresse.ArrayIndexOffset_Verwenden;
-                    bytData[10] = objSkala.MaxGWAdresse.ArrayIndexOffset_Verwenden;
+                    bytData[14] = Conversions.ToByte(objSkala.Adresse.ArrayIndexOffset_Verwenden);
+                    bytData[13] = Conversions.ToByte(objSkala.MinWertAdresse.ArrayIndexOffset_Verwenden);
+                    bytData[12] = Conversions.ToByte(objSkala.MaxWertAdresse.ArrayIndexOffset_Verwenden);
+                    bytData[11] = Conversions.ToByte(objSkala.MinGWAdresse.ArrayIndexOffset_Verwenden);
+                    bytData[10] = Conversions.ToByte(objSkala.MaxGWAdresse.ArrayIndexOffset_Verwenden);
                 }
                 else if (this is Feld_TimeLine)
                 {
@@ -259,51 +260,51 @@ namespace ValvoTra
                     pr_Offset_Array = objFeld_TimeLine.Adresse.ArrayIndex;
                     Array.Copy(BitConverter.GetBytes(objFeld_TimeLine.MinWertAdresse.ArrayIndex), 0, bytData, checked(i + k), k);
                     Array.Copy(BitConverter.GetBytes(objFeld_TimeLine.MaxWertAdresse.ArrayIndex), 0, bytData, checked(i + 2 * k), k);
-                    bytData[14] = objFeld_TimeLine.Adresse.ArrayIndexOffset_Verwenden;
-                    bytData[13] = objFeld_TimeLine.MinWertAdresse.ArrayIndexOffset_Verwenden;
-                    bytData[12] = objFeld_TimeLine.MaxWertAdresse.ArrayIndexOffset_Verwenden;
+                    bytData[14] = Conversions.ToByte(objFeld_TimeLine.Adresse.ArrayIndexOffset_Verwenden);
+                    bytData[13] = Conversions.ToByte(objFeld_TimeLine.MinWertAdresse.ArrayIndexOffset_Verwenden);
+                    bytData[12] = Conversions.ToByte(objFeld_TimeLine.MaxWertAdresse.ArrayIndexOffset_Verwenden);
                 }
                 else if (this is Feld_Chart)
                 {
                     var objFeld_Chart = (Feld_Chart)this;
                     pr_Offset_Array = objFeld_Chart.Adresse.ArrayIndex;
-                    bytData[14] = objFeld_Chart.Adresse.ArrayIndexOffset_Verwenden;
+                    bytData[14] = Conversions.ToByte(objFeld_Chart.Adresse.ArrayIndexOffset_Verwenden);
                 }
                 else if (this is Feld_Protokollblock)
                 {
                     var objFeld_Protokoll = (Feld_Protokollblock)this;
                     pr_Offset_Array = objFeld_Protokoll.Adresse.ArrayIndex;
-                    bytData[14] = objFeld_Protokoll.Adresse.ArrayIndexOffset_Verwenden;
+                    bytData[14] = Conversions.ToByte(objFeld_Protokoll.Adresse.ArrayIndexOffset_Verwenden);
                 }
                 else if (this is Feld_Media)
                 {
                     var objFeld_Media = (Feld_Media)this;
                     pr_Offset_Array = objFeld_Media.Adresse.ArrayIndex;
-                    bytData[14] = objFeld_Media.Adresse.ArrayIndexOffset_Verwenden;
+                    bytData[14] = Conversions.ToByte(objFeld_Media.Adresse.ArrayIndexOffset_Verwenden);
                 }
                 else if (this is Feld_ApplikationEnde)
                 {
                     var objFeldApp = (Feld_ApplikationEnde)this;
                     pr_Offset_Array = objFeldApp.Adresse.ArrayIndex;
-                    bytData[14] = objFeldApp.Adresse.ArrayIndexOffset_Verwenden;
+                    bytData[14] = Conversions.ToByte(objFeldApp.Adresse.ArrayIndexOffset_Verwenden);
                 }
                 else if (this is Feld_Aufruf)
                 {
                     var objFeldApp = (Feld_Aufruf)this;
                     pr_Offset_Array = objFeldApp.Adresse.ArrayIndex;
-                    bytData[14] = objFeldApp.Adresse.ArrayIndexOffset_Verwenden;
+                    bytData[14] = Conversions.ToByte(objFeldApp.Adresse.ArrayIndexOffset_Verwenden);
                 }
                 else if (this is Feld_Tastentransfer)
                 {
                     var objField = (Feld_Tastentransfer)this;
                     pr_Offset_Array = objField.Adresse.ArrayIndex;
-                    bytData[14] = objField.Adresse.ArrayIndexOffset_Verwenden;
+                    bytData[14] = Conversions.ToByte(objField.Adresse.ArrayIndexOffset_Verwenden);
                 }
                 else if (this is Feld_Tabelle)
                 {
                     var objField = (Feld_Tabelle)this;
                     pr_Offset_Array = objField.Adresse.ArrayIndex;
-                    bytData[14] = objField.Adresse.ArrayIndexOffset_Verwenden;
+                    bytData[14] = Conversions.ToByte(objField.Adresse.ArrayIndexOffset_Verwenden);
                 }
                 else if (this is DBReportPro)
                 {
@@ -314,11 +315,11 @@ namespace ValvoTra
                     Array.Copy(BitConverter.GetBytes(objField.MaxWertAdresse.ArrayIndex), 0, bytData, checked(i + 2 * k), k);
                     Array.Copy(BitConverter.GetBytes(objField.MinGWAdresse.ArrayIndex), 0, bytData, checked(i + 3 * k), k);
                     Array.Copy(BitConverter.GetBytes(objField.MaxGWAdresse.ArrayIndex), 0, bytData, checked(i + 4 * k), k);
-                    bytData[14] = objField.Adresse.ArrayIndexOffset_Verwenden;
-                    bytData[13] = objField.MinWertAdresse.ArrayIndexOffset_Verwenden;
-                    bytData[12] = objField.MaxWertAdresse.ArrayIndexOffset_Verwenden;
-                    bytData[11] = objField.MinGWAdresse.ArrayIndexOffset_Verwenden;
-                    bytData[10] = objField.MaxGWAdresse.ArrayIndexOffset_Verwenden;
+                    bytData[14] = Conversions.ToByte(objField.Adresse.ArrayIndexOffset_Verwenden);
+                    bytData[13] = Conversions.ToByte(objField.MinWertAdresse.ArrayIndexOffset_Verwenden);
+                    bytData[12] = Conversions.ToByte(objField.MaxWertAdresse.ArrayIndexOffset_Verwenden);
+                    bytData[11] = Conversions.ToByte(objField.MinGWAdresse.ArrayIndexOffset_Verwenden);
+                    bytData[10] = Conversions.ToByte(objField.MaxGWAdresse.ArrayIndexOffset_Verwenden);
                 }
                 else if (this is Feld_SymbolAnimation)
                 {
@@ -328,11 +329,11 @@ namespace ValvoTra
                     Array.Copy(BitConverter.GetBytes(objField.MaxWertAdresse.ArrayIndex), 0, bytData, checked(i + 2 * k), k);
                     Array.Copy(BitConverter.GetBytes(objField.MinGWAdresse.ArrayIndex), 0, bytData, checked(i + 3 * k), k);
                     Array.Copy(BitConverter.GetBytes(objField.MaxGWAdresse.ArrayIndex), 0, bytData, checked(i + 4 * k), k);
-                    bytData[14] = objField.Adresse.ArrayIndexOffset_Verwenden;
-                    bytData[13] = objField.MinWertAdresse.ArrayIndexOffset_Verwenden;
-                    bytData[12] = objField.MaxWertAdresse.ArrayIndexOffset_Verwenden;
-                    bytData[11] = objField.MinGWAdresse.ArrayIndexOffset_Verwenden;
-                    bytData[10] = objField.MaxGWAdresse.ArrayIndexOffset_Verwenden;
+                    bytData[14] = Conversions.ToByte(objField.Adresse.ArrayIndexOffset_Verwenden);
+                    bytData[13] = Conversions.ToByte(objField.MinWertAdresse.ArrayIndexOffset_Verwenden);
+                    bytData[12] = Conversions.ToByte(objField.MaxWertAdresse.ArrayIndexOffset_Verwenden);
+                    bytData[11] = Conversions.ToByte(objField.MinGWAdresse.ArrayIndexOffset_Verwenden);
+                    bytData[10] = Conversions.ToByte(objField.MaxGWAdresse.ArrayIndexOffset_Verwenden);
                 }
                 // Runs after the type branches, so it overwrites bytes 13 to 16. Whatever a branch
                 // put into bytes 13 and 14 is replaced here by the first two bytes of

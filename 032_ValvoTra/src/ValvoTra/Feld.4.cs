@@ -259,10 +259,10 @@ namespace ValvoTra
 
 							// The image offset flags of the diagram addresses are taken from the
 							// first four entries of f, not from the record.
-							f.Adresse.BildOffset_Verwenden = this.f [0];
-							f.MinWertAdresse.BildOffset_Verwenden = this.f [1];
-							f.MaxWertAdresse.BildOffset_Verwenden = this.f [2];
-							f.AnzahlMesswerte.BildOffset_Verwenden = this.f [3];
+							f.Adresse.BildOffset_Verwenden = this[0];
+							f.MinWertAdresse.BildOffset_Verwenden = this[1];
+							f.MaxWertAdresse.BildOffset_Verwenden = this[2];
+							f.AnzahlMesswerte.BildOffset_Verwenden = this[3];
 
 						}
 						else if (this is Feld_LinienAnimation)

@@ -1,6 +1,5 @@
 using System.Windows.Forms;
 using System.Xml.Serialization;
-using Lannetec.WTLib;
 
 namespace ValvoTra
 {

@@ -433,6 +433,9 @@ namespace ValvoTra
 			}
 		}
 
+		// True once CalcRegionpoints has filled RegionPoints.
+		private bool np;
+
 		public void RoundedRegionPre(ref Control c, int Radius, ref IntPtr RGN1)
 		{
 			Point point = default(Point);
@@ -622,7 +625,7 @@ namespace ValvoTra
 
 		private void Feld_LocationChanged(object sender, EventArgs e)
 		{
-			GlobalFile.SetChangeFlag(changed: true);
+			GlobalFile.SetChangeFlag(true);
 			this.Changed = true;
 			// Moving the field to 0 raises LocationChanged again. That second pass finds nothing
 			// to clamp and only marks the project changed again.
@@ -648,7 +651,7 @@ namespace ValvoTra
 			{
 				this.Height = 2;
 			}
-			GlobalFile.SetChangeFlag(changed: true);
+			GlobalFile.SetChangeFlag(true);
 			this.Changed = true;
 		}
 
@@ -700,7 +703,7 @@ namespace ValvoTra
 						if (inpv.ArrayIndex != Value)
 						{
 							inpv.ArrayIndex = Value;
-							GlobalFile.SetChangeFlag(changed: true);
+							GlobalFile.SetChangeFlag(true);
 						}
 					}
 				}

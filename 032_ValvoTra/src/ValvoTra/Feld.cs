@@ -1,5 +1,4 @@
 using FB_Interfaces;
-using Logging;
 using System;
 using System.Linq;
 using System.Collections;
@@ -216,8 +215,8 @@ namespace ValvoTra {
                 if (value < 0) return;
 
                 if (GlobalFile.glbProject.fieldProperties != null)
-                    foreach (var field in GlobalFile.glbProject.fieldProperties) {
-                        if (field.BildNr == BildNr && field.FeldNummer == value)
+                    foreach (var @field in GlobalFile.glbProject.fieldProperties) {
+                        if (@field.BildNr == BildNr && @field.FeldNummer == value)
                             return;
                     }
                 pr_Feldnummer = value;

@@ -4,7 +4,6 @@ using System.Drawing;
 using System.Drawing.Drawing2D;
 using System.Drawing.Text;
 using System.Windows.Forms;
-using VisuLib;
 
 namespace ValvoTra;
 
@@ -251,7 +250,7 @@ public abstract partial class Feld : PictureBox
     return false;
   }
 
-  public void Gradient(Graphics goff, int X0, int Y0, int w0, int h0, Color C1, Color C2, int Richtung)
+  public void Gradient(Graphics goff, int X0, int Y0, int w0, int h0, Color C1, Color C2, int Richtung = 0)
   {
     if (goff == null)
     {

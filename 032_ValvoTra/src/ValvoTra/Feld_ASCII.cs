@@ -6,6 +6,7 @@ using System.Linq;
 using System.Text;
 using System.Windows.Forms;
 using ValvoTra.CustomPropertyGrid;
+using DisplayNameAttribute = ValvoTra.CustomPropertyGrid.DisplayNameAttribute;
 using ValvoTra;
 using FB_Interfaces;
 using Microsoft.VisualBasic.CompilerServices;

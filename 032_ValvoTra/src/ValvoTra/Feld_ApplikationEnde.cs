@@ -10,6 +10,7 @@ using System.ComponentModel;
 using System.Text;
 using Microsoft.VisualBasic;
 using ValvoTra.CustomPropertyGrid;
+using DisplayNameAttribute = ValvoTra.CustomPropertyGrid.DisplayNameAttribute;
 
 
 namespace ValvoTra
@@ -534,7 +535,7 @@ namespace ValvoTra
             int index = 0;
             do
             {
-                Color color = Color.FromArgb(f[index]);
+                Color color = Color.FromArgb((int)f[index]);
                 // The stored colour value has red and blue in swapped positions, so B and R are
                 // exchanged here and alpha is forced to opaque. The four entries are then
                 // addressed through ColorPropriety.
@@ -591,7 +592,7 @@ namespace ValvoTra
                 // last two digits.
                 int num5 = this[i2] / 100;
                 int num6 = this[i2] % 100;
-                this.set_SymbolName(i2 , GlobalFile.SymbolPath + stdStrings.Right(string.Concat("00", num5.ToString()), 2) + @"\" + stdStrings.Right(string.Concat("00", num6.ToString()), 2));
+                this.set_SymbolName(i2 , GlobalFile.SymbolPath + Strings.Right(string.Concat("00", num5.ToString()), 2) + @"\" + Strings.Right(string.Concat("00", num6.ToString()), 2));
                 i2++;
             }
             // Bit 6 of text parameter 0 marks a transparent background.
@@ -1199,7 +1200,7 @@ namespace ValvoTra
                                 pr_TextNR[i] = pic.get_TextNr(i);
                                 int symbolFolder = this[i] / 100;
                                 int symbolFile = this[i] % 100;
-                                pr_SymbolName[i] = GlobalFile.SymbolPath + (stdStrings.Right("00" + symbolFolder, 2) + "\\" + stdStrings.Right("00" + symbolFile, 2));
+                                pr_SymbolName[i] = GlobalFile.SymbolPath + (Strings.Right("00" + symbolFolder, 2) + "\\" + Strings.Right("00" + symbolFile, 2));
                             }
                         }
                         pr_Mode3D = pic.Mode3D;

@@ -77,13 +77,12 @@ namespace ValvoTra
 		{
 			get
 			{
-				// this[0] here is the Farbwahl indexer, which returns CustomColor. For this to
-				// compile as bool, an implicit conversion or a base-class indexer must apply.
-				return this[0];
+				// The flag is slot 0 of the base-class indexer; this[0] would be the Farbwahl indexer.
+				return base[0];
 			}
 			set
 			{
-				this[0] = value;
+				base[0] = value;
 				GlobalFile.SetChangeFlag(true);
 				// Throws if pr_Adresse is null. The flag is stored both in the base indexer slot 0
 				// and on the address.

@@ -6,11 +6,6 @@ using System.Drawing;
 using System.Drawing.Design;
 using System.Windows.Forms;
 using ValvoTra.CustomPropertyGrid;
-using ValvoTra.Declarations;
-using ValvoTra.Feature.screen_editor.Element.ConsistencyAdress;
-using ValvoTra.Feature.screen_editor.Element.Enum;
-using ValvoTra.Feature.screen_editor.Element.Helper;
-using ValvoTra.Frame.Dialog.DBReport;
 
 namespace ValvoTra
 {
@@ -269,11 +264,11 @@ namespace ValvoTra
         {
             get
             {
-                return this[0];
+                return base[0];
             }
             set
             {
-                this[0] = value;
+                base[0] = value;
                 GlobalFile.SetChangeFlag(true);
                 pr_Adresse!.BildOffset_Verwenden = value;
             }

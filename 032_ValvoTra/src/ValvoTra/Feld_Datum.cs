@@ -5,6 +5,7 @@ using System.Windows.Forms;
 using System.Drawing;
 using System.ComponentModel;
 using ValvoTra.CustomPropertyGrid;
+using DisplayNameAttribute = ValvoTra.CustomPropertyGrid.DisplayNameAttribute;
 using System.Drawing.Design;
 
 namespace ValvoTra

@@ -11,6 +11,7 @@ namespace ValvoTra {
 	using Microsoft.VisualBasic;
 	using Microsoft.VisualBasic.CompilerServices;
 	using ValvoTra.CustomPropertyGrid;
+	using DisplayNameAttribute = ValvoTra.CustomPropertyGrid.DisplayNameAttribute;
 
 	public class Feld_Dezimal : Feld {
 		private PVADR pr_Adresse;

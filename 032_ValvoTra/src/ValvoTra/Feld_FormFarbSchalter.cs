@@ -1102,6 +1102,16 @@ namespace ValvoTra
         /// is found. The temporary image folder is searched before the project folder, and PNG
         /// before BMP.
         /// </summary>
+        /// <summary>
+        /// The points of the field's colour area, on the screen image or, for a container, on the
+        /// container's picture.
+        /// </summary>
+        public Point[] GetLines(bool isContainer, int bildNr, int containerX, int containerY)
+        {
+            List<Point> punkte = isContainer ? GetPixelsContainer(bildNr, containerX, containerY) : GetPixels();
+            return punkte == null ? null : punkte.ToArray();
+        }
+
         private List<Point> GetPixels()
         {
             List<Point> returnList = new List<Point>();

@@ -1,3 +1,4 @@
+using Microsoft.VisualBasic;
 using System;
 using System.Text;
 using System.Windows.Forms;
@@ -724,6 +725,36 @@ namespace ValvoTra
             setViewSettings(GlobalFile.fieldDefaults[9], false);
         }
 
+        // Umkehrung von toOldFeldDaten (Fall Kreiszeiger).
+        public Feld_KreisZeiger(cOldFeldDaten f)
+        {
+            SizeChanged += Feld_KreisZeiger_SizeChanged;
+            pr_SymbolNr = new int[1];
+            pr_SymbolName = new string[1];
+            pr_Feldnummer = f.FeldNum;
+            FeldName = f.FeldNam.TrimEnd();
+            InfoText = 256 * f.get_TextPara(5) + f.get_TextPara(4);
+            Position = new Rectangle(f.Position1, f.Position2, f.Position3, f.Position4);
+            BildNr = f.BildNr;
+            Layer = f.Layer >= 0 & f.Layer <= 15 ? f.Layer : 0;
+            isFixed = f.Fixed;
+            pr_Adresse = new PVADR(f.Adresse1, f.Adresse2, f.Adresse3, (short)f.Adresse4, f.ArrayItem);
+            pr_MinWertAdresse = new PVADR(f.MinAdr1, f.MinAdr2, f.MinAdr3, (short)f.MinAdr4, f.MinAdr_ArrayIndex);
+            pr_MaxWertAdresse = new PVADR(f.MaxAdr1, f.MaxAdr2, f.MaxAdr3, (short)f.MaxAdr4, f.MaxAdr_ArrayIndex);
+            pr_Offset = f.Offset;
+            pr_Faktor = (float)Conversion.Val(f.Formel);
+            pr_UnsichtbarerBereich = f.FüNull;
+            pr_Winkel = f.Winkel;
+            pr_Anzeigetyp = f.Nachkomma;
+            pr_Zeigerbreite = f.get_TextVote(2);
+            pr_Zeigerlänge = f.get_TextVote(1);
+            pr_Mode3D = f.D3Darst != 0;
+            this[0] = f.get_TextVote(0);
+            Color c = Color.FromArgb((int)f[0]);
+            pr_Zeigerfarbe = new CustomColor(c.B, c.G, c.R);
+            BackColor = Color.FromArgb(255, 192, 192, 192);
+        }
+
         /// <summary>
         /// The drawing order is background symbol, then pointer, then 3D frame, so the frame always
         /// lies over the pointer.
@@ -1257,6 +1288,36 @@ namespace ValvoTra
         private void Feld_KreisZeiger_SizeChanged(object sender, EventArgs e)
         {
             CheckSize();
+        }
+    
+        public override void setViewSettings(Feld tmp, bool existingField = false)
+        {
+            try
+            {
+                if (tmp != null && tmp is Feld_KreisZeiger)
+                {
+                    Feld_KreisZeiger quelle = (Feld_KreisZeiger)tmp;
+                    if (!existingField)
+                    {
+                        Width = quelle.Width;
+                        Height = quelle.Height;
+                    }
+                    pr_Anzeigetyp = quelle.Anzeigetyp;
+                    pr_Zeigerbreite = quelle.Zeigerbreite;
+                    pr_Zeigerlänge = quelle.pr_Zeigerlänge;
+                    pr_Mode3D = quelle.pr_Mode3D;
+                    pr_Zeigerfarbe = quelle.Zeigerfarbe;
+                    BackColor = quelle.BackColor;
+                    quelle = null;
+                }
+            }
+            catch (Exception e1)
+            {
+                ProjectData.SetProjectError(e1);
+                Exception ex = e1;
+                GlobalFile.WriteToErrorLog(ex.ToString());
+                ProjectData.ClearProjectError();
+            }
         }
     }
 }

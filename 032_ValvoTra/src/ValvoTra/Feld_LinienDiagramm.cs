@@ -1195,7 +1195,7 @@ namespace ValvoTra
                         var count = GlobalFile.glbProject.VDF[Adresse.GR, Adresse.PV].Anzahl;
                         if (Adresse.ArrayIndex > 0)
                         {
-                            count -= Adresse.ArrayIndex;
+                            count -= (short)Adresse.ArrayIndex;
                         }
                         if (count < 1)
                         {

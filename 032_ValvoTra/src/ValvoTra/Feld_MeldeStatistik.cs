@@ -3,6 +3,7 @@ using System.Drawing;
 using System.Windows.Forms;
 using System.ComponentModel;
 using ValvoTra.CustomPropertyGrid;
+using DisplayNameAttribute = ValvoTra.CustomPropertyGrid.DisplayNameAttribute;
 using System.Collections.Generic;
 using Microsoft.VisualBasic;
 

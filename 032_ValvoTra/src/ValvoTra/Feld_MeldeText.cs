@@ -728,7 +728,7 @@ namespace ValvoTra
             pr_MaxGWAdresse = new PVADR(0, 0, 0, 0,0);
             // Size, angle, colours and fonts are taken from the project's template for this field
             // type.
-            setViewSettings(GlobalFile.fieldDefaults[(int)FieldTypes.MeldeText], false);
+            setViewSettings(GlobalFile.fieldDefaults[(int)UserSettings.NewFieldDefault.MeldeText], false);
         }
 
         public Feld_MeldeText(cOldFeldDaten f)

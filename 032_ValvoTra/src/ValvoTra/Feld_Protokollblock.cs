@@ -66,7 +66,7 @@ namespace ValvoTra
 						value.ArrayIndex = pr_Adresse.ArrayIndex;
 					}
 					pr_Adresse = value;
-					GlobalFile.SetChangeFlag(fChanged: true);
+					GlobalFile.SetChangeFlag(true);
 				}
 			}
 		}

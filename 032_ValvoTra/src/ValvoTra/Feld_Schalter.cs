@@ -985,7 +985,7 @@ namespace ValvoTra
 					// Square corners get eight 1-pixel lines: two outer and two inner per edge.
 					// For an input field the light and dark pens are swapped, so it looks raised
 					// rather than sunken.
-					if (RoundCorners == cFeld.roundings.Keines || RoundingInvalid(RoundCorners))
+					if (RoundCorners == 0 || RoundingInvalid(RoundCorners))
 					{
 						Pen pen;
 						Pen pen2;

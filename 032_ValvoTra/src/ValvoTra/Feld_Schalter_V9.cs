@@ -8,6 +8,7 @@ using ValvoTra.CustomPropertyGrid;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 using System.IO;
+using ValvoTra.Darstellung;
 
 
 namespace ValvoTra
@@ -250,6 +251,13 @@ namespace ValvoTra
             return b;
         }
 
+        // Die Form des Feldes; ein Rechteck braucht keine Region.
+        private void SetShape(FieldShape shape)
+        {
+            if (shape == FieldShape.Rectangle)
+                Region = null;
+        }
+
         protected override void OnPaint(PaintEventArgs pe)
         {
             pe.Graphics.SmoothingMode = SmoothingMode.AntiAlias;
@@ -364,7 +372,7 @@ namespace ValvoTra
                     Brush b;
                     switch (_styles[iStyleIndex].TextImageRelation)
                     {
-                        case TextImageRelation.ImageBeforeText:
+                        case ValvoTra.Darstellung.TextImageRelation.ImageBeforeText:
                             Brush b1 = new SolidBrush(_styles[iStyleIndex].get_ForeColor(0));
                             if (objSymbol != null)
                             {
@@ -446,7 +454,7 @@ namespace ValvoTra
                             break;
 
 
-                        case TextImageRelation.ImageAfterText:
+                        case ValvoTra.Darstellung.TextImageRelation.ImageAfterText:
                             Brush b2 = new SolidBrush(_styles[iStyleIndex].get_ForeColor(0));
                             if (strText != null && b2 != null)
                             {
@@ -516,7 +524,7 @@ namespace ValvoTra
                             b2.Dispose();
                             b2 = null;
                             break;
-                        case TextImageRelation.Overlay:
+                        case ValvoTra.Darstellung.TextImageRelation.Overlay:
                             b = new SolidBrush(_styles[iStyleIndex].get_ForeColor(0));
                             if (objSymbol != null)
                             {
@@ -568,7 +576,7 @@ namespace ValvoTra
                             b.Dispose();
                             b = null;
                             break;
-                        case TextImageRelation.UserDefined:
+                        case ValvoTra.Darstellung.TextImageRelation.UserDefined:
                             //Wenn eine Grafik vorhanden ist, wird diese an der in den 
                             //Positionsangaben angegebenen Position eingesetzt.
                             if ((objSymbol != null))

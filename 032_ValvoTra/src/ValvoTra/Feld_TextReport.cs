@@ -454,7 +454,7 @@ namespace ValvoTra {
 
             pr_Farbwahl = new List<Color>();
             for (int intCounter = 0; intCounter <= 3; intCounter++) {
-                Color tcolor = Color.FromArgb(f[intCounter]);
+                Color tcolor = Color.FromArgb((int)f[intCounter]);
                 // Older project data stores each colour with red in the low byte; swapping R and B
                 // and forcing alpha to 255 turns it into an opaque Color. Example: a stored value
                 // with R=0x10 and B=0x30 becomes a Color whose R is 0x30 and B is 0x10.

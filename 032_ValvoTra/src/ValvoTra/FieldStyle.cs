@@ -8,6 +8,7 @@ using Microsoft.VisualBasic;
 using GlblFile = Microsoft.VisualBasic.FileSystem;
 using Microsoft.VisualBasic.CompilerServices;
 using System.Runtime.CompilerServices;
+using ValvoTra.Darstellung;
 namespace ValvoTra
 {
 	/// <summary>
@@ -25,7 +26,7 @@ namespace ValvoTra
 		private List<Font> _fonts;
 		private List<bool> _blink;
 		private FieldImageLayout _imageLayout;
-		private TextImageRelation _TextImageRelation;
+		private Darstellung.TextImageRelation _TextImageRelation;
 		private FieldGradient _gradient;
 		private Rectangle _symbolLocation;
 		private Point _TextLocation;
@@ -33,6 +34,12 @@ namespace ValvoTra
 		private byte _Angle;
 		private bool _Transparent;
 		private List<FieldShape> _shapes;
+
+		// Zustandszahl eines Stils: die Maus-über-Darstellung hat einen Zustand.
+		public static class StyleMode
+		{
+			public const int MouseOver = 1;
+		}
 
 		public FieldStyle()
 		{
@@ -234,7 +241,7 @@ namespace ValvoTra
 			_blink[index] = value;
 		}
 
-		public TextImageRelation TextImageRelation
+		public Darstellung.TextImageRelation TextImageRelation
 		{
 			get
 			{

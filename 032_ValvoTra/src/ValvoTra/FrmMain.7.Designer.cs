@@ -2,15 +2,11 @@ using System;
 using System.Windows.Forms;
 using System.Runtime;
 using Microsoft.VisualBasic;
-using ValvoTra.MyNamespace;
 using ValvoTra.My;
 using System.Threading;
 using System.Diagnostics.Tracing;
-using CALLARO;
-using BACnetRuntime;
 using JalneLia;
 using Microsoft.VisualBasic.CompilerServices;
-using MyBaseExtension;
 using System.Linq.Expressions;
 
 

@@ -26,7 +26,7 @@ namespace ValvoTra
                 int nr = Conversions.ToInteger(value);
                 // The key language is AktuelleSprache + 1 as a string, so language index 0 looks
                 // up key "1".
-                TextKey key = new TextKey(nr, Conversions.ToString((GlobalFile.glbProject.AktuelleSprache + 1)));
+                TextKey key = new TextKey(nr, GlobalFile.glbProject.AktuelleSprache + 1);
                 if (GlobalFile.glbProject.InfoTextList.Contains(key))
                 {
                     return GlobalFile.glbProject.InfoTextList[key];

@@ -11,7 +11,6 @@ using System.ComponentModel;
 using System.Linq;
 using System.Text;
 using ValvoTra.CustomPropertyGrid;
-using VOrganizer;
 using ValvoTra.My.Resources;
 
 namespace ValvoTra

@@ -2,6 +2,7 @@ using System;
 using System.ComponentModel;
 using System.Drawing.Design;
 using ValvoTra.CustomPropertyGrid;
+using DisplayNameAttribute = ValvoTra.CustomPropertyGrid.DisplayNameAttribute;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 
@@ -681,7 +682,7 @@ namespace ValvoTra
             this.Mode3D = data.D3Darst != 0;
             this.Bildaufruf = data.Aufruf.TrimEnd();
             // An empty target is turned into "0", the first screen, rather than staying empty.
-            if (Strings.Compare(this.Bildaufruf, string.Empty) == 0)
+            if (string.Compare(this.Bildaufruf, string.Empty) == 0)
             {
                 this.Bildaufruf = "0";
             }
@@ -1470,7 +1471,7 @@ namespace ValvoTra
                 {
                     stringBuilder2.AppendLine("           fieldList[" + fieldIndex + "].bildaufruf = 'invalid';");
                 }
-                else if (this.pr_Bildaufruf != null && Strings.Compare(this.pr_Bildaufruf, string.Empty) != 0)
+                else if (this.pr_Bildaufruf != null && string.Compare(this.pr_Bildaufruf, string.Empty) != 0)
                 {
                     int num;
                     string value = this.pr_Bildaufruf.Trim();
@@ -1623,7 +1624,7 @@ namespace ValvoTra
                         int z2 = w2;
                         for (; z2 <= y2; z2 = checked(z2 + 1))
                         {
-                            if (GlobalFile.glbProject.RemoteZusatz[z2] != null && Strings.Compare(GlobalFile.glbProject.RemoteZusatz[z2], string.Empty) != 0)
+                            if (GlobalFile.glbProject.RemoteZusatz[z2] != null && string.Compare(GlobalFile.glbProject.RemoteZusatz[z2], string.Empty) != 0)
                             {
                                 this.pr_Sprache.Add(GlobalFile.GetFontWithSupportedFontStyle(GlobalFile.glbProject.RemoteZusatz[z2]));
                             }

@@ -177,7 +177,9 @@ namespace ValvoTra{
 		public static int GetUsedHandles(int value)
 		{
 			// value selects the counter: 0 counts GDI objects, 1 counts USER objects for this
-			// process.
+			// process. Without Windows (user32) there is no such count, and 0 is returned.
+			if (Environment.OSVersion.Platform != PlatformID.Win32NT)
+				return 0;
 			return GetGuiResources(System.Diagnostics.Process.GetCurrentProcess().Handle, value);
 		}
 

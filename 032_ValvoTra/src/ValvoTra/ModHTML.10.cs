@@ -8,7 +8,7 @@ using System.Windows.Forms;
 
 namespace ValvoTra
 {
-    internal sealed partial class ModHTML
+    internal static partial class ModHTML
     {
         /// <summary>
         /// Builds the browser script that creates the two jQuery UI switch-input dialogs, one for

@@ -7,7 +7,7 @@ namespace ValvoTra
 
 	// this module contains everything needed for the online HTML files
 	// -------------------------------------------------------------------------------
-	internal sealed partial class  ModHTML
+	internal static partial class  ModHTML
 	{
 		// writes the .html-file for the built-in HTML-ASCII-keyboard
 		// -------------------------------------------------------------------------------

@@ -5,7 +5,7 @@ using Microsoft.VisualBasic.CompilerServices;
 namespace ValvoTra
 {
     [StandardModule]
-    internal sealed class ModHTML
+    internal static partial class ModHTML
     {
         /// <summary>
         /// Writes authorization.html into the given folder, overwriting any earlier copy. If path

@@ -9,8 +9,7 @@ namespace ValvoTra
     /// <summary>
     /// A VB-style module: every member is static and shared by all callers for the whole process.
     /// </summary>
-    [StandardModule]
-    internal sealed class ModHTML
+    internal static partial class ModHTML
     {
         private const string quot = "\"";
 

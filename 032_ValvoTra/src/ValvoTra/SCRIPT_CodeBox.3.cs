@@ -13,6 +13,9 @@ namespace ValvoTra
 {
     public partial class SCRIPT_CodeBox : UserControl
     {
+        // Statische lokale Variablen: bisher getippter Befehl (qz), letzter Zoom des Textfelds (qy).
+        private string qz = "";
+        private float qy;
         private void RTF_KeyPress(object sender, KeyPressEventArgs e)
         {
             int cc = 0;

@@ -552,6 +552,9 @@ namespace ValvoTra
             ListboxLabel.Visible = false;
 		}
 
+		private System.Windows.Forms.PrintPreviewDialog _Prev;
+		private System.Windows.Forms.PrintDialog _pd;
+
 		private System.Windows.Forms.PrintDialog pd
 		{
 			get
@@ -776,7 +779,7 @@ namespace ValvoTra
 			// The second column reads GR/PV/Offset/Bitanzahl followed by a type tag. The tags are
 			// padded to a similar width so the columns line up.
 			string st = h_Element.GR + "/" + h_Element.PV + "/" + h_Element.Offset + "/" + h_Element.Bitanzahl;
-			switch (h_Element.VarTyp)
+			switch ((GlobalFile.E_VarTyp)h_Element.VarTyp)
 			{
 				case GlobalFile.E_VarTyp.E_NotSet:
 					st += "     ";

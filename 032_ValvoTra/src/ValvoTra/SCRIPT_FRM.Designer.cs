@@ -109,7 +109,7 @@ namespace ValvoTra
 			this.PrintDialog1 = new global::System.Windows.Forms.PrintDialog();
 			this.OpenFileDialog1 = new global::System.Windows.Forms.OpenFileDialog();
 			this.SaveFileDialog1 = new global::System.Windows.Forms.SaveFileDialog();
-			this.dockPanel = new WeifenLuo.WinFormsUI.Docking.DockPanel();
+			this.dockPanel = new LanneTecDockPanel();
 			this.Timer1 = new global::System.Windows.Forms.Timer(this.components);
 			this.ToolStrip1.SuspendLayout();
 			this.StatusStrip1.SuspendLayout();
@@ -1612,7 +1612,7 @@ namespace ValvoTra
 			set { _SaveFileDialog1 = value; }
 		}
 		private global::System.Windows.Forms.SaveFileDialog _SaveFileDialog1;
-		public virtual WeifenLuo.WinFormsUI.Docking.DockPanel dockPanel {
+		public virtual LanneTecDockPanel dockPanel {
 			get { return _dockPanel; }
 			[global::System.Diagnostics.DebuggerNonUserCode()]
 			[global::System.Runtime.CompilerServices.MethodImpl(global::System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
@@ -1630,7 +1630,7 @@ namespace ValvoTra
 				}
 			}
 		}
-		private WeifenLuo.WinFormsUI.Docking.DockPanel _dockPanel;
+		private LanneTecDockPanel _dockPanel;
 		internal virtual global::System.Windows.Forms.ToolStripMenuItem FrmScriptEditorMainScriptDifferenceToolStripMenuItem {
 			get { return _FrmScriptEditorMainScriptDifferenceToolStripMenuItem; }
 			[global::System.Diagnostics.DebuggerNonUserCode()]

@@ -9,7 +9,6 @@ using System.Threading;
 using System.Windows.Forms;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
-using Lannetec_FUNCTIONS;
 using WeifenLuo.WinFormsUI.Docking;
 
 namespace ValvoTra

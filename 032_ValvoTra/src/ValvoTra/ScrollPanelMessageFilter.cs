@@ -130,9 +130,9 @@ namespace ValvoTra
 							return true;
 						}
 						// The dropdown check runs only for a form whose bounds contain the cursor.
-						if (frmVisAMPaint.HasInstance() != null)
+						if (frmLanneTecPaint.HasInstance() != null)
 						{
-							if (frmVisAMPaint.HasInstance().cmbTexture.DroppedDown || frmVisAMPaint.HasInstance().cmbImageTexture.DroppedDown)
+							if (frmLanneTecPaint.HasInstance().cmbTexture.DroppedDown || frmLanneTecPaint.HasInstance().cmbImageTexture.DroppedDown)
 							{
 								return true;
 							}

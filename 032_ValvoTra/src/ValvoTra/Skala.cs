@@ -8,6 +8,7 @@ using Microsoft.VisualBasic.CompilerServices;
 using System.ComponentModel;
 using System.Drawing.Design;
 using ValvoTra.CustomPropertyGrid;
+using DisplayNameAttribute = ValvoTra.CustomPropertyGrid.DisplayNameAttribute;
 using System.Text;
 
 namespace ValvoTra

@@ -4,8 +4,6 @@ using System.ComponentModel;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 using System.Data.SqlClient;
-using VBSQL;
-using VBSQL.DBSequenceValue;
 
 
 namespace ValvoTra

@@ -4,8 +4,18 @@ using VB = Microsoft.VisualBasic;
 
 namespace ValvoTra
 {
-    struct VTP
+    class VTP
     {
+        // Editionen der Zielgeräte (VTP-Dateien) unter ihren CALROZO_Version-Werten.
+        public static class CALROZOTyp
+        {
+            public const CALROZO_Version VC_COMPACT = CALROZO_Version.CALROZO_DotNetCompact;
+            public const CALROZO_Version VC_COMPACT_PLUS = CALROZO_Version.CALROZO_DotNetCompactPlus;
+            public const CALROZO_Version VC_PRO = CALROZO_Version.CALROZO_DotNetPro;
+            public const CALROZO_Version VC_SERVER = CALROZO_Version.CALROZO_DotNet_Server;
+            public const CALROZO_Version VC_EMBEDDED_C = CALROZO_Version.CALROZO_DotNet_Embedded_C;
+        }
+
 
         private string _Name;
         private string _DotNetFrameWork;

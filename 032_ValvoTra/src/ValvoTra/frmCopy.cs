@@ -99,8 +99,8 @@ namespace ValvoTra
 				}
 				rdbNew.Text = GlobalFile.Language.GetString("*frmCopy_newContainer");
 				rdbExisting.Text = GlobalFile.Language.GetString("*frmCopy_existingContainer");
-				m_usedContainers = Container.getUsedContainers();
-				nudNew.Value = Container.getFirstFreeContainer();
+				m_usedContainers = ValvoTra.Container.getUsedContainers();
+				nudNew.Value = ValvoTra.Container.getFirstFreeContainer();
 				rdbNew.Checked = true;
 			} else {
 				Text = GlobalFile.Language.GetString("*frmCopy_Picture");
@@ -263,7 +263,7 @@ namespace ValvoTra
 				// After copying into a new slot, the number moves to the next free one so that a
 				// second copy does not overwrite the first.
 				if (rdbNew.Checked) {
-					nudNew.Value = Container.getFirstFreeContainer();
+					nudNew.Value = ValvoTra.Container.getFirstFreeContainer();
 				}
 				//// wenn mode = bild
 			} else if (string.Compare(m_Mode, "Bild", StringComparison.Ordinal) == 0) {
@@ -965,7 +965,7 @@ namespace ValvoTra
 					byte[] feldB = new byte[(int)(fsField.Length - 1) + 1];
 					fsField.Read(feldB, 0, feldB.Length);
 					fsField.Close();
-					List<int> tmpContainerList = Container.getUsedContainers();
+					List<int> tmpContainerList = ValvoTra.Container.getUsedContainers();
 					fsField = new FileStream(Path.Combine(tarProjectFolder, "FeldB" + Strings.Format(tarPicNr, "000")), FileMode.Create, FileAccess.Write);
 					int numFields = (int)Math.Round(feldB.Length / 316.0 - 1);
 					for (int curField = 0; curField <= numFields; curField++) {
@@ -994,7 +994,7 @@ namespace ValvoTra
 										break;
 									case DialogResult.Retry:
 										//// Container unter neuer Nummer übernehmen
-										byte Newnumber = Convert.ToByte(Container.getFirstFreeContainer());
+										byte Newnumber = Convert.ToByte(ValvoTra.Container.getFirstFreeContainer());
 										fetchContainerWithNewNumber(number, Newnumber);
 										GlobalFile.glbProject.loadedContainers.Add(new ContainerData(Newnumber, 5, 5));
 										number = Newnumber;

@@ -282,7 +282,7 @@ namespace ValvoTra
 			{
 				switch (((Systemfeld)this.m_Field).SysFeldMode)
 				{
-				case FeldSysMode.Drucken:
+				case Systemfeld_Modus.Hardcopy:
 					this.dgvDarstellung.ColumnCount = 6;
 					this.dgvDarstellung.RowCount = 1 + GlobalFile.glbProject.LanguageCount;
 					this.Anzeige = 2;

@@ -1,4 +1,3 @@
-using BACnetRuntime;
 using Microsoft.VisualBasic.CompilerServices;
 using System;
 using System.Windows.Forms;

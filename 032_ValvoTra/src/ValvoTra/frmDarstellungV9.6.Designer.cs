@@ -3,6 +3,8 @@ using System.Drawing;
 using System.Runtime.CompilerServices;
 using System.Windows.Forms;
 using Microsoft.VisualBasic.CompilerServices;
+using ValvoTra.Darstellung;
+using TextImageRelation = ValvoTra.Darstellung.TextImageRelation;
 
 namespace ValvoTra
 {

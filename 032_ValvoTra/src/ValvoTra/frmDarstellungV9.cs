@@ -7,7 +7,6 @@ using Microsoft.VisualBasic.CompilerServices;
 
 namespace ValvoTra
 {
-	[global::Microsoft.VisualBasic.CompilerServices.DesignerGenerated()]
 	public partial class frmDarstellungV9 : global::System.Windows.Forms.Form
 	{
 		/// <summary>

@@ -1,4 +1,3 @@
-using BACnetRuntime;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 using System.Collections.Generic;
@@ -10,7 +9,6 @@ using System.Drawing.Design;
 
 namespace ValvoTra
 {
-    [DesignerGenerated()]
     public partial class frmEditorSettings : System.Windows.Forms.Form
     {
 

@@ -10,7 +10,7 @@ using static Microsoft.VisualBasic.CompilerServices.Utils;
 using System.Collections.Generic;
 using System.ComponentModel;
 using JalneLia;
-using JalneLia.Structs;
+using static JalneLia.Structs;
 
 
 namespace ValvoTra

@@ -9,7 +9,7 @@ using Microsoft.VisualBasic.CompilerServices;
 using static Microsoft.VisualBasic.CompilerServices.ProjectData;
 using static Microsoft.VisualBasic.CompilerServices.Utils;
 using JalneLia;
-using JalneLia.Structs;
+using static JalneLia.Structs;
 
 
 namespace ValvoTra

@@ -7,9 +7,7 @@ using System.Windows.Forms;
 using System.IO;
 using Microsoft.VisualBasic;
 
-using WINSTL;
 using System.Xml;
-using FormHelper;
 
 namespace ValvoTra
 {

@@ -1722,8 +1722,7 @@ namespace ValvoTra
 
         private void EinfügenToolStripMenuItem_Click(object sender, EventArgs e)
         {
-            // pasteCell is never assigned in this file, so it keeps its default position (0, 0)
-            // and paste from the menu starts at the first cell.
+            // pasteCell is the cell under the last right click (dgvInfoTexte_MouseUp).
             dgvInfoTexte.CurrentCell = dgvInfoTexte[pasteCell.X, pasteCell.Y];
             DataGridView grid = dgvInfoTexte;
             GlobalFile.PasteFromClipBoardToGrid(ref grid);

@@ -165,7 +165,7 @@ namespace ValvoTra
         {
             GlobalFile.LoadFormState(this, "");
 
-            switch (GlobalFile.glbProject.CALROZOVersion)
+            switch ((int)GlobalFile.glbProject.CALROZOVersion)
             {
                 case 5:
                 case 7:
@@ -193,7 +193,7 @@ namespace ValvoTra
 
             Text = GlobalFile.Language.GetString("*frmChannels");
 
-            switch (GlobalFile.glbProject.CALROZOVersion)
+            switch ((int)GlobalFile.glbProject.CALROZOVersion)
             {
                 case 4:
                     {
@@ -588,7 +588,7 @@ namespace ValvoTra
 
         private void CheckChannelLimitations(int channelNr)
         {
-            switch (GlobalFile.glbProject.CALROZOVersion)
+            switch ((int)GlobalFile.glbProject.CALROZOVersion)
             {
                 case 6:
                     {

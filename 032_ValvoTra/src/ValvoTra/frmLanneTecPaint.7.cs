@@ -8,8 +8,6 @@ using System.Windows.Forms;
 using System.Xml;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
-using LanneTec_Dokking;
-using ValvoTra.Properties;
 using ValvoTra.LanneTecPaint;
 using WeifenLuo.WinFormsUI.Docking;
 #endregion

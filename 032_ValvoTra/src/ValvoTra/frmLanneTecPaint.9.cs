@@ -286,7 +286,7 @@ namespace ValvoTra
 			if (_vtb != null) {
 				//Überprüfen welche Füllung gewählt wurde
 				if (cmbTexture.SelectedIndex == cmbTexture.Items.Count - 1) {
-					_vtb.BrushStyle = BrushStyle.Solid;
+					_vtb.BrushStyle = -1;
 					// An index outside _ImageTextures, or a texture file that no longer exists,
 					// leaves the text box's previous texture in place.
 					if (cmbImageTexture.SelectedIndex >= 0 && cmbImageTexture.SelectedIndex <= _ImageTextures.Count - 1) {
@@ -295,7 +295,7 @@ namespace ValvoTra
 						}
 					}
 				} else {
-					_vtb.BrushStyle = (BrushStyle)cmbTexture.SelectedIndex;
+					_vtb.BrushStyle = cmbTexture.SelectedIndex;
 				}
 			}
 		}

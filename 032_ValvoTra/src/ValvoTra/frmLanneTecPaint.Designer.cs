@@ -75,7 +75,6 @@ namespace ValvoTra
         private double _PreviousDockTopPortion;
         private double _PreviousDockBottomPortion;
         private System.Windows.Forms.Cursor _cursor;
-        private bool _changeFlag;
         private bool _RasterWasActive;
         private bool _changeFlagBefore;
         private string _prjPath;
@@ -83,7 +82,6 @@ namespace ValvoTra
         private System.Drawing.Image _BackupImage;
         private System.Collections.Generic.List<System.Drawing.Point> _pointList;
         private System.Drawing.Graphics _imgGraphics;
-        private System.Collections.Generic.List<string> _ImageTextures;
         private System.Windows.Forms.PictureBox _Selection;
         private System.Drawing.Point _offset;
         private bool _FirstSelectionMove;
@@ -171,9 +169,6 @@ namespace ValvoTra
 
         [System.Runtime.InteropServices.DllImport("gdi32", EntryPoint = "CreateSolidBrush", ExactSpelling = true, CharSet = System.Runtime.InteropServices.CharSet.Ansi, SetLastError = true)]
         private static extern System.IntPtr CreateSolidBrush(int crColor);
-
-        [System.Runtime.InteropServices.DllImport("gdi32", EntryPoint = "GetPixel", ExactSpelling = true, CharSet = System.Runtime.InteropServices.CharSet.Ansi, SetLastError = true)]
-        private static extern int GetPixel(System.IntPtr hdc, int X, int Y);
 
         [System.Runtime.InteropServices.DllImport("gdi32", EntryPoint = "SelectObject", ExactSpelling = true, CharSet = System.Runtime.InteropServices.CharSet.Ansi, SetLastError = true)]
         private static extern System.IntPtr SelectObject(System.IntPtr hdc, System.IntPtr hObject);
@@ -425,6 +420,13 @@ namespace ValvoTra
         internal frmLanneTecPaint()
         {
             InitializeComponent();
+        }
+
+        // Malfenster für das Bild pic (ohne Bild: bis SetImage eines setzt).
+        internal frmLanneTecPaint(ref FrmBild pic) : this()
+        {
+            if (pic != null)
+                SetImage(ref pic);
         }
 
         // Hinweis: Die folgende Prozedur ist für den Windows Form-Designer erforderlich.

@@ -666,7 +666,7 @@ namespace ValvoTra
 		/// previous one has been disposed. pic is used only on that first build. Later calls return
 		/// the existing window bound to its original picture, whatever picture is passed.
 		/// </summary>
-		public static frmLanneTecPaint getInstance(FrmBild pic)
+		public static frmLanneTecPaint getInstance(FrmBild pic = null)
 		{
 			if (_instance == null || _instance.IsDisposed) {
 				// pic is this method's own parameter, so anything the constructor assigns through

@@ -8,7 +8,6 @@ using System.Xml;
 using System.IO;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
-using LanneTecUtilities;
 
 namespace ValvoTra
 {

@@ -12,42 +12,27 @@ using System.Linq;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 using ValvoTra.My.Resources;
-using ValvoTra.VisuDLL;
-using ValvoTra.VAProject;
 using ValvoTra.CustomPropertyGrid;
-using ValvoTra.CustomForms;
-using ValvoTra.FunctionDlls;
 
 namespace ValvoTra
 {
     public partial class frmMain : System.Windows.Forms.Form
     {
 
-        internal virtual Panel ToolbarPanel { get; set; }
 
-        internal virtual ValvoTra.LanneTecMenuStrip MainMenu { get; set; }
 
-        internal virtual ToolStripMenuItem PictureListToolStripMenuItem { get; set; }
 
-        internal virtual ToolStripMenuItem ContainerListToolStripMenuItem { get; set; }
 
-        internal virtual ToolStripMenuItem FieldPropertiesToolStripMenuItem { get; set; }
 
-        internal virtual ToolStripMenuItem AppearanceSymbolBarToolStripMenuItem { get; set; }
 
-        internal virtual ToolStripMenuItem AppearanceFieldBarToolStripMenuItem { get; set; }
 
-        internal virtual ToolStripMenuItem AppearancePictureBarToolStripMenuItem { get; set; }
 
-        internal virtual ToolStripMenuItem AppearanceToolboxToolStripMenuItem { get; set; }
 
-        internal virtual ValvoTra.LanneTecToolStrip ToolStrip1 { get; set; }
 
-        public virtual WeifenLuo.WinFormsUI.Docking.DockPanel dockPanel { get; set; }
 
         //Variable, die das zur Zeit aktive Bildfenster speichert.
         //  Wenn alle Fenster geschlossen sind, hat die Variable den Wert "Nothing"
-        public FrmBild currentPicture { get; set; }
+        private FrmBild _currentPicture;
 
         private void HelpContentToolStripMenuItem_Click(object sender, EventArgs e)
         {

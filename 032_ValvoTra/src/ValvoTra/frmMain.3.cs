@@ -8,9 +8,7 @@ using System.Diagnostics.CodeAnalysis;
 using System.IO;
 using System.Resources;
 using System.Windows.Forms;
-using GrapecityCommunity.FlexDockUtils;
 using WeifenLuo.WinFormsUI.Docking;
-using FB_Editor.FB;
 using ValvoTra.My;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
@@ -453,9 +451,9 @@ namespace ValvoTra
 					{
 						// Container editing mode is switched back to Picture before saving,
 						// apparently so the picture data is current when written.
-						if (GlobalFile.frmPictureListe0 != null && GlobalFile.frmPictureListe0.CurrentMode != FrmPictureListe.EditingMode.Picture)
+						if (GlobalFile.frmPictureListe0 != null && GlobalFile.frmPictureListe0.CurrentMode != EditingMode.Picture)
 						{
-							GlobalFile.frmPictureListe0.setEditingMode(FrmPictureListe.EditingMode.Picture);
+							GlobalFile.frmPictureListe0.setEditingMode(EditingMode.Picture);
 						}
 						if (frmLanneTecPaint.HasInstance() != null)
 						{
@@ -469,9 +467,9 @@ namespace ValvoTra
 						return;
 					}
 				}
-				if (GlobalFile.frmPictureListe0 != null && GlobalFile.frmPictureListe0.CurrentMode != FrmPictureListe.EditingMode.Picture)
+				if (GlobalFile.frmPictureListe0 != null && GlobalFile.frmPictureListe0.CurrentMode != EditingMode.Picture)
 				{
-					GlobalFile.frmPictureListe0.setEditingMode(FrmPictureListe.EditingMode.Picture);
+					GlobalFile.frmPictureListe0.setEditingMode(EditingMode.Picture);
 				}
 
 				// The open pictures must be recorded before SaveAsXML so the next start can reopen
@@ -595,11 +593,11 @@ namespace ValvoTra
 					{
 						switch (GlobalFile.frmPictureListe0.CurrentMode)
 						{
-							case FrmPictureListe.EditingMode.Picture:
-								GlobalFile.frmPictureListe0.setEditingMode(FrmPictureListe.EditingMode.Container);
+							case EditingMode.Picture:
+								GlobalFile.frmPictureListe0.setEditingMode(EditingMode.Container);
 								break;
-							case FrmPictureListe.EditingMode.Container:
-								GlobalFile.frmPictureListe0.setEditingMode(FrmPictureListe.EditingMode.Picture);
+							case EditingMode.Container:
+								GlobalFile.frmPictureListe0.setEditingMode(EditingMode.Picture);
 								break;
 							default:
 								break;

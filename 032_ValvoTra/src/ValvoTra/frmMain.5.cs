@@ -9,16 +9,8 @@ using Microsoft.VisualBasic;
 using System.Drawing.Printing;
 using System.Collections.Generic;
 using WeifenLuo.WinFormsUI.Docking;
-using FB_Interfaces.ExportInterface;
 using System.Threading;
-using Mono.Debugging.Soft;
-using CALROZO_SD.CodeGenerator;
 using System.Runtime.Remoting.Messaging;
-using CALROZO_SD.D3D11;
-using CALROZO_SD.Common;
-using CALROZO_SD.Recorder;
-using FastSerialization;
-using Mono.Debugging.Client;
 
 namespace ValvoTra
 {
@@ -375,14 +367,14 @@ namespace ValvoTra
 				frmSaveDialog1.ShowDialog();
 				// The dialog's DialogResult is cast to MsgBoxResult. This works because Yes and
 				// Cancel have the same numeric values in both enums.
-				MsgBoxResult result = (MsgBoxResult) frmSaveDialog1.DialogResult;
+				MsgBoxResult saveResult = (MsgBoxResult) frmSaveDialog1.DialogResult;
 				frmSaveDialog1.Dispose();
 				frmSaveDialog1 = null;
-				if (result == MsgBoxResult.Yes)
+				if (saveResult == MsgBoxResult.Yes)
 				{
 					GlobalFile.SaveProject(ref GlobalFile.glbProject);
 				}
-				else if (result == MsgBoxResult.Cancel)
+				else if (saveResult == MsgBoxResult.Cancel)
 				{
 					return;
 				}

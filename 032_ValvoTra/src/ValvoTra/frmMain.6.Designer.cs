@@ -4,8 +4,6 @@ using System;
 using System.Runtime.CompilerServices;
 using System.Windows.Forms;
 using System.Xml.Xsl;
-using VisAM_Module;
-using VisAM_RUNTIME_Editor;
 using WeifenLuo.WinFormsUI.Docking;
 
 namespace ValvoTra
@@ -72,7 +70,7 @@ namespace ValvoTra
 		}
 
 
-		internal virtual VisAMToolStripMenuItem LayereigenschaftenToolStripMenuItem {
+		internal virtual LanneTecToolStripMenuItem LayereigenschaftenToolStripMenuItem {
 			get { return _LayereigenschaftenToolStripMenuItem; }
 			set {
 				MouseEventHandler value_MouseMove = LayereigenschaftenToolStripMenuItem_MouseMove;
@@ -114,7 +112,7 @@ namespace ValvoTra
 		}
 
 
-		internal virtual VisAMToolStrip ToolStrip1 {
+		internal virtual LanneTecToolStrip ToolStrip1 {
 			get { return _ToolStrip1; }
 			set { _ToolStrip1 = value; }
 		}
@@ -208,7 +206,7 @@ namespace ValvoTra
 			get { return _Bild_Neu; }
 			set {
 				MouseEventHandler value_MouseMove = Bild_Neu_MouseMove;
-				EventHandler value_Click = ToolStripButton1_Click_2;
+				EventHandler value_Click = ToolStripButton1_Click2;
 				if (_Bild_Neu != null) {
 					_Bild_Neu.MouseMove -= value_MouseMove;
 					_Bild_Neu.Click -= value_Click;
@@ -558,7 +556,7 @@ namespace ValvoTra
 		}
 
 
-		public virtual DockPanel dockPanel {
+		public virtual LanneTecDockPanel dockPanel {
 			get { return _dockPanel; }
 			set {
 				MouseEventHandler value_MouseMove = dockPanel_MouseMove;
@@ -600,7 +598,7 @@ namespace ValvoTra
 		}
 
 
-		internal virtual VisAMToolStripMenuItem Layer0ToolStripMenuItem {
+		internal virtual LanneTecToolStripMenuItem Layer0ToolStripMenuItem {
 			get { return _Layer0ToolStripMenuItem; }
 			set {
 				MouseEventHandler value_MouseMove = Layer0ToolStripMenuItem_MouseMove;
@@ -615,7 +613,7 @@ namespace ValvoTra
 		}
 
 
-		internal virtual VisAMToolStripMenuItem LayerAllOffToolStripMenuItem {
+		internal virtual LanneTecToolStripMenuItem LayerAllOffToolStripMenuItem {
 			get { return _LayerAllOffToolStripMenuItem; }
 			set {
 				MouseEventHandler value_MouseMove = LayerAllOffToolStripMenuItem_MouseMove;

@@ -10,7 +10,6 @@ using System.IO.Compression;
 using System.Xml;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
-using FB_Interfaces.BACnet;
 
 namespace ValvoTra
 {

@@ -555,7 +555,7 @@ namespace ValvoTra
             }
         }
 
-        private frmLoading LockAndLoadPictures(bool @lock, int picCount)
+        private frmLoading LockAndLoadPictures(bool @lock, int picCount = 0)
         {
 
             if (@lock)

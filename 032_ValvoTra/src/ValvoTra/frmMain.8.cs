@@ -779,25 +779,25 @@ namespace ValvoTra
 					// With a zoomed image present, the factor goes to the open paint window if
 					// there is one, and otherwise to the current picture. Both get -1 for the last
 					// two arguments.
-					if ((frmVisAMPaint.HasInstance() != null))
+					if ((frmLanneTecPaint.HasInstance() != null))
 					{
 						// ZoomFactoren auf Paint schicken
 						string name = e.ClickedItem.Name;
 						if ((Operators.CompareString(name, "AppearanceZoom1xToolStripMenuItem", false) == 0))
 						{
-							frmVisAMPaint.HasInstance().SetZoom(1, -1, -1);
+							frmLanneTecPaint.HasInstance().SetZoom(1, -1, -1);
 						}
 						else if ((Operators.CompareString(name, "AppearanceZoom2xToolStripMenuItem", false) == 0))
 						{
-							frmVisAMPaint.HasInstance().SetZoom(2, -1, -1);
+							frmLanneTecPaint.HasInstance().SetZoom(2, -1, -1);
 						}
 						else if ((Operators.CompareString(name, "AppearanceZoom4xToolStripMenuItem", false) == 0))
 						{
-							frmVisAMPaint.HasInstance().SetZoom(4, -1, -1);
+							frmLanneTecPaint.HasInstance().SetZoom(4, -1, -1);
 						}
 						else if ((Operators.CompareString(name, "AppearanceZoom8xToolStripMenuItem", false) == 0))
 						{
-							frmVisAMPaint.HasInstance().SetZoom(8, -1, -1);
+							frmLanneTecPaint.HasInstance().SetZoom(8, -1, -1);
 						}
 					}
 					else
@@ -880,9 +880,9 @@ namespace ValvoTra
 		{
 			
 			try {
-				Language.Lang sprache = GlobalFile.Language.Sprache;
+				Lang sprache = GlobalFile.Language.Sprache;
 				string startPath;
-				if ((sprache == Language.Lang.Deutsch)) {
+				if ((sprache == Lang.Deutsch)) {
 					startPath = Path.Combine(GlobalFile.AppPath, "TeamViewerQS_de.exe");
 				}
 				else {

@@ -58,7 +58,7 @@ namespace ValvoTra
             FieldRedoToolStripMenuItem.Enabled = mnuRedo.Enabled;
         }
 
-        public void ExchangeUndoRedoFieldReference(Feld refOld, Feld refNew, UndoRedoObject undoRedoObject)
+        public void ExchangeUndoRedoFieldReference(Feld refOld, Feld refNew, UndoRedoObject undoRedoObject = null)
         {
             if (_undoRedoStack != null) _undoRedoStack.ExchangeFieldReference(refOld, refNew, undoRedoObject);
         }

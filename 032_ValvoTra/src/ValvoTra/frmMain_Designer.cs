@@ -292,7 +292,7 @@ namespace ValvoTra {
                         this.Label3 = new System.Windows.Forms.ToolStripStatusLabel();
                         this.Label4 = new System.Windows.Forms.ToolStripStatusLabel();
                         this.lblTimeStamp = new System.Windows.Forms.ToolStripStatusLabel();
-                        this.dockPanel = new WeifenLuo.WinFormsUI.Docking.DockPanel();
+                        this.dockPanel = new LanneTecDockPanel();
                         this.tmrMemory = new System.Windows.Forms.Timer(this.components);
                         this.Timer1 = new System.Windows.Forms.Timer(this.components);
                         this.Timer_Handle_überwachung = new System.Windows.Forms.Timer(this.components);

@@ -278,8 +278,7 @@ namespace ValvoTra
 
         private void EinfügenToolStripMenuItem_Click(object sender, EventArgs e)
         {
-            // pasteCell is never assigned in the code shown, so the paste always starts from its
-            // default (0,0) cell rather than the cell under the context menu.
+            // pasteCell is the cell under the last right click (dgvOnlineTexte_MouseUp).
             dgvOnlineTexte.CurrentCell = dgvOnlineTexte[pasteCell.X, pasteCell.Y];
             DataGridView grid = dgvOnlineTexte;
             GlobalFile.PasteFromClipBoardToGrid(ref grid);

@@ -1,6 +1,63 @@
 namespace ValvoTra {
     public partial class frmOption_MeldeSystem : System.Windows.Forms.Form
     {
+        private System.Windows.Forms.ColorDialog _ColorDialog;
+        private System.Windows.Forms.Label _Label1;
+        private System.Windows.Forms.Label _Label10;
+        private System.Windows.Forms.Label _Label11;
+        private System.Windows.Forms.Label _Label12;
+        private System.Windows.Forms.Label _Label13;
+        private System.Windows.Forms.Label _Label14;
+        private System.Windows.Forms.Label _Label15;
+        private System.Windows.Forms.Label _Label16;
+        private System.Windows.Forms.Label _Label17;
+        private System.Windows.Forms.Label _Label18;
+        private System.Windows.Forms.Label _Label19;
+        private System.Windows.Forms.Label _Label2;
+        private System.Windows.Forms.Label _Label20;
+        private System.Windows.Forms.Label _Label21;
+        private System.Windows.Forms.Label _Label22;
+        private System.Windows.Forms.Label _Label23;
+        private System.Windows.Forms.Label _Label24;
+        private System.Windows.Forms.Label _Label25;
+        private System.Windows.Forms.Label _Label26;
+        private System.Windows.Forms.Label _Label27;
+        private System.Windows.Forms.Label _Label28;
+        private System.Windows.Forms.Label _Label29;
+        private System.Windows.Forms.Label _Label3;
+        private System.Windows.Forms.Label _Label30;
+        private System.Windows.Forms.Label _Label31;
+        private System.Windows.Forms.Label _Label32;
+        private System.Windows.Forms.Label _Label33;
+        private System.Windows.Forms.Label _Label34;
+        private System.Windows.Forms.Label _Label35;
+        private System.Windows.Forms.Label _Label36;
+        private System.Windows.Forms.Label _Label37;
+        private System.Windows.Forms.Label _Label38;
+        private System.Windows.Forms.Label _Label39;
+        private System.Windows.Forms.Label _Label4;
+        private System.Windows.Forms.Label _Label40;
+        private System.Windows.Forms.Label _Label41;
+        private System.Windows.Forms.Label _Label42;
+        private System.Windows.Forms.Label _Label43;
+        private System.Windows.Forms.Label _Label44;
+        private System.Windows.Forms.Label _Label45;
+        private System.Windows.Forms.Label _Label46;
+        private System.Windows.Forms.Label _Label5;
+        private System.Windows.Forms.Label _Label6;
+        private System.Windows.Forms.Label _Label7;
+        private System.Windows.Forms.Panel _Panel1;
+        private System.Windows.Forms.Button _btnArchiv;
+        private System.Windows.Forms.Button _btnCancel;
+        private System.Windows.Forms.Button _btnOK;
+        private System.Windows.Forms.GroupBox _grpMeld;
+        private System.Windows.Forms.Label _lblAkMeldung;
+        private System.Windows.Forms.Label _lblArchivOrdner;
+        private System.Windows.Forms.Label _lblBildMeldung;
+        private System.Windows.Forms.TabPage _tabPage1To4;
+        private System.Windows.Forms.TabPage _tabPage5To8;
+        private System.Windows.Forms.TabPage _tabPage9To12;
+
         internal virtual System.Windows.Forms.Button btnOK
         {
             get

@@ -6,74 +6,39 @@ namespace ValvoTra
     [DesignerGenerated()]
     public partial class frmOption_MeldeSystem : System.Windows.Forms.Form
     {
-        internal virtual System.Windows.Forms.Button btnVg11 { get; set; }
-        internal virtual System.Windows.Forms.Button btnVg10 { get; set; }
-        internal virtual System.Windows.Forms.Button btnVg9 { get; set; }
         internal virtual System.Windows.Forms.Label Label47 { get; set; }
         internal virtual System.Windows.Forms.Label Label48 { get; set; }
         internal virtual System.Windows.Forms.Label Label49 { get; set; }
         internal virtual System.Windows.Forms.Label Label50 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtBis12 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtBis11 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtBis10 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtBis9 { get; set; }
         internal virtual System.Windows.Forms.Label Label51 { get; set; }
         internal virtual System.Windows.Forms.Label Label52 { get; set; }
         internal virtual System.Windows.Forms.Label Label53 { get; set; }
         internal virtual System.Windows.Forms.Label Label54 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtVon12 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtVon11 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtVon10 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtVon9 { get; set; }
         internal virtual System.Windows.Forms.Label Label55 { get; set; }
         internal virtual System.Windows.Forms.Label Label56 { get; set; }
         internal virtual System.Windows.Forms.Label Label57 { get; set; }
         internal virtual System.Windows.Forms.Label Label58 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtBez12 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtBez11 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtBez10 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtBez9 { get; set; }
         internal virtual System.Windows.Forms.Label Label59 { get; set; }
         internal virtual System.Windows.Forms.Label Label60 { get; set; }
         internal virtual System.Windows.Forms.Label Label61 { get; set; }
         internal virtual System.Windows.Forms.Label Label62 { get; set; }
         internal virtual System.Windows.Forms.TabPage tabPage13To16 { get; set; }
-        internal virtual System.Windows.Forms.Button btnHg16 { get; set; }
-        internal virtual System.Windows.Forms.Button btnHg15 { get; set; }
-        internal virtual System.Windows.Forms.Button btnHg14 { get; set; }
-        internal virtual System.Windows.Forms.Button btnHg13 { get; set; }
         internal virtual System.Windows.Forms.Label Label63 { get; set; }
         internal virtual System.Windows.Forms.Label Label64 { get; set; }
         internal virtual System.Windows.Forms.Label Label65 { get; set; }
         internal virtual System.Windows.Forms.Label Label66 { get; set; }
-        internal virtual System.Windows.Forms.Button btnVg16 { get; set; }
-        internal virtual System.Windows.Forms.Button btnVg15 { get; set; }
-        internal virtual System.Windows.Forms.Button btnVg14 { get; set; }
-        internal virtual System.Windows.Forms.Button btnVg13 { get; set; }
         internal virtual System.Windows.Forms.Label Label67 { get; set; }
         internal virtual System.Windows.Forms.Label Label68 { get; set; }
         internal virtual System.Windows.Forms.Label Label69 { get; set; }
         internal virtual System.Windows.Forms.Label Label70 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtBis16 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtBis15 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtBis14 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtBis13 { get; set; }
         internal virtual System.Windows.Forms.Label Label71 { get; set; }
         internal virtual System.Windows.Forms.Label Label72 { get; set; }
         internal virtual System.Windows.Forms.Label Label73 { get; set; }
         internal virtual System.Windows.Forms.Label Label74 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtVon16 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtVon15 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtVon14 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtVon13 { get; set; }
         internal virtual System.Windows.Forms.Label Label75 { get; set; }
         internal virtual System.Windows.Forms.Label Label76 { get; set; }
         internal virtual System.Windows.Forms.Label Label77 { get; set; }
         internal virtual System.Windows.Forms.Label Label78 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtBez16 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtBez15 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtBez14 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtBez13 { get; set; }
         internal virtual System.Windows.Forms.Label Label79 { get; set; }
         internal virtual System.Windows.Forms.Label Label80 { get; set; }
         internal virtual System.Windows.Forms.Label Label81 { get; set; }
@@ -85,10 +50,6 @@ namespace ValvoTra
         internal virtual System.Windows.Forms.Label lblRückAddr { get; set; }
         internal virtual System.Windows.Forms.Label lblSammelMeldung { get; set; }
         internal virtual System.Windows.Forms.Label lblSammelAddr { get; set; }
-        internal virtual System.Windows.Forms.CheckBox chkMeldeBits { get; set; }
-        internal virtual System.Windows.Forms.CheckBox chkQuittBits { get; set; }
-        internal virtual System.Windows.Forms.CheckBox chkRückAdr { get; set; }
-        internal virtual System.Windows.Forms.CheckBox chkSammelAdr { get; set; }
         private System.Windows.Forms.TextBox _txtMeldeBits;
 
         internal virtual System.Windows.Forms.TextBox txtMeldeBits
@@ -115,16 +76,9 @@ namespace ValvoTra
             }
         }
 
-        internal virtual System.Windows.Forms.TextBox txtQuittBits { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtRückAdr { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtSammelVon { get; set; }
         internal virtual System.Windows.Forms.Label Label8 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtSammelBis { get; set; }
         internal virtual System.Windows.Forms.Label Label9 { get; set; }
         internal virtual System.Windows.Forms.Label lblAnzahl { get; set; }
-        internal virtual System.Windows.Forms.CheckBox chkFernSammel { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtSammelAdr { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtFernSammel { get; set; }
         internal virtual System.Windows.Forms.GroupBox grpProtokollierung { get; set; }
         private System.Windows.Forms.TextBox _txtMeldeOrdner;
 
@@ -169,7 +123,6 @@ namespace ValvoTra
         }
 
         internal virtual System.Windows.Forms.Label lblMeldeOrdner { get; set; }
-        internal virtual System.Windows.Forms.ComboBox cmbDatabase { get; set; }
         private System.Windows.Forms.CheckBox _chkDatabase;
 
         internal virtual System.Windows.Forms.CheckBox chkDatabase
@@ -197,7 +150,6 @@ namespace ValvoTra
         }
 
         internal virtual System.Windows.Forms.Label lblSprache { get; set; }
-        internal virtual System.Windows.Forms.ComboBox cmbSprache { get; set; }
         private System.Windows.Forms.CheckBox _chkMGD;
 
         internal virtual System.Windows.Forms.CheckBox chkMGD
@@ -250,6 +202,5 @@ namespace ValvoTra
             }
         }
 
-        internal virtual System.Windows.Forms.CheckBox chkPrinter { get; set; }
     }
 }

@@ -7,66 +7,65 @@ using Microsoft.VisualBasic.CompilerServices;
 
 namespace ValvoTra
 {
-    [global::Microsoft.VisualBasic.CompilerServices.DesignerGenerated()]
     public partial class frmOption_MeldeSystem : System.Windows.Forms.Form
     {
         #region " UI "
         [AccessedThroughProperty("btnMeldeTexte")]
         private Button _btnMeldeTexte;
 
-        internal virtual System.Windows.Forms.FolderBrowserDialog fbdMeldeOrdner { get; set; }
-        internal virtual System.Windows.Forms.FolderBrowserDialog fbdArchivOrdner { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtArchivOrdner { get; set; }
-        internal virtual System.Windows.Forms.CheckBox chkBildMeldung { get; set; }
-        internal virtual System.Windows.Forms.CheckBox chkAkMeldung { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtBildMeldung { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtAkMeldung { get; set; }
-        internal virtual System.Windows.Forms.TabControl tabAreas { get; set; }
-        internal virtual System.Windows.Forms.Button btnHg4 { get; set; }
-        internal virtual System.Windows.Forms.Button btnHg3 { get; set; }
-        internal virtual System.Windows.Forms.Button btnHg2 { get; set; }
-        internal virtual System.Windows.Forms.Button btnHg1 { get; set; }
-        internal virtual System.Windows.Forms.Button btnVg4 { get; set; }
-        internal virtual System.Windows.Forms.Button btnVg3 { get; set; }
-        internal virtual System.Windows.Forms.Button btnVg2 { get; set; }
-        internal virtual System.Windows.Forms.Button btnVg1 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtBis4 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtBis3 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtBis2 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtBis1 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtVon4 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtVon3 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtVon2 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtVon1 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtBez4 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtBez3 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtBez2 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtBez1 { get; set; }
-        internal virtual System.Windows.Forms.Button btnHg8 { get; set; }
-        internal virtual System.Windows.Forms.Button btnHg7 { get; set; }
-        internal virtual System.Windows.Forms.Button btnHg6 { get; set; }
-        internal virtual System.Windows.Forms.Button btnHg5 { get; set; }
-        internal virtual System.Windows.Forms.Button btnVg8 { get; set; }
-        internal virtual System.Windows.Forms.Button btnVg7 { get; set; }
-        internal virtual System.Windows.Forms.Button btnVg6 { get; set; }
-        internal virtual System.Windows.Forms.Button btnVg5 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtBis8 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtBis7 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtBis6 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtBis5 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtVon8 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtVon7 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtVon6 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtVon5 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtBez8 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtBez7 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtBez6 { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtBez5 { get; set; }
-        internal virtual System.Windows.Forms.Button btnHg12 { get; set; }
-        internal virtual System.Windows.Forms.Button btnHg11 { get; set; }
-        internal virtual System.Windows.Forms.Button btnHg10 { get; set; }
-        internal virtual System.Windows.Forms.Button btnHg9 { get; set; }
-        internal virtual System.Windows.Forms.Button btnVg12 { get; set; }
+        private System.Windows.Forms.FolderBrowserDialog _fbdMeldeOrdner;
+        private System.Windows.Forms.FolderBrowserDialog _fbdArchivOrdner;
+        private System.Windows.Forms.TextBox _txtArchivOrdner;
+        private System.Windows.Forms.CheckBox _chkBildMeldung;
+        private System.Windows.Forms.CheckBox _chkAkMeldung;
+        private System.Windows.Forms.TextBox _txtBildMeldung;
+        private System.Windows.Forms.TextBox _txtAkMeldung;
+        private System.Windows.Forms.TabControl _tabAreas;
+        private System.Windows.Forms.Button _btnHg4;
+        private System.Windows.Forms.Button _btnHg3;
+        private System.Windows.Forms.Button _btnHg2;
+        private System.Windows.Forms.Button _btnHg1;
+        private System.Windows.Forms.Button _btnVg4;
+        private System.Windows.Forms.Button _btnVg3;
+        private System.Windows.Forms.Button _btnVg2;
+        private System.Windows.Forms.Button _btnVg1;
+        private System.Windows.Forms.TextBox _txtBis4;
+        private System.Windows.Forms.TextBox _txtBis3;
+        private System.Windows.Forms.TextBox _txtBis2;
+        private System.Windows.Forms.TextBox _txtBis1;
+        private System.Windows.Forms.TextBox _txtVon4;
+        private System.Windows.Forms.TextBox _txtVon3;
+        private System.Windows.Forms.TextBox _txtVon2;
+        private System.Windows.Forms.TextBox _txtVon1;
+        private System.Windows.Forms.TextBox _txtBez4;
+        private System.Windows.Forms.TextBox _txtBez3;
+        private System.Windows.Forms.TextBox _txtBez2;
+        private System.Windows.Forms.TextBox _txtBez1;
+        private System.Windows.Forms.Button _btnHg8;
+        private System.Windows.Forms.Button _btnHg7;
+        private System.Windows.Forms.Button _btnHg6;
+        private System.Windows.Forms.Button _btnHg5;
+        private System.Windows.Forms.Button _btnVg8;
+        private System.Windows.Forms.Button _btnVg7;
+        private System.Windows.Forms.Button _btnVg6;
+        private System.Windows.Forms.Button _btnVg5;
+        private System.Windows.Forms.TextBox _txtBis8;
+        private System.Windows.Forms.TextBox _txtBis7;
+        private System.Windows.Forms.TextBox _txtBis6;
+        private System.Windows.Forms.TextBox _txtBis5;
+        private System.Windows.Forms.TextBox _txtVon8;
+        private System.Windows.Forms.TextBox _txtVon7;
+        private System.Windows.Forms.TextBox _txtVon6;
+        private System.Windows.Forms.TextBox _txtVon5;
+        private System.Windows.Forms.TextBox _txtBez8;
+        private System.Windows.Forms.TextBox _txtBez7;
+        private System.Windows.Forms.TextBox _txtBez6;
+        private System.Windows.Forms.TextBox _txtBez5;
+        private System.Windows.Forms.Button _btnHg12;
+        private System.Windows.Forms.Button _btnHg11;
+        private System.Windows.Forms.Button _btnHg10;
+        private System.Windows.Forms.Button _btnHg9;
+        private System.Windows.Forms.Button _btnVg12;
         internal virtual System.Windows.Forms.Button btnVg11 { get; set; }
         internal virtual System.Windows.Forms.Button btnVg10 { get; set; }
         internal virtual System.Windows.Forms.Button btnVg9 { get; set; }
@@ -106,7 +105,6 @@ namespace ValvoTra
         internal virtual System.Windows.Forms.CheckBox chkQuittBits { get; set; }
         internal virtual System.Windows.Forms.CheckBox chkRückAdr { get; set; }
         internal virtual System.Windows.Forms.CheckBox chkSammelAdr { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtMeldeBits { get; set; }
         internal virtual System.Windows.Forms.TextBox txtQuittBits { get; set; }
         internal virtual System.Windows.Forms.TextBox txtRückAdr { get; set; }
         internal virtual System.Windows.Forms.TextBox txtSammelVon { get; set; }
@@ -114,12 +112,8 @@ namespace ValvoTra
         internal virtual System.Windows.Forms.CheckBox chkFernSammel { get; set; }
         internal virtual System.Windows.Forms.TextBox txtSammelAdr { get; set; }
         internal virtual System.Windows.Forms.TextBox txtFernSammel { get; set; }
-        internal virtual System.Windows.Forms.TextBox txtMeldeOrdner { get; set; }
         internal virtual System.Windows.Forms.ComboBox cmbDatabase { get; set; }
-        internal virtual System.Windows.Forms.CheckBox chkDatabase { get; set; }
         internal virtual System.Windows.Forms.ComboBox cmbSprache { get; set; }
-        internal virtual System.Windows.Forms.CheckBox chkMGD { get; set; }
-        internal virtual System.Windows.Forms.CheckBox chkASCII { get; set; }
         internal virtual System.Windows.Forms.CheckBox chkPrinter { get; set; }
 
         /// <summary>

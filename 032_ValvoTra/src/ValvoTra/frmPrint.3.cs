@@ -4,10 +4,8 @@ using System.Drawing.Printing;
 using System.IO;
 using System.Resources;
 using System.Runtime.CompilerServices;
-using BACnet_Runtime;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
-using Serializer_Textfile;
 
 namespace ValvoTra
 {

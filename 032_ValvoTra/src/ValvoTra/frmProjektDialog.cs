@@ -29,6 +29,12 @@ namespace ValvoTra
         internal Button btnShowDirectory;
 
         private DialogMode m_mode;
+
+        public DialogMode dialogMode
+        {
+            get { return m_mode; }
+            set { m_mode = value; }
+        }
         private string m_Path;
         private string m_Filename;
         private string m_FullName;
@@ -45,7 +51,7 @@ namespace ValvoTra
 
         private void InitializeComponent()
         {
-            components = new Container();
+            components = new System.ComponentModel.Container();
             var resources = new ComponentResourceManager(typeof(frmProjektDialog));
             Button3 = new Button();
             FolderBrowserDialog1 = new FolderBrowserDialog();

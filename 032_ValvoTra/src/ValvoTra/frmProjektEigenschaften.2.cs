@@ -5,11 +5,7 @@ using Microsoft.VisualBasic;
 using System.Data;
 using System.IO;
 using System.Xml;
-using SOURCECODE;
 using ValvoTra.My.Resources;
-using ValvoTra.Language;
-using MA.ValvoTra;
-using VFBase;
 
 namespace ValvoTra
 {

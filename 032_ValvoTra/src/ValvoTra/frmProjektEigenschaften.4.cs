@@ -1,6 +1,5 @@
 using Microsoft.VisualBasic.CompilerServices;
 using System;
-using FB = FB_Interfaces.FB_Interfaces;
 using System.Windows.Forms;
 using Microsoft.VisualBasic;
 using System.IO;
@@ -129,9 +128,9 @@ namespace ValvoTra
 							// Column 8 plus the language index holds the localized name. If the
 							// line has no column for the current language, the name is left empty
 							// rather than throwing.
-							if (parts.Length > 8 + GlobalFile.Language.Sprache)
+							if (parts.Length > 8 + (int)GlobalFile.Language.Sprache)
 							{
-								displayName = parts[8 + GlobalFile.Language.Sprache];
+								displayName = parts[8 + (int)GlobalFile.Language.Sprache];
 							}
 							this.cmbZielsysteme.Items.Add(new VTP(parts[0], parts[7], Conversions.ToInteger(parts[1]), parts[2], parts[3], parts[4], parts[5], parts[6], displayName));
 						}

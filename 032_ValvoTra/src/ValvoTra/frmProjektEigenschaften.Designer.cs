@@ -4,7 +4,6 @@ using System.Windows.Forms;
 
 namespace ValvoTra
 {
-	[global::Microsoft.VisualBasic.CompilerServices.DesignerGenerated()]
 	public partial class frmProjektEigenschaften : System.Windows.Forms.Form
 	{
 

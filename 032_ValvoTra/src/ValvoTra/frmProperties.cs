@@ -47,12 +47,12 @@ namespace ValvoTra
             if (this.PropertyGrid != null)
             {
                 // Waehrend der Schleife keine goTo und Exit Sub, es wird sonst 'ne Exception verursacht
-                object root = PropertyGrid.GetType().InvokeMember("gridView", BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.GetField, null, PropertyGrid, null);
+                object root = PropertyGrid.GetType().GetField("gridView", BindingFlags.Instance | BindingFlags.NonPublic)?.GetValue(PropertyGrid);
                 // SortCategories reads the grid's non-public "gridView" field and then its
                 // "allGridEntries" field through reflection, so the code depends on the internal
-                // layout of the Windows Forms PropertyGrid; if either field is missing, root or
-                // gridItems comes back null or the call throws.
-                System.Windows.Forms.GridItemCollection gridItems = (System.Windows.Forms.GridItemCollection)root.GetType().InvokeMember("allGridEntries", BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.GetField, null, root, null);
+                // layout of the Windows Forms PropertyGrid; a grid without them (Mono) keeps its
+                // labels as they are.
+                System.Windows.Forms.GridItemCollection gridItems = root == null ? null : (System.Windows.Forms.GridItemCollection)root.GetType().InvokeMember("allGridEntries", BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.GetField, null, root, null);
                 if (gridItems != null)
                 {
                     for (int i = 0; i <= gridItems.Count - 1; i++)

@@ -7,8 +7,6 @@ using System.IO;
 using System.Text;
 using System.Windows.Forms;
 
-using BACnetRuntime;
-using JalneLia.Utils;
 
 using System.Net;
 

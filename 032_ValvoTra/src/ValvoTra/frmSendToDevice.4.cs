@@ -6,6 +6,10 @@ namespace ValvoTra
 {
     public partial class frmSendToDevice : global::System.Windows.Forms.Form
     {
+        // Statische lokale Variablen der Autovervollständigung: Text vor der letzten Ergänzung (Adresse, Port, Benutzer).
+        private string qm = "";
+        private string qn = "";
+        private string qo = "";
         #region SMALL METHODS.LOAD/WRITE SETTINGS
 
         private void LoadFTPUsers()

@@ -7,7 +7,6 @@ using Microsoft.VisualBasic.CompilerServices;
 
 namespace ValvoTra
 {
-    [global::Microsoft.VisualBasic.CompilerServices.DesignerGenerated()]
     public partial class frmSendToDevice : System.Windows.Forms.Form
     {
         internal virtual System.Windows.Forms.TabControl tabMethod

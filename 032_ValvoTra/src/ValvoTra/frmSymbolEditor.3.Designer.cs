@@ -614,7 +614,7 @@ namespace ValvoTra
 
 		private void tlbUndo_Click(object sender, global::System.EventArgs e)
 		{
-			PopFromUndoStack(removeLatest: true);
+			PopFromUndoStack(true);
 			pnlSymbol.Invalidate();
 			_changeFlag = true;
 		}
@@ -709,7 +709,7 @@ namespace ValvoTra
 			}
 			if (_selectedTool == LanneTecPaint.PaintItem.Text)
 			{
-				EndTextMode(SaveText: true);
+				EndTextMode(true);
 			}
 			if (_selectedTool != LanneTecPaint.PaintItem.Pen)
 			{
@@ -718,7 +718,7 @@ namespace ValvoTra
 			}
 			if (_selectedTool == LanneTecPaint.PaintItem.Text)
 			{
-				SetTextMode(flag: false);
+				SetTextMode(false);
 			}
 			tlbPen.Checked = true;
 			_selectedTool = LanneTecPaint.PaintItem.Pen;
@@ -759,7 +759,7 @@ namespace ValvoTra
 			}
 			if (_selectedTool == LanneTecPaint.PaintItem.Text)
 			{
-				EndTextMode(SaveText: true);
+				EndTextMode(true);
 			}
 			if (_selectedTool != LanneTecPaint.PaintItem.RectangleSelect)
 			{
@@ -768,7 +768,7 @@ namespace ValvoTra
 			}
 			if (_selectedTool == LanneTecPaint.PaintItem.Text)
 			{
-				SetTextMode(flag: false);
+				SetTextMode(false);
 			}
 			tlbRectangleSelect.Checked = true;
 			_selectedTool = LanneTecPaint.PaintItem.RectangleSelect;
@@ -804,7 +804,7 @@ namespace ValvoTra
 			}
 			if (_selectedTool == LanneTecPaint.PaintItem.Text)
 			{
-				EndTextMode(SaveText: true);
+				EndTextMode(true);
 			}
 			if (_selectedTool != LanneTecPaint.PaintItem.FreeHandSelect)
 			{
@@ -813,7 +813,7 @@ namespace ValvoTra
 			}
 			if (_selectedTool == LanneTecPaint.PaintItem.Text)
 			{
-				SetTextMode(flag: false);
+				SetTextMode(false);
 			}
 			tlbFreeHandSelect.Checked = true;
 			_selectedTool = LanneTecPaint.PaintItem.FreeHandSelect;
@@ -849,7 +849,7 @@ namespace ValvoTra
 			}
 			if (_selectedTool == LanneTecPaint.PaintItem.Text)
 			{
-				EndTextMode(SaveText: true);
+				EndTextMode(true);
 			}
 			if (_selectedTool != LanneTecPaint.PaintItem.Line)
 			{
@@ -858,7 +858,7 @@ namespace ValvoTra
 			}
 			if (_selectedTool == LanneTecPaint.PaintItem.Text)
 			{
-				SetTextMode(flag: false);
+				SetTextMode(false);
 			}
 			tlbLine.Checked = true;
 			_selectedTool = LanneTecPaint.PaintItem.Line;
@@ -895,7 +895,7 @@ namespace ValvoTra
 			}
 			if (_selectedTool == LanneTecPaint.PaintItem.Text)
 			{
-				EndTextMode(SaveText: true);
+				EndTextMode(true);
 			}
 			if (_selectedTool != LanneTecPaint.PaintItem.Rectangle)
 			{
@@ -904,7 +904,7 @@ namespace ValvoTra
 			}
 			if (_selectedTool == LanneTecPaint.PaintItem.Text)
 			{
-				SetTextMode(flag: false);
+				SetTextMode(false);
 			}
 			tlbRectangle.Checked = true;
 			_selectedTool = LanneTecPaint.PaintItem.Rectangle;
@@ -941,7 +941,7 @@ namespace ValvoTra
 			}
 			if (_selectedTool == LanneTecPaint.PaintItem.Text)
 			{
-				EndTextMode(SaveText: true);
+				EndTextMode(true);
 			}
 			if (_selectedTool != LanneTecPaint.PaintItem.Ellipse)
 			{
@@ -950,7 +950,7 @@ namespace ValvoTra
 			}
 			if (_selectedTool == LanneTecPaint.PaintItem.Text)
 			{
-				SetTextMode(flag: false);
+				SetTextMode(false);
 			}
 			tlbEllipse.Checked = true;
 			_selectedTool = LanneTecPaint.PaintItem.Ellipse;

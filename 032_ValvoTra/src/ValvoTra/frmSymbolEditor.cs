@@ -15,7 +15,6 @@ namespace ValvoTra {
 	/// <summary>
 	/// frmSymbolEditor
 	/// </summary>
-	[global::Microsoft.VisualBasic.CompilerServices.DesignerGenerated()]
 	public partial class frmSymbolEditor : Form {
 
 		#region Private Fields
@@ -254,25 +253,6 @@ namespace ValvoTra {
 
 		#region UnmanagedCode
 
-		/// <summary>
-		/// Passed by ref to native code, so field order and types must stay as they are: 40 bytes
-		/// in all, with Size set to 40 and pLanes to 1. A positive Height gives bottom-up rows and
-		/// a negative one top-down rows. With bitCount 32 each row is Width * 4 bytes, so a 16 x 16
-		/// image needs 1024 bytes.
-		/// </summary>
-		private struct BITMAPINFOHEADER {
-			public int Size;
-			public int Width;
-			public int Height;
-			public short pLanes;
-			public short bitCount;
-			public int Compression;
-			public int SizeImage;
-			public int PelsPerMeterX;
-			public int PelsPerMeterY;
-			public int ColorUsed;
-			public int ColorImportant;
-		}
 
 		#endregion
 

@@ -1,6 +1,5 @@
 namespace ValvoTra
 {
-    [global::Microsoft.VisualBasic.CompilerServices.DesignerGenerated()]
     public partial class frmSymbolManager : System.Windows.Forms.Form
     {
         private System.ComponentModel.IContainer components;

@@ -12,7 +12,6 @@ using System.Windows.Forms;
 
 namespace ValvoTra
 {
-    [DesignerGenerated()]
     public partial class frmSymbolManager : Form
     {
         internal virtual SplitContainer splitContainer

@@ -1,6 +1,5 @@
 namespace ValvoTra
 {
-    using GlobalDefiniton;
     using Microsoft.VisualBasic;
     using Microsoft.VisualBasic.CompilerServices;
     using Shell32;

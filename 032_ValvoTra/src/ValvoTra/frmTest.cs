@@ -1,7 +1,5 @@
 namespace ValvoTra
 {
-    using DotNetToolLibrary;
-    using GlobalDefiniton;
     using Microsoft.VisualBasic;
     using Microsoft.VisualBasic.CompilerServices;
     using Microsoft.Win32;

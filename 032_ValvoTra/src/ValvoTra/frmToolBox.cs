@@ -6,7 +6,6 @@ using IP.Components;
 
 using WeifenLuo.WinFormsUI.Docking;
 
-using MiscTools;
 
 using ValvoTra;
 
@@ -43,8 +42,8 @@ namespace ValvoTra
         {
             // A saved layout, if present, replaces the designer layout before translation, so
             // loaded entries still need their Tag keys.
-            if (File.Exists(Path.Combine(GlobalFile.SysPath, "tlbSettings")))
-                Toolbox1.Load(Path.Combine(GlobalFile.SysPath, "tlbSettings"));
+            if (File.Exists(Path.Combine(GlobalFile.SysPath, "ToolboxSettings")))
+                Toolbox1.Load(Path.Combine(GlobalFile.SysPath, "ToolboxSettings"));
 
             // These settings are applied after Load so a saved layout cannot turn dragging or item
             // menus back on.

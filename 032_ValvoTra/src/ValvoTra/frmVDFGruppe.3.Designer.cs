@@ -4,7 +4,6 @@ using System.Windows.Forms;
 using Microsoft.VisualBasic;
 
 using System.Data.OleDb;
-using static ValvoTra.modul_textout;
 
 namespace ValvoTra
 {

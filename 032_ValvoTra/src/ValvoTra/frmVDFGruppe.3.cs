@@ -4,7 +4,6 @@ using System.Drawing;
 using System.Windows.Forms;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
-using VBAME_OPC;
 
 namespace ValvoTra
 {
@@ -348,7 +347,7 @@ namespace ValvoTra
 					{
 						if (gr == fb.In_Parameter[g].GR && fb.In_Parameter[g].Anzahl > 0)
 						{
-							VDF_Backup[gr, fb.In_Parameter[g].PV].FB = fb.NR;
+							VDF_Backup[gr, fb.In_Parameter[g].PV].FB = (byte)fb.NR;
 							// More than 16 bits on a variable type of 4, 5 or 6 also covers the
 							// following entry, so that entry is marked too, unless the first one
 							// is the last in the group (255).
@@ -362,7 +361,7 @@ namespace ValvoTra
 									case 1:
 									case 2:
 										if (fb.In_Parameter[g].PV + 1 < 256)
-											VDF_Backup[gr, fb.In_Parameter[g].PV + 1].FB = fb.NR;
+											VDF_Backup[gr, fb.In_Parameter[g].PV + 1].FB = (byte)fb.NR;
 
 										break;
 								}
@@ -376,7 +375,7 @@ namespace ValvoTra
 					{
 						if (gr == fb.Out_Parameter[i].GR && fb.Out_Parameter[i].Anzahl > 0)
 						{
-							VDF_Backup[gr, fb.Out_Parameter[i].PV].FB = fb.NR;
+							VDF_Backup[gr, fb.Out_Parameter[i].PV].FB = (byte)fb.NR;
 							if (fb.Out_Parameter[i].Anzahl > 16)
 							{
 								switch (VDF_Backup[gr, fb.Out_Parameter[i].PV].VariablenTyp - (byte)4)
@@ -385,7 +384,7 @@ namespace ValvoTra
 									case 1:
 									case 2:
 										if (fb.Out_Parameter[i].PV + 1 < 256)
-											VDF_Backup[gr, fb.Out_Parameter[i].PV + 1].FB = fb.NR;
+											VDF_Backup[gr, fb.Out_Parameter[i].PV + 1].FB = (byte)fb.NR;
 
 										break;
 								}

@@ -1,13 +1,8 @@
 using System;
 using System.Runtime.CompilerServices;
 using System.Windows.Forms;
-using FWSC.Common.Helper;
-using FWSC.Common.Presentation;
-using FWSC.Editor;
-using FWSC.Editor.AmControls;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
-using Lannetec.FWSC.Editor.Resources;
 using ValvoTra.My.Resources;
 
 namespace ValvoTra

@@ -1026,7 +1026,7 @@ namespace ValvoTra
 		[DebuggerStepThrough()]
 		private void InitializeComponent()
 		{
-			this.components = new Container();
+			this.components = new System.ComponentModel.Container();
 			checked
 			{
 				ComponentResourceManager componentResourceManager = new ComponentResourceManager(typeof(frm_SNMP_Browser));

@@ -22,7 +22,7 @@ namespace ValvoTra.My.Resources {
         internal static global::System.Resources.ResourceManager ResourceManager {
             get {
                 if (object.ReferenceEquals(resourceMan, null)) {
-                    global::System.Resources.ResourceManager temp = new global::System.Resources.ResourceManager("ValvoTra.Resources", typeof(Resources).Assembly);
+                    global::System.Resources.ResourceManager temp = new PlatzhalterResourceManager(typeof(Resources));
                     resourceMan = temp;
                 }
                 return resourceMan;

@@ -1,0 +1,78 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Text;
+using System.Windows.Forms;
+
+namespace ValvoTra
+{
+    internal static partial class GlobalFile
+    {
+        /// <summary>
+        /// Start des Editors (vom Timer des Startfensters): Ebenen, zuletzt geöffnete Projekte und
+        /// Feldvorlagen laden, die Andockfenster anlegen und das Hauptfenster zeigen, bis es geschlossen wird.
+        /// </summary>
+        public static void Main()
+        {
+            Directory.CreateDirectory(SysPath);
+            LoadEditorLanguage();
+            for (int i = 0; i < Layers.Length; i++)
+                Layers[i] = new Layer(i);
+            Layer.LoadFromXML();
+            recentProjects.loadFromXML();
+            loadFieldDefaults();
+            frmMain0 = new frmMain();
+            frmPictureListe0 = new frmPictureListe();
+            frmProperties0 = new frmProperties();
+            frmFeldExplorer0 = new frmFeldExplorer();
+            frmToolbox0 = new frmToolBox();
+            frm_ProjectTreeview0 = new frm_ProjectTreeview();
+            StartUp = true;
+            frmMain0.ShowDialog();
+        }
+
+        /// <summary>
+        /// Sprache des Editors aus VSettings.xml (EditorSettings/Sprache, wie frmEditorSettings sie
+        /// speichert; ohne Eintrag Deutsch) und ihre Texte aus Sprachen.txt neben dem Programm.
+        /// </summary>
+        public static void LoadEditorLanguage()
+        {
+            string datei = Path.Combine(SysPath, "VSettings.xml");
+            int sprache = 0;
+            if (File.Exists(datei))
+            {
+                System.Xml.XmlDocument doc = new System.Xml.XmlDocument();
+                doc.Load(datei);
+                System.Xml.XmlNode n = doc["ValvoTra_Settings"]?["EditorSettings"]?["Sprache"];
+                if (n != null) int.TryParse(n.InnerText, out sprache);
+            }
+            Language.Sprache = (Lang)sprache;
+            Language.ReLoad_Sprache(Path.Combine(AppPath, "Sprachen.txt"));
+        }
+
+        /// <summary>
+        /// Feldvorlagen (Felder.default im Systemordner, Sätze wie FeldB): je Feldtyp unter seiner
+        /// Typnummer; Typen ohne Vorlage bleiben leer.
+        /// </summary>
+        public static void loadFieldDefaults()
+        {
+            fieldDefaults = new List<Feld>(new Feld[100]);
+            string datei = Path.Combine(SysPath, "Felder.default");
+            if (!File.Exists(datei)) return;
+            foreach (Feld f in setFieldProperties(File.ReadAllBytes(datei), null, null, -1))
+            {
+                int typ = f.numericValue();
+                if (typ >= 0 && typ < fieldDefaults.Count) fieldDefaults[typ] = f;
+            }
+        }
+
+        // Kanalpasswörter: jedes Zeichen mit 129 verknüpft, wie die Treiber sie lesen (zweimal angewandt gibt den Text zurück).
+        public static string XOREncryptDecrypt(string s)
+        {
+            StringBuilder r = new StringBuilder(s.Length);
+            foreach (char c in s)
+                r.Append((char)(c ^ 129));
+            return r.ToString();
+        }
+    }
+}

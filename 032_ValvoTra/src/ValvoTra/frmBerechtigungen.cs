@@ -1,0 +1,9 @@
+using System;
+using System.Windows.Forms;
+
+namespace ValvoTra
+{
+	public partial class frmBerechtigungen : Form
+	{
+	}
+}

@@ -1,0 +1,12 @@
+using System.Windows.Forms;
+
+namespace ValvoTra
+{
+    public partial class frmLannetecForm : Form
+    {
+        public frmLannetecForm()
+        {
+            InitializeComponent();
+        }
+    }
+}

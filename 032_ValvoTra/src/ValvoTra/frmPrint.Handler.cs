@@ -1,0 +1,53 @@
+using System;
+using System.Windows.Forms;
+
+namespace ValvoTra
+{
+	// Bereiche (von ≤ bis), Druckereinstellungen, Vorschau und Druck.
+	public partial class frmPrint
+	{
+		private static void VonBis(NumericUpDown von, NumericUpDown bis, bool vonGeändert)
+		{
+			if (von.Value <= bis.Value) return;
+			if (vonGeändert) bis.Value = Math.Min(bis.Maximum, von.Value);
+			else von.Value = Math.Max(von.Minimum, bis.Value);
+		}
+
+		private void nudBildVon_ValueChanged(object sender, EventArgs e) { VonBis(nudBildVon, nudBildBis, true); }
+		private void nudBildBis_ValueChanged(object sender, EventArgs e) { VonBis(nudBildVon, nudBildBis, false); }
+		private void nudFeldVon_ValueChanged(object sender, EventArgs e) { VonBis(nudFeldVon, nudFeldBis, true); }
+		private void nudFeldBis_ValueChanged(object sender, EventArgs e) { VonBis(nudFeldVon, nudFeldBis, false); }
+		private void nudVDFVon_ValueChanged(object sender, EventArgs e) { VonBis(nudVDFVon, nudVDFBis, true); }
+		private void nudVDFBis_ValueChanged(object sender, EventArgs e) { VonBis(nudVDFVon, nudVDFBis, false); }
+
+		// Ein Klick in die Auf-/Ab-Pfeile wählt den Inhalt, damit eine Eingabe ihn ersetzt.
+		private void nudBildVon_MouseUp(object sender, MouseEventArgs e) { nudBildVon.Select(0, nudBildVon.Text.Length); }
+		private void nudBildBis_MouseUp(object sender, MouseEventArgs e) { nudBildBis.Select(0, nudBildBis.Text.Length); }
+		private void nudFeldVon_MouseUp(object sender, MouseEventArgs e) { nudFeldVon.Select(0, nudFeldVon.Text.Length); }
+		private void nudFeldBis_MouseUp(object sender, MouseEventArgs e) { nudFeldBis.Select(0, nudFeldBis.Text.Length); }
+		private void nudVDFVon_MouseUp(object sender, MouseEventArgs e) { nudVDFVon.Select(0, nudVDFVon.Text.Length); }
+		private void nudVDFBis_MouseUp(object sender, MouseEventArgs e) { nudVDFBis.Select(0, nudVDFBis.Text.Length); }
+
+		private void btnHelp_Click(object sender, EventArgs e)
+		{
+			GlobalFile.CallHelp(this, 1270);
+		}
+
+		private void btnPrinterSettings_Click(object sender, EventArgs e)
+		{
+			using (PrintDialog dlg = new PrintDialog { Document = Document, UseEXDialog = true })
+				dlg.ShowDialog();
+		}
+
+		private void btnPrint_Click(object sender, EventArgs e)
+		{
+			PrintPreviewDialog1.Document = Document;
+			PrintPreviewDialog1.ShowDialog();
+		}
+
+		private string GetTriggerStringforIndex(int Index)
+		{
+			return frm_FB_EDITOR.GetTriggerStringforIndex(Index);
+		}
+	}
+}

@@ -1,0 +1,7 @@
+''' <summary>
+''' Import oder Export im frmColorPaletteManager.
+''' </summary>
+Public Enum ColorPaletteAction
+    Import
+    Export
+End Enum

@@ -1,0 +1,9 @@
+''' <summary>
+''' Stil der Kurven im DBReportPro.
+''' </summary>
+Public Enum DBReportLineStyle
+    Line
+    Dot
+    Box
+    FilledArea
+End Enum

@@ -1,0 +1,8 @@
+''' <summary>
+''' Datenquelle der Protokollansicht (LogView).
+''' </summary>
+Public Enum DataMode
+    ASCII
+    MDB
+    DBConnection
+End Enum

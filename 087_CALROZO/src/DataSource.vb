@@ -1,0 +1,9 @@
+''' <summary>
+''' Datenquelle des DBReportPro.
+''' </summary>
+Public Enum DataSource
+    CSV
+    VDF
+    MDB
+    SQL
+End Enum

@@ -1,0 +1,8 @@
+''' <summary>
+''' Darstellung der Grenzwerte im DBReportPro.
+''' </summary>
+Public Enum GWModus
+    Indicate
+    Fill
+    Gradient
+End Enum

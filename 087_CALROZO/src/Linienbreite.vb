@@ -1,0 +1,6 @@
+''' <summary>
+''' Linienbreite einer Diagrammlinie (LDInfo).
+''' </summary>
+Public Enum Linienbreite
+    NORMAL
+End Enum

@@ -1,0 +1,6 @@
+''' <summary>
+''' Linientyp einer Diagrammlinie (LAInfo, LDInfo).
+''' </summary>
+Public Enum Linientyp
+    DURCHGEHEND
+End Enum

@@ -1,0 +1,7 @@
+''' <summary>
+''' Anzeigeart der Protokollansicht (LogView, LogViewMenu).
+''' </summary>
+Public Enum LogViewMode
+    SysLOG
+    NotificationLOG
+End Enum

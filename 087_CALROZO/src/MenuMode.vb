@@ -1,0 +1,7 @@
+''' <summary>
+''' Menüform der Protokollansicht (LogView, LogViewMenu).
+''' </summary>
+Public Enum MenuMode
+    FullMenu
+    CompactMenu
+End Enum

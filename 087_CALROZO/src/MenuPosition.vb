@@ -1,0 +1,11 @@
+''' <summary>
+''' Lage des DBReportPro-Menüs.
+''' </summary>
+Public Enum MenuPosition
+    Middle
+    Left
+    Top
+    Right
+    Bottom
+    Positionable
+End Enum

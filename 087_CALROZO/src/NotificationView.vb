@@ -1,0 +1,8 @@
+''' <summary>
+''' Ansicht der Meldungsprotokolle in LogView.
+''' </summary>
+Public Enum NotificationView
+    NotificationLOG
+    NotificationStatisticTable
+    NotificationStatisticChart
+End Enum

@@ -1,0 +1,8 @@
+''' <summary>
+''' Verhalten beim Überschreiben eines Rezepts; Feldwert 0 = Yes, 2 = No, sonst Ask (frmRuntime.15).
+''' </summary>
+Public Enum OverwriteRecipeMode
+    Yes
+    Ask
+    No
+End Enum

@@ -1,0 +1,8 @@
+''' <summary>
+''' Textausrichtung der Skala.
+''' </summary>
+Public Enum SkalaTextAlign
+    LeftTop
+    Center
+    RightBottom
+End Enum

@@ -1,0 +1,7 @@
+''' <summary>
+''' System- oder Benutzerprotokoll in LogView.
+''' </summary>
+Public Enum SysLogView
+    SysLOG
+    UserLOG
+End Enum

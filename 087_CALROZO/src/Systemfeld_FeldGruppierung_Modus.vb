@@ -1,0 +1,8 @@
+''' <summary>
+''' Zustand der Feldgruppierung im Systemfeld; ein Klick schaltet weiter (Systemfeld.vb).
+''' </summary>
+Public Enum Systemfeld_FeldGruppierung_Modus
+    Aus
+    Aktiv
+    Edit
+End Enum

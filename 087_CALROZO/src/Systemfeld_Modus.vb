@@ -1,0 +1,25 @@
+''' <summary>
+''' Art des Systemfelds (Feldwert EinFeld, frmRuntime.5).
+''' </summary>
+Public Enum Systemfeld_Modus
+    DateTime
+    CALROZOInfo
+    VKKInfo
+    Hardcopy
+    Meldesystem
+    Benutzerverwaltung
+    CleanScreen
+    PVMonitor
+    Bildname
+    Analoguhr
+    Meldeliste
+    ScriptUpdate
+    TextUpdate
+    WhitelistUpdate
+    FeldGruppierung
+    FeldGruppierungRahmen
+    BenutzerAbmelden
+    VDFUpdate
+    FBUpdate
+    ProtUpdate
+End Enum

@@ -1,0 +1,800 @@
+''' <summary>
+''' One test a block: inputs set in the runtime's VDF, the block loaded and run by ModFB, outputs read back.
+''' </summary>
+Public Class Bausteine
+
+    <Fact>
+    Public Sub B015_AND()
+        Lade("AND.FB", {P(0, 1, 0, 0, 1), P(1, 1, 0, 1, 1)}, {P(0, 1, 1, 0, 1), P(1, 1, 1, 1, 1)})
+        Bit(1, 0, 0, 1) : Bit(1, 0, 1, 1)
+        Lauf()
+        Assert.Equal(1, Bit(1, 1, 0))
+        Assert.Equal(0, Bit(1, 1, 1))
+        Bit(1, 0, 1, 0)
+        Lauf()
+        Assert.Equal(0, Bit(1, 1, 0))
+        Assert.Equal(1, Bit(1, 1, 1))
+    End Sub
+
+    <Fact>
+    Public Sub B009_INT_to_Bits()
+        Lade("INT_to_Bits.FB", {P(0, 1, 0)}, {P(0, 2, 0, 0, 1), P(1, 2, 0, 1, 1), P(2, 2, 0, 2, 1)})
+        cScriptVdf.WriteInt(1, 0, 5)
+        Lauf()
+        Assert.Equal({1, 0, 1}, {Bit(2, 0, 0), Bit(2, 0, 1), Bit(2, 0, 2)})
+    End Sub
+
+    <Fact>
+    Public Sub B063_BitCollector_SammeltAlleBitsUndSetztSieZurueck()
+        Lade("BitCollector.FB", {P(0, 1, 0, 0, 1), P(1, 1, 0, 1, 1)}, {P(0, 2, 0, 0, 1), P(1, 2, 0, 1, 1)})
+        Bit(1, 0, 0, 1)
+        Lauf()
+        Assert.Equal(0, Bit(2, 0, 0))
+        Bit(1, 0, 1, 1)
+        Lauf()
+        Assert.Equal(1, Bit(2, 0, 0))
+        Assert.Equal(0, cScriptVdf.ReadInt(1, 0))
+    End Sub
+
+    <Fact>
+    Public Sub B095_RS_Flip_Flop()
+        Lade("RS_Flip_Flop.FB", {P(0, 1, 0, 0, 1), P(1, 1, 0, 1, 1)}, {P(0, 2, 0, 0, 1), P(1, 2, 0, 1, 1)})
+        Bit(1, 0, 0, 1)
+        Lauf()
+        Assert.Equal({1, 0}, {Bit(2, 0, 0), Bit(2, 0, 1)})
+        Bit(1, 0, 0, 0)
+        Lauf()
+        Assert.Equal({1, 0}, {Bit(2, 0, 0), Bit(2, 0, 1)})
+        Bit(1, 0, 1, 1)
+        Lauf()
+        Assert.Equal({0, 1}, {Bit(2, 0, 0), Bit(2, 0, 1)})
+    End Sub
+
+    <Fact>
+    Public Sub B125_Compare_INT()
+        Lade("Compare_INT.FB", {P(0, 1, 0), P(1, 1, 1), P(2, 0, 0, 0, 0, "7")}, {P(0, 2, 0, 0, 1), P(1, 2, 0, 1, 1)})
+        cScriptVdf.WriteInt(1, 0, 7) : cScriptVdf.WriteInt(1, 1, 7)
+        Lauf()
+        Assert.Equal({1, 0}, {Bit(2, 0, 0), Bit(2, 0, 1)})
+        cScriptVdf.WriteInt(1, 1, 8)
+        Lauf()
+        Assert.Equal({0, 1}, {Bit(2, 0, 0), Bit(2, 0, 1)})
+    End Sub
+
+    <Fact>
+    Public Sub B144_BCD32_to_DINT()
+        Lade("BCD32_to_DINT.FB", {P(0, 1, 0)}, {P(0, 2, 0)})
+        cScriptVdf.WriteInt(1, 0, &H1234)
+        Lauf()
+        Assert.Equal(1234, cScriptVdf.ReadInt(2, 0))
+    End Sub
+
+    <Fact>
+    Public Sub B034_Value_to_Bits_AktivesBitGibtDenWert()
+        Lade("Value_to_Bits.FB", {P(0, 1, 0)}, {P(0, 2, 0, 0, 1), P(1, 2, 0, 1, 1), P(2, 2, 0, 2, 1)})
+        Bit(2, 0, 2, 1)
+        Lauf()
+        Assert.Equal(3, cScriptVdf.ReadInt(1, 0))
+    End Sub
+
+    <Fact>
+    Public Sub B135_NoOfBit()
+        Lade("NoOfBit.FB", {P(0, 1, 0, 0, 1), P(1, 1, 0, 1, 1), P(2, 1, 0, 2, 1)}, {P(0, 2, 0), P(1, 2, 1), P(2, 2, 2, 0, 1), P(3, 2, 2, 1, 1)})
+        Bit(1, 0, 0, 1) : Bit(1, 0, 2, 1)
+        Lauf()
+        Assert.Equal({2, 1}, {cScriptVdf.ReadInt(2, 0), cScriptVdf.ReadInt(2, 1)})
+        Assert.Equal({1, 0}, {Bit(2, 2, 0), Bit(2, 2, 1)})
+    End Sub
+
+    <Fact>
+    Public Sub B146_One_of_16_DasZuletztGesetzteBitGilt()
+        Lade("One_of_16.FB", {P(0, 1, 0, 0, 1), P(1, 1, 0, 1, 1), P(2, 1, 0, 2, 1)}, {P(0, 2, 0, 0, 8), P(1, 2, 1, 0, 1)})
+        Bit(1, 0, 0, 1)
+        Lauf()
+        Assert.Equal({1, 1}, {cScriptVdf.ReadInt(2, 0), Bit(2, 1, 0)})
+        Bit(1, 0, 2, 1)
+        Lauf(2)
+        Assert.Equal(3, cScriptVdf.ReadInt(2, 0))
+        Assert.Equal({0, 1}, {Bit(1, 0, 0), Bit(1, 0, 2)})
+    End Sub
+
+    <Fact>
+    Public Sub B147_Flank_ZaehltSteigendeFlanken()
+        Lade("Flank.FB", {P(0, 1, 0, 0, 1)}, {P(0, 2, 0, 0, 1), P(1, 2, 0, 1, 1), P(2, 2, 2, 0, 32)})
+        Bit(1, 0, 0, 1)
+        Lauf()
+        Assert.Equal(1, Bit(2, 0, 0))
+        Bit(1, 0, 0, 0) : Lauf()
+        Assert.Equal(1, Bit(2, 0, 1))
+        Bit(1, 0, 0, 1) : Lauf()
+        Assert.Equal(2, cScriptVdf.ReadDint(2, 2))
+    End Sub
+
+    <Fact>
+    Public Sub B170_Bits_to_Value()
+        Lade("Bits_to_Value.FB", {P(0, 1, 0, 0, 1), P(1, 1, 0, 1, 1), P(8, 0, 0, 0, 0, "11"), P(9, 0, 0, 0, 0, "42")}, {P(0, 2, 0), P(1, 2, 1, 0, 1)})
+        Bit(1, 0, 1, 1)
+        Lauf()
+        Assert.Equal(42, cScriptVdf.ReadInt(2, 0))
+        Assert.Equal(1, Bit(2, 1, 0))
+    End Sub
+
+    <Fact>
+    Public Sub B065_Tv_Flip_Flop_KipptBeiJederSteigendenFlanke()
+        Lade("Tv_Flip_Flop.FB", {P(0, 1, 0, 0, 1)}, {P(0, 2, 0, 0, 1), P(1, 2, 0, 1, 1)})
+        Bit(1, 0, 0, 1) : Lauf()
+        Assert.Equal({1, 0}, {Bit(2, 0, 0), Bit(2, 0, 1)})
+        Lauf()
+        Assert.Equal(1, Bit(2, 0, 0))
+        Bit(1, 0, 0, 0) : Lauf()
+        Bit(1, 0, 0, 1) : Lauf()
+        Assert.Equal({0, 1}, {Bit(2, 0, 0), Bit(2, 0, 1)})
+    End Sub
+
+    <Fact>
+    Public Sub B091_DEC_BCD()
+        Lade("DEC-BCD.FB", {P(0, 1, 0), P(1, 1, 1)}, {P(0, 2, 0), P(1, 2, 1)})
+        cScriptVdf.WriteInt(1, 0, 1234) : cScriptVdf.WriteInt(1, 1, &H567)
+        Lauf()
+        Assert.Equal(&H1234, cScriptVdf.ReadInt(2, 0))
+        Assert.Equal(567, cScriptVdf.ReadInt(2, 1))
+    End Sub
+
+    <Fact>
+    Public Sub B104_One_of_64()
+        Lade("One_of_64.FB", {P(0, 1, 0, 0, 16)}, {P(0, 2, 0, 0, 8)})
+        Bit(1, 0, 5, 1)
+        Lauf()
+        Assert.Equal(6, cScriptVdf.ReadInt(2, 0))
+    End Sub
+
+    <Fact>
+    Public Sub B132_OOA_Switch()
+        Lade("OOA_Switch.FB", {P(0, 1, 0, 0, 1), P(1, 1, 0, 1, 1), P(2, 1, 0, 2, 1)}, {P(0, 2, 0, 0, 2)})
+        Bit(1, 0, 1, 1) : Lauf()
+        Assert.Equal(1, cScriptVdf.ReadInt(2, 0))
+        Bit(1, 0, 2, 1) : Lauf()
+        Assert.Equal(2, cScriptVdf.ReadInt(2, 0))
+        Bit(1, 0, 0, 1) : Lauf()
+        Assert.Equal(0, cScriptVdf.ReadInt(2, 0))
+    End Sub
+
+    <Fact>
+    Public Sub B053_Percent_INT_InHundertstelProzent()
+        Lade("Percent_INT.FB", {P(0, 1, 0), P(1, 1, 1)}, {P(0, 2, 0), P(1, 2, 1)})
+        cScriptVdf.WriteInt(1, 0, 1) : cScriptVdf.WriteInt(1, 1, 3)
+        Lauf()
+        Assert.Equal({2500, 7500}, {cScriptVdf.ReadInt(2, 0), cScriptVdf.ReadInt(2, 1)})
+    End Sub
+
+    <Fact>
+    Public Sub B061_Average_INT()
+        Lade("Average_INT.FB", {P(0, 1, 0), P(1, 1, 1), P(2, 0, 0, 0, 0, "9")}, {P(0, 2, 0), P(1, 2, 1), P(2, 2, 2)})
+        cScriptVdf.WriteInt(1, 0, 2) : cScriptVdf.WriteInt(1, 1, 4)
+        Lauf()
+        Assert.Equal({5, 2, 9}, {cScriptVdf.ReadInt(2, 0), cScriptVdf.ReadInt(2, 1), cScriptVdf.ReadInt(2, 2)})
+    End Sub
+
+    <Fact>
+    Public Sub B107_Swi_to_Value()
+        Lade("Swi_to_Value.FB", {P(0, 1, 0, 0, 3), P(1, 1, 1), P(3, 0, 0, 0, 0, "77")}, {P(0, 2, 0)})
+        cScriptVdf.WriteInt(1, 1, 5)
+        Lauf()
+        Assert.Equal(5, cScriptVdf.ReadInt(2, 0))
+        cScriptVdf.WriteInt(1, 0, 2)
+        Lauf()
+        Assert.Equal(77, cScriptVdf.ReadInt(2, 0))
+    End Sub
+
+    <Fact>
+    Public Sub B108_Greater_Less_REAL()
+        Lade("Greater_Less_REAL.FB", {P(0, 1, 0, 0, 32), P(1, 0, 0, 0, 0, "10"), P(2, 0, 0, 0, 0, "20")}, {P(0, 2, 0, 0, 1), P(1, 2, 0, 1, 1)})
+        cScriptVdf.WriteReal(1, 0, 5.5F)
+        Lauf()
+        Assert.Equal({1, 0}, {Bit(2, 0, 0), Bit(2, 0, 1)})
+        cScriptVdf.WriteReal(1, 0, 25.0F)
+        Lauf()
+        Assert.Equal({0, 1}, {Bit(2, 0, 0), Bit(2, 0, 1)})
+    End Sub
+
+    <Fact>
+    Public Sub B116_Real_S5Time()
+        Lade("Real_S5Time.FB", {P(0, 1, 0, 0, 32)}, {P(0, 2, 0)})
+        Lauf()
+        cScriptVdf.WriteReal(1, 0, 5.0F)
+        Lauf()
+        Assert.Equal(5.0F, cScriptVdf.ReadSiT(2, 0))
+    End Sub
+
+    <Fact>
+    Public Sub B154_Temp_Celsius_INT_Fahrenheit()
+        Lade("Temp_Celsius_INT.FB", {P(1, 1, 1), P(0, 0, 0, 0, 0, "1")}, {P(1, 2, 1)})
+        Lauf()
+        cScriptVdf.WriteInt(1, 1, 212)
+        Lauf()
+        Assert.Equal(100, cScriptVdf.ReadInt(2, 1))
+    End Sub
+
+    <Fact>
+    Public Sub B161_Threshold_INT()
+        Lade("Threshold_INT.FB", {P(3, 1, 3), P(0, 0, 0, 0, 0, "100"), P(1, 0, 0, 0, 0, "10"), P(2, 0, 0, 0, 0, "20")}, {P(0, 2, 0), P(1, 2, 1), P(2, 2, 2, 0, 1), P(3, 2, 2, 1, 1), P(4, 2, 2, 2, 1)})
+        cScriptVdf.WriteInt(1, 3, 85)
+        Lauf()
+        Assert.Equal({90, 120}, {cScriptVdf.ReadInt(2, 0), cScriptVdf.ReadInt(2, 1)})
+        Assert.Equal({1, 1, 0}, {Bit(2, 2, 0), Bit(2, 2, 1), Bit(2, 2, 2)})
+    End Sub
+
+    <Fact>
+    Public Sub B162_Length_mm_REAL_Zoll()
+        Lade("Length_mm_REAL.FB", {P(1, 1, 2, 0, 32), P(0, 0, 0, 0, 0, "1")}, {P(1, 2, 2, 0, 32)})
+        Lauf()
+        cScriptVdf.WriteReal(1, 2, 2.0F)
+        Lauf()
+        Assert.Equal(50.8F, cScriptVdf.ReadReal(2, 2), 3)
+    End Sub
+
+    <Fact>
+    Public Sub B137_MinMaxAv_REAL()
+        Lade("MinMaxAv_REAL.FB", {P(0, 1, 0, 0, 32), P(1, 1, 2, 0, 1)}, {P(0, 2, 0, 0, 32), P(2, 2, 2, 0, 32)})
+        cScriptVdf.WriteReal(1, 0, 5.0F) : Bit(1, 2, 0, 1)
+        Lauf()
+        cScriptVdf.WriteReal(1, 0, 2.0F) : Lauf()
+        cScriptVdf.WriteReal(1, 0, 8.0F) : Lauf()
+        Assert.Equal({2.0F, 8.0F}, {cScriptVdf.ReadReal(2, 0), cScriptVdf.ReadReal(2, 2)})
+        Assert.Equal(0, Bit(1, 2, 0))
+    End Sub
+
+    <Fact>
+    Public Sub B030_MinMaxAv_DINT()
+        Lade("MinMaxAv_DINT.FB", {P(0, 1, 0, 0, 32), P(1, 1, 2, 0, 1)}, {P(0, 2, 0, 0, 32), P(2, 2, 2, 0, 32)})
+        cScriptVdf.WriteDint(1, 0, 50000) : Bit(1, 2, 0, 1)
+        Lauf()
+        cScriptVdf.WriteDint(1, 0, 20000) : Lauf()
+        cScriptVdf.WriteDint(1, 0, 80000) : Lauf()
+        Assert.Equal({20000, 80000}, {cScriptVdf.ReadDint(2, 0), cScriptVdf.ReadDint(2, 2)})
+    End Sub
+
+    <Fact>
+    Public Sub B126_MinMaxAv_INT()
+        Lade("MinMaxAv_INT.FB", {P(0, 1, 0), P(1, 1, 2, 0, 1)}, {P(0, 2, 0), P(2, 2, 2)})
+        cScriptVdf.WriteInt(1, 0, 5) : Bit(1, 2, 0, 1)
+        Lauf()
+        cScriptVdf.WriteInt(1, 0, 2) : Lauf()
+        cScriptVdf.WriteInt(1, 0, 8) : Lauf()
+        Assert.Equal({2, 8}, {cScriptVdf.ReadInt(2, 0), cScriptVdf.ReadInt(2, 2)})
+    End Sub
+
+    <Fact>
+    Public Sub B156_Random_INT_ImBereich_GleicheGrenzenLassenDenAusgang()
+        Lade("Random_INT.FB", {P(0, 1, 0), P(1, 1, 1)}, {P(0, 2, 0)})
+        cScriptVdf.WriteInt(1, 0, 10) : cScriptVdf.WriteInt(1, 1, 20)
+        For i As Integer = 1 To 20
+            Lauf()
+            Assert.InRange(cScriptVdf.ReadInt(2, 0), 10, 19)
+        Next
+        cScriptVdf.WriteInt(2, 0, -5) : cScriptVdf.WriteInt(1, 1, 10)
+        Lauf()
+        Assert.Equal(-5, cScriptVdf.ReadInt(2, 0))
+    End Sub
+
+    <Fact>
+    Public Sub B042_Multi_PushButton_JedeTasteSchaltetUm()
+        Lade("Multi_PushButton.FB", {P(0, 1, 0, 0, 1), P(1, 1, 0, 1, 1)}, {P(0, 2, 0, 0, 1), P(1, 2, 0, 1, 1)})
+        Bit(1, 0, 0, 1) : Lauf()
+        Assert.Equal({1, 0}, {Bit(2, 0, 0), Bit(2, 0, 1)})
+        Lauf()
+        Assert.Equal(1, Bit(2, 0, 0))
+        Bit(1, 0, 1, 1) : Lauf()
+        Assert.Equal({0, 1}, {Bit(2, 0, 0), Bit(2, 0, 1)})
+    End Sub
+
+    <Fact>
+    Public Sub B083_One_of_16_bidirektional()
+        Lade("One_of_16_bi.dir.FB", {P(0, 1, 0, 0, 1), P(1, 1, 0, 1, 1), P(2, 1, 0, 2, 1)}, {P(0, 2, 0, 0, 8), P(1, 2, 1, 0, 1)})
+        Bit(1, 0, 1, 1) : Lauf()
+        Assert.Equal({2, 1}, {cScriptVdf.ReadInt(2, 0), Bit(2, 1, 0)})
+        Bit(1, 0, 2, 1) : Lauf(2)
+        Assert.Equal(3, cScriptVdf.ReadInt(2, 0))
+        Assert.Equal(0, Bit(1, 0, 1))
+    End Sub
+
+    <Fact>
+    Public Sub B171_BitCopy_Fl()
+        Lade("BitCopy_Fl.FB", {P(0, 1, 0, 0, 1)}, {P(0, 2, 0, 0, 1), P(1, 2, 0, 3, 1), P(2, 2, 1, 0, 1)})
+        Bit(1, 0, 0, 1) : Lauf()
+        Assert.Equal({1, 1, 1}, {Bit(2, 0, 0), Bit(2, 0, 3), Bit(2, 1, 0)})
+        Bit(1, 0, 0, 0) : Lauf()
+        Assert.Equal({0, 0, 0}, {Bit(2, 0, 0), Bit(2, 0, 3), Bit(2, 1, 0)})
+    End Sub
+
+    <Fact>
+    Public Sub B133_PV_CheckModify_DINT()
+        Lade("PV-CheckkModify_DINT.FB", {P(0, 1, 0, 0, 32)}, {P(0, 2, 0, 0, 1), P(1, 2, 0, 1, 1)})
+        cScriptVdf.WriteDint(1, 0, 70000) : Lauf()
+        Assert.Equal({1, 0}, {Bit(2, 0, 0), Bit(2, 0, 1)})
+        Lauf()
+        Assert.Equal(1, Bit(2, 0, 1))
+    End Sub
+
+    <Fact>
+    Public Sub B074_Flank_count_BisZumMaximum()
+        Lade("Flank_count.FB", {P(0, 1, 0, 0, 1), P(2, 1, 0, 2, 1), P(3, 0, 0, 0, 0, "2")}, {P(0, 2, 0, 0, 32), P(1, 2, 2, 0, 1)})
+        Bit(1, 0, 0, 1) : Lauf()
+        Assert.Equal({1, 0}, {cScriptVdf.ReadDint(2, 0), Bit(2, 2, 0)})
+        Bit(1, 0, 0, 0) : Lauf()
+        Bit(1, 0, 0, 1) : Lauf()
+        Assert.Equal({2, 1}, {cScriptVdf.ReadDint(2, 0), Bit(2, 2, 0)})
+        Bit(1, 0, 2, 1) : Lauf()
+        Assert.Equal({0, 0}, {cScriptVdf.ReadDint(2, 0), Bit(2, 2, 0)})
+    End Sub
+
+    <Fact>
+    Public Sub B163_OOA_Multi_Switch()
+        Lade("OOA_Multi_Switch.FB", {P(0, 1, 0, 0, 3)}, {P(0, 2, 0, 0, 2)})
+        Bit(1, 0, 1, 1) : Lauf()
+        Assert.Equal(1, cScriptVdf.ReadInt(2, 0))
+        Bit(1, 0, 2, 1) : Lauf()
+        Assert.Equal(2, cScriptVdf.ReadInt(2, 0))
+        Bit(1, 0, 0, 1) : Lauf()
+        Assert.Equal({0, 0}, {cScriptVdf.ReadInt(2, 0), cScriptVdf.ReadInt(1, 0)})
+    End Sub
+
+    <Fact>
+    Public Sub B023_Integer_to_Integer_InBeideRichtungen()
+        Lade("Integer_to_Integer.FB", {P(1, 1, 1), P(0, 0, 0, 0, 0, "0")}, {P(1, 2, 1)})
+        cScriptVdf.WriteInt(1, 1, 5) : Lauf()
+        Assert.Equal(5, cScriptVdf.ReadInt(2, 1))
+        cScriptVdf.WriteInt(2, 1, 9) : Lauf()
+        Assert.Equal(9, cScriptVdf.ReadInt(1, 1))
+    End Sub
+
+    <Fact>
+    Public Sub B159_REAL_to_REAL_InBeideRichtungen()
+        Lade("REAL_to_REAL.FB", {P(1, 1, 2, 0, 32), P(0, 0, 0, 0, 0, "0")}, {P(1, 2, 2, 0, 32)})
+        cScriptVdf.WriteReal(1, 2, 1.5F) : Lauf()
+        Assert.Equal(1.5F, cScriptVdf.ReadReal(2, 2))
+        cScriptVdf.WriteReal(2, 2, 2.25F) : Lauf()
+        Assert.Equal(2.25F, cScriptVdf.ReadReal(1, 2))
+    End Sub
+
+    <Fact>
+    Public Sub B008_Heartbeat()
+        Lade("Heartbeat.FB", {P(1, 0, 0, 0, 0, "1")}, {P(0, 2, 0, 0, 1), P(1, 2, 1)})
+        Lauf()
+        Assert.Equal({1, 1}, {Bit(2, 0, 0), cScriptVdf.ReadInt(2, 1)})
+        Threading.Thread.Sleep(200)
+        Lauf()
+        Assert.Equal(0, Bit(2, 0, 0))
+    End Sub
+
+    <Fact>
+    Public Sub B103_ON_OFF_Pulse()
+        Lade("ON_OFF_Pulse.FB", {P(0, 1, 0, 0, 1), P(1, 0, 0, 0, 0, "30")}, {P(0, 2, 0, 0, 1), P(1, 2, 2, 0, 32)})
+        Lauf()
+        Assert.Equal(0, Bit(2, 0, 0))
+        Bit(1, 0, 0, 1) : Lauf()
+        Assert.Equal({1, 1}, {Bit(2, 0, 0), cScriptVdf.ReadDint(2, 2)})
+        Threading.Thread.Sleep(100)
+        Lauf()
+        Assert.Equal(0, Bit(2, 0, 0))
+    End Sub
+
+    <Fact>
+    Public Sub B148_TIMER_LaeuftAbUndSetztStartZurueck()
+        Lade("TIMER.FB", {P(0, 1, 0, 0, 1), P(1, 0, 0, 0, 0, "50")}, {P(0, 2, 0, 0, 1)})
+        Bit(1, 0, 0, 1) : Lauf()
+        Assert.Equal(0, Bit(2, 0, 0))
+        Threading.Thread.Sleep(120)
+        Lauf()
+        Assert.Equal({1, 0}, {Bit(2, 0, 0), Bit(1, 0, 0)})
+    End Sub
+
+    <Fact>
+    Public Sub B033_TODAY()
+        Lade("TODAY.FB", {}, {P(0, 2, 0, 0, 8), P(1, 2, 1, 0, 8), P(2, 2, 2)})
+        Lauf()
+        Assert.Equal({Now.Day, Now.Month, Now.Year}, {cScriptVdf.ReadInt(2, 0), cScriptVdf.ReadInt(2, 1), cScriptVdf.ReadInt(2, 2)})
+    End Sub
+
+    <Fact>
+    Public Sub B050_Sun_time_Sommeranfang_OhneOrtKeineAusgabe()
+        Lade("Sun_time.FB", {P(0, 0, 0, 0, 0, "52.5"), P(1, 0, 0, 0, 0, "13.4"), P(2, 0, 0, 0, 0, "2024"), P(3, 0, 0, 0, 0, "6"), P(4, 0, 0, 0, 0, "21"), P(5, 0, 0, 0, 0, "2")}, {P(0, 2, 0), P(1, 2, 1)})
+        Lauf()
+        Assert.InRange(cScriptVdf.ReadInt(2, 0), 270, 300)
+        Assert.InRange(cScriptVdf.ReadInt(2, 1), 1280, 1310)
+        Lade("Sun_time.FB", {P(2, 0, 0, 0, 0, "2024")}, {P(0, 2, 0), P(1, 2, 1)})
+        Lauf()
+        Assert.Equal({0, 0}, {cScriptVdf.ReadInt(2, 0), cScriptVdf.ReadInt(2, 1)})
+    End Sub
+
+    <Fact>
+    Public Sub B165_Stack_32_LeererStapelMeldet()
+        Lade("Stack_32.FB", {P(0, 1, 0, 0, 1), P(1, 1, 0, 1, 1), P(5, 1, 1, 0, 1)}, {P(0, 2, 0), P(5, 2, 1, 0, 1)})
+        For i As Integer = 1 To 2
+            Bit(1, 0, 0, 1) : Lauf()
+            Bit(1, 0, 0, 0) : Lauf()
+        Next
+        Assert.Equal(2, cScriptVdf.ReadInt(2, 0))
+        Bit(1, 0, 1, 1) : Lauf()
+        Assert.Equal("1 0", cScriptVdf.ReadInt(2, 0) & " " & Bit(2, 1, 0))
+        Bit(1, 0, 1, 0) : Lauf() : Bit(1, 0, 1, 1) : Lauf()
+        Bit(1, 0, 1, 0) : Lauf() : Bit(1, 0, 1, 1) : Lauf()
+        Assert.Equal("0 1", cScriptVdf.ReadInt(2, 0) & " " & Bit(2, 1, 0))
+    End Sub
+
+    <Fact>
+    Public Sub B151_Compare_INT_Block()
+        Lade("Compare_INT_Block.FB", {P(0, 1, 0), P(1, 1, 3)}, {P(0, 2, 0, 0, 1), P(1, 2, 0, 1, 1)})
+        For pv As Integer = 0 To 3
+            cScriptVdf.WriteInt(1, pv, 6)
+        Next
+        Lauf()
+        Assert.Equal({1, 0}, {Bit(2, 0, 0), Bit(2, 0, 1)})
+        cScriptVdf.WriteInt(1, 2, 7)
+        Lauf()
+        Assert.Equal({0, 1}, {Bit(2, 0, 0), Bit(2, 0, 1)})
+    End Sub
+
+    <Fact>
+    Public Sub B164_Minute_Index_MinutenSeit2021()
+        Lade("Minute_Index.FB", {P(0, 0, 0, 0, 0, "5"), P(1, 0, 0, 0, 0, "1530")}, {P(0, 2, 0, 0, 32), P(1, 2, 2, 0, 1), P(2, 2, 3), P(3, 2, 4), P(4, 2, 5), P(5, 2, 6), P(6, 2, 7)})
+        Lauf()
+        Assert.InRange(cScriptVdf.ReadDint(2, 0), CInt((Now - New Date(2021, 1, 1)).TotalMinutes) - 1, CInt((Now - New Date(2021, 1, 1)).TotalMinutes) + 1)
+        Assert.Equal({2, 1, 2021, 1, 30}, {cScriptVdf.ReadInt(2, 3), cScriptVdf.ReadInt(2, 4), cScriptVdf.ReadInt(2, 5), cScriptVdf.ReadInt(2, 6), cScriptVdf.ReadInt(2, 7)})
+    End Sub
+
+    <Fact>
+    Public Sub B010_Heartb_Analyser_StillerPartnerIstFehler()
+        Lade("Heartb_Analyser.FB", {P(0, 1, 0, 0, 1), P(2, 0, 0, 0, 0, "1")}, {P(0, 2, 0, 0, 1), P(1, 2, 0, 1, 1), P(2, 2, 1)})
+        Lauf()
+        Bit(1, 0, 0, 1)
+        Threading.Thread.Sleep(150) : Lauf()
+        Assert.Equal({1, 0, 1}, {Bit(2, 0, 0), Bit(2, 0, 1), cScriptVdf.ReadInt(2, 1)})
+        Threading.Thread.Sleep(150) : Lauf()
+        Assert.Equal({0, 1}, {Bit(2, 0, 0), Bit(2, 0, 1)})
+    End Sub
+
+    <Fact>
+    Public Sub B013_Step_Timer_ZaehltBisZumEndwert()
+        Lade("Step_Timer.FB", {P(0, 1, 0, 0, 1), P(3, 0, 0, 0, 0, "0"), P(4, 0, 0, 0, 0, "3"), P(5, 0, 0, 0, 0, "1"), P(6, 0, 0, 0, 0, "20")}, {P(0, 2, 0), P(1, 2, 1, 0, 1), P(2, 2, 1, 1, 1)})
+        Bit(1, 0, 0, 1)
+        For i As Integer = 1 To 40
+            Lauf()
+            If Bit(2, 1, 1) = 1 Then Exit For
+            Threading.Thread.Sleep(30)
+        Next
+        Assert.Equal({3, 1, 0}, {cScriptVdf.ReadInt(2, 0), Bit(2, 1, 1), Bit(1, 0, 0)})
+    End Sub
+
+    <Fact>
+    Public Sub B100_TON_TOFF()
+        Lade("TON_TOFF.FB", {P(0, 1, 0, 0, 1), P(1, 0, 0, 0, 0, "50")}, {P(0, 2, 0, 0, 1), P(1, 2, 0, 1, 1)})
+        Bit(1, 0, 0, 1) : Lauf()
+        Assert.Equal({0, 1}, {Bit(2, 0, 0), Bit(2, 0, 1)})
+        Threading.Thread.Sleep(100) : Lauf()
+        Assert.Equal(1, Bit(2, 0, 0))
+        Bit(1, 0, 0, 0) : Lauf()
+        Assert.Equal({0, 1}, {Bit(2, 0, 0), Bit(2, 0, 1)})
+        Threading.Thread.Sleep(100) : Lauf()
+        Assert.Equal({0, 0}, {Bit(2, 0, 0), Bit(2, 0, 1)})
+    End Sub
+
+    <Fact>
+    Public Sub B045_TON_AND()
+        Lade("TON_AND.FB", {P(0, 1, 0, 0, 1), P(1, 1, 0, 1, 1), P(2, 0, 0, 0, 0, "50")}, {P(0, 2, 0, 0, 1), P(1, 2, 0, 1, 1)})
+        Bit(1, 0, 0, 1) : Lauf()
+        Threading.Thread.Sleep(100) : Lauf()
+        Assert.Equal(0, Bit(2, 0, 0))
+        Bit(1, 0, 1, 1) : Lauf()
+        Assert.Equal({0, 1}, {Bit(2, 0, 0), Bit(2, 0, 1)})
+        Threading.Thread.Sleep(100) : Lauf()
+        Assert.Equal(1, Bit(2, 0, 0))
+    End Sub
+
+    <Fact>
+    Public Sub B057_Flick_Pulse()
+        Lade("Flick_Pulse.FB", {P(0, 1, 0, 0, 1), P(1, 0, 0, 0, 0, "30"), P(2, 0, 0, 0, 0, "30")}, {P(0, 2, 0, 0, 1), P(1, 2, 0, 1, 1)})
+        Bit(1, 0, 0, 1) : Lauf()
+        Assert.Equal({0, 0}, {Bit(2, 0, 0), Bit(2, 0, 1)})
+        Threading.Thread.Sleep(80) : Lauf()
+        Assert.Equal({1, 1}, {Bit(2, 0, 0), Bit(2, 0, 1)})
+        Threading.Thread.Sleep(80) : Lauf()
+        Assert.Equal({0, 0}, {Bit(2, 0, 0), Bit(2, 0, 1)})
+    End Sub
+
+    <Fact>
+    Public Sub B152_FiFo_Ay_INT_MittelwertDesFelds()
+        Lade("FiFo_Ay_INT.FB", {P(0, 1, 0), P(1, 3, 0, 0, 32)}, {P(0, 2, 0)})
+        Feld(3, 0, 4)
+        For Each w As Integer In {4, 8, 12, 16}
+            cScriptVdf.WriteInt(1, 0, w) : Lauf()
+        Next
+        Assert.Equal(10, cScriptVdf.ReadInt(2, 0))
+        Assert.Equal(4, cScriptVdf.Array_Length(3, 0))
+    End Sub
+
+    <Fact>
+    Public Sub B110_VDF_to_ArrayINT_ZielOhneFeldIstFehler()
+        Lade("VDF_to_ArrayINT.FB", {P(0, 0, 0, 0, 0, "1"), P(1, 0, 0, 0, 0, "0"), P(2, 0, 0, 0, 0, "3"), P(3, 0, 0, 0, 0, "3"), P(4, 0, 0, 0, 0, "1")}, {P(0, 2, 0)})
+        Lauf()
+        Assert.Equal(-10, cScriptVdf.ReadInt(2, 0))
+        Feld(3, 1, 3)
+        For pv As Integer = 0 To 2
+            cScriptVdf.WriteInt(1, pv, 5 + pv)
+        Next
+        Lauf()
+        Assert.Equal({5, 6, 7}, {cScriptVdf.ReadArrayItem(3, 1, 0), cScriptVdf.ReadArrayItem(3, 1, 1), cScriptVdf.ReadArrayItem(3, 1, 2)})
+    End Sub
+
+    <Fact>
+    Public Sub B172_ArrayINT_Copy_ZuVieleElementeIstFehler()
+        Lade("ArrayINT_Copy.FB", {P(0, 0, 0, 0, 0, "3"), P(1, 0, 0, 0, 0, "0"), P(2, 0, 0, 0, 0, "3"), P(3, 0, 0, 0, 0, "1"), P(4, 0, 0, 0, 0, "1"), P(5, 0, 0, 0, 0, "0"), P(6, 0, 0, 0, 0, "2")}, {P(0, 2, 0), P(1, 2, 1, 0, 1)})
+        Feld(3, 0, 3) : Feld(3, 1, 3)
+        cScriptVdf.WriteArrayItem(3, 0, 1, 11) : cScriptVdf.WriteArrayItem(3, 0, 2, 12)
+        Lauf()
+        Assert.Equal({2, 1}, {cScriptVdf.ReadInt(2, 0), Bit(2, 1, 0)})
+        Assert.Equal({11, 12}, {cScriptVdf.ReadArrayItem(3, 1, 0), cScriptVdf.ReadArrayItem(3, 1, 1)})
+        Feld(3, 1, 1)
+        Lauf()
+        Assert.Equal(-13, cScriptVdf.ReadInt(2, 0))
+    End Sub
+
+    <Fact>
+    Public Sub B096_ByteChronoAy_SekundenJeZustand()
+        Lade("ByteChronoAy.FB", {P(0, 1, 0, 0, 1)}, {P(0, 3, 0, 0, 32)})
+        Feld(3, 0, 4)
+        Bit(1, 0, 0, 1)
+        Lauf()
+        Dim vorher As Integer = cScriptVdf.ReadArrayItem(3, 0, 2)
+        Threading.Thread.Sleep(1100)
+        Lauf()
+        Assert.InRange(cScriptVdf.ReadArrayItem(3, 0, 2) - vorher, 1, 2)
+        Assert.Equal({0, 0}, {cScriptVdf.ReadArrayItem(3, 0, 0), cScriptVdf.ReadArrayItem(3, 0, 1)})
+    End Sub
+
+    <Fact>
+    Public Sub B011_SwiChrono_SekundenJeSchalterstellung()
+        Lade("SwiChrono.FB", {P(0, 1, 0, 0, 2)}, {P(0, 2, 0, 0, 32), P(2, 2, 2, 0, 32)})
+        cScriptVdf.WriteInt(1, 0, 2)
+        Lauf()
+        Dim vorher As Integer = cScriptVdf.ReadDint(2, 2)
+        Threading.Thread.Sleep(1100)
+        Lauf()
+        Assert.InRange(cScriptVdf.ReadDint(2, 2) - vorher, 1, 2)
+        Assert.Equal(0, cScriptVdf.ReadDint(2, 0))
+    End Sub
+
+    <Fact>
+    Public Sub B098_Chronometer_ZaehltEinSekunden()
+        Lade("Chronometer.FB", {P(0, 1, 0, 0, 1), P(1, 1, 0, 1, 1)}, {P(0, 2, 0, 0, 32), P(1, 2, 2, 0, 32)})
+        Bit(1, 0, 1, 1) : Bit(1, 0, 0, 1)
+        Lauf()
+        Assert.Equal(0, Bit(1, 0, 1))
+        Threading.Thread.Sleep(1100)
+        Lauf()
+        Assert.InRange(cScriptVdf.ReadDint(2, 0), 1, 2)
+        Assert.Equal(0, cScriptVdf.ReadDint(2, 2))
+    End Sub
+
+    <Fact>
+    Public Sub B093_Ramp_switch_RampeHinaufUndHinab()
+        Lade("Ramp_switch.FB", {P(0, 1, 0, 0, 1), P(1, 0, 0, 0, 0, "0"), P(2, 0, 0, 0, 0, "1"), P(3, 0, 0, 0, 0, "10"), P(4, 0, 0, 0, 0, "3")}, {P(0, 2, 0, 0, 1), P(1, 2, 2, 0, 32), P(2, 2, 1)})
+        Bit(1, 0, 0, 1)
+        For i As Integer = 1 To 10
+            Lauf() : Threading.Thread.Sleep(20)
+        Next
+        Assert.Equal({1, 3}, {Bit(2, 0, 0), cScriptVdf.ReadInt(2, 1)})
+        Assert.Equal(3.0F, cScriptVdf.ReadReal(2, 2))
+        Bit(1, 0, 0, 0)
+        For i As Integer = 1 To 10
+            Lauf() : Threading.Thread.Sleep(20)
+        Next
+        Assert.Equal({0, 0}, {Bit(2, 0, 0), cScriptVdf.ReadInt(2, 1)})
+    End Sub
+
+    <Fact>
+    Public Sub B059_Step_value_PendeltZwischenMinUndMax()
+        Lade("Step_value.FB", {P(0, 1, 0, 0, 1), P(5, 1, 0, 5, 1), P(1, 0, 0, 0, 0, "0"), P(2, 0, 0, 0, 0, "1"), P(3, 0, 0, 0, 0, "10"), P(4, 0, 0, 0, 0, "2")}, {P(0, 2, 0, 0, 32), P(1, 2, 2)})
+        Bit(1, 0, 0, 1)
+        Dim werte As New List(Of Integer)
+        For i As Integer = 1 To 12
+            Lauf() : werte.Add(cScriptVdf.ReadInt(2, 2)) : Threading.Thread.Sleep(20)
+        Next
+        Assert.Equal(2, werte.Max)
+        Assert.Contains(werte.Skip(werte.IndexOf(2)), Function(w) w < 2)
+        Bit(1, 0, 5, 1) : Lauf()
+        Assert.Equal({0, 0}, {cScriptVdf.ReadInt(2, 2), Bit(1, 0, 0)})
+    End Sub
+
+    <Fact>
+    Public Sub B025_CounterConv_ImpulseInMengen()
+        Lade("CounterConv.FB", {P(0, 1, 0, 0, 32), P(3, 1, 2), P(1, 0, 0, 0, 0, "2"), P(5, 0, 0, 0, 0, "7")}, {P(0, 2, 0, 0, 32), P(1, 2, 2)})
+        cScriptVdf.WriteDint(1, 0, 1000) : cScriptVdf.WriteInt(1, 2, 40)
+        Lauf()
+        Assert.Equal({2007, 80}, {cScriptVdf.ReadDint(2, 0), cScriptVdf.ReadInt(2, 2)})
+    End Sub
+
+    <Fact>
+    Public Sub B085_CounterRevise_ZuKleinesFeldIstFehler()
+        Lade("CounterRevise.FB", {P(8, 1, 0, 8, 1), P(0, 0, 0, 0, 0, "100000")}, {P(0, 3, 0, 0, 32), P(3, 2, 0, 3, 1)})
+        Feld(3, 0, 80)
+        Lauf()
+        Bit(1, 0, 8, 1) : Lauf()
+        Assert.Equal({&H86A0, 1}, {cScriptVdf.ReadArrayItem(3, 0, 59) And &HFFFF, cScriptVdf.ReadArrayItem(3, 0, 60)})
+        Assert.Equal({0, 0}, {Bit(2, 0, 3), Bit(1, 0, 8)})
+        Feld(3, 0, 10)
+        Bit(1, 0, 8, 1) : Lauf()
+        Assert.Equal(1, Bit(2, 0, 3))
+    End Sub
+
+    <Fact>
+    Public Sub B097_FText_for_recipe()
+        Lade("FText_for_recipe.FB", {P(1, 1, 0), P(0, 0, 0, 0, 0, "100")}, {P(0, 2, 0, 0, 160), P(1, 2, 20), P(2, 2, 21, 0, 1)})
+        Baustein().CALROZO.WriteFText(105, "Rezept Apfel")
+        cScriptVdf.WriteInt(1, 0, 5)
+        Lauf()
+        Assert.Equal("Rezept Apfel", cScriptVdf.ReadASCII(2, 0, 20).Trim)
+        Assert.Equal({19521, 1}, {cScriptVdf.ReadInt(2, 20), Bit(2, 21, 0)})
+    End Sub
+
+    <Fact>
+    Public Sub B153_HEX_DEC_InBeideRichtungen_GetrennteAdressenNicht()
+        Lade("HEX_DEC.FB", {P(0, 1, 0, 0, 32), P(1, 1, 5)}, {P(0, 1, 5), P(1, 1, 0, 0, 32)})
+        cScriptVdf.WriteASCII(1, 0, "1F4")
+        Lauf()
+        Assert.Equal(500, cScriptVdf.ReadInt(1, 5))
+        cScriptVdf.WriteInt(1, 5, 255)
+        Lauf()
+        Assert.Equal("00FF", cScriptVdf.ReadASCII(1, 0, 4))
+        Lade("HEX_DEC.FB", {P(0, 1, 0, 0, 32), P(1, 1, 5)}, {P(0, 2, 0), P(1, 2, 5, 0, 32)})
+        cScriptVdf.WriteASCII(1, 0, "1F4")
+        Lauf()
+        Assert.Equal(0, cScriptVdf.ReadInt(2, 0))
+    End Sub
+
+    <Fact>
+    Public Sub B169_OpMain_Timer_WartungNachSchaltspielen()
+        Lade("OpMain_Timer.FB", {P(0, 1, 0, 0, 1), P(3, 1, 0, 3, 1), P(4, 0, 0, 0, 0, "2")}, {P(5, 2, 6, 0, 32), P(6, 2, 10, 0, 1)})
+        For i As Integer = 1 To 2
+            Bit(1, 0, 0, 1) : Lauf()
+            Bit(1, 0, 0, 0) : Lauf()
+        Next
+        Assert.Equal({2, 1}, {cScriptVdf.ReadDint(2, 6), Bit(2, 10, 0)})
+        Bit(1, 0, 3, 1) : Lauf()
+        Assert.Equal({0, 0, 0}, {cScriptVdf.ReadDint(2, 6), Bit(2, 10, 0), Bit(1, 0, 3)})
+    End Sub
+
+    <Fact>
+    Public Sub B094_RGB_LED_TasteSchaltetUm()
+        Lade("RGB_LED.FB", {P(0, 1, 0, 0, 1)}, {P(0, 2, 0, 0, 1), P(1, 2, 0, 1, 1)})
+        Bit(1, 0, 0, 1) : Lauf()
+        Assert.Equal({1, 0}, {Bit(2, 0, 0), Bit(2, 0, 1)})
+        Bit(1, 0, 0, 0) : Lauf()
+        Bit(1, 0, 0, 1) : Lauf()
+        Assert.Equal({0, 1}, {Bit(2, 0, 0), Bit(2, 0, 1)})
+    End Sub
+
+    <Fact>
+    Public Sub B130_MKT_ueberDemMittelwert()
+        Lade("MKT.FB", {P(0, 1, 0, 0, 32), P(1, 0, 0, 0, 0, "83144"), P(2, 0, 0, 0, 0, "1")}, {P(0, 2, 0, 0, 32)})
+        cScriptVdf.WriteReal(1, 0, 25.0F) : Lauf()
+        Assert.Equal(25.0, cScriptVdf.ReadReal(2, 0), 2)
+        cScriptVdf.WriteReal(1, 0, 35.0F) : Lauf()
+        Assert.InRange(cScriptVdf.ReadReal(2, 0), 30.1F, 35.0F)
+    End Sub
+
+    <Fact>
+    Public Sub B003_OEE_1_OhneLaufzeitKeineVerfuegbarkeit()
+        Dim K = Function(nr As Integer, w As String) P(nr, 0, 0, 0, 0, w)
+        Lade("OEE_1.FB", {K(0, "100"), K(1, "80"), K(2, "50"), K(3, "40"), K(4, "30")}, {P(0, 2, 0), P(1, 2, 1), P(2, 2, 2), P(3, 2, 3)})
+        Lauf()
+        Assert.Equal({8000, 8000, 7500, 4800}, {cScriptVdf.ReadInt(2, 0), cScriptVdf.ReadInt(2, 1), cScriptVdf.ReadInt(2, 2), cScriptVdf.ReadInt(2, 3)})
+        Lade("OEE_1.FB", {K(0, "0"), K(1, "80"), K(2, "50"), K(3, "40"), K(4, "30")}, {P(0, 2, 0), P(3, 2, 3)})
+        cScriptVdf.WriteInt(2, 0, 1) : cScriptVdf.WriteInt(2, 3, 1)
+        Lauf()
+        Assert.Equal({0, 0}, {cScriptVdf.ReadInt(2, 0), cScriptVdf.ReadInt(2, 3)})
+    End Sub
+
+    <Fact>
+    Public Sub B062_TAy_G_Holidays_FeiertageImFeld_FalscheNummerNicht()
+        Lade("TAy_G_Holidays.FB", {P(0, 1, 0), P(1, 0, 0, 0, 0, "2")}, {P(0, 3, 0, 0, 32)})
+        Feld(3, 0, 2000)
+        cScriptVdf.WriteInt(1, 0, 1)
+        Lauf()
+        Assert.Equal(0, Enumerable.Range(20, 395).Count(Function(i) cScriptVdf.ReadArrayItem(3, 0, i) <> 0))
+        cScriptVdf.WriteInt(1, 0, 5)
+        Lauf()
+        Assert.InRange(Enumerable.Range(20, 395).Count(Function(i) cScriptVdf.ReadArrayItem(3, 0, i) = 5), 9, 16)
+    End Sub
+
+    <Fact>
+    Public Sub B060_TAy_DayCopy()
+        Feld(4, 0, 2000)
+        Lade("TAy_DayCopy.FB", {P(0, 4, 0, 0, 32), P(1, 0, 0, 0, 0, "1"), P(2, 0, 0, 0, 0, "3")}, {P(0, 2, 0, 0, 1)})
+        cScriptVdf.WriteArrayItem(4, 0, 1 * 100 + 337, 7) : cScriptVdf.WriteArrayItem(4, 0, 1 * 100 + 337 + 93, 8)
+        Lauf()
+        Assert.Equal({7, 8, 1}, {cScriptVdf.ReadArrayItem(4, 0, 3 * 100 + 337), cScriptVdf.ReadArrayItem(4, 0, 3 * 100 + 337 + 93), Bit(2, 0, 0)})
+    End Sub
+
+    <Fact>
+    Public Sub B022_Copy_INT_Block_FalscheReihenfolgeNicht()
+        Lade("Copy_INT_Block.FB", {P(0, 1, 0)}, {P(0, 2, 0), P(1, 2, 3), P(3, 2, 10, 0, 1)})
+        cScriptVdf.WriteInt(1, 0, 9)
+        Lauf()
+        Assert.Equal({9, 9, 9, 9, 0}, Enumerable.Range(0, 5).Select(Function(pv) cScriptVdf.ReadInt(2, pv)).ToArray)
+        Assert.Equal(1, Bit(2, 10, 0))
+        Lade("Copy_INT_Block.FB", {P(0, 1, 0)}, {P(0, 3, 3), P(1, 2, 3)})
+        cScriptVdf.WriteInt(1, 0, 9)
+        Lauf()
+        Assert.Equal(0, cScriptVdf.ReadInt(3, 3))
+    End Sub
+
+    <Fact>
+    Public Sub B035_Timer_switch_TagesartUndSondertag()
+        Feld(4, 1, 2000)
+        Lade("Timer_switch.FB", {P(0, 4, 1, 0, 32)}, {})
+        Lauf()
+        Assert.Equal(Weekday(Now, FirstDayOfWeek.Monday), cScriptVdf.ReadArrayItem(4, 1, 2))
+        cScriptVdf.WriteArrayItem(4, 1, 20 + (Now.Month - 1) * 33 + Now.Day - 1, 1)
+        Lauf()
+        Assert.Equal({1, 0}, {cScriptVdf.ReadArrayItem(4, 1, 1), cScriptVdf.ReadArrayItem(4, 1, 2)})
+    End Sub
+
+    <Fact>
+    Public Sub B114_ASCII_COMM_OhneBefehlsdatei404()
+        Dim datei As String = IO.Path.Combine(IO.Path.GetTempPath(), "fehlt_" & Guid.NewGuid.ToString("N") & ".csv")
+        Lade("ASCII_COMM.FB", {P(0, 0, 0, 0, 0, datei)}, {P(6, 2, 7)})
+        Lauf()
+        Assert.Equal(404, cScriptVdf.ReadInt(2, 7))
+    End Sub
+
+    <Fact>
+    Public Sub B075_Set_GValue_SchritteBisZurGrenze()
+        Lade("Set_GValue.FB", {P(0, 1, 0, 0, 1), P(1, 1, 0, 1, 1), P(2, 0, 0, 0, 0, "0"), P(3, 0, 0, 0, 0, "2"), P(4, 0, 0, 0, 0, "5")}, {P(1, 2, 0)})
+        For Each erwartet As Integer In {2, 4, 5}
+            Bit(1, 0, 0, 1) : Lauf()
+            Assert.Equal(erwartet, cScriptVdf.ReadInt(2, 0))
+            Bit(1, 0, 0, 0) : Lauf()
+        Next
+        Bit(1, 0, 1, 1) : Lauf()
+        Assert.Equal(3, cScriptVdf.ReadInt(2, 0))
+    End Sub
+
+    <Fact>
+    Public Sub B026_Service_Indicator_FaelligkeitUndFalschesDatum()
+        Dim d As Date = Today.AddDays(10)
+        Dim K = Function(nr As Integer, w As Integer) P(nr, 0, 0, 0, 0, w.ToString)
+        Dim aus As String() = {P(0, 2, 0), P(1, 2, 1, 0, 1), P(2, 2, 1, 1, 1), P(6, 2, 7)}
+        Lade("Service_Indicator.FB", {K(0, d.Day), K(1, d.Month), K(2, d.Year), K(3, 20), K(4, 0), K(5, 0), K(6, 0), K(7, 0)}, aus)
+        Lauf()
+        Assert.Equal({10, 1, 0, 0}, {cScriptVdf.ReadInt(2, 0), Bit(2, 1, 0), Bit(2, 1, 1), cScriptVdf.ReadInt(2, 7)})
+        Lade("Service_Indicator.FB", {K(0, 32), K(1, d.Month), K(2, d.Year), K(3, 20), K(4, 0), K(5, 0), K(6, 0), K(7, 0)}, aus)
+        Lauf()
+        Assert.Equal(1, cScriptVdf.ReadInt(2, 7))
+    End Sub
+
+    <Fact>
+    Public Sub B020_AverageStatsAy_INTEGER_ZuKleinesFeld()
+        Feld(4, 2, 10)
+        Lade("AverageStatsAy_INTEGER.FB", {P(0, 1, 0)}, {P(0, 4, 2, 0, 32)})
+        Lauf()
+        Assert.StartsWith("FB AverageStatistic - Array < 370 at PV= 4/2", Baustein().FB_ErrorText)
+    End Sub
+
+    <Fact>
+    Public Sub B028_Sum_Array_INTEGER_ZuKleinesFeld()
+        Feld(4, 3, 10)
+        Lade("Sum_Array_INTEGER.FB", {P(0, 1, 0)}, {P(0, 4, 3, 0, 32)})
+        Lauf()
+        Assert.StartsWith("FB SUM Statistic - Array < 264 at PV= 4/3", Baustein().FB_ErrorText)
+    End Sub
+
+    <Fact>
+    Public Sub B047_AverageStatsAy_REAL_ZuKleinesFeld()
+        Feld(4, 4, 10)
+        Lade("AverageStatsAy_REAL.FB", {P(0, 1, 0, 0, 32)}, {P(0, 4, 4, 0, 32)})
+        Lauf()
+        Assert.StartsWith("FB AverageStatistic - Array < ", Baustein().FB_ErrorText)
+    End Sub
+
+End Class

@@ -1,0 +1,64 @@
+' 002_DRANETRA114 (EBM-Papst EC-Control, EXE driver DRANETRA_114.EXE): initKanäle starts the EXE through
+' DRANETRA_Type_EXE; the driver queues a read job, asks the EC-Control stand-in (stubs/RestGeraete) and sends
+' the fan's speed back through the callback map into the VDF.
+Imports Xunit
+
+Public Module ExeTreiber
+    ''' <summary>
+    ''' A project folder for the EXE drivers (they get it as "&lt;project path&gt; /NR=&lt;channel&gt;") with an empty
+    ''' VDF.bin of eight groups, 3840 bytes each, as the drivers read it.
+    ''' </summary>
+    Public Sub Projektordner()
+        m_ProjectFolder = IO.Path.Combine(IO.Path.GetTempPath(), "DRANETRA_Projekt") & IO.Path.DirectorySeparatorChar
+        IO.Directory.CreateDirectory(m_ProjectFolder)
+        IO.File.WriteAllBytes(m_ProjectFolder & "VDF.bin", New Byte(8 * 3840 - 1) {})
+    End Sub
+
+    ''' <summary>
+    ''' A certificate for "localhost" made with openssl in a fresh folder Home (c.pem, k.pem, s.pfx with password "x"),
+    ''' put into Mono's user trust store under Home by cert-sync: a driver started with HOME = Home trusts it.
+    ''' </summary>
+    Public Sub Zertifikat(ByVal Home As String)
+        If IO.Directory.Exists(Home) Then IO.Directory.Delete(Home, True)
+        IO.Directory.CreateDirectory(Home)
+        Starte("openssl", "req -x509 -newkey rsa:2048 -nodes -keyout k.pem -out c.pem -days 2 -subj /CN=localhost", Home)
+        Starte("openssl", "pkcs12 -export -in c.pem -inkey k.pem -out s.pfx -passout pass:x -keypbe PBE-SHA1-3DES -certpbe PBE-SHA1-3DES -macalg sha1", Home)
+        Starte("cert-sync", "--user c.pem", Home)
+    End Sub
+
+    Private Sub Starte(ByVal Datei As String, ByVal Argumente As String, ByVal Home As String)
+        Dim Info As New ProcessStartInfo(Datei, Argumente) With {.WorkingDirectory = Home, .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
+        Info.EnvironmentVariables("HOME") = Home
+        Using p As Process = Process.Start(Info)
+            p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Xunit.Assert.Equal(0, p.ExitCode)
+        End Using
+    End Sub
+
+    ''' <summary>Channel I of type Typ as Laufzeit.Kanal gives it, its EXE driver started with HOME = Home.</summary>
+    Public Sub KanalMitHome(ByVal I As Integer, ByVal Typ As Short, ByVal ServerName As String, ByVal TopicName As String, ByVal Home As String)
+        Dim Alt As String = Environment.GetEnvironmentVariable("HOME")
+        Environment.SetEnvironmentVariable("HOME", Home)
+        Try
+            Laufzeit.Kanal(I, Typ, ServerName, TopicName)
+        Finally
+            Environment.SetEnvironmentVariable("HOME", Alt)
+        End Try
+    End Sub
+End Module
+
+Public Class DRANETRA_114_Tests
+    <Fact>
+    Public Sub LiestLuefterUeberCallback()
+        Dim g As New EcControlGeraet
+        g.Drehzahl("1:3") = 1234
+        ExeTreiber.Projektordner()
+        Using d As New RestGeraet(AddressOf g.Antwort)
+            Laufzeit.Kanal(10, 114, "127.0.0.1:" & d.Port)
+            Laufzeit.Auftrag(10, 2, 6, 41, 3, 0, 1, "Luefter", 1)
+            Assert.Equal(1234, Laufzeit.Warte(6, 41, 1234))
+            Laufzeit.Beenden(10)
+        End Using
+    End Sub
+End Class

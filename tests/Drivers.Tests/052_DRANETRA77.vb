@@ -1,0 +1,46 @@
+' 052_DRANETRA77 (LITENET lighting server): a server stand-in on loopback port 6860, the port the
+' driver always uses, holding named values; it answers "#GET name", "#SET name=value" and other
+' commands, each ended by "END", with "#OK ... END".
+
+Imports Xunit
+
+Public Class LitenetGeraet
+    Public Werte As New Dictionary(Of String, String)
+
+    Public Function Antwort(ByVal p As List(Of Byte)) As Byte()
+        Dim s As String = Text.Encoding.ASCII.GetString(p.ToArray)
+        Dim e As Integer = s.IndexOf("END" & vbLf)
+        If e < 0 Then Return Nothing
+        p.RemoveRange(0, e + 4)
+        Dim z() As String = s.Substring(0, e).Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+        Dim r As String = "#OK" & vbLf
+        If z(0) = "#GET" Then
+            For Each n As String In z.Skip(1)
+                r &= n & "=" & If(Werte.ContainsKey(n), Werte(n), "0") & vbLf
+            Next
+        ElseIf z(0) = "#SET" Then
+            For Each n As String In z.Skip(1)
+                Werte(n.Split("="c)(0)) = n.Split("="c)(1)
+            Next
+        End If
+        Return Text.Encoding.ASCII.GetBytes(r & "END" & vbLf)
+    End Function
+End Class
+
+Public Class DRANETRA_77_Tests
+    <Fact>
+    Public Sub LiestUndSetztWert()
+        Dim g As New LitenetGeraet
+        g.Werte("Raum1 Licht.Level") = "42"
+        Using t As New TcpGeraet(AddressOf g.Antwort, Port:=6860)
+            Laufzeit.Kanal(0, 77, "127.0.0.1")
+            Assert.True(TreiberC.Bis(Function()
+                                         Laufzeit.Auftrag(0, 2, 6, 26, 0, 0, 1, "Raum1 Licht.Level", 0)
+                                         Return CALROZO.ModGlobal.VDF(6, 26).Wert = 42
+                                     End Function))
+            Laufzeit.Auftrag(0, 3, 6, 27, 0, 0, 1, "Raum2 Licht.Level", 0, 77)
+            Assert.True(TreiberC.Bis(Function() g.Werte.ContainsKey("Raum2 Licht.Level") AndAlso g.Werte("Raum2 Licht.Level") = "77"))
+            Laufzeit.Beenden(0)
+        End Using
+    End Sub
+End Class

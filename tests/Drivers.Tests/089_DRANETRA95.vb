@@ -1,0 +1,69 @@
+' 089_DRANETRA95 (MAX! Cube): a cube stand-in on TCP port 62910. On connect it sends what a cube
+' sends: H: (cube data), M: (rooms and devices), C: (configuration of the cube and of each device)
+' and L: (device states), the last three Base64, for one room with one radiator thermostat.
+
+Imports Xunit
+
+Public Class MaxCubeGeraet
+    Implements IDisposable
+
+    Public Ventil As Byte = 0
+    Public Sollwert As Single = 20
+    Private ReadOnly m_Listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 62910)
+    Private ReadOnly Rf() As Byte = {&HA, &H1B, &H2C}
+    Private Const Seriennr As String = "KEQ0123456"
+
+    Public Sub New()
+        m_Listener.Start()
+        Dim t As New Threading.Thread(AddressOf Annehmen)
+        t.IsBackground = True
+        t.Start()
+    End Sub
+
+    Private Sub Annehmen()
+        Try
+            Do
+                Using c As Net.Sockets.TcpClient = m_Listener.AcceptTcpClient()
+                    Dim b() As Byte = Text.Encoding.ASCII.GetBytes(Begruessung())
+                    c.GetStream().Write(b, 0, b.Length)
+                    c.GetStream().Read(New Byte(1023) {}, 0, 1024)
+                End Using
+            Loop
+        Catch
+        End Try
+    End Sub
+
+    Private Function Begruessung() As String
+        Dim m As New List(Of Byte) From {&H56, 2, 1, 1, 3}
+        m.AddRange(Text.Encoding.ASCII.GetBytes("Bad")) : m.AddRange(Rf)
+        m.AddRange({1, 1}) : m.AddRange(Rf) : m.AddRange(Text.Encoding.ASCII.GetBytes(Seriennr))
+        m.Add(2) : m.AddRange(Text.Encoding.ASCII.GetBytes("HK")) : m.AddRange({1, 1})
+        Dim k As New List(Of Byte) From {&HD2}
+        k.AddRange(Rf) : k.AddRange({1, 1, &H10, 0}) : k.AddRange(Text.Encoding.ASCII.GetBytes(Seriennr))
+        k.AddRange({42, 34, 60, 9, 7, 24, 3, 0, 0, 100, 0})
+        k.AddRange(New Byte(181) {})
+        Dim l As New List(Of Byte) From {11}
+        l.AddRange(Rf) : l.AddRange({0, &H12, &H19, Ventil, CByte(Sollwert * 2), 0, 0, 0})
+        Return "H:KEQ0000001,0b1234,0113,00000000,1a2b3c4d,03,32,1a0c0e,0c15,03,0000" & vbCrLf &
+               "M:00,01," & Convert.ToBase64String(m.ToArray) & vbCrLf &
+               "C:0b1234," & Convert.ToBase64String(New Byte() {&HCE, &HB, &H12, &H34, 0, 0, &H13, 0}.Concat(Text.Encoding.ASCII.GetBytes("KEQ0000001")).ToArray) & vbCrLf &
+               "C:0a1b2c," & Convert.ToBase64String(k.ToArray) & vbCrLf &
+               "L:" & Convert.ToBase64String(l.ToArray) & vbCrLf
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_Listener.Stop()
+    End Sub
+End Class
+
+Public Class DRANETRA_95_Tests
+    <Fact>
+    Public Sub LiestVentilstellungDesThermostats()
+        Using g As New MaxCubeGeraet With {.Ventil = 40}
+            Laufzeit.Kanal(0, 95, "127.0.0.1")
+            Laufzeit.Auftrag(0, 2, 6, 27, 3, 0, 1, "", 1)
+            Assert.Equal(40, Laufzeit.Warte(6, 27, 40))
+            Laufzeit.Beenden(0)
+        End Using
+    End Sub
+End Class

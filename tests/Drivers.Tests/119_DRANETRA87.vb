@@ -1,0 +1,40 @@
+' 119_DRANETRA87 (SNMP client): Debian's snmpd on a loopback port is the agent; the driver speaks
+' through the SnmpSharpNet stand-in (stubs/SnmpSharpNet).
+
+Imports Xunit
+Imports CALROZO.ModGlobal
+
+Public Class DRANETRA_87_Tests
+    <Fact>
+    Public Sub LiestUndSetztObjekteImAgenten()
+        Dim Port As Integer
+        Using u As New Net.Sockets.UdpClient(New Net.IPEndPoint(Net.IPAddress.Loopback, 0))
+            Port = CType(u.Client.LocalEndPoint, Net.IPEndPoint).Port
+        End Using
+        Dim Dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "snmpd" & Port)
+        IO.Directory.CreateDirectory(Dir)
+        IO.File.WriteAllText(IO.Path.Combine(Dir, "snmpd.conf"), "rwcommunity public 127.0.0.1" & vbLf & "sysServices 72" & vbLf)
+        Dim i As New ProcessStartInfo("/usr/sbin/snmpd", "-f -Lf /dev/null -C -c " & IO.Path.Combine(Dir, "snmpd.conf") & " udp:127.0.0.1:" & Port) With {.UseShellExecute = False}
+        i.EnvironmentVariables("SNMP_PERSISTENT_DIR") = Dir
+        Using a As Process = Process.Start(i)
+            Try
+                Threading.Thread.Sleep(1000)
+                Laufzeit.Kanal(0, 87, "127.0.0.1:" & Port, "public")
+                Laufzeit.Auftrag(0, 2, 6, 20, 0, 0, 1, "1.3.6.1.2.1.1.7.0", 0)
+                Assert.Equal(72, Laufzeit.Warte(6, 20, 72))
+                Laufzeit.Auftrag(0, 3, 6, 21, 0, 0, 1, "1.3.6.1.2.1.1.4.0", 0, 815)
+                Laufzeit.Auftrag(0, 2, 6, 21, 0, 0, 1, "1.3.6.1.2.1.1.4.0", 0)
+                Assert.Equal(815, Laufzeit.Warte(6, 21, 815))
+                ' An object the agent lacks (noSuchName) is a failed job, which the runtime counts.
+                Dim Schlecht As Integer = Kanal_Info(0).SchlechteAufträge
+                Laufzeit.Auftrag(0, 2, 6, 22, 0, 0, 1, "1.3.6.1.2.1.1.99.0", 0)
+                Assert.True(TreiberC.Bis(Function() Kanal_Info(0).SchlechteAufträge > Schlecht))
+                Laufzeit.Beenden(0)
+            Finally
+                a.Kill()
+                a.WaitForExit()
+                IO.Directory.Delete(Dir, True)
+            End Try
+        End Using
+    End Sub
+End Class

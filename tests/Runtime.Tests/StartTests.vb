@@ -1,0 +1,81 @@
+Imports System.IO
+Imports System.Threading
+
+''' <summary>
+''' Startet das Laufzeitsystem über Main2 auf einer Kopie des Beispielprojekts.
+''' </summary>
+Public Class StartTests
+
+    Private Shared Function Warten(ByVal Bedingung As Func(Of Boolean), ByVal Sekunden As Integer) As Boolean
+        Dim ende As Date = Date.Now.AddSeconds(Sekunden)
+        While Date.Now < ende
+            If Bedingung() Then Return True
+            Thread.Sleep(100)
+        End While
+        Return Bedingung()
+    End Function
+
+    Private Shared Function ImFenster(Of T)(ByVal f As Func(Of T)) As T
+        Return CType(ModGlobal.fr.Invoke(f), T)
+    End Function
+
+    <Fact>
+    Public Sub Main2_LaedtProjektVdfUndBild_BildwechselUndEndeSichernVdf()
+        Dim basis As String = AppDomain.CurrentDomain.BaseDirectory
+        Dim ordner As String = Path.Combine(Path.GetTempPath(), "calrozo_" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(Path.Combine(ordner, "Beispiel"))
+        For Each datei As String In Directory.GetFiles(Path.Combine(basis, "Projekt"), "*", SearchOption.AllDirectories)
+            File.Copy(datei, Path.Combine(ordner, datei.Substring(Path.Combine(basis, "Projekt").Length + 1)))
+        Next
+        ' Ohne Funktionsbausteine: deren Dateien liegen nicht beim Test (Byte 762 der Projektdatei)
+        Dim prj() As Byte = File.ReadAllBytes(Path.Combine(ordner, "Beispiel.prj"))
+        prj(762) = 0
+        File.WriteAllBytes(Path.Combine(ordner, "Beispiel.prj"), prj)
+        Dim befehlsdatei As String = Path.Combine(basis, "CALROZO_Command.txt")
+        File.WriteAllText(befehlsdatei, Path.Combine(ordner, "Beispiel.prj"))
+        Dim lauf As New Thread(AddressOf ModGlobal.Main2)
+        lauf.SetApartmentState(ApartmentState.STA)
+        lauf.IsBackground = True
+        Try
+            lauf.Start()
+            Assert.True(Warten(Function() ModGlobal.fr IsNot Nothing AndAlso ModGlobal.fr.IsHandleCreated AndAlso ModGlobal.fr.BildIndex = 1, 30), "Startbild 1 wurde nicht gebaut")
+
+            ' Projekt und VDF aus den Dateien des Beispiels
+            Assert.Equal(1, ModGlobal.Projekt.Startbild)
+            Assert.Equal(41S, ModGlobal.Projekt.Kanal(0, 0))
+            Assert.Equal(CShort(5), ModGlobal.VDF(0, 10).Wert)
+            Assert.Equal(CShort(1), ModGlobal.VDF(0, 20).Kopplung)
+
+            ' Felder des Startbildes: zwei Dezimalfelder, das Menüfeld und die Beschriftungen
+            Dim felder As String() = ImFenster(Function() ModGlobal.fr.Controls.OfType(Of CSteuerelement).Select(Function(c) c.GetType.Name & ":" & c.Feldnummer).ToArray)
+            Assert.Contains("CDezimal:3", felder)
+            Assert.Contains("CDezimal:5", felder)
+            Assert.Contains("CMenü:6", felder)
+            Assert.Equal(3, ImFenster(Function() ModGlobal.fr.labelliste.Count))
+            Assert.True(ImFenster(Function() ModGlobal.fr.labelliste.Cast(Of [Global].CControl)().All(Function(l) l.Visible)))
+
+            ' Bildwechsel über die Fern-Bild-PV des Projekts (GR 0, PV 2)
+            ModGlobal.VDF(0, 2).Wert = 2
+            Assert.True(Warten(Function() ModGlobal.fr.BildIndex = 2, 20), "Bild 2 wurde nicht gebaut")
+            Dim felderBild2 As Integer = ImFenster(Function() ModGlobal.fr.Controls.OfType(Of CSteuerelement).Count)
+
+            ' Ein Bild ohne Felddatei (FELDB009) wird nicht gebaut, Bild 2 bleibt stehen
+            ModGlobal.VDF(0, 2).Wert = 9
+            Thread.Sleep(2000)
+            Assert.Equal(2, ImFenster(Function() ModGlobal.fr.BildIndex))
+            Assert.Equal(felderBild2, ImFenster(Function() ModGlobal.fr.Controls.OfType(Of CSteuerelement).Count))
+
+            ' Ende: das Fenster wird geschlossen wie vom Bediener; MainEnde sichert die VDF
+            ModGlobal.fr.BeginInvoke(New MethodInvoker(Sub() ModGlobal.fr.Close()))
+            Assert.True(lauf.Join(TimeSpan.FromSeconds(30)), "Main2 endet nicht")
+            Assert.True(File.Exists(Path.Combine(ordner, "Beispiel", "Vdf_Sav.BIN")))
+        Finally
+            File.Delete(befehlsdatei)
+            Try
+                Directory.Delete(ordner, True)
+            Catch
+            End Try
+        End Try
+    End Sub
+
+End Class
