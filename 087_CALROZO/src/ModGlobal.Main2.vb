@@ -20,12 +20,9 @@ Partial Public Module ModGlobal
         ReDim sLocale(MaxSLocale)
         LoadLocale(0)
 
-        ' Projekt: erstes Argument (kein Schalter "-..."), sonst CALROZO_Command.txt, sonst
-        ' StartProjekt der VisAMVOK.ini, sonst die Auswahl der Projekte im Programmordner.
-        Dim prj As String = ""
-        Dim args() As String = Environment.GetCommandLineArgs
-        If args.Length > 1 AndAlso Not args(1).StartsWith("-") Then prj = args(1).Trim
-        If prj = "" Then prj = GetCommandline().Trim
+        ' Projekt: CALROZO_Command.txt, sonst StartProjekt der VisAMVOK.ini, sonst die Auswahl
+        ' der Projekte im Programmordner.
+        Dim prj As String = GetCommandline().Trim
         If prj = "" Then prj = CommandLine.Trim
         If prj <> "" Then
             If Not prj.EndsWith(".prj", StringComparison.OrdinalIgnoreCase) Then prj &= ".prj"

@@ -641,7 +641,7 @@ Partial Public Class frmRuntime
                         merkinteger = ctl.TextVote(i) Mod 100
                         merkWinkel = ctl.TextVote(i) \ 100
                         Dim Dateiname As String = ""
-                        Dateiname = m_ProjectFolder & "VISSYMBO\" & merkWinkel.ToString("D2") & "\" & merkinteger.ToString("D2") & merkstring & ".png"
+                        Dateiname = m_ProjectFolder & "VISSYMBO" & IO.Path.DirectorySeparatorChar & merkWinkel.ToString("D2") & IO.Path.DirectorySeparatorChar & merkinteger.ToString("D2") & merkstring & ".png"
                         cCheck.Symbole(i) = GetSymbolFromCache(Dateiname)
                     End If
 

@@ -103,8 +103,8 @@ Partial Public Class frmRuntime
             n = ctl.TextVote(z) Mod 100I
             i = ctl.TextVote(z) \ 100I
 
-            Symbol = m_ProjectFolder & "VISSYMBO\" & _
-                 i.ToString("D2") & "\" & n.ToString("D2") & _
+            Symbol = m_ProjectFolder & "VISSYMBO" & IO.Path.DirectorySeparatorChar & _
+                 i.ToString("D2") & IO.Path.DirectorySeparatorChar & n.ToString("D2") & _
                   ".png"
 
             ' Images come through GetSymbolFromCache, so several fields showing the same file go
@@ -451,8 +451,8 @@ Partial Public Class frmRuntime
                 RzpTextNummer = ctl.TextVote(i) \ 100I
                 sSymbol = ""
 
-                sSymbol = m_ProjectFolder & "VISSYMBO\" & _
-                                 RzpTextNummer.ToString("D2") & "\" & y.ToString("D2") & Angewinkelt & _
+                sSymbol = m_ProjectFolder & "VISSYMBO" & IO.Path.DirectorySeparatorChar & _
+                                 RzpTextNummer.ToString("D2") & IO.Path.DirectorySeparatorChar & y.ToString("D2") & Angewinkelt & _
                                   ".png"
 
                 RezeptSchalterArray.Symbole(i) = GetSymbolFromCache(sSymbol)

@@ -361,7 +361,7 @@ Partial Public Class frmRuntime
                 Dim mySymbolFile As String = ""
                 ' For TextVote 1207 at Winkel 1, this builds VISSYMBO\12\07_90.png under the
                 ' project folder.
-                mySymbolFile = m_ProjectFolder & "VISSYMBO\" & k.ToString("D2") & "\" & j.ToString("D2") & degrees & ".png"
+                mySymbolFile = m_ProjectFolder & "VISSYMBO" & IO.Path.DirectorySeparatorChar & k.ToString("D2") & IO.Path.DirectorySeparatorChar & j.ToString("D2") & degrees & ".png"
 
                 c.Symbole(i) = GetSymbolFromCache(mySymbolFile)
 
@@ -545,7 +545,7 @@ Partial Public Class frmRuntime
                 End If
 
                 Dim mySymbolFile As String = ""
-                mySymbolFile = m_ProjectFolder & "VISSYMBO\" & k.ToString("D2") & "\" & j.ToString("D2") & degrees & ".png"
+                mySymbolFile = m_ProjectFolder & "VISSYMBO" & IO.Path.DirectorySeparatorChar & k.ToString("D2") & IO.Path.DirectorySeparatorChar & j.ToString("D2") & degrees & ".png"
 
                 MenüSChalter.Symbole(i) = GetSymbolFromCache(mySymbolFile)
 

@@ -119,7 +119,7 @@ Partial Public Class frmRuntime
                     'Nix 
                 Else
                     SymbolPfad = ""
-                    SymbolPfad = m_ProjectFolder & "VISSYMBO\" & SymbolGruppenIndex.ToString("D2") & "\" & SymbolIndex.ToString("D2") & SymbolSuffixStr & ".png"
+                    SymbolPfad = m_ProjectFolder & "VISSYMBO" & IO.Path.DirectorySeparatorChar & SymbolGruppenIndex.ToString("D2") & IO.Path.DirectorySeparatorChar & SymbolIndex.ToString("D2") & SymbolSuffixStr & ".png"
                     MKFeld.Symbole(i) = GetSymbolFromCache(SymbolPfad)
                 End If
             Next i

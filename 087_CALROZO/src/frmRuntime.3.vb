@@ -71,7 +71,7 @@ Partial Public Class frmRuntime
                     index = ctl.TextVote(0) Mod 100
                     i = ctl.TextVote(0) \ 100
                     symbolPfad = ""
-                    symbolPfad = m_ProjectFolder & "VISSYMBO\" & i.ToString("D2") & "\" & index.ToString("D2") & ".png"
+                    symbolPfad = m_ProjectFolder & "VISSYMBO" & IO.Path.DirectorySeparatorChar & i.ToString("D2") & IO.Path.DirectorySeparatorChar & index.ToString("D2") & ".png"
                     ' The symbol size is read only from the PNG. ErrInfo tells the message box
                     ' which step failed.
                     If File.Exists(symbolPfad) Then
@@ -87,7 +87,7 @@ Partial Public Class frmRuntime
                     End If
                     ' If a BMP with the same number exists, it replaces the PNG as the symbol
                     ' file, but the size taken from the PNG is kept.
-                    PfadOrig = m_ProjectFolder & "VISSYMBO\" & i.ToString("D2") & "\" & index.ToString("D2") & ".bmp"
+                    PfadOrig = m_ProjectFolder & "VISSYMBO" & IO.Path.DirectorySeparatorChar & i.ToString("D2") & IO.Path.DirectorySeparatorChar & index.ToString("D2") & ".bmp"
                     If Not File.Exists(PfadOrig) Then
                         'Symbol existiert nicht
                     Else
@@ -434,7 +434,7 @@ Partial Public Class frmRuntime
                 ' -1 means no symbol for this state, and the slot is left as it was.
                 If ctl.TextVote(index) = -1 Then
                 Else
-                    PfadFürSymbol = m_ProjectFolder & "VISSYMBO\" & ordnerNr.ToString("D2") & "\" & i.ToString("D2") & Drehung & ".png"
+                    PfadFürSymbol = m_ProjectFolder & "VISSYMBO" & IO.Path.DirectorySeparatorChar & ordnerNr.ToString("D2") & IO.Path.DirectorySeparatorChar & i.ToString("D2") & Drehung & ".png"
                     Ctrl.Symbole(index) = [Global].GetSymbolFromCache(PfadFürSymbol)
                 End If
             Next
@@ -586,7 +586,7 @@ Partial Public Class frmRuntime
                 If ctl.TextVote(Index) = -1 Then
                 Else
                     pfad = ""
-                    pfad = m_ProjectFolder & "VISSYMBO\" & i.ToString("D2") & "\" & index2.ToString("D2") & Drehung & ".png"
+                    pfad = m_ProjectFolder & "VISSYMBO" & IO.Path.DirectorySeparatorChar & i.ToString("D2") & IO.Path.DirectorySeparatorChar & index2.ToString("D2") & Drehung & ".png"
                     Ctrl.Symbole(Index) = [Global].GetSymbolFromCache(pfad)
                 End If
             Next

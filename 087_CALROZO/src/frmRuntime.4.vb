@@ -195,7 +195,7 @@ Partial Public Class frmRuntime
                     Dim s As String = ""
                     ' The project folder is joined without a separator here, so it must end in a
                     ' backslash.
-                    s = m_ProjectFolder & "VISSYMBO\" & FeldVar.ToString("D2") & "\" & FeldNum.ToString("D2") & Standarsymbol & ".png"
+                    s = m_ProjectFolder & "VISSYMBO" & IO.Path.DirectorySeparatorChar & FeldVar.ToString("D2") & IO.Path.DirectorySeparatorChar & FeldNum.ToString("D2") & Standarsymbol & ".png"
                     DummySchalter.Symbole(pos) = [Global].GetSymbolFromCache(s)
 
                 End If
@@ -569,7 +569,7 @@ Partial Public Class frmRuntime
                 Dim iFeldVar As Integer = ctl.TextVote(1) \ 100
                 ' Same folder * 100 + file packing as the bit switch symbols, padded to two
                 ' digits. Path.Combine adds a separator if the project folder lacks one.
-                Dim sSymbol As String = Path.Combine(m_ProjectFolder, "VISSYMBO\" & Format(iFeldVar, "00") & "\" & Format(iFeldNum, "00") & ".png")
+                Dim sSymbol As String = Path.Combine(m_ProjectFolder, "VISSYMBO" & IO.Path.DirectorySeparatorChar & Format(iFeldVar, "00") & IO.Path.DirectorySeparatorChar & Format(iFeldNum, "00") & ".png")
                 .BackGroundSymbol = [Global].GetSymbolFromCache(sSymbol)
                 sSymbol = Nothing
             End If
@@ -580,7 +580,7 @@ Partial Public Class frmRuntime
                 'Symbol für den aktuellen Wert laden
                 Dim iFeldNum As Integer = ctl.TextVote(2) Mod 100
                 Dim iFeldVar As Integer = ctl.TextVote(2) \ 100
-                Dim sSymbol As String = Path.Combine(m_ProjectFolder, "VISSYMBO\" & Format(iFeldVar, "00") & "\" & Format(iFeldNum, "00") & symbolPosition & ".png")
+                Dim sSymbol As String = Path.Combine(m_ProjectFolder, "VISSYMBO" & IO.Path.DirectorySeparatorChar & Format(iFeldVar, "00") & IO.Path.DirectorySeparatorChar & Format(iFeldNum, "00") & symbolPosition & ".png")
                 .CurrentValueSymbol = [Global].GetSymbolFromCache(sSymbol)
                 sSymbol = Nothing
             End If

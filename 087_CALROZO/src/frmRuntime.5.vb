@@ -102,7 +102,7 @@ Partial Public Class frmRuntime
                         ' Code 1203 splits into folder 12 and file 03, so the path is
                         ' VISSYMBO\12\03 plus the angle suffix and ".png", for example
                         ' VISSYMBO\12\03_90.png.
-                        Dateiname = Path.Combine(m_ProjectFolder, "VISSYMBO\" & Format(cTemp, "00") & "\" & Format(j, "00") & FontName & ".png")
+                        Dateiname = Path.Combine(m_ProjectFolder, "VISSYMBO" & IO.Path.DirectorySeparatorChar & Format(cTemp, "00") & IO.Path.DirectorySeparatorChar & Format(j, "00") & FontName & ".png")
                         .Symbole(z) = [Global].GetSymbolFromCache(Dateiname)
                     End If
                 Next
@@ -342,7 +342,7 @@ Partial Public Class frmRuntime
                     If ctl.TextVote(iSymbol + 5) > 0 Then
                         j = ctl.TextVote(iSymbol + 5) Mod 100
                         cTemp = ctl.TextVote(iSymbol + 5) \ 100
-                        Dateiname = Path.Combine(m_ProjectFolder, "VISSYMBO\" & Format(cTemp, "00") & "\" & Format(j, "00") & FontName & ".png")
+                        Dateiname = Path.Combine(m_ProjectFolder, "VISSYMBO" & IO.Path.DirectorySeparatorChar & Format(cTemp, "00") & IO.Path.DirectorySeparatorChar & Format(j, "00") & FontName & ".png")
                         .Symbole(iSymbol) = [Global].GetSymbolFromCache(Dateiname)
                     End If
                 Next
@@ -350,7 +350,7 @@ Partial Public Class frmRuntime
                 If ctl.Offset > 0 Then
                     j = ctl.Offset Mod 100
                     cTemp = ctl.Offset \ 100
-                    _filename = Path.Combine(m_ProjectFolder, "VISSYMBO\" & Format(cTemp, "00") & "\" & Format(j, "00") & FontName & ".png")
+                    _filename = Path.Combine(m_ProjectFolder, "VISSYMBO" & IO.Path.DirectorySeparatorChar & Format(cTemp, "00") & IO.Path.DirectorySeparatorChar & Format(j, "00") & FontName & ".png")
                     .Symbole(3) = [Global].GetSymbolFromCache(_filename)
                 End If
             Else
@@ -362,7 +362,7 @@ Partial Public Class frmRuntime
                         If ctl.TextVote(z) >= 0 Then
                             j = ctl.TextVote(z) Mod 100
                             cTemp = ctl.TextVote(z) \ 100
-                            SymbolDatei = Path.Combine(m_ProjectFolder, "VISSYMBO\" & Format(cTemp, "00") & "\" & Format(j, "00") & FontName & ".png")
+                            SymbolDatei = Path.Combine(m_ProjectFolder, "VISSYMBO" & IO.Path.DirectorySeparatorChar & Format(cTemp, "00") & IO.Path.DirectorySeparatorChar & Format(j, "00") & FontName & ".png")
                             .Symbole(z) = [Global].GetSymbolFromCache(SymbolDatei)
                         End If
                     Next

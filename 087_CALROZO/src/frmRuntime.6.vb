@@ -136,7 +136,7 @@ Partial Public Class frmRuntime
                         If ctl.TextVote(Bildindex) = -1 Then
 
                         Else
-                            SymbolPfad = m_ProjectFolder & "VISSYMBO\" & VoteBei.ToString("D2") & "\" & Index.ToString("D2") & ImageName & ".png"
+                            SymbolPfad = m_ProjectFolder & "VISSYMBO" & IO.Path.DirectorySeparatorChar & VoteBei.ToString("D2") & IO.Path.DirectorySeparatorChar & Index.ToString("D2") & ImageName & ".png"
                             Taster.Symbole(Bildindex) = GetSymbolFromCache(SymbolPfad)
                         End If
                     Next Bildindex

@@ -159,7 +159,7 @@ Module Module1
             If pSnapHandle.ToInt32 > 0 Then
                 Try
 
-                    Dim ProcEntry As KillCALROZO.PROCESSENTRY32 = New KillCALROZO.PROCESSENTRY32
+                    Dim ProcEntry As PROCESSENTRY32 = New PROCESSENTRY32
                     ' This one buffer is passed to both Process32First and every Process32Next
                     ' call, so the dwSize written at offset 0 stays in place for the whole walk.
                     Dim peInfo As Byte() = ProcEntry.ToByteArray
@@ -169,7 +169,7 @@ Module Module1
                     ' both the end of the list and a failed call.
                     While iResult = 1
 
-                        Dim peRead As KillCALROZO.PROCESSENTRY32 = New KillCALROZO.PROCESSENTRY32(peInfo)
+                        Dim peRead As PROCESSENTRY32 = New PROCESSENTRY32(peInfo)
 
                         ' szExeFile still holds the trailing NULs of the fixed buffer, so
                         ' StartsWith is used rather than an equality test. "vokplus.exe" does not

@@ -20,7 +20,7 @@ Public Class StartTests
     End Function
 
     <Fact>
-    Public Sub Main2_LaedtProjektVdfUndBild_BildwechselUndEndeSichernVdf()
+    Public Sub Main2_LaedtProjektVdfUndBild_EingabeBildwechselUndEndeSichernVdf()
         Dim basis As String = AppDomain.CurrentDomain.BaseDirectory
         Dim ordner As String = Path.Combine(Path.GetTempPath(), "calrozo_" & Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(Path.Combine(ordner, "Beispiel"))
@@ -53,6 +53,33 @@ Public Class StartTests
             Assert.Contains("CMenü:6", felder)
             Assert.Equal(3, ImFenster(Function() ModGlobal.fr.labelliste.Count))
             Assert.True(ImFenster(Function() ModGlobal.fr.labelliste.Cast(Of [Global].CControl)().All(Function(l) l.Visible)))
+
+            ' Eingabe am Dezimalfeld 3 (GR 0, PV 10): Klick öffnet die Zahleneingabe. Ein Wert über
+            ' dem Maximum wird mit OK nicht angenommen, ESC schließt ohne Schreiben; 7 und OK schreibt.
+            Dim feld3 As CDezimal = ImFenster(Function() ModGlobal.fr.Controls.OfType(Of CDezimal).First(Function(c) c.Feldnummer = 3))
+            Dim tastenfeld As frmNumerisch = Nothing
+            For Each eingabe As String() In New String()() {New String() {"9", "9", "9", "9", "9", "OK", "ESC"}, New String() {"7", "OK"}}
+                ModGlobal.fr.BeginInvoke(New MethodInvoker(Sub() ModGlobal.fr.Dezimal_Click(feld3, EventArgs.Empty)))
+                Assert.True(Warten(Function()
+                                       tastenfeld = ImFenster(Function() Application.OpenForms.OfType(Of frmNumerisch).FirstOrDefault)
+                                       Return tastenfeld IsNot Nothing AndAlso tastenfeld.Visible
+                                   End Function, 10), "Zahleneingabe öffnet nicht")
+                Thread.Sleep(800)
+                For Each taste As String In eingabe
+                    If taste = "ESC" Then
+                        Assert.True(ImFenster(Function() tastenfeld.Visible), "Wert über dem Maximum wurde angenommen")
+                    End If
+                    ImFenster(Function()
+                                  tastenfeld.Numerisch_Press(taste)
+                                  Return True
+                              End Function)
+                Next
+                Assert.True(Warten(Function() Not ImFenster(Function() Application.OpenForms.OfType(Of frmNumerisch).Any), 10), "Zahleneingabe schließt nicht")
+                Dim erwartet As Short = If(eingabe.Last = "ESC", CShort(5), CShort(7))
+                ' Schreiben läuft über den Haupttakt: kurz warten, auch wenn nichts geschrieben wird
+                Warten(Function() ModGlobal.VDF(0, 10).Wert <> 5, If(erwartet = 5, 1, 5))
+                Assert.Equal(erwartet, ModGlobal.VDF(0, 10).Wert)
+            Next
 
             ' Bildwechsel über die Fern-Bild-PV des Projekts (GR 0, PV 2)
             ModGlobal.VDF(0, 2).Wert = 2
