@@ -1,6 +1,6 @@
 using System;
+using System.Diagnostics;
 using System.Linq;
-using System.Threading;
 using System.Windows.Forms;
 using WeifenLuo.WinFormsUI.Docking;
 using Xunit;
@@ -9,50 +9,90 @@ namespace Editor.Tests
 {
 	public class StartTests
 	{
-		// Der Start wie im Programm: das Startfenster ruft GlobalFile.Main, das Hauptfenster öffnet
-		// (MDI_Load) seine übersetzten Menüs und die angedockten Fenster.
+		// Der Start wie im Programm (ohne Befehlszeile): das Startfenster ruft GlobalFile.Main, das
+		// Hauptfenster zeigt in MDI_Load die übersetzten Menüs und die angedockten Fenster.
 		[Fact]
 		public void Start_zeigt_Hauptfenster_mit_Menues_und_Andockfenstern()
 		{
-			string menü = null;
-			string[] angedockt = null;
-			Exception fehler = null;
-			Thread t = new Thread(() =>
+			string ausgabe = Editor(null);
+			Assert.True(ausgabe.Contains("MENU &Projekt") || ausgabe.Contains("MENU Projekt"), ausgabe);
+			Assert.Contains("DOCK frmProperties DockRight", ausgabe);
+			Assert.Contains("DOCK frmPictureListe DockLeft", ausgabe);
+			Assert.Contains("DOCK frm_ProjectTreeview DockLeft", ausgabe);
+		}
+
+		// Projekt öffnen (wie nach Projekt -> Öffnen): das Beispielprojekt der Laufzeit zeigt sein
+		// Startbild mit den Feldern aus FELDB001.
+		[Fact]
+		public void Projekt_oeffnen_zeigt_Startbild_mit_Feldern()
+		{
+			string prj = System.IO.Path.GetFullPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(new Uri(typeof(StartTests).Assembly.CodeBase).LocalPath), "../../../../087_CALROZO/Projekt/Beispiel.prj"));
+			string ausgabe = Editor(prj);
+			Assert.Contains("BILD Start[0001]", ausgabe);
+			Assert.Matches(@"FELDER [1-9]", ausgabe);
+		}
+
+		// Führt den Editor in einem eigenen Prozess aus (ohne die Befehlszeile des Testprogramms).
+		private static string Editor(string projekt)
+		{
+			string exe = new Uri(typeof(StartTests).Assembly.CodeBase).LocalPath;
+			ProcessStartInfo psi = new ProcessStartInfo("mono", "\"" + exe + "\"")
 			{
-				try
+				UseShellExecute = false,
+				RedirectStandardOutput = true,
+				WorkingDirectory = System.IO.Path.GetDirectoryName(exe)
+			};
+			if (projekt != null) psi.EnvironmentVariables["EDITOR_TEST_PROJEKT"] = projekt;
+			using (Process p = Process.Start(psi))
+			{
+				string ausgabe = p.StandardOutput.ReadToEnd();
+				Assert.True(p.WaitForExit(120000), "Editor did not end");
+				return ausgabe;
+			}
+		}
+
+		private static System.Collections.Generic.IEnumerable<Control> Alle(Control c)
+		{
+			foreach (Control k in c.Controls)
+			{
+				yield return k;
+				foreach (Control u in Alle(k)) yield return u;
+			}
+		}
+
+		// Startet den Editor, meldet nach dem Laden Menü und Andockfenster und beendet den Prozess.
+		[STAThread]
+		public static void Main()
+		{
+			Timer prüfen = new Timer { Interval = 500 };
+			int runden = 0;
+			prüfen.Tick += (s, e) =>
+			{
+				ValvoTra.frmMain main = Application.OpenForms.OfType<ValvoTra.frmMain>().FirstOrDefault();
+				if ((main == null || !main.dockPanel.Contents.OfType<ValvoTra.frmProperties>().Any()) && ++runden < 120)
+					return;
+				string projekt = Environment.GetEnvironmentVariable("EDITOR_TEST_PROJEKT");
+				if (main != null && projekt != null && runden >= 0)
 				{
-					System.Windows.Forms.Timer prüfen = new System.Windows.Forms.Timer { Interval = 500 };
-					int runden = 0;
-					prüfen.Tick += (s, e) =>
-					{
-						ValvoTra.frmMain main = Application.OpenForms.OfType<ValvoTra.frmMain>().FirstOrDefault();
-						// MDI_Load zeigt zuletzt das Eigenschaftenfenster an; danach ist der Start fertig.
-						if (main == null || !main.Visible || !main.dockPanel.Contents.OfType<ValvoTra.frmProperties>().Any())
-						{
-							if (++runden > 120) { prüfen.Stop(); Application.ExitThread(); }
-							return;
-						}
-						prüfen.Stop();
-						menü = main.MainMenuStrip != null ? main.MainMenuStrip.Items[0].Text : main.Controls.OfType<MenuStrip>().First().Items[0].Text;
-						angedockt = main.dockPanel.Contents.Cast<DockContent>().Where(c => c.DockState == DockState.DockLeft || c.DockState == DockState.DockRight).Select(c => c.GetType().Name).ToArray();
-						main.BeginInvoke(new Action(main.Close));
-					};
-					prüfen.Start();
-					Application.Run(new ValvoTra.frmSplash());
+					runden = -10;
+					main.openProjectFile(projekt);
+					return;
 				}
-				catch (Exception ex)
+				if (runden < -1) { runden++; return; }
+				prüfen.Stop();
+				if (main != null)
 				{
-					fehler = ex;
+					foreach (ValvoTra.FrmBild b in main.dockPanel.Documents.OfType<ValvoTra.FrmBild>())
+						Console.WriteLine("BILD " + b.TabText + "\nFELDER " + b.MyPicture.Controls.OfType<ValvoTra.Feld>().Count());
+					Console.WriteLine("MENU " + Alle(main).OfType<MenuStrip>().First().Items[0].Text);
+					foreach (DockContent c in main.dockPanel.Contents.OfType<DockContent>())
+						Console.WriteLine("DOCK " + c.GetType().Name + " " + c.DockState);
+					Console.Out.Flush();
 				}
-			});
-			t.SetApartmentState(ApartmentState.STA);
-			t.Start();
-			Assert.True(t.Join(TimeSpan.FromMinutes(2)), "Editor did not end");
-			Assert.Null(fehler);
-			Assert.Equal("Projekt", menü);
-			Assert.Contains("frmProperties", angedockt);
-			Assert.Contains("frmPictureListe", angedockt);
-			Assert.Contains("frm_ProjectTreeview", angedockt);
+				Environment.Exit(0);
+			};
+			prüfen.Start();
+			Application.Run(new ValvoTra.frmSplash());
 		}
 	}
 }

@@ -165,7 +165,8 @@ namespace ValvoTra
 						add(p, "OFF", seite.P[i].Offset.ToString());
 						add(p, "ANZ", seite.P[i].Anzahl.ToString());
 						add(p, "VAR", seite.P[i].VariablenTyp.ToString());
-						add(p, "PRE", string.IsNullOrEmpty(seite.P[i].sVorgabe) ? seite.P[i].Vorgabe.ToString() : seite.P[i].sVorgabe);
+						// PRE macht den Parameter zur Konstante (ModFB: Konstante), also nur bei einer Vorgabe.
+						if (!string.IsNullOrEmpty(seite.P[i].sVorgabe)) add(p, "PRE", seite.P[i].sVorgabe);
 					}
 				}
 			}

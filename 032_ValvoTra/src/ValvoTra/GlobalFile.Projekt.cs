@@ -148,13 +148,13 @@ namespace ValvoTra
 				LadeVDF(ref p);
 				LoadTexte(p.Path, 0, ref p.FieldTextList);
 
-				// Bilder: je Nummer die Bilddatei (BILD_nnn.png, sonst .bmp) und ihr Name aus PictureNames.TXT ("Nummer:Name")
+				// Bilder: je Nummer die Bilddatei (BILD_nnn.png, sonst .bmp) und ihr Name aus PictureNames.TXT ("Nummer - 1:Name")
 				p.BildNamen = new string[9999];
 				p.BildBackgroundPicture = new string[9999];
 				foreach (string z in Zeilen(Path.Combine(p.Path, "PictureNames.TXT")))
 				{
 					int i = z.IndexOf(':');
-					if (i > 0 && int.TryParse(z.Substring(0, i), out int nr) && nr > 0 && nr <= 9999) p.BildNamen[nr - 1] = z.Substring(i + 1);
+					if (i > 0 && int.TryParse(z.Substring(0, i), out int nr) && nr >= 0 && nr < 9999) p.BildNamen[nr] = z.Substring(i + 1);
 				}
 				for (int nr = 1; nr <= 9999; nr++)
 				{
@@ -280,7 +280,7 @@ namespace ValvoTra
 
 				List<string> namen = new List<string>();
 				for (int i = 0; i < p.BildNamen.Length; i++)
-					if (p.BildNamen[i] != null) namen.Add((i + 1) + ":" + p.BildNamen[i]);
+					if (p.BildNamen[i] != null) namen.Add(i + ":" + p.BildNamen[i]);
 				File.WriteAllLines(Path.Combine(p.Path, "PictureNames.TXT"), namen, Encoding.Unicode);
 				saveContainerNames();
 				Hashtable texte = p.FieldTextList;

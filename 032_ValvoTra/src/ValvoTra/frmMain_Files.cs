@@ -106,7 +106,7 @@ namespace ValvoTra
                     else if (File.Exists(Path.Combine(GlobalFile.glbProject.Path, "Bild_" + tempSTR + ".png")))
                         tempImagePath = Path.Combine(GlobalFile.glbProject.Path, "Bild_" + tempSTR + ".png");
                     else
-                        tempImagePath = Path.Combine(GlobalFile.glbProject.Path, "Bild_" + tempSTR + ".bmp");
+                        tempImagePath = GlobalFile.glbProject.BildBackgroundPicture[checked(BildNR - 1)] ?? Path.Combine(GlobalFile.glbProject.Path, "Bild_" + tempSTR + ".bmp");
                     tempSTR = null;
                     // Without any image file nothing is opened and the method falls through to
                     // return null.
