@@ -1,91 +1,38 @@
 ' Stand-ins for the REST devices of the EXE drivers (no device here): a small HTTP/1.1 server on a loopback
 ' port and the answers of the devices that 002_DRANETRA114 (EBM-Papst EC-Control) and 044_FENBETIX (AVASYS)
-' talk to. For the driver tests; compile this file into the test project.
-Imports System.Net
-Imports System.Net.Sockets
+' talk to. For the driver tests; compile this file into the test project, beside its TcpGeraet (tests/Drivers.Tests/Geraete.vb).
 Imports System.Text
-Imports System.Threading
 
 ''' <summary>
 ''' HTTP/1.1 with keep-alive on a loopback port. Antwort gets method, path and body and gives the JSON
 ''' reply, or Nothing for "404 Not Found".
 ''' </summary>
 Public Class RestGeraet
-    Implements IDisposable
-
-    Private ReadOnly m_Listener As TcpListener
-    Private ReadOnly m_Antwort As Func(Of String, String, String, String)
+    Inherits TcpGeraet
 
     Public Sub New(ByVal Antwort As Func(Of String, String, String, String), Optional ByVal Port As Integer = 0)
-        m_Antwort = Antwort
-        m_Listener = New TcpListener(IPAddress.Loopback, Port)
-        m_Listener.Start()
-        Dim t As New Thread(AddressOf Annehmen)
-        t.IsBackground = True
-        t.Start()
+        MyBase.New(Function(Puffer) Anfrage(Puffer, Antwort), 0, Port)
     End Sub
 
-    Public ReadOnly Property Port As Integer
-        Get
-            Return CType(m_Listener.LocalEndpoint, IPEndPoint).Port
-        End Get
-    End Property
-
-    Private Sub Annehmen()
-        Try
-            Do
-                Dim c As TcpClient = m_Listener.AcceptTcpClient()
-                Dim t As New Thread(Sub() Bedienen(c))
-                t.IsBackground = True
-                t.Start()
-            Loop
-        Catch
-        End Try
-    End Sub
-
-    Private Shared Function Zeile(ByVal s As NetworkStream) As String
-        Dim b As New List(Of Byte)
-        Do
-            Dim i As Integer = s.ReadByte()
-            If i < 0 Then Return Nothing
-            If i = 10 Then Return Encoding.ASCII.GetString(b.ToArray()).TrimEnd(ChrW(13))
-            b.Add(CByte(i))
-        Loop
+    ' Takes one whole request (head up to the empty line, then Content-Length bytes) off the buffer and answers it
+    Private Shared Function Anfrage(ByVal Puffer As List(Of Byte), ByVal Antwort As Func(Of String, String, String, String)) As Byte()
+        Dim Text As String = Encoding.ASCII.GetString(Puffer.ToArray())
+        Dim Ende As Integer = Text.IndexOf(vbCrLf & vbCrLf)
+        If Ende < 0 Then Return Nothing
+        Dim Kopf() As String = Text.Substring(0, Ende).Split({vbCrLf}, StringSplitOptions.None)
+        Dim Länge As Integer = 0
+        For Each k As String In Kopf
+            If k.ToLower.StartsWith("content-length:") Then Länge = CInt(k.Substring(15).Trim)
+        Next
+        If Puffer.Count < Ende + 4 + Länge Then Return Nothing
+        Dim Body As String = Encoding.UTF8.GetString(Puffer.ToArray(), Ende + 4, Länge)
+        Puffer.RemoveRange(0, Ende + 4 + Länge)
+        Dim Teile() As String = Kopf(0).Split(" "c)
+        Dim Json As String = Antwort(Teile(0), Teile(1), Body)
+        Dim Inhalt() As Byte = Encoding.UTF8.GetBytes(If(Json, ""))
+        Return Encoding.ASCII.GetBytes(If(Json Is Nothing, "HTTP/1.1 404 Not Found", "HTTP/1.1 200 OK") & vbCrLf &
+            "Content-Type: application/json" & vbCrLf & "Content-Length: " & Inhalt.Length & vbCrLf & vbCrLf).Concat(Inhalt).ToArray()
     End Function
-
-    Private Sub Bedienen(ByVal c As TcpClient)
-        Try
-            Dim s As NetworkStream = c.GetStream()
-            Do
-                Dim Anfrage As String = Zeile(s)
-                If Anfrage Is Nothing Then Exit Do
-                Dim Länge As Integer = 0
-                Dim Kopf As String = Zeile(s)
-                Do While Kopf <> ""
-                    If Kopf.ToLower.StartsWith("content-length:") Then Länge = CInt(Kopf.Substring(15).Trim)
-                    Kopf = Zeile(s)
-                Loop
-                Dim Body(Länge - 1) As Byte
-                Dim n As Integer = 0
-                Do While n < Länge
-                    n += s.Read(Body, n, Länge - n)
-                Loop
-                Dim Teile() As String = Anfrage.Split(" "c)
-                Dim Json As String = m_Antwort(Teile(0), Teile(1), Encoding.UTF8.GetString(Body))
-                Dim Inhalt() As Byte = Encoding.UTF8.GetBytes(If(Json, ""))
-                Dim Antwort() As Byte = Encoding.ASCII.GetBytes(If(Json Is Nothing, "HTTP/1.1 404 Not Found", "HTTP/1.1 200 OK") & vbCrLf &
-                    "Content-Type: application/json" & vbCrLf & "Content-Length: " & Inhalt.Length & vbCrLf & vbCrLf)
-                s.Write(Antwort, 0, Antwort.Length)
-                s.Write(Inhalt, 0, Inhalt.Length)
-            Loop
-        Catch
-        End Try
-        c.Close()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        m_Listener.Stop()
-    End Sub
 End Class
 
 ''' <summary>

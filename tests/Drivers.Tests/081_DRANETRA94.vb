@@ -7,19 +7,14 @@ Imports Xunit
 Public Class LitecomGeraet
     Public Intensitaet As New Dictionary(Of String, Integer)
 
-    Public Function Antwort(ByVal p As List(Of Byte)) As Byte()
-        Dim s As String = Text.Encoding.ASCII.GetString(p.ToArray)
-        Dim e As Integer = s.IndexOf(vbCrLf & vbCrLf)
-        If e < 0 Then Return Nothing
-        p.RemoveRange(0, e + 4)
-        Dim Teile() As String = s.Split(" "c)(1).Split("/"c)
-        Dim Json As String = ""
+    Public Function Antwort(ByVal Methode As String, ByVal Pfad As String, ByVal Body As String) As String
+        Dim Teile() As String = Pfad.Split("/"c)
         If Teile.Length > 8 AndAlso Teile(7) = "setintensity" Then
             Intensitaet(Teile(5)) = CInt(Teile(8))
         ElseIf Teile.Length = 6 AndAlso Teile(4) = "devices" Then
-            Json = "{""id"":""" & Teile(5) & """,""type"":""LUMINAIRE"",""lightingCapability"":{""intensity"":" & Intensitaet(Teile(5)) & "},""name"":""Leuchte""}"
+            Return "{""id"":""" & Teile(5) & """,""type"":""LUMINAIRE"",""lightingCapability"":{""intensity"":" & Intensitaet(Teile(5)) & "},""name"":""Leuchte""}"
         End If
-        Return Text.Encoding.ASCII.GetBytes("HTTP/1.1 200 OK" & vbCrLf & "Content-Type: application/json" & vbCrLf & "Content-Length: " & Json.Length & vbCrLf & vbCrLf & Json)
+        Return ""
     End Function
 End Class
 
@@ -28,7 +23,7 @@ Public Class DRANETRA_94_Tests
     Public Sub LiestUndSetztIntensitaetEinerLeuchte()
         Dim g As New LitecomGeraet
         g.Intensitaet("4f1c-0001") = 42
-        Using New TcpGeraet(AddressOf g.Antwort, 0, 2222)
+        Using New RestGeraet(AddressOf g.Antwort, 2222)
             TreiberC.KanalMitWort7(0, 94, 0, "127.0.0.1", NurDll:=True)
             Laufzeit.Auftrag(0, 2, 6, 28, 1, 0, 1, "1#%#Device#%#Leuchte1#%#4f1c-0001", 0)
             Assert.Equal(42, Laufzeit.Warte(6, 28, 42))

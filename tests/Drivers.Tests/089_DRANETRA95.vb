@@ -5,35 +5,12 @@
 Imports Xunit
 
 Public Class MaxCubeGeraet
-    Implements IDisposable
-
     Public Ventil As Byte = 0
     Public Sollwert As Single = 20
-    Private ReadOnly m_Listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 62910)
     Private ReadOnly Rf() As Byte = {&HA, &H1B, &H2C}
     Private Const Seriennr As String = "KEQ0123456"
 
-    Public Sub New()
-        m_Listener.Start()
-        Dim t As New Threading.Thread(AddressOf Annehmen)
-        t.IsBackground = True
-        t.Start()
-    End Sub
-
-    Private Sub Annehmen()
-        Try
-            Do
-                Using c As Net.Sockets.TcpClient = m_Listener.AcceptTcpClient()
-                    Dim b() As Byte = Text.Encoding.ASCII.GetBytes(Begruessung())
-                    c.GetStream().Write(b, 0, b.Length)
-                    c.GetStream().Read(New Byte(1023) {}, 0, 1024)
-                End Using
-            Loop
-        Catch
-        End Try
-    End Sub
-
-    Private Function Begruessung() As String
+    Public Function Begruessung() As String
         Dim m As New List(Of Byte) From {&H56, 2, 1, 1, 3}
         m.AddRange(Text.Encoding.ASCII.GetBytes("Bad")) : m.AddRange(Rf)
         m.AddRange({1, 1}) : m.AddRange(Rf) : m.AddRange(Text.Encoding.ASCII.GetBytes(Seriennr))
@@ -50,16 +27,13 @@ Public Class MaxCubeGeraet
                "C:0a1b2c," & Convert.ToBase64String(k.ToArray) & vbCrLf &
                "L:" & Convert.ToBase64String(l.ToArray) & vbCrLf
     End Function
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        m_Listener.Stop()
-    End Sub
 End Class
 
 Public Class DRANETRA_95_Tests
     <Fact>
     Public Sub LiestVentilstellungDesThermostats()
-        Using g As New MaxCubeGeraet With {.Ventil = 40}
+        Dim g As New MaxCubeGeraet With {.Ventil = 40}
+        Using New TcpGeraet(Function(p) Nothing, 0, 62910, Text.Encoding.ASCII.GetBytes(g.Begruessung()))
             Laufzeit.Kanal(0, 95, "127.0.0.1")
             Laufzeit.Auftrag(0, 2, 6, 27, 3, 0, 1, "", 1)
             Assert.Equal(40, Laufzeit.Warte(6, 27, 40))

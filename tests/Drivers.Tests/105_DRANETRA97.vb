@@ -3,77 +3,36 @@
 ' line follows a moment later (element 1 the hub id, 4 the request number, 9 on the gas values), and
 ' the driver's confirmation (ACK … ETX) gets no answer.
 
-Imports System.Net
-Imports System.Net.Sockets
 Imports Xunit
 
 Public Class EzHubGeraet
-    Implements IDisposable
-
     ''' <summary>The last guide measurement, from element 1 on (hub id, value 2, instrument, …).</summary>
     Public Messung As String() = {}
-    Private ReadOnly m_Listener As New TcpListener(IPAddress.Loopback, 23)
+    Private m_Messung As Boolean
 
-    Public Sub New()
-        m_Listener.Start()
-        Dim t As New Threading.Thread(AddressOf Annehmen)
-        t.IsBackground = True
-        t.Start()
-    End Sub
-
-    Private Sub Annehmen()
-        Try
-            Do
-                Dim c As TcpClient = m_Listener.AcceptTcpClient()
-                Dim t As New Threading.Thread(Sub() Bedienen(c))
-                t.IsBackground = True
-                t.Start()
-            Loop
-        Catch
-        End Try
-    End Sub
-
-    Private Sub Bedienen(ByVal c As TcpClient)
-        Try
-            Dim s As NetworkStream = c.GetStream()
-            Schreiben(s, "EZHub TN ready" & vbCrLf)
-            Dim Puffer As String = ""
-            Dim b(4095) As Byte
-            Do
-                Dim n As Integer = s.Read(b, 0, b.Length)
-                If n <= 0 Then Exit Do
-                Puffer &= Text.Encoding.ASCII.GetString(b, 0, n)
-                Dim e As Integer = Puffer.IndexOf(ChrW(3))
-                Do While e >= 0
-                    Dim Teile() As String = Puffer.Substring(1, e - 1).Split(","c)
-                    If Puffer(0) = ChrW(2) Then
-                        Schreiben(s, ChrW(6) & "," & Teile(1) & ",23," & Teile(3) & ",OK" & vbCrLf)
-                        Threading.Thread.Sleep(100)
-                        Schreiben(s, ChrW(2) & "," & String.Join(",", Messung) & ",00" & ChrW(3))
-                    End If
-                    Puffer = Puffer.Substring(e + 1)
-                    e = Puffer.IndexOf(ChrW(3))
-                Loop
-            Loop
-        Catch
-        End Try
-        c.Close()
-    End Sub
-
-    Private Shared Sub Schreiben(ByVal s As NetworkStream, ByVal t As String)
-        Dim b() As Byte = Text.Encoding.ASCII.GetBytes(t)
-        s.Write(b, 0, b.Length)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        m_Listener.Stop()
-    End Sub
+    ' One telegram up to ETX off the front: a request is acknowledged, and the next call gives its measurement.
+    Public Function Antwort(ByVal p As List(Of Byte)) As Byte()
+        If m_Messung Then
+            m_Messung = False
+            Threading.Thread.Sleep(100)
+            Return Text.Encoding.ASCII.GetBytes(ChrW(2) & "," & String.Join(",", Messung) & ",00" & ChrW(3))
+        End If
+        Dim e As Integer = p.IndexOf(CByte(3))
+        If e < 0 Then Return Nothing
+        Dim t As String = Text.Encoding.ASCII.GetString(p.Take(e).ToArray)
+        p.RemoveRange(0, e + 1)
+        If Not t.StartsWith(ChrW(2)) Then Return New Byte() {}
+        m_Messung = True
+        Dim Teile() As String = t.Substring(1).Split(","c)
+        Return Text.Encoding.ASCII.GetBytes(ChrW(6) & "," & Teile(1) & ",23," & Teile(3) & ",OK" & vbCrLf)
+    End Function
 End Class
 
 Public Class DRANETRA_97_Tests
     <Fact>
     Public Sub LiestLetzteGasmessung()
-        Using g As New EzHubGeraet
+        Dim g As New EzHubGeraet
+        Using t As New TcpGeraet(AddressOf g.Antwort, 0, 23, Text.Encoding.ASCII.GetBytes("EZHub TN ready" & vbCrLf))
             ' Hub 1, instrument "TM8" no. 7, 2026-01-01 12:00, C2H4 = 1234 ppm, further gases and sensor values.
             g.Messung = "1,0,TM8,7,0,0,2026-01-01,12:00:00,1234,5,60,7,300,40,9000,11,12,13,1,2,3,4,5,6,7,8,9,10,11".Split(","c)
             Laufzeit.Kanal(0, 97, "127.0.0.1")

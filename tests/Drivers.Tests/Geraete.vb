@@ -8,7 +8,7 @@ Imports System.Threading
 
 ''' <summary>
 ''' A device on a loopback TCP port. As a serial device it sets SERIAL_COMn, so the serial
-''' stand-in (stubs/OpenNETCF) of port COMn connects to it.
+''' stand-in (stubs/OpenNETCF) of port COMn connects to it. Gruss, where given, goes out on each new connection.
 ''' </summary>
 Public Class TcpGeraet
     Implements IDisposable
@@ -16,9 +16,11 @@ Public Class TcpGeraet
     Private ReadOnly m_Listener As TcpListener
     Private ReadOnly m_Antwort As Func(Of List(Of Byte), Byte())
     Private m_Letzte As NetworkStream
+    Private ReadOnly m_Gruss() As Byte
 
-    Public Sub New(ByVal Antwort As Func(Of List(Of Byte), Byte()), Optional ByVal ComNr As Integer = 0, Optional ByVal Port As Integer = 0)
+    Public Sub New(ByVal Antwort As Func(Of List(Of Byte), Byte()), Optional ByVal ComNr As Integer = 0, Optional ByVal Port As Integer = 0, Optional ByVal Gruss() As Byte = Nothing)
         m_Antwort = Antwort
+        m_Gruss = Gruss
         m_Listener = New TcpListener(IPAddress.Loopback, Port)
         m_Listener.Start()
         If ComNr > 0 Then Environment.SetEnvironmentVariable("SERIAL_COM" & ComNr, "127.0.0.1:" & Me.Port)
@@ -51,6 +53,7 @@ Public Class TcpGeraet
         Try
             Dim s As NetworkStream = c.GetStream()
             m_Letzte = s
+            If m_Gruss IsNot Nothing Then s.Write(m_Gruss, 0, m_Gruss.Length)
             Do
                 Dim n As Integer = s.Read(b, 0, b.Length)
                 If n <= 0 Then Exit Do
