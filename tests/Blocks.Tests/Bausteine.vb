@@ -797,4 +797,99 @@ Public Class Bausteine
         Assert.StartsWith("FB AverageStatistic - Array < ", Baustein().FB_ErrorText)
     End Sub
 
+    <Fact>
+    Public Sub B043_On_Off_Multi_Timer_ImpulsJeRichtung_SperreHaeltFest()
+        Lade("On_Off_Multi_Timer.FB", {P(0, 1, 0, 0, 1), P(2, 0, 0, 0, 0, "1"), P(3, 1, 0, 3, 1)}, {P(0, 2, 0, 0, 1), P(8, 2, 0, 8, 1)})
+        Bit(1, 0, 3, 1) : Lauf()
+        Assert.Equal({1, 0}, {Bit(2, 0, 0), Bit(2, 0, 8)})
+        Threading.Thread.Sleep(150) : Lauf()
+        Assert.Equal(0, Bit(2, 0, 0))
+        Bit(1, 0, 3, 0) : Lauf()
+        Assert.Equal({0, 1}, {Bit(2, 0, 0), Bit(2, 0, 8)})
+        Bit(1, 0, 0, 1) : Bit(1, 0, 3, 1) : Lauf()
+        Assert.Equal({0, 0, 0}, {Bit(2, 0, 0), Bit(2, 0, 8), Bit(1, 0, 3)})
+    End Sub
+
+    <Fact>
+    Public Sub B068_Jalousie_FaehrtAbUndGegentasteHaelt()
+        Lade("Jalousie.FB", {P(0, 1, 0, 0, 1), P(1, 1, 0, 1, 1), P(3, 0, 0, 0, 0, "20")}, {P(0, 2, 0, 0, 1), P(1, 2, 0, 1, 1), P(2, 2, 1)})
+        Bit(1, 0, 1, 1) : Lauf()
+        Assert.Equal({0, 1}, {Bit(2, 0, 0), Bit(2, 0, 1)})
+        Bit(1, 0, 1, 0) : Threading.Thread.Sleep(300) : Lauf()
+        Assert.Equal(1, Bit(2, 0, 1))
+        Bit(1, 0, 0, 1) : Lauf()
+        Assert.Equal({0, 0}, {Bit(2, 0, 0), Bit(2, 0, 1)})
+        Assert.InRange(cScriptVdf.ReadInt(2, 1), 3, 5)
+    End Sub
+
+    <Fact>
+    Public Sub B031_AC_AF_Ventilation_KuehlungKlappeNachTemperatur()
+        Dim K = Function(nr As Integer, w As Integer) P(nr, 0, 0, 0, 0, w.ToString)
+        Lade("AC_AF_Ventilation.FB", {P(0, 1, 0, 0, 1), P(7, 1, 1), K(1, 2), K(2, 100), K(3, 150), K(4, 10), K(5, 220), K(6, 0), K(9, 20), K(10, 100)}, {P(0, 2, 0, 0, 1), P(1, 2, 1), P(3, 2, 3)})
+        Bit(1, 0, 0, 1) : cScriptVdf.WriteInt(1, 1, 260) : Lauf()
+        Assert.Equal({1, 100, 21}, {Bit(2, 0, 0), cScriptVdf.ReadInt(2, 1), cScriptVdf.ReadInt(2, 3)})
+        cScriptVdf.WriteInt(1, 1, 240) : Lauf()
+        Assert.Equal(60, cScriptVdf.ReadInt(2, 1))
+        cScriptVdf.WriteInt(1, 1, 220) : Lauf()
+        Assert.Equal({0, 0, 28}, {Bit(2, 0, 0), cScriptVdf.ReadInt(2, 1), cScriptVdf.ReadInt(2, 3)})
+    End Sub
+
+    <Fact>
+    Public Sub B111_CounterStatsAy_LaufendeUndFertigeMinute()
+        Feld(4, 5, 80)
+        Lade("CounterStatsAy.FB", {P(0, 1, 0, 0, 32), P(1, 1, 2, 0, 1)}, {P(0, 4, 5, 0, 32), P(1, 2, 0, 1, 1)})
+        cScriptVdf.WriteDint(1, 0, 1000)
+        Threading.Thread.Sleep(5100) : Lauf()
+        Bit(1, 2, 0, 1) : Lauf()
+        Bit(1, 2, 0, 0)
+        cScriptVdf.WriteDint(1, 0, 1250) : Lauf()
+        Assert.Equal(250, cScriptVdf.ReadArrayItem(4, 5, 1))
+        cScriptVdf.WriteArrayItem(4, 5, 36, (Now.Minute + 59) Mod 60) : Lauf()
+        Assert.Equal({250, 0, 1}, {cScriptVdf.ReadArrayItem(4, 5, 0), cScriptVdf.ReadArrayItem(4, 5, 1), Bit(2, 0, 1)})
+    End Sub
+
+    <Fact>
+    Public Sub B016_OEE_PT_4S_ProduktionszeitUndSchichtwechsel_ZuVielAusbringung()
+        Feld(4, 6, 150) : Feld(4, 7, 70)
+        Dim K = Function(nr As Integer, w As String) P(nr, 0, 0, 0, 0, w)
+        Lade("OEE_PT_4S.FB", {P(0, 1, 0, 0, 1), P(1, 1, 1), P(2, 1, 2), K(6, "480"), K(7, "6000"), K(8, "7000")}, {P(0, 4, 6, 0, 32), P(2, 2, 0, 0, 8), P(8, 4, 7, 0, 32), P(12, 2, 1)})
+        Bit(1, 0, 0, 1) : Lauf()
+        Threading.Thread.Sleep(1100) : Lauf()
+        Assert.InRange(cScriptVdf.ReadArrayItem(4, 6, 134), 1, 2)
+        cScriptVdf.WriteInt(1, 1, 1) : Lauf()
+        Assert.Equal({1, 0, 4}, {cScriptVdf.ReadInt(2, 0), cScriptVdf.ReadArrayItem(4, 6, 134), cScriptVdf.ReadInt(2, 1)})
+        Assert.Equal({480, 6000, 6000, 10000}, {cScriptVdf.ReadArrayItem(4, 7, 51), cScriptVdf.ReadArrayItem(4, 7, 54), cScriptVdf.ReadArrayItem(4, 7, 56), cScriptVdf.ReadArrayItem(4, 7, 68)})
+    End Sub
+
+    <Fact>
+    Public Sub B102_Massage_Box_OeffnetBeiFlankeUndMeldetDenKlick()
+        Dim K = Function(nr As Integer, w As String) P(nr, 0, 0, 0, 0, w)
+        ImFenster(Function() True)
+        Lade("Massage_Box.FB", {P(0, 1, 0, 0, 1), P(1, 1, 0, 1, 1), K(2, "Pumpe"), K(3, "Druck zu hoch"), K(4, "OK"), K(5, "Quittieren")}, {P(0, 2, 0), P(1, 2, 1, 0, 1)})
+        Bit(2, 1, 0, 1) : Bit(1, 0, 0, 1) : Lauf()
+        Assert.Equal("Pumpe", Meldefenster(True))
+        Assert.Equal({"Druck zu hoch", "Quittieren", "0"}, ImFenster(Function() {Teil("Label1").Text, Teil("Button2").Text, CStr(Bit(2, 1, 0))}))
+        ImFenster(Function()
+                      CType(Teil("Button2"), System.Windows.Forms.Button).PerformClick()
+                      Return True
+                  End Function)
+        Lauf()
+        Meldefenster(False)
+        Assert.Equal({2, 1}, {cScriptVdf.ReadInt(2, 0), Bit(2, 1, 0)})
+    End Sub
+
+    <Fact>
+    Public Sub B054_Massage_Box_FT_TitelAusFText_SchliessenAufAnforderung_TextnummerZuGross()
+        Dim K = Function(nr As Integer, w As String) P(nr, 0, 0, 0, 0, w)
+        ImFenster(Function() True)
+        Lade("Massage_Box_FT.FB", {P(0, 1, 0, 0, 1), P(1, 1, 0, 1, 1), K(2, "105"), K(3, "5000"), K(4, "105")}, {P(1, 2, 1, 0, 1)})
+        Baustein().CALROZO.WriteFText(105, "Heizung")
+        Bit(1, 0, 0, 1) : Lauf()
+        Assert.Equal("Heizung", Meldefenster(True))
+        Assert.Equal("Msg ?", ImFenster(Function() Teil("Label1").Text))
+        Bit(1, 0, 1, 1) : Lauf()
+        Meldefenster(False)
+        Assert.Equal({1, 0}, {Bit(2, 1, 0), Bit(1, 0, 1)})
+    End Sub
+
 End Class

@@ -29,6 +29,8 @@ Public Module Laufzeit
     ''' </summary>
     Public Function Lade(ByVal TYP As String, ByVal Ein As String(), ByVal Aus As String()) As FB_Interfaces.Lannetec.IFB
         visampfad = Ordner
+        ' As a project with blocks has it (bit 2 of byte 762 of its project file).
+        ModGlobal.Projekt.FB = 2
         For gr As Integer = 1 To 3
             For pv As Integer = 0 To 40
                 VDF(gr, pv).Wert = 0
@@ -82,5 +84,41 @@ Public Module Laufzeit
 
     Public Function Bit(ByVal GR As Integer, ByVal PV As Integer, ByVal OFF As Integer) As Integer
         Return cScriptVdf.ReadBitB(GR, PV, OFF, 1)
+    End Function
+
+    ''' <summary>
+    ''' The runtime's main window fr with its own message loop, as Main2 makes it: the blocks' message
+    ''' window opens through it. Gives the result of f, run in that window's thread.
+    ''' </summary>
+    Public Function ImFenster(Of T)(ByVal f As Func(Of T)) As T
+        If fr Is Nothing Then
+            Dim bereit As New Threading.ManualResetEvent(False)
+            Dim ui As New Threading.Thread(Sub()
+                                               fr = New frmRuntime
+                                               Dim h As IntPtr = fr.Handle
+                                               bereit.Set()
+                                               System.Windows.Forms.Application.Run()
+                                           End Sub)
+            ui.SetApartmentState(Threading.ApartmentState.STA)
+            ui.IsBackground = True
+            ui.Start()
+            bereit.WaitOne()
+        End If
+        Return CType(fr.Invoke(f), T)
+    End Function
+
+    ''' <summary>Waits up to 10 s for the message window to be shown (or hidden) and gives its title.</summary>
+    Public Function Meldefenster(ByVal Sichtbar As Boolean) As String
+        For i As Integer = 1 To 100
+            If ImFenster(Function() ScriptMeldeBox.Visible) = Sichtbar Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+        Assert.Equal(Sichtbar, ImFenster(Function() ScriptMeldeBox.Visible))
+        Return ImFenster(Function() ScriptMeldeBox.Text)
+    End Function
+
+    ''' <summary>A control of the message window by name (its fields are Friend).</summary>
+    Public Function Teil(ByVal Name As String) As System.Windows.Forms.Control
+        Return ScriptMeldeBox.Controls.Find(Name, True)(0)
     End Function
 End Module
