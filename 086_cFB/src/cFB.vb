@@ -267,14 +267,14 @@ Public Class cFB
                 m_VDF.WriteBitB(m_Out(6).GR, m_Out(6).PV, m_Out(6).Offset, 1, 1, 0) '  enable after first write to old position
                 GoTo weiterlesen
             End If
-            If Not IO.Directory.Exists(donefolder + "\Success") Then   '  check if the donefolder has the required subfolders for sortings
-                CALROZO.CreateFolder(donefolder + "\Success")
+            If Not IO.Directory.Exists(IO.Path.Combine(donefolder, "Success")) Then   '  check if the donefolder has the required subfolders for sortings
+                CALROZO.CreateFolder(IO.Path.Combine(donefolder, "Success"))
             End If
-            If Not IO.Directory.Exists(donefolder + "\Error") Then
-                CALROZO.CreateFolder(donefolder + "\Error")
+            If Not IO.Directory.Exists(IO.Path.Combine(donefolder, "Error")) Then
+                CALROZO.CreateFolder(IO.Path.Combine(donefolder, "Error"))
             End If
-            If Not IO.Directory.Exists(donefolder + "\Logs") Then
-                CALROZO.CreateFolder(donefolder + "\Logs")
+            If Not IO.Directory.Exists(IO.Path.Combine(donefolder, "Logs")) Then
+                CALROZO.CreateFolder(IO.Path.Combine(donefolder, "Logs"))
             End If
 
             m_VDF.WriteBitB(m_Out(6).GR, m_Out(6).PV, m_Out(6).Offset, 1, 0, 0)
@@ -438,7 +438,7 @@ Public Class cFB
                         Else
                             m_VDF.WriteArrayItemASCII(m_Out(5).GR, m_Out(5).PV, 0, done, CInt(m_Out(5).Anzahl / 8))
                         End If
-                        attachment = sendfolder + "\" + done
+                        attachment = IO.Path.Combine(sendfolder, done)
                         If cc.Trim <> "" Then
                             matchi = CALROZO.MSGSend("EMAIL", radic, sendto.Trim + "|" + cc, subject + "|" + message + " @File=" + attachment)
                         Else
@@ -471,21 +471,21 @@ Public Class cFB
                         If iserror = False Then
                             While True
                                 Try
-                                    If Not IO.Directory.Exists(donefolder + "\Success\" + Format(Now, "yyyy_MM_dd")) Then
-                                        CALROZO.CreateFolder(donefolder + "\Success\" + Format(Now, "yyyy_MM_dd"))
+                                    If Not IO.Directory.Exists(IO.Path.Combine(donefolder, "Success", Format(Now, "yyyy_MM_dd"))) Then
+                                        CALROZO.CreateFolder(IO.Path.Combine(donefolder, "Success", Format(Now, "yyyy_MM_dd")))
                                         Thread.Sleep(100)
-                                        If Not IO.Directory.Exists(donefolder + "\Logs\" + Format(Now, "yyyy_MM_dd")) Then
-                                            CALROZO.CreateFolder(donefolder + "\Logs\" + Format(Now, "yyyy_MM_dd"))
+                                        If Not IO.Directory.Exists(IO.Path.Combine(donefolder, "Logs", Format(Now, "yyyy_MM_dd"))) Then
+                                            CALROZO.CreateFolder(IO.Path.Combine(donefolder, "Logs", Format(Now, "yyyy_MM_dd")))
                                             Thread.Sleep(100)
                                         End If
-                                        CALROZO.WriteTextFile(donefolder + "\Logs\" + Format(Now, "yyyy_MM_dd") + "\success_log.txt", done + vbNewLine + mymessage + vbNewLine, 2, 1)
+                                        CALROZO.WriteTextFile(IO.Path.Combine(donefolder, "Logs", Format(Now, "yyyy_MM_dd"), "success_log.txt"), done + vbNewLine + mymessage + vbNewLine, 2, 1)
                                         Exit While
                                     Else
-                                        If Not IO.Directory.Exists(donefolder + "\Logs\" + Format(Now, "yyyy_MM_dd")) Then
-                                            CALROZO.CreateFolder(donefolder + "\Logs\" + Format(Now, "yyyy_MM_dd"))
+                                        If Not IO.Directory.Exists(IO.Path.Combine(donefolder, "Logs", Format(Now, "yyyy_MM_dd"))) Then
+                                            CALROZO.CreateFolder(IO.Path.Combine(donefolder, "Logs", Format(Now, "yyyy_MM_dd")))
                                             Thread.Sleep(100)
                                         End If
-                                        CALROZO.WriteTextFile(donefolder + "\Logs\" + Format(Now, "yyyy_MM_dd") + "\success_log.txt", done + vbNewLine + mymessage + vbNewLine, 2, 1)
+                                        CALROZO.WriteTextFile(IO.Path.Combine(donefolder, "Logs", Format(Now, "yyyy_MM_dd"), "success_log.txt"), done + vbNewLine + mymessage + vbNewLine, 2, 1)
                                         Exit While
                                     End If
 
@@ -495,16 +495,16 @@ Public Class cFB
                                 End Try
                             End While
 
-                            If IO.File.Exists(donefolder + "\Success\" + Format(Now, "yyyy_MM_dd") & "\" + done) Then
+                            If IO.File.Exists(IO.Path.Combine(donefolder, "Success", Format(Now, "yyyy_MM_dd"), done)) Then
                                 Try
-                                    IO.File.Move(CStr(attachment), donefolder + "\Success\" + Format(Now, "yyyy_MM_dd") & "\" + Format(Now, "dd_MM_yyyy-HH_mm_ss") & "_" + done)
+                                    IO.File.Move(CStr(attachment), IO.Path.Combine(donefolder, "Success", Format(Now, "yyyy_MM_dd"), Format(Now, "dd_MM_yyyy-HH_mm_ss") & "_" + done))
                                 Catch ioException As IOException
                                     Thread.Sleep(100)
                                     p_ErrorString = ioException.ToString()
                                 End Try
                             Else
                                 Try
-                                    IO.File.Move(CStr(attachment), donefolder + "\Success\" + Format(Now, "yyyy_MM_dd") & "\" + done)
+                                    IO.File.Move(CStr(attachment), IO.Path.Combine(donefolder, "Success", Format(Now, "yyyy_MM_dd"), done))
                                 Catch ioException As IOException
                                     Thread.Sleep(100)
                                     p_ErrorString = ioException.ToString()
@@ -512,36 +512,36 @@ Public Class cFB
                             End If
                         Else
                             Try
-                                If Not IO.Directory.Exists(donefolder & "\Error\" + Format(Now, "yyyy_MM_dd")) Then
-                                    CALROZO.CreateFolder(donefolder & "\Error\" + Format(Now, "yyyy_MM_dd"))
+                                If Not IO.Directory.Exists(IO.Path.Combine(donefolder, "Error", Format(Now, "yyyy_MM_dd"))) Then
+                                    CALROZO.CreateFolder(IO.Path.Combine(donefolder, "Error", Format(Now, "yyyy_MM_dd")))
                                     Thread.Sleep(100)
-                                    If Not IO.Directory.Exists(donefolder + "\Logs\" + Format(Now, "yyyy_MM_dd")) Then
-                                        CALROZO.CreateFolder(donefolder + "\Logs\" + Format(Now, "yyyy_MM_dd"))
+                                    If Not IO.Directory.Exists(IO.Path.Combine(donefolder, "Logs", Format(Now, "yyyy_MM_dd"))) Then
+                                        CALROZO.CreateFolder(IO.Path.Combine(donefolder, "Logs", Format(Now, "yyyy_MM_dd")))
                                         Thread.Sleep(100)
                                     End If
-                                    CALROZO.WriteTextFile(donefolder + "\Logs\" + Format(Now, "yyyy_MM_dd") + "\error_log.txt", done + vbNewLine + mymessage + vbNewLine, 2, 1)
+                                    CALROZO.WriteTextFile(IO.Path.Combine(donefolder, "Logs", Format(Now, "yyyy_MM_dd"), "error_log.txt"), done + vbNewLine + mymessage + vbNewLine, 2, 1)
                                 Else
-                                    If Not IO.Directory.Exists(donefolder + "\Logs\" + Format(Now, "yyyy_MM_dd")) Then
-                                        CALROZO.CreateFolder(donefolder + "\Logs\" + Format(Now, "yyyy_MM_dd"))
+                                    If Not IO.Directory.Exists(IO.Path.Combine(donefolder, "Logs", Format(Now, "yyyy_MM_dd"))) Then
+                                        CALROZO.CreateFolder(IO.Path.Combine(donefolder, "Logs", Format(Now, "yyyy_MM_dd")))
                                         Thread.Sleep(100)
                                     End If
-                                    CALROZO.WriteTextFile(donefolder + "\Logs\" + Format(Now, "yyyy_MM_dd") + "\error_log.txt", done + vbNewLine + mymessage + vbNewLine, 2, 1)
+                                    CALROZO.WriteTextFile(IO.Path.Combine(donefolder, "Logs", Format(Now, "yyyy_MM_dd"), "error_log.txt"), done + vbNewLine + mymessage + vbNewLine, 2, 1)
                                 End If
                             Catch ioException As IOException
                                 Thread.Sleep(100)
                             End Try
                             Select Case modus    ' Außerordentliche File moves
                                 Case 1
-                                    If IO.File.Exists(donefolder + "\Error\" + Format(Now, "yyyy_MM_dd") & "\" + done) Then
+                                    If IO.File.Exists(IO.Path.Combine(donefolder, "Error", Format(Now, "yyyy_MM_dd"), done)) Then
                                         Try
-                                            IO.File.Move(CStr(attachment), donefolder + "\Error\" + Format(Now, "yyyy_MM_dd") & "\" + Format(Now, "dd_MM_yyyy-HH_mm_ss") & "_" + done)
+                                            IO.File.Move(CStr(attachment), IO.Path.Combine(donefolder, "Error", Format(Now, "yyyy_MM_dd"), Format(Now, "dd_MM_yyyy-HH_mm_ss") & "_" + done))
                                         Catch ioException As IOException
                                             Thread.Sleep(100)
                                             p_ErrorString = ioException.ToString()
                                         End Try
                                     Else
                                         Try
-                                            IO.File.Move(CStr(attachment), donefolder + "\Error\" + Format(Now, "yyyy_MM_dd") & "\" + done)
+                                            IO.File.Move(CStr(attachment), IO.Path.Combine(donefolder, "Error", Format(Now, "yyyy_MM_dd"), done))
                                         Catch ioException As IOException
                                             Thread.Sleep(100)
                                             p_ErrorString = ioException.ToString()

@@ -892,4 +892,94 @@ Public Class Bausteine
         Assert.Equal({1, 0}, {Bit(2, 1, 0), Bit(1, 0, 1)})
     End Sub
 
+    <Fact>
+    Public Sub B092_Mail_Msg_List_SchicktEinGesetztesBitPerMail()
+        Lade("Mail_Msg_List.FB", {P(1, 1, 0, 0, 1)}, {P(0, 2, 0), P(1, 2, 1)})
+        Lauf()
+        ' No list file in the project folder.
+        Assert.Equal(80, cScriptVdf.ReadInt(2, 0))
+        Dim projekt As String = IO.Path.Combine(IO.Path.GetTempPath(), "fb_" & Guid.NewGuid.ToString("N"))
+        IO.Directory.CreateDirectory(projekt)
+        IO.File.Copy(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "mailsend.exe"), IO.Path.Combine(projekt, "mailsend.exe"))
+        Dim leer As String = New String(";"c, 4)
+        IO.File.WriteAllLines(IO.Path.Combine(projekt, "CALLARO_Email_List.csv"), {
+            "No;PV_Gr;PV_No;PV_AP;PV_Offs;;;;;;;;;;Param;Email_Adr_S1" & leer,
+            "Anlage;;;;;;;;;Meldung;;;;;-smtp localhost;wart@example.org" & leer,
+            "1;3;0;0;0;;;;;Pumpe;;;;;;" & leer})
+        m_ProjectFolder = projekt & IO.Path.DirectorySeparatorChar
+        Bit(1, 0, 0, 1) : Bit(3, 0, 0, 1)
+        Lauf()
+        Assert.Equal(1, cScriptVdf.ReadInt(2, 1))
+        Dim post As String = IO.Path.Combine(projekt, "mailsend.txt")
+        For i As Integer = 1 To 100
+            If IO.File.Exists(post) Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+        Dim mail As String = IO.File.ReadAllText(post)
+        IO.Directory.Delete(projekt, True)
+        Assert.StartsWith("To: wart@example.org" & vbLf & "Subject: CALLARO-Msg Anlage 1 - Meldung Pumpe", mail)
+    End Sub
+    <Fact>
+    Public Sub B090_CALLARO_Msg_List_GibtEinGesetztesBitDemMeldeserver()
+        Lade("CALLARO_Msg_List.FB", {P(1, 1, 0, 0, 1)}, {P(0, 2, 0), P(1, 2, 1), P(2, 2, 2), P(5, 2, 5), P(6, 2, 6)})
+        Dim projekt As String = IO.Path.Combine(IO.Path.GetTempPath(), "fb_" & Guid.NewGuid.ToString("N")) & IO.Path.DirectorySeparatorChar
+        IO.Directory.CreateDirectory(projekt)
+        Dim leer As String = New String(";"c, 4)
+        IO.File.WriteAllLines(projekt & "CALLARO_MSG_List.csv", {
+            "No;PV_Gr;PV_No;PV_AP;PV_Offs;;;;;;;;;;sender;destination_S1" & leer,
+            "Anlage;;;;;;;;;Meldung;" & projekt & ";;;;anlage@example.org;wart@example.org" & leer,
+            "1;3;0;0;0;;;;;Pumpe;true;;;;;" & leer})
+        m_ProjectFolder = projekt
+        Bit(1, 0, 0, 1) : Bit(3, 0, 0, 1)
+        Lauf()
+        Dim id As Integer = cScriptVdf.ReadInt(2, 2)
+        Assert.Equal(1, cScriptVdf.ReadInt(2, 1))
+        Assert.True(id > 0)
+        ' No mail server here: the runtime's message server reports the failed send back.
+        For i As Integer = 1 To 100
+            Threading.Thread.Sleep(100)
+            Lauf()
+            If cScriptVdf.ReadInt(2, 5) <> 0 Then Exit For
+        Next
+        IO.Directory.Delete(projekt, True)
+        Assert.True(cScriptVdf.ReadInt(2, 5) > 2)
+        Assert.Equal(id, cScriptVdf.ReadInt(2, 6))
+    End Sub
+    <Fact>
+    Public Sub B067_SendOut_Notific_GibtEineMeldungDemMeldeserver()
+        ' Alarm bits as the project's message system has them (GetPVAdr 21).
+        Projekt.MeldeBits_PV.GR = 3 : Projekt.MeldeBits_PV.PV = 0 : Projekt.MeldeBits_PV.BitAnzahl = 16
+        Lade("SendOut_Notific.FB", {P(0, 0, 0, 0, 0, "1"), P(2, 0, 0, 0, 0, "wart@example.org")}, {})
+        Projekt.MeldeBits_PV = Nothing
+        Bit(3, 0, 1, 1)
+        Lauf()
+        ' The first run waits a second before anything is sent.
+        Threading.Thread.Sleep(1100)
+        Lauf()
+        Dim liste As ArrayList = CType(GetType(ModGlobal).Assembly.GetType("CALROZO.SELRETO.LORBEVEXHandling").GetField("LORBEVEXResult", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), ArrayList)
+        Dim mail As Object = liste(liste.Count - 1)
+        Assert.Equal({"EMAIL", "wart@example.org"}, {mail.Typ, mail.Empaenger})
+        Assert.StartsWith("# 2" & vbCrLf, CStr(mail.Inhalt))
+    End Sub
+    <Fact>
+    Public Sub B086_File_Send_SchicktDieDateienDesSendeordners()
+        Dim projekt As String = IO.Path.Combine(IO.Path.GetTempPath(), "fb_" & Guid.NewGuid.ToString("N"))
+        Dim senden As String = IO.Path.Combine(projekt, "senden"), fertig As String = IO.Path.Combine(projekt, "fertig")
+        ' Mode 1 sends each file through the runtime's message server; timeout 5 s.
+        Lade("File_Send.FB", {P(0, 1, 0, 0, 1), P(1, 0, 0, 0, 0, "1"), P(2, 0, 0, 0, 0, "0"), P(3, 0, 0, 0, 0, senden), P(4, 0, 0, 0, 0, fertig),
+             P(5, 0, 0, 0, 0, "anlage@example.org"), P(8, 0, 0, 0, 0, "wart@example.org"), P(9, 0, 0, 0, 0, " "), P(10, 0, 0, 0, 0, "200"), P(11, 0, 0, 0, 0, "50")},
+             {P(2, 2, 2), P(3, 2, 3), P(5, 2, 5, 0, 1), P(7, 2, 7)})
+        IO.Directory.CreateDirectory(senden)
+        IO.File.WriteAllText(IO.Path.Combine(senden, "bericht.txt"), "x")
+        m_ProjectFolder = projekt & IO.Path.DirectorySeparatorChar
+        Bit(1, 0, 0, 1)
+        Lauf()
+        ' No mail server here: the file counts as failed and goes to the error folder.
+        Dim fehler As String = IO.Path.Combine(fertig, "Error", Format(Now, "yyyy_MM_dd"), "bericht.txt")
+        Dim da As Boolean = IO.File.Exists(fehler)
+        IO.Directory.Delete(projekt, True)
+        Assert.True(da)
+        Assert.Equal({1, 1, 1}, {cScriptVdf.ReadInt(2, 2), cScriptVdf.ReadInt(2, 3), cScriptVdf.ReadInt(2, 7)})
+        Assert.Equal(1, Bit(2, 5, 0))
+    End Sub
 End Class
