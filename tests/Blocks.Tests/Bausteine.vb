@@ -617,6 +617,7 @@ Public Class Bausteine
     <Fact>
     Public Sub B085_CounterRevise_ZuKleinesFeldIstFehler()
         Lade("CounterRevise.FB", {P(8, 1, 0, 8, 1), P(0, 0, 0, 0, 0, "100000")}, {P(0, 3, 0, 0, 32), P(3, 2, 0, 3, 1)})
+        Hochlauf()
         Feld(3, 0, 80)
         Lauf()
         Bit(1, 0, 8, 1) : Lauf()
@@ -826,6 +827,7 @@ Public Class Bausteine
     Public Sub B031_AC_AF_Ventilation_KuehlungKlappeNachTemperatur()
         Dim K = Function(nr As Integer, w As Integer) P(nr, 0, 0, 0, 0, w.ToString)
         Lade("AC_AF_Ventilation.FB", {P(0, 1, 0, 0, 1), P(7, 1, 1), K(1, 2), K(2, 100), K(3, 150), K(4, 10), K(5, 220), K(6, 0), K(9, 20), K(10, 100)}, {P(0, 2, 0, 0, 1), P(1, 2, 1), P(3, 2, 3)})
+        Hochlauf()
         Bit(1, 0, 0, 1) : cScriptVdf.WriteInt(1, 1, 260) : Lauf()
         Assert.Equal({1, 100, 21}, {Bit(2, 0, 0), cScriptVdf.ReadInt(2, 1), cScriptVdf.ReadInt(2, 3)})
         cScriptVdf.WriteInt(1, 1, 240) : Lauf()
@@ -838,6 +840,7 @@ Public Class Bausteine
     Public Sub B111_CounterStatsAy_LaufendeUndFertigeMinute()
         Feld(4, 5, 80)
         Lade("CounterStatsAy.FB", {P(0, 1, 0, 0, 32), P(1, 1, 2, 0, 1)}, {P(0, 4, 5, 0, 32), P(1, 2, 0, 1, 1)})
+        Hochlauf()
         cScriptVdf.WriteDint(1, 0, 1000)
         Threading.Thread.Sleep(5100) : Lauf()
         Bit(1, 2, 0, 1) : Lauf()
@@ -853,6 +856,7 @@ Public Class Bausteine
         Feld(4, 6, 150) : Feld(4, 7, 70)
         Dim K = Function(nr As Integer, w As String) P(nr, 0, 0, 0, 0, w)
         Lade("OEE_PT_4S.FB", {P(0, 1, 0, 0, 1), P(1, 1, 1), P(2, 1, 2), K(6, "480"), K(7, "6000"), K(8, "7000")}, {P(0, 4, 6, 0, 32), P(2, 2, 0, 0, 8), P(8, 4, 7, 0, 32), P(12, 2, 1)})
+        Hochlauf()
         Bit(1, 0, 0, 1) : Lauf()
         Threading.Thread.Sleep(1100) : Lauf()
         Assert.InRange(cScriptVdf.ReadArrayItem(4, 6, 134), 1, 2)
@@ -950,6 +954,7 @@ Public Class Bausteine
         ' Alarm bits as the project's message system has them (GetPVAdr 21).
         Projekt.MeldeBits_PV.GR = 3 : Projekt.MeldeBits_PV.PV = 0 : Projekt.MeldeBits_PV.BitAnzahl = 16
         Lade("SendOut_Notific.FB", {P(0, 0, 0, 0, 0, "1"), P(2, 0, 0, 0, 0, "wart@example.org")}, {})
+        Hochlauf()
         Projekt.MeldeBits_PV = Nothing
         Bit(3, 0, 1, 1)
         Lauf()

@@ -31,6 +31,8 @@ Public Module Laufzeit
         visampfad = Ordner
         ' As a project with blocks has it (bit 2 of byte 762 of its project file).
         ModGlobal.Projekt.FB = 2
+        ' The channels as Main2 sets them up; none is active, so the start-up counts as done.
+        If Kanal_Info Is Nothing Then ReDim Kanal_Info(MaxKanäle)
         For gr As Integer = 1 To 3
             For pv As Integer = 0 To 40
                 VDF(gr, pv).Wert = 0
@@ -62,6 +64,15 @@ Public Module Laufzeit
         For i As Integer = 1 To Mal
             ModFB.GetMethod("FB_Execute").Invoke(Nothing, {1})
         Next
+    End Sub
+
+    ''' <summary>
+    ''' The first run of a block that the runtime's version (VDF 999/991..996) lets wait for the start-up
+    ''' only reads the start-up flag (999/988) and returns.
+    ''' </summary>
+    Public Sub Hochlauf()
+        Lauf()
+        Assert.NotEqual(0, cScriptVdf.ReadInt(999, 988) And 1)
     End Sub
 
     ''' <summary>
