@@ -458,11 +458,7 @@ Public Class Bausteine
     Public Sub B013_Step_Timer_ZaehltBisZumEndwert()
         Lade("Step_Timer.FB", {P(0, 1, 0, 0, 1), P(3, 0, 0, 0, 0, "0"), P(4, 0, 0, 0, 0, "3"), P(5, 0, 0, 0, 0, "1"), P(6, 0, 0, 0, 0, "20")}, {P(0, 2, 0), P(1, 2, 1, 0, 1), P(2, 2, 1, 1, 1)})
         Bit(1, 0, 0, 1)
-        For i As Integer = 1 To 40
-            Lauf()
-            If Bit(2, 1, 1) = 1 Then Exit For
-            Threading.Thread.Sleep(30)
-        Next
+        LaufBis(Function() Bit(2, 1, 1) = 1)
         Assert.Equal({3, 1, 0}, {cScriptVdf.ReadInt(2, 0), Bit(2, 1, 1), Bit(1, 0, 0)})
     End Sub
 
@@ -986,5 +982,194 @@ Public Class Bausteine
         Assert.True(da)
         Assert.Equal({1, 1, 1}, {cScriptVdf.ReadInt(2, 2), cScriptVdf.ReadInt(2, 3), cScriptVdf.ReadInt(2, 7)})
         Assert.Equal(1, Bit(2, 5, 0))
+    End Sub
+
+    <Fact>
+    Public Sub B051_DB_player_BlaettertDurchDieDatensaetze()
+        ' Die Datensätze liegen in MariaDB auf dieser Maschine (Datenbank calrozo_test, Benutzer calrozo, von .ci/run angelegt).
+        Dim verbindung As String = "Server=localhost;Uid=calrozo;Pwd=calrozo;SslMode=None;Connection Timeout=5;Default Command Timeout=10;"
+        Using con As New MySql.Data.MySqlClient.MySqlConnection(verbindung)
+            con.Open()
+            Using cmd = con.CreateCommand
+                cmd.CommandText = "CREATE DATABASE IF NOT EXISTS calrozo_test; DROP TABLE IF EXISTS calrozo_test.SAETZE; CREATE TABLE calrozo_test.SAETZE (NR INT PRIMARY KEY, WERT INT)"
+                cmd.ExecuteNonQuery()
+                cmd.CommandText = "INSERT INTO calrozo_test.SAETZE VALUES (@nr, @wert)"
+                For nr As Integer = 1 To 3
+                    cmd.Parameters.Clear()
+                    cmd.Parameters.AddWithValue("@nr", nr)
+                    cmd.Parameters.AddWithValue("@wert", nr * 10)
+                    cmd.ExecuteNonQuery()
+                Next
+            End Using
+        End Using
+        ' DBConnections.xml des Projekts, gelesen von der Laufzeit selbst (ohne MN2 lädt LoadProject sie nicht).
+        Dim xml As String = IO.Path.Combine(IO.Path.GetTempPath(), "DBConnections_" & Guid.NewGuid.ToString("N") & ".xml")
+        IO.File.WriteAllText(xml, "<LanneTec_DB_Connections><DBConnection_1><Name>Saetze</Name><DBMS>2</DBMS><Server>localhost</Server><User>calrozo</User><Password>calrozo</Password>" &
+                             "<Database>calrozo_test</Database><Table>SAETZE</Table><Parameters>SslMode=None;Connection Timeout=5;Default Command Timeout=10;</Parameters></DBConnection_1></LanneTec_DB_Connections>")
+        ModGlobal.Projekt.DB_Connections = DBConnection.LoadConnections(xml)
+        IO.File.Delete(xml)
+        ' Eingänge 2..10 als Bits in 1/0, Soll-Satzzeiger 1/1; Ausgänge: Bits in 2/0, Anzahl 2/1, Satzzeiger 2/2.
+        Dim fb = Lade("DB_player.FB", {P(2, 1, 0, 0, 1), P(3, 1, 0, 1, 1), P(4, 1, 0, 2, 1), P(5, 1, 0, 3, 1), P(6, 1, 0, 4, 1), P(7, 1, 0, 5, 1), P(8, 1, 0, 6, 1), P(9, 1, 0, 7, 1), P(10, 1, 1),
+                                         P(0, 0, 0, 0, 0, "1"), P(1, 0, 0, 0, 0, "Saetze"), P(11, 0, 0, 0, 0, "10"), P(12, 0, 0, 0, 0, "2"), P(13, 0, 0, 0, 0, "SELECT NR, WERT FROM SAETZE ORDER BY NR")},
+                     {P(0, 2, 0, 0, 1), P(1, 2, 0, 1, 1), P(2, 2, 0, 2, 1), P(3, 2, 1), P(4, 2, 2)})
+        ' Das Laden läuft im Thread der Verbindung.
+        LaufBis(Function() Bit(2, 0, 2) = 0)
+        Lauf()
+        Assert.Equal({1, 0, 3, 0}, {Bit(2, 0, 0), Bit(2, 0, 2), cScriptVdf.ReadInt(2, 1), cScriptVdf.ReadInt(2, 2)})
+        ' Eingang, Satzzeiger danach und der Wert seines Datensatzes.
+        For Each schritt In {({5, 1, 20}), ({3, 2, 30}), ({4, 1, 20}), ({2, 0, 10}), ({7, 2, 30}), ({6, 0, 10})}
+            Bit(1, 0, schritt(0), 1)
+            Lauf()
+            Assert.Equal({0, schritt(1)}, {Bit(1, 0, schritt(0)), cScriptVdf.ReadInt(2, 2)})
+            Assert.Equal(schritt(2), CInt(fb.CALROZO.DB_GetValue("Saetze", cScriptVdf.ReadInt(2, 2), "WERT")))
+        Next
+        ' Soll-Satzzeiger; der Ausgang folgt, sobald der Zeiger steht.
+        cScriptVdf.WriteInt(1, 1, 2)
+        Lauf(3)
+        Assert.Equal(2, cScriptVdf.ReadInt(2, 2))
+        cScriptVdf.WriteInt(1, 1, 0)
+        Lauf(3)
+        Assert.Equal(0, cScriptVdf.ReadInt(2, 2))
+        ' Vorwärts abspielen: ein Satz je Verzögerung bis zum letzten, dann Fertig und der Eingang gelöscht.
+        Bit(1, 0, 0, 1)
+        LaufBis(Function() Bit(2, 0, 1) = 1)
+        Assert.Equal({1, 0, 2}, {Bit(2, 0, 1), Bit(1, 0, 0), cScriptVdf.ReadInt(2, 2)})
+    End Sub
+
+    <Fact>
+    Public Sub B073_WE_Color_FaerbtWochenendenImGewaehltenBild_OhneFarbeNicht()
+        ' The calendar screen: a switch for each January day, fields 100 to 130.
+        ImFenster(Function()
+                      For n As Integer = 100 To 130
+                          fr.Controls.Add(New CSchalter With {.Feldnummer = n})
+                      Next
+                      Return True
+                  End Function)
+        Lade("WE_Color.FB", {P(0, 1, 0), P(1, 1, 1, 0, 32), P(2, 1, 3, 0, 32), P(3, 1, 5, 0, 32), P(4, 1, 7)}, {P(0, 2, 0, 0, 1), P(1, 2, 0, 1, 1)})
+        Dim Feld = Function(n As Integer) Baustein().CALROZO.ReadFattr(n, 8)
+        cScriptVdf.WriteInt(1, 0, 7) : cScriptVdf.WriteInt(1, 7, 100)
+        ' Colours as BGR: green weekdays, red Saturdays, blue Sundays.
+        cScriptVdf.WriteDint(1, 1, &HFF00) : cScriptVdf.WriteDint(1, 3, &HFF) : cScriptVdf.WriteDint(1, 5, &HFF0000)
+        fr.m_iBildIndex = 3 : Bit(2, 0, 1, 1)
+        Lauf()
+        Assert.Equal({0, 1, 0}, {Bit(2, 0, 0), Bit(2, 0, 1), Feld(100)})
+        ' The screen that the runtime shows (999/990) is the chosen one, but the Sunday colour is missing.
+        fr.m_iBildIndex = 7 : cScriptVdf.WriteDint(1, 5, -1)
+        Lauf()
+        Assert.Equal({0, 1, 0}, {Bit(2, 0, 0), Bit(2, 0, 1), Feld(100)})
+        cScriptVdf.WriteDint(1, 5, &HFF0000)
+        Lauf()
+        Assert.Equal({1, 0}, {Bit(2, 0, 0), Bit(2, 0, 1)})
+        For Tag As Integer = 1 To 31
+            Dim farbe As Drawing.Color = Drawing.Color.Lime
+            Select Case New Date(Now.Year, 1, Tag).DayOfWeek
+                Case DayOfWeek.Saturday : farbe = Drawing.Color.Red
+                Case DayOfWeek.Sunday : farbe = Drawing.Color.Blue
+            End Select
+            Assert.Equal(farbe.ToArgb, Feld(99 + Tag))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub B131_VKK_Status_SchaltetKanaeleUndMeldetIhreAuftraege_FalscheNummerNicht()
+        Feld(4, 131, 256)
+        Lade("VKK_Status.FB", {P(0, 1, 0, 0, 1), P(1, 1, 0, 1, 1), P(2, 1, 0, 2, 1), P(3, 3, 0), P(6, 1, 0, 6, 1), P(7, 1, 1), P(4, 0, 0, 0, 0, "11"), P(5, 0, 0, 0, 0, "13")},
+             {P(0, 4, 131), P(1, 2, 0), P(2, 2, 1, 0, 1), P(3, 2, 1, 1, 1)})
+        Feld(3, 0, 16)
+        ' Channels 11 to 13 as LoadProject and initKanäle leave them: configured and active; the jobs as CCallBack counts them.
+        If Projekt.Kanal Is Nothing Then Projekt.Initialize()
+        For k As Integer = 10 To 12
+            Projekt.Kanal(k, 0) = 15 : Kanal_Info(k).Aktiv = True
+        Next
+        Kanal_Info(10).GuteAufträge = 5 : Kanal_Info(11).GuteAufträge = 3 : Kanal_Info(11).SchlechteAufträge = 2 : Kanal_Info(12).SchlechteAufträge = 4
+        Dim Status = Function() {cScriptVdf.ReadArrayItem(4, 131, 11), cScriptVdf.ReadArrayItem(4, 131, 12), cScriptVdf.ReadArrayItem(4, 131, 13), cScriptVdf.ReadInt(2, 0), Bit(2, 1, 0), Bit(2, 1, 1)}
+        Dim VOK As FB_Interfaces.Lannetec.IVOK = Baustein().CALROZO
+        Lauf()
+        Assert.Equal({2, 3, 4, 2, 1, 1}, Status())
+        ' off (all): every channel of the range inactive, the selection all set
+        Bit(1, 0, 0, 1) : Lauf()
+        Assert.Equal({1, 1, 1, 1, 0, 0}, Status())
+        Assert.Equal({False, 0, -1}, {Kanal_Info(11).Aktiv, Bit(1, 0, 0), cScriptVdf.ReadArrayItem(3, 0, 15)})
+        ' the selection with the bit of channel 12 clear switches it on; its next good job reports it
+        cScriptVdf.WriteArrayItem(3, 0, 0, -1 Xor 2 ^ 11) : Kanal_Info(11).GuteAufträge += 1
+        Bit(1, 0, 2, 1) : Lauf()
+        Assert.Equal({1, 2, 1, 1, 0, 0}, Status())
+        Assert.Equal({1, 2, 1}, {VOK.GetVkkStat(11), VOK.GetVkkStat(12), VOK.GetVkkStat(13)})
+        ' on (all), counters cleared and a restart of channel 12 in one run
+        Bit(1, 0, 1, 1) : Bit(1, 0, 6, 1) : cScriptVdf.WriteInt(1, 1, 12) : Lauf()
+        Assert.Equal({2, 3, 2, 0, 0}, {VOK.GetVkkStat(11), VOK.GetVkkStat(12), VOK.GetVkkStat(13), VOK.GetVkkGoodJobs(11), VOK.GetVkkBadJobs(13)})
+        Assert.Equal({0, 0, 0, 0}, {Bit(1, 0, 1), Bit(1, 0, 6), cScriptVdf.ReadInt(1, 1), cScriptVdf.ReadArrayItem(3, 0, 0)})
+        ' a restart number outside 1..243 is left standing
+        cScriptVdf.WriteInt(1, 1, 250) : Lauf()
+        Assert.Equal(250, cScriptVdf.ReadInt(1, 1))
+        For k As Integer = 10 To 12
+            Projekt.Kanal(k, 0) = 0 : Kanal_Info(k) = Nothing
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub B131_VKK_Status_ZuKleinesFeldBleibtLeer()
+        Feld(4, 132, 255)
+        Lade("VKK_Status.FB", {P(4, 0, 0, 0, 0, "11")}, {P(0, 4, 132), P(1, 2, 0)})
+        If Projekt.Kanal Is Nothing Then Projekt.Initialize()
+        Projekt.Kanal(10, 0) = 15 : Kanal_Info(10).Aktiv = True : Kanal_Info(10).GuteAufträge = 1
+        Lauf()
+        Assert.Equal({0, 2}, {cScriptVdf.ReadArrayItem(4, 132, 11), cScriptVdf.ReadInt(2, 0)})
+        Assert.Equal("", Baustein().FB_ErrorText)
+        Projekt.Kanal(10, 0) = 0 : Kanal_Info(10) = Nothing
+    End Sub
+
+    <Fact>
+    Public Sub B138_EXE_WORKLOAD_SpeicherUndHandlesDesTestprozesses_UnbekanntePIDMeldet()
+        Dim pid As Integer = Process.GetCurrentProcess.Id
+        Dim Aus As String() = {P(0, 2, 0, 0, 32), P(1, 2, 2, 0, 32), P(3, 2, 4, 0, 32), P(5, 2, 6), P(6, 2, 7, 0, 32)}
+        Lade("EXE_WORKLOAD.FB", {P(1, 0, 0, 0, 0, CStr(pid))}, Aus)
+        Try
+            LaufBis(Function() cScriptVdf.ReadReal(2, 0) > 0 AndAlso cScriptVdf.ReadDint(2, 4) = pid)
+            Assert.Equal(1, cScriptVdf.ReadInt(2, 6))
+            Assert.True(cScriptVdf.ReadDint(2, 2) > 0)
+            Assert.InRange(cScriptVdf.ReadDint(2, 7), 0, CInt((Now - Process.GetCurrentProcess.StartTime).TotalSeconds) + 1)
+        Finally
+            Baustein.FB_Close()
+        End Try
+        Lade("EXE_WORKLOAD.FB", {P(1, 0, 0, 0, 0, "9999999")}, Aus)
+        Try
+            LaufBis(Function() cScriptVdf.ReadInt(2, 6) = 2)
+            Assert.Equal({-1, 0}, {cScriptVdf.ReadDint(2, 4), cScriptVdf.ReadDint(2, 2)})
+        Finally
+            Baustein.FB_Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub B141_SYVALOR_BenutzerAnlegenUndPerRFIDFinden_DoppelteChipNr()
+        Dim Ein As String() = {P(0, 2, 0), P(1, 2, 2, 0, 1), P(3, 2, 1), P(4, 1, 0, 0, 320), P(5, 1, 20, 0, 160), P(6, 1, 30, 0, 160), P(8, 2, 2, 3, 1), P(9, 2, 2, 4, 1)}
+        Dim Aus As String() = {P(0, 4, 141), P(1, 2, 3), P(2, 2, 4, 0, 1), P(3, 2, 4, 1, 1), P(4, 2, 4, 2, 1), P(5, 2, 4, 3, 1), P(6, 2, 4, 4, 1)}
+        ' The user list: 70 words for each of 128 users.
+        Feld(4, 141, 128 * 70 + 1)
+        Lade("SYVALOR.FB", Ein, Aus)
+        Lauf()
+        ' User 0: chip no., name, password, admin and the code the reader gives.
+        cScriptVdf.WriteInt(2, 1, 4711) : cScriptVdf.WriteASCII(1, 0, "Meier", 0, 40) : cScriptVdf.WriteASCII(1, 20, "geheim", 0, 20)
+        cScriptVdf.WriteASCII(1, 30, "04A1B2C3D4", 0, 20) : Bit(2, 2, 3, 1)
+        Lauf()
+        Assert.Equal({0, 0, 0}, {Bit(2, 4, 0), Bit(2, 4, 1), Bit(2, 4, 2)})
+        ' "Next user" stores user 0 in the list.
+        Bit(2, 2, 0, 1) : Lauf()
+        Assert.Equal({1, 1}, {cScriptVdf.ReadInt(2, 3), Bit(2, 4, 4)})
+        ' Chip no. 4712 is free; user 0's 4711 is reported for user 1.
+        cScriptVdf.WriteInt(2, 1, 4712) : Lauf()
+        Assert.Equal(0, Bit(2, 4, 0))
+        cScriptVdf.WriteInt(2, 1, 4711) : Lauf()
+        Assert.Equal(1, Bit(2, 4, 0))
+        ' A new block, as after a restart, reads the list and finds user 0 by its code.
+        Lade("SYVALOR.FB", Ein, Aus)
+        cScriptVdf.WriteInt(2, 0, 5) : Lauf()
+        ' "Search user" waits for the reader.
+        Bit(2, 2, 4, 1) : Lauf()
+        Assert.Equal({1, 5}, {Bit(2, 4, 3), cScriptVdf.ReadInt(2, 3)})
+        cScriptVdf.WriteASCII(1, 30, "04A1B2C3D4", 0, 20) : Lauf()
+        Assert.Equal({0, 4711, 1}, {cScriptVdf.ReadInt(2, 3), cScriptVdf.ReadInt(2, 1), Bit(2, 2, 3)})
+        Assert.Equal("Meier", cScriptVdf.ReadASCII(1, 0, 40).Trim)
     End Sub
 End Class

@@ -66,6 +66,16 @@ Public Module Laufzeit
         Next
     End Sub
 
+    ''' <summary>Runs block NR 1 until Bis holds, at most 5 s (for blocks that work in their own thread or by time).</summary>
+    Public Sub LaufBis(ByVal Bis As Func(Of Boolean))
+        For i As Integer = 1 To 25
+            Lauf()
+            If Bis() Then Exit For
+            Threading.Thread.Sleep(200)
+        Next
+        Assert.True(Bis())
+    End Sub
+
     ''' <summary>
     ''' The first run of a block that the runtime's version (VDF 999/991..996) lets wait for the start-up
     ''' only reads the start-up flag (999/988) and returns.
