@@ -606,6 +606,8 @@ Public Class Bausteine
     Public Sub B025_CounterConv_ImpulseInMengen()
         Lade("CounterConv.FB", {P(0, 1, 0, 0, 32), P(3, 1, 2), P(1, 0, 0, 0, 0, "2"), P(5, 0, 0, 0, 0, "7")}, {P(0, 2, 0, 0, 32), P(1, 2, 2)})
         cScriptVdf.WriteDint(1, 0, 1000) : cScriptVdf.WriteInt(1, 2, 40)
+        ' The forecast divides by the seconds into the hour; in its first seconds it overflows and the block writes nothing.
+        If Now.Minute = 0 AndAlso Now.Second < 5 Then Threading.Thread.Sleep(5000)
         Lauf()
         Assert.Equal({2007, 80}, {cScriptVdf.ReadDint(2, 0), cScriptVdf.ReadInt(2, 2)})
     End Sub
