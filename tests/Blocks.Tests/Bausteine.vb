@@ -458,7 +458,7 @@ Public Class Bausteine
     Public Sub B013_Step_Timer_ZaehltBisZumEndwert()
         Lade("Step_Timer.FB", {P(0, 1, 0, 0, 1), P(3, 0, 0, 0, 0, "0"), P(4, 0, 0, 0, 0, "3"), P(5, 0, 0, 0, 0, "1"), P(6, 0, 0, 0, 0, "20")}, {P(0, 2, 0), P(1, 2, 1, 0, 1), P(2, 2, 1, 1, 1)})
         Bit(1, 0, 0, 1)
-        LaufBis(Function() Bit(2, 1, 1) = 1)
+        LaufBis(Function() Bit(2, 1, 1) = 1, 40, 30)
         Assert.Equal({3, 1, 0}, {cScriptVdf.ReadInt(2, 0), Bit(2, 1, 1), Bit(1, 0, 0)})
     End Sub
 
@@ -1014,8 +1014,8 @@ Public Class Bausteine
         Dim fb = Lade("DB_player.FB", {P(2, 1, 0, 0, 1), P(3, 1, 0, 1, 1), P(4, 1, 0, 2, 1), P(5, 1, 0, 3, 1), P(6, 1, 0, 4, 1), P(7, 1, 0, 5, 1), P(8, 1, 0, 6, 1), P(9, 1, 0, 7, 1), P(10, 1, 1),
                                          P(0, 0, 0, 0, 0, "1"), P(1, 0, 0, 0, 0, "Saetze"), P(11, 0, 0, 0, 0, "10"), P(12, 0, 0, 0, 0, "2"), P(13, 0, 0, 0, 0, "SELECT NR, WERT FROM SAETZE ORDER BY NR")},
                      {P(0, 2, 0, 0, 1), P(1, 2, 0, 1, 1), P(2, 2, 0, 2, 1), P(3, 2, 1), P(4, 2, 2)})
-        ' Das Laden läuft im Thread der Verbindung.
-        LaufBis(Function() Bit(2, 0, 2) = 0)
+        ' Das Laden läuft im Thread der Verbindung; höchstens 10 s warten.
+        LaufBis(Function() Bit(2, 0, 2) = 0, 100, 100)
         Lauf()
         Assert.Equal({1, 0, 3, 0}, {Bit(2, 0, 0), Bit(2, 0, 2), cScriptVdf.ReadInt(2, 1), cScriptVdf.ReadInt(2, 2)})
         ' Eingang, Satzzeiger danach und der Wert seines Datensatzes.
@@ -1034,7 +1034,7 @@ Public Class Bausteine
         Assert.Equal(0, cScriptVdf.ReadInt(2, 2))
         ' Vorwärts abspielen: ein Satz je Verzögerung bis zum letzten, dann Fertig und der Eingang gelöscht.
         Bit(1, 0, 0, 1)
-        LaufBis(Function() Bit(2, 0, 1) = 1)
+        LaufBis(Function() Bit(2, 0, 1) = 1, 50, 20)
         Assert.Equal({1, 0, 2}, {Bit(2, 0, 1), Bit(1, 0, 0), cScriptVdf.ReadInt(2, 2)})
     End Sub
 

@@ -66,12 +66,15 @@ Public Module Laufzeit
         Next
     End Sub
 
-    ''' <summary>Runs block NR 1 until Bis holds, at most 5 s (for blocks that work in their own thread or by time).</summary>
-    Public Sub LaufBis(ByVal Bis As Func(Of Boolean))
-        For i As Integer = 1 To 25
+    ''' <summary>
+    ''' Runs block NR 1 until Bis holds, at most Mal runs Pause ms apart (for blocks that work in their own thread
+    ''' or by time).
+    ''' </summary>
+    Public Sub LaufBis(ByVal Bis As Func(Of Boolean), Optional ByVal Mal As Integer = 25, Optional ByVal Pause As Integer = 200)
+        For i As Integer = 1 To Mal
             Lauf()
             If Bis() Then Exit For
-            Threading.Thread.Sleep(200)
+            Threading.Thread.Sleep(Pause)
         Next
         Assert.True(Bis())
     End Sub
