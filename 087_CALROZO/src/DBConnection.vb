@@ -535,6 +535,23 @@ Public Class DBConnection
         End Try
     End Function
 
+    ''' <summary>
+    ''' Schreibt die gepufferten Zeilen (InsertRows) und nimmt die geschriebenen aus dem Puffer;
+    ''' sperre schützt den Puffer, was währenddessen dazukommt, bleibt darin.
+    ''' </summary>
+    Public Sub InsertBuffer(ByVal puffer As List(Of DBParamCollection), ByVal sperre As Object)
+        Dim rows As List(Of DBParamCollection)
+        SyncLock sperre
+            If puffer Is Nothing OrElse puffer.Count = 0 Then Exit Sub
+            rows = New List(Of DBParamCollection)(puffer)
+        End SyncLock
+        If InsertRows(rows) Then
+            SyncLock sperre
+                puffer.RemoveRange(0, Math.Min(rows.Count, puffer.Count))
+            End SyncLock
+        End If
+    End Sub
+
 #Region "Status"
     Public Sub SetStatus(ByVal statusNr As Integer, ByVal statusText As String)
         _statusNr = statusNr

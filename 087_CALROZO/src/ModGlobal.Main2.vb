@@ -53,16 +53,7 @@ Partial Public Module ModGlobal
         LoadGroupNames(m_ProjectFolder & "VDF_Gruppennamen.txt")
 
         ' VDF und Kanäle: je Kanal Infos, Auftragslisten und Schreibaufträge, dann die Variablen
-        ReDim Kanal_Info(MaxKanäle)
-        ReDim kAuftraege(MaxKanäle)
-        ReDim kAuftraegeAll(MaxKanäle)
-        ReDim Schreibauftrag(MaxKanäle)
-        ReDim RemoteKanal(MaxKanäle)
-        For i As Integer = 0 To MaxKanäle
-            kAuftraege(i) = New ArrayList
-            kAuftraegeAll(i) = New ArrayList
-            Schreibauftrag(i) = New Queue(Of Schreibauftrag_Type)
-        Next
+        KanäleAnlegen()
         LoadVDF_Setup()
         If Projekt.Remanent Then VDF_Laden_Remanent() Else VDF_Laden()
 
@@ -107,6 +98,23 @@ Partial Public Module ModGlobal
         MainTimer.Enabled = True
         Application.Run(fr)
         MainEnde()
+    End Sub
+
+    ''' <summary>
+    ''' Legt je Kanal 0 bis MaxKanäle die Kanal-Infos, die Auftragslisten, die Warteschlange der
+    ''' Schreibaufträge und den Platz für den Treiber (RemoteKanal) an.
+    ''' </summary>
+    Public Sub KanäleAnlegen()
+        ReDim Kanal_Info(MaxKanäle)
+        ReDim kAuftraege(MaxKanäle)
+        ReDim kAuftraegeAll(MaxKanäle)
+        ReDim Schreibauftrag(MaxKanäle)
+        ReDim RemoteKanal(MaxKanäle)
+        For i As Integer = 0 To MaxKanäle
+            kAuftraege(i) = New ArrayList
+            kAuftraegeAll(i) = New ArrayList
+            Schreibauftrag(i) = New Queue(Of Schreibauftrag_Type)
+        Next
     End Sub
 
 End Module

@@ -1235,16 +1235,7 @@ Partial Module ModLOGGING
     ''' Schreibt die gepufferten Zeilen in die Tabelle der Datenbankverbindung.
     ''' </summary>
     Private Sub InsertIntoTable()
-        Dim rows As List(Of DBParamCollection)
-        SyncLock m_lock
-            If m_params Is Nothing OrElse m_params.Count = 0 Then Exit Sub
-            rows = New List(Of DBParamCollection)(m_params)
-        End SyncLock
-        If m_dbConnection.InsertRows(rows) Then
-            SyncLock m_lock
-                m_params.RemoveRange(0, Math.Min(rows.Count, m_params.Count))
-            End SyncLock
-        End If
+        m_dbConnection.InsertBuffer(m_params, m_lock)
     End Sub
 
     ''' <summary>

@@ -32,7 +32,7 @@ Public Module Laufzeit
         ' As a project with blocks has it (bit 2 of byte 762 of its project file).
         ModGlobal.Projekt.FB = 2
         ' The channels as Main2 sets them up; none is active, so the start-up counts as done.
-        If Kanal_Info Is Nothing Then ReDim Kanal_Info(MaxKanäle)
+        If Kanal_Info Is Nothing Then KanäleAnlegen()
         For gr As Integer = 1 To 3
             For pv As Integer = 0 To 40
                 VDF(gr, pv).Wert = 0

@@ -20,14 +20,7 @@ Public Module Laufzeit
                 m_appPath = Ordner
                 fr = New frmRuntime
                 Projekt.Initialize()
-                ReDim Kanal_Info(MaxKanäle)
-                ReDim RemoteKanal(MaxKanäle)
-                ReDim kAuftraege(MaxKanäle)
-                ReDim Schreibauftrag(MaxKanäle)
-                For k As Integer = 0 To MaxKanäle
-                    kAuftraege(k) = New ArrayList
-                    Schreibauftrag(k) = New Queue(Of Schreibauftrag_Type)
-                Next
+                KanäleAnlegen()
             End If
         End SyncLock
         For v As Integer = 0 To 20
