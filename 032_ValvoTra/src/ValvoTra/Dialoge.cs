@@ -23,5 +23,19 @@ namespace ValvoTra
 			f.MaximizeBox = false;
 			return unten;
 		}
+
+		// OK und Abbrechen unten rechts (Eingabe- und Escape-Taste), der Inhalt darüber.
+		public static void OkAbbrechen(Form f, params Control[] inhalt)
+		{
+			Button ok = new Button { Text = GlobalFile.Language.GetString("*OK"), DialogResult = DialogResult.OK };
+			Button abbrechen = new Button { Text = GlobalFile.Language.GetString("*Cancel"), DialogResult = DialogResult.Cancel };
+			FlowLayoutPanel unten = new FlowLayoutPanel { Dock = DockStyle.Bottom, Height = 34, FlowDirection = FlowDirection.RightToLeft };
+			unten.Controls.Add(abbrechen);
+			unten.Controls.Add(ok);
+			foreach (Control c in inhalt) f.Controls.Add(c);
+			f.Controls.Add(unten);
+			f.AcceptButton = ok;
+			f.CancelButton = abbrechen;
+		}
 	}
 }

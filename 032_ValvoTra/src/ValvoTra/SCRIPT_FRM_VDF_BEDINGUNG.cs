@@ -36,15 +36,7 @@ namespace ValvoTra
 				eingaben[i].Dock = DockStyle.Fill;
 				t.Controls.Add(eingaben[i], 1, i);
 			}
-			Button ok = new Button { Text = GlobalFile.Language.GetString("*OK"), DialogResult = DialogResult.OK };
-			Button abbrechen = new Button { Text = GlobalFile.Language.GetString("*Cancel"), DialogResult = DialogResult.Cancel };
-			FlowLayoutPanel unten = new FlowLayoutPanel { Dock = DockStyle.Bottom, Height = 34, FlowDirection = FlowDirection.RightToLeft };
-			unten.Controls.Add(abbrechen);
-			unten.Controls.Add(ok);
-			Controls.Add(t);
-			Controls.Add(unten);
-			AcceptButton = ok;
-			CancelButton = abbrechen;
+			DialogAufbau.OkAbbrechen(this, t);
 			FormClosing += (s, e) =>
 			{
 				if (DialogResult != DialogResult.OK) return;

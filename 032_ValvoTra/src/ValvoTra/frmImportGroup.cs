@@ -40,15 +40,7 @@ namespace ValvoTra
 			t.Controls.Add(suchen, 2, 0);
 			t.Controls.Add(new Label { Text = GlobalFile.Language.GetString("*Gruppe"), AutoSize = true }, 0, 1);
 			t.Controls.Add(nudGruppe, 1, 1);
-			Button ok = new Button { Text = GlobalFile.Language.GetString("*OK"), DialogResult = DialogResult.OK };
-			Button abbrechen = new Button { Text = GlobalFile.Language.GetString("*Cancel"), DialogResult = DialogResult.Cancel };
-			FlowLayoutPanel unten = new FlowLayoutPanel { Dock = DockStyle.Bottom, Height = 34, FlowDirection = FlowDirection.RightToLeft };
-			unten.Controls.Add(abbrechen);
-			unten.Controls.Add(ok);
-			Controls.Add(t);
-			Controls.Add(unten);
-			AcceptButton = ok;
-			CancelButton = abbrechen;
+			DialogAufbau.OkAbbrechen(this, t);
 			FormClosing += (s, e) =>
 			{
 				if (DialogResult != DialogResult.OK) return;

@@ -11,8 +11,6 @@ namespace ValvoTra
 	{
 		public Label Label1 = new Label();
 		public ListBox ListBox1 = new ListBox();
-		private readonly Button btnOK = new Button();
-		private readonly Button btnCancel = new Button();
 
 		public string Eintrag = string.Empty;
 
@@ -24,18 +22,7 @@ namespace ValvoTra
 			Label1.Dock = DockStyle.Top;
 			Label1.Height = 36;
 			ListBox1.Dock = DockStyle.Fill;
-			btnOK.Text = GlobalFile.Language.GetString("*OK");
-			btnCancel.Text = GlobalFile.Language.GetString("*Cancel");
-			btnOK.DialogResult = DialogResult.OK;
-			btnCancel.DialogResult = DialogResult.Cancel;
-			FlowLayoutPanel unten = new FlowLayoutPanel { Dock = DockStyle.Bottom, Height = 34, FlowDirection = FlowDirection.RightToLeft };
-			unten.Controls.Add(btnCancel);
-			unten.Controls.Add(btnOK);
-			Controls.Add(ListBox1);
-			Controls.Add(Label1);
-			Controls.Add(unten);
-			AcceptButton = btnOK;
-			CancelButton = btnCancel;
+			DialogAufbau.OkAbbrechen(this, ListBox1, Label1);
 			ListBox1.DoubleClick += (s, e) => { if (ListBox1.SelectedItem != null) { DialogResult = DialogResult.OK; } };
 			FormClosing += (s, e) => { if (DialogResult == DialogResult.OK && ListBox1.SelectedItem != null) Eintrag = ListBox1.SelectedItem.ToString(); };
 		}

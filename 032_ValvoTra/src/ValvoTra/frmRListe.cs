@@ -18,8 +18,6 @@ namespace ValvoTra
 		public ListBox ListBox2 = new ListBox();
 		public TextBox tbFile = new TextBox();
 		public TextBox tbTableName = new TextBox();
-		private readonly Button btnOK = new Button();
-		private readonly Button btnCancel = new Button();
 
 		public string Eintrag = string.Empty;
 
@@ -31,23 +29,13 @@ namespace ValvoTra
 			RadioButton1.Text = "DB";
 			RadioButton2.Text = "VDF";
 			RadioButton3.Text = "CSV / MDB";
-			btnOK.Text = GlobalFile.Language.GetString("*OK");
-			btnCancel.Text = GlobalFile.Language.GetString("*Cancel");
-			btnOK.DialogResult = DialogResult.OK;
-			btnCancel.DialogResult = DialogResult.Cancel;
 			TableLayoutPanel t = new TableLayoutPanel { Dock = DockStyle.Fill, ColumnCount = 1 };
 			foreach (Control c in new Control[] { RadioButton1, ListBox1, RadioButton2, ListBox2, RadioButton3, tbFile, tbTableName })
 			{
 				c.Dock = DockStyle.Fill;
 				t.Controls.Add(c);
 			}
-			FlowLayoutPanel unten = new FlowLayoutPanel { Dock = DockStyle.Bottom, Height = 34, FlowDirection = FlowDirection.RightToLeft };
-			unten.Controls.Add(btnCancel);
-			unten.Controls.Add(btnOK);
-			Controls.Add(t);
-			Controls.Add(unten);
-			AcceptButton = btnOK;
-			CancelButton = btnCancel;
+			DialogAufbau.OkAbbrechen(this, t);
 			RadioButton1.CheckedChanged += (s, e) => CheckRadioButtons();
 			RadioButton2.CheckedChanged += (s, e) => CheckRadioButtons();
 			RadioButton3.CheckedChanged += (s, e) => CheckRadioButtons();
