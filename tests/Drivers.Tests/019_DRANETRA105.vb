@@ -31,17 +31,6 @@ Public Class DF1Geraet
         End Set
     End Property
 
-    Private Shared Function Crc(ByVal d As IEnumerable(Of Byte)) As Integer
-        Dim c As Integer = 0
-        For Each b As Byte In d
-            c = c Xor b
-            For i As Integer = 1 To 8
-                c = If((c And 1) <> 0, (c >> 1) Xor &HA001, c >> 1)
-            Next
-        Next
-        Return c
-    End Function
-
     Public Function Antwort(ByVal p As List(Of Byte)) As Byte()
         If p.Count >= 2 AndAlso p(0) = &H10 AndAlso p(1) = &H6 Then p.RemoveRange(0, 2) : Return New Byte() {}
         Dim n As New List(Of Byte)
@@ -77,7 +66,7 @@ Public Class DF1Geraet
             r.Add(b)
             If b = &H10 Then r.Add(&H10)
         Next
-        Dim c As Integer = Crc(a.Concat({CByte(3)}))
+        Dim c As Integer = DF1Rahmen.Crc(a.Concat({CByte(3)}))
         r.AddRange({CByte(&H10), CByte(3), CByte(c And &HFF), CByte(c >> 8)})
         Return r.ToArray
     End Function

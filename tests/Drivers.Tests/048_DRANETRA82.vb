@@ -19,17 +19,12 @@ Public Class DRANETRA_82_Tests
     <Fact>
     Public Sub SendetText()
         Dim g As New TextGeraet
-        Using t As New TcpGeraet(AddressOf g.Antwort)
-            Dim s As Process = TreiberC.SeriellerPort(8, t)
-            Try
-                Laufzeit.Kanal(0, 82, Com:=8)
-                CALROZO.ModGlobal.VDF(6, 23).VariablenTyp = 6
-                Laufzeit.Auftrag(0, 3, 6, 23, 0, 0, 3, "", 0, Asc("H") << 8 Or Asc("A"), Asc("L") << 8 Or Asc("L"), Asc("O") << 8)
-                Assert.True(TreiberC.Bis(Function() g.Texte.Contains("HALLO")))
-                Laufzeit.Beenden(0)
-            Finally
-                s.Kill()
-            End Try
-        End Using
+        TreiberC.SeriellerPort(8, AddressOf g.Antwort, Sub()
+                                                           Laufzeit.Kanal(0, 82, Com:=8)
+                                                           CALROZO.ModGlobal.VDF(6, 23).VariablenTyp = 6
+                                                           Laufzeit.Auftrag(0, 3, 6, 23, 0, 0, 3, "", 0, Asc("H") << 8 Or Asc("A"), Asc("L") << 8 Or Asc("L"), Asc("O") << 8)
+                                                           Assert.True(TreiberC.Bis(Function() g.Texte.Contains("HALLO")))
+                                                           Laufzeit.Beenden(0)
+                                                       End Sub)
     End Sub
 End Class

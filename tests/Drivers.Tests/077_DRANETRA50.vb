@@ -38,18 +38,13 @@ Public Class DRANETRA_50_Tests
     Public Sub LiestUndSchreibtRegisterUeberRtu()
         Dim g As New ModbusRtuGeraet
         g.Slave.Register(100) = 4711
-        Using t As New TcpGeraet(AddressOf g.Antwort)
-            Dim s As Process = TreiberC.SeriellerPort(5, t)
-            Try
-                TreiberC.KanalMitWort7(0, 50, 1, Com:=5)
-                Laufzeit.Auftrag(0, 2, 6, 13, 0, 100, 1, "", 1)
-                Assert.Equal(4711, Laufzeit.Warte(6, 13, 4711))
-                Laufzeit.Auftrag(0, 3, 6, 14, 0, 200, 1, "", 1, 77)
-                Assert.True(TreiberC.Bis(Function() g.Slave.Register(200) = 77))
-                Laufzeit.Beenden(0)
-            Finally
-                s.Kill()
-            End Try
-        End Using
+        TreiberC.SeriellerPort(5, AddressOf g.Antwort, Sub()
+                                                           TreiberC.KanalMitWort7(0, 50, 1, Com:=5)
+                                                           Laufzeit.Auftrag(0, 2, 6, 13, 0, 100, 1, "", 1)
+                                                           Assert.Equal(4711, Laufzeit.Warte(6, 13, 4711))
+                                                           Laufzeit.Auftrag(0, 3, 6, 14, 0, 200, 1, "", 1, 77)
+                                                           Assert.True(TreiberC.Bis(Function() g.Slave.Register(200) = 77))
+                                                           Laufzeit.Beenden(0)
+                                                       End Sub)
     End Sub
 End Class

@@ -22,16 +22,11 @@ Public Class DRANETRA_84_Tests
     <Fact>
     Public Sub LiestZaehlerdaten()
         Dim g As New MbusGeraet With {.Daten = {&H67, &H12, &H2A, 0}}
-        Using t As New TcpGeraet(AddressOf g.Antwort)
-            Dim s As Process = TreiberC.SeriellerPort(6, t)
-            Try
-                Laufzeit.Kanal(0, 84, Com:=6)
-                Laufzeit.Auftrag(0, 2, 6, 15, 30000, 0, 1, "", 1)
-                Assert.Equal(&H1267, Laufzeit.Warte(6, 15, &H1267))
-                Laufzeit.Beenden(0)
-            Finally
-                s.Kill()
-            End Try
-        End Using
+        TreiberC.SeriellerPort(6, AddressOf g.Antwort, Sub()
+                                                           Laufzeit.Kanal(0, 84, Com:=6)
+                                                           Laufzeit.Auftrag(0, 2, 6, 15, 30000, 0, 1, "", 1)
+                                                           Assert.Equal(&H1267, Laufzeit.Warte(6, 15, &H1267))
+                                                           Laufzeit.Beenden(0)
+                                                       End Sub)
     End Sub
 End Class

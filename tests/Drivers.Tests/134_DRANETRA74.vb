@@ -8,35 +8,25 @@ Public Class DRANETRA_74_Tests
     Public Sub LiestUndSchreibtN7UeberSeriell()
         Dim g As New DF1Geraet
         g.Wort(&H89, 7, 5) = 4711
-        Using t As New TcpGeraet(AddressOf g.Antwort)
-            Dim s As Process = TreiberC.SeriellerPort(7, t)
-            Try
-                Laufzeit.Kanal(0, 74, Com:=7)
-                Laufzeit.Auftrag(0, 2, 6, 3, 7, 5, 1, "", 1)
-                Assert.Equal(4711, Laufzeit.Warte(6, 3, 4711))
-                Laufzeit.Auftrag(0, 3, 6, 4, 7, 9, 1, "", 1, 77)
-                Assert.True(TreiberC.Bis(Function() g.Wort(&H89, 7, 9) = 77))
-                Laufzeit.Beenden(0)
-            Finally
-                s.Kill()
-            End Try
-        End Using
+        TreiberC.SeriellerPort(7, AddressOf g.Antwort, Sub()
+                                                           Laufzeit.Kanal(0, 74, Com:=7)
+                                                           Laufzeit.Auftrag(0, 2, 6, 3, 7, 5, 1, "", 1)
+                                                           Assert.Equal(4711, Laufzeit.Warte(6, 3, 4711))
+                                                           Laufzeit.Auftrag(0, 3, 6, 4, 7, 9, 1, "", 1, 77)
+                                                           Assert.True(TreiberC.Bis(Function() g.Wort(&H89, 7, 9) = 77))
+                                                           Laufzeit.Beenden(0)
+                                                       End Sub)
     End Sub
 
     <Fact>
     Public Sub KuerztAuftragAufDateilaengeAusVerzeichnis()
         Dim g As New DF1Geraet
         g.Wort(&H89, 7, 63) = 815
-        Using t As New TcpGeraet(AddressOf g.Antwort)
-            Dim s As Process = TreiberC.SeriellerPort(7, t)
-            Try
-                Laufzeit.Kanal(0, 74, Com:=7)
-                Laufzeit.Auftrag(0, 2, 6, 30, 7, 63, 4, "", 1)
-                Assert.Equal(815, Laufzeit.Warte(6, 30, 815))
-                Laufzeit.Beenden(0)
-            Finally
-                s.Kill()
-            End Try
-        End Using
+        TreiberC.SeriellerPort(7, AddressOf g.Antwort, Sub()
+                                                           Laufzeit.Kanal(0, 74, Com:=7)
+                                                           Laufzeit.Auftrag(0, 2, 6, 30, 7, 63, 4, "", 1)
+                                                           Assert.Equal(815, Laufzeit.Warte(6, 30, 815))
+                                                           Laufzeit.Beenden(0)
+                                                       End Sub)
     End Sub
 End Class

@@ -101,11 +101,17 @@ Public Module TreiberC
         Return Bedingung()
     End Function
 
-    ''' <summary>Serial port COMn in the current folder, joined by socat to a device stand-in (see stubs/SerialPty).</summary>
-    Public Function SeriellerPort(ByVal Com As Integer, ByVal Geraet As TcpGeraet) As Process
-        IO.File.Delete("COM" & Com)
-        Dim p As Process = Process.Start(New ProcessStartInfo("socat", "pty,link=COM" & Com & ",raw,echo=0 tcp:127.0.0.1:" & Geraet.Port) With {.UseShellExecute = False})
-        Bis(Function() IO.File.Exists("COM" & Com))
-        Return p
-    End Function
+    ''' <summary>Serial port COMn in the current folder, joined by socat to a device stand-in with that responder (see stubs/SerialPty), for the run of Test.</summary>
+    Public Sub SeriellerPort(ByVal Com As Integer, ByVal Antwort As Func(Of List(Of Byte), Byte()), ByVal Test As Action)
+        Using Geraet As New TcpGeraet(Antwort)
+            IO.File.Delete("COM" & Com)
+            Dim p As Process = Process.Start(New ProcessStartInfo("socat", "pty,link=COM" & Com & ",raw,echo=0 tcp:127.0.0.1:" & Geraet.Port) With {.UseShellExecute = False})
+            Bis(Function() IO.File.Exists("COM" & Com))
+            Try
+                Test()
+            Finally
+                p.Kill()
+            End Try
+        End Using
+    End Sub
 End Module
