@@ -467,13 +467,14 @@ namespace Honeywell.Bramelin.IQ.WebSocket
         {
             if ((m_WorkStream != null) && (m_Connected) && (m_EndRead != null))
             {
-                m_WorkStream.BeginRead(m_RxBuf, Offset, Size, m_EndRead, null);
+                m_WorkStream.BeginRead(m_RxBuf, Offset, Size, m_EndRead, m_WorkStream);
             }
         }
 
         private void EndRead(IAsyncResult ar)
         {
-            if ((m_WorkStream != null) && (m_Connected))
+            // A read still pending on the stream of an earlier connection ends here too: only the current stream's counts.
+            if ((m_WorkStream != null) && (m_Connected) && (ar.AsyncState == m_WorkStream))
             {
                 try
                 {
