@@ -576,12 +576,12 @@ namespace BACnetRuntime
                     newRow["DeviceID"] = device_id;
                     newRow["DeviceDescription"] = "";
                     // The address text is assumed to be "ip:port". The row is added under the
-                    // ldicDevices lock, and the DataTable primary key on DeviceID rejects a second
-                    // row for the same id.
+                    // ldicDevices lock and the table's own lock (the one its readers take), and the
+                    // DataTable primary key on DeviceID rejects a second row for the same id.
                     int ipEnd = adr.ToString().IndexOf(":");
                     newRow["Ip-Address"] = adr.ToString().Substring(0, ipEnd);
                     newRow["Port"] = Convert.ToInt32(adr.ToString().Substring(ipEnd + 1));
-                    ldtDevices.Rows.Add(newRow);
+                    lock (ldtDevices) ldtDevices.Rows.Add(newRow);
                 }
             }
             // Enqueueing depends on the scan flag at the time the I-Am arrives, not at the time

@@ -473,12 +473,13 @@ namespace Honeywell.Bramelin.IQ.WebSocket
 
         private void EndRead(IAsyncResult ar)
         {
-            // A read still pending on the stream of an earlier connection ends here too: only the current stream's counts.
+            // A read still pending on the stream of an earlier connection ends here too: only the current stream's counts,
+            // and a connection made while this callback runs is not ended by it.
             if ((m_WorkStream != null) && (m_Connected) && (ar.AsyncState == m_WorkStream))
             {
                 try
                 {
-                    int Result = m_WorkStream.EndRead(ar);
+                    int Result = ((Stream)ar.AsyncState).EndRead(ar);
 
                     if (Result > 0)
                     {
@@ -584,7 +585,7 @@ namespace Honeywell.Bramelin.IQ.WebSocket
                             BeginRead(m_LastRxSize, MaxBufSize - m_LastRxSize);
                         }
                     }
-                    else
+                    else if (ar.AsyncState == m_WorkStream)
                     {
                         m_Connected = false;
                         m_WebSocketActive = false;
@@ -592,8 +593,11 @@ namespace Honeywell.Bramelin.IQ.WebSocket
                 }
                 catch (Exception)
                 {
-                    m_Connected = false;
-                    m_WebSocketActive = false;
+                    if (ar.AsyncState == m_WorkStream)
+                    {
+                        m_Connected = false;
+                        m_WebSocketActive = false;
+                    }
                 }
             }
         }
