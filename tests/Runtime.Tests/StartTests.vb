@@ -4,7 +4,7 @@ Imports Drivers.Tests
 
 ''' <summary>
 ''' Startet das Laufzeitsystem über Main2 auf einer Kopie des Beispielprojekts, mit seinem Skript
-''' Tanksimulation.scc und einem Modbus-Gerät für seinen Kanal 1 (127.0.0.1:1502).
+''' Tanksimulation.scc, seinem Baustein INT_to_Bits und einem Modbus-Gerät für seinen Kanal 1 (127.0.0.1:1502).
 ''' </summary>
 Public Class StartTests
 
@@ -29,10 +29,6 @@ Public Class StartTests
         For Each datei As String In Directory.GetFiles(Path.Combine(basis, "Projekt"), "*", SearchOption.AllDirectories)
             File.Copy(datei, Path.Combine(ordner, datei.Substring(Path.Combine(basis, "Projekt").Length + 1)))
         Next
-        ' Ohne Funktionsbausteine: deren Dateien liegen nicht beim Test (Byte 762 der Projektdatei)
-        Dim prj() As Byte = File.ReadAllBytes(Path.Combine(ordner, "Beispiel.prj"))
-        prj(762) = 0
-        File.WriteAllBytes(Path.Combine(ordner, "Beispiel.prj"), prj)
         Dim befehlsdatei As String = Path.Combine(basis, "CALROZO_Command.txt")
         File.WriteAllText(befehlsdatei, Path.Combine(ordner, "Beispiel.prj"))
         Dim lauf As New Thread(AddressOf ModGlobal.Main2)
@@ -50,6 +46,9 @@ Public Class StartTests
             Assert.Equal(41S, ModGlobal.Projekt.Kanal(0, 0))
             Assert.Equal(CShort(5), ModGlobal.VDF(0, 12).Wert)
             Assert.Equal(CShort(1), ModGlobal.VDF(0, 20).Kopplung)
+
+            ' Der Baustein INT_to_Bits aus FB.XML (FB\INT_to_Bits.FB neben dem Laufzeitsystem) legt Bits 0-3 von GR 0 PV 12 nach GR 0 PV 11
+            Assert.True(Warten(Function() ModGlobal.VDF(0, 11).Wert = 5, 10), "Baustein INT_to_Bits läuft nicht")
 
             ' Felder des Startbildes: drei Dezimalfelder, das Menüfeld und die Beschriftungen
             Dim felder As String() = ImFenster(Function() ModGlobal.fr.Controls.OfType(Of CSteuerelement).Select(Function(c) c.GetType.Name & ":" & c.Feldnummer).ToArray)
@@ -96,6 +95,7 @@ Public Class StartTests
                 ' Schreiben läuft über den Haupttakt: kurz warten, auch wenn nichts geschrieben wird
                 Warten(Function() ModGlobal.VDF(0, 12).Wert <> 5, If(erwartet = 5, 1, 5))
                 Assert.Equal(erwartet, ModGlobal.VDF(0, 12).Wert)
+                Assert.True(Warten(Function() ModGlobal.VDF(0, 11).Wert = erwartet, 5), "INT_to_Bits folgt der Eingabe nicht")
             Next
 
             ' Bildwechsel über die Fern-Bild-PV des Projekts (GR 0, PV 2)
