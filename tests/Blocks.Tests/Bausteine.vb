@@ -856,8 +856,11 @@ Public Class Bausteine
         Lade("OEE_PT_4S.FB", {P(0, 1, 0, 0, 1), P(1, 1, 1), P(2, 1, 2), K(6, "480"), K(7, "6000"), K(8, "7000")}, {P(0, 4, 6, 0, 32), P(2, 2, 0, 0, 8), P(8, 4, 7, 0, 32), P(12, 2, 1)})
         Hochlauf()
         Bit(1, 0, 0, 1) : Lauf()
-        Threading.Thread.Sleep(1100) : Lauf()
-        Assert.InRange(cScriptVdf.ReadArrayItem(4, 6, 134), 1, 2)
+        ' The block counts production time by the clock's second changes since its last run that saw one (so the
+        ' run that starts production may count one already), also right after a reset. This run wakes just after a
+        ' second begins, so the shift change below runs within that second.
+        Threading.Thread.Sleep(1050 - Date.Now.Millisecond) : Lauf()
+        Assert.InRange(cScriptVdf.ReadArrayItem(4, 6, 134), 1, 3)
         cScriptVdf.WriteInt(1, 1, 1) : Lauf()
         Assert.Equal({1, 0, 4}, {cScriptVdf.ReadInt(2, 0), cScriptVdf.ReadArrayItem(4, 6, 134), cScriptVdf.ReadInt(2, 1)})
         Assert.Equal({480, 6000, 6000, 10000}, {cScriptVdf.ReadArrayItem(4, 7, 51), cScriptVdf.ReadArrayItem(4, 7, 54), cScriptVdf.ReadArrayItem(4, 7, 56), cScriptVdf.ReadArrayItem(4, 7, 68)})
