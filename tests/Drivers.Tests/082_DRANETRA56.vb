@@ -2,16 +2,9 @@
 
 Imports Xunit
 
-''' <summary>16-byte task header, data after it; bytes by area code and DB number, words high byte first.</summary>
+''' <summary>16-byte task header, data after it; bytes by area code (task byte 6) and DB number, words high byte first.</summary>
 Public Class IbhGeraet
-    Public Speicher As New Dictionary(Of String, Byte())
-
-    ''' <summary>The bytes of an area (task byte 6) and DB number (0 outside data blocks).</summary>
-    Public Function Bereich(ByVal area As Byte, ByVal db As Integer) As Byte()
-        Dim k As String = area & "/" & db
-        If Not Speicher.ContainsKey(k) Then Speicher(k) = New Byte(65535) {}
-        Return Speicher(k)
-    End Function
+    Inherits SpsSpeicher
 
     Public Function Antwort(ByVal p As List(Of Byte)) As Byte()
         If p.Count < 16 OrElse p.Count < 8 + p(2) Then Return Nothing

@@ -2,16 +2,9 @@
 
 Imports Xunit
 
-''' <summary>Answers connect, setup and one-item read/write var jobs; bytes by area and DB number.</summary>
+''' <summary>Answers connect, setup and one-item read/write var jobs; bytes by area (84h DB, 83h M, 81h E, 82h A) and DB number.</summary>
 Public Class S7Geraet
-    Public Speicher As New Dictionary(Of String, Byte())
-
-    ''' <summary>The bytes of an area (84h DB, 83h M, 81h E, 82h A) and DB number.</summary>
-    Public Function Bereich(ByVal area As Byte, ByVal db As Integer) As Byte()
-        Dim k As String = area & "/" & db
-        If Not Speicher.ContainsKey(k) Then Speicher(k) = New Byte(65535) {}
-        Return Speicher(k)
-    End Function
+    Inherits SpsSpeicher
 
     Public Function Antwort(ByVal p As List(Of Byte)) As Byte()
         If p.Count < 4 OrElse p.Count < p(2) * 256 + p(3) Then Return Nothing

@@ -117,3 +117,15 @@ Public Class UdpGeraet
         m_Client.Close()
     End Sub
 End Class
+
+''' <summary>The memory of a PLC stand-in: 64 KiB per area code and DB number (0 outside data blocks).</summary>
+Public Class SpsSpeicher
+    Public Speicher As New Dictionary(Of String, Byte())
+
+    ''' <summary>The bytes of an area and DB number.</summary>
+    Public Function Bereich(ByVal area As Byte, ByVal db As Integer) As Byte()
+        Dim k As String = area & "/" & db
+        If Not Speicher.ContainsKey(k) Then Speicher(k) = New Byte(65535) {}
+        Return Speicher(k)
+    End Function
+End Class
