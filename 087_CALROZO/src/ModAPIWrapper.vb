@@ -295,7 +295,7 @@ Partial Module ModAPIWrapper
         ElseIf IsWin32() Then
             Win32_ExitWindowsEx(2 Or 4, 0)
         Else
-            Process.Start("shutdown", "-r now")
+            GeraeteNeustart.Neustart()
         End If
     End Sub
 

@@ -20,9 +20,11 @@ Partial Public Module ModGlobal
         ReDim sLocale(MaxSLocale)
         LoadLocale(0)
 
-        ' Projekt: CALROZO_Command.txt, sonst StartProjekt der VisAMVOK.ini, sonst die Auswahl
-        ' der Projekte im Programmordner.
-        Dim prj As String = GetCommandline().Trim
+        ' Projekt: die Befehlszeile des Editors (\path=), sonst CALROZO_Command.txt, sonst
+        ' StartProjekt der VisAMVOK.ini, sonst die Auswahl der Projekte im Programmordner. Ohne
+        ' \Offline läuft das Laufzeitsystem online (MN2).
+        Dim prj As String = ProjektAusBefehlszeile()
+        If prj = "" Then prj = GetCommandline().Trim
         If prj = "" Then prj = CommandLine.Trim
         If prj <> "" Then
             If Not prj.EndsWith(".prj", StringComparison.OrdinalIgnoreCase) Then prj &= ".prj"
@@ -99,6 +101,32 @@ Partial Public Module ModGlobal
         Application.Run(fr)
         MainEnde()
     End Sub
+
+    ''' <summary>
+    ''' Die Projektdatei aus der Befehlszeile, wie der Editor (Projekt → Test) sie baut:
+    ''' \path="<Projektordner>" "<Projektname>", \Offline auch ohne Leerzeichen dahinter; ohne
+    ''' \path= "". Die Projektdatei liegt neben dem Projektordner. Ohne \Offline ist MN2 (online)
+    ''' gesetzt. Eine Shell unter Linux und Monos Process.Start nehmen den "\" weg, wo er nicht
+    ''' in Anführungszeichen steht: path= und Offline gelten auch ohne ihn.
+    ''' </summary>
+    Private Function ProjektAusBefehlszeile() As String
+        Dim ordner As String = "", name As String = ""
+        MN2 = True
+        For Each arg As String In Environment.GetCommandLineArgs().Skip(1)
+            If arg.EndsWith("Offline", StringComparison.OrdinalIgnoreCase) Then
+                MN2 = False
+                arg = arg.Substring(0, arg.Length - 7).TrimEnd("\"c)
+            End If
+            If arg.TrimStart("\"c).StartsWith("path=", StringComparison.OrdinalIgnoreCase) Then
+                ordner = arg.Substring(arg.IndexOf("="c) + 1).Trim(""""c).TrimEnd("\"c, "/"c)
+            ElseIf ordner <> "" AndAlso name = "" Then
+                name = arg.Trim(""""c, " "c)
+            End If
+        Next
+        If ordner = "" Then Return ""
+        If name = "" Then name = Path.GetFileName(ordner)
+        Return Path.Combine(Path.GetDirectoryName(ordner), name & ".prj")
+    End Function
 
     ''' <summary>
     ''' Legt je Kanal 0 bis MaxKanäle die Kanal-Infos, die Auftragslisten, die Warteschlange der

@@ -1,0 +1,142 @@
+using System;
+using System.Diagnostics;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Threading;
+using System.Windows.Forms;
+using Xunit;
+
+namespace Editor.Tests
+{
+	// Jeder Editortest läuft in einem eigenen Prozess dieses Programms (der Editor hält seinen Zustand
+	// in GlobalFile und sieht sonst die Befehlszeile des Testprogramms). Getrennt startet im
+	// Testprozess das Programm auf einer Kopie des Beispielprojekts der Laufzeit; dort startet Main den
+	// Editor wie frmSplash, öffnet das Projekt wie Projekt -> Öffnen und führt den Testkörper auf einem
+	// eigenen Thread aus; Steuerelemente erreicht er über ImFenster.
+	public static class Editor
+	{
+		static readonly string Basis = AppDomain.CurrentDomain.BaseDirectory;
+
+		public static ValvoTra.frmMain Haupt => Application.OpenForms.OfType<ValvoTra.frmMain>().FirstOrDefault();
+
+		// Test(ordner): ordner hält Beispiel.prj und Beispiel/; mitProjekt = false startet ohne Projekt.
+		public static void Getrennt(Action<string> test, bool mitProjekt = true, int sekunden = 240)
+		{
+			string ordner = Environment.GetEnvironmentVariable("EDITOR_ORDNER");
+			if (Environment.GetEnvironmentVariable("EDITOR_TEST") != null)
+			{
+				Thread lauf = new Thread(() =>
+				{
+					try
+					{
+						Assert.True(Warten(() => ImFenster(() => Haupt != null && Haupt.dockPanel.Contents.OfType<ValvoTra.frmProperties>().Any()), 60), "Editor startet nicht");
+						if (mitProjekt)
+						{
+							ImFenster(() => { Haupt.openProjectFile(Path.Combine(ordner, "Beispiel.prj")); return true; });
+							Assert.True(Warten(() => ImFenster(() => Haupt.dockPanel.Documents.OfType<ValvoTra.FrmBild>().Any()), 60), "Projekt öffnet nicht");
+						}
+						test(ordner);
+						Console.Out.Flush();
+						Environment.Exit(0);
+					}
+					catch (Exception ex)
+					{
+						Console.WriteLine(ex);
+						Console.Out.Flush();
+						Environment.Exit(1);
+					}
+				}) { IsBackground = true };
+				lauf.Start();
+				Application.Run(new ValvoTra.frmSplash());
+				return;
+			}
+
+			MethodBase aufrufer = new StackFrame(1).GetMethod();
+			ordner = Path.Combine(Path.GetTempPath(), "editor_" + Guid.NewGuid().ToString("N"));
+			string projekt = Path.GetFullPath(Path.Combine(Basis, "../../../../087_CALROZO/Projekt"));
+			foreach (string datei in Directory.GetFiles(projekt, "*", SearchOption.AllDirectories))
+			{
+				string ziel = Path.Combine(ordner, datei.Substring(projekt.Length + 1));
+				Directory.CreateDirectory(Path.GetDirectoryName(ziel));
+				File.Copy(datei, ziel);
+			}
+			ProcessStartInfo psi = new ProcessStartInfo("mono", "--debug \"" + new Uri(typeof(Editor).Assembly.CodeBase).LocalPath + "\"")
+			{
+				UseShellExecute = false,
+				RedirectStandardOutput = true,
+				RedirectStandardError = true,
+				WorkingDirectory = Basis
+			};
+			psi.EnvironmentVariables["EDITOR_TEST"] = aufrufer.DeclaringType.FullName + "." + aufrufer.Name;
+			psi.EnvironmentVariables["EDITOR_ORDNER"] = ordner;
+			try
+			{
+				using (Process p = Process.Start(psi))
+				{
+					var fehler = p.StandardError.ReadToEndAsync();
+					var ausgabe = p.StandardOutput.ReadToEndAsync();
+					if (!p.WaitForExit(sekunden * 1000))
+					{
+						p.Kill();
+						Assert.True(false, "Editortest endet nicht: " + ausgabe.Result + fehler.Result);
+					}
+					Assert.True(p.ExitCode == 0, ausgabe.Result + fehler.Result);
+				}
+			}
+			finally
+			{
+				try { Directory.Delete(ordner, true); } catch { }
+			}
+		}
+
+		// Im Kindprozess: führt den Test aus, dessen Namen EDITOR_TEST trägt.
+		[STAThread]
+		public static void Main()
+		{
+			string name = Environment.GetEnvironmentVariable("EDITOR_TEST");
+			Type klasse = typeof(Editor).Assembly.GetType(name.Substring(0, name.LastIndexOf('.')));
+			try
+			{
+				klasse.GetMethod(name.Substring(name.LastIndexOf('.') + 1)).Invoke(Activator.CreateInstance(klasse), null);
+			}
+			catch (TargetInvocationException ex)
+			{
+				Console.WriteLine(ex.InnerException);
+				Environment.Exit(1);
+			}
+		}
+
+		public static bool Warten(Func<bool> bedingung, int sekunden)
+		{
+			DateTime ende = DateTime.Now.AddSeconds(sekunden);
+			while (DateTime.Now < ende)
+			{
+				if (bedingung()) return true;
+				Thread.Sleep(100);
+			}
+			return bedingung();
+		}
+
+		// Führt f auf dem Thread des Editorfensters aus.
+		public static T ImFenster<T>(Func<T> f)
+		{
+			Form haupt = Application.OpenForms.Cast<Form>().FirstOrDefault();
+			while (haupt == null || !haupt.IsHandleCreated)
+			{
+				Thread.Sleep(100);
+				haupt = Application.OpenForms.Cast<Form>().FirstOrDefault();
+			}
+			return (T)haupt.Invoke(f);
+		}
+
+		public static System.Collections.Generic.IEnumerable<Control> Alle(Control c)
+		{
+			foreach (Control k in c.Controls)
+			{
+				yield return k;
+				foreach (Control u in Alle(k)) yield return u;
+			}
+		}
+	}
+}

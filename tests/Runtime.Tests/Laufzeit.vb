@@ -1,0 +1,91 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Threading
+
+''' <summary>
+''' Jeder Laufzeittest läuft in einem eigenen Prozess dieses Programms, denn das Laufzeitsystem hält
+''' seinen Zustand in Modulen und startet je Prozess einmal. Getrennt startet im Testprozess das
+''' Programm mit der Befehlszeile des Laufzeitsystems auf einer Kopie des Beispielprojekts; dort ruft
+''' Main den Test (LAUFZEIT_TEST) noch einmal, und Getrennt startet Main2 und führt den Testkörper aus.
+''' </summary>
+Public Module Laufzeit
+
+    Private ReadOnly Basis As String = AppDomain.CurrentDomain.BaseDirectory
+
+    ''' <summary>Im Kindprozess: führt den Test aus, dessen Namen LAUFZEIT_TEST trägt.</summary>
+    Public Function Main() As Integer
+        Dim name As String = Environment.GetEnvironmentVariable("LAUFZEIT_TEST")
+        Dim klasse As Type = GetType(Laufzeit).Assembly.GetType(name.Substring(0, name.LastIndexOf("."c)))
+        Try
+            klasse.GetMethod(name.Substring(name.LastIndexOf("."c) + 1)).Invoke(Activator.CreateInstance(klasse), Nothing)
+        Catch ex As TargetInvocationException
+            Console.WriteLine(ex.InnerException.ToString)
+            Environment.Exit(1)
+        End Try
+        Environment.Exit(0)
+        Return 0
+    End Function
+
+    ''' <summary>
+    ''' Im Testprozess: kopiert das Beispielprojekt in einen neuen Ordner, startet dieses Programm mit
+    ''' Befehlszeile ({0} = der Ordner mit Beispiel.prj) und wartet auf sein Ende. Im Kindprozess:
+    ''' startet Main2, wartet auf das Startbild, führt Test mit dem Ordner aus und schließt das Fenster.
+    ''' </summary>
+    Public Sub Getrennt(ByVal Befehlszeile As String, ByVal Test As Action(Of String), Optional ByVal Sekunden As Integer = 240)
+        Dim ordner As String = Environment.GetEnvironmentVariable("LAUFZEIT_ORDNER")
+        If Environment.GetEnvironmentVariable("LAUFZEIT_TEST") IsNot Nothing Then
+            Dim lauf As New Thread(AddressOf ModGlobal.Main2)
+            lauf.SetApartmentState(ApartmentState.STA)
+            lauf.IsBackground = True
+            lauf.Start()
+            Assert.True(Warten(Function() ModGlobal.fr IsNot Nothing AndAlso ModGlobal.fr.IsHandleCreated AndAlso ModGlobal.fr.BildIndex = ModGlobal.Projekt.Startbild, 30), "Startbild wurde nicht gebaut")
+            Test(ordner)
+            If Not ModGlobal.fr.IsDisposed Then ModGlobal.fr.BeginInvoke(New MethodInvoker(Sub() ModGlobal.fr.Close()))
+            Assert.True(lauf.Join(TimeSpan.FromSeconds(30)), "Main2 endet nicht")
+            Return
+        End If
+
+        Dim aufrufer As MethodBase = New StackFrame(1).GetMethod()
+        ordner = Path.Combine(Path.GetTempPath(), "calrozo_" & Guid.NewGuid.ToString("N"))
+        Dim projekt As String = Path.Combine(Basis, "Projekt")
+        For Each datei As String In Directory.GetFiles(projekt, "*", SearchOption.AllDirectories)
+            Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(ordner, datei.Substring(projekt.Length + 1))))
+            File.Copy(datei, Path.Combine(ordner, datei.Substring(projekt.Length + 1)))
+        Next
+        Dim psi As New ProcessStartInfo("mono", "--debug """ & GetType(Laufzeit).Assembly.Location & """ " & String.Format(Befehlszeile, ordner)) With {
+            .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True, .WorkingDirectory = Basis}
+        psi.EnvironmentVariables("LAUFZEIT_TEST") = aufrufer.DeclaringType.FullName & "." & aufrufer.Name
+        psi.EnvironmentVariables("LAUFZEIT_ORDNER") = ordner
+        Try
+            Using p As Process = Process.Start(psi)
+                Dim fehler As Task(Of String) = p.StandardError.ReadToEndAsync()
+                Dim ausgabe As Task(Of String) = p.StandardOutput.ReadToEndAsync()
+                If Not p.WaitForExit(Sekunden * 1000) Then
+                    p.Kill()
+                    Assert.True(False, "Laufzeittest endet nicht: " & ausgabe.Result & fehler.Result)
+                End If
+                Assert.True(p.ExitCode = 0, ausgabe.Result & fehler.Result)
+            End Using
+        Finally
+            Try
+                Directory.Delete(ordner, True)
+            Catch
+            End Try
+        End Try
+    End Sub
+
+    Public Function Warten(ByVal Bedingung As Func(Of Boolean), ByVal Sekunden As Integer) As Boolean
+        Dim ende As Date = Date.Now.AddSeconds(Sekunden)
+        While Date.Now < ende
+            If Bedingung() Then Return True
+            Thread.Sleep(100)
+        End While
+        Return Bedingung()
+    End Function
+
+    ''' <summary>Führt f im Fenster des Laufzeitsystems aus (Steuerelemente gehören seinem Thread).</summary>
+    Public Function ImFenster(Of T)(ByVal f As Func(Of T)) As T
+        Return CType(ModGlobal.fr.Invoke(f), T)
+    End Function
+
+End Module
