@@ -19,6 +19,8 @@ Public Class Lannetec_TCPIP_Client
     Public Version As Integer
     ' Lebenszeichen: Anzahl der Empfänge dieser Verbindung
     Public LZ As Integer
+    ' Das Protokoll ist ANSI-Text (Codepage 1252, "§" = 167), wie der Treiber 127 ihn sendet
+    Private Shared ReadOnly Zeichensatz As Encoding = Encoding.GetEncoding(1252)
 
 #End Region
 
@@ -42,7 +44,7 @@ Public Class Lannetec_TCPIP_Client
 
     Public Sub SendString(ByVal Text As String)
         'Beim Senden dürfen keine anderen threads lesen..
-        Dim der_Tex() As Byte = Encoding.Default.GetBytes(Text)
+        Dim der_Tex() As Byte = Zeichensatz.GetBytes(Text)
         SyncLock (Me.oTcpClient.GetStream)
             Me.oTcpClient.GetStream().BeginWrite(der_Tex, 0, der_Tex.Length, Nothing, Nothing)
         End SyncLock
@@ -95,7 +97,7 @@ Public Class Lannetec_TCPIP_Client
             End If
             Me.LastTimestamp = Date.Now
             Me.LZ += 1
-            Me.Empfangspuffer &= Encoding.Default.GetString(SendePuffer, 0, readCount)
+            Me.Empfangspuffer &= Zeichensatz.GetString(SendePuffer, 0, readCount)
             RaiseEvent TextErhalten(Me)
 
             'nächsten ReadCallback aufsetzen

@@ -75,6 +75,7 @@ Partial Public Module ModGlobal
         If Projekt.MODBUS_TCP_Server Then Server_On_Off(Server_Features.MODBUS_TCP, True)
         If Projekt.SNMP_Server Then Server_On_Off(Server_Features.SNMP, True)
         If Projekt.SNMPTrap_Server Then Server_On_Off(Server_Features.SNMP_Trap_Receiver, True)
+        If Projekt.HTML <> 0 Then Server_On_Off(Server_Features.WebRemote, True)
         If Projekt.FB <> 0 Then Server_On_Off(Server_Features.FB, True)
 
         ' Hintergrund-Threads: Meldesystem, Protokoll, Systemtimer, Watchdog

@@ -550,6 +550,7 @@ Public Class c_SNMP_Trap_Receiver : Implements IDisposable
     Private listTrap As New ArrayList
     Private p_SumTraps As Integer = 0
     Private p_SumBadTraps As Integer = 0
+    Private p_Udp As System.Net.Sockets.UdpClient
     Public Structure TrapContent
         Dim IP As String
         Dim B() As Byte
@@ -595,8 +596,57 @@ Public Class c_SNMP_Trap_Receiver : Implements IDisposable
         ' Ports outside 1..65534 fall back to 162, the standard SNMP trap port. Only the local
         ' parameter changes.
         If ListenPort <= 0 OrElse ListenPort >= 65535 Then ListenPort = 162
-
+        p_Udp = New System.Net.Sockets.UdpClient(ListenPort)
+        Dim th As New Thread(AddressOf TrapsEmpfangen)
+        th.IsBackground = True
+        th.Start()
     End Sub
+
+    ''' <summary>
+    ''' Nimmt jedes Telegramm in den Puffer; ein SNMP-Trap (v1 Trap-PDU A4h, v2c Trap-PDU A7h)
+    ''' zählt in GetSumTraps, alles andere in GetSumBadTraps.
+    ''' </summary>
+    Private Sub TrapsEmpfangen()
+        Do Until p_Beenden OrElse BeendenFlag
+            Try
+                Dim von As New System.Net.IPEndPoint(System.Net.IPAddress.Any, 0)
+                Dim t As TrapContent
+                t.B = p_Udp.Receive(von)
+                t.IP = von.Address.ToString
+                SyncLock listTrap
+                    listTrap.Add(t)
+                End SyncLock
+                If TrapPDU(t.B) = &HA4 OrElse TrapPDU(t.B) = &HA7 Then p_SumTraps += 1 Else p_SumBadTraps += 1
+            Catch ex As Exception
+                If p_Beenden Then Exit Do
+            End Try
+        Loop
+    End Sub
+
+    ''' <summary>
+    ''' Kennung der PDU hinter Version und Community (SEQUENCE, INTEGER, OCTET STRING), 0 wenn
+    ''' das Telegramm nicht so aufgebaut ist.
+    ''' </summary>
+    Private Function TrapPDU(ByVal b() As Byte) As Byte
+        Dim pos As Integer = 0
+        For Each Kennung As Byte In New Byte() {&H30, 2, 4}
+            If pos + 1 >= b.Length OrElse b(pos) <> Kennung Then Return 0
+            Dim laenge As Integer = b(pos + 1)
+            Dim kopf As Integer = 2
+            If laenge > 127 Then
+                kopf += laenge - 128
+                laenge = 0
+                For i As Integer = 2 To kopf - 1
+                    If pos + i >= b.Length Then Return 0
+                    laenge = laenge * 256 + b(pos + i)
+                Next
+            End If
+            ' In die SEQUENCE hinein, über Version und Community hinweg
+            pos += kopf + If(Kennung = &H30, 0, laenge)
+        Next
+        If pos < b.Length Then Return b(pos)
+        Return 0
+    End Function
 
 
     ''' <summary>
@@ -622,6 +672,20 @@ Public Class c_SNMP_Trap_Receiver : Implements IDisposable
     Public Function GetTrapList(Optional ByVal index As Integer = -1, Optional ByVal Mode As Integer = 0) As String()
         Dim result() As String = Nothing
         Try
+            SyncLock listTrap
+                Dim von As Integer = 0, bis As Integer = listTrap.Count - 1
+                If index >= 0 Then von = index : bis = index
+                If bis >= listTrap.Count Then Return Nothing
+                ReDim result(bis - von)
+                For i As Integer = von To bis
+                    Dim t As TrapContent = CType(listTrap(i), TrapContent)
+                    If Mode = 1 Then
+                        result(i - von) = t.IP & ";" & Encoding.GetEncoding(28591).GetString(t.B)
+                    Else
+                        result(i - von) = t.IP & ";" & BitConverter.ToString(t.B)
+                    End If
+                Next
+            End SyncLock
         Catch ex As Exception
         End Try
 
@@ -635,6 +699,7 @@ Public Class c_SNMP_Trap_Receiver : Implements IDisposable
             ' logs the message even if something above throws.
             p_Beenden = True
             System.Threading.Thread.Sleep(100)
+            p_Udp.Close()
         Catch ex As Exception
         Finally
             DebugMeldung("SNMP Trap Receiver Server stopped ", 2)

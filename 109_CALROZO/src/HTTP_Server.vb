@@ -97,9 +97,17 @@ Public Module HTTP_Server
         ''' </summary>
         ''' <param name="sFile">zu durchsuchende Datei</param>
         Public Function GetMimeType(ByVal sFile As String) As String
-
-            Return Nothing
-
+            Select Case IO.Path.GetExtension(sFile).ToLower
+                Case ".htm", ".html" : Return "text/html"
+                Case ".js" : Return "application/javascript"
+                Case ".css" : Return "text/css"
+                Case ".png" : Return "image/png"
+                Case ".gif" : Return "image/gif"
+                Case ".jpg", ".jpeg" : Return "image/jpeg"
+                Case ".ico" : Return "image/x-icon"
+                Case ".xml" : Return "text/xml"
+                Case Else : Return "application/octet-stream"
+            End Select
         End Function
 
 
@@ -107,8 +115,7 @@ Public Module HTTP_Server
         ''' Standartseite bei Fehlern zurückgeben
         ''' </summary>
         Public Function Return404() As String
-
-            Return Nothing
+            Return "<html><body><h1>404 Not Found</h1></body></html>"
         End Function
 
 
@@ -117,9 +124,7 @@ Public Module HTTP_Server
         ''' </summary>
         ''' <param name="sMessage">Fehlermeldung</param>
         Public Function Return500(ByVal sMessage As String) As String
-
-            Return Nothing
-
+            Return "<html><body><h1>500 Internal Server Error</h1>" & sMessage & "</body></html>"
         End Function
 
 
@@ -129,7 +134,10 @@ Public Module HTTP_Server
         ''' <param name="cUserConnection">Aktive UserConnection</param>
         ''' <param name="TConnection">Parameter der laufenden Verbindung</param>
         Public Sub SendHTTPFILE(ByVal cUserConnection As ThreadedClient, ByRef TConnection As HTTPConnection)
-
+            TConnection.Response_ContentLength = CInt(New IO.FileInfo(TConnection.Request_LocalFilename).Length)
+            cUserConnection.SendData(Kopfzeilen(TConnection))
+            cUserConnection.SendFile(TConnection.Request_LocalFilename)
+            TConnection.Response_Handled = True
         End Sub
 
 
@@ -140,8 +148,22 @@ Public Module HTTP_Server
         ''' <param name="TConnection">Daten der Verbindung</param>
         ''' <param name="sReponse">anzuzeigender Text</param>
         Public Sub SendHTTPResponse(ByVal cUserConnection As ThreadedClient, ByRef TConnection As HTTPConnection, ByVal sReponse As String)
-
+            TConnection.Response_ContentLength = Text.Encoding.UTF8.GetByteCount(sReponse)
+            If TConnection.Response_ContentType Is Nothing Then TConnection.Response_ContentType = "text/html"
+            cUserConnection.SendData(Kopfzeilen(TConnection) & sReponse)
+            TConnection.Response_Handled = True
         End Sub
+
+        ''' <summary>
+        ''' Statuszeile und Kopfzeilen der Antwort, mit Leerzeile
+        ''' </summary>
+        Private Function Kopfzeilen(ByRef TConnection As HTTPConnection) As String
+            Return "HTTP/1.1 " & CInt(TConnection.Response_Number) & " " & TConnection.Response_Text & vbCrLf &
+                "Server: " & TConnection.Response_ServerType & vbCrLf &
+                "Content-Type: " & TConnection.Response_ContentType & vbCrLf &
+                "Content-Length: " & TConnection.Response_ContentLength & vbCrLf &
+                "Connection: close" & vbCrLf & vbCrLf
+        End Function
 
 #Region "Initialisierungsroutinen (WebReq abarbeiten)"
 
@@ -151,9 +173,13 @@ Public Module HTTP_Server
         ''' <param name="sRequest">empfangener Request</param>
         ''' <param name="TConnection">Referenz auf Datenblock</param>
         Private Function ListenToHTTPRequest(ByVal sRequest As String, ByRef TConnection As HTTPConnection) As Boolean
-
-            Return True
-
+            Dim Zeilen() As String = sRequest.Split(New String() {vbCrLf}, StringSplitOptions.None)
+            Dim Anfrage() As String = Zeilen(0).Split(" "c)
+            If Anfrage.Length < 3 Then Return False
+            TConnection.Request_Method = Anfrage(0).ToUpper
+            TConnection.Request_Filename = Uri.UnescapeDataString(Anfrage(1).Split("?"c)(0))
+            TConnection.Request_HTTPVersion = Anfrage(2)
+            Return TConnection.Request_Method = "GET"
         End Function
 
 
@@ -184,9 +210,24 @@ Public Module HTTP_Server
         ''' </summary>
         ''' <param name="cClient">Referenz auf UserVerbindung</param>
         ''' <param name="sData">empfangene Daten</param>
-        Private Sub DataReceivedRequest(ByVal cClient As ThreadedClient, ByVal sData As String)
-
-
+        Private Sub DataReceivedRequest(ByVal cClient As ThreadedClient, ByVal sData As String) Handles cServer.DataReceived
+            Dim TConnection As New HTTPConnection
+            Try
+                If ListenToHTTPRequest(sData, TConnection) Then
+                    InitNewConnection(cClient, TConnection)
+                    If TConnection.Response_Number = ResponseCodes.HTTP_OK Then
+                        SendHTTPFILE(cClient, TConnection)
+                    Else
+                        SendHTTPResponse(cClient, TConnection, Return404)
+                    End If
+                End If
+            Catch ex As Exception
+                TConnection.Response_Number = ResponseCodes.HTTP_SERVERERROR
+                TConnection.Response_Text = "Internal Server Error"
+                TConnection.Response_ContentType = "text/html"
+                SendHTTPResponse(cClient, TConnection, Return500(ex.Message))
+            End Try
+            cServer.CloseClient(cClient)
         End Sub
 
 
@@ -196,7 +237,20 @@ Public Module HTTP_Server
         ''' <param name="cUserConnection">Verbindung</param>
         ''' <param name="TConnection">Daten</param>
         Private Sub InitNewConnection(ByVal cUserConnection As ThreadedClient, ByRef TConnection As HTTPConnection)
-
+            ' Der Dateiname der Anfrage unter RootDirectory; ein Ordner gibt seine StartFile
+            TConnection.Request_LocalFilename = IO.Path.Combine(RootDirectory, TConnection.Request_Filename.TrimStart("/"c))
+            TConnection.Request_LocalIsDir = IO.Directory.Exists(TConnection.Request_LocalFilename)
+            If TConnection.Request_LocalIsDir Then TConnection.Request_LocalFilename = IO.Path.Combine(TConnection.Request_LocalFilename, StartFile)
+            TConnection.Response_ServerType = "CALROZO"
+            If IO.File.Exists(TConnection.Request_LocalFilename) Then
+                TConnection.Response_Number = ResponseCodes.HTTP_OK
+                TConnection.Response_Text = "OK"
+                TConnection.Response_ContentType = GetMimeType(TConnection.Request_LocalFilename)
+            Else
+                TConnection.Response_Number = ResponseCodes.HTTP_NOTFOUND
+                TConnection.Response_Text = "Not Found"
+                TConnection.Response_ContentType = "text/html"
+            End If
         End Sub
 
 #End Region
@@ -205,13 +259,13 @@ Public Module HTTP_Server
         ''' Server starten
         ''' </summary>
         Public Sub StartServer()
-
+            cServer.StartServer()
         End Sub
         ''' <summary>
         ''' Server beenden
         ''' </summary>
         Public Sub StopServer()
-
+            cServer.StopServer()
         End Sub
 
 
@@ -220,13 +274,15 @@ Public Module HTTP_Server
         ''' </summary>
         Public Sub New(ByVal port As Integer, ByVal useEncryption As Boolean)
 
-            Me.RootDirectory = RootDirectory
-            Me.StartFile = StartFile
+            ' die Webseiten des Editors (<Projekt>\DotNet\HTML) liegen im Ordner HTML des Projekts
+            Me.RootDirectory = IO.Path.Combine(m_ProjectFolder, "HTML")
+            Me.StartFile = "index.html"
 
             ' cServer is declared WithEvents, so assigning it wires up any Handles cServer.*
             ' methods for this instance. Assigning a new server later unhooks them from the old
             ' one.
             cServer = New ThreadedServer()
+            cServer.LocalPort = port
 
         End Sub
 
@@ -273,14 +329,27 @@ Public Module HTTP_Server
         ''' Server starten
         ''' </summary>
         Public Sub StartServer()
-
+            Clients = New Hashtable
+            listener = New TcpListener(Net.IPAddress.Any, LocalPort)
+            listener.Start()
+            isRunning = True
+            ServerThread = New Thread(AddressOf ListenForConnections)
+            ServerThread.IsBackground = True
+            ServerThread.Start()
         End Sub
 
         ''' <summary>
         ''' Server beenden
         ''' </summary>
         Public Sub StopServer()
-
+            isRunning = False
+            Try
+                listener.Stop()
+                For Each c As ThreadedClient In New ArrayList(Clients.Values)
+                    c.CloseClientConnection()
+                Next
+            Catch ex As Exception
+            End Try
         End Sub
 
         ''' <summary>
@@ -288,8 +357,7 @@ Public Module HTTP_Server
         ''' </summary>
         ''' <param name="cClient"> Verbindung</param>
         Public Sub CloseClient(ByVal cClient As ThreadedClient)
-
-
+            cClient.CloseClientConnection()
         End Sub
 
 
@@ -301,14 +369,18 @@ Public Module HTTP_Server
             Get
                 Return Nothing
             End Get
-
         End Property
 
         ''' <summary>
         ''' Wartet auf eingehende Client und startet diese
         ''' </summary>
         Public Sub ListenForConnections()
-
+            Try
+                Do While isRunning
+                    Dim c As New ThreadedClient(listener.AcceptTcpClient(), Me)
+                Loop
+            Catch ex As Exception
+            End Try
         End Sub
 
 
@@ -320,8 +392,7 @@ Public Module HTTP_Server
         ''' <param name="sender">Datensender</param>
         ''' <param name="data">Datensatz</param>
         Public Sub OnDataReceived(ByVal sender As ThreadedClient, ByVal data As String)
-
-
+            RaiseEvent DataReceived(sender, data)
         End Sub
 
         ''' <summary>
@@ -329,7 +400,10 @@ Public Module HTTP_Server
         ''' </summary>
         ''' <param name="sender">Client</param>
         Public Sub OnClientConnect(ByVal sender As ThreadedClient)
-
+            SyncLock Clients
+                Clients(sender) = sender
+            End SyncLock
+            RaiseEvent ClientConnected(sender)
         End Sub
 
 
@@ -338,8 +412,10 @@ Public Module HTTP_Server
         ''' </summary>
         ''' <param name="sender">ex Client</param>
         Public Sub OnClientDisconnect(ByVal sender As ThreadedClient)
-
-
+            SyncLock Clients
+                Clients.Remove(sender)
+            End SyncLock
+            RaiseEvent ClientDisConnected(sender)
         End Sub
 
 #End Region
@@ -392,8 +468,25 @@ Public Module HTTP_Server
         ''' Daten vom Client empfangen
         ''' </summary>
         Private Sub GetDataFromClient()
-
-
+            ' Eine Anfrage reicht bis zur Leerzeile hinter den Kopfzeilen
+            Dim Puffer(4095) As Byte
+            Dim Anfrage As String = ""
+            Connected = True
+            cServer.OnClientConnect(Me)
+            Try
+                Do
+                    Dim n As Integer = Client.GetStream.Read(Puffer, 0, Puffer.Length)
+                    If n < 1 Then Exit Do
+                    Anfrage &= Text.Encoding.UTF8.GetString(Puffer, 0, n)
+                    If Anfrage.Contains(vbCrLf & vbCrLf) Then
+                        cServer.OnDataReceived(Me, Anfrage)
+                        Anfrage = ""
+                    End If
+                Loop While Connected
+            Catch ex As Exception
+            End Try
+            CloseClientConnection()
+            cServer.OnClientDisconnect(Me)
         End Sub
 
 
@@ -401,8 +494,8 @@ Public Module HTTP_Server
         ''' Clientverbindung schließen
         ''' </summary>
         Public Sub CloseClientConnection()
-
-
+            Connected = False
+            Client.Close()
         End Sub
 
         ''' <summary>
@@ -410,7 +503,8 @@ Public Module HTTP_Server
         ''' </summary>
         ''' <param name="Data">String mit zu sendenden Daten</param>
         Public Sub SendData(ByVal Data As String)
-
+            Dim b() As Byte = Text.Encoding.UTF8.GetBytes(Data)
+            Client.GetStream.Write(b, 0, b.Length)
         End Sub
 
         ''' <summary>
@@ -418,8 +512,8 @@ Public Module HTTP_Server
         ''' </summary>
         ''' <param name="sFilename">Kompletter Pfad der zu versendenden Datei</param>
         Public Sub SendFile(ByVal sFilename As String)
-
-
+            Dim b() As Byte = IO.File.ReadAllBytes(sFilename)
+            Client.GetStream.Write(b, 0, b.Length)
         End Sub
 
     End Class

@@ -135,7 +135,8 @@ Public Class cWhiteList
         If c.IsValid = False Then Return "Deny"
         If c.Enabled = False Then Return "Deny"
 
-        Return "Allow"
+        ' AccessLevel hat je Dienst ein Zeichen: R (lesen), W (schreiben), sonst keine Rechte
+        Return Mid(c.AccessLevel, GR + 1, 1).ToUpper
     End Function
 
     Private Function GetClient(ByVal AdressIP As String) As CALROZO.claClient
@@ -186,7 +187,7 @@ Public Class cWhiteList
             c.Name = objClient.GetAttribute("Name").ToString
             c.Username = objClient.GetAttribute("Username").ToString
 
-            dctClientIP.Add(c.IP4, c)
+            dctClientIP(c.IP4) = c
             If bFirstRead Then
                 sTmp = "Name: " & c.Name & vbNewLine
                 sTmp &= vbTab & "Username: " & c.Username & vbNewLine
