@@ -22,7 +22,16 @@ Public Class TcpGeraet
         m_Antwort = Antwort
         m_Gruss = Gruss
         m_Listener = New TcpListener(IPAddress.Loopback, Port)
-        m_Listener.Start()
+        ' A fixed port (S7 102) may be held for a while by a runtime test's server in another test host.
+        Dim Ende As Date = Now.AddSeconds(60)
+        Do
+            Try
+                m_Listener.Start()
+                Exit Do
+            Catch ex As SocketException When Port > 0 AndAlso Now < Ende
+                Thread.Sleep(200)
+            End Try
+        Loop
         If ComNr > 0 Then Environment.SetEnvironmentVariable("SERIAL_COM" & ComNr, "127.0.0.1:" & Me.Port)
         Dim t As New Thread(AddressOf Annehmen)
         t.IsBackground = True
