@@ -338,7 +338,15 @@ namespace BACnetRuntime
                 // interval.
                 if (lqScanDevices.Count > 0)
                 {
-                    HandleQueue();
+                    try
+                    {
+                        HandleQueue();
+                    }
+                    catch (Exception)
+                    {
+                        // StopClient stops the client without waiting for a running scan: the scan's
+                        // next read fails, and the scan ends with the client.
+                    }
                 }
                 Thread.Sleep(liWaitTimeScanLoop);
             }

@@ -1,4 +1,7 @@
 using System;
+using System.Diagnostics;
+using System.IO;
+using System.Linq;
 using System.IO.BACnet;
 using System.Threading;
 using BACnetRuntime;
@@ -46,6 +49,37 @@ namespace Libs.CSharp.Tests
                 {
                     rt.StopClient();
                 }
+            }
+        }
+
+        [Fact]
+        public void StopClient_waehrend_des_Scans_beendet_das_Programm_nicht()
+        {
+            // In a program of its own: the test host lives on past an exception on a worker thread (legacy policy), a program ends there.
+            string dir = Path.GetDirectoryName(typeof(claBACnetRuntime).Assembly.Location), skript = Path.GetTempFileName();
+            File.WriteAllText(skript, @"using System.IO.BACnet; using System.Threading;
+var geraet = new BacnetDeviceStandIn(1236, ""Heizung"", ""127.0.0.4"");
+for (uint i = 1; i <= 200; i++) geraet.Setzen(new BacnetObjectId(BacnetObjectTypes.OBJECT_ANALOG_INPUT, i), ""Fuehler"", 20f);
+var rt = BACnetRuntime.claBACnetRuntime.getInstance();
+rt.SetWithDeviceScan(true); rt.SetWithProperties(true); rt.StartClient(""127.0.0.1"");
+for (int n = 0; n < 500 && rt.GetDevicesObjectNames().Select(""DeviceID = 1236"").Length == 0; n++) Thread.Sleep(10);
+rt.StopClient();
+Thread.Sleep(1500);
+print(rt.GetDevicesObjectNames().Select(""DeviceID = 1236"").Length);");
+            try
+            {
+                var p = Process.Start(new ProcessStartInfo("csharp", "-r:\"" + Path.Combine(dir, "BACnet.dll") + "\" -r:\"" + Path.Combine(dir, "BACnetRuntime.dll") + "\" -r:System.Data \"" + skript + "\"")
+                    { UseShellExecute = false, RedirectStandardInput = true, RedirectStandardOutput = true, RedirectStandardError = true });
+                p.StandardInput.Close();
+                string fehler = p.StandardError.ReadToEndAsync().Result, aus = p.StandardOutput.ReadToEnd();
+                p.WaitForExit();
+                Assert.True(p.ExitCode == 0, fehler);
+                // StopClient came while the scan of the 201 objects was under way: the scan ended with the client.
+                Assert.InRange(int.Parse(aus.Trim().Split('\n').Last()), 1, 200);
+            }
+            finally
+            {
+                File.Delete(skript);
             }
         }
     }
