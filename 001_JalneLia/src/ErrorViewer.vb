@@ -16,10 +16,10 @@ Public Class ErrorViewer
         ' name without its extension.
         AppFilename = System.IO.Path.GetFileNameWithoutExtension(args(0))
         AppPath = System.IO.Path.GetDirectoryName(Application.ExecutablePath)
-        ' The trailing backslash lets the folder names below be appended directly, e.g. "C:\Tool"
+        ' The trailing separator lets the folder names below be appended directly, e.g. "C:\Tool"
         ' becomes "C:\Tool\CALLAROSys\".
-        If (Not AppPath.EndsWith("\")) Then AppPath += "\"
-        SysPath = AppPath & "CALLAROSys\"
+        If (Not AppPath.EndsWith(System.IO.Path.DirectorySeparatorChar)) Then AppPath += System.IO.Path.DirectorySeparatorChar
+        SysPath = AppPath & "CALLAROSys" & System.IO.Path.DirectorySeparatorChar
         Dim PicPath As String = AppPath & "VisSymbo\"
         'Language
         Language.Sprache = myCurrentLang
@@ -43,7 +43,7 @@ Public Class ErrorViewer
 
     Private Sub ErrorViewer_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
         Dim FileToOpen, FileContent As String
-        FileToOpen = System.Windows.Forms.Application.StartupPath & "\Logs\ImportErrorLog.txt"
+        FileToOpen = System.IO.Path.Combine(System.Windows.Forms.Application.StartupPath, "Logs", "ImportErrorLog.txt")
         FileContent = ""
         System.Windows.Forms.Application.DoEvents()
         ' If the log does not exist, the text box stays empty and no error is shown.
@@ -92,7 +92,7 @@ Public Class ErrorViewer
 
         Try
             Dim m_sConfigFile As String
-            If SysPath.EndsWith("\") Then
+            If SysPath.EndsWith(System.IO.Path.DirectorySeparatorChar) Then
                 m_sConfigFile = SysPath & "VSettings.xml"
             Else
                 m_sConfigFile = SysPath & "\" & "VSettings.xml"
@@ -168,7 +168,7 @@ Public Class ErrorViewer
         If frm Is Nothing Then Exit Sub
         Try
             Dim m_sConfigFile As String
-            If SysPath.EndsWith("\") Then
+            If SysPath.EndsWith(System.IO.Path.DirectorySeparatorChar) Then
                 m_sConfigFile = SysPath & "VSettings.xml"
             Else
                 m_sConfigFile = SysPath & "\" & "VSettings.xml"

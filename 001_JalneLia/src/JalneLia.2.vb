@@ -30,7 +30,7 @@ Partial Public Class JalneLia
         ' missing, and nothing is written.
         Dim RowCount As Integer = myRow.Elements().Count
         Dim currentPVNo As String = "0"
-        Dim ErrorFilePath As String = Application.StartupPath & "\Logs\ImportErrorLog.txt"
+        Dim ErrorFilePath As String = Path.Combine(Application.StartupPath, "Logs", "ImportErrorLog.txt")
         Dim cellValue = ""
         Dim hasError As Boolean = False
 

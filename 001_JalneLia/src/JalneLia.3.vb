@@ -320,11 +320,11 @@ Partial Public Class JalneLia
         AppFilename = Path.GetFileNameWithoutExtension(commandLine)
         AppPath = Path.GetDirectoryName(Application.ExecutablePath)
         ' The folder names and file names below are appended directly, so AppPath must end in a
-        ' backslash or the paths would merge with the folder name.
-        If Not AppPath.EndsWith("\") Then
-            AppPath &= "\"
+        ' directory separator or the paths would merge with the folder name.
+        If Not AppPath.EndsWith(Path.DirectorySeparatorChar) Then
+            AppPath &= Path.DirectorySeparatorChar
         End If
-        SysPath = AppPath & "CALLAROSys\"
+        SysPath = AppPath & "CALLAROSys" & Path.DirectorySeparatorChar
         SymbolPath = AppPath & "VisSymbo\"
         ' The language has to be set before ReLoad_Sprache so that the reload reads the texts for
         ' this language.

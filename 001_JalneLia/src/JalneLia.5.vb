@@ -13,9 +13,9 @@ Partial Public Class JalneLia
     Public Sub WriteErrorLog(ByVal errorPath As String, ByVal errorText As String)
         Dim errorLog As StreamWriter
         Dim newPath As String
-        ' errorPath must contain a backslash; without one LastIndexOf returns -1 and Substring
-        ' throws.
-        Dim j As Integer = errorPath.LastIndexOf("\")
+        ' errorPath must contain a directory separator; without one LastIndexOf returns -1 and
+        ' Substring throws.
+        Dim j As Integer = errorPath.LastIndexOf(Path.DirectorySeparatorChar)
         newPath = errorPath.Substring(0, j)
         If Not My.Computer.FileSystem.DirectoryExists(newPath) Then
             My.Computer.FileSystem.CreateDirectory(newPath)

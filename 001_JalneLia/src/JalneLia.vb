@@ -66,7 +66,7 @@ Partial Public Class JalneLia
 
         Dim cellValue As [String] = Nothing
         ' The old log is deleted first so the viewer shows only errors from this import.
-        Dim errorLogPath As [String] = Application.StartupPath + "\Logs\ImportErrorLog.txt"
+        Dim errorLogPath As [String] = IO.Path.Combine(Application.StartupPath, "Logs", "ImportErrorLog.txt")
 
         If File.Exists(errorLogPath) Then
             File.Delete(errorLogPath)

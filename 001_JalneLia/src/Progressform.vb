@@ -64,10 +64,10 @@ Public Class ProgressForm
         Me.AppFileName = System.IO.Path.GetFileNameWithoutExtension(sPath)
 
         Me.AppPath = System.IO.Path.GetDirectoryName(Application.ExecutablePath)
-        If Not Me.AppPath.EndsWith("\") Then
-            Me.AppPath = Me.AppPath + "\"
+        If Not Me.AppPath.EndsWith(System.IO.Path.DirectorySeparatorChar) Then
+            Me.AppPath = Me.AppPath + System.IO.Path.DirectorySeparatorChar
         End If
-        Me.SysPath = Me.AppPath & "CALLAROSys\"
+        Me.SysPath = Me.AppPath & "CALLAROSys" & System.IO.Path.DirectorySeparatorChar
 
         pbstart = start
         pbende = ende

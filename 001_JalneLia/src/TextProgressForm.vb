@@ -38,10 +38,10 @@ Public Class TextProgressForm
         Me.AppFileName = System.IO.Path.GetFileNameWithoutExtension(sPath)
 
         Me.AppPath = System.IO.Path.GetDirectoryName(Application.ExecutablePath)
-        If Not Me.AppPath.EndsWith("\") Then
-            Me.AppPath = Me.AppPath + "\"
+        If Not Me.AppPath.EndsWith(System.IO.Path.DirectorySeparatorChar) Then
+            Me.AppPath = Me.AppPath + System.IO.Path.DirectorySeparatorChar
         End If
-        Me.SysPath = Me.AppPath & "CALLAROSys\"
+        Me.SysPath = Me.AppPath & "CALLAROSys" & System.IO.Path.DirectorySeparatorChar
 
         ' The language file must load before any GetString call below.
         Language.ReLoad_Sprache((SysPath & "VLanguage.INI"))

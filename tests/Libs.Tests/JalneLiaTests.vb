@@ -63,6 +63,61 @@ Public Class JalneLiaTests
         End Try
     End Sub
 
+    ' An import that meets errors logs them in Logs/ImportErrorLog.txt beside the program, lists them in ErrorViewer
+    ' and then returns to its caller: a missing file, and a sheet whose name doesn't fit the group prefix. It runs in
+    ' a program of its own (this assembly under mono): the library reads CALLAROSys/ and writes Logs/ beside the
+    ' program, and the test host's program lies in the SDK.
+    <Fact>
+    Public Sub VDF_Import_mit_Fehlern_zeigt_den_ErrorViewer()
+        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Libs.Tests.exe") & """") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
+        Using p As Process = Process.Start(psi)
+            Dim fehler = p.StandardError.ReadToEndAsync()
+            Dim ausgabe = p.StandardOutput.ReadToEndAsync()
+            If Not p.WaitForExit(120000) Then p.Kill()
+            p.WaitForExit()
+            Assert.True(p.ExitCode = 0, ausgabe.Result & fehler.Result)
+        End Using
+    End Sub
+
+    <STAThread>
+    Public Shared Function Main() As Integer
+        Dim datei As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".xlsx")
+        Dim gesehen As New List(Of String)
+        Dim uhr As New Timer With {.Interval = 100}
+        AddHandler uhr.Tick, Sub()
+                                 For Each f As Form In Application.OpenForms
+                                     Dim text = f.Controls.Find("RichTextBox1", True)
+                                     If TypeOf f Is Global.JalneLia.ErrorViewer AndAlso text(0).Text <> "" Then
+                                         gesehen.Add(f.Controls.Find("Label1", True)(0).Text & vbLf & text(0).Text)
+                                         f.Close()
+                                         Exit For
+                                     End If
+                                 Next
+                             End Sub
+        uhr.Start()
+        Try
+            Dim export As New Global.JalneLia.JalneLia(Global.JalneLia.JalneLia.Lang.Deutsch)
+            export.WriteData(datei, LeereVDF(), 257, Kopfzeilen(), "Gr.", 3, 3, New String(255) {}, New Byte(255) {})
+            For Each fall In {({datei & ".fehlt", "Gr."}), ({datei, "Gruppe"})}
+                Dim import = New Global.JalneLia.JalneLia(Global.JalneLia.JalneLia.Lang.Deutsch).ReadData(fall(0), fall(1), 3, 3, LeereVDF(), New String(255) {}, New Byte(255) {}, False, 0)
+                Assert.NotNull(import)
+                Assert.True(File.Exists(Path.Combine(Application.StartupPath, "Logs", "ImportErrorLog.txt")))
+            Next
+            Assert.Equal(2, gesehen.Count)
+            Assert.StartsWith("Beim XLSX-Import sind Fehler aufgetreten." & vbLf, gesehen(0))
+            Assert.Contains("Gruppe 3 wurde nicht eingefuegt", gesehen(0))
+            Assert.Contains("Ungueltiger Tabellenname: Gr.3", gesehen(1))
+            Assert.Contains("Gruppe 3 wurde nicht eingefuegt", gesehen(1))
+            Return 0
+        Catch ex As Exception
+            Console.WriteLine(ex.ToString())
+            Return 1
+        Finally
+            uhr.Dispose()
+            File.Delete(datei)
+        End Try
+    End Function
+
     <Fact>
     Public Sub Feldtexte_Export_und_Import()
         Dim datei As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".xlsx")
