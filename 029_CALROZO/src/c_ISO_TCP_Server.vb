@@ -30,6 +30,7 @@ Public Class c_ISO_TCP_Server : Implements IDisposable
     Public Sub New()
         m_bStop = False
         ISO_Server_Th = New Thread(AddressOf AufAnfragenWarten)
+        ISO_Server_Th.IsBackground = True ' wartet in AcceptTcpClient; hält das Programm beim Beenden nicht auf
         ISO_Server_Th.Start()
     End Sub
 

@@ -27,6 +27,7 @@ Public Class Lannetec_TCPIP_Server 'TCP_Server
         mPort = Port
         m_bStop = False
         TCP_Server_Th = New Thread(AddressOf AufAnfragenWarten)
+        TCP_Server_Th.IsBackground = True ' wartet in AcceptTcpClient; hält das Programm beim Beenden nicht auf
         TCP_Server_Th.Start()
 
     End Sub

@@ -35,6 +35,7 @@ Public Class c_MODBUS_TCP_Server
 #Region "Konstruktoren"
     Sub New()
         Me.MODBUS_Server_Th = New Thread(AddressOf AufAnfragenWarten)
+        Me.MODBUS_Server_Th.IsBackground = True ' wartet in AcceptTcpClient; hält das Programm beim Beenden nicht auf
         Me.MODBUS_Server_Th.Start()
         m_bStop = False
     End Sub
