@@ -191,7 +191,8 @@ Public Class ServerTests
     <Fact>
     Public Sub SnmpServer_GetSet_NurLesbarUndFremderClient_TrapEmpfaenger()
         Getrennt(Befehlszeile, Sub(ordner)
-            Assert.Equal("1234", Snmp("snmpget", "-Oqv 127.0.0.1:20161 1.3.6.1.4.1.4711.7.200"))
+            ' Der Agent startet in einem Thread des Servers
+            Assert.True(Warten(Function() Snmp("snmpget", "-Oqv 127.0.0.1:20161 1.3.6.1.4.1.4711.7.200") = "1234", 10), "snmpget liest GR 7 PV 200 nicht")
             Snmp("snmpset", "127.0.0.1:20161 1.3.6.1.4.1.4711.7.204 i 99")
             Assert.True(Warten(Function() ModGlobal.VDF(7, 204).Wert = 99, 5), "snmpset kommt nicht in die VDF")
             Assert.Contains("notWritable", Snmp("snmpset", "127.0.0.1:20161 1.3.6.1.4.1.4711.7.200 i 5"))
