@@ -403,6 +403,7 @@ Public Class frmAlphaCode
         frmAlphaCode.Sichtbar = False
         fr.m_statusleiste.Timer1.Enabled = True
         VonAussenSchliessenUeberwachung.Enabled = False
+        TimerToFront.Enabled = False
     End Sub
 
     Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
@@ -1678,6 +1679,8 @@ Public Class frmAlphaCode
         cShiftFontsize = 8
         TastenErstellen()
         Me.KeyPreview = True
+        ' Ein Klick auf die gezeichneten Tasten wählt das Formular nicht an (Mono setzte dabei den Fokus auf den Namen)
+        Me.SetStyle(ControlStyles.Selectable, False)
         AddHandler Me.KeyPress, AddressOf frmAlpha_KeyPress
         AddHandler Me.KeyUp, AddressOf frmAlpha_KeyUp
         AddHandler Me.MouseDown, AddressOf frmAlpha_MouseDown

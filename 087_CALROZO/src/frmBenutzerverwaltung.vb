@@ -656,11 +656,13 @@ Partial Class frmBenutzerverwaltung
                     End If
                     e.Node.Expand()
                 ' These tags toggle on tap. The parent is then selected so the same entry can be
-                ' tapped again.
+                ' tapped again; glbTV stays on the parent, so the mouse handlers after this tap
+                ' toggle nothing a second time.
                 Case "RIGHT", "CODEC", "ACCOU", "WEBRE"
                     glbTV = e.Node
                     ActEvents(glbTV)
                     glbTV.Parent.TreeView.SelectedNode = glbTV.Parent
+                    Exit Sub
             End Select
 
             ' Runs for every tag after the prefix Select above. Comparisons here use the whole tag

@@ -424,6 +424,8 @@ Partial Public Class frmRuntime
         ' NullReferenceException reaches the caller. Each call adds another handler, so calling
         ' this twice runs OnBenutzerClick twice per click.
         AddHandler m_statusleiste.OnPasswortVerwaltungClick, AddressOf OnBenutzerClick
+        ' Den Benutzer-Knopf zeigt die Statusleiste, wenn das Projekt die Passwortverwaltung einschaltet
+        m_statusleiste.MyBenutzerverwaltung = (Projekt.PasswortVerwaltung = enuPasswort.Aktiv)
         Try
             If Projekt.Melde = 1 Then
                 [Global].MeldeSystem.Meldebits = Projekt.MeldeBits_PV
