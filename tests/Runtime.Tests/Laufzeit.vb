@@ -30,8 +30,9 @@ Public Module Laufzeit
     ''' Im Testprozess: kopiert das Beispielprojekt in einen neuen Ordner, startet dieses Programm mit
     ''' Befehlszeile ({0} = der Ordner mit Beispiel.prj) und wartet auf sein Ende. Im Kindprozess:
     ''' startet Main2, wartet auf das Startbild, führt Test mit dem Ordner aus und schließt das Fenster.
+    ''' Mit Neustart startet danach ein zweiter Kindprozess auf demselben Ordner und führt Neustart aus.
     ''' </summary>
-    Public Sub Getrennt(ByVal Befehlszeile As String, ByVal Test As Action(Of String), Optional ByVal Sekunden As Integer = 240)
+    Public Sub Getrennt(ByVal Befehlszeile As String, ByVal Test As Action(Of String), Optional ByVal Sekunden As Integer = 240, Optional ByVal Neustart As Action(Of String) = Nothing)
         Dim ordner As String = Environment.GetEnvironmentVariable("LAUFZEIT_ORDNER")
         If Environment.GetEnvironmentVariable("LAUFZEIT_TEST") IsNot Nothing Then
             Dim lauf As New Thread(AddressOf ModGlobal.Main2)
@@ -39,7 +40,7 @@ Public Module Laufzeit
             lauf.IsBackground = True
             lauf.Start()
             Assert.True(Warten(Function() ModGlobal.fr IsNot Nothing AndAlso ModGlobal.fr.IsHandleCreated AndAlso ModGlobal.fr.BildIndex = ModGlobal.Projekt.Startbild, 30), "Startbild wurde nicht gebaut")
-            Test(ordner)
+            If Environment.GetEnvironmentVariable("LAUFZEIT_NEUSTART") Is Nothing Then Test(ordner) Else Neustart(ordner)
             If Not ModGlobal.fr.IsDisposed Then ModGlobal.fr.BeginInvoke(New MethodInvoker(Sub() ModGlobal.fr.Close()))
             Assert.True(lauf.Join(TimeSpan.FromSeconds(30)), "Main2 endet nicht")
             Return
@@ -57,15 +58,18 @@ Public Module Laufzeit
         psi.EnvironmentVariables("LAUFZEIT_TEST") = aufrufer.DeclaringType.FullName & "." & aufrufer.Name
         psi.EnvironmentVariables("LAUFZEIT_ORDNER") = ordner
         Try
-            Using p As Process = Process.Start(psi)
-                Dim fehler As Task(Of String) = p.StandardError.ReadToEndAsync()
-                Dim ausgabe As Task(Of String) = p.StandardOutput.ReadToEndAsync()
-                If Not p.WaitForExit(Sekunden * 1000) Then
-                    p.Kill()
-                    Assert.True(False, "Laufzeittest endet nicht: " & ausgabe.Result & fehler.Result)
-                End If
-                Assert.True(p.ExitCode = 0, ausgabe.Result & fehler.Result)
-            End Using
+            For durchgang As Integer = 1 To If(Neustart Is Nothing, 1, 2)
+                If durchgang = 2 Then psi.EnvironmentVariables("LAUFZEIT_NEUSTART") = "1"
+                Using p As Process = Process.Start(psi)
+                    Dim fehler As Task(Of String) = p.StandardError.ReadToEndAsync()
+                    Dim ausgabe As Task(Of String) = p.StandardOutput.ReadToEndAsync()
+                    If Not p.WaitForExit(Sekunden * 1000) Then
+                        p.Kill()
+                        Assert.True(False, "Laufzeittest endet nicht: " & ausgabe.Result & fehler.Result)
+                    End If
+                    Assert.True(p.ExitCode = 0, ausgabe.Result & fehler.Result)
+                End Using
+            Next
         Finally
             Try
                 Directory.Delete(ordner, True)
