@@ -981,6 +981,8 @@ Public Class CProtokollierung
                     ' this slot. Under SQLNORESET this is the only place that clears it after a
                     ' successful insert.
                     Me.m_SQLActive(slot) = False   ' wurde von Threads verändert
+                    ' Neue Zeilen in der Tabelle: der Linienschreiber des Segments lädt nach (NewDataAvailable).
+                    Me.m_SQLFlag(slot) = True
                     GetLastSQLError(slot) = ""
                     GetLastSQLErrorNR(slot) = 0
 

@@ -779,6 +779,14 @@ Partial Public Class DBReportPro
         ReDim pr_headers(MAX_ABSOLUT - 1)
         ReDim pr_isNumericType(MAX_ABSOLUT - 1)
         ReDim pr_pvHashKeys(MAX_ABSOLUT - 1)
+        ' Je Kurve (MAX)
+        ReDim pr_lineColors(MAX - 1)
+        ReDim pr_lineStyles(MAX - 1)
+        ReDim pr_factors(MAX - 1)
+        ReDim pr_offsets(MAX - 1)
+        ReDim pr_lineModes(MAX - 1)
+        ReDim pr_displayValues(MAX - 1)
+        ReDim pr_ScaleFieldsNr(MAX - 1)
         pr_CSVSeparator = [Global].Protokollierung.Trennzeichen
         ' 4095 must stay equal to MAX_ABSOLUT - 1. Otherwise slots stay Nothing, or the loop runs
         ' past the arrays.

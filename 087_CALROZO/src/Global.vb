@@ -705,6 +705,10 @@ Public Module [Global]
                 If temp = "0" Then DB_LOG_Error = False
                 If temp = "1" Then DB_LOG_Error = True
 
+                ' Datenbankfehler in der DB-Fehlerliste (frmDBErrorList) zeigen
+                temp = LeseINIWert(strCALROZOIniPath, "Debug", "DebugSQL")
+                DebugSQL = (temp = "1")
+
                 'DRANETRA Log
                 temp = LeseINIWert(strCALROZOIniPath, "Debug", "DRANETRA_LOG")
                 DRANETRA_LOG = False
