@@ -22,9 +22,14 @@ Public Class FrmTxtReport
 
     End Sub
 
+    ''' <summary>
+    ''' Baut den Bericht auf; die Aufrufer zeigen ihn danach mit Show oder ShowDialog. Die Liste
+    ''' hält die Protokolldateien des Ordners, die neueste wird geladen.
+    ''' </summary>
     Public Sub Go()
-        ' Ansprechen des Bildschirms:
-        Me.ShowDialog()
+        Me.ClientSize = New Size(Math.Max(Me.ClientSize.Width, glb_DesktopW \ 2), Math.Max(Me.ClientSize.Height, glb_DesktopH \ 2))
+        DateiAuswahl()
+        If ListBox1.Items.Count > 0 Then LoadFile(CStr(ListBox1.Items(0).Tag))
     End Sub
 
 
@@ -129,7 +134,8 @@ Public Class FrmTxtReport
                 ' ReadWrite and Delete sharing let the file be opened while another process still
                 ' writes to it or deletes it.
                 reader = New System.IO.FileStream(Filename, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.ReadWrite Or System.IO.FileShare.Delete)
-                sr = New StreamReader(reader)
+                ' Das System-Log (.VLO) ist UTF-16 ohne Kennung.
+                sr = New StreamReader(reader, If(IsUniCode(Filename), System.Text.Encoding.Unicode, System.Text.Encoding.Default))
                 Exit Do
             Catch
             End Try
@@ -287,7 +293,14 @@ kleinerNull:
     End Sub
 
     Private Sub FrmTxtReport_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
-
+        ' Text und Dateiliste füllen das Fenster über der Linie, die Knöpfe stehen darunter.
+        Dim unten As Integer = Me.ClientSize.Height - ButtonExit.Height - 4
+        TextBox1.SetBounds(8, 4, Me.ClientSize.Width - 16, unten - 16)
+        ListBox1.Bounds = TextBox1.Bounds
+        Linie1.SetBounds(8, unten - 8, Me.ClientSize.Width - 16, 4)
+        ButtonZuRueck.Location = New Point(8, unten)
+        ButtonExit.Location = New Point((Me.ClientSize.Width - ButtonExit.Width) \ 2, unten)
+        ButtonVor.Location = New Point(Me.ClientSize.Width - ButtonVor.Width - 8, unten)
     End Sub
 
 
@@ -303,8 +316,8 @@ kleinerNull:
         If Segment = 9 Then Me.TextBox2.Text = Me.TextBox1.Text
         Me.TextBox1.Text = Nothing
         LastSegment = Me.Segment
-        ' LastSegment holds the segment that was shown when the active form closes.
-        ActiveForm.Close()
+        ' LastSegment holds the segment that was shown when the report closes.
+        Me.Close()
     End Sub
 
 
@@ -319,9 +332,21 @@ kleinerNull:
         Me.Timer1.Enabled = False
     End Sub
 
+    ''' <summary>
+    ''' Listet die Protokolldateien des Ordners, die neueste zuerst: Meldeprotokoll *.MEL, sonst
+    ''' das System-Log *.VLO.
+    ''' </summary>
     Private Sub DateiAuswahl()
+        ListBox1.Items.Clear()
+        If Ordner Is Nothing OrElse Not Directory.Exists(Ordner) Then Exit Sub
+        Dim muster As String = If(frmTxtReportTextViewtyp = TextViewTypEnum.Meldeprotokoll, "*.MEL", "*.VLO")
+        For Each datei As FileInfo In New DirectoryInfo(Ordner).GetFiles(muster).OrderByDescending(Function(f) f.LastWriteTime)
+            ListBox1.Items.Add(datei.Name).Tag = datei.FullName
+        Next
+    End Sub
 
-
+    Private Sub ButtonExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonExit.Click
+        Me.Close()
     End Sub
 
 

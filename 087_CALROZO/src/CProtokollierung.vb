@@ -2083,6 +2083,7 @@ Public Class CProtokollierung
                         Temp_Wert = myD.AnzeigeProtokoll
                     ElseIf TypeOf feld Is CProFormat Then
                         Dim myPF As CProFormat = CType(feld, CProFormat)
+                        myPF.MyDate = Me.m_MyDate
                         Temp_Wert = myPF.ZeichenketteAusgeben
                     ElseIf TypeOf feld Is CSchalter And Not TypeOf feld Is CMenü Then
                         Dim myS As CSchalter = CType(feld, CSchalter)

@@ -333,8 +333,9 @@ Partial Public Module ModGlobal
                 Projekt.Protok5(4) = B2I(data(851), data(852))
                 Projekt.Protok5(5) = B2I(data(853), data(854))
                 Projekt.Protok5(6) = B2I(data(855), data(856))
-                ' Unlike the other text fields, Protok6 keeps its padding.
-                Projekt.Protok6 = Encoding.Default.GetString(data, 875, 60)
+                ' An empty or relative protocol folder lies in the project folder.
+                Projekt.Protok6 = IO.Path.Combine(m_ProjectFolder, Encoding.Default.GetString(data, 875, 60).Trim())
+                If Not Projekt.Protok6.EndsWith(IO.Path.DirectorySeparatorChar) Then Projekt.Protok6 &= IO.Path.DirectorySeparatorChar
                 Try
                     ' Bytes 935 to 994 hold "date|editor version", split at the first '|'. For
                     ' "abc|def", InStr gives 4, so the version is the last 3 characters, "def",
@@ -449,7 +450,7 @@ Partial Public Module ModGlobal
                 Projekt.SystemTimer_PV.Offset = data(1048)
                 Projekt.SystemTimer_PV.BitAnzahl = B2I(data(1079), data(1080))
 
-                Projekt.LOG_Kat = Encoding.Default.GetString(data, 83, 60).TrimEnd()
+                Projekt.LOG_Kat = IO.Path.Combine(m_ProjectFolder, Encoding.Default.GetString(data, 83, 60).Trim())
                 If Not Projekt.LOG_Kat.EndsWith(IO.Path.DirectorySeparatorChar) Then Projekt.LOG_Kat &= IO.Path.DirectorySeparatorChar
 
                 Projekt.Sys_LOG = data(143)

@@ -205,7 +205,37 @@ Partial Public Class SCRIPTHost
             End If
         End Sub
 
+        Private m_Hardcopy As Bitmap
+
+        ''' <summary>
+        ''' Bildschirmkopie des Bildausschnitts X, Y, Breite, Höhe (-1: bis zum Rand) auf dem Drucker
+        ''' printer_Hardcopy ("Default": der Standarddrucker).
+        ''' </summary>
         Public Sub DG_HardCopy(Optional ByVal X As Integer = 0, Optional ByVal Y As Integer = 0, Optional ByVal Breite As Integer = -1, Optional ByVal Höhe As Integer = -1)
+            Try
+                If Breite < 0 Then Breite = fr.ClientSize.Width - X
+                If Höhe < 0 Then Höhe = fr.ClientSize.Height - Y
+                m_Hardcopy = New Bitmap(Breite, Höhe)
+                Using g As Graphics = Graphics.FromImage(m_Hardcopy)
+                    g.CopyFromScreen(fr.PointToScreen(New Point(X, Y)), Point.Empty, m_Hardcopy.Size)
+                End Using
+                Using Printer As New System.Drawing.Printing.PrintDocument
+                    Printer.DocumentName = "Hardcopy " & fr.BildIndex.ToString
+                    If printer_Hardcopy <> "Default" Then Printer.PrinterSettings.PrinterName = printer_Hardcopy
+                    AddHandler Printer.PrintPage, AddressOf HandlePrintPage
+                    Printer.Print()
+                End Using
+            Catch ex As Exception
+                SysLog(98, "HARDCOPY: " & ex.Message)
+            End Try
+        End Sub
+
+        ''' <summary>
+        ''' Die Kopie kommt im Seitenverhältnis in die Ränder der Seite.
+        ''' </summary>
+        Private Sub HandlePrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+            Dim faktor As Double = Math.Min(e.MarginBounds.Width / m_Hardcopy.Width, e.MarginBounds.Height / m_Hardcopy.Height)
+            e.Graphics.DrawImage(m_Hardcopy, e.MarginBounds.X, e.MarginBounds.Y, CInt(m_Hardcopy.Width * faktor), CInt(m_Hardcopy.Height * faktor))
         End Sub
 #End Region
 

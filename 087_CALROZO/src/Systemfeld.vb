@@ -345,7 +345,12 @@ Public Class Systemfeld
                     'please do not TOUCH
 
                 Case Systemfeld_Modus.ProtUpdate
-                    'please do not TOUCH
+                    ' Die Protokollbilder werden neu aus FELDBnnn/FELDEnnn gelesen.
+                    If Authorized() Then
+                        SysLog(2, "SysFunction ProtUpdate", nBild, Feldnummer, Feldname, String.Empty, String.Empty, "")
+                        fr.GetProtokollbilder()
+                        EingabeErfolgt(Feldnummer)
+                    End If
 
                 Case Systemfeld_Modus.FeldGruppierung
 

@@ -479,8 +479,8 @@ Partial Public Class frmRuntime
                         xBitzeile = Projekt.Protok5(3)
                         Dim sFilename As String
                         ' File names carry the one-based page number in three digits: FeldNummer 4
-                        ' gives "FeldB005" and "FELDE005".
-                        sFilename = m_ProjectFolder & "FeldB" & (FeldNummer + 1).ToString("D3")
+                        ' gives "FELDB005" and "FELDE005".
+                        sFilename = m_ProjectFolder & "FELDB" & (FeldNummer + 1).ToString("D3")
                         If File.Exists(sFilename) Then
                             ' An error in one page is swallowed and the loop continues with the
                             ' next page.

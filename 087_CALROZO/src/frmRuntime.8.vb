@@ -76,6 +76,8 @@ Partial Public Class frmRuntime
 						MsgBox("uups ?" & vbCrLf & "#" & aufruf & "#")
 				End Select
 				txtReport.Go()
+				' Die Sperre gilt, bis der Text-Report geschlossen wird.
+				AddHandler txtReport.FormClosed, Sub() DBREPORT_Verriegelung = False
 				txtReport.Show()
 			End If
 			' Logging and EingabeErfolgt are reached only on the fallback path. Starting
