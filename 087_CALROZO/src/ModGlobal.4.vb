@@ -162,7 +162,7 @@ Partial Public Module ModGlobal
                 Projekt.HTML = data(1023)
                 Projekt.Aktualisierungszeit_HTML = B2I(data(515), data(516))
                 Projekt.Administrationstool = data(1024)
-                Projekt.Meldeordner = Encoding.Default.GetString(data, 1639, 60).TrimEnd()
+                Projekt.Meldeordner = IO.Path.Combine(m_ProjectFolder, Encoding.Default.GetString(data, 1639, 60).Trim())
                 ' A trailing separator is ensured so file names can be appended directly.
                 If Not Projekt.Meldeordner.EndsWith(IO.Path.DirectorySeparatorChar) Then Projekt.Meldeordner &= IO.Path.DirectorySeparatorChar
                 Projekt.MeldeArchiv = Encoding.Default.GetString(data, 1113, 60).Trim()

@@ -13,7 +13,7 @@ Public Class StartTests
     Private Const Befehlszeile As String = "\path=""{0}/Beispiel"" ""Beispiel"""
 
     ''' <summary>Gibt Eingabe an der Zahleneingabe des Dezimalfelds ein, wie der Bediener.</summary>
-    Private Shared Sub Eingeben(ByVal Feld As CDezimal, ByVal ParamArray Eingabe As String())
+    Friend Shared Sub Eingeben(ByVal Feld As CDezimal, ByVal ParamArray Eingabe As String())
         Dim tastenfeld As frmNumerisch = Nothing
         ModGlobal.fr.BeginInvoke(New MethodInvoker(Sub() ModGlobal.fr.Dezimal_Click(Feld, EventArgs.Empty)))
         Assert.True(Warten(Function()
