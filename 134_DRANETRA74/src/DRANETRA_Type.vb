@@ -99,9 +99,9 @@ Public Class DRANETRA_Type
             ' Bit 0 of iVKKInit(19) turns debugging on. Init only ever sets it.
             If (iVKKInit(19) And 1) Then DebugMode = True 'Debugging aktiv
 
-            ' Init status in iVKKInit(9): 0 failed, 1000 bad port number, 10000 ready, 10001
-            ' exception.
-            iVKKInit(9) = 0   'Inidaktor für Init, 0= nicht OK >0 = OK
+            ' Init status in iVKKInit(9), as the runtime reads it: 0 ready, 1000 bad port number,
+            ' 1007 no answer at the port, 10001 exception.
+            iVKKInit(9) = 0   'Inidaktor für Init, 0 = OK, sonst Fehler
             IsRunning = False
             BinNochDran = False
 
@@ -172,7 +172,7 @@ Public Class DRANETRA_Type
                 End If
             End If
             ' The data directory is read only when DetectCommSettings returns 0. Otherwise init
-            ' reports status 0.
+            ' reports status 1007.
             Res = DF1Comm1.DetectCommSettings  'Checks all Parametres
             If Res = 0 Then
                 DataFiles = DF1Comm1.GetDataMemory()
@@ -186,10 +186,10 @@ Public Class DRANETRA_Type
                 Next
                 If DebugMode Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Directory=" & DiretoryString, 0, MyArray)
 
-                iVKKInit(9) = 10000
+                iVKKInit(9) = 0
 
             Else
-                iVKKInit(9) = 0
+                iVKKInit(9) = 1007
                 DF1Comm1.TargetNode = 1
             End If
         Catch ex As Exception

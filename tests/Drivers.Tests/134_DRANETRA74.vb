@@ -19,6 +19,19 @@ Public Class DRANETRA_74_Tests
     End Sub
 
     <Fact>
+    Public Sub GibtKanalNurMitAntwortendemGeraetFrei()
+        Laufzeit.Kanal(0, 74, Com:=9)
+        Assert.False(CALROZO.ModGlobal.Kanal_Info(0).Aktiv)
+        Laufzeit.Beenden(0)
+        Dim g As New DF1Geraet
+        TreiberC.SeriellerPort(7, AddressOf g.Antwort, Sub()
+                                                           Laufzeit.Kanal(0, 74, Com:=7)
+                                                           Assert.True(CALROZO.ModGlobal.Kanal_Info(0).Aktiv)
+                                                           Laufzeit.Beenden(0)
+                                                       End Sub)
+    End Sub
+
+    <Fact>
     Public Sub KuerztAuftragAufDateilaengeAusVerzeichnis()
         Dim g As New DF1Geraet
         g.Wort(&H89, 7, 63) = 815

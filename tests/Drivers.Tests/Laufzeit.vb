@@ -32,6 +32,7 @@ Public Module Laufzeit
         Projekt.Kanal(I, 5) = Baud
         Projekt.RemoteName(I) = ServerName
         Projekt.RemotePort(I) = TopicName
+        Kanal_Info(I).Aktiv = False
         initKanäle(I)
         Return RemoteKanal(I)
     End Function
