@@ -20,7 +20,11 @@ Public Class RayonicGeraet
             Werte(ID) = Worte.ToArray
             Return New Byte() {}
         End If
-        ID = Worte(0)
+        Return Satz(Worte(0))
+    End Function
+
+    ''' <summary>The '@' record of an ID with its words, as the interface sends it on a read or of its own.</summary>
+    Public Function Satz(ByVal ID As Integer) As Byte()
         Dim d As New List(Of Byte)
         For Each w As Short In If(Werte.ContainsKey(ID), Werte(ID), {0S})
             d.AddRange(BitConverter.GetBytes(w))
@@ -45,6 +49,24 @@ Public Class DRANETRA_78_Tests
                                      End Function))
             Laufzeit.Auftrag(0, 3, 6, 29, 0, 600, 1, "", 0, -77)
             Assert.True(TreiberC.Bis(Function() g.Werte.ContainsKey(600) AndAlso g.Werte(600)(0) = -77))
+            Laufzeit.Beenden(0)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MeldetSatzDerVorDemAuftragKamMitSeinenWorten()
+        Dim g As New RayonicGeraet
+        g.Werte(500) = {4711S}
+        g.Werte(600) = {815S}
+        CALROZO.ModGlobal.VDF(6, 29).Wert = 0
+        Using t As New TcpGeraet(AddressOf g.Antwort, Gruss:=g.Satz(600))
+            Laufzeit.Kanal(0, 78, "127.0.0.1", t.Port.ToString)
+            Assert.True(TreiberC.Bis(Function()
+                                         Laufzeit.Auftrag(0, 2, 6, 28, 0, 500, 1, "", 0)
+                                         Return CALROZO.ModGlobal.VDF(6, 28).Wert = 4711
+                                     End Function))
+            Laufzeit.Auftrag(0, 2, 6, 29, 0, 600, 1, "", 0)
+            Assert.Equal(815, CALROZO.ModGlobal.VDF(6, 29).Wert)
             Laufzeit.Beenden(0)
         End Using
     End Sub
