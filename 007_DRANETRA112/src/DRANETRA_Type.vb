@@ -746,7 +746,7 @@ Public Class DRANETRA_Type : Implements Schnittstellen.iDRANETRA_Type
 
                 If (DateTime.Now - LastReceiveTime).TotalSeconds > Fehlertoleranz * 2 + 1 Then
                     SyncLock CommandListLock
-                        CommandList.Enqueue(getTransactionBuffer(0, F_Feld_Befehl.Null_Befehl, 0, Nothing, False))
+                        CommandList.Enqueue(getTransactionBuffer(0, F_Feld_Befehl.Null_Befehl, 0, New Byte() {}, False))
                     End SyncLock
                 End If
                 Threading.Thread.Sleep(25)
@@ -1041,7 +1041,7 @@ Public Class DRANETRA_Type : Implements Schnittstellen.iDRANETRA_Type
 
             If (DateTime.Now - LastReceiveTime).TotalSeconds > Fehlertoleranz * 2 + 1 Then
                 SyncLock CommandListLock
-                    CommandList.Enqueue(getTransactionBuffer(0, F_Feld_Befehl.Null_Befehl, 0, Nothing, False))
+                    CommandList.Enqueue(getTransactionBuffer(0, F_Feld_Befehl.Null_Befehl, 0, New Byte() {}, False))
                 End SyncLock
             End If
             Threading.Thread.Sleep(100)
@@ -1719,7 +1719,7 @@ Public Class DRANETRA_Type : Implements Schnittstellen.iDRANETRA_Type
         If ProtErweit Then
             Buffer = New Byte(10 + Daten.Length) {}
         End If
-        Dim len As Byte = 1
+        Dim len As Byte = CByte(Buffer.Length - 6)
         Buffer(0) = STX
         Buffer(1) = len
         Buffer(2) = len

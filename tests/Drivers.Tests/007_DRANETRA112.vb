@@ -1,6 +1,7 @@
 ' 007_DRANETRA112 (ABI MC 1500 alarm panel over TCP): a panel stand-in that announces (ENQ) and sends
 ' its status telegram of the alarm areas (F field &H21, one bit an input, 1 = open); the driver
-' acknowledges every byte sequence with ACK, which the stand-in takes off.
+' acknowledges every byte sequence with ACK, which the stand-in takes off. The driver's own ENQ and
+' telegrams the stand-in acknowledges, each telegram taken whole by its length field.
 
 Imports Xunit
 
@@ -8,10 +9,22 @@ Public Class AbiGeraet
     ''' <summary>Inputs 1-8 of the 16 alarm areas, one byte an area.</summary>
     Public Meldebereiche(15) As Byte
 
+    ''' <summary>The telegrams that the driver sent.</summary>
+    Public Befehle As New List(Of Byte())
+
     Public Function Antwort(ByVal p As List(Of Byte)) As Byte()
         If p.Count = 0 Then Return Nothing
-        p.Clear()
-        Return New Byte() {}
+        If p(0) = 2 Then
+            If p.Count < 2 OrElse p.Count < p(1) + 6 Then Return Nothing
+            SyncLock Befehle
+                Befehle.Add(p.Take(p(1) + 6).ToArray)
+            End SyncLock
+            p.RemoveRange(0, p(1) + 6)
+            Return New Byte() {6}
+        End If
+        Dim b As Byte = p(0)
+        p.RemoveAt(0)
+        Return If(b = 5, New Byte() {6}, New Byte() {})
     End Function
 
     ''' <summary>ENQ, then STX len len STX A F N data, sum of A..data, ETX.</summary>
@@ -37,6 +50,12 @@ Public Class DRANETRA_112_Tests
             Assert.True(TreiberC.Bis(Function()
                                          Laufzeit.Auftrag(0, 2, 6, 22, 1, 2, 1, "", 0)
                                          Return CALROZO.ModGlobal.VDF(6, 22).Wert = 1
+                                     End Function))
+            ' The driver keeps one connection for all its channels; when the panel is quiet it sends the null command.
+            Assert.True(TreiberC.Bis(Function()
+                                         SyncLock g.Befehle
+                                             Return g.Befehle.Any(Function(b) b.SequenceEqual(New Byte() {2, 3, 3, 2, 0, &H80, 0, &H80, 3}))
+                                         End SyncLock
                                      End Function))
             Laufzeit.Beenden(0)
         End Using
