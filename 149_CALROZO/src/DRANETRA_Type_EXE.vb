@@ -143,6 +143,8 @@ Partial Public Class DRANETRA_Type_EXE
     Sub DRANETRA_Beenden(ByRef iVKKInit() As Short) Implements iDRANETRA_Type.DRANETRA_Beenden
         '-------------------------------------------------------------------------------------
         DRANETRA_BeendenFlag = True
+        ' Thread_Bearbeiten tells the driver to end. A restart opens the maps anew and clears them, so wait until it has gone.
+        If DRANETRA_Exe IsNot Nothing Then DRANETRA_Exe.WaitForExit(40 * 1000)
     End Sub
 
     '-------------------------------------------------------------------------------------

@@ -36,6 +36,19 @@ Public Module ExeTreiber
         End Using
     End Sub
 
+    ''' <summary>The running processes of the EXE driver Datei (in out/CALROZO) for channel I, by their command lines.</summary>
+    Public Function Treiberprozesse(ByVal Datei As String, ByVal I As Integer) As Integer
+        Dim n As Integer
+        For Each d As String In IO.Directory.GetDirectories("/proc")
+            Try
+                Dim c As String = IO.File.ReadAllText(d & "/cmdline").Replace(ChrW(0), " ")
+                If c.Contains(Laufzeit.Ordner & Datei) AndAlso c.Contains("/NR=" & I & " ") Then n += 1
+            Catch
+            End Try
+        Next
+        Return n
+    End Function
+
     ''' <summary>Channel I of type Typ as Laufzeit.Kanal gives it, its EXE driver started with HOME = Home.</summary>
     Public Sub KanalMitHome(ByVal I As Integer, ByVal Typ As Short, ByVal ServerName As String, ByVal TopicName As String, ByVal Home As String)
         Dim Alt As String = Environment.GetEnvironmentVariable("HOME")
@@ -58,6 +71,27 @@ Public Class DRANETRA_114_Tests
             Laufzeit.Kanal(10, 114, "127.0.0.1:" & d.Port)
             Laufzeit.Auftrag(10, 2, 6, 41, 3, 0, 1, "Luefter", 1)
             Assert.Equal(1234, Laufzeit.Warte(6, 41, 1234))
+            Laufzeit.Beenden(10)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NeustartBeendetDenAltenTreiber()
+        Dim g As New EcControlGeraet
+        g.Drehzahl("1:3") = 1234
+        ExeTreiber.Projektordner()
+        ' EndKanäle logs the unload under the current user: nobody logged on, as the user management starts.
+        [Global].BenutzerVerwaltung.Akt_Benutzer = New CBenutzer("", "", -1)
+        Using d As New RestGeraet(AddressOf g.Antwort)
+            Laufzeit.Kanal(10, 114, "127.0.0.1:" & d.Port)
+            For k As Integer = 1 To 3
+                ' a channel restart as Cvkm makes it
+                EndKanäle(10)
+                initKanäle(10)
+                Assert.Equal(1, ExeTreiber.Treiberprozesse("DRANETRA_114.EXE", 10))
+            Next
+            Laufzeit.Auftrag(10, 2, 6, 42, 3, 0, 1, "Luefter", 1)
+            Assert.Equal(1234, Laufzeit.Warte(6, 42, 1234))
             Laufzeit.Beenden(10)
         End Using
     End Sub
