@@ -621,8 +621,8 @@ Module Mod_DRANETRA
                     Dim Zeiger As Integer = 0    'Zeiger auf ersten freien Platz
                     Dim AnzahlEinträge As Integer = 0
 
-                    ' Entry layout: GR, PV, Anzahl, then Offset only for VDF_ARRAY_OF_INTEGER
-                    ' variables, then Anzahl values. Word 0 holds the total length.
+                    ' Entry layout: GR, PV, Anzahl, then Offset for the array types whose offset the
+                    ' host reads (8, 9, 12, 13), then Anzahl values. Word 0 holds the total length.
                     For Each t As VDF_VAR In Aufträge_CallBack
                         Zeiger += 1
                         Fifo_Answer_Int(Zeiger) = t.GR
@@ -630,10 +630,11 @@ Module Mod_DRANETRA
                         Fifo_Answer_Int(Zeiger) = t.PV
                         Zeiger += 1
                         Fifo_Answer_Int(Zeiger) = t.Anzahl
-                        If VDF(t.GR, t.PV).VariablenTyp = VDF_VarTypen.VDF_ARRAY_OF_INTEGER Then
-                            Zeiger += 1
-                            Fifo_Answer_Int(Zeiger) = t.Offset
-                        End If
+                        Select Case VDF(t.GR, t.PV).VariablenTyp
+                            Case VDF_VarTypen.VDF_ARRAY_OF_INTEGER, VDF_VarTypen.VDF_ARRAY_OF_WORD, VDF_VarTypen.VDF_ARRAY_OF_BIT, VDF_VarTypen.VDF_ARRAY_OF_BYTE
+                                Zeiger += 1
+                                Fifo_Answer_Int(Zeiger) = t.Offset
+                        End Select
                         For i As Integer = 0 To t.Anzahl - 1
                             Zeiger += 1
                             Dim W1 As Int16

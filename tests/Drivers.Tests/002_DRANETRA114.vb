@@ -76,6 +76,25 @@ Public Class DRANETRA_114_Tests
     End Sub
 
     <Fact>
+    Public Sub LiestLuefterInWortArray()
+        Dim g As New EcControlGeraet
+        g.Drehzahl("1:3") = 1234
+        ExeTreiber.Projektordner()
+        ' GR 6 PV 51 an array of four words (type 9), in the driver's VDF.bin and in the runtime's VDF and array table
+        Dim v() As Byte = IO.File.ReadAllBytes(m_ProjectFolder & "VDF.bin")
+        v(6 * 3840 + 51) = 9
+        IO.File.WriteAllBytes(m_ProjectFolder & "VDF.bin", v)
+        VDF(6, 51).VariablenTyp = 9
+        ht_ARRAY("006051") = New ht_ARRAY_Content_Structure With {.GR = 6, .PV = 51, .Anzahl = 4, .INT_ARRAY = New Integer(3) {}}
+        Using d As New RestGeraet(AddressOf g.Antwort)
+            Laufzeit.Kanal(10, 114, "127.0.0.1:" & d.Port)
+            Laufzeit.Auftrag(10, 2, 6, 51, 3, 0, 4, "Luefter", 1)
+            Assert.True(TreiberC.Bis(Function() CType(ht_ARRAY("006051"), ht_ARRAY_Content_Structure).INT_ARRAY.SequenceEqual({1234, 1500, 1234, 0})))
+            Laufzeit.Beenden(10)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub NeustartBeendetDenAltenTreiber()
         Dim g As New EcControlGeraet
         g.Drehzahl("1:3") = 1234
@@ -90,8 +109,8 @@ Public Class DRANETRA_114_Tests
                 initKanäle(10)
                 Assert.Equal(1, ExeTreiber.Treiberprozesse("DRANETRA_114.EXE", 10))
             Next
-            Laufzeit.Auftrag(10, 2, 6, 42, 3, 0, 1, "Luefter", 1)
-            Assert.Equal(1234, Laufzeit.Warte(6, 42, 1234))
+            Laufzeit.Auftrag(10, 2, 6, 50, 3, 0, 1, "Luefter", 1)
+            Assert.Equal(1234, Laufzeit.Warte(6, 50, 1234))
             Laufzeit.Beenden(10)
         End Using
     End Sub
