@@ -1536,11 +1536,11 @@ Module ModFB
                                                 For Each node2 In nl2
                                                     If node2.Name.ToUpper = "P" Then
                                                         nl3 = node2.ChildNodes
-                                                        ' Counter and newP are not reset for each P element.
-                                                        ' A P lacking any field keeps that field from the P
-                                                        ' before it.
+                                                        ' Counter is not reset for each P element; newP starts
+                                                        ' empty, so a P lacking a field (PRE when it has no
+                                                        ' constant) leaves it empty.
                                                         Dim Counter As Integer
-                                                        Dim newP As FB_Interfaces.Lannetec.IFB.PV_Struct
+                                                        Dim newP As New FB_Interfaces.Lannetec.IFB.PV_Struct
                                                         Dim node3 As XmlNode
                                                         For Each node3 In nl3
                                                             Select Case node3.Name.ToUpper

@@ -329,6 +329,15 @@ Public Class Bausteine
     End Sub
 
     <Fact>
+    Public Sub B074_Flank_count_MinAusPVNachKonstantemMax()
+        ' The editor writes PRE only for a parameter with a constant: the min input after the constant max reads its PV.
+        Lade("Flank_count.FB", {P(1, 1, 0, 1, 1), P(3, 0, 0, 0, 0, "5"), P(4, 1, 1)}, {P(0, 2, 0, 0, 32), P(2, 2, 2, 1, 1)})
+        cScriptVdf.WriteInt(1, 1, -3)
+        Bit(1, 0, 1, 1) : Lauf()
+        Assert.Equal({-1, 0}, {cScriptVdf.ReadDint(2, 0), Bit(2, 2, 1)})
+    End Sub
+
+    <Fact>
     Public Sub B163_OOA_Multi_Switch()
         Lade("OOA_Multi_Switch.FB", {P(0, 1, 0, 0, 3)}, {P(0, 2, 0, 0, 2)})
         Bit(1, 0, 1, 1) : Lauf()

@@ -18,7 +18,6 @@ Public Module Laufzeit
     ''' </summary>
     Public Function P(ByVal NR As Integer, ByVal GR As Integer, ByVal PV As Integer, Optional ByVal OFF As Integer = 0, Optional ByVal ANZ As Integer = 16, Optional ByVal PRE As String = Nothing) As String
         Dim s As String = "<P><NR>" & NR & "</NR><GR>" & GR & "</GR><PV>" & PV & "</PV><OFF>" & OFF & "</OFF><ANZ>" & ANZ & "</ANZ>"
-        ' ModFB keeps a field that a P leaves out from the P before it: constants go last.
         If PRE IsNot Nothing Then s &= "<PRE>" & PRE & "</PRE>"
         Return s & "</P>"
     End Function
