@@ -321,7 +321,7 @@ Public Class cFB
 
                     End If
                     If (PlayRW = True AndAlso CALROZO.DB_GetCurrentRecordIndex(DBConnection) = CALROZO.DB_GetRecordCount(DBConnection) - 1) Then
-                        CALROZO.DB_SetCurrentRecordIndex(DBConnection, 1)
+                        CALROZO.DB_SetCurrentRecordIndex(DBConnection, 0)
 
 
                     End If

@@ -1022,10 +1022,11 @@ Public Class Bausteine
                              "<Database>calrozo_test</Database><Table>SAETZE</Table><Parameters>SslMode=None;Connection Timeout=5;Default Command Timeout=10;</Parameters></DBConnection_1></LanneTec_DB_Connections>")
         ModGlobal.Projekt.DB_Connections = DBConnection.LoadConnections(xml)
         IO.File.Delete(xml)
-        ' Eingänge 2..10 als Bits in 1/0, Soll-Satzzeiger 1/1; Ausgänge: Bits in 2/0, Anzahl 2/1, Satzzeiger 2/2.
-        Dim fb = Lade("DB_player.FB", {P(2, 1, 0, 0, 1), P(3, 1, 0, 1, 1), P(4, 1, 0, 2, 1), P(5, 1, 0, 3, 1), P(6, 1, 0, 4, 1), P(7, 1, 0, 5, 1), P(8, 1, 0, 6, 1), P(9, 1, 0, 7, 1), P(10, 1, 1),
-                                         P(0, 0, 0, 0, 0, "1"), P(1, 0, 0, 0, 0, "Saetze"), P(11, 0, 0, 0, 0, "10"), P(12, 0, 0, 0, 0, "2"), P(13, 0, 0, 0, 0, "SELECT NR, WERT FROM SAETZE ORDER BY NR")},
+        ' Eingänge 2..10 als Bits in 1/0, Soll-Satzzeiger 1/1, Verzögerung (ms) 1/2; Ausgänge: Bits in 2/0, Anzahl 2/1, Satzzeiger 2/2.
+        Dim fb = Lade("DB_player.FB", {P(2, 1, 0, 0, 1), P(3, 1, 0, 1, 1), P(4, 1, 0, 2, 1), P(5, 1, 0, 3, 1), P(6, 1, 0, 4, 1), P(7, 1, 0, 5, 1), P(8, 1, 0, 6, 1), P(9, 1, 0, 7, 1), P(10, 1, 1), P(11, 1, 2),
+                                         P(0, 0, 0, 0, 0, "1"), P(1, 0, 0, 0, 0, "Saetze"), P(12, 0, 0, 0, 0, "2"), P(13, 0, 0, 0, 0, "SELECT NR, WERT FROM SAETZE ORDER BY NR")},
                      {P(0, 2, 0, 0, 1), P(1, 2, 0, 1, 1), P(2, 2, 0, 2, 1), P(3, 2, 1), P(4, 2, 2)})
+        cScriptVdf.WriteInt(1, 2, 10)
         ' Das Laden läuft im Thread der Verbindung; höchstens 10 s warten.
         LaufBis(Function() Bit(2, 0, 2) = 0, 100, 100)
         Lauf()
@@ -1048,6 +1049,12 @@ Public Class Bausteine
         Bit(1, 0, 0, 1)
         LaufBis(Function() Bit(2, 0, 1) = 1, 50, 20)
         Assert.Equal({1, 0, 2}, {Bit(2, 0, 1), Bit(1, 0, 0), cScriptVdf.ReadInt(2, 2)})
+        ' Vom letzten Satz aus beginnt das Abspielen beim ersten.
+        cScriptVdf.WriteInt(1, 2, 500)
+        Bit(1, 0, 0, 1)
+        Lauf()
+        Assert.Equal(0, cScriptVdf.ReadInt(2, 2))
+        LaufBis(Function() Bit(2, 0, 1) = 1, 50, 50)
     End Sub
 
     <Fact>
