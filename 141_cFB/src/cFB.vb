@@ -414,7 +414,9 @@ Public Class cFB
 
             End If
 
-            If UserNo <> spUserNo Then
+            ' "Save" stores the entered values of the current user as a change of user does.
+            Dim Speichern As Boolean = m_IN(12).Anzahl > 0 AndAlso VDF.ReadBitB(m_IN(12).GR, m_IN(12).PV, m_IN(12).Offset, 1) = 1
+            If UserNo <> spUserNo Or Speichern Then
                 Dim Flag As Boolean = False
                 If spUserNo >= 0 And spUserNo < 128 Then
                     Ergebnis = ChipNummerPruefen(spChipNo)

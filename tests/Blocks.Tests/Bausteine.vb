@@ -1193,4 +1193,16 @@ Public Class Bausteine
         Assert.Equal({0, 4711, 1}, {cScriptVdf.ReadInt(2, 3), cScriptVdf.ReadInt(2, 1), Bit(2, 2, 3)})
         Assert.Equal("Meier", cScriptVdf.ReadASCII(1, 0, 40).Trim)
     End Sub
+
+    <Fact>
+    Public Sub B141_SYVALOR_SpeichernNimmtDieEingabenDesBenutzers()
+        Feld(4, 141, 128 * 70 + 1)
+        Lade("SYVALOR.FB", {P(0, 2, 0), P(3, 2, 1), P(4, 1, 0, 0, 320), P(6, 1, 30, 0, 160), P(11, 2, 2, 5, 1)}, {P(0, 4, 141)})
+        Lauf()
+        cScriptVdf.WriteInt(2, 1, 4800) : cScriptVdf.WriteASCII(1, 0, "Schulz", 0, 40) : cScriptVdf.WriteASCII(1, 30, "04AABBCCDD", 0, 20)
+        Lauf()
+        ' "Save" without a change of user: the list holds user 0 with the chip no. entered.
+        Bit(2, 2, 5, 1) : Lauf()
+        Assert.Equal({0, 4800}, {Bit(2, 2, 5), cScriptVdf.ReadArrayItem(4, 141, 0)})
+    End Sub
 End Class
