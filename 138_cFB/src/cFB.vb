@@ -154,9 +154,9 @@ Public Class cFB
         If glbProcessInfo.Name Is Nothing Then glbProcessInfo.Name = "_Total"
         i = 2
         If Not m_IN(i).Konstante Is Nothing AndAlso m_IN(i).Konstante.Length > 0 Then
-            glbProcessInfo.Pid = CInt(m_IN(i).Konstante.Trim)
+            glbPID = CInt(m_IN(i).Konstante.Trim)
         ElseIf m_IN(i).Anzahl > 0 Then
-            glbProcessInfo.Pid = VDF.ReadInt(m_IN(i).GR, m_IN(i).PV)
+            glbPID = VDF.ReadInt(m_IN(i).GR, m_IN(i).PV)
         End If
 
 

@@ -1146,6 +1146,10 @@ Public Class Bausteine
         Dim Aus As String() = {P(0, 2, 0, 0, 32), P(1, 2, 2, 0, 32), P(3, 2, 4, 0, 32), P(5, 2, 6), P(6, 2, 7, 0, 32)}
         Lade("EXE_WORKLOAD.FB", {P(1, 0, 0, 0, 0, CStr(pid))}, Aus)
         Try
+            ' The block polls once a second from its start, by its PID input also before its first run.
+            Threading.Thread.Sleep(1500)
+            Lauf()
+            Assert.Equal(pid, cScriptVdf.ReadDint(2, 4))
             LaufBis(Function() cScriptVdf.ReadReal(2, 0) > 0 AndAlso cScriptVdf.ReadDint(2, 4) = pid)
             Assert.Equal(1, cScriptVdf.ReadInt(2, 6))
             Assert.True(cScriptVdf.ReadDint(2, 2) > 0)
