@@ -426,16 +426,14 @@ Partial Public Module ModGlobal
 
                     Next
 
-                    ' CALROZO_Neustart_abgeschlossen is raised once, and only if a system event
-                    ' variable is configured. The flag is set even when no event variable exists.
+                    ' CALROZO_Neustart_abgeschlossen is raised once; SetzeSystemEreigniss writes the
+                    ' system event variable where one is configured and sets the control word (999/988) always.
                     If AuslesekanäleOk And (ErstesmalWurdeaufgefrischt = False) Then
 
                         ErstesmalWurdeaufgefrischt = True
 
                         'Alarm und Protokoll  nach dem Hochstart ausösen
-                        If Projekt.Systemereignisse_PV.BitAnzahl > 0 Then
-                            SetzeSystemEreigniss(Systemereignisse.CALROZO_Neustart_abgeschlossen)
-                        End If
+                        SetzeSystemEreigniss(Systemereignisse.CALROZO_Neustart_abgeschlossen)
                     End If
 
                     ' This check runs only while the start-up block runs, that is, up to the pass

@@ -622,6 +622,27 @@ Public Class Bausteine
     End Sub
 
     <Fact>
+    Public Sub Hochlauf_ProjektOhneSystemereignisPV_HauptschleifeMeldetDenStart()
+        ' A project without a system-event PV, one channel whose first read has come back: the main loop notes the
+        ' start-up before a version-gated block asks for it.
+        If Kanal_Info Is Nothing Then KanäleAnlegen()
+        ModGlobal.Projekt.Systemereignisse_PV.BitAnzahl = 0
+        Kanal_Info(0).Aktiv = True
+        kAuftraege(0).Add(New kAuftraege_Struct With {.GR = 1, .PV = 39, .Erstesmal_zurück = True})
+        ErstesmalWurdeaufgefrischt = False
+        glbSystemsteuerwort = ClearBit16(glbSystemsteuerwort, 0)
+        Try
+            GetType(ModGlobal).GetMethod("MainSchleife", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, Nothing)
+            Assert.True(ErstesmalWurdeaufgefrischt)
+            Lade("CounterRevise.FB", {P(8, 1, 0, 8, 1), P(0, 0, 0, 0, 0, "100000")}, {P(0, 3, 0, 0, 32), P(3, 2, 0, 3, 1)})
+            Hochlauf()
+        Finally
+            Kanal_Info(0).Aktiv = False
+            kAuftraege(0).Clear()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub B085_CounterRevise_ZuKleinesFeldIstFehler()
         Lade("CounterRevise.FB", {P(8, 1, 0, 8, 1), P(0, 0, 0, 0, 0, "100000")}, {P(0, 3, 0, 0, 32), P(3, 2, 0, 3, 1)})
         Hochlauf()
