@@ -2291,9 +2291,9 @@ Public Class Script_Converter
                 End If
             Next
 
-            ' CompilerResults.Errors also holds warnings, so a warning alone makes this return
-            ' False and deletes the .scc file.
-            If cr.Errors.Count > 0 Then
+            ' CompilerResults.Errors also holds warnings; only errors make this return False and
+            ' delete the .scc file.
+            If cr.Errors.HasErrors Then
                 Try
                     ' String.Replace is case-sensitive, so only a lower-case .dll in the path is
                     ' turned into .scc.

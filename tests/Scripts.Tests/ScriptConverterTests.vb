@@ -68,6 +68,17 @@ Public Class ScriptConverterTests
     End Sub
 
     <Fact>
+    Public Sub NurWarnung_SchreibtSkriptAssembly()
+        Dim Ordner As String = NeuerProjektordner()
+        Dim Datei As String = SkriptSchreiben(Ordner, "Warnung", "Dim unbenutzt As Integer" & vbCrLf & "wert = vdf.ReadInt(1, 2)" & vbCrLf)
+
+        Dim Ausgabe() As String = Starten("Scripts.Tests.exe", Datei).Split({vbLf}, StringSplitOptions.None)
+
+        Assert.Equal("0", Ausgabe(0).Trim())
+        Assert.True(File.Exists(Path.Combine(Ordner, "DotNet", "Warnung.SCC")))
+    End Sub
+
+    <Fact>
     Public Sub Syntaxfehler_MeldetZeileUndSchreibtNichts()
         Dim Ordner As String = NeuerProjektordner()
         Dim Datei As String = SkriptSchreiben(Ordner, "Fehler", "wert = vdf.ReadInt(1, 2)" & vbCrLf & "If wert > 1 Then" & vbCrLf & "vdf.WriteInt 1, 3, wert, 0" & vbCrLf)
