@@ -22,7 +22,7 @@ Public Class CKreisZeiger
     Private m_ZeigerBreite As Integer       ' Breite des Zeigers
 
     Private m_Winkel As Byte
-    Private m_Symbole() As Object
+    Private m_Symbole(0) As Object
     Private m_MinWert As Short        ' Zahlenwert für den Skalenanfang
     Private m_MaxWert As Short        ' Zahlenwert für das Skalenende
     Private m_bmpOff As Bitmap

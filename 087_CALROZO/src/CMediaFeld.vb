@@ -104,6 +104,26 @@ Public Class CMediaFeld
         ' do not paint background with base class
     End Sub
 
+    ''' <summary>
+    ''' Paints the whole field in m_bmpOff: the background colour, for type Bild the picture file
+    ''' named by Daten (relative to the project folder), and the 3D frame.
+    ''' </summary>
+    Protected Overrides Sub OnPaint(e As PaintEventArgs)
+        Try
+            If m_bmpOff Is Nothing OrElse m_bmpOff.Size <> ClientSize Then m_bmpOff = New Bitmap(Math.Max(1, ClientSize.Width), Math.Max(1, ClientSize.Height))
+            Using g As Graphics = Graphics.FromImage(m_bmpOff)
+                g.Clear(BackColor)
+                If m_Type = MediaTypeEnum.Bild AndAlso m_Daten.Length > 0 Then
+                    Dim bild As Object = [Global].GetSymbolFromCache(IO.Path.Combine(m_ProjectFolder, m_Daten))
+                    If TypeOf bild Is Bitmap Then g.DrawImage(CType(bild, Bitmap), ClientRectangle)
+                End If
+                If m_3DDarstellung Then Draw3DBorder(Me, g, 0)
+            End Using
+            e.Graphics.DrawImage(m_bmpOff, 0, 0)
+        Catch
+        End Try
+    End Sub
+
     Protected Overrides Sub Dispose(disposing As Boolean)
         If Not IsNothing(m_bmpOff) Then
             m_bmpOff.Dispose()

@@ -16,8 +16,8 @@ Public Class CSymbolAnimation
     Public Event OnSymbolAnimation(ByVal sender As CSymbolAnimation)
 
     Private m_3DDarstellung As Boolean
-    Private m_Symbole() As Object
-    Private m_animations() As string
+    Private m_Symbole(7) As Object
+    Private m_animations(7) As string
     Private m_MinWert As Int16
     Private m_MaxWert As Int16
 
@@ -192,9 +192,8 @@ Public Class CSymbolAnimation
                 ' m_initialized forces this choice on the first update, even when the stored
                 ' PVWert already equals the value just read.
                 If (Me.PVWert <> l_newPVWert) Or Not m_initialized Then
-                    ' Clamps the index to 0..7, e.g. -3 gives 0 and 12 gives 7. Animations must
-                    ' therefore hold at least eight entries. A shorter array or Nothing throws
-                    ' here, and the empty Catch ends the update with no redraw.
+                    ' Clamps the index to 0..7, e.g. -3 gives 0 and 12 gives 7; Animations holds
+                    ' eight entries, one per state.
                     index = l_newPVWert
                     If index < 0 Then
                         index = 0

@@ -432,10 +432,11 @@ Public Class CTimeLine
         For i As Integer = 0 To 7
             frmTLinput.SchalterHintergrundfarbe(i) = pr_Farben(i)
             frmTLinput.SchalterVordergrundfarbe(i) = pr_Farben(i + 8)
-            frmTLinput.SchalterText(i) = Feldtexte(0, i)
+            frmTLinput.SchalterText(i) = Feldtexte(i, 0)
         Next
-        For i As Integer = 0 To 2
-            frmTLinput(i) = GetFieldtext(Feldnummer, i + 1)
+        ' Der Dialog beschriftet die Zustände mit den Textnummern des Feldes.
+        For i As Integer = 0 To 7
+            frmTLinput(i) = iFeldtexte(i)
         Next
 
         frmTLinput.Effect = Me.Effects

@@ -326,6 +326,7 @@ Public Class CLinienAnimation
             m_LAList.Clear()
             m_LAList = Nothing
             System.GC.SuppressFinalize(Me)
+        Catch
         Finally
         End Try
     End Sub

@@ -379,11 +379,14 @@ Public Class Systemfeld
                         Select Case FeldGruppierungModus
                             Case Systemfeld_FeldGruppierung_Modus.Aus
                                 glb_GroupEditMode = False
+                                glb_GroupActiveMode = False
                                 glb_GroupEditNR = 0
                                 GroupedTimerEdit.Enabled = False
                                 GroupEdit_InAktiv_zeigen()
                             Case Systemfeld_FeldGruppierung_Modus.Aktiv
                                 glb_GroupEditMode = False
+                                ' Eingaben an einem Feld der Gruppe gehen an alle (SetGroupListValues).
+                                glb_GroupActiveMode = True
                                 glb_GroupEditNR = Feldnummer
                                 GroupedTimerEdit.Enabled = False
                                 GroupEdit_Aktiv_zeigen()

@@ -60,7 +60,8 @@ Public Class cBitschalter
     Public Overrides Property Text() As String
         Get
             If Me.AlsSymbol = False Then
-                Return m_Texte(IndexSetzen(m_Texte, 0), Projekt.AktuelleSprache)
+                ' Mono legt das Fenster nur mit einem Text an; ein leerer Eintrag ist Nothing.
+                Return m_Texte(IndexSetzen(m_Texte, 0), Projekt.AktuelleSprache) & ""
             Else
                 Return String.Empty
             End If

@@ -38,7 +38,8 @@ Partial Public Class cTastenTransfer
     Public Overrides Property Text() As String
         Get
             If Not AlsSymbol Then
-                Return m_Texte(IndexSetzen(m_Texte, 0), Projekt.AktuelleSprache)
+                ' Mono legt das Fenster nur mit einem Text an; ein leerer Eintrag ist Nothing.
+                Return m_Texte(IndexSetzen(m_Texte, 0), Projekt.AktuelleSprache) & ""
             Else
                 Return String.Empty
             End If

@@ -19,6 +19,7 @@ Partial Public Class frmRuntime
         Me.SuspendLayout()
         ClearMem()
         m_iBildIndex = Bildindex
+        m_pixelBuf = ReadFloodFill()
         m_strLetzterHGBildPfad = ""
         ' Erst der Hintergrund: Felder zeichnen sich vor (PaintParent), Beschriftungen hinein.
         SetzeHintergrundbild(False)
@@ -52,7 +53,9 @@ Partial Public Class frmRuntime
                 Case FeldTypen.TastenTransfer : TastentransferHinzufügen(ctl)
                 Case FeldTypen.DBReport : AufrufHinzufügen(ctl, AufrufFunktion.DBReport)
                 Case FeldTypen.ProtokollBlock : ProtokollBlockHinzuFügen(ctl)
+                Case FeldTypen.KreisZeiger : KreisZeigerHinzufügen(ctl)
                 Case FeldTypen.Meldestatistik : AufrufHinzufügen(ctl, AufrufFunktion.Meldestatistik)
+                Case FeldTypen.Tabelle : TabelleHinzufügen(ctl)
                 Case FeldTypen.Bezeichnung
                     ' Beschriftungen mit Status werden Felder, die anderen zeichnet AdjustLabelLayerRefresh;
                     ' sie sind anfangs sichtbar, Ebene und Script schalten sie danach.
@@ -76,6 +79,11 @@ Partial Public Class frmRuntime
         Next
         If linien.Count > 0 Then LinienDiagrammeHinzufügen(linien)
         If animationen.Count > 0 Then LinienAnimationenHinzufügen(animationen)
+        ' Die Ebenen wie im Haupttakt: AjustLayer zeigt die Felder (Tabellen und Bildformat nicht)
+        ' und füllt die Farbschalter in das neue Hintergrundbild; das Abbrechen der Füllung beim
+        ' Bildwechsel (Menüfeld_Click) endet mit dem neuen Bild.
+        AbortFill = False
+        AjustLayer(If(Projekt.LayerSteuerwort.BitAnzahl = 16, VDF(Projekt.LayerSteuerwort.GR, Projekt.LayerSteuerwort.PV).Wert, -1), False)
 
         AdjustLabelLayerRefresh(-1)
         AdjustTransparentBackgroundControls(-1)
@@ -126,10 +134,13 @@ Partial Public Class frmRuntime
     End Sub
 
     ''' <summary>
-    ''' Bildformat-Feld: das Fenster bekommt Lage und Größe des Feldes.
+    ''' Bildformat-Feld: das Fenster bekommt Lage und Größe des Feldes; das Bild ist ein Teilbild
+    ''' (Bildformat), ein Bild im Bild setzt sich an seine Lage.
     ''' </summary>
     Public Sub BildFormatÄndern(ByVal BildFormat As CBildFormat)
         If BildFormat.Width <= 0 OrElse BildFormat.Height <= 0 Then Exit Sub
+        m_bBildFormat = True
+        m_bBildFormatPoint = New Point(BildFormat.Left, BildFormat.Top)
         Me.Location = New Point(BildFormat.Left, BildFormat.Top)
         Me.Size = New Size(BildFormat.Width, BildFormat.Height)
     End Sub

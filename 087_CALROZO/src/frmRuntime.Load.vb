@@ -44,6 +44,10 @@ Partial Public Class frmRuntime
         If m_Hintergrundbild IsNot Nothing Then m_Hintergrundbild.Dispose()
         m_Hintergrundbild = neu
         If neu IsNot Nothing Then m_Graphics = Graphics.FromImage(neu)
+        ' Farbschalter füllen in das Hintergrundbild: sie bekommen das neue.
+        For Each c As Control In Me.Controls
+            If TypeOf c Is CFormFarbschalter Then CType(c, CFormFarbschalter).SetzeHintergrundbild(m_Hintergrundbild)
+        Next
         m_bmpOff = Nothing
         Me.Invalidate()
     End Sub
