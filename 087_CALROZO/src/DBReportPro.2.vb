@@ -69,12 +69,103 @@ Partial Public Class DBReportPro
         If e.Button = MouseButtons.Left AndAlso _zoomMode <> ZoomMode.NoZoom Then _mouseDownPoint = e.Location
     End Sub
 
+    ''' <summary>
+    ''' Im Zoom-Modus zoomt das aufgezogene Rechteck (X: Ausschnitt der Werte, Y: Wertebereich),
+    ''' sonst öffnet oder schließt ein Klick das Menü, wie ein Klick auf den Tabellenkopf.
+    ''' </summary>
     Private Sub DBReportPro_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        Dim start As Point = _mouseDownPoint
         _mouseDownPoint = Point.Empty
+        If e.Button <> MouseButtons.Left Then Exit Sub
+        If _zoomMode <> ZoomMode.NoZoom Then
+            DrawZoomRectangle(pr_oldZoomRect, Color.Black)
+            pr_oldZoomRect = Rectangle.Empty
+            If start = Point.Empty OrElse Math.Abs(e.X - start.X) < 3 AndAlso Math.Abs(e.Y - start.Y) < 3 Then Exit Sub
+            If pr_zoomCount = 0 Then
+                pr_minValueBackup = pr_minValue
+                pr_maxValueBackup = pr_maxValue
+            End If
+            If _zoomMode <> ZoomMode.ZoomY Then
+                Dim breite As Single = pr_zoomRightBorder - pr_zoomLeftBorder
+                Dim links As Single = Math.Max(0, Math.Min(e.X, start.X) - pr_canvas.X) / pr_canvas.Width
+                Dim rechts As Single = Math.Min(pr_canvas.Width, Math.Max(e.X, start.X) - pr_canvas.X) / pr_canvas.Width
+                pr_zoomRightBorder = pr_zoomLeftBorder + rechts * breite
+                pr_zoomLeftBorder += links * breite
+            End If
+            If _zoomMode <> ZoomMode.ZoomX Then
+                Dim bereich As Single = pr_maxValue - pr_minValue
+                Dim oben As Single = Math.Max(0, Math.Min(e.Y, start.Y) - pr_canvas.Y) / pr_canvas.Height
+                Dim unten As Single = Math.Min(pr_canvas.Height, Math.Max(e.Y, start.Y) - pr_canvas.Y) / pr_canvas.Height
+                pr_minValue = pr_maxValue - unten * bereich
+                pr_maxValue -= oben * bereich
+            End If
+            pr_zoomCount += 1
+            pr_GWChanged = True
+            Invalidate()
+            UpdateScaleFields()
+        Else
+            ListViewColumnClicked(sender, Nothing)
+        End If
     End Sub
 
+    ''' <summary>
+    ''' Eine Zeile "Name=Wert" der Einstellungsdatei, wie SaveINI sie schreibt. Im VDF-Modus stehen
+    ''' Spalten als Schlüssel GR+PV, GetHeadersAndNumericTypes ordnet sie den Spalten zu.
+    ''' </summary>
     Private Sub ReadValue(ByVal line() As String)
-
+        If line Is Nothing OrElse line.Length < 2 Then Exit Sub
+        Dim name As String = line(0).Trim
+        Dim wert As String = line(1).Trim
+        Dim zahl As Integer
+        Integer.TryParse(wert, zahl)
+        Dim k As Integer = -1
+        If name.Contains("_") Then Integer.TryParse(name.Substring(name.LastIndexOf("_") + 1), k)
+        If k > MAX - 1 Then Exit Sub
+        Dim inv As Globalization.NumberFormatInfo = Globalization.CultureInfo.InvariantCulture.NumberFormat
+        Select Case name.Substring(0, If(k >= 0, name.LastIndexOf("_"), name.Length))
+            Case "ScaleAuto" : pr_Scala_Ueberalles = zahl <> 0
+            Case "LastFileName" : pr_dbName = wert
+            Case "BackColor" : pr_backcolor = Color.FromArgb(zahl) : UpdateBrush(-1)
+            Case "AxisColor" : pr_axisColor = Color.FromArgb(zahl) : UpdateBrush(-2)
+            Case "Automatic" : pr_autoUpdate = zahl <> 0
+            Case "OffsetFirst" : pr_offsetFirst = zahl <> 0
+            Case "XMarking"
+                If pr_mode = DBReportMode.VDF Then pr_lastXMarking = wert Else pr_xMarking = zahl
+            Case "Values" : pr_maxValuesVisible = zahl
+            Case "MenuLocation", "CrosshairTextOffset"
+                Dim xy() As String = wert.Split(";"c)
+                Dim p As Point
+                If xy.Length = 2 AndAlso Integer.TryParse(xy(0), p.X) AndAlso Integer.TryParse(xy(1), p.Y) Then
+                    If name = "MenuLocation" Then pr_menuLocation = p Else pr_crossHairTextOffset = p
+                End If
+            Case "Grid" : pr_showGrid = zahl <> 0
+            Case "Crosshairs" : pr_crossHairVisible = zahl <> 0
+            Case "LegendVisible" : pr_LegendVisible = zahl <> 0
+            Case "TableColumnWidths"
+                pr_tableColumnWidths = New List(Of Integer)
+                For Each s As String In wert.Split(";"c)
+                    If Integer.TryParse(s, zahl) Then pr_tableColumnWidths.Add(zahl)
+                Next
+            Case "View" : pr_view = If(zahl = 0, DBReportView.Diagram, DBReportView.Table)
+            Case "LastCol"
+                If k < 0 Then Exit Sub
+                If pr_mode = DBReportMode.VDF Then
+                    If pr_lastHashKeys Is Nothing Then ReDim pr_lastHashKeys(MAX - 1)
+                    pr_lastHashKeys(k) = wert
+                Else
+                    pr_displayValues(k) = zahl
+                End If
+            Case "Offset" : If k >= 0 Then Single.TryParse(wert, Globalization.NumberStyles.Float, inv, pr_offsets(k))
+            Case "Faktor" : If k >= 0 Then Single.TryParse(wert, Globalization.NumberStyles.Float, inv, pr_factors(k))
+            Case "LineColor"
+                If k >= 0 Then
+                    pr_lineColors(k) = Color.FromArgb(zahl)
+                    If pr_linePens IsNot Nothing Then UpdateBrush(k)
+                End If
+            Case "Style"
+                If k >= 0 Then pr_lineStyles(k) = If(zahl = 1, DBReportLineStyle.FilledArea, If(zahl = 2, DBReportLineStyle.Box, If(zahl = 3, DBReportLineStyle.Dot, DBReportLineStyle.Line)))
+            Case "Mode" : If k >= 0 Then pr_lineModes(k) = zahl <> 0
+        End Select
     End Sub
 
     Private Sub DBReportPro_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs)

@@ -290,8 +290,51 @@ Partial Public Class DBReportPro
     End Property
 #End Region
 
-    Public Overrides Sub Aktualisieren()
+    Private pr_gestartet As Boolean
 
+    ''' <summary>
+    ''' Zyklisch aus der Hauptschleife: beim ersten Aufruf im Bild und nach Restart werden die
+    ''' Daten geladen (Tabelle der Verbindung, Protokolldatei des Segments oder VDF-Arrays), danach
+    ''' lädt die automatische Aktualisierung neue Daten (NewDataAvailable). Grenzwerte und Min/Max
+    ''' kommen aus ihren Adressen.
+    ''' </summary>
+    Public Overrides Sub Aktualisieren()
+        Try
+            If pr_MinGWAdresse.BitAnzahl > 0 AndAlso pr_MaxGWAdresse.BitAnzahl > 0 Then
+                Dim minGW As Single = CSng(LesePVA(pr_MinGWAdresse, pr_DatenTyp))
+                Dim maxGW As Single = CSng(LesePVA(pr_MaxGWAdresse, pr_DatenTyp))
+                If minGW <> pr_minGrenz OrElse maxGW <> pr_maxGrenz Then
+                    pr_minGrenz = minGW
+                    pr_maxGrenz = maxGW
+                    pr_GWChanged = True
+                    Invalidate()
+                End If
+            End If
+            If _zoomMode = ZoomMode.NoZoom Then
+                If MinAdresse.BitAnzahl > 0 AndAlso CSng(LesePVA(MinAdresse, pr_DatenTyp)) <> pr_minValue Then pr_minValue = CSng(LesePVA(MinAdresse, pr_DatenTyp)) : pr_minMaxChanged = True : Invalidate()
+                If MaxAdresse.BitAnzahl > 0 AndAlso CSng(LesePVA(MaxAdresse, pr_DatenTyp)) <> pr_maxValue Then pr_maxValue = CSng(LesePVA(MaxAdresse, pr_DatenTyp)) : pr_minMaxChanged = True : Invalidate()
+            End If
+            If Not pr_gestartet OrElse _init Then
+                pr_gestartet = True
+                _init = False
+                Select Case pr_mode
+                    Case DBReportMode.Database
+                        If pr_DBConnection IsNot Nothing Then LoadTable(pr_DBConnection.Table)
+                    Case DBReportMode.VDF
+                        LoadINI()
+                        Refresh()
+                    Case Else
+                        pr_ProtokollDirectory = Projekt.Protok6
+                        PerformDayChange(True)
+                        LoadINI()
+                        Refresh()
+                End Select
+            ElseIf pr_autoUpdate AndAlso Not pr_loading AndAlso _zoomMode = ZoomMode.NoZoom AndAlso NewDataAvailable() Then
+                Refresh()
+            End If
+        Catch ex As Exception
+            DB_Logging(GetErrorSourceString() & " Aktualisieren()", ex.Message)
+        End Try
     End Sub
 
 #Region "private"

@@ -570,7 +570,7 @@ Partial Public Class DBReportPro
 
                     ' Only entries from 0 to 4095 take part; other entries are skipped.
                     If intValue >= 0 AndAlso intValue <= 4095 Then
-                        dblValue = pr_minValues(i)
+                        dblValue = pr_minValues(intValue)
 
                         If pr_factors(i) <> 1 OrElse pr_offsets(i) <> 0 Then
                             Try
@@ -616,7 +616,7 @@ Partial Public Class DBReportPro
                     If intValue >= 0 AndAlso intValue <= 4095 Then
                         ' The per-line maximum is scaled the same way as the minimum in
                         ' GetMinValue, using pr_offsetFirst for the order.
-                        dblValue = pr_maxValues(i)
+                        dblValue = pr_maxValues(intValue)
 
                         If pr_factors(i) <> 1 OrElse pr_offsets(i) <> 0 Then
                             Try

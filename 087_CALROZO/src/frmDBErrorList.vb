@@ -77,12 +77,14 @@ Public Class frmDBErrorList
             If _errorList Is Nothing Then
                 _errorList = New BindingList(Of DBError)
             End If
-            dgErrorList.DataSource = _errorList
+            ' Monos DataGrid verträgt die erste Zeile einer leer gebundenen Liste nicht (AddError
+            ' bindet sie dann mit ihrer ersten Zeile).
+            If _errorList.Count > 0 Then dgErrorList.DataSource = _errorList
 
             Dim ts As New DataGridTableStyle
             ' The DataGrid applies a table style only when its MappingName equals the bound list's
-            ' type name, so this must follow the DataSource assignment above.
-            ts.MappingName = dgErrorList.DataSource.GetType().Name
+            ' type name.
+            ts.MappingName = _errorList.GetType().Name
             Dim tsc1 As New DataGridTextBoxColumn
             Dim tsc2 As New DataGridTextBoxColumn
             Dim tsc3 As New DataGridTextBoxColumn
@@ -139,14 +141,15 @@ Public Class frmDBErrorList
         Try
             ' Newest goes to index 0, so the last row is always the oldest.
             _errorList.Insert(0, New DBError(timestamp, errorNr, errorSource, errorMsg))
+            If dgErrorList.DataSource Is Nothing Then dgErrorList.DataSource = _errorList
             ' One insert per call keeps the list at 1024 at most: 1024 rows plus one makes 1025,
             ' then the oldest is dropped.
             If _errorList.Count > 1024 Then
                 _errorList.RemoveAt(_errorList.Count - 1)
             End If
-            ' Selects the newest row.
-            dgErrorList.CurrentRowIndex = 0
             Me.Text = $"Database Messages [{_errorList.Count.ToString}]"
+            ' Selects the newest row (not before the list is shown).
+            dgErrorList.CurrentRowIndex = 0
         Catch
         End Try
     End Sub
@@ -154,6 +157,7 @@ Public Class frmDBErrorList
     Private Sub btnClear_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClear.Click
         If Not _errorList Is Nothing AndAlso _errorList.Count > 0 Then
             _errorList.Clear()
+            dgErrorList.DataSource = Nothing
         End If
         Me.Text = $"Database Messages [0]"
     End Sub
