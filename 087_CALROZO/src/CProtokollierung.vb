@@ -1028,7 +1028,9 @@ Public Class CProtokollierung
             rows = New List(Of DBParamCollection)(Me.m_params(slot))
         End SyncLock
         If rows.Count = 0 Then Return True
-        If Not Me.m_DBProtokollsegmente(slot).InsertRows(rows) Then Return False
+        ' Autowert-Spalten (@DBAUTO_INCREMENT...) haben keinen Parameter, die anderen werden genannt.
+        Dim spalten As IEnumerable(Of String) = Me.m_headers(slot).Where(Function(h, i) Me.m_dataTypes(slot)(i) <> DBDataTypes.DB_AutoIncrement AndAlso Me.m_dataTypes(slot)(i) <> DBDataTypes.DB_AutoIncrement_Primary).ToList
+        If Not Me.m_DBProtokollsegmente(slot).InsertRows(rows, spalten) Then Return False
         SyncLock Me.m_lock(slot)
             Me.m_params(slot).RemoveRange(0, Math.Min(rows.Count, Me.m_params(slot).Count))
         End SyncLock

@@ -502,13 +502,16 @@ Public Class DBConnection
 #End Region
 
     ''' <summary>
-    ''' Fügt die gepufferten Zeilen in Table ein (Werte in Spaltenreihenfolge, Parameter @param..),
-    ''' in einer Transaktion; True, wenn alle geschrieben sind.
+    ''' Fügt die gepufferten Zeilen in Table ein (Werte in Spaltenreihenfolge, Parameter @param..,
+    ''' oder in die Spalten spalten, wenn eine Spalte wie ein Autowert keinen Parameter hat), in
+    ''' einer Transaktion; True, wenn alle geschrieben sind.
     ''' </summary>
-    Public Function InsertRows(ByVal rows As List(Of DBParamCollection)) As Boolean
+    Public Function InsertRows(ByVal rows As List(Of DBParamCollection), Optional ByVal spalten As IEnumerable(Of String) = Nothing) As Boolean
         Dim q1 As String = """", q2 As String = """"
         If _dbms = DBMS.Microsoft_SQL_Server Then q1 = "[" : q2 = "]"
         If _dbms = DBMS.MySQL Then q1 = "`" : q2 = "`"
+        Dim liste As String = String.Empty
+        If spalten IsNot Nothing Then liste = " (" & String.Join(", ", spalten.Select(Function(s) q1 & s & q2)) & ")"
         Try
             Using con As Global.System.Data.Common.DbConnection = NeueVerbindung()
                 con.Open()
@@ -517,7 +520,7 @@ Public Class DBConnection
                         Dim werte() As IDbDataParameter = row.ToArray
                         Using cmd As DbCommand = con.CreateCommand
                             cmd.Transaction = tr
-                            cmd.CommandText = "INSERT INTO " & q1 & Table_raw & q2 & " VALUES (" & String.Join(", ", werte.Select(Function(p) p.ParameterName)) & ")"
+                            cmd.CommandText = "INSERT INTO " & q1 & Table_raw & q2 & liste & " VALUES (" & String.Join(", ", werte.Select(Function(p) p.ParameterName)) & ")"
                             cmd.Parameters.AddRange(werte)
                             cmd.ExecuteNonQuery()
                             cmd.Parameters.Clear()

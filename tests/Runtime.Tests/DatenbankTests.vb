@@ -1,12 +1,13 @@
 Imports System.Drawing
+Imports System.IO
 Imports System.Reflection
 Imports MySql.Data.MySqlClient
 Imports Runtime.Tests.Laufzeit
 
 ''' <summary>
 ''' Datenbank des Beispielprojekts (Bilder 50 bis 54, GR 7 PV 150 bis 199, DBConnections.xml mit
-''' MySQL auf localhost): Protokoll und Meldungen in die Datenbank, Kopplung 14, DB-Steuerung,
-''' Linienschreiber, DB-Report, Chart, Trend und die DB-Fehlerliste.
+''' MySQL auf localhost): Protokoll in die Datenbank, Linienschreiber, Kopplung 14 mit der
+''' DB-Steuerung, Chart, Trend und die DB-Fehlerliste.
 ''' </summary>
 Public Class DatenbankTests
 
@@ -22,6 +23,7 @@ Public Class DatenbankTests
         ModGlobal.fr.BeginInvoke(New MethodInvoker(Sub() GetType(Control).GetMethod("OnClick", Alle).Invoke(c, New Object() {EventArgs.Empty})))
     End Sub
 
+    ''' <summary>Bildwechsel über das Menüfeld Menü des aktuellen Bildes.</summary>
     Private Shared Sub Bild(ByVal Nummer As Integer, ByVal Menü As Integer)
         Klicken(Feld(Of CMenü)(Menü))
         Assert.True(Warten(Function() ModGlobal.fr.BildIndex = Nummer, 20), "Bild " & Nummer & " wurde nicht gebaut")
@@ -30,6 +32,13 @@ Public Class DatenbankTests
     Private Shared Function Privat(ByVal Objekt As Object, ByVal Name As String) As Object
         Return Objekt.GetType.GetField(Name, Alle).GetValue(Objekt)
     End Function
+
+    ''' <summary>Drückt den Knopf der DB-Steuerung, sobald die Hauptschleife ihn freigibt.</summary>
+    Private Shared Sub Drücken(ByVal Nummer As Integer)
+        Dim knopf As DBDataProvider = Feld(Of DBDataProvider)(Nummer)
+        Assert.True(Warten(Function() Not CBool(Privat(knopf, "_locked")), 10), "Knopf " & Nummer & " bleibt gesperrt")
+        Klicken(knopf)
+    End Sub
 
     ''' <summary>Eine Abfrage in der Datenbank des Beispiels (calrozo_test).</summary>
     Private Shared Function Abfrage(ByVal Sql As String) As Object
@@ -50,53 +59,88 @@ Public Class DatenbankTests
         End Try
     End Function
 
-    <Fact>
-    Public Sub Fehlerliste()
-        Getrennt(Befehlszeile, Sub(ordner)
-            ModGlobal.DebugSQL = True
-            Dim falsch As New DBConnection("Falsch", DBMS.MySQL, "localhost", "calrozo", "falsch", "calrozo_test", "", "calrozo_messwerte", "SslMode=None;", "")
-            falsch.FetchData()
-            Assert.True(Warten(Function() ImFenster(Function() Application.OpenForms.OfType(Of frmDBErrorList).Any), 10), "keine Liste")
-            Threading.Thread.Sleep(1000)
-            Dim liste As frmDBErrorList = ImFenster(Function() Application.OpenForms.OfType(Of frmDBErrorList).First)
-            Dim grid As DataGrid = liste.dgErrorList
-            Console.WriteLine(ImFenster(Function() liste.Text & " rows " & grid.VisibleRowCount & " " & CType(grid.DataSource, ICollection).Count & " " & grid.TableStyles.Count & " " & grid.TableStyles(0).MappingName))
-            Dim bmp As Bitmap = ImFenster(Function()
-                                              Dim b As New Bitmap(liste.Width, liste.Height)
-                                              liste.DrawToBitmap(b, New Rectangle(0, 0, liste.Width, liste.Height))
-                                              Return b
-                                          End Function)
-            bmp.Save("/tmp/i19/el.png")
-            Assert.True(False, "diag")
-        End Sub)
-    End Sub
+    ''' <summary>Das Feld, wie OnPaint es zeichnet.</summary>
+    Private Shared Function Gezeichnet(ByVal c As Control) As Bitmap
+        Return ImFenster(Function()
+                             Dim b As New Bitmap(c.Width, c.Height)
+                             c.DrawToBitmap(b, New Rectangle(0, 0, c.Width, c.Height))
+                             Return b
+                         End Function)
+    End Function
 
+    Private Shared Function Pixel(ByVal b As Bitmap, ByVal Farbe As Color) As Integer
+        Dim n As Integer
+        For x As Integer = 0 To b.Width - 1
+            For y As Integer = 0 To b.Height - 1
+                If b.GetPixel(x, y).ToArgb = Farbe.ToArgb Then n += 1
+            Next
+        Next
+        Return n
+    End Function
+
+    ''' <summary>Die geladenen Werte einer Spalte des Linienschreibers.</summary>
+    Private Shared Function Werte(ByVal lw As DBReportPro, ByVal Spalte As Integer) As Single()
+        Return ImFenster(Function() CType(Privat(lw, "pr_values"), ThreadSafeList(Of Single)())(Spalte).ToArray)
+    End Function
+
+    ''' <summary>
+    ''' Online: der Bitschalter setzt Bit 8 des Protokoll-Steuerworts, Segment 9 (Bild 54) kommt als
+    ''' Zeile in calrozo_messwerte (die Tabelle legt das Protokoll mit dem Autowert Nr an) und das Bit
+    ''' wird zurückgesetzt. Der Linienschreiber (Bild 51) lädt die Tabelle mit seiner Voreinstellung
+    ''' (Zeit als X-Achse, Messwert1 bis 4 als Kurven), zeichnet sie und lädt ein weiteres Protokoll
+    ''' von selbst nach.
+    ''' </summary>
     <Fact>
-    Public Sub Protokoll_Linienschreiber()
+    Public Sub Protokoll_SchreibtInDieDatenbank_LinienschreiberZeigtDieWerte()
         Abfrage("DROP TABLE IF EXISTS calrozo_messwerte")
         Getrennt(Befehlszeile, Sub(ordner)
             Bild(50, 19)
             For Each wert As Short In New Short() {11, 25, 18}
                 ModGlobal.VDF(7, 150).Wert = wert
                 Klicken(Feld(Of cBitschalter)(10))
-                Assert.True(Warten(Function() ModGlobal.VDF(6, 200).Wert = 0 AndAlso Zeilen("calrozo_messwerte", "Messwert1 = " & wert) = 1, 10), "keine Zeile: " & ModGlobal.VDF(6, 200).Wert)
+                Assert.True(Warten(Function() ModGlobal.VDF(6, 200).Wert = 0 AndAlso Zeilen("calrozo_messwerte", "Messwert1 = " & wert & " AND Messwert4 = 40") = 1, 10), "Protokoll schreibt keine Zeile " & wert)
             Next
+            Assert.Equal(3, CInt(Abfrage("SELECT MAX(Nr) FROM calrozo_messwerte")))
+
             Bild(51, 13)
             Dim lw As DBReportPro = Feld(Of DBReportPro)(2)
-            Threading.Thread.Sleep(3000)
-            Dim bmp As Bitmap = ImFenster(Function()
-                                              Dim b As New Bitmap(lw.Width, lw.Height)
-                                              lw.DrawToBitmap(b, New Rectangle(0, 0, lw.Width, lw.Height))
-                                              Return b
-                                          End Function)
-            bmp.Save("/tmp/i19/lw.png")
-            Dim werte As Object = Privat(lw, "pr_values")
-            Console.WriteLine("canvas " & Privat(lw, "pr_canvas").ToString & " headers " & String.Join(",", CType(Privat(lw, "pr_headers"), String()).Take(6)) & " disp " & String.Join(",", CType(Privat(lw, "pr_displayValues"), Integer())))
-            For i As Integer = 0 To 5
-                Console.WriteLine(i & ": " & CType(werte, Object())(i).GetType.GetProperty("Count").GetValue(CType(werte, Object())(i)).ToString)
-            Next
-            Console.WriteLine("min " & Privat(lw, "pr_minValue").ToString & " max " & Privat(lw, "pr_maxValue").ToString)
-            Assert.True(False, "diag")
+            Assert.True(Warten(Function() Werte(lw, 1).SequenceEqual(New Single() {11, 25, 18}), 10), "Linienschreiber lädt die Werte nicht: " & String.Join(",", Werte(lw, 1)))
+            Assert.Equal(New String() {"Zeit", "Messwert1"}, lw.Headers.Take(2))
+            Assert.True(Pixel(Gezeichnet(lw), Color.Red) > 100, "Kurve Messwert1 nicht gezeichnet")
+
+            ModGlobal.VDF(7, 150).Wert = 30
+            ModGlobal.VDF(6, 200).Wert = 256
+            Assert.True(Warten(Function() Werte(lw, 1).Length = 4 AndAlso Werte(lw, 1)(3) = 30, 15), "Linienschreiber lädt nicht nach")
+        End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' DB-Steuerung (Bild 53) auf der Tabelle des Protokolls: Laden, Neu, ein Wert in die PV mit
+    ''' Kopplung 14 (GR 7 PV 190, Globalname Messwert1) kommt in den Datensatz, Speichern schreibt ihn;
+    ''' ein geänderter geladener Datensatz wird über seinen Schlüssel Nr zurückgeschrieben.
+    ''' </summary>
+    <Fact>
+    Public Sub Kopplung14_DBSteuerungSchreibtDatensatz()
+        Abfrage("DROP TABLE IF EXISTS calrozo_messwerte")
+        Getrennt(Befehlszeile, Sub(ordner)
+            Bild(50, 19)
+            Klicken(Feld(Of cBitschalter)(10))
+            Assert.True(Warten(Function() Zeilen("calrozo_messwerte", "Messwert1 = 10") = 1, 10), "keine Zeile")
+            Bild(53, 15)
+            Dim con As DBConnection = Feld(Of DBDataProvider)(2).DBConnection
+            Drücken(2)
+            Assert.True(Warten(Function() con.GetRecordCount = 1, 10), "nicht geladen")
+            Drücken(3)
+            StartTests.Eingeben(Feld(Of CDezimal)(8), "7", "7", "OK")
+            Assert.True(Warten(Function() Equals(con.DataTable.Rows(1)("Messwert1"), 77.0F), 10), "Kopplung 14 schreibt nicht in den Datensatz")
+            Drücken(4)
+            Assert.True(Warten(Function() Zeilen("calrozo_messwerte", "Messwert1 = 77 AND Nr = 2") = 1, 10), "neuer Datensatz nicht gespeichert")
+            Drücken(2)
+            Assert.True(Warten(Function() con.GetRecordCount = 2 AndAlso con.GetCurrentRecordIndex = 0, 10), "nicht neu geladen")
+            StartTests.Eingeben(Feld(Of CDezimal)(8), "5", "OK")
+            Assert.True(Warten(Function() Equals(con.DataTable.Rows(0)("Messwert1"), 5.0F), 10), "Kopplung 14 schreibt nicht in den Datensatz")
+            Drücken(4)
+            Assert.True(Warten(Function() Zeilen("calrozo_messwerte", "Messwert1 = 5 AND Nr = 1") = 1, 10), "Änderung nicht gespeichert")
         End Sub)
     End Sub
 
