@@ -144,4 +144,65 @@ Public Class DatenbankTests
         End Sub)
     End Sub
 
+    ''' <summary>
+    ''' Falsches Passwort in DBConnections.xml und DebugSQL=1 in VisAMVOK.ini (zweiter Start auf dem
+    ''' Projektordner): das Protokoll in die Datenbank und der Linienschreiber scheitern, ihre Fehler
+    ''' stehen in der DB-Fehlerliste; das Steuerwort wird zurückgesetzt, Bildwechsel und Eingaben
+    ''' laufen weiter.
+    ''' </summary>
+    <Fact>
+    Public Sub FalschesPasswort_FehlerInDerListe_RestLaeuftWeiter()
+        Getrennt(Befehlszeile, Sub(ordner)
+            Dim projekt As String = Path.Combine(ordner, "Beispiel")
+            File.WriteAllText(Path.Combine(projekt, "DBConnections.xml"), File.ReadAllText(Path.Combine(projekt, "DBConnections.xml")).Replace("<Password>calrozo<", "<Password>falsch<"))
+            File.WriteAllText(Path.Combine(projekt, "VisAMVOK.ini"), File.ReadAllText(Path.Combine(projekt, "VisAMVOK.ini")).Replace("DebugSQL=0", "DebugSQL=1"))
+        End Sub, Neustart:=Sub(ordner)
+            Assert.True(ModGlobal.DebugSQL, "DebugSQL aus VisAMVOK.ini nicht gelesen")
+            Bild(50, 19)
+            Klicken(Feld(Of cBitschalter)(10))
+            Dim liste As frmDBErrorList = Nothing
+            Assert.True(Warten(Function()
+                                   liste = ImFenster(Function() Application.OpenForms.OfType(Of frmDBErrorList).FirstOrDefault)
+                                   Return liste IsNot Nothing AndAlso liste.Visible
+                               End Function, 15), "DB-Fehlerliste öffnet nicht")
+            Dim fehler As List(Of DBError) = ImFenster(Function() CType(liste.dgErrorList.DataSource, IList(Of DBError)).ToList)
+            Assert.Contains(fehler, Function(f) f.ErrorSource.StartsWith("Protocol-Segment 9") AndAlso f.ErrorMsg.Contains("calrozo"))
+            Assert.True(Warten(Function() ModGlobal.VDF(6, 200).Wert = 0, 10), "Steuerwort bleibt stehen")
+
+            Bild(51, 13)
+            Assert.True(Warten(Function() ImFenster(Function() liste.dgErrorList.VisibleRowCount) > fehler.Count, 15), "Fehler des Linienschreibers fehlen")
+            Bild(50, 3)
+            Bild(52, 14)
+            StartTests.Eingeben(Feld(Of CDezimal)(11), "6", "0", "OK")
+            Assert.True(Warten(Function() ModGlobal.VDF(7, 150).Wert = 60, 10), "Eingabe läuft nicht weiter")
+        End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Chart (Bild 52, Balken der PV 150 bis 153) und Trend (Linie über PV 160 bis 179, Grenzen PV
+    ''' 180/181) folgen den Eingaben in ihre PVs, die Hauptschleife frischt sie auf.
+    ''' </summary>
+    <Fact>
+    Public Sub ChartUndTrend_ZeichnenDieLivePVs()
+        Getrennt(Befehlszeile, Sub(ordner)
+            Bild(50, 19)
+            Bild(52, 14)
+            Dim chart As CChart = Feld(Of CChart)(2)
+            Dim trend As CLinienDiagramm = ImFenster(Function() ModGlobal.fr.Controls.OfType(Of CLinienDiagramm).Single)
+            Dim linie As LDInfo = CType(trend.Diagramme(0), LDInfo)
+            Assert.Equal(20, linie.AnzMW)
+            Assert.Equal(New Double() {10, 20, 30, 40}, CType(Privat(chart, "MessWerte"), Double()).Take(4))
+
+            StartTests.Eingeben(Feld(Of CDezimal)(11), "6", "0", "OK")
+            Assert.True(Warten(Function() CType(Privat(chart, "MessWerte"), Double())(0) = 60, 10), "Chart folgt PV 150 nicht")
+            Assert.Equal(60 / 150 * 100, CType(Privat(chart, "PercentValues"), Double())(0), 3)
+
+            StartTests.Eingeben(Feld(Of CDezimal)(21), "9", "5", "OK")
+            Assert.True(Warten(Function() linie.Messwerte(0) = 95, 10), "Trend folgt PV 160 nicht")
+            ModGlobal.VDF(7, 181).Wert = 50
+            Assert.True(Warten(Function() linie.MaxWert = 50 AndAlso linie.Messwerte(0) = 50, 10), "Trend begrenzt nicht auf PV 181")
+            Assert.True(Pixel(Gezeichnet(trend), Color.FromArgb(0, 0, 200)) > 20, "Trend nicht gezeichnet")
+        End Sub)
+    End Sub
+
 End Class
