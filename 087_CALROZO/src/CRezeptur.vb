@@ -959,10 +959,16 @@ Partial Public Class CRezeptur
 
     ''' <summary>
     ''' Rezeptschalter bei SQL-Rezepten: RezeptSchalter_Threaded führt die Aktion in einem eigenen
-    ''' Thread aus und liest den Auftrag aus dem Thread-Namen.
+    ''' Thread aus und liest den Auftrag aus dem Thread-Namen. Solange er läuft, startet ein weiterer
+    ''' Klick keinen zweiten.
     ''' </summary>
     Public Sub RezeptSchalterClick_SQL(ByVal rezeptFunktion As CRezeptSchalter.SchalterFunktion, ByVal segment As Integer, ByVal bildIndex As Integer,
                                        ByVal feldNummer As Integer, ByVal feldName As String, ByVal overwriteMode As OverwriteRecipeMode)
+        If m_lock Is Nothing Then m_lock = New Object
+        SyncLock m_lock
+            If m_rezeptSchalterClicked Then Exit Sub
+            m_rezeptSchalterClicked = True
+        End SyncLock
         Dim t As New Thread(AddressOf RezeptSchalter_Threaded)
         t.Name = "RezeptSchalter_" & CInt(rezeptFunktion).ToString & "_" & segment.ToString & "_" & bildIndex.ToString & "_" &
                  feldNummer.ToString & "_" & CInt(overwriteMode).ToString & "_" & feldName

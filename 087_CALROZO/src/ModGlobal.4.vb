@@ -430,7 +430,8 @@ Partial Public Module ModGlobal
                 [Global].Rezeptur.Verkettungen = Projekt.Rezept5
                 [Global].Rezeptur.Initialisieren()
 
-                Projekt.RezeptOrdner = Encoding.Default.GetString(data, 637, 60).TrimEnd()
+                ' An empty or relative recipe folder lies in the project folder.
+                Projekt.RezeptOrdner = IO.Path.Combine(m_ProjectFolder, Encoding.Default.GetString(data, 637, 60).TrimEnd())
                 If Projekt.Rezept = 1 Then [Global].Rezeptur.GetDBConnection()
 
                 ' This runs after the password slots have their final values.
