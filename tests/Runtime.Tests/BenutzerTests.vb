@@ -15,7 +15,7 @@ Public Class BenutzerTests
     Private Const Privat As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
 
     ''' <summary>Wartet auf den sichtbaren Dialog des Typs T.</summary>
-    Private Shared Function Dialog(Of T As Form)() As T
+    Friend Shared Function Dialog(Of T As Form)() As T
         Dim f As T = Nothing
         Assert.True(Warten(Function()
                                f = ImFenster(Function() Application.OpenForms.OfType(Of T).FirstOrDefault(Function(d) d.Visible))
@@ -25,7 +25,7 @@ Public Class BenutzerTests
         Return f
     End Function
 
-    Private Shared Function Offen(Of T As Form)() As Boolean
+    Friend Shared Function Offen(Of T As Form)() As Boolean
         Return ImFenster(Function() Application.OpenForms.OfType(Of T).Any)
     End Function
 
@@ -61,21 +61,23 @@ Public Class BenutzerTests
         Return Knoten.Cast(Of TreeNode).SelectMany(Function(k) {k}.Concat(Alle(k.Nodes)))
     End Function
 
-    ''' <summary>Gibt Text in den Texteingabedialog (frmAlpha) ein, den ein Tipp geöffnet hat.</summary>
-    Private Shared Sub Eintippen(ByVal Text As String)
+    ''' <summary>
+    ''' Gibt Text in den Texteingabedialog (frmAlpha) ein, den ein Tipp geöffnet hat, auf dem Thread des
+    ''' Dialogs (SQL-Rezepte zeigen ihn auf einem eigenen).
+    ''' </summary>
+    Friend Shared Sub Eintippen(ByVal Text As String)
         Dim alpha As frmAlpha = Dialog(Of frmAlpha)()
-        ImFenster(Function()
-                      alpha.exTasteGedrückt("CLR")
-                      For Each t As Char In Text
-                          alpha.exTasteGedrückt(t)
-                      Next
-                      alpha.exTasteGedrückt("OK")
-                      Return True
-                  End Function)
+        alpha.Invoke(New MethodInvoker(Sub()
+                                           alpha.exTasteGedrückt("CLR")
+                                           For Each t As Char In Text
+                                               alpha.exTasteGedrückt(t)
+                                           Next
+                                           alpha.exTasteGedrückt("OK")
+                                       End Sub))
         Assert.True(Warten(Function() Not Offen(Of frmAlpha)(), 10), "Texteingabe schließt nicht")
     End Sub
 
-    Private Shared Function Feld(Of T As CSteuerelement)(ByVal Nummer As Integer) As T
+    Friend Shared Function Feld(Of T As CSteuerelement)(ByVal Nummer As Integer) As T
         Return ImFenster(Function() ModGlobal.fr.Controls.OfType(Of T).First(Function(c) c.Feldnummer = Nummer))
     End Function
 
@@ -115,13 +117,14 @@ Public Class BenutzerTests
         Assert.False(Offen(Of frmNumerisch)(), "Eingabe ohne Berechtigung angenommen")
     End Sub
 
-    Private Shared Sub Bild30()
-        Dim knopf As CMenü = Feld(Of CMenü)(15)
+    ''' <summary>Ein Klick auf den Menüknopf mit der Feldnummer Knopf; wartet auf das Bild Nummer.</summary>
+    Friend Shared Sub Bild(ByVal Knopf As Integer, ByVal Nummer As Integer)
+        Dim menü As CMenü = Feld(Of CMenü)(Knopf)
         ImFenster(Function()
-                      knopf.ExtClick()
+                      menü.ExtClick()
                       Return True
                   End Function)
-        Assert.True(Warten(Function() ModGlobal.fr.BildIndex = 30, 20), "Bild 30 wurde nicht gebaut")
+        Assert.True(Warten(Function() ModGlobal.fr.BildIndex = Nummer, 20), "Bild " & Nummer & " wurde nicht gebaut")
     End Sub
 
     ''' <summary>
@@ -136,7 +139,7 @@ Public Class BenutzerTests
         Getrennt(Befehlszeile, Sub(ordner)
             ModGlobal.Projekt.Bedien_LOG = 1
             ModGlobal.Projekt.LOG_Kat = ordner & Path.DirectorySeparatorChar
-            Bild30()
+            Bild(15, 30)
 
             ' Benutzerliste: nur mit dem Passwort des SYSTEM MANAGER
             Klicken(Feld(Of Systemfeld)(4))
@@ -209,7 +212,7 @@ Public Class BenutzerTests
             Next
             BenutzerVerwaltung(1)(1) = True
             BenutzerVerwaltung(3).BenutzerAccountAktiv = False
-            Bild30()
+            Bild(15, 30)
 
             ' HUBER hat Ebene 1 nicht
             WertKlicken()
