@@ -130,9 +130,15 @@ Public Class RezeptTests
         End Using
     End Function
 
+    Private Shared Function Gespeichert(ByVal w As Short) As Boolean
+        Dim z As Short() = Zeile("A")
+        Return z IsNot Nothing AndAlso z(0) = w
+    End Function
+
     ''' <summary>
     ''' SQL-Rezepte (Projekt Protok8 Bit 1) über die DBConnection "Rezepte" der DBConnections.xml, gegen
-    ''' das MariaDB von .ci/run: dieselbe Runde wie mit Dateien; die Tabelle legt die Laufzeit selbst an.
+    ''' das MariaDB von .ci/run: dieselbe Runde wie mit Dateien, dazu die Überschreiben-Einstellung des
+    ''' Feldes (No, Yes); die Tabelle legt die Laufzeit selbst an.
     ''' </summary>
     <Fact>
     Public Sub Rezept_SQL_SpeichernLadenUeberschreibenLoeschen()
@@ -157,10 +163,19 @@ Public Class RezeptTests
 
             Speichern(22)
             Abfrage(" OK ")
-            Assert.True(Warten(Function()
-                                   Dim z As Short() = Zeile("A")
-                                   Return z IsNot Nothing AndAlso z(0) = 22
-                               End Function, 10), "Rezept A nicht überschrieben")
+            Assert.True(Warten(Function() Gespeichert(22), 10), "Rezept A nicht überschrieben")
+
+            ' Überschreiben des Feldes (OverwriteRecipeMode): No speichert nicht, Yes ohne Frage
+            Dim schalter As CRezeptSchalter = Feld(Of CRezeptSchalter)(10)
+            schalter.Überschreiben = OverwriteRecipeMode.No
+            Speichern(23)
+            Threading.Thread.Sleep(1500)
+            Assert.False(Offen(Of frmRezeptSicherheitsAbfrage)(), "Abfrage trotz Überschreiben No")
+            Assert.True(Gespeichert(22), "Rezept A trotz Überschreiben No überschrieben")
+            schalter.Überschreiben = OverwriteRecipeMode.Yes
+            Speichern(24)
+            Assert.True(Warten(Function() Gespeichert(24), 10), "Rezept A mit Überschreiben Yes nicht überschrieben")
+            Assert.False(Offen(Of frmRezeptSicherheitsAbfrage)(), "Abfrage trotz Überschreiben Yes")
 
             Dim status As String = Nothing
             ModGlobal.Projekt.DB_Connections(0).SetStatus(-2, "")
@@ -169,7 +184,7 @@ Public Class RezeptTests
                                    ModGlobal.Projekt.DB_Connections(0).GetStatus(0, status)
                                    Return status.EndsWith("LoadSQL() OK")
                                End Function, 10), "Unbekanntes Rezept nicht gesucht")
-            Assert.Equal({22S, 1500S, 3S}, Werte())
+            Assert.Equal({24S, 1500S, 3S}, Werte())
 
             Klicken(12)
             Waehlen("A")
