@@ -1475,6 +1475,8 @@ Module ModFB
                 Dim readerXML As XmlReader = XmlReader.Create(Property_Name, readerSettings)
                 Dim doc As XmlDocument = New XmlDocument()
                 doc.Load(readerXML)
+                ' die Datei bleibt nicht offen: FB.XML lässt sich ändern und mit FBUpdate neu lesen
+                readerXML.Close()
                 Dim root As XmlNode = doc.DocumentElement
                 Dim xmlnl As XmlNodeList = root.ChildNodes
                 Dim itemnode As XmlNode

@@ -664,7 +664,9 @@ Partial Public Module ModGlobal
             cntabbruch = False
             For Each ScriptName In Scriptliste
                 If cntabbruch = False Then
-                    Dim myAssembly As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(ScriptName)
+                    ' aus den Bytes geladen: nach ScriptUpdate kommt eine geänderte Datei desselben
+                    ' Namens zum Zuge (LoadFrom gäbe die schon geladene Assembly zurück)
+                    Dim myAssembly As System.Reflection.Assembly = System.Reflection.Assembly.Load(File.ReadAllBytes(ScriptName))
                     For Each ObjectType As System.Type In myAssembly.GetTypes()
                         If ObjectType.IsAbstract = True Then Continue For
                         If ObjectType.IsPublic = False Then Continue For
@@ -705,6 +707,24 @@ Partial Public Module ModGlobal
         End Try
 
     End Function
+
+    ''' <summary>
+    ''' ScriptUpdate (ReloadScript): ist die Skriptschleife zu Ende, werden die Skripte neu aus dem
+    ''' Projektordner geladen und laufen wieder, im eigenen Thread bei VB_Engine_Threaded=1.
+    ''' </summary>
+    Public Sub SkripteNeuLaden()
+        If SC_Thread IsNot Nothing AndAlso SC_Thread.IsAlive Then Exit Sub
+        LoadScripte()
+        ReloadScript = False
+        If ScriptEngine_Threaded AndAlso Projekt.Scripte > 0 Then SkripteStarten()
+    End Sub
+
+    Public Sub SkripteStarten()
+        SC_Thread = New Threading.Thread(AddressOf Thread_Scripte_Ausführen)
+        SC_Thread.Priority = Threading.ThreadPriority.Lowest
+        SC_Thread.IsBackground = True
+        SC_Thread.Start()
+    End Sub
 #End Region
 
 #Region "IV_Texte"

@@ -869,6 +869,7 @@ Partial Public Module ModGlobal
                 ' without GUI watchdog supervision.
                 WatchDog_GUI.Enabled = False
                 WatchDog_GUI.Zeit = 0
+                If ReloadScript Then SkripteNeuLaden()
                 If Projekt.Scripte > 0 Then
                     If ScriptEngine_Threaded = False Then
                         scriptZähler = scriptZähler + 1

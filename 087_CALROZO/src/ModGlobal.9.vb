@@ -403,9 +403,9 @@ Partial Public Module ModGlobal
                 m_ScriptStatus = " < 1  (max " + TimeMaxOut.ToString + ") ms OK"
             End If
 
+            ' Die Flagge bleibt stehen: der Aufrufer (Hauptschleife oder Skript-Thread) zeichnet danach
+            ' Hintergrund und Beschriftungen neu und setzt sie zurück.
             If glb_FeldÄnderung_durchScripte Then
-                glb_FeldÄnderung_durchScripte = False
-
                 Dim p As New DG_Invalidate_all_fields_or_list(AddressOf Invalidate_all_fields_or_list)
                 Dim o As Object = fr.Invoke(p)
             End If

@@ -53,6 +53,7 @@ Partial Public Module ModGlobal
         End If
         LoadInfotext(m_ProjectFolder & "Infotexte.txt")
         LoadGroupNames(m_ProjectFolder & "VDF_Gruppennamen.txt")
+        LeseBildnamen()
 
         ' VDF und Kanäle: je Kanal Infos, Auftragslisten und Schreibaufträge, dann die Variablen
         KanäleAnlegen()
@@ -98,6 +99,8 @@ Partial Public Module ModGlobal
         MainTimer.Interval = Math.Max(10, CInt(Projekt.Systemtakt))
         AddHandler MainTimer.Tick, AddressOf MainTimerTick
         MainTimer.Enabled = True
+        ' VB_Engine_Threaded=1: die Skripte laufen in ihrem eigenen Thread, sobald das Fenster steht
+        If ScriptEngine_Threaded AndAlso Projekt.Scripte > 0 Then AddHandler fr.Load, Sub() SkripteStarten()
         Application.Run(fr)
         MainEnde()
     End Sub

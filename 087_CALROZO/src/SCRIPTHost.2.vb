@@ -66,6 +66,7 @@ Partial Public Class SCRIPTHost
                                     Catch ex As Exception
                                     End Try
                                 Case 6
+                                    WhiteList.ClearClients()
                                     Dim nr As Integer = WhiteList.ReadClients(System.IO.Path.Combine(m_ProjectFolder, "Whitelist.CFG"))
                                 Case 7
                             End Select
@@ -293,7 +294,8 @@ Partial Public Class SCRIPTHost
         ''' </summary>
         ''' <param name="GlobalName">Variablenname in der Datenbank</param>
         Public Function ReadInt(ByVal GlobalName As String) As Integer Implements IVDF.ReadInt, FB_Interfaces.Lannetec.IVDF.ReadInt
-
+            Dim Gruppe, PVNR As Integer
+            If GlobalnameSuchen(GlobalName, Gruppe, PVNR) Then Return ReadInt(Gruppe, PVNR)
         End Function
         ''' <summary>
         ''' Lesen eines Wertes des Typs INT.

@@ -260,21 +260,40 @@ Partial Public Class SCRIPTHost
             Return result
         End Function
 
+        ''' <summary>
+        ''' Zeit der letzten Änderung der Variablen (LastChangeDate, gesetzt beim Lesen vom Kanal
+        ''' und beim Schreiben von Arrays) in Ticks.
+        ''' </summary>
         Public Function GetLastChangeDate(ByVal GR As Integer, ByVal PV As Integer) As Long Implements ScriptingInterfaces.Lannetec.IVDF.GetLastChangeDate, FB_Interfaces.Lannetec.IVDF.GetLastChangeDate
-            Dim result As Long
+            Dim result As Long = VDF(GR, PV).LastChangeDate.Ticks
             Return result
         End Function
 
         Public Sub SetLastChangeDate(ByVal GR As Integer, ByVal PV As Integer, ByVal Value As Long) Implements ScriptingInterfaces.Lannetec.IVDF.SetLastChangeDate, FB_Interfaces.Lannetec.IVDF.SetLastChangeDate
+            VDF(GR, PV).LastChangeDate = New Date(Value)
         End Sub
 
         Public Function GetLastChangeDateString(ByVal GR As Integer, ByVal PV As Integer) As String Implements ScriptingInterfaces.Lannetec.IVDF.GetLastChangeDateString, FB_Interfaces.Lannetec.IVDF.GetLastChangeDateString
-            Dim result As String = Nothing
+            Dim result As String = VDF(GR, PV).LastChangeDate.ToString
             Return result
         End Function
 
         Public Sub SetLastChangeDateString(ByVal GR As Integer, ByVal PV As Integer, ByVal Value As String) Implements ScriptingInterfaces.Lannetec.IVDF.SetLastChangeDateString, FB_Interfaces.Lannetec.IVDF.SetLastChangeDateString
+            VDF(GR, PV).LastChangeDate = CDate(Value)
         End Sub
+
+        ''' <summary>
+        ''' Gruppe und PV der Variablen mit diesem Globalnamen (VDF_Globalnamen.txt), ohne Beachtung
+        ''' der Groß-/Kleinschreibung; False, wenn keine so heißt.
+        ''' </summary>
+        Private Function GlobalnameSuchen(ByVal GlobalName As String, ByRef Gruppe As Integer, ByRef PVNR As Integer) As Boolean
+            For Gruppe = 0 To MaxGR - 1
+                For PVNR = 0 To MaxPV - 1
+                    If String.Compare(Trim(VDF(Gruppe, PVNR).GlobalName), Trim(GlobalName), True) = 0 AndAlso Trim(GlobalName) <> "" Then Return True
+                Next
+            Next
+            Return False
+        End Function
 
         Public Function Int2Dint(ByVal iZahl1 As Integer, ByVal iZahl2 As Integer) As Integer Implements ScriptingInterfaces.Lannetec.IVDF.Int2Dint, FB_Interfaces.Lannetec.IVDF.Int2Dint
             Dim result As Integer

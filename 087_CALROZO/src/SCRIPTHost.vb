@@ -425,6 +425,8 @@ Partial Public Class SCRIPTHost
 
         End Sub
         Public Sub WriteInt(ByVal GlobalName As String, ByVal Wert As Integer, Optional ByVal Writemode As Integer = 0) Implements ScriptingInterfaces.Lannetec.IVDF.WriteInt, FB_Interfaces.Lannetec.ivdf.WriteInt
+            Dim Gruppe, PVNR As Integer
+            If GlobalnameSuchen(GlobalName, Gruppe, PVNR) Then WriteInt(Gruppe, PVNR, Wert, Writemode)
         End Sub
 
 

@@ -332,6 +332,8 @@ Public Class Systemfeld
 
                 Case Systemfeld_Modus.WhitelistUpdate
                     If Authorized() Then
+                        ' neu einlesen: die bisherige Liste gilt nicht mehr
+                        WhiteList.ClearClients()
                         Dim c As Integer = WhiteList.ReadClients(IO.Path.Combine(m_ProjectFolder, "Whitelist.CFG"))
                     End If
 
@@ -342,7 +344,10 @@ Public Class Systemfeld
 
 
                 Case Systemfeld_Modus.FBUpdate
-                    'please do not TOUCH
+                    ' FB.XML neu lesen: Parameter, Timeout und Deactivated der geladenen Bausteine
+                    If Authorized() Then
+                        ModFB.Update_FB_Parameter()
+                    End If
 
                 Case Systemfeld_Modus.ProtUpdate
                     'please do not TOUCH
@@ -379,11 +384,14 @@ Public Class Systemfeld
                         Select Case FeldGruppierungModus
                             Case Systemfeld_FeldGruppierung_Modus.Aus
                                 glb_GroupEditMode = False
+                                glb_GroupActiveMode = False
                                 glb_GroupEditNR = 0
                                 GroupedTimerEdit.Enabled = False
                                 GroupEdit_InAktiv_zeigen()
                             Case Systemfeld_FeldGruppierung_Modus.Aktiv
                                 glb_GroupEditMode = False
+                                ' die Felder schreiben den Wert an ihre Gruppe (SetGroupListValues)
+                                glb_GroupActiveMode = True
                                 glb_GroupEditNR = Feldnummer
                                 GroupedTimerEdit.Enabled = False
                                 GroupEdit_Aktiv_zeigen()

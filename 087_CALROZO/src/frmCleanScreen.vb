@@ -21,6 +21,8 @@ Public Class frmCleanScreen
         Me.InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
+        ' Der ganze Bildschirm ab 0/0, nicht die Stelle, die das System wählt.
+        Me.StartPosition = FormStartPosition.Manual
         Me.Left = 0
         Me.Top = 0
         Me.Width = Screen.PrimaryScreen.Bounds.Width

@@ -30,8 +30,9 @@ Public Module Laufzeit
     ''' Im Testprozess: kopiert das Beispielprojekt in einen neuen Ordner, startet dieses Programm mit
     ''' Befehlszeile ({0} = der Ordner mit Beispiel.prj) und wartet auf sein Ende. Im Kindprozess:
     ''' startet Main2, wartet auf das Startbild, führt Test mit dem Ordner aus und schließt das Fenster.
+    ''' Vorbereiten ändert im Testprozess die Kopie, bevor das Laufzeitsystem startet.
     ''' </summary>
-    Public Sub Getrennt(ByVal Befehlszeile As String, ByVal Test As Action(Of String), Optional ByVal Sekunden As Integer = 240)
+    Public Sub Getrennt(ByVal Befehlszeile As String, ByVal Test As Action(Of String), Optional ByVal Sekunden As Integer = 240, Optional ByVal Vorbereiten As Action(Of String) = Nothing)
         Dim ordner As String = Environment.GetEnvironmentVariable("LAUFZEIT_ORDNER")
         If Environment.GetEnvironmentVariable("LAUFZEIT_TEST") IsNot Nothing Then
             Dim lauf As New Thread(AddressOf ModGlobal.Main2)
@@ -52,6 +53,7 @@ Public Module Laufzeit
             Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(ordner, datei.Substring(projekt.Length + 1))))
             File.Copy(datei, Path.Combine(ordner, datei.Substring(projekt.Length + 1)))
         Next
+        If Vorbereiten IsNot Nothing Then Vorbereiten(ordner)
         Dim psi As New ProcessStartInfo("mono", "--debug """ & GetType(Laufzeit).Assembly.Location & """ " & String.Format(Befehlszeile, ordner)) With {
             .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True, .WorkingDirectory = Basis}
         psi.EnvironmentVariables("LAUFZEIT_TEST") = aufrufer.DeclaringType.FullName & "." & aufrufer.Name
