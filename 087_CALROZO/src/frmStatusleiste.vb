@@ -25,6 +25,8 @@ Public Class frmStatusleiste
     Private EsStandmalEinFehlerAn As Boolean 'nur wenn ein Fehler aktiv ist, wurde das Toolbarsymbol angezeigt.
     Public Property Online() As Boolean
         Get
+            ' online wie im Statusfenster: Schreibaufträge gehen an die Kanäle (MN2)
+            Return MN2
         End Get
         Set(ByVal Value As Boolean)
             If (Value = True) Then
