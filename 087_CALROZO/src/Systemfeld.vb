@@ -332,6 +332,8 @@ Public Class Systemfeld
 
                 Case Systemfeld_Modus.WhitelistUpdate
                     If Authorized() Then
+                        ' neu einlesen: die bisherige Liste gilt nicht mehr
+                        WhiteList.ClearClients()
                         Dim c As Integer = WhiteList.ReadClients(IO.Path.Combine(m_ProjectFolder, "Whitelist.CFG"))
                     End If
 
@@ -342,7 +344,10 @@ Public Class Systemfeld
 
 
                 Case Systemfeld_Modus.FBUpdate
-                    'please do not TOUCH
+                    ' FB.XML neu lesen: Parameter, Timeout und Deactivated der geladenen Bausteine
+                    If Authorized() Then
+                        ModFB.Update_FB_Parameter()
+                    End If
 
                 Case Systemfeld_Modus.ProtUpdate
                     ' Die Protokollbilder werden neu aus FELDBnnn/FELDEnnn gelesen.
