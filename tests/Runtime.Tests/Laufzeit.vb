@@ -31,8 +31,9 @@ Public Module Laufzeit
     ''' Befehlszeile ({0} = der Ordner mit Beispiel.prj) und wartet auf sein Ende. Im Kindprozess:
     ''' startet Main2, wartet auf das Startbild, führt Test mit dem Ordner aus und schließt das Fenster.
     ''' Mit Neustart startet danach ein zweiter Kindprozess auf demselben Ordner und führt Neustart aus.
+    ''' Vorbereiten ändert im Testprozess die Kopie, bevor das Laufzeitsystem startet.
     ''' </summary>
-    Public Sub Getrennt(ByVal Befehlszeile As String, ByVal Test As Action(Of String), Optional ByVal Sekunden As Integer = 240, Optional ByVal Neustart As Action(Of String) = Nothing)
+    Public Sub Getrennt(ByVal Befehlszeile As String, ByVal Test As Action(Of String), Optional ByVal Sekunden As Integer = 240, Optional ByVal Neustart As Action(Of String) = Nothing, Optional ByVal Vorbereiten As Action(Of String) = Nothing)
         Dim ordner As String = Environment.GetEnvironmentVariable("LAUFZEIT_ORDNER")
         If Environment.GetEnvironmentVariable("LAUFZEIT_TEST") IsNot Nothing Then
             Dim lauf As New Thread(AddressOf ModGlobal.Main2)
@@ -53,6 +54,7 @@ Public Module Laufzeit
             Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(ordner, datei.Substring(projekt.Length + 1))))
             File.Copy(datei, Path.Combine(ordner, datei.Substring(projekt.Length + 1)))
         Next
+        If Vorbereiten IsNot Nothing Then Vorbereiten(ordner)
         Dim psi As New ProcessStartInfo("mono", "--debug """ & GetType(Laufzeit).Assembly.Location & """ " & String.Format(Befehlszeile, ordner)) With {
             .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True, .WorkingDirectory = Basis}
         psi.EnvironmentVariables("LAUFZEIT_TEST") = aufrufer.DeclaringType.FullName & "." & aufrufer.Name
