@@ -333,13 +333,13 @@ kleinerNull:
     End Sub
 
     ''' <summary>
-    ''' Listet die Protokolldateien des Ordners, die neueste zuerst: Meldeprotokoll *.MEL, sonst
-    ''' das System-Log *.VLO.
+    ''' Listet die Protokolldateien des Ordners, die neueste zuerst: Meldeprotokoll *.MEL, DB-Report
+    ''' die CSV-Protokolle des Segments (*n.CSV), sonst das System-Log *.VLO.
     ''' </summary>
     Private Sub DateiAuswahl()
         ListBox1.Items.Clear()
         If Ordner Is Nothing OrElse Not Directory.Exists(Ordner) Then Exit Sub
-        Dim muster As String = If(frmTxtReportTextViewtyp = TextViewTypEnum.Meldeprotokoll, "*.MEL", "*.VLO")
+        Dim muster As String = If(frmTxtReportTextViewtyp = TextViewTypEnum.Meldeprotokoll, "*.MEL", If(frmTxtReportTextViewtyp >= TextViewTypEnum.DBReportTabelle_DatumsBezogen, "*" & Segment & ".CSV", "*.VLO"))
         For Each datei As FileInfo In New DirectoryInfo(Ordner).GetFiles(muster).OrderByDescending(Function(f) f.LastWriteTime)
             ListBox1.Items.Add(datei.Name).Tag = datei.FullName
         Next

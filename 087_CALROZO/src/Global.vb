@@ -331,6 +331,8 @@ Public Module [Global]
                         ReDim Preserve INI(INI.Length)
                     End If
                 End While
+                ' Freigeben, sonst bleibt die Datei für ihr Schreiben (SchreibeDBReportINI) gesperrt.
+                instreamtx.Close()
 
                 ' Removes the spare slot. A file with no non-empty lines leaves a zero-length
                 ' array.

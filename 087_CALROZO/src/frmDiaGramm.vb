@@ -875,7 +875,7 @@ Public Class frmDiaGramm
             Me.PicBoxExit.Image = New System.Drawing.Bitmap(_Stream)
             _Stream.Close()  'Freigeben sonst fehlersystem 
             Dim strProtokollFiles As String()
-            strProtokollFiles = Directory.GetFiles(Protokollpfad, "*.csv")
+            strProtokollFiles = Directory.GetFiles(Protokollpfad, "*.CSV")
             If strProtokollFiles.Length = 0 Then
                 Me.Text = "No Data"
             End If
@@ -1105,7 +1105,7 @@ Public Class frmDiaGramm
                     Select Case frmDiagrammTextViewtyp
                         Case TextViewTypEnum.DBReportTabelle_NamensBezogen
                             Try
-                                Dim dateiWählen As New frmDateiAuswahl(Protokollpfad, "*.csv", "Protokolle auswählen")
+                                Dim dateiWählen As New frmDateiAuswahl(Protokollpfad, "*.CSV", "Protokolle auswählen")
                                 Dim result As DialogResult = dateiWählen.ShowDialog()
                                 If (result = DialogResult.OK) Then
                                     DBReportINI(Segment).LastDatei = Protokollpfad & dateiWählen.Dateiname
@@ -1140,7 +1140,7 @@ Public Class frmDiaGramm
         Call SetActiveWindowPos(ModAPIWrapper.GetHwnd(Me), HWND_NOTOPMOST, _
                                    Me.Left, Me.Top, 0, 0, SWP_NOSIZE Or _
                                    SWP_NOMOVE)
-        Dim dateiWählen As New frmDateiAuswahl(Protokollpfad, "*" & Segment.ToString & ".csv", "Protokoll auswählen")
+        Dim dateiWählen As New frmDateiAuswahl(Protokollpfad, "*" & Segment.ToString & ".CSV", "Protokoll auswählen")
         Dim result As DialogResult = dateiWählen.ShowDialog()
         If (result = DialogResult.OK) Then
             ' Adds the trailing backslash to the shared Protokollpfad itself, so it stays changed
@@ -1250,7 +1250,7 @@ Public Class frmDiaGramm
     ''' Six filename schemes for daily logs. Strings.Right("00" &amp; n, 2) keeps two digits:
     ''' Segment 3 gives "03", 12 gives "12", 123 gives "23". For Segment 3, scheme 0 adds "_03",
     ''' schemes 1 and 2 add "03", schemes 3 and 4 add "3", and scheme 5 adds "_3". Scheme 4 uses a
-    ''' two-digit year, month and day. All end in ".csv".
+    ''' two-digit year, month and day. All end in ".CSV", as the CSV protocol writes them.
     ''' </summary>
     Public Function frmTxtReportGenerateFilename(Optional ByVal VersionsFlag As Integer = 0) As String
         Dim str As String = ""
@@ -1270,7 +1270,7 @@ Public Class frmDiaGramm
             Case 5 'Nur der VBX Version
                 str = str & "_" & Segment.ToString
         End Select
-        str = str + ".csv"
+        str = str + ".CSV"
         Return str
     End Function
     ''' <summary>
@@ -1326,7 +1326,7 @@ Public Class frmDiaGramm
     Private Sub PicBoxOpen_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles PicBoxOpen.Click
         ' Timer2 is paused for the dialog, as in PicBoxKonf_Click1.
         Timer2.Enabled = False
-        Dim dateiWählen As New frmDateiAuswahl(Protokollpfad, "*" & Segment.ToString & ".csv", "Protokolle auswählen")
+        Dim dateiWählen As New frmDateiAuswahl(Protokollpfad, "*" & Segment.ToString & ".CSV", "Protokolle auswählen")
         Dim result As DialogResult = dateiWählen.ShowDialog()
         If (result = DialogResult.OK) Then
             DBReportINI(Segment).LastDatei = Protokollpfad & dateiWählen.Dateiname

@@ -135,7 +135,7 @@ Public Class frmDiagrammSetup
 
         Try
 
-            Dim files() As String = System.IO.Directory.GetFiles(Protokollpfad, "*.csv")
+            Dim files() As String = System.IO.Directory.GetFiles(Protokollpfad, "*.CSV")
 
             ' With no CSV log at all the dialog closes at once, before the topmost setting and the
             ' close polling are set up.
@@ -416,7 +416,7 @@ Public Class frmDiagrammSetup
             ' restores it.
             SetActiveWindowPos(GetHwnd(Me), HWND_NOTOPMOST, Me.Left, Me.Top, 0, 0, 67)
 
-            Dim frm As New frmDateiAuswahl(Protokollpfad, "*.csv", "Protokolle auswählen")
+            Dim frm As New frmDateiAuswahl(Protokollpfad, "*.CSV", "Protokolle auswählen")
             Dim erg As DialogResult = frm.ShowDialog()
             If erg = DialogResult.OK Then
                 ' Protokollpfad is joined to the file name with no separator added, so it must

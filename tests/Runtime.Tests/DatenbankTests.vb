@@ -205,4 +205,65 @@ Public Class DatenbankTests
         End Sub)
     End Sub
 
+    ''' <summary>Das Fenster F, sobald es sichtbar ist (auch auf einem anderen Thread).</summary>
+    Private Shared Function Offen(Of F As Form)() As F
+        Dim d As F = Nothing
+        Assert.True(Warten(Function()
+                               d = ImFenster(Function() Application.OpenForms.OfType(Of F).LastOrDefault)
+                               Return d IsNot Nothing AndAlso CBool(d.Invoke(Function() d.Visible))
+                           End Function, 15), GetType(F).Name & " öffnet nicht")
+        Return d
+    End Function
+
+    ''' <summary>
+    ''' DB-Report (Aufruf-Felder auf Bild 50): "/T/S=9" listet das CSV-Protokoll des Segments 9 mit
+    ''' den protokollierten Werten, "/D/S=9" zeichnet es (frmDiaGramm, Spalten aus DBREPORT_S9.ini);
+    ''' sein Einstellungsdialog (frmDiagrammSetup) zeigt die Spalten und schreibt die Auswahl.
+    ''' </summary>
+    <Fact>
+    Public Sub DBReport_ListetUndZeichnetDieProtokolliertenWerte()
+        Getrennt(Befehlszeile, Sub(ordner)
+            Bild(50, 19)
+            Dim csv As String = Path.Combine(ordner, "Beispiel", Now.ToString("ddMMyy") & "9.CSV")
+            For Each wert As Short In New Short() {12, 34}
+                ModGlobal.VDF(7, 151).Wert = wert
+                Klicken(Feld(Of cBitschalter)(10))
+                Assert.True(Warten(Function() File.Exists(csv) AndAlso File.ReadAllText(csv).Contains(";" & wert.ToString("00000") & ";"), 10), "CSV-Protokoll fehlt")
+            Next
+
+            Klicken(Feld(Of CAufruf)(11))
+            Dim tabelle As FrmTxtReport = Offen(Of FrmTxtReport)()
+            Dim text As String = Nothing
+            Assert.True(Warten(Function()
+                                   Try
+                                       text = CStr(tabelle.Invoke(Function() tabelle.TextBox1.Text))
+                                   Catch ex As Exception
+                                       Return False
+                                   End Try
+                                   Return text.Contains("Zeit;Messwert1;Messwert2;Messwert3;Messwert4;Nr")
+                               End Function, 10), "DB-Report listet das Protokoll nicht: " & text)
+            Assert.Contains(";00010;00034;00030;00040;", text)
+            tabelle.Invoke(Sub() tabelle.Close())
+            Assert.True(Warten(Function() Not ImFenster(Function() Application.OpenForms.OfType(Of FrmTxtReport).Any), 10), "Tabelle schließt nicht")
+
+            Klicken(Feld(Of CAufruf)(12))
+            Dim diagramm As frmDiaGramm = Offen(Of frmDiaGramm)()
+            ' Je Pixelspalte ein Wert: die erste Zeile links, die zweite rechts
+            Dim werte(,) As Double = CType(diagramm.Invoke(Function() Privat(diagramm, "MittelwertArray")), Double(,))
+            Assert.Equal(2L, CLng(diagramm.Invoke(Function() Privat(diagramm, "AnzahlLines"))))
+            Assert.Equal(12.0, werte(2, 0))
+            Assert.Equal(34.0, Enumerable.Range(0, werte.GetLength(1)).Max(Function(x) werte(2, x)))
+            Assert.Equal(40.0, CDbl(diagramm.Invoke(Function() Privat(diagramm, "dblMaxA"))))
+            diagramm.BeginInvoke(New MethodInvoker(Sub() diagramm.GetType.GetMethod("PicBoxKonf_Click1", Alle).Invoke(diagramm, New Object() {Nothing, EventArgs.Empty})))
+            Dim setup As frmDiagrammSetup = Offen(Of frmDiagrammSetup)()
+            setup.Invoke(Sub()
+                             Assert.Equal("Messwert2", CStr(setup.CBoxAuswahl2.SelectedItem))
+                             setup.CBoxAuswahl5.SelectedItem = "Messwert1"
+                             setup.GetType.GetMethod("ZurückButton_Click", Alle).Invoke(setup, New Object() {Nothing, EventArgs.Empty})
+                         End Sub)
+            Assert.True(Warten(Function() File.ReadAllText(Path.Combine(ordner, "Beispiel", "DBREPORT_S9.ini")).Contains("LastCol_5= Messwert1"), 10), "Einstellung nicht gespeichert")
+            diagramm.Invoke(Sub() diagramm.Close())
+        End Sub)
+    End Sub
+
 End Class
