@@ -1168,7 +1168,7 @@ Public Class Bausteine
         Lade("EXE_WORKLOAD.FB", {P(1, 0, 0, 0, 0, CStr(pid))}, Aus)
         Try
             ' The block polls once a second from its start, by its PID input also before its first run.
-            Threading.Thread.Sleep(1500)
+            Threading.Thread.Sleep(2500)
             Lauf()
             Assert.Equal(pid, cScriptVdf.ReadDint(2, 4))
             LaufBis(Function() cScriptVdf.ReadReal(2, 0) > 0 AndAlso cScriptVdf.ReadDint(2, 4) = pid)

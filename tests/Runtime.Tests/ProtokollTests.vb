@@ -105,17 +105,28 @@ Public Class ProtokollTests
                                                                        If dt Is Nothing Then Return New String() {}
                                                                        Return dt.Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r.ItemArray)).ToArray
                                                                    End Function)
-            Assert.True(Warten(Function() tabelle().Any(Function(z) z.Contains("DECIMAL INPUT")), 10), "Protokollansicht zeigt die Eingabe nicht")
-            Assert.Contains(tabelle(), Function(z) z.Contains("|5 Wert2 00000|") AndAlso z.EndsWith("34 DECIMAL INPUT"))
-            Assert.Contains(tabelle(), Function(z) z.Contains("PICTURE_CHANGE TO 40"))
-            Assert.Contains(tabelle(), Function(z) z.Split("|"c)(1) = "11")
+            ' Die Ansicht lädt ihre Tabelle immer wieder neu: jede Prüfung nimmt einen Stand
+            Dim zeilen As String() = {}
+            Assert.True(Warten(Function()
+                                   zeilen = tabelle()
+                                   Return zeilen.Any(Function(z) z.Contains("DECIMAL INPUT"))
+                               End Function, 10), "Protokollansicht zeigt die Eingabe nicht")
+            Assert.Contains(zeilen, Function(z) z.Contains("|5 Wert2 00000|") AndAlso z.EndsWith("34 DECIMAL INPUT"))
+            Assert.Contains(zeilen, Function(z) z.Contains("PICTURE_CHANGE TO 40"))
+            Assert.Contains(zeilen, Function(z) z.Split("|"c)(1) = "11")
 
             ' Filter: Benutzerprotokoll aus, das Systemprotokoll (Typ 11, Kanal) bleibt
             Dim menue As LogViewMenu = ImFenster(Function() ansicht.Controls.OfType(Of LogViewMenu).First)
+            ' Während die Ansicht lädt, nimmt sie keinen neuen Auftrag an (GetSysUserLOG)
+            Dim laedt As FieldInfo = GetType(LogView).GetField("_threadRunning", Alle)
+            Assert.True(Warten(Function() Not CBool(laedt.GetValue(ansicht)), 10), "Protokollansicht lädt weiter")
             Dim benutzer As Object = GetType(LogViewMenu).GetProperty("_picUserLOG", Alle).GetValue(menue)
             ModGlobal.fr.BeginInvoke(New MethodInvoker(Sub() GetType(LogViewMenu).GetMethod("SysLOGView_Click", Alle).Invoke(menue, New Object() {benutzer, EventArgs.Empty})))
-            Assert.True(Warten(Function() tabelle().Length > 0 AndAlso Not tabelle().Any(Function(z) z.Contains("DECIMAL INPUT")), 10), "Filter blendet das Benutzerprotokoll nicht aus")
-            Assert.All(tabelle(), Sub(z) Assert.Equal("11", z.Split("|"c)(1)))
+            Assert.True(Warten(Function()
+                                   zeilen = tabelle()
+                                   Return zeilen.Length > 0 AndAlso Not zeilen.Any(Function(z) z.Contains("DECIMAL INPUT"))
+                               End Function, 10), "Filter blendet das Benutzerprotokoll nicht aus")
+            Assert.All(zeilen, Sub(z) Assert.Equal("11", z.Split("|"c)(1)))
 
             ' Text-Report der Log-Datei
             Bild(40, 3)
@@ -137,13 +148,13 @@ Public Class ProtokollTests
                 Now.ToString("dd_MM_yy") & ",08:00:00,0,K,1,Pumpe 1 Stoerung", Now.ToString("dd_MM_yy") & ",08:00:05,0,K,2,Tank voll"})
             Bild(42, 11)
             Dim meldungen As LogView = Feld(Of LogView)(2)
-            Dim zeilen As Func(Of Integer) = Function() ImFenster(Function()
+            Dim anzahl As Func(Of Integer) = Function() ImFenster(Function()
                                                                      Dim dt As DataTable = TryCast(meldungen.Controls.OfType(Of DataGrid).First.DataSource, DataTable)
                                                                      Return If(dt Is Nothing, -1, dt.Rows.Count)
                                                                  End Function)
-            Assert.True(Warten(Function() zeilen() = 2, 10), "Meldeansicht zeigt die Meldungen nicht")
+            Assert.True(Warten(Function() anzahl() = 2, 10), "Meldeansicht zeigt die Meldungen nicht")
             ModGlobal.fr.BeginInvoke(New MethodInvoker(Sub() GetType(LogView).GetMethod("FilterChanged", Alle).Invoke(meldungen, New Object() {"pumpe"})))
-            Assert.True(Warten(Function() zeilen() = 1, 10), "Filter der Meldeansicht wirkt nicht")
+            Assert.True(Warten(Function() anzahl() = 1, 10), "Filter der Meldeansicht wirkt nicht")
         End Sub)
     End Sub
 
