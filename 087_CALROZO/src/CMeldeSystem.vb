@@ -1209,14 +1209,25 @@ Partial Public Class CMeldeSystem
         Next
     End Function
 
+    ''' <summary>
+    ''' Neue unquittierte Meldung: die Statusleiste des Hauptfensters zeigt sie (frmRuntime.Meldung).
+    ''' Wie die Bildmeldung über BeginInvoke, denn PrüfeMeldebits läuft auch im Meldesystem-Thread.
+    ''' </summary>
     Private Sub priv_Meldungen()
-        Exit Sub
-
+        Try
+            ModGlobal.fr.BeginInvoke(New DG_TYPE_MELDUNG(AddressOf ModGlobal.fr.Meldung))
+        Catch ex As Exception
+        End Try
     End Sub
 
+    ''' <summary>
+    ''' Alle Meldungen quittiert (False) oder keine mehr vorhanden (True): frmRuntime.MSEntwarnung.
+    ''' </summary>
     Private Sub priv_MSEntwarnung(ByVal gValue As Boolean)
-        Exit Sub
-
+        Try
+            ModGlobal.fr.BeginInvoke(New DG_TYPE_MSEntwarnung(AddressOf ModGlobal.fr.MSEntwarnung), gValue)
+        Catch ex As Exception
+        End Try
     End Sub
 
     Private Sub PrüfeMeldebits_Bild()

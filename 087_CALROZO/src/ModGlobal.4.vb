@@ -166,6 +166,10 @@ Partial Public Module ModGlobal
                 ' A trailing separator is ensured so file names can be appended directly.
                 If Not Projekt.Meldeordner.EndsWith(IO.Path.DirectorySeparatorChar) Then Projekt.Meldeordner &= IO.Path.DirectorySeparatorChar
                 Projekt.MeldeArchiv = Encoding.Default.GetString(data, 1113, 60).Trim()
+                ' A relative alarm folder or picture-alarm prefix lies in the project folder; the
+                ' folder is created, as SetFolder does.
+                If Not IO.Path.IsPathRooted(Projekt.Meldeordner) Then Projekt.Meldeordner = IO.Path.Combine(m_ProjectFolder, Projekt.Meldeordner) : IO.Directory.CreateDirectory(Projekt.Meldeordner)
+                If Projekt.MeldeArchiv <> "" AndAlso Not IO.Path.IsPathRooted(Projekt.MeldeArchiv) Then Projekt.MeldeArchiv = IO.Path.Combine(m_ProjectFolder, Projekt.MeldeArchiv)
                 ' GR, PV and Offset of the alarm pointers lie in three parallel byte columns
                 ' starting at 1001, 1017 and 1033, indexed by the same slot. BitAnzahl lies in
                 ' 2-byte pairs from 1049. For example, slot 2 uses 1002, 1018, 1034 and 1051/1052.

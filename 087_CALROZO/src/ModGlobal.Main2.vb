@@ -53,6 +53,7 @@ Partial Public Module ModGlobal
         End If
         LoadInfotext(m_ProjectFolder & "Infotexte.txt")
         LoadGroupNames(m_ProjectFolder & "VDF_Gruppennamen.txt")
+        If Projekt.Melde <> 0 Then LeseMeldetexte()
 
         ' VDF und Kanäle: je Kanal Infos, Auftragslisten und Schreibaufträge, dann die Variablen
         KanäleAnlegen()

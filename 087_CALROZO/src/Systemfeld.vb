@@ -666,8 +666,8 @@ Public Class Systemfeld
                                     ShowHTMLFile(currentListItem.SubItems(2).Text, pdfFile & ".htm")
                                 ElseIf File.Exists(pdfFile & ".html") Then
                                     ShowHTMLFile(currentListItem.SubItems(2).Text, pdfFile & ".html")
-                                ElseIf File.Exists(pdfFile & ".txt") Then
-                                    ShowTextFile(currentListItem.SubItems(2).Text, pdfFile & ".txt")
+                                ElseIf File.Exists(pdfFile & ".TXT") Then
+                                    ShowTextFile(currentListItem.SubItems(2).Text, pdfFile & ".TXT")
                                 End If
                             End If
 
@@ -2003,7 +2003,7 @@ Public Class Systemfeld
                 If File.Exists(InfoPdfFilePath & ".pdf") OrElse _
                    File.Exists(InfoPdfFilePath & ".htm") OrElse _
                    File.Exists(InfoPdfFilePath & ".html") OrElse _
-                   File.Exists(InfoPdfFilePath & ".txt") Then
+                   File.Exists(InfoPdfFilePath & ".TXT") Then
 
                     pdf = "?"
                 Else
