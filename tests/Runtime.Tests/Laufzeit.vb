@@ -28,12 +28,14 @@ Public Module Laufzeit
 
     ''' <summary>
     ''' Im Testprozess: kopiert das Beispielprojekt in einen neuen Ordner, startet dieses Programm mit
-    ''' Befehlszeile ({0} = der Ordner mit Beispiel.prj) und wartet auf sein Ende. Im Kindprozess:
-    ''' startet Main2, wartet auf das Startbild, führt Test mit dem Ordner aus und schließt das Fenster.
+    ''' Befehlszeile ({0} = der Ordner mit Beispiel.prj) und wartet auf sein Ende; mit Neustart danach
+    ''' ein zweites Mal auf demselben Ordner. Im Kindprozess: startet Main2, wartet auf das Startbild,
+    ''' führt Test (im zweiten Lauf Neustart) mit dem Ordner aus und schließt das Fenster.
     ''' </summary>
-    Public Sub Getrennt(ByVal Befehlszeile As String, ByVal Test As Action(Of String), Optional ByVal Sekunden As Integer = 240)
+    Public Sub Getrennt(ByVal Befehlszeile As String, ByVal Test As Action(Of String), Optional ByVal Sekunden As Integer = 240, Optional ByVal Neustart As Action(Of String) = Nothing)
         Dim ordner As String = Environment.GetEnvironmentVariable("LAUFZEIT_ORDNER")
         If Environment.GetEnvironmentVariable("LAUFZEIT_TEST") IsNot Nothing Then
+            If Environment.GetEnvironmentVariable("LAUFZEIT_NEUSTART") IsNot Nothing Then Test = Neustart
             Dim lauf As New Thread(AddressOf ModGlobal.Main2)
             lauf.SetApartmentState(ApartmentState.STA)
             lauf.IsBackground = True
@@ -52,20 +54,23 @@ Public Module Laufzeit
             Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(ordner, datei.Substring(projekt.Length + 1))))
             File.Copy(datei, Path.Combine(ordner, datei.Substring(projekt.Length + 1)))
         Next
-        Dim psi As New ProcessStartInfo("mono", "--debug """ & GetType(Laufzeit).Assembly.Location & """ " & String.Format(Befehlszeile, ordner)) With {
-            .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True, .WorkingDirectory = Basis}
-        psi.EnvironmentVariables("LAUFZEIT_TEST") = aufrufer.DeclaringType.FullName & "." & aufrufer.Name
-        psi.EnvironmentVariables("LAUFZEIT_ORDNER") = ordner
         Try
-            Using p As Process = Process.Start(psi)
-                Dim fehler As Task(Of String) = p.StandardError.ReadToEndAsync()
-                Dim ausgabe As Task(Of String) = p.StandardOutput.ReadToEndAsync()
-                If Not p.WaitForExit(Sekunden * 1000) Then
-                    p.Kill()
-                    Assert.True(False, "Laufzeittest endet nicht: " & ausgabe.Result & fehler.Result)
-                End If
-                Assert.True(p.ExitCode = 0, ausgabe.Result & fehler.Result)
-            End Using
+            For Each zweiterLauf As Boolean In If(Neustart Is Nothing, {False}, {False, True})
+                Dim psi As New ProcessStartInfo("mono", "--debug """ & GetType(Laufzeit).Assembly.Location & """ " & String.Format(Befehlszeile, ordner)) With {
+                    .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True, .WorkingDirectory = Basis}
+                psi.EnvironmentVariables("LAUFZEIT_TEST") = aufrufer.DeclaringType.FullName & "." & aufrufer.Name
+                psi.EnvironmentVariables("LAUFZEIT_ORDNER") = ordner
+                If zweiterLauf Then psi.EnvironmentVariables("LAUFZEIT_NEUSTART") = "1"
+                Using p As Process = Process.Start(psi)
+                    Dim fehler As Task(Of String) = p.StandardError.ReadToEndAsync()
+                    Dim ausgabe As Task(Of String) = p.StandardOutput.ReadToEndAsync()
+                    If Not p.WaitForExit(Sekunden * 1000) Then
+                        p.Kill()
+                        Assert.True(False, "Laufzeittest endet nicht: " & ausgabe.Result & fehler.Result)
+                    End If
+                    Assert.True(p.ExitCode = 0, ausgabe.Result & fehler.Result)
+                End Using
+            Next
         Finally
             Try
                 Directory.Delete(ordner, True)

@@ -13,7 +13,7 @@ Public Class StartTests
     Private Const Befehlszeile As String = "\path=""{0}/Beispiel"" ""Beispiel"""
 
     ''' <summary>Gibt Eingabe an der Zahleneingabe des Dezimalfelds ein, wie der Bediener.</summary>
-    Private Shared Sub Eingeben(ByVal Feld As CDezimal, ByVal ParamArray Eingabe As String())
+    Friend Shared Sub Eingeben(ByVal Feld As CDezimal, ByVal ParamArray Eingabe As String())
         Dim tastenfeld As frmNumerisch = Nothing
         ModGlobal.fr.BeginInvoke(New MethodInvoker(Sub() ModGlobal.fr.Dezimal_Click(Feld, EventArgs.Empty)))
         Assert.True(Warten(Function()
@@ -33,7 +33,7 @@ Public Class StartTests
         Assert.True(Warten(Function() Not ImFenster(Function() Application.OpenForms.OfType(Of frmNumerisch).Any), 10), "Zahleneingabe schließt nicht")
     End Sub
 
-    Private Shared Function Feld(ByVal Nummer As Integer) As CDezimal
+    Friend Shared Function Feld(ByVal Nummer As Integer) As CDezimal
         Return ImFenster(Function() ModGlobal.fr.Controls.OfType(Of CDezimal).First(Function(c) c.Feldnummer = Nummer))
     End Function
 
