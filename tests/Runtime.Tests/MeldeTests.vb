@@ -135,10 +135,10 @@ Public Class MeldeTests
     ''' Was die Meldeliste bietet: "?" zeigt den Hilfetext MSG0001.TXT, die Kopfspalte "SQ" quittiert
     ''' alle (Fern-Sammelquittierung), die erste Kopfspalte zeigt die Vorgänge, der Filter nur passende
     ''' Meldungen, "»" wechselt auf das Bild der Meldung (#PPicture 36;). Die Bildmeldung (PV 152) zeigt
-    ''' BILD_036.png des Projekts.
+    ''' BILD_036.png des Projekts, das Meldefenster eines Skripts gibt die gewählte Taste zurück.
     ''' </summary>
     <Fact>
-    Public Sub Meldeliste_HilfeSammelquittierungVorgaengeFilterBildwechsel_Bildmeldung()
+    Public Sub Meldeliste_HilfeSammelquittierungVorgaengeFilterBildwechsel_BildmeldungUndMeldefenster()
         Getrennt(Befehlszeile, Sub(ordner)
             Bild35()
             ModGlobal.VDF(6, 140).Wert = 3
@@ -148,11 +148,19 @@ Public Class MeldeTests
             Dim lv As ListView = Liste()
             Dim kopf = Sub(spalte As Integer) ModGlobal.fr.BeginInvoke(New MethodInvoker(Sub() Privat(lv.Parent, "ListViewColumnClicked", lv, New ColumnClickEventArgs(spalte))))
 
+            ' Die Bildmeldung (modal) vor dem Hilfefenster: unter Mono endet die Nachrichtenschleife des
+            ' Laufzeitsystems nicht mehr, wenn nach dem Hilfefenster ein modales Fenster offen war.
             ModGlobal.VDF(6, 152).Wert = 36
             Dim bild As frmBildmeldung = Offen(Of frmBildmeldung)()
             Assert.NotNull(bild)
             Assert.EndsWith("BILD_036.png", ImFenster(Function() bild.Bilddatei))
             ImFenster(Function() Privat(bild, "pbBildmeldung_Click", bild, EventArgs.Empty))
+
+            ' das Meldefenster eines Skripts (frmMeldeBox): seine zweite Taste antwortet in GR 6 PV 160
+            ModGlobal.cScriptCALROZO.Meldefenster("Pumpe 2", "Pumpe 2 pruefen?", "Ja", "Nein", "", 2, 6, 160, 2)
+            Assert.True(Warten(Function() ImFenster(Function() ModGlobal.ScriptMeldeBox.Visible AndAlso ModGlobal.ScriptMeldeBox.Button2.Visible), 10), "Meldefenster erscheint nicht")
+            ImFenster(Function() Privat(ModGlobal.ScriptMeldeBox, "Button2_Click", Nothing, EventArgs.Empty))
+            Assert.Equal(2, CInt(ModGlobal.VDF(6, 160).Wert))
 
             Tippen(1, 3)
             Dim hilfe As frmMeldeSystemHilfe = Offen(Of frmMeldeSystemHilfe)()
