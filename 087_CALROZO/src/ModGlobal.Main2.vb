@@ -53,6 +53,7 @@ Partial Public Module ModGlobal
         End If
         LoadInfotext(m_ProjectFolder & "Infotexte.txt")
         LoadGroupNames(m_ProjectFolder & "VDF_Gruppennamen.txt")
+        LeseBildnamen()
         If Projekt.Melde <> 0 Then LeseMeldetexte()
 
         ' VDF und Kanäle: je Kanal Infos, Auftragslisten und Schreibaufträge, dann die Variablen
@@ -76,6 +77,7 @@ Partial Public Module ModGlobal
         If Projekt.MODBUS_TCP_Server Then Server_On_Off(Server_Features.MODBUS_TCP, True)
         If Projekt.SNMP_Server Then Server_On_Off(Server_Features.SNMP, True)
         If Projekt.SNMPTrap_Server Then Server_On_Off(Server_Features.SNMP_Trap_Receiver, True)
+        If Projekt.HTML <> 0 Then Server_On_Off(Server_Features.WebRemote, True)
         If Projekt.FB <> 0 Then Server_On_Off(Server_Features.FB, True)
 
         ' Hintergrund-Threads: Meldesystem, Protokoll, Systemtimer, Watchdog
@@ -99,6 +101,8 @@ Partial Public Module ModGlobal
         MainTimer.Interval = Math.Max(10, CInt(Projekt.Systemtakt))
         AddHandler MainTimer.Tick, AddressOf MainTimerTick
         MainTimer.Enabled = True
+        ' VB_Engine_Threaded=1: die Skripte laufen in ihrem eigenen Thread, sobald das Fenster steht
+        If ScriptEngine_Threaded AndAlso Projekt.Scripte > 0 Then AddHandler fr.Load, Sub() SkripteStarten()
         Application.Run(fr)
         MainEnde()
     End Sub

@@ -332,6 +332,8 @@ Public Class Systemfeld
 
                 Case Systemfeld_Modus.WhitelistUpdate
                     If Authorized() Then
+                        ' neu einlesen: die bisherige Liste gilt nicht mehr
+                        WhiteList.ClearClients()
                         Dim c As Integer = WhiteList.ReadClients(IO.Path.Combine(m_ProjectFolder, "Whitelist.CFG"))
                     End If
 
@@ -342,10 +344,18 @@ Public Class Systemfeld
 
 
                 Case Systemfeld_Modus.FBUpdate
-                    'please do not TOUCH
+                    ' FB.XML neu lesen: Parameter, Timeout und Deactivated der geladenen Bausteine
+                    If Authorized() Then
+                        ModFB.Update_FB_Parameter()
+                    End If
 
                 Case Systemfeld_Modus.ProtUpdate
-                    'please do not TOUCH
+                    ' Die Protokollbilder werden neu aus FELDBnnn/FELDEnnn gelesen.
+                    If Authorized() Then
+                        SysLog(2, "SysFunction ProtUpdate", nBild, Feldnummer, Feldname, String.Empty, String.Empty, "")
+                        fr.GetProtokollbilder()
+                        EingabeErfolgt(Feldnummer)
+                    End If
 
                 Case Systemfeld_Modus.FeldGruppierung
 
@@ -379,11 +389,14 @@ Public Class Systemfeld
                         Select Case FeldGruppierungModus
                             Case Systemfeld_FeldGruppierung_Modus.Aus
                                 glb_GroupEditMode = False
+                                glb_GroupActiveMode = False
                                 glb_GroupEditNR = 0
                                 GroupedTimerEdit.Enabled = False
                                 GroupEdit_InAktiv_zeigen()
                             Case Systemfeld_FeldGruppierung_Modus.Aktiv
                                 glb_GroupEditMode = False
+                                ' Eingaben an einem Feld der Gruppe gehen an alle (SetGroupListValues).
+                                glb_GroupActiveMode = True
                                 glb_GroupEditNR = Feldnummer
                                 GroupedTimerEdit.Enabled = False
                                 GroupEdit_Aktiv_zeigen()

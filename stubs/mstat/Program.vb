@@ -1,8 +1,8 @@
 ' Stand-in for mstat.exe, the outside alarm-statistics program that the runtime's Meldestatistik
 ' field starts (087 frmRuntime.7.vb OnMeldestatistik: "<path>" /DOTNET /P=<project file> /S=1); the
 ' program itself is not to be had. It reads the project's alarm archive, the day files *.MEL in the
-' alarm folder of the project file (bytes 1639-1698; a relative folder lies in the project folder,
-' as the runtime takes it), counts each alarm's arrivals and their time with the runtime's own
+' alarm folder of the project file (bytes 1639-1698; an empty or relative folder lies in the project
+' folder, as the runtime takes it), counts each alarm's arrivals and their time with the runtime's own
 ' CALROZO.MeldeStatistik and shows the table in a window. It writes the same table to mstat.txt
 ' beside itself. Signed archive lines (alarm log option 2) are left out.
 Imports System.IO
@@ -24,9 +24,9 @@ Module Program
         Dim statistik As New CALROZO.MeldeStatistik
         If File.Exists(projektDatei) Then
             Dim daten() As Byte = File.ReadAllBytes(projektDatei)
-            Dim ordner As String = Encoding.Default.GetString(daten, 1639, 60).TrimEnd()
+            Dim ordner As String = Encoding.Default.GetString(daten, 1639, 60).Trim()
             Dim projektOrdner As String = Path.Combine(Path.GetDirectoryName(projektDatei), Path.GetFileNameWithoutExtension(projektDatei))
-            If ordner <> "" AndAlso Not Path.IsPathRooted(ordner) Then ordner = Path.Combine(projektOrdner, ordner)
+            ordner = Path.Combine(projektOrdner, ordner)
             If Directory.Exists(ordner) Then
                 For Each datei As String In Directory.GetFiles(ordner, "*.MEL")
                     ' Zeilen "dd_MM_yy, HH:mm:ss, hh, -N,  0001, Text" (UTF-16)

@@ -7,7 +7,7 @@ Imports Runtime.Tests.Laufzeit
 ''' Das Meldesystem des Beispielprojekts auf Bild 35 (Menütaste 16 des Startbildes): Meldebits GR 6
 ''' PV 140 (Eingabefeld 3), Quittierbits PV 144, Fern-Sammelquittierung PV 151, Bildmeldung PV 152,
 ''' Sammelmeldung PV 150 (Meldetextfeld 10), die Meldeliste (Systemfeld 13) und die Meldestatistik
-''' (Feld 12); die Meldetexte aus Meldetexte.TXT, das Archiv im Ordner Meldungen des Projekts.
+''' (Feld 12); die Meldetexte aus Meldetexte.TXT, das Archiv (dd_MM_yy.MEL) im Projektordner.
 ''' </summary>
 Public Class MeldeTests
 
@@ -53,7 +53,7 @@ Public Class MeldeTests
     End Sub
 
     Private Shared Function Archiv(ByVal Ordner As String) As String()
-        Return File.ReadAllLines(Path.Combine(Ordner, "Beispiel", "Meldungen", Now.ToString("dd_MM_yy") & ".MEL"), System.Text.Encoding.Unicode)
+        Return File.ReadAllLines(Path.Combine(Ordner, "Beispiel", Now.ToString("dd_MM_yy") & ".MEL"), System.Text.Encoding.Unicode)
     End Function
 
     ''' <summary>
