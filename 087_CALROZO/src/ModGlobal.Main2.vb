@@ -54,6 +54,7 @@ Partial Public Module ModGlobal
         LoadInfotext(m_ProjectFolder & "Infotexte.txt")
         LoadGroupNames(m_ProjectFolder & "VDF_Gruppennamen.txt")
         LeseBildnamen()
+        If Projekt.Melde <> 0 Then LeseMeldetexte()
 
         ' VDF und Kanäle: je Kanal Infos, Auftragslisten und Schreibaufträge, dann die Variablen
         KanäleAnlegen()

@@ -187,6 +187,8 @@ Public Class SystemfeldTests
             Privat(leiste, "btnBenutzer_Click", True)
             Schliessen(Fenster(Of frmAlphaCode)())
             ModGlobal.Projekt.Melde = 2
+            ' ohne Meldeprotokoll öffnet die graue Meldetaste die Meldungsliste, sonst das Archiv
+            ModGlobal.Projekt.MeldeProtoDatei = 0
             Privat(leiste, "btnMeldung_Click")
             Schliessen(Fenster(Of frmMeldungsliste)())
         End Sub)
