@@ -43,6 +43,8 @@ public class CScript : ScriptingInterfaces.Lannetec.IScript
 
     public int ExecuteScript(int Parameter, ref string Fehlerstring)
     {
+        Nachrichten();
+
         if (VDF.ReadBitB(0, 1, 0, 1) == 1) // Neues ENS > für Tankauswertung * muss*
         {
             // This sets bit 8 while bit 0 of the same word is set; the following check reads both
@@ -459,6 +461,47 @@ public class CScript : ScriptingInterfaces.Lannetec.IScript
 
         return 0;
 	}
+
+    /// <summary>
+    /// Nachrichten (Bild 60, GR 2) über den Nachrichtenserver des Laufzeitsystems: PV 100 = 1 schickt
+    /// eine Mail, PV 103 = 1 eine SMS über das GSM-Modem; die Nummer der Nachricht steht in PV 101/104,
+    /// ihr Zustand (MSGState) in PV 102/105. PV 106 = 1 fragt das Modem ab: Empfang PV 107, Guthaben
+    /// in Cent PV 108, SMS im Speicher PV 109. PV 111 = 1 holt die empfangenen SMS ab und löscht sie
+    /// (Anzahl PV 112), PV 113 = 1 schaltet den SMS-Empfang (gsm_receive.txt) ein.
+    /// </summary>
+    void Nachrichten()
+    {
+        if (VDF.ReadInt(2, 100) == 1)
+        {
+            VDF.WriteInt(2, 100, 0, 0);
+            VDF.WriteInt(2, 101, CALROZO.MSGSend("EMAIL", "", "haustechnik@example.com", "Tanksimulation|Tank x steht auf " + VDF.ReadInt(3, 80)), 0);
+        }
+        if (VDF.ReadInt(2, 103) == 1)
+        {
+            VDF.WriteInt(2, 103, 0, 0);
+            VDF.WriteInt(2, 104, CALROZO.MSGSend("GSMSMS", "", "+491701234567", "Tank x steht auf " + VDF.ReadInt(3, 80)), 0);
+        }
+        if (VDF.ReadInt(2, 106) == 1)
+        {
+            VDF.WriteInt(2, 106, 0, 0);
+            VDF.WriteInt(2, 107, (int)CALROZO.MSG_GetQuality(), 0);
+            VDF.WriteInt(2, 108, (int)Math.Round(CALROZO.MSG_GetCredit() * 100), 0);
+            VDF.WriteInt(2, 109, CALROZO.MSG_Count(), 0);
+        }
+        if (VDF.ReadInt(2, 111) == 1)
+        {
+            VDF.WriteInt(2, 111, 0, 0);
+            string sms = CALROZO.MSG_Fetch(true);
+            VDF.WriteInt(2, 112, string.IsNullOrEmpty(sms) ? 0 : sms.Split('\n').Length, 0);
+        }
+        if (VDF.ReadInt(2, 113) == 1)
+        {
+            VDF.WriteInt(2, 113, 0, 0);
+            CALROZO.ServerStart(14); // GSM_Receive
+        }
+        if (VDF.ReadInt(2, 101) > 0) VDF.WriteInt(2, 102, CALROZO.MSGState(VDF.ReadInt(2, 101)), 0);
+        if (VDF.ReadInt(2, 104) > 0) VDF.WriteInt(2, 105, CALROZO.MSGState(VDF.ReadInt(2, 104)), 0);
+    }
 
 
     public string Name

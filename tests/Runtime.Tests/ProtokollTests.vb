@@ -13,12 +13,12 @@ Public Class ProtokollTests
     Private Const Alle As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
 
     ''' <summary>Bildwechsel über das Menüfeld Menü des aktuellen Bildes.</summary>
-    Private Shared Sub Bild(ByVal Nummer As Integer, ByVal Menü As Integer)
+    Friend Shared Sub Bild(ByVal Nummer As Integer, ByVal Menü As Integer)
         Klicken(Feld(Of CMenü)(Menü))
         Assert.True(Warten(Function() ModGlobal.fr.BildIndex = Nummer, 20), "Bild " & Nummer & " wurde nicht gebaut")
     End Sub
 
-    Private Shared Function Feld(Of T As CSteuerelement)(ByVal Nummer As Integer) As T
+    Friend Shared Function Feld(Of T As CSteuerelement)(ByVal Nummer As Integer) As T
         Return ImFenster(Function() ModGlobal.fr.Controls.OfType(Of T).First(Function(c) c.Feldnummer = Nummer))
     End Function
 

@@ -698,7 +698,7 @@ Module LORBEVEXHandling
                 Finally
                     GSM_BinDranFlag("GSM_GetQuality") = False
                 End Try
-                Quality = Convert.ToSingle(QualityText)
+                Quality = Convert.ToSingle(Split(QualityText, ",")(0)) ' +CSQ: Empfangsstärke,Bitfehlerrate
                 Return Quality
             End If
         Catch ex As Exception
