@@ -68,6 +68,8 @@ Public Class MeldungenVersandTests
             Assert.Contains("From: anlage@example.com", mail)
             Assert.Contains("Subject: Tanksimulation", mail)
             Assert.Matches("\r?\nTank x steht auf \d+\r?\n", mail)
+            ' die Uhrzeit ist UTC
+            Assert.Matches("Date: \w{3}, \d+ \w{3} \d{4} \d\d:\d\d:\d\d \+0000", mail)
 
             Dim erste As Integer = ModGlobal.VDF(2, 101).Wert
             Eins(3)

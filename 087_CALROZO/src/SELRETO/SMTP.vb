@@ -642,7 +642,7 @@ Public Class SMTP
             strTemp = strTemp & " " & Left(MyDTFI.GetMonthName(Now.Month), 3)
             strTemp = strTemp & " " & Format(Now.Year, "0000") & " "
             Dim fi As Integer = TimeZone.CurrentTimeZone.GetUtcOffset(DateTime.Now).Hours * 100
-            strTemp &= TimeZone.CurrentTimeZone.ToUniversalTime(DateTime.Now).ToString("HH:mm:ss +1000 ") + vbCrLf
+            strTemp &= TimeZone.CurrentTimeZone.ToUniversalTime(DateTime.Now).ToString("HH:mm:ss +0000 ") + vbCrLf
 
             If myUseSSL = False Then
                 e = SendMessage(Encoding.ASCII.GetBytes(strTemp), theClientStream)
