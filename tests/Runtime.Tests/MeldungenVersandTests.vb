@@ -34,11 +34,27 @@ Public Class MeldungenVersandTests
         Return p
     End Function
 
-    ''' <summary>Das GSM-Modem mit dem Ordner seines Speichers an 127.0.0.1:20121.</summary>
-    Private Shared Function Modem(ByVal Ordner As String) As Process
-        Directory.CreateDirectory(Ordner)
-        Return Server(20121, "socat", "TCP-LISTEN:20121,bind=127.0.0.1,reuseaddr,fork ""EXEC:mono " & ModemExe & " " & Ordner & ",pty,raw,echo=0""")
-    End Function
+    ''' <summary>
+    ''' Im laufenden Beispiel (ordner): Bild 60 und das GSM-Modem an 127.0.0.1:20121; Test bekommt den
+    ''' Ordner seines Speichers.
+    ''' </summary>
+    Private Shared Sub MitModem(ByVal Ordner As String, ByVal Test As Action(Of String))
+        Dim speicher As String = Path.Combine(Ordner, "Modem")
+        Directory.CreateDirectory(speicher)
+        ProtokollTests.Bild(60, 21)
+        Using socat As Process = Server(20121, "socat", "TCP-LISTEN:20121,bind=127.0.0.1,reuseaddr,fork ""EXEC:mono " & ModemExe & " " & speicher & ",pty,raw,echo=0""")
+            Try
+                Test(speicher)
+            Finally
+                socat.Kill()
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>Das Netz stellt dem Modem eine SMS zu.</summary>
+    Private Shared Sub Zustellen(ByVal Speicher As String, ByVal Nummer As String, ByVal Text As String)
+        Process.Start(New ProcessStartInfo("mono", ModemExe & " " & Speicher & " " & Nummer & " """ & Text & """") With {.UseShellExecute = False}).WaitForExit()
+    End Sub
 
     ''' <summary>Gibt 1 in das Eingabefeld Nummer von Bild 60 ein.</summary>
     Private Shared Sub Eins(ByVal Nummer As Integer)
@@ -86,37 +102,29 @@ Public Class MeldungenVersandTests
     ''' </summary>
     <Fact>
     Public Sub Sms_SkriptSendetUeberModem_FragtAbUndHoltEmpfangeneAb()
-        Getrennt(Befehlszeile, Sub(ordner)
-            Dim speicher As String = Path.Combine(ordner, "Modem")
-            ProtokollTests.Bild(60, 21)
-            Using socat As Process = Modem(speicher)
-                Try
-                    Eins(7)
-                    Assert.True(Warten(Function() ModGlobal.VDF(2, 105).Wert = 2, 20), "SMS nicht gesendet, Zustand " & ModGlobal.VDF(2, 105).Wert)
-                    Dim befehle As String() = File.ReadAllLines(Path.Combine(speicher, "AT.log"))
-                    Assert.Contains("AT+CMGF=1", befehle)
-                    Dim sms As Integer = Array.IndexOf(befehle, "AT+CMGS=""+491701234567""")
-                    Assert.Matches("^> Tank x steht auf \d+$", befehle(sms + 1))
-                    Assert.Matches("^\+491701234567" & vbTab & "Tank x steht auf \d+$", File.ReadAllLines(Path.Combine(speicher, "Gesendet.txt")).Single)
+        Getrennt(Befehlszeile, Sub(ordner) MitModem(ordner, Sub(speicher)
+            Eins(7)
+            Assert.True(Warten(Function() ModGlobal.VDF(2, 105).Wert = 2, 20), "SMS nicht gesendet, Zustand " & ModGlobal.VDF(2, 105).Wert)
+            Dim befehle As String() = File.ReadAllLines(Path.Combine(speicher, "AT.log"))
+            Assert.Contains("AT+CMGF=1", befehle)
+            Dim sms As Integer = Array.IndexOf(befehle, "AT+CMGS=""+491701234567""")
+            Assert.Matches("^> Tank x steht auf \d+$", befehle(sms + 1))
+            Assert.Matches("^\+491701234567" & vbTab & "Tank x steht auf \d+$", File.ReadAllLines(Path.Combine(speicher, "Gesendet.txt")).Single)
 
-                    Eins(11)
-                    Assert.True(Warten(Function() ModGlobal.VDF(2, 107).Wert = 20, 20), "Empfang " & ModGlobal.VDF(2, 107).Wert)
-                    Assert.Equal(0S, ModGlobal.VDF(2, 109).Wert)
-                    Assert.True(Warten(Function() File.ReadAllLines(Path.Combine(speicher, "AT.log")).Contains("AT+CUSD=1,""*100#"""), 10), "Guthaben nicht abgefragt")
-                    Threading.Thread.Sleep(2000)
-                    Eins(11)
-                    Assert.True(Warten(Function() ModGlobal.VDF(2, 108).Wert = 991, 20), "Guthaben " & ModGlobal.VDF(2, 108).Wert)
+            Eins(11)
+            Assert.True(Warten(Function() ModGlobal.VDF(2, 107).Wert = 20, 20), "Empfang " & ModGlobal.VDF(2, 107).Wert)
+            Assert.Equal(0S, ModGlobal.VDF(2, 109).Wert)
+            Assert.True(Warten(Function() File.ReadAllLines(Path.Combine(speicher, "AT.log")).Contains("AT+CUSD=1,""*100#"""), 10), "Guthaben nicht abgefragt")
+            Threading.Thread.Sleep(2000)
+            Eins(11)
+            Assert.True(Warten(Function() ModGlobal.VDF(2, 108).Wert = 991, 20), "Guthaben " & ModGlobal.VDF(2, 108).Wert)
 
-                    Process.Start(New ProcessStartInfo("mono", ModemExe & " " & speicher & " +491709876543 ""Hallo Anlage""") With {.UseShellExecute = False}).WaitForExit()
-                    Eins(16)
-                    Assert.True(Warten(Function() ModGlobal.VDF(2, 112).Wert = 1, 20), "SMS nicht abgeholt: " & ModGlobal.VDF(2, 112).Wert)
-                    Assert.Contains("AT+CMGD=1,4", File.ReadAllLines(Path.Combine(speicher, "AT.log")))
-                    Assert.All(File.ReadAllLines(Path.Combine(speicher, "SMS.txt")), Sub(z) Assert.Equal("", z))
-                Finally
-                    socat.Kill()
-                End Try
-            End Using
-        End Sub)
+            Zustellen(speicher, "+491709876543", "Hallo Anlage")
+            Eins(16)
+            Assert.True(Warten(Function() ModGlobal.VDF(2, 112).Wert = 1, 20), "SMS nicht abgeholt: " & ModGlobal.VDF(2, 112).Wert)
+            Assert.Contains("AT+CMGD=1,4", File.ReadAllLines(Path.Combine(speicher, "AT.log")))
+            Assert.All(File.ReadAllLines(Path.Combine(speicher, "SMS.txt")), Sub(z) Assert.Equal("", z))
+        End Sub))
     End Sub
 
     ''' <summary>
@@ -125,22 +133,14 @@ Public Class MeldungenVersandTests
     ''' </summary>
     <Fact>
     Public Sub SmsEmpfang_SetztPvUndSchicktRueckmeldung()
-        Getrennt(Befehlszeile, Sub(ordner)
-            Dim speicher As String = Path.Combine(ordner, "Modem")
-            ProtokollTests.Bild(60, 21)
-            Using socat As Process = Modem(speicher)
-                Try
-                    Process.Start(New ProcessStartInfo("mono", ModemExe & " " & speicher & " +491701234567 ""Licht an""") With {.UseShellExecute = False}).WaitForExit()
-                    Eins(19)
-                    Assert.True(Warten(Function() ModGlobal.VDF(2, 110).Wert = 1, 40), "SMS schaltet das Licht nicht ein")
-                    Assert.True(Warten(Function() File.Exists(Path.Combine(speicher, "Gesendet.txt")), 20), "keine Rückmeldung")
-                    Assert.Matches("^\+491701234567" & vbTab & "<.+> licht ist an$", File.ReadAllLines(Path.Combine(speicher, "Gesendet.txt")).Single)
-                    Assert.Contains("AT+CMGD=1", File.ReadAllLines(Path.Combine(speicher, "AT.log")))
-                Finally
-                    socat.Kill()
-                End Try
-            End Using
-        End Sub)
+        Getrennt(Befehlszeile, Sub(ordner) MitModem(ordner, Sub(speicher)
+            Zustellen(speicher, "+491701234567", "Licht an")
+            Eins(19)
+            Assert.True(Warten(Function() ModGlobal.VDF(2, 110).Wert = 1, 40), "SMS schaltet das Licht nicht ein")
+            Assert.True(Warten(Function() File.Exists(Path.Combine(speicher, "Gesendet.txt")), 20), "keine Rückmeldung")
+            Assert.Matches("^\+491701234567" & vbTab & "<.+> licht ist an$", File.ReadAllLines(Path.Combine(speicher, "Gesendet.txt")).Single)
+            Assert.Contains("AT+CMGD=1", File.ReadAllLines(Path.Combine(speicher, "AT.log")))
+        End Sub))
     End Sub
 
 End Class
