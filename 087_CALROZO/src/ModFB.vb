@@ -1475,6 +1475,8 @@ Module ModFB
                 Dim readerXML As XmlReader = XmlReader.Create(Property_Name, readerSettings)
                 Dim doc As XmlDocument = New XmlDocument()
                 doc.Load(readerXML)
+                ' die Datei bleibt nicht offen: FB.XML lässt sich ändern und mit FBUpdate neu lesen
+                readerXML.Close()
                 Dim root As XmlNode = doc.DocumentElement
                 Dim xmlnl As XmlNodeList = root.ChildNodes
                 Dim itemnode As XmlNode
@@ -1536,11 +1538,11 @@ Module ModFB
                                                 For Each node2 In nl2
                                                     If node2.Name.ToUpper = "P" Then
                                                         nl3 = node2.ChildNodes
-                                                        ' Counter and newP are not reset for each P element.
-                                                        ' A P lacking any field keeps that field from the P
-                                                        ' before it.
+                                                        ' Counter is not reset for each P element; newP starts
+                                                        ' empty, so a P lacking a field (PRE when it has no
+                                                        ' constant) leaves it empty.
                                                         Dim Counter As Integer
-                                                        Dim newP As FB_Interfaces.Lannetec.IFB.PV_Struct
+                                                        Dim newP As New FB_Interfaces.Lannetec.IFB.PV_Struct
                                                         Dim node3 As XmlNode
                                                         For Each node3 In nl3
                                                             Select Case node3.Name.ToUpper
