@@ -79,6 +79,7 @@ Partial Public Module ModGlobal
         If Projekt.SNMPTrap_Server Then Server_On_Off(Server_Features.SNMP_Trap_Receiver, True)
         If Projekt.HTML <> 0 Then Server_On_Off(Server_Features.WebRemote, True)
         If Projekt.FB <> 0 Then Server_On_Off(Server_Features.FB, True)
+        If Projekt.GSM_Empfang Then Server_On_Off(Server_Features.GSM_Receive, True)
 
         ' Hintergrund-Threads: Meldesystem, Protokoll, Systemtimer, Watchdog
         If Meldesystem_Is_Threaded Then
