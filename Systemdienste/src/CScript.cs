@@ -4,7 +4,8 @@ using ScriptingInterfaces.Lannetec;
 /// <summary>
 /// Projektskript des Beispiels (Bild 65): zeigt, was ein Skript vom Laufzeitsystem erfährt, und
 /// ändert, was der Bediener sieht: Zeit, Bild, Benutzer, Meldungen, Texte, Felder und Variablen
-/// über ihren Globalnamen. Es schreibt nur GR 2 PV 150 bis 209 und den Text 2201.
+/// über ihren Globalnamen. Es schreibt nur GR 2 PV 150 bis 209 und den Text 2201, und es füllt die
+/// Tabelle auf Bild 12 (Feld 31), die sich erst zeigt, wenn ein Skript sie anlegt.
 /// </summary>
 public class CScript : IScript
 {
@@ -20,6 +21,7 @@ public class CScript : IScript
     private int m_VDF_PV;
     private int m_VDF_Offset;
     private bool m_Gestartet;
+    private bool m_TabelleAngelegt;
 
     public CScript()
     {
@@ -74,6 +76,24 @@ public class CScript : IScript
             {
                 CALROZO.WriteFattr(31, 99, sichtbar);
             }
+        }
+
+        //================================ Tabelle auf Bild 12 (Feld 31), bei jedem Aufbau des Bildes ======
+        if (CALROZO.GetPictureNumber() == 12)
+        {
+            if (!m_TabelleAngelegt)
+            {
+                m_TabelleAngelegt = true;
+                CALROZO.TabInit(31, 3, 0, 4, 0, "Arial", 10);
+                for (int zeile = 1; zeile <= 3; zeile++)
+                {
+                    CALROZO.TabWriteCel(31, 1, zeile, "Kessel " + zeile);
+                }
+            }
+        }
+        else
+        {
+            m_TabelleAngelegt = false;
         }
 
         Fehlerstring = "";

@@ -299,8 +299,8 @@ Public Class FelderTests
     End Sub
 
     ''' <summary>
-    ''' Tabelle: ein Skript legt sie an (TabInit, TabWriteCel); sie zeigt sich, und ein Klick auf eine
-    ''' Zeile schreibt deren Nummer in die PV (EinFeld 1); Skripte lesen die Zellen (TabReadCel).
+    ''' Tabelle: das Skript Systemdienste legt sie an (TabInit, TabWriteCel); sie zeigt sich, und ein Klick
+    ''' auf eine Zeile schreibt deren Nummer in die PV (EinFeld 1); Skripte lesen die Zellen (TabReadCel).
     ''' </summary>
     <Fact>
     Public Sub Tabelle_vomSkriptGefuellt_KlickSchreibtZeile()
@@ -308,15 +308,7 @@ Public Class FelderTests
             Bild(12)
             Dim skript As ScriptingInterfaces.Lannetec.IVOK = ModGlobal.cScriptCALROZO
             Dim tabelle As CTabelle = Feld(Of CTabelle)(31)
-            Assert.False(ImFenster(Function() tabelle.Visible))
-            ImFenster(Function()
-                          skript.TabInit(31, 3, 0, 4, 0, "Arial", 10)
-                          For zeile As Integer = 1 To 3
-                              skript.TabWriteCel(31, 1, zeile, "Kessel " & zeile)
-                          Next
-                          Return True
-                      End Function)
-            Assert.True(Warten(Function() ImFenster(Function() tabelle.Visible), 5), "Tabelle zeigt sich nach TabInit nicht")
+            Assert.True(Warten(Function() ImFenster(Function() tabelle.Visible), 10), "Skript legt die Tabelle nicht an")
             Assert.Equal("Kessel 2", ImFenster(Function() skript.TabReadCel(31, 1, 2)))
             Dim kopf As Integer = ImFenster(Function() CType(tabelle.Items(0), TabRow).RowHeight)
             Dim hoehe As Integer = ImFenster(Function() CType(tabelle.Items(1), TabRow).RowHeight)
