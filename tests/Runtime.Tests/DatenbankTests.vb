@@ -266,4 +266,26 @@ Public Class DatenbankTests
         End Sub)
     End Sub
 
+    ''' <summary>
+    ''' Meldeprotokoll in die Datenbank (Projektdatei Byte 1237 Bit 2, Verbindung AlarmSystem =
+    ''' Meldungen): eine Meldung (GR 6 PV 140 Bit 0) kommt mit Zeit, Status -N, Nummer und Text in
+    ''' calrozo_meldungen, ihr Gehen mit -G.
+    ''' </summary>
+    <Fact>
+    Public Sub Meldungen_ImDatenbankArchiv()
+        Abfrage("DROP TABLE IF EXISTS calrozo_meldungen")
+        Getrennt(Befehlszeile, Sub(ordner)
+            Assert.Equal("Meldungen", ModGlobal.Projekt.MeldeDBConnection)
+            ModGlobal.VDF(6, 140).Wert = 1
+            Assert.True(Warten(Function() Zeilen("calrozo_meldungen", "Status = '-N' AND M_No = 1 AND Text <> ''") = 1, 15), "Meldung kommt nicht in die Datenbank")
+            ModGlobal.VDF(6, 140).Wert = 0
+            Assert.True(Warten(Function() Zeilen("calrozo_meldungen", "Status = '-G' AND M_No = 1") = 1, 15), "Gehen der Meldung kommt nicht in die Datenbank")
+        End Sub, Vorbereiten:=Sub(ordner)
+            Dim prj As String = Path.Combine(ordner, "Beispiel.prj")
+            Dim daten() As Byte = File.ReadAllBytes(prj)
+            daten(1237) = daten(1237) Or CByte(4)
+            File.WriteAllBytes(prj, daten)
+        End Sub)
+    End Sub
+
 End Class
