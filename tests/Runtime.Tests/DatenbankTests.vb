@@ -288,4 +288,80 @@ Public Class DatenbankTests
         End Sub)
     End Sub
 
+    ''' <summary>Ein Knopf des Linienschreiber-Menüs, wie sein Klick ihn auslöst.</summary>
+    Private Shared Sub Menüknopf(ByVal Menü As DBReportProMenu, ByVal Knopf As PictureBox)
+        ModGlobal.fr.BeginInvoke(New MethodInvoker(Sub() Menü.GetType.GetMethod("btnClicked", Alle).Invoke(Menü, New Object() {Knopf, EventArgs.Empty})))
+    End Sub
+
+    ''' <summary>
+    ''' Linienschreiber (Bild 51): ein Klick öffnet sein Menü; der Datumsfilter (frmDBReport_Filter)
+    ''' bietet die Zeitspalte an und lädt nur die Zeilen des Zeitbereichs, die Einstellungen
+    ''' (frmDBReportSettings) zeigen die Kurven, die Tabellenansicht listet die Zeilen, ein Zoom-Rechteck
+    ''' zeigt einen Ausschnitt.
+    ''' </summary>
+    <Fact>
+    Public Sub Linienschreiber_MenueFilterEinstellungenTabelleZoom()
+        Abfrage("DROP TABLE IF EXISTS calrozo_messwerte")
+        Getrennt(Befehlszeile, Sub(ordner)
+            Bild(50, 19)
+            Dim zeiten As New List(Of Date)
+            For Each wert As Short In New Short() {11, 22, 33}
+                ModGlobal.VDF(7, 150).Wert = wert
+                Klicken(Feld(Of cBitschalter)(10))
+                Assert.True(Warten(Function() Zeilen("calrozo_messwerte", "Messwert1 = " & wert) = 1, 10), "Protokoll schreibt keine Zeile " & wert)
+                zeiten.Add(CDate(Abfrage("SELECT Zeit FROM calrozo_messwerte WHERE Messwert1 = " & wert)))
+                Threading.Thread.Sleep(1100)
+            Next
+            Bild(51, 13)
+            Dim lw As DBReportPro = Feld(Of DBReportPro)(2)
+            Assert.True(Warten(Function() Werte(lw, 1).Length = 3, 10), "Linienschreiber lädt die Werte nicht")
+
+            ' Klick: das Menü, daraus der Datumsfilter über die zweite und dritte Zeile
+            ModGlobal.fr.BeginInvoke(New MethodInvoker(Sub() GetType(DBReportPro).GetMethod("DBReportPro_MouseUp", Alle).Invoke(lw, New Object() {lw, New MouseEventArgs(MouseButtons.Left, 1, 100, 100, 0)})))
+            Dim menü As DBReportProMenu = Offen(Of DBReportProMenu)()
+            Menüknopf(menü, menü.btnFilter)
+            Dim filter As frmDBReport_Filter = Offen(Of frmDBReport_Filter)()
+            ImFenster(Function()
+                          Assert.Equal("Zeit", CStr(filter.cmbDateTimeFields.SelectedItem))
+                          filter.dtStartDate.Value = zeiten(1)
+                          filter.dtStartTime.Value = zeiten(1)
+                          filter.dtEndDate.Value = zeiten(2)
+                          filter.dtEndTime.Value = zeiten(2)
+                          filter.btnSetFilter.PerformClick()
+                          Return True
+                      End Function)
+            Assert.True(Warten(Function() Werte(lw, 1).SequenceEqual(New Single() {22, 33}), 10), "Filter lädt den Zeitbereich nicht: " & String.Join(",", Werte(lw, 1)))
+            ImFenster(Function()
+                          filter.Close()
+                          Return True
+                      End Function)
+
+            ' Einstellungen über die Taste S, Tabellenansicht über das Menü
+            ImFenster(Function() lw.ProcessKeyUp(Keys.None, Keys.S))
+            Dim einstellungen As frmDBReportSettings = Offen(Of frmDBReportSettings)()
+            ImFenster(Function()
+                          einstellungen.Close()
+                          Return True
+                      End Function)
+            ImFenster(Function() lw.ProcessKeyUp(Keys.None, Keys.B))
+            menü = Offen(Of DBReportProMenu)()
+            Menüknopf(menü, menü.btnTable)
+            Assert.True(Warten(Function() ImFenster(Function() lw.View = DBReportView.Table AndAlso lw.Controls.OfType(Of DBReportTable).Any AndAlso lw.Controls.OfType(Of DBReportTable).Single.Items.Count = 2), 10), "Tabellenansicht listet die Zeilen nicht")
+            ImFenster(Function()
+                          lw.SetView(DBReportView.Diagram)
+                          Return True
+                      End Function)
+
+            ' Zoom X: das Rechteck über die linke Hälfte
+            ImFenster(Function()
+                          lw.SetZoom(ZoomMode.ZoomX)
+                          GetType(DBReportPro).GetMethod("DBReportPro_MouseDown", Alle).Invoke(lw, New Object() {lw, New MouseEventArgs(MouseButtons.Left, 1, 0, 10, 0)})
+                          GetType(DBReportPro).GetMethod("DBReportPro_MouseUp", Alle).Invoke(lw, New Object() {lw, New MouseEventArgs(MouseButtons.Left, 1, lw.Width \ 2, 200, 0)})
+                          Return True
+                      End Function)
+            Assert.Equal(0.5F, CSng(Privat(lw, "pr_zoomRightBorder")), 2)
+            Assert.Equal(1, CInt(Privat(lw, "pr_zoomCount")))
+        End Sub)
+    End Sub
+
 End Class
