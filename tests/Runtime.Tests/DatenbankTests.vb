@@ -364,4 +364,40 @@ Public Class DatenbankTests
         End Sub)
     End Sub
 
+    ''' <summary>
+    ''' Firebird (DBMS 0, FirebirdSql.Data.FirebirdClient) eingebettet über Debians Firebird-3-Engine
+    ''' (ServerType=1, libfbclient): die Verbindung Messwerte auf eine Datenbankdatei im Projektordner;
+    ''' das Protokoll legt seine Tabelle samt Autowert an und schreibt, der Linienschreiber liest.
+    ''' </summary>
+    <Fact>
+    Public Sub Firebird_ProtokollUndLinienschreiber()
+        Getrennt(Befehlszeile, Sub(ordner)
+            Bild(50, 19)
+            For Each wert As Short In New Short() {14, 41}
+                ModGlobal.VDF(7, 150).Wert = wert
+                Klicken(Feld(Of cBitschalter)(10))
+                Assert.True(Warten(Function() ModGlobal.VDF(6, 200).Wert = 0, 10), "Protokoll läuft nicht")
+                Threading.Thread.Sleep(500)
+            Next
+            Bild(51, 13)
+            Dim lw As DBReportPro = Feld(Of DBReportPro)(2)
+            Assert.True(Warten(Function() Werte(lw, 1).SequenceEqual(New Single() {14, 41}), 15), "Linienschreiber liest die Firebird-Tabelle nicht: " & String.Join(",", Werte(lw, 1)))
+        End Sub, Vorbereiten:=Sub(ordner)
+            Dim fdb As String = Path.Combine(ordner, "Beispiel", "Messwerte.fdb")
+            Dim parameter As String = "ServerType=1;ClientLibrary=libfbclient.so.2;"
+            FirebirdSql.Data.FirebirdClient.FbConnection.CreateDatabase("Database=" & fdb & ";User=SYSDBA;Password=masterkey;" & parameter)
+            FirebirdSql.Data.FirebirdClient.FbConnection.ClearAllPools()
+            Dim xml As String = Path.Combine(ordner, "Beispiel", "DBConnections.xml")
+            Dim doc As New Xml.XmlDocument
+            doc.Load(xml)
+            Dim messwerte As Xml.XmlNode = doc.SelectSingleNode("//DBConnection_1")
+            messwerte("DBMS").InnerText = "0"
+            messwerte("Database").InnerText = fdb
+            messwerte("User").InnerText = "SYSDBA"
+            messwerte("Password").InnerText = "masterkey"
+            messwerte("Parameters").InnerText = parameter
+            doc.Save(xml)
+        End Sub)
+    End Sub
+
 End Class
