@@ -373,11 +373,11 @@ Public Class DatenbankTests
     Public Sub Firebird_ProtokollUndLinienschreiber()
         Getrennt(Befehlszeile, Sub(ordner)
             Bild(50, 19)
+            Dim csv As String = Path.Combine(ordner, "Beispiel", Now.ToString("ddMMyy") & "9.CSV")
             For Each wert As Short In New Short() {14, 41}
                 ModGlobal.VDF(7, 150).Wert = wert
                 Klicken(Feld(Of cBitschalter)(10))
-                Assert.True(Warten(Function() ModGlobal.VDF(6, 200).Wert = 0, 10), "Protokoll läuft nicht")
-                Threading.Thread.Sleep(500)
+                Assert.True(Warten(Function() File.Exists(csv) AndAlso File.ReadAllText(csv).Contains(";" & wert.ToString("00000") & ";"), 10), "Protokoll läuft nicht")
             Next
             Bild(51, 13)
             Dim lw As DBReportPro = Feld(Of DBReportPro)(2)
