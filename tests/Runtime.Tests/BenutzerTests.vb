@@ -77,10 +77,6 @@ Public Class BenutzerTests
         Assert.True(Warten(Function() Not Offen(Of frmAlpha)(), 10), "Texteingabe schließt nicht")
     End Sub
 
-    Friend Shared Function Feld(Of T As CSteuerelement)(ByVal Nummer As Integer) As T
-        Return ImFenster(Function() ModGlobal.fr.Controls.OfType(Of T).First(Function(c) c.Feldnummer = Nummer))
-    End Function
-
     ''' <summary>Ein Klick auf das Systemfeld (OnClick, wie der Klick des Bedieners es ruft).</summary>
     Private Shared Sub Klicken(ByVal Sysfeld As Systemfeld)
         ModGlobal.fr.BeginInvoke(New MethodInvoker(Sub() GetType(Systemfeld).GetMethod("OnClick", Privat).Invoke(Sysfeld, New Object() {EventArgs.Empty})))

@@ -14,19 +14,9 @@ Public Class DatenbankTests
     Private Const Befehlszeile As String = "\path=""{0}/Beispiel"" ""Beispiel"""
     Private Const Alle As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
 
-    Private Shared Function Feld(Of T As CSteuerelement)(ByVal Nummer As Integer) As T
-        Return ImFenster(Function() ModGlobal.fr.Controls.OfType(Of T).First(Function(c) c.Feldnummer = Nummer))
-    End Function
-
     ''' <summary>Klick auf ein Feld: sein eigenes OnClick, wie der Bediener es auslöst.</summary>
     Private Shared Sub Klicken(ByVal c As Control)
         ModGlobal.fr.BeginInvoke(New MethodInvoker(Sub() GetType(Control).GetMethod("OnClick", Alle).Invoke(c, New Object() {EventArgs.Empty})))
-    End Sub
-
-    ''' <summary>Bildwechsel über das Menüfeld Menü des aktuellen Bildes.</summary>
-    Private Shared Sub Bild(ByVal Nummer As Integer, ByVal Menü As Integer)
-        Klicken(Feld(Of CMenü)(Menü))
-        Assert.True(Warten(Function() ModGlobal.fr.BildIndex = Nummer, 20), "Bild " & Nummer & " wurde nicht gebaut")
     End Sub
 
     Private Shared Function Privat(ByVal Objekt As Object, ByVal Name As String) As Object
@@ -94,7 +84,7 @@ Public Class DatenbankTests
     Public Sub Protokoll_SchreibtInDieDatenbank_LinienschreiberZeigtDieWerte()
         Abfrage("DROP TABLE IF EXISTS calrozo_messwerte")
         Getrennt(Befehlszeile, Sub(ordner)
-            Bild(50, 19)
+            ProtokollTests.Bild(50, 19)
             For Each wert As Short In New Short() {11, 25, 18}
                 ModGlobal.VDF(7, 150).Wert = wert
                 Klicken(Feld(Of cBitschalter)(10))
@@ -102,7 +92,7 @@ Public Class DatenbankTests
             Next
             Assert.Equal(3, CInt(Abfrage("SELECT MAX(Nr) FROM calrozo_messwerte")))
 
-            Bild(51, 13)
+            ProtokollTests.Bild(51, 13)
             Dim lw As DBReportPro = Feld(Of DBReportPro)(2)
             Assert.True(Warten(Function() Werte(lw, 1).SequenceEqual(New Single() {11, 25, 18}), 10), "Linienschreiber lädt die Werte nicht: " & String.Join(",", Werte(lw, 1)))
             Assert.Equal(New String() {"Zeit", "Messwert1"}, lw.Headers.Take(2))
@@ -123,10 +113,10 @@ Public Class DatenbankTests
     Public Sub Kopplung14_DBSteuerungSchreibtDatensatz()
         Abfrage("DROP TABLE IF EXISTS calrozo_messwerte")
         Getrennt(Befehlszeile, Sub(ordner)
-            Bild(50, 19)
+            ProtokollTests.Bild(50, 19)
             Klicken(Feld(Of cBitschalter)(10))
             Assert.True(Warten(Function() Zeilen("calrozo_messwerte", "Messwert1 = 10") = 1, 10), "keine Zeile")
-            Bild(53, 15)
+            ProtokollTests.Bild(53, 15)
             Dim con As DBConnection = Feld(Of DBDataProvider)(2).DBConnection
             Drücken(2)
             Assert.True(Warten(Function() con.GetRecordCount = 1, 10), "nicht geladen")
@@ -158,7 +148,7 @@ Public Class DatenbankTests
             File.WriteAllText(Path.Combine(projekt, "VisAMVOK.ini"), File.ReadAllText(Path.Combine(projekt, "VisAMVOK.ini")).Replace("DebugSQL=0", "DebugSQL=1"))
         End Sub, Neustart:=Sub(ordner)
             Assert.True(ModGlobal.DebugSQL, "DebugSQL aus VisAMVOK.ini nicht gelesen")
-            Bild(50, 19)
+            ProtokollTests.Bild(50, 19)
             Klicken(Feld(Of cBitschalter)(10))
             Dim liste As frmDBErrorList = Nothing
             Assert.True(Warten(Function()
@@ -169,10 +159,10 @@ Public Class DatenbankTests
             Assert.Contains(fehler, Function(f) f.ErrorSource.StartsWith("Protocol-Segment 9") AndAlso f.ErrorMsg.Contains("calrozo"))
             Assert.True(Warten(Function() ModGlobal.VDF(6, 200).Wert = 0, 10), "Steuerwort bleibt stehen")
 
-            Bild(51, 13)
+            ProtokollTests.Bild(51, 13)
             Assert.True(Warten(Function() ImFenster(Function() liste.dgErrorList.VisibleRowCount) > fehler.Count, 15), "Fehler des Linienschreibers fehlen")
-            Bild(50, 3)
-            Bild(52, 14)
+            ProtokollTests.Bild(50, 3)
+            ProtokollTests.Bild(52, 14)
             StartTests.Eingeben(Feld(Of CDezimal)(11), "6", "0", "OK")
             Assert.True(Warten(Function() ModGlobal.VDF(7, 150).Wert = 60, 10), "Eingabe läuft nicht weiter")
         End Sub)
@@ -185,8 +175,8 @@ Public Class DatenbankTests
     <Fact>
     Public Sub ChartUndTrend_ZeichnenDieLivePVs()
         Getrennt(Befehlszeile, Sub(ordner)
-            Bild(50, 19)
-            Bild(52, 14)
+            ProtokollTests.Bild(50, 19)
+            ProtokollTests.Bild(52, 14)
             Dim chart As CChart = Feld(Of CChart)(2)
             Dim trend As CLinienDiagramm = ImFenster(Function() ModGlobal.fr.Controls.OfType(Of CLinienDiagramm).Single)
             Dim linie As LDInfo = CType(trend.Diagramme(0), LDInfo)
@@ -223,7 +213,7 @@ Public Class DatenbankTests
     <Fact>
     Public Sub DBReport_ListetUndZeichnetDieProtokolliertenWerte()
         Getrennt(Befehlszeile, Sub(ordner)
-            Bild(50, 19)
+            ProtokollTests.Bild(50, 19)
             Dim csv As String = Path.Combine(ordner, "Beispiel", Now.ToString("ddMMyy") & "9.CSV")
             For Each wert As Short In New Short() {12, 34}
                 ModGlobal.VDF(7, 151).Wert = wert
@@ -303,7 +293,7 @@ Public Class DatenbankTests
     Public Sub Linienschreiber_MenueFilterEinstellungenTabelleZoom()
         Abfrage("DROP TABLE IF EXISTS calrozo_messwerte")
         Getrennt(Befehlszeile, Sub(ordner)
-            Bild(50, 19)
+            ProtokollTests.Bild(50, 19)
             Dim zeiten As New List(Of Date)
             For Each wert As Short In New Short() {11, 22, 33}
                 ModGlobal.VDF(7, 150).Wert = wert
@@ -312,7 +302,7 @@ Public Class DatenbankTests
                 zeiten.Add(CDate(Abfrage("SELECT Zeit FROM calrozo_messwerte WHERE Messwert1 = " & wert)))
                 Threading.Thread.Sleep(1100)
             Next
-            Bild(51, 13)
+            ProtokollTests.Bild(51, 13)
             Dim lw As DBReportPro = Feld(Of DBReportPro)(2)
             Assert.True(Warten(Function() Werte(lw, 1).Length = 3, 10), "Linienschreiber lädt die Werte nicht")
 
@@ -372,14 +362,14 @@ Public Class DatenbankTests
     <Fact>
     Public Sub Firebird_ProtokollUndLinienschreiber()
         Getrennt(Befehlszeile, Sub(ordner)
-            Bild(50, 19)
+            ProtokollTests.Bild(50, 19)
             Dim csv As String = Path.Combine(ordner, "Beispiel", Now.ToString("ddMMyy") & "9.CSV")
             For Each wert As Short In New Short() {14, 41}
                 ModGlobal.VDF(7, 150).Wert = wert
                 Klicken(Feld(Of cBitschalter)(10))
                 Assert.True(Warten(Function() File.Exists(csv) AndAlso File.ReadAllText(csv).Contains(";" & wert.ToString("00000") & ";"), 10), "Protokoll läuft nicht")
             Next
-            Bild(51, 13)
+            ProtokollTests.Bild(51, 13)
             Dim lw As DBReportPro = Feld(Of DBReportPro)(2)
             Assert.True(Warten(Function() Werte(lw, 1).SequenceEqual(New Single() {14, 41}), 15), "Linienschreiber liest die Firebird-Tabelle nicht: " & String.Join(",", Werte(lw, 1)))
         End Sub, Vorbereiten:=Sub(ordner)

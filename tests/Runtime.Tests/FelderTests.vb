@@ -19,10 +19,6 @@ Public Class FelderTests
         Assert.True(Warten(Function() ImFenster(Function() ModGlobal.fr.BildIndex) = n, 20), "Bild " & n & " wurde nicht gebaut")
     End Sub
 
-    Private Shared Function Feld(Of T As CSteuerelement)(ByVal Nummer As Integer) As T
-        Return ImFenster(Function() ModGlobal.fr.Controls.OfType(Of T).First(Function(c) c.Feldnummer = Nummer))
-    End Function
-
     Private Shared Sub Klick(ByVal Feld As CSteuerelement)
         ImFenster(Function()
                       Feld.RaiseOnClick()

@@ -89,6 +89,11 @@ Public Module Laufzeit
         Return Bedingung()
     End Function
 
+    ''' <summary>Das Feld mit dieser Feldnummer im aktuellen Bild.</summary>
+    Public Function Feld(Of T As Control)(ByVal Nummer As Integer) As T
+        Return ImFenster(Function() ModGlobal.fr.Controls.OfType(Of T).First(Function(c) TypeOf c Is CSteuerelement AndAlso CType(CObj(c), CSteuerelement).Feldnummer = Nummer))
+    End Function
+
     ''' <summary>Führt f im Fenster des Laufzeitsystems aus (Steuerelemente gehören seinem Thread).</summary>
     Public Function ImFenster(Of T)(ByVal f As Func(Of T)) As T
         Return CType(ModGlobal.fr.Invoke(f), T)

@@ -58,7 +58,7 @@ Public Class MeldungenVersandTests
 
     ''' <summary>Gibt 1 in das Eingabefeld Nummer von Bild 60 ein.</summary>
     Private Shared Sub Eins(ByVal Nummer As Integer)
-        StartTests.Eingeben(ProtokollTests.Feld(Of CDezimal)(Nummer), "1", "OK")
+        StartTests.Eingeben(Feld(Of CDezimal)(Nummer), "1", "OK")
     End Sub
 
     ''' <summary>

@@ -18,10 +18,6 @@ Public Class ProtokollTests
         Assert.True(Warten(Function() ModGlobal.fr.BildIndex = Nummer, 20), "Bild " & Nummer & " wurde nicht gebaut")
     End Sub
 
-    Friend Shared Function Feld(Of T As CSteuerelement)(ByVal Nummer As Integer) As T
-        Return ImFenster(Function() ModGlobal.fr.Controls.OfType(Of T).First(Function(c) c.Feldnummer = Nummer))
-    End Function
-
     ''' <summary>Klick auf ein Feld: sein eigenes OnClick, wie der Bediener es auslöst.</summary>
     Private Shared Sub Klicken(ByVal c As Control)
         ModGlobal.fr.BeginInvoke(New MethodInvoker(Sub() GetType(Control).GetMethod("OnClick", Alle).Invoke(c, New Object() {EventArgs.Empty})))

@@ -86,6 +86,8 @@ Public Class ServerTests
                 Handshake = Text.Encoding.ASCII.GetString(b, 0, c.GetStream.Read(b, 0, b.Length))
             Catch ex As IOException
             End Try
+            ' Antworten nach dem Handshake kommen aus dem Takt des Servers: unter Last auch später
+            c.ReceiveTimeout = 15000
         End Sub
 
         Private Function Verschluesseln(ByVal Nachricht As String) As String

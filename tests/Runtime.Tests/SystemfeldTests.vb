@@ -14,10 +14,6 @@ Public Class SystemfeldTests
 
     Private Const Befehlszeile As String = "\path=""{0}/Beispiel"" ""Beispiel"""
 
-    Private Shared Function Feld(Of T As Control)(ByVal Nummer As Integer) As T
-        Return ImFenster(Function() ModGlobal.fr.Controls.OfType(Of T).First(Function(c) CType(CObj(c), CSteuerelement).Feldnummer = Nummer))
-    End Function
-
     Private Shared Function Fenster(Of T As Form)() As T
         Dim f As T = Nothing
         Assert.True(Warten(Function()
