@@ -44,7 +44,7 @@ namespace ValvoTra
 				if(System.IO.File.Exists(Filename) == false)
 					return false;
 
-				System.IO.StreamReader FileStream = new System.IO.StreamReader(Filename, System.Text.Encoding.Default);
+				System.IO.StreamReader FileStream = new System.IO.StreamReader(Filename, System.Text.Encoding.Unicode);
 				while(FileStream.EndOfStream == false)
 				{
 					tmpRow = FileStream.ReadLine().Trim();

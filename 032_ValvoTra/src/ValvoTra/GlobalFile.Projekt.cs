@@ -177,6 +177,12 @@ namespace ValvoTra
 					p.fieldProperties.AddRange(setFieldProperties(File.ReadAllBytes(feldDatei), erw == null ? null : File.ReadAllBytes(erw), null, nr));
 				}
 				SetMainTitle();
+				// Ein Projekt ist offen: die Menüs werden benutzbar, wie die Edition des Projekts es erlaubt.
+				if (frmMain0 != null)
+				{
+					frmMain0.makeMenuItemsVisible();
+					frmMain0.setCALROZOMode();
+				}
 				return true;
 			}
 			catch (Exception ex)
