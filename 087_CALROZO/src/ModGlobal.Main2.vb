@@ -125,7 +125,10 @@ Partial Public Module ModGlobal
         Next
         If ordner = "" Then Return ""
         If name = "" Then name = Path.GetFileName(ordner)
-        Return Path.Combine(Path.GetDirectoryName(ordner), name & ".prj")
+        Dim datei As String = Path.Combine(Path.GetDirectoryName(ordner), name & ".prj")
+        If Not Directory.Exists(Path.GetDirectoryName(datei)) Then Return datei
+        ' die Datei, wie sie im Ordner heißt: der Editor schreibt ".Prj"
+        Return If(Directory.GetFiles(Path.GetDirectoryName(datei)).FirstOrDefault(Function(f) String.Compare(f, datei, True) = 0), datei)
     End Function
 
     ''' <summary>

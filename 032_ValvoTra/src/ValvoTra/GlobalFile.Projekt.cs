@@ -293,14 +293,25 @@ namespace ValvoTra
 				File.WriteAllLines(Path.Combine(p.Path, "Feldtexte.txt"), texte.Keys.Cast<TextKey>().OrderBy(k => k.TextNr).ThenBy(k => k.LangNr).Select(k => k.TextNr + ":" + k.LangNr + ":" + texte[k]), Encoding.Unicode);
 				SpeichereVDF(p);
 
-				// Felder je Bild
-				foreach (IGrouping<int, Feld> bild in p.fieldProperties.Where(f => f.BildNr > 0 && !f.IsDisposed).GroupBy(f => f.BildNr))
-					using (FileStream fs = File.Create(Path.Combine(p.Path, "FeldB" + Microsoft.VisualBasic.Strings.Format(bild.Key, "000"))))
-						foreach (Feld f in bild)
-						{
-							byte[] satz = getFieldProperties(f);
-							fs.Write(satz, 0, satz.Length);
-						}
+				// Arbeitskopien der Bilder (tmpImg) ersetzen die Bilder des Projekts
+				string tmpImg = Path.Combine(p.Path, "tmpImg");
+				if (Directory.Exists(tmpImg))
+				{
+					foreach (string f in Directory.GetFiles(tmpImg))
+						File.Copy(f, VorhandeneDatei(Path.Combine(p.Path, Path.GetFileName(f))), true);
+					Directory.Delete(tmpImg, true);
+				}
+
+				// Felder je Bild unter dem Namen, den die Laufzeit liest; ein Bild ohne Felder bekommt
+				// eine leere Datei, ohne sie baut die Laufzeit das Bild nicht
+				for (int nr = 1; nr <= p.BildBackgroundPicture.Length; nr++)
+					if (p.BildBackgroundPicture[nr - 1] != null)
+						using (FileStream fs = File.Create(Path.Combine(p.Path, "FELDB" + Microsoft.VisualBasic.Strings.Format(nr, "000"))))
+							foreach (Feld f in p.fieldProperties.Where(f => f.BildNr == nr && !f.IsDisposed))
+							{
+								byte[] satz = getFieldProperties(f);
+								fs.Write(satz, 0, satz.Length);
+							}
 				SetChangeFlag(false);
 			}
 			catch (Exception ex)
@@ -460,6 +471,17 @@ namespace ValvoTra
 			if (!Directory.Exists(ordner)) return null;
 			if (ordner != m_DateiOrdner) { m_DateiListe = Directory.GetFiles(ordner); m_DateiOrdner = ordner; }
 			return m_DateiListe.FirstOrDefault(f => string.Compare(Path.GetFileName(f), name, true) == 0);
+		}
+
+		/// <summary>
+		/// Der Pfad, wie die Datei im Ordner heißt, ohne Rücksicht auf Groß-/Kleinschreibung (der
+		/// Projektdialog hängt ".Prj" an, das Beispiel heißt ".prj"); pfad, wenn keine passt.
+		/// </summary>
+		public static string VorhandeneDatei(string pfad)
+		{
+			string ordner = pfad == null ? null : Path.GetDirectoryName(pfad);
+			if (string.IsNullOrEmpty(ordner) || !Directory.Exists(ordner)) return pfad;
+			return Directory.GetFiles(ordner).FirstOrDefault(f => string.Compare(f, pfad, true) == 0) ?? pfad;
 		}
 
 		private static string Text(byte[] d, int start, int länge)

@@ -171,6 +171,7 @@ namespace ValvoTra
 		{
 			try
 			{
+				prjPath = GlobalFile.VorhandeneDatei(prjPath);
 				if (prjPath != null && File.Exists(prjPath))
 				{
 					// Pictures and symbol cache are cleared before the new project's name and path

@@ -405,14 +405,17 @@ namespace ValvoTra
 			// The current project's entry and its list of open pictures are copied before the
 			// project is closed. If the wizard is cancelled, this copy is used to restore the
 			// previous state.
-			RecentProject rP = new RecentProject(GlobalFile.recentProjects[0].fileName, GlobalFile.recentProjects[0].Path, GlobalFile.recentProjects[0].Name);
-			for(int i=0;i<=GlobalFile.recentProjects[0].openPictures.Count-1;i++)
+			// Without a recent project (first start, or a project given on the command line) there
+			// is nothing to restore.
+			RecentProject rP0 = GlobalFile.recentProjects[0] ?? new RecentProject(string.Empty, string.Empty, string.Empty);
+			RecentProject rP = new RecentProject(rP0.fileName, rP0.Path, rP0.Name);
+			for(int i=0;i<=rP0.openPictures.Count-1;i++)
 	        {
-		        rP.openPictures.Add(GlobalFile.recentProjects[0].openPictures[i]);
+		        rP.openPictures.Add(rP0.openPictures[i]);
 	        }
 
 			// The active picture number is also captured now, for the same reason.
-			int activePic=GlobalFile.recentProjects[0].ActivePicture;
+			int activePic=rP0.ActivePicture;
 			// The open-picture list is updated before the pictures are closed, so
 			// recentProjects[0] records what was open.
 			UpdateOpenPictureList();
@@ -431,14 +434,16 @@ namespace ValvoTra
 			{
 				//kommt und Sichern
 				GlobalFile.SaveProject(ref GlobalFile.glbProject);
+				// and open it as Open does: recent list, start picture, menus
+				openProjectFile(GlobalFile.glbProject.Filename);
 			}
 			else
 			{
 				// On Cancel, the previous project's name, path and file are restored from
 				// recentProjects[0] and the project is loaded again.
-				GlobalFile.glbProject.Projectname = GlobalFile.recentProjects[0].Name;
-				GlobalFile.glbProject.Path = GlobalFile.recentProjects[0].Path;
-				GlobalFile.glbProject.Filename = GlobalFile.recentProjects[0].fileName;
+				GlobalFile.glbProject.Projectname = rP.Name;
+				GlobalFile.glbProject.Path = rP.Path;
+				GlobalFile.glbProject.Filename = rP.fileName;
 				if (GlobalFile.LoadProject(ref GlobalFile.glbProject))
 				{
 					GlobalFile.frmPictureListe0.Activate();

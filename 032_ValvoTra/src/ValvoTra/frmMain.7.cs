@@ -479,10 +479,10 @@ namespace ValvoTra
 					frmDeleteDialog = null;
 					if (dr == DialogResult.Yes)
 					{
-						string upper1 = frmProjektDialog.FullName.ToUpper();
+						string upper1 = GlobalFile.VorhandeneDatei(frmProjektDialog.FullName);
 						// The chosen file is compared with the open project without regard to
-						// case. The upper-case form is kept as the key for the recent-projects
-						// list.
+						// case. The file's own name is the key for the recent-projects list and
+						// names the files to delete.
 						if (Operators.CompareString(upper1.ToLower(), GlobalFile.glbProject.Filename.ToLower(), false) == 0)
 						{
 							// The change flag is cleared before the files are removed and the

@@ -135,15 +135,24 @@ namespace ValvoTra
 			Size size = currentPicture != null && currentPicture.MyPicture.Image != null ? currentPicture.MyPicture.Image.Size : Screen.PrimaryScreen.Bounds.Size;
 			frmPictureSize sizeDlg = new frmPictureSize(size, alleBilder);
 			if (sizeDlg.ShowDialog() != DialogResult.OK) return;
-			foreach (FrmBild bild in dockPanel.Contents.OfType<FrmBild>().Where(b => b.Nr > 0 && (alleBilder || b == currentPicture)).ToList())
+			// Je Bild die Arbeitskopie in tmpImg, die das Speichern ins Projekt übernimmt; offene
+			// Bilder zeigen sie gleich, die Felder der Bilder ziehen mit.
+			string tmpImg = Path.Combine(GlobalFile.glbProject.Path, "tmpImg");
+			Directory.CreateDirectory(tmpImg);
+			for (int nr = 1; nr <= GlobalFile.glbProject.BildBackgroundPicture.Length; nr++)
 			{
-				Bitmap img = new Bitmap(bild.MyPicture.Image);
+				string datei = GlobalFile.glbProject.BildBackgroundPicture[nr - 1];
+				if (datei == null || !(alleBilder || nr == currentPicture.Nr)) continue;
+				FrmBild bild = getLoadedPicture(nr);
+				string kopie = Path.Combine(tmpImg, Path.GetFileName(datei));
+				Bitmap img = bild != null ? new Bitmap(bild.MyPicture.Image) : new Bitmap(new MemoryStream(File.ReadAllBytes(File.Exists(kopie) ? kopie : datei)));
 				double wMult = (double)sizeDlg.getSize.Width / img.Width;
 				double hMult = (double)sizeDlg.getSize.Height / img.Height;
 				ResizeImage(sizeDlg.getSize, ref img, sizeDlg.StretchImage);
-				bild.MyPicture.Image = img;
+				img.Save(kopie, kopie.ToLower().EndsWith(".png") ? System.Drawing.Imaging.ImageFormat.Png : System.Drawing.Imaging.ImageFormat.Bmp);
+				if (bild != null) bild.MyPicture.Image = img;
 				if (sizeDlg.ConvertFields)
-					foreach (Feld f in bild.MyPicture.Controls.OfType<Feld>())
+					foreach (Feld f in GlobalFile.glbProject.fieldProperties.Where(f => f.BildNr == nr && !f.IsDisposed))
 					{
 						f.Left = (int)Math.Round(f.Left * wMult);
 						f.Width = (int)Math.Round(f.Width * wMult);
@@ -151,7 +160,7 @@ namespace ValvoTra
 						f.Height = (int)Math.Round(f.Height * hMult);
 						f.ResizeFont(hMult);
 					}
-				bild.MyPicture.Refresh();
+				if (bild != null) bild.MyPicture.Refresh();
 			}
 			GlobalFile.SetChangeFlag(true);
 		}

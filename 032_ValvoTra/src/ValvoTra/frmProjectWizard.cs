@@ -2287,14 +2287,14 @@ namespace ValvoTra {
                 string strFolder = fbdProjectDirectory.SelectedPath;
                 // Adds a trailing separator so that the plain string joins below form a valid
                 // path.
-                if (!strFolder.EndsWith(@"\"))
+                if (!strFolder.EndsWith(global::System.IO.Path.DirectorySeparatorChar.ToString()))
                 {
-                    strFolder = strFolder + @"\";
+                    strFolder = strFolder + global::System.IO.Path.DirectorySeparatorChar;
                 }
 
                 if (!(Conversions.ToDouble(Operators.CompareString(global::System.IO.Directory.GetParent(strFolder + txtProjectName.Text).Name.ToLower(), "projekte", false)) == 0))
                 {
-                    txtProjectDirectory.Text = strFolder + @"Projekte\" + txtProjectName.Text;
+                    txtProjectDirectory.Text = strFolder + "Projekte" + global::System.IO.Path.DirectorySeparatorChar + txtProjectName.Text;
                 }
                 else
                 {

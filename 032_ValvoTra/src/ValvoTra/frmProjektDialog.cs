@@ -703,7 +703,7 @@ namespace ValvoTra
                     if (Directory.Exists(Path))
                     {
                         var dir = new DirectoryInfo(Path);
-                        System.IO.FileInfo[] Files = dir.GetFiles("*.prj");
+                        System.IO.FileInfo[] Files = Array.FindAll(dir.GetFiles(), f => string.Compare(f.Extension, ".prj", true) == 0);
 
                         // An empty or missing folder leaves the grid rows as they were; rows from
                         // a previous folder are not cleared.

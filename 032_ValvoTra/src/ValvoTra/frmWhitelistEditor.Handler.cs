@@ -31,6 +31,15 @@ namespace ValvoTra
 		private string lstrFilename = "Whitelist.CFG";
 		private bool NoSave;
 
+		public frmWhitelistEditor()
+		{
+			FormClosing += frmWhitelistEditor_FormClosing;
+			HelpRequested += frmWhitelistEditor_HelpRequested;
+			Load += frmWhitelistEditor_Load;
+			Resize += frmWhitelistEditor_Resize;
+			InitializeComponent();
+		}
+
 		/// <summary>Schreibt alle Clients als XML (Projekt, Clients) verschlüsselt in eine Zeile.</summary>
 		public void SaveClients()
 		{
@@ -59,8 +68,16 @@ namespace ValvoTra
 				}
 				w.WriteEndElement();
 			}
-			Directory.CreateDirectory(lstrPath);
-			File.WriteAllText(Path.Combine(lstrPath, lstrFilename), cla3des.Encrypt(sb.ToString()) + Environment.NewLine);
+			// Mit dem Platzhalterschlüssel (cla3des) verschlüsselt nichts: die Datei bleibt, wie sie ist.
+			try
+			{
+				Directory.CreateDirectory(lstrPath);
+				File.WriteAllText(Path.Combine(lstrPath, lstrFilename), cla3des.Encrypt(sb.ToString()) + Environment.NewLine);
+			}
+			catch (Exception ex)
+			{
+				GlobalFile.WriteToErrorLog(ex.ToString());
+			}
 		}
 
 		// Doppelklick: die gewählten Gruppen eines Rasters von N über R nach W und wieder N.
