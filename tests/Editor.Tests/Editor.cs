@@ -21,7 +21,10 @@ namespace Editor.Tests
 		public static ValvoTra.frmMain Haupt => Application.OpenForms.OfType<ValvoTra.frmMain>().FirstOrDefault();
 
 		// Test(ordner): ordner hält Beispiel.prj und Beispiel/; mitProjekt = false startet ohne Projekt.
-		public static void Getrennt(Action<string> test, bool mitProjekt = true, int sekunden = 240)
+		// Mit danach beendet der Test den Editor selbst (frmMain_FormClosed beendet den Prozess):
+		// danach(ordner) prüft im Testprozess, und die Einstellungen, die der Editor beim Beenden
+		// neben sich schreibt, werden wiederhergestellt.
+		public static void Getrennt(Action<string> test, bool mitProjekt = true, int sekunden = 240, Action<string> danach = null)
 		{
 			string ordner = Environment.GetEnvironmentVariable("EDITOR_ORDNER");
 			if (Environment.GetEnvironmentVariable("EDITOR_TEST") != null)
@@ -70,6 +73,8 @@ namespace Editor.Tests
 			};
 			psi.EnvironmentVariables["EDITOR_TEST"] = aufrufer.DeclaringType.FullName + "." + aufrufer.Name;
 			psi.EnvironmentVariables["EDITOR_ORDNER"] = ordner;
+			string[] einstellungen = { "VSettings.xml", "dockWindows.xml", "\\dockWindows.xml" };
+			byte[][] vorher = einstellungen.Select(n => File.Exists(Path.Combine(Basis, n)) ? File.ReadAllBytes(Path.Combine(Basis, n)) : null).ToArray();
 			try
 			{
 				using (Process p = Process.Start(psi))
@@ -81,11 +86,16 @@ namespace Editor.Tests
 						p.Kill();
 						Assert.True(false, "Editortest endet nicht: " + ausgabe.Result + fehler.Result);
 					}
-					Assert.True(p.ExitCode == 0, ausgabe.Result + fehler.Result);
+					// 1: der Testkörper ist gescheitert
+					if (danach == null || p.ExitCode == 1) Assert.True(p.ExitCode == 0, ausgabe.Result + fehler.Result);
+					danach?.Invoke(ordner);
 				}
 			}
 			finally
 			{
+				for (int i = 0; danach != null && i < einstellungen.Length; i++)
+					if (vorher[i] != null) File.WriteAllBytes(Path.Combine(Basis, einstellungen[i]), vorher[i]);
+					else File.Delete(Path.Combine(Basis, einstellungen[i]));
 				try { Directory.Delete(ordner, true); } catch { }
 			}
 		}

@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Diagnostics;
+using System.Drawing;
 using System.IO;
 using System.Linq;
 using System.Threading;
@@ -211,6 +212,166 @@ namespace Editor.Tests
 				Klicken(zuletzt);
 				Assert.True(Warten(() => Titel().EndsWith("Beispiel"), 60), "Original öffnet nicht aus der Liste: " + Titel());
 			});
+		}
+		// Projekt -> Neu (frmProjectWizard): Name, Ordner, Zielsystem, Feldstil, Kanal; der Editor
+		// öffnet das neue Projekt, die Laufzeit baut sein Startbild.
+		[Fact]
+		public void Neu_Assistent_legt_Projekt_an_das_die_Laufzeit_laedt()
+		{
+			Getrennt(ordner =>
+			{
+				Klicken("ProjectNewToolStripMenuItem");
+				Form assistent = Fenster<ValvoTra.frmProjectWizard>();
+				ImFenster(() => Teil<TextBox>(assistent, "txtProjectName").Text = "Neu");
+				Drücken(assistent, "btnNext");
+				ImFenster(() => Teil<TextBox>(assistent, "txtProjectDirectory").Text = Path.Combine(ordner, "Neu"));
+				Drücken(assistent, "btnNext");
+				ImFenster(() => Teil<ComboBox>(assistent, "cmbVTP").SelectedIndex = 1);
+				Drücken(assistent, "btnNext");
+				Drücken(assistent, "btnNext");
+				Drücken(assistent, "btnCreateProject");
+				Assert.True(Zu(assistent), "Assistent schließt nicht");
+				Assert.True(Warten(() => Titel().EndsWith("Neu"), 60), "Neues Projekt ist nicht offen: " + Titel());
+				Assert.True(Warten(() => ImFenster(() => Haupt.dockPanel.Documents.OfType<ValvoTra.FrmBild>().Any(b => b.Nr == 1)), 60), "Startbild öffnet nicht");
+				Assert.StartsWith("BILD Start 1\nBILD 1: ", LaufzeitZeigt(Directory.GetFiles(ordner, "Neu.*").Single()));
+			});
+		}
+
+		// Projekt -> Eigenschaften (frmProjektEigenschaften): ein anderes Startbild, Speichern; die
+		// Laufzeit startet mit ihm.
+		[Fact]
+		public void Eigenschaften_Startbild_gespeichert_Laufzeit_startet_dort()
+		{
+			Getrennt(ordner =>
+			{
+				Klicken("ProjectPropertiesMenuToolStripMenuItem");
+				Form eigenschaften = Fenster<ValvoTra.frmProjektEigenschaften>();
+				ImFenster(() =>
+				{
+					ComboBox startbild = Teil<ComboBox>(eigenschaften, "cmbStartBild");
+					return startbild.SelectedIndex = startbild.Items.Cast<object>().ToList().FindIndex(b => b.ToString().StartsWith("0002"));
+				});
+				Drücken(eigenschaften, "Button1");
+				Assert.True(Zu(eigenschaften), "Eigenschaften schließen nicht");
+				Assert.EndsWith("*", Titel());
+				Klicken("ProjectSaveToolStripMenuItem");
+				Assert.True(Warten(() => !Titel().EndsWith("*"), 30), "Projekt wird nicht gespeichert");
+				Assert.StartsWith("BILD Start 2\n", LaufzeitZeigt(Path.Combine(ordner, "Beispiel.prj")));
+			});
+		}
+
+		// Projekt -> Prüfen (frmCheckProject) findet die doppelte Feldnummer auf Bild 1;
+		// frmDoppelteFeldnummern gibt ihr eine freie Nummer, gespeichert sind die Nummern eindeutig.
+		[Fact]
+		public void Pruefen_findet_doppelte_Feldnummer_und_nummeriert_um()
+		{
+			Getrennt(ordner =>
+			{
+				string feldB = Path.Combine(ordner, "Beispiel", "FELDB001");
+				byte[] felder = File.ReadAllBytes(feldB);
+				File.WriteAllBytes(feldB, felder.Concat(felder.Take(316)).ToArray());
+				ImFenster(() => { Haupt.openProjectFile(Path.Combine(ordner, "Beispiel.prj")); return true; });
+				Klicken("ToolStripMenuItem2");
+				Form prüfung = Fenster<ValvoTra.frmCheckProject>();
+				string[] ergebnis = ImFenster(() => Teil<ListBox>(prüfung, "lstErgebnis").Items.Cast<object>().Select(e => e.ToString()).ToArray());
+				Assert.Single(ergebnis);
+				Assert.Contains("0001", ergebnis[0]);
+				Drücken(prüfung, "btnRenumber");
+				Form doppelt = Fenster<ValvoTra.frmDoppelteFeldnummern>();
+				Assert.Equal(1, ImFenster(() => Teil<DataGridView>(doppelt, "dgvFields").RowCount));
+				Drücken(doppelt, "btnOK");
+				Assert.True(Zu(doppelt), "frmDoppelteFeldnummern schließt nicht");
+				Assert.False(ImFenster(() => Teil<Button>(prüfung, "btnRenumber").Enabled));
+				Drücken(prüfung, "btnClose");
+				Klicken("ProjectSaveToolStripMenuItem");
+				Assert.True(Warten(() => !Titel().EndsWith("*"), 30), "Projekt wird nicht gespeichert");
+				byte[] neu = File.ReadAllBytes(feldB);
+				var nummern = Enumerable.Range(0, neu.Length / 316).Select(i => BitConverter.ToInt16(neu, i * 316)).ToList();
+				Assert.Equal(felder.Length / 316 + 1, nummern.Count);
+				Assert.Equal(nummern.Count, nummern.Distinct().Count());
+			});
+		}
+
+		// Projekt -> Testen (frmTest): startet out/CALROZO/CALROZO.exe auf dem offenen Projekt, offline.
+		[Fact]
+		public void Testen_startet_Laufzeit_auf_dem_Projekt_offline()
+		{
+			Getrennt(ordner =>
+			{
+				Klicken("ProjectTestToolStripMenuItem");
+				Form test = Fenster<ValvoTra.frmTest>();
+				ImFenster(() => Teil<RadioButton>(test, "rdbCALLAROOffline").Checked = true);
+				Drücken(test, "btnStart");
+				Assert.True(Zu(test), "frmTest schließt nicht");
+				string laufzeit = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../out/CALROZO/CALROZO.exe"));
+				string befehl = null;
+				Assert.True(Warten(() => (befehl = Directory.GetDirectories("/proc").Select(d => { try { return File.ReadAllText(Path.Combine(d, "cmdline")).Replace('\0', ' '); } catch { return ""; } }).FirstOrDefault(z => z.Contains(laufzeit))) != null, 30), "Laufzeit startet nicht");
+				int pid = Process.GetProcesses().First(p => { try { return File.ReadAllText("/proc/" + p.Id + "/cmdline").Replace('\0', ' ') == befehl; } catch { return false; } }).Id;
+				Thread.Sleep(3000);
+				bool läuft = !Process.GetProcessById(pid).HasExited;
+				Process.GetProcessById(pid).Kill();
+				Assert.True(läuft, "Laufzeit endet gleich: " + befehl);
+				Assert.Contains("path=" + Path.Combine(ordner, "Beispiel"), befehl);
+				Assert.Contains("Beispiel", befehl.Substring(befehl.IndexOf("path=")));
+				Assert.EndsWith("Offline ", befehl);
+			});
+		}
+
+		// Projekt -> Bildgröße ändern (frmPictureSize): alle Bilder auf 320x240, die Felder mit;
+		// gespeichert zeigt die Laufzeit die Felder an den halben Stellen.
+		static void BildgrößeHalb()
+		{
+			Klicken("Project_ChangePicSizeToolStripMenuItem");
+			Form größe = Fenster<ValvoTra.frmPictureSize>();
+			ImFenster(() =>
+			{
+				Teil<RadioButton>(größe, "rdbFormatUser").Checked = true;
+				Teil<TextBox>(größe, "txtFormatWidth").Text = "320";
+				Teil<TextBox>(größe, "txtFormatHeight").Text = "240";
+				return Teil<CheckBox>(größe, "chkConvertFields").Checked = true;
+			});
+			Drücken(größe, "btnCreatePicture");
+			Assert.True(Zu(größe), "frmPictureSize schließt nicht");
+		}
+
+		static Size Bildgröße(string datei)
+		{
+			using (Image bild = Image.FromFile(datei)) return bild.Size;
+		}
+
+		[Fact]
+		public void Bildgroesse_aendert_alle_Bilder_und_Felder()
+		{
+			Getrennt(ordner =>
+			{
+				BildgrößeHalb();
+				Assert.Equal(new Size(320, 240), ImFenster(() => Haupt.dockPanel.Documents.OfType<ValvoTra.FrmBild>().First(b => b.Nr == 1).MyPicture.Image.Size));
+				Klicken("ProjectSaveToolStripMenuItem");
+				Assert.True(Warten(() => !Titel().EndsWith("*"), 30), "Projekt wird nicht gespeichert");
+				Assert.Equal(new Size(320, 240), Bildgröße(Path.Combine(ordner, "Beispiel", "BILD_001.png")));
+				Assert.Equal(new Size(320, 240), Bildgröße(Path.Combine(ordner, "Beispiel", "BILD_002.png")));
+				string laufzeit = LaufzeitZeigt(Path.Combine(ordner, "Beispiel.prj"));
+				Assert.Matches("BILD 1: .*CDezimal@170,53,60,15.*CMenü@10,200,100,20", laufzeit);
+				Assert.Matches("BILD 2: CDezimal@170,53,60,15 CMenü@10,200,100,20", laufzeit);
+			});
+		}
+
+		// Projekt -> Beenden mit Änderungen fragt (frmSaveDialog): Abbrechen lässt den Editor offen,
+		// Ja speichert und beendet ihn.
+		[Fact]
+		public void Beenden_fragt_nach_Speichern()
+		{
+			Getrennt(ordner =>
+			{
+				BildgrößeHalb();
+				Klicken("ProjectExitToolStripMenuItem");
+				Drücken(Fenster<ValvoTra.frmSaveDialog>(), "btnCancel");
+				Thread.Sleep(1000);
+				Assert.True(ImFenster(() => Haupt.Visible), "Abbrechen beendet den Editor");
+				Klicken("ProjectExitToolStripMenuItem");
+				Drücken(Fenster<ValvoTra.frmSaveDialog>(), "btnYes");
+				Thread.Sleep(-1);
+			}, danach: ordner => Assert.Equal(new Size(320, 240), Bildgröße(Path.Combine(ordner, "Beispiel", "BILD_001.png"))));
 		}
 	}
 }

@@ -16,6 +16,12 @@ namespace ValvoTra
         {
             Directory.CreateDirectory(SysPath);
             LoadEditorLanguage();
+            // die Kanaltreiber mit ihren Namen (Channel), angeboten in der Reihenfolge ihrer Nummern
+            for (int i = 0; i < ChannelNames.Length; i++)
+            {
+                string name = Channel.DRANETRANumberToName(i);
+                ChannelNames[i] = new ChannelName { Name = name == "-" ? string.Empty : name, KanalNR = i, SortNR = i };
+            }
             for (int i = 0; i < Layers.Length; i++)
                 Layers[i] = new Layer(i);
             Layer.LoadFromXML();

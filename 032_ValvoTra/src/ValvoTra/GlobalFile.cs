@@ -108,7 +108,8 @@ namespace ValvoTra
         // Projektdaten
         public static Projekt_Type glbProject = new Projekt_Type();
         public static Layer[] Layers = new Layer[16];
-        public static ChannelName[] ChannelNames = new ChannelName[constMaxChannels];
+        // die Kanaltreiber unter ihrer Treibernummer
+        public static ChannelName[] ChannelNames = new ChannelName[256];
         public static RecentProjectList recentProjects = new RecentProjectList();
         public static ArrayList GLB_FB_LIST = new ArrayList();
         public static List<Feld> fieldDefaults = new List<Feld>();
@@ -229,9 +230,10 @@ namespace ValvoTra
             return retValue;
         }
 
+        // die Kanäle eines Projekts (Projekt_Type.Kanal)
         public static int GetChannelCount()
         {
-            return ChannelNames.Length;
+            return Projekt_Type.MaxKanäle + 1;
         }
 
         public static int[] CreateCRC32Table()

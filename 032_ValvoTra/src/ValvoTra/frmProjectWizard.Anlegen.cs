@@ -28,6 +28,9 @@ namespace ValvoTra
 			p.Filename = ordner + ".Prj";
 			GlobalFile.glbProject = p;
 			saveProjectInfo(ordner);
+			// die Einstellungen der Laufzeit aus der Vorlage im Systemordner
+			if (File.Exists(Path.Combine(GlobalFile.SysPath, "VisAMVOK.ini")))
+				File.Copy(Path.Combine(GlobalFile.SysPath, "VisAMVOK.ini"), Path.Combine(ordner, "VisAMVOK.ini"));
 			VTP info = GlobalFile.GetVTPInfo();
 			p.CALROZOVersion = info.CALROZO;
 			p.defaultPictureSize = info.Auflösung;

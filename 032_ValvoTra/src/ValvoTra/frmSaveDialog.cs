@@ -17,9 +17,11 @@ namespace ValvoTra
 			Size = new System.Drawing.Size(420, 150);
 			string name = modus == 1 ? Path.GetFileName(pfad) : GlobalFile.glbProject.Projectname;
 			Controls.Add(new Label { Dock = DockStyle.Fill, Padding = new Padding(10), Text = GlobalFile.Language.GetString("*SaveChanges") + Environment.NewLine + name });
-			DialogAufbau.Knopf(this, unten, GlobalFile.Language.GetString("*Cancel"), DialogResult.Cancel);
-			DialogAufbau.Knopf(this, unten, GlobalFile.Language.GetString("*No"), DialogResult.No);
-			AcceptButton = DialogAufbau.Knopf(this, unten, GlobalFile.Language.GetString("*Yes"), DialogResult.Yes);
+			DialogAufbau.Knopf(this, unten, GlobalFile.Language.GetString("*Cancel"), DialogResult.Cancel).Name = "btnCancel";
+			DialogAufbau.Knopf(this, unten, GlobalFile.Language.GetString("*No"), DialogResult.No).Name = "btnNo";
+			Button ja = DialogAufbau.Knopf(this, unten, GlobalFile.Language.GetString("*Yes"), DialogResult.Yes);
+			ja.Name = "btnYes";
+			AcceptButton = ja;
 		}
 	}
 }

@@ -280,6 +280,12 @@ namespace ValvoTra
 
         private string buildCALROZOPath()
         {
+            // Die Laufzeit, die der Build auslegt (out/CALROZO neben dem Editor im Repository), vor den Editionen im Programmordner
+            string laufzeit = Path.GetFullPath(Path.Combine(GlobalFile.AppPath, "..", "..", "..", "..", "out", "CALROZO", "CALROZO.exe"));
+            if (File.Exists(laufzeit))
+            {
+                return laufzeit;
+            }
             string appPath = null;
             string lockType = null;
             appPath = GlobalFile.AppPath;
