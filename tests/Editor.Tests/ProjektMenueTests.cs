@@ -251,7 +251,7 @@ namespace Editor.Tests
 					ComboBox startbild = Teil<ComboBox>(eigenschaften, "cmbStartBild");
 					return startbild.SelectedIndex = startbild.Items.Cast<object>().ToList().FindIndex(b => b.ToString().StartsWith("0002"));
 				});
-				Drücken(eigenschaften, "Button1");
+				Drücken(eigenschaften, "btnOK");
 				Assert.True(Zu(eigenschaften), "Eigenschaften schließen nicht");
 				Assert.EndsWith("*", Titel());
 				Klicken("ProjectSaveToolStripMenuItem");
@@ -281,7 +281,7 @@ namespace Editor.Tests
 				Assert.Equal(1, ImFenster(() => Teil<DataGridView>(doppelt, "dgvFields").RowCount));
 				Drücken(doppelt, "btnOK");
 				Assert.True(Zu(doppelt), "frmDoppelteFeldnummern schließt nicht");
-				Assert.False(ImFenster(() => Teil<Button>(prüfung, "btnRenumber").Enabled));
+				Assert.True(Warten(() => !ImFenster(() => Teil<Button>(prüfung, "btnRenumber").Enabled), 10), "Die Prüfung findet die Nummer noch");
 				Drücken(prüfung, "btnClose");
 				Klicken("ProjectSaveToolStripMenuItem");
 				Assert.True(Warten(() => !Titel().EndsWith("*"), 30), "Projekt wird nicht gespeichert");

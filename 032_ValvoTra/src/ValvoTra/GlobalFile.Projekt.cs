@@ -202,7 +202,7 @@ namespace ValvoTra
 				byte[] d = File.Exists(p.Filename) ? File.ReadAllBytes(p.Filename) : new byte[0];
 				if (d.Length < PrjLänge) Array.Resize(ref d, PrjLänge);
 				d[0] = (byte)Math.Max(0, p.Startbild - 1);
-				d[1] = (byte)(p.TCPIP_Server | p.IsoServer << 1 | p.Modbusserver << 2 | p.SNMPServer << 3 | p.SNMPTrapServer << 4 | p.SCServer << 5 | p.BACNETServer << 6);
+				d[1] = Bits(p.TCPIP_Server, p.IsoServer, p.Modbusserver, p.SNMPServer, p.SNMPTrapServer, p.SCServer, p.BACNETServer);
 				d[2] = p.SprachUmSchaltung;
 				SchreibPV(d, p.Sprache_PV, 3, 4, 5, 6);
 				d[8] = p.PasswortVerwaltung;
@@ -245,9 +245,10 @@ namespace ValvoTra
 				SchreibText(d, 637, 60, p.RezeptOrdner);
 				SchreibText(d, 697, 60, p.Tastenkombination_StatusLeiste);
 				SchreibPV(d, p.Layer_PV, 757, 758, -1, -1);
-				d[759] = (byte)((p.Layer_PV.BitAnzahl > 0 ? 1 : 0) | p.VDF_GlobalMemory << 1 | p.VDF_Remanent << 2 | p.EingaberahmenUnSichtbar << 3 | p.HideMouse << 4 | p.WindowMode << 5 | p.markInvalidOnlineValues << 6 | p.logoutUser << 7);
+				// Bits: ein Wert ungleich 0 setzt sie (der Eigenschaftendialog speichert 255)
+				d[759] = Bits(p.Layer_PV.BitAnzahl, p.VDF_GlobalMemory, p.VDF_Remanent, p.EingaberahmenUnSichtbar, p.HideMouse, p.WindowMode, p.markInvalidOnlineValues, p.logoutUser);
 				d[761] = p.useInfoText;
-				d[762] = (byte)(p.MehrfachInstanzen | p.FB << 1 | p.SpeechRecognition << 2 | p.GSM_Receive << 3 | p.Idle_Blocker << 4 | p.MenueInActive << 5);
+				d[762] = Bits(p.MehrfachInstanzen, p.FB, p.SpeechRecognition, p.GSM_Receive, p.Idle_Blocker, p.MenueInActive);
 				Array.Copy(p.Protok1, 0, d, 763, 16);
 				for (int i = 0; i <= 6; i++) SchreibI(d, 843 + i * 2, p.Protok5[i]);
 				SchreibText(d, 875, 60, p.Protok6[0]);
@@ -493,6 +494,14 @@ namespace ValvoTra
 		{
 			byte[] t = Encoding.Default.GetBytes((s ?? string.Empty).PadRight(länge));
 			Array.Copy(t, 0, d, start, länge);
+		}
+
+		private static byte Bits(params int[] werte)
+		{
+			int b = 0;
+			for (int i = 0; i < werte.Length; i++)
+				if (werte[i] != 0) b |= 1 << i;
+			return (byte)b;
 		}
 
 		private static void SchreibI(byte[] d, int start, int wert)

@@ -456,6 +456,10 @@ public class frmDoppelteFeldnummern : Form
         // The list reference is dropped on closing. A caller must set FieldList again before
         // showing the form once more.
         GlobalFile.SaveFormState(this, "");
+        // Mono closes the dialog as soon as the OK button sets its DialogResult, before the button's
+        // Click handler runs; the new numbers are stored here as well (storing them twice is harmless).
+        if (DialogResult == DialogResult.OK)
+            RenumberFields();
         _fieldList = null;
     }
 
