@@ -52,7 +52,7 @@ namespace ValvoTra
 				{
 					k.Name = p.Name;
 					// übersetzt hier: die Übersetzung in Load reicht nicht so tief
-					k.Text = k is TextBox || k is ComboBox || k is NumericUpDown || k is Panel ? string.Empty : GlobalFile.Language.GetString(text);
+					k.Text = k is TextBox || k is ComboBox || k is NumericUpDown || k is Panel && !(k is TabPage) ? string.Empty : GlobalFile.Language.GetString(text);
 					k.AutoSize = k is Label || k is CheckBox || k is RadioButton || k is Button;
 				}
 				else if (c is DataGridViewColumn s)
