@@ -94,6 +94,19 @@ namespace Editor.Tests
 			Assert.True(Zu(dlg), "Projektdialog schließt nicht");
 		}
 
+		// Wählt im Dateidialog (Monos FileDialog) die Datei pfad und bestätigt.
+		static void DateiWählen(string pfad)
+		{
+			Form dlg = Fenster<Form>(f => f.GetType().Name == "DialogForm");
+			ImFenster(() =>
+			{
+				Alle(dlg).OfType<ComboBox>().First(c => c.GetType() == typeof(ComboBox) && c.DropDownStyle != ComboBoxStyle.DropDownList).Text = pfad;
+				Button ok = Alle(dlg).OfType<Button>().First(b => b.Text.Contains("Save") || b.Text.Contains("Open"));
+				return dlg.BeginInvoke(new Action(ok.PerformClick));
+			});
+			Assert.True(Zu(dlg), "Dateidialog schließt nicht");
+		}
+
 		static void WartenAufBild(string tabText)
 		{
 			Assert.True(Warten(() => ImFenster(() => Haupt.dockPanel.Documents.OfType<ValvoTra.FrmBild>().Any(b => b.TabText == tabText)), 60), "Bild " + tabText + " öffnet nicht");
@@ -372,6 +385,47 @@ namespace Editor.Tests
 				Drücken(Fenster<ValvoTra.frmSaveDialog>(), "btnYes");
 				Thread.Sleep(-1);
 			}, danach: ordner => Assert.Equal(new Size(320, 240), Bildgröße(Path.Combine(ordner, "Beispiel", "BILD_001.png"))));
+		}
+		// Projekt -> Exportieren (zip.exe) und Importieren (unzip.exe) in einen anderen Ordner: das
+		// eingelesene Projekt ist offen, die Laufzeit zeigt es wie das Original.
+		[Fact]
+		public void Export_und_Import_ueber_zip()
+		{
+			Getrennt(ordner =>
+			{
+				string zip = Path.Combine(ordner, "Beispiel.zip");
+				Klicken("ProjectExportToolStripMenuItem");
+				ProjektWählen(ordner, "Beispiel");
+				DateiWählen(zip);
+				Assert.True(Warten(() => File.Exists(zip) && ImFenster(() => Haupt.Enabled), 60), "Archiv entsteht nicht");
+
+				string ziel = Path.Combine(ordner, "Import");
+				Directory.CreateDirectory(ziel);
+				Klicken("ProjectImportToolStripMenuItem");
+				DateiWählen(zip);
+				Form dlg = Fenster<ValvoTra.frmProjektDialog>();
+				ImFenster(() => ((ValvoTra.frmProjektDialog)dlg).FilePath = ziel);
+				Drücken(dlg, "btnOK");
+				Form fortschritt = Fenster<ValvoTra.frmProgress>(f => Alle(f).Any(c => c.Name == "btnClose" && c.Visible));
+				Drücken(fortschritt, "btnOK");
+				Assert.True(Warten(() => ImFenster(() => Haupt.Enabled && Haupt.dockPanel.Documents.OfType<ValvoTra.FrmBild>().Any()) && File.Exists(Path.Combine(ziel, "Beispiel", "FELDB001")), 60), "Import öffnet nicht");
+				Assert.Equal(LaufzeitZeigt(Path.Combine(ordner, "Beispiel.prj")), LaufzeitZeigt(Path.Combine(ziel, "Beispiel.Prj")));
+			});
+		}
+
+		// Projekt -> Projektordner öffnen zeigt den Ordner im Dateimanager (explorer.exe).
+		[Fact]
+		public void Projektordner_oeffnen()
+		{
+			Getrennt(ordner =>
+			{
+				Klicken("Project_PathopenToolStripMenuItem");
+				string befehl = null;
+				Assert.True(Warten(() => (befehl = Directory.GetDirectories("/proc").Select(d => { try { return File.ReadAllText(Path.Combine(d, "cmdline")).Replace('\0', ' '); } catch { return ""; } }).FirstOrDefault(z => z.Contains("explorer.exe"))) != null, 30), "Explorer startet nicht");
+				foreach (Process p in Process.GetProcesses().Where(p => { try { return File.ReadAllText("/proc/" + p.Id + "/cmdline").Replace('\0', ' ') == befehl; } catch { return false; } }))
+					p.Kill();
+				Assert.Contains(Path.Combine(ordner, "Beispiel"), befehl);
+			});
 		}
 	}
 }

@@ -59,7 +59,7 @@ namespace ValvoTra {
                         GlobalFile.updatePaths();
                         Process unzip = new Process();
                         string path = GlobalFile.AppPath;
-                        if (path.EndsWith("\\"))
+                        if (path.EndsWith(Path.DirectorySeparatorChar.ToString()))
                         {
                             path = path + "unzip.exe";
                         }
@@ -85,9 +85,9 @@ namespace ValvoTra {
                             frmProgress1.setOutput(unzip.StandardOutput.ReadLine());
                         unzip.Close();
 
-                        if (!GlobalFile.importToPath.EndsWith("\\"))
+                        if (!GlobalFile.importToPath.EndsWith(Path.DirectorySeparatorChar.ToString()))
                         {
-                            GlobalFile.importToPath = GlobalFile.importToPath + "\\";
+                            GlobalFile.importToPath = GlobalFile.importToPath + Path.DirectorySeparatorChar;
                         }
                         DirectoryInfo importTempDir = new DirectoryInfo(GlobalFile.importToPath + "VisTemp");
 
@@ -813,7 +813,7 @@ namespace ValvoTra {
                                 GlobalFile.frmMain0.Enabled = false;
 
                                 GlobalFile.glbProject.Projectname = Path.GetFileNameWithoutExtension(ProjectFile.FullName);
-                                GlobalFile.glbProject.Path = Path.GetDirectoryName(GlobalFile.importToPath + ProjectFile.Name) + @"\" + GlobalFile.glbProject.Projectname;
+                                GlobalFile.glbProject.Path = Path.Combine(Path.GetDirectoryName(GlobalFile.importToPath + ProjectFile.Name), GlobalFile.glbProject.Projectname);
                                 GlobalFile.glbProject.Filename = GlobalFile.importToPath + ProjectFile.Name;
 
                                 if (GlobalFile.LoadProject(ref GlobalFile.glbProject))

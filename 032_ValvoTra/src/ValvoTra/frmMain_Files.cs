@@ -446,7 +446,7 @@ namespace ValvoTra
                     // The source folder has to be set before the project name is cut from the full
                     // path below.
                     GlobalFile.exportSourcePath = tmpDlg.FilePath;
-                    string tmpfile = tmpDlg.FullName;
+                    string tmpfile = GlobalFile.VorhandeneDatei(tmpDlg.FullName);
                     GlobalFile.updatePaths();
                     if (tmpfile.Length > 4)
                     {
@@ -502,9 +502,9 @@ namespace ValvoTra
                                     Interaction.MsgBox(GlobalFile.Language.GetString("*ErrorExportingProject") + "\r\n" + "\r\n" + "can't delete " + tmpDI.FullName, MsgBoxStyle.Exclamation);
                                 }
                                 Directory.CreateDirectory("VisTemp");
-                                Directory.CreateDirectory("VisTemp\\" + tmpProj);
-                                GlobalFile.copyDir(tmpPath0, tmpDI.FullName + @"\" + tmpProj);
-                                File.Copy(tmpfile, tmpDI.FullName + @"\" + tmpProj + ".Prj");
+                                Directory.CreateDirectory("VisTemp/" + tmpProj);
+                                GlobalFile.copyDir(tmpPath0, tmpDI.FullName + "/" + tmpProj);
+                                File.Copy(tmpfile, tmpDI.FullName + "/" + tmpProj + ".Prj");
 
                                 // Find, Copy MeldeArchiv Data
                                 string tMeldeArchiv = string.Empty;
@@ -530,7 +530,7 @@ namespace ValvoTra
 
                                 if (Directory.Exists(tMeldeArchiv))
                                 {
-                                    Directory.CreateDirectory("VisTemp\\meldearchiv");
+                                    Directory.CreateDirectory("VisTemp/meldearchiv");
                                     var meldefile = new DirectoryInfo(tMeldeArchiv);
                                     FileInfo[] files = meldefile.GetFiles();
                                     foreach (FileInfo f in files)
@@ -538,7 +538,7 @@ namespace ValvoTra
                                         string extention = f.Extension.ToLower();
                                         if (string.Compare(extention, ".bmp") == 0 | string.Compare(extention, ".wav") == 0)
                                         {
-                                            f.CopyTo("VisTemp\\meldearchiv\\" + f.Name);
+                                            f.CopyTo("VisTemp/meldearchiv/" + f.Name);
                                         }
                                     }
                                 }
@@ -563,7 +563,7 @@ namespace ValvoTra
 
                                 if (tReport)
                                 {
-                                    Directory.CreateDirectory("VisTemp\\RDLC_Reports");
+                                    Directory.CreateDirectory("VisTemp/RDLC_Reports");
                                     {
                                         int tmpVBRDLC = 0;
                                         int tmpVBRDLC2 = checked(GlobalFile.GetChannelCount() - 1);
@@ -578,7 +578,7 @@ namespace ValvoTra
                                                 string SrcFile = GlobalFile.AppPath + @"RDLC_Reports\" + GlobalFile.glbProject.RemoteName[tmpVBRDLCC].Trim() + ".rdlc";
                                                 if (File.Exists(SrcFile))
                                                 {
-                                                    string DstFile = "VisTemp\\RDLC_Reports\\" + GlobalFile.glbProject.RemoteName[tmpVBRDLCC].Trim() + ".rdlc";
+                                                    string DstFile = "VisTemp/RDLC_Reports/" + GlobalFile.glbProject.RemoteName[tmpVBRDLCC].Trim() + ".rdlc";
                                                     // Several channels can share one report, so a file
                                                     // that was already copied is not copied again.
                                                     if (!File.Exists(DstFile))
@@ -590,7 +590,7 @@ namespace ValvoTra
                                                 SrcFile = GlobalFile.AppPath + @"RDLC_Reports\" + GlobalFile.glbProject.RemoteName[tmpVBRDLCC].Trim() + ".png";
                                                 if (File.Exists(SrcFile))
                                                 {
-                                                    string DstFile = "VisTemp\\RDLC_Reports\\" + GlobalFile.glbProject.RemoteName[tmpVBRDLCC].Trim() + ".png";
+                                                    string DstFile = "VisTemp/RDLC_Reports/" + GlobalFile.glbProject.RemoteName[tmpVBRDLCC].Trim() + ".png";
                                                     if (!File.Exists(DstFile))
                                                     {
                                                         File.Copy(SrcFile, DstFile, true);
@@ -601,7 +601,7 @@ namespace ValvoTra
                                     }
                                 }
 
-                                int tmpAllFilesCount = countFiles(Path.GetTempPath() + @"\VisTemp");
+                                int tmpAllFilesCount = countFiles(Path.GetTempPath() + "VisTemp");
                                 var myProcess = new Process();
                                 string tmpTarexe = "";
                                 if (GlobalFile.AppPath.EndsWith("\\"))

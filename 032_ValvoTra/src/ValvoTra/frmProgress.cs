@@ -10,14 +10,16 @@ namespace ValvoTra
 	}
 
 	/// <summary>
-	/// Fortschritt eines Imports oder Exports: Ausgabezeilen, Fortschrittsbalken und ein OK-Knopf,
-	/// auf den WaitForButtonPressed wartet, wenn eine Meldung bestätigt werden soll.
+	/// Fortschritt eines Imports oder Exports: Ausgabezeilen, Fortschrittsbalken und die Knöpfe, auf
+	/// die WaitForButtonPressed wartet: nach einer Meldung OK, nach dem Import OK (das Projekt laden)
+	/// oder Schließen.
 	/// </summary>
 	public partial class frmProgress : Form
 	{
 		private readonly TextBox txtAusgabe = new TextBox { Multiline = true, ReadOnly = true, ScrollBars = ScrollBars.Vertical, Dock = DockStyle.Fill };
 		private readonly ProgressBar pbFortschritt = new ProgressBar { Dock = DockStyle.Bottom, Height = 16 };
 		private readonly Button btnOK;
+		private readonly Button btnClose;
 		private bool m_Gedrückt;
 		// Lässt den Balken laufen, solange die Dauer unbekannt ist.
 		public readonly Timer Timer1 = new Timer { Interval = 200 };
@@ -31,9 +33,14 @@ namespace ValvoTra
 			Controls.Add(txtAusgabe);
 			pbFortschritt.Visible = mitBalken;
 			Controls.Add(pbFortschritt);
-			btnOK = DialogAufbau.Knopf(this, unten, GlobalFile.Language.GetString("*OK"), DialogResult.None);
+			btnOK = DialogAufbau.Knopf(this, unten, GlobalFile.Language.GetString("*btnOK"), DialogResult.None);
+			btnOK.Name = "btnOK";
 			btnOK.Enabled = false;
 			btnOK.Click += (s, e) => { m_Gedrückt = true; Close(); };
+			btnClose = DialogAufbau.Knopf(this, unten, GlobalFile.Language.GetString("*btnClose"), DialogResult.None);
+			btnClose.Name = "btnClose";
+			btnClose.Visible = false;
+			btnClose.Click += (s, e) => Close();
 			Timer1.Tick += (s, e) => pbFortschritt.Value = (pbFortschritt.Value + 5) % 100;
 			FormClosed += (s, e) => Timer1.Enabled = false;
 		}
@@ -50,9 +57,11 @@ namespace ValvoTra
 			Application.DoEvents();
 		}
 
-		public void activateButtons(bool aktiv)
+		// nurOK: eine Meldung ist zu bestätigen; sonst wählt der Bediener zwischen OK und Schließen.
+		public void activateButtons(bool nurOK)
 		{
-			btnOK.Enabled = aktiv;
+			btnOK.Enabled = true;
+			btnClose.Visible = !nurOK;
 		}
 
 		// Wartet, bis OK gedrückt oder das Fenster geschlossen ist; 1 heißt OK.
