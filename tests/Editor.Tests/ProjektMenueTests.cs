@@ -427,5 +427,29 @@ namespace Editor.Tests
 				Assert.Contains(Path.Combine(ordner, "Beispiel"), befehl);
 			});
 		}
+		// Projekt -> Drucken (frmPrint) auf den Dateidrucker PDF (CUPS mit cups-pdf, schreibt ~/PDF):
+		// Drucken zeigt die Vorschau, ihr Druckknopf druckt die Seiten in eine PDF-Datei.
+		[Fact]
+		public void Drucken_auf_den_PDF_Drucker()
+		{
+			Getrennt(ordner =>
+			{
+				string pdf = Path.Combine(Environment.GetEnvironmentVariable("HOME"), "PDF");
+				string[] vorher = Directory.Exists(pdf) ? Directory.GetFiles(pdf) : new string[0];
+				Klicken("ProjectPrintToolStripMenuItem");
+				Form druck = Fenster<ValvoTra.frmPrint>();
+				Drücken(druck, "btnPrint");
+				Form vorschau = Fenster<PrintPreviewDialog>();
+				ImFenster(() =>
+				{
+					ToolBar leiste = Alle(vorschau).OfType<ToolBar>().First();
+					ToolBarButton drucken = leiste.Buttons.Cast<ToolBarButton>().First(k => k.ToolTipText.Contains("Print"));
+					typeof(ToolBar).GetMethod("OnButtonClick", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(leiste, new object[] { new ToolBarButtonClickEventArgs(drucken) });
+					return true;
+				});
+				string neu = null;
+				Assert.True(Warten(() => (neu = (Directory.Exists(pdf) ? Directory.GetFiles(pdf) : new string[0]).Except(vorher).FirstOrDefault()) != null && new FileInfo(neu).Length > 1000, 60), "Keine PDF-Datei");
+			});
+		}
 	}
 }

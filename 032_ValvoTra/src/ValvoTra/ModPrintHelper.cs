@@ -65,6 +65,8 @@ namespace ValvoTra
             var format = new StringFormat();
             format.Alignment = StringAlignment.Far;
             format.LineAlignment = StringAlignment.Center;
+            // Mono (libgdiplus) leaves out a line that is taller than the rectangle, as a row is on a printer
+            format.FormatFlags = StringFormatFlags.NoClip;
             g.DrawString(t, f, b, rect, format);
         }
         /// <summary>
@@ -92,6 +94,8 @@ namespace ValvoTra
             var format = new StringFormat();
             format.Alignment = StringAlignment.Near;
             format.LineAlignment = StringAlignment.Center;
+            // Mono (libgdiplus) leaves out a line that is taller than the rectangle, as a row is on a printer
+            format.FormatFlags = StringFormatFlags.NoClip;
             g.DrawString(t, f, b, rect, format);
         }
         public static  void centerText(Graphics g, string t, Font f, Brush b, RectangleF rect)
@@ -99,6 +103,8 @@ namespace ValvoTra
             var format = new StringFormat();
             format.Alignment = StringAlignment.Center;
             format.LineAlignment = StringAlignment.Center;
+            // Mono (libgdiplus) leaves out a line that is taller than the rectangle, as a row is on a printer
+            format.FormatFlags = StringFormatFlags.NoClip;
             g.DrawString(t, f, b, rect, format);
         }
         /// <summary>

@@ -139,7 +139,8 @@ namespace ValvoTra
         public byte MenueInActive;
         public byte PasswortVerwaltung;
         public string[] PassWort = new string[11];
-        public string[] Berechtigung = new string[10];
+        // die Texte der 32 Berechtigungen (der Ausdruck nennt jede)
+        public string[] Berechtigung = System.Linq.Enumerable.ToArray(System.Linq.Enumerable.Repeat(string.Empty, 32));
         public string TempOrd = System.IO.Path.GetTempPath();
         public byte useInfoText;
         public byte useHTML;

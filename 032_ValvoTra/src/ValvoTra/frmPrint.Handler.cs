@@ -1,4 +1,5 @@
 using System;
+using System.Linq;
 using System.Windows.Forms;
 
 namespace ValvoTra
@@ -42,7 +43,26 @@ namespace ValvoTra
 		private void btnPrint_Click(object sender, EventArgs e)
 		{
 			PrintPreviewDialog1.Document = Document;
+			// Monos Vorschau druckt mit ihrem Druckknopf nicht (sie schreibt nur eine Zeile auf die
+			// Konsole): dort druckt der Knopf das Dokument auf den gewählten Drucker.
+			if (!m_VorschauDruckt && Type.GetType("Mono.Runtime") != null)
+				foreach (ToolBar leiste in Leisten(PrintPreviewDialog1))
+					leiste.ButtonClick += (s, a) =>
+					{
+						if (a.Button.ToolTipText != "Print") return;
+						// die Vorschau hat dem Dokument ihren eigenen Druckablauf gegeben
+						PrintPreviewDialog1.Document.PrintController = new System.Drawing.Printing.StandardPrintController();
+						PrintPreviewDialog1.Document.Print();
+					};
+			m_VorschauDruckt = true;
 			PrintPreviewDialog1.ShowDialog();
+		}
+
+		private bool m_VorschauDruckt;
+
+		private static System.Collections.Generic.IEnumerable<ToolBar> Leisten(Control c)
+		{
+			return c.Controls.OfType<ToolBar>().Concat(c.Controls.Cast<Control>().SelectMany(Leisten));
 		}
 
 		private string GetTriggerStringforIndex(int Index)
