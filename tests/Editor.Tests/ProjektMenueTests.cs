@@ -107,6 +107,18 @@ namespace Editor.Tests
 			Assert.True(Zu(dlg), "Dateidialog schließt nicht");
 		}
 
+		// Ein gestartetes Programm, dessen Befehlszeile teil enthält (aus /proc): Prozessnummer und Befehlszeile.
+		static KeyValuePair<int, string> Gestartet(string teil)
+		{
+			KeyValuePair<int, string> p = default(KeyValuePair<int, string>);
+			Assert.True(Warten(() => (p = Directory.GetDirectories("/proc").Select(d =>
+			{
+				try { return new KeyValuePair<int, string>(int.Parse(Path.GetFileName(d)), File.ReadAllText(Path.Combine(d, "cmdline")).Replace('\0', ' ')); }
+				catch { return default(KeyValuePair<int, string>); }
+			}).FirstOrDefault(z => z.Value != null && z.Value.Contains(teil))).Value != null, 30), teil + " startet nicht");
+			return p;
+		}
+
 		static void WartenAufBild(string tabText)
 		{
 			Assert.True(Warten(() => ImFenster(() => Haupt.dockPanel.Documents.OfType<ValvoTra.FrmBild>().Any(b => b.TabText == tabText)), 60), "Bild " + tabText + " öffnet nicht");
@@ -182,7 +194,12 @@ namespace Editor.Tests
 				Klicken("ProjectOpenToolStripMenuItem");
 				ProjektWählen(ordner, "Beispiel");
 				WartenAufBild("Start[0001]");
+				Assert.True(Warten(() => ImFenster(() => Haupt.currentPicture?.Nr == 1), 10), "Das Bild wird nicht aktiv");
 				Assert.All(Freigaben(ProjektEinträge.Concat(Hauptmenüs).Concat(Knöpfe)), frei => Assert.True(frei));
+				// ein Feld gewählt: die Knöpfe für Felder
+				Assert.False(ImFenster(() => Eintrag("Feld_Löschen").Enabled));
+				ImFenster(() => { Haupt.currentPicture.SetFeld(3, false); return true; });
+				Assert.True(ImFenster(() => Eintrag("Feld_Löschen").Enabled));
 				Assert.EndsWith("Beispiel", Titel());
 			}, mitProjekt: false);
 		}
@@ -317,12 +334,11 @@ namespace Editor.Tests
 				Drücken(test, "btnStart");
 				Assert.True(Zu(test), "frmTest schließt nicht");
 				string laufzeit = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../out/CALROZO/CALROZO.exe"));
-				string befehl = null;
-				Assert.True(Warten(() => (befehl = Directory.GetDirectories("/proc").Select(d => { try { return File.ReadAllText(Path.Combine(d, "cmdline")).Replace('\0', ' '); } catch { return ""; } }).FirstOrDefault(z => z.Contains(laufzeit))) != null, 30), "Laufzeit startet nicht");
-				int pid = Process.GetProcesses().First(p => { try { return File.ReadAllText("/proc/" + p.Id + "/cmdline").Replace('\0', ' ') == befehl; } catch { return false; } }).Id;
+				KeyValuePair<int, string> gestartet = Gestartet(laufzeit);
+				string befehl = gestartet.Value;
 				Thread.Sleep(3000);
-				bool läuft = !Process.GetProcessById(pid).HasExited;
-				Process.GetProcessById(pid).Kill();
+				bool läuft = !Process.GetProcessById(gestartet.Key).HasExited;
+				Process.GetProcessById(gestartet.Key).Kill();
 				Assert.True(läuft, "Laufzeit endet gleich: " + befehl);
 				Assert.Contains("path=" + Path.Combine(ordner, "Beispiel"), befehl);
 				Assert.Contains("Beispiel", befehl.Substring(befehl.IndexOf("path=")));
@@ -420,10 +436,9 @@ namespace Editor.Tests
 			Getrennt(ordner =>
 			{
 				Klicken("Project_PathopenToolStripMenuItem");
-				string befehl = null;
-				Assert.True(Warten(() => (befehl = Directory.GetDirectories("/proc").Select(d => { try { return File.ReadAllText(Path.Combine(d, "cmdline")).Replace('\0', ' '); } catch { return ""; } }).FirstOrDefault(z => z.Contains("explorer.exe"))) != null, 30), "Explorer startet nicht");
-				foreach (Process p in Process.GetProcesses().Where(p => { try { return File.ReadAllText("/proc/" + p.Id + "/cmdline").Replace('\0', ' ') == befehl; } catch { return false; } }))
-					p.Kill();
+				KeyValuePair<int, string> explorer = Gestartet("explorer.exe");
+				Process.GetProcessById(explorer.Key).Kill();
+				string befehl = explorer.Value;
 				Assert.Contains(Path.Combine(ordner, "Beispiel"), befehl);
 			});
 		}

@@ -156,7 +156,10 @@ namespace ValvoTra
 		public void SetActive()
 		{
 			if (GlobalFile.frmMain0 != null)
+			{
 				GlobalFile.frmMain0.currentPicture = this;
+				GlobalFile.frmMain0.SetToolbarItems();
+			}
 			if (GlobalFile.frmFeldExplorer0 != null)
 				AktualisiereFeldListe();
 		}
@@ -443,6 +446,8 @@ namespace ValvoTra
 		public void Marker_Visible(bool sichtbar)
 		{
 			foreach (Label m in m_Marker) m.Visible = sichtbar;
+			// die Marker zeigen die Wahl: die Knöpfe für Felder folgen ihr
+			if (GlobalFile.frmMain0 != null && GlobalFile.frmMain0.currentPicture == this) GlobalFile.frmMain0.SetToolbarItems();
 		}
 
 		public void Marker_Color(Color c)
@@ -833,7 +838,10 @@ namespace ValvoTra
 		private void FrmBild_FormClosed(object sender, FormClosedEventArgs e)
 		{
 			if (GlobalFile.frmMain0 != null && GlobalFile.frmMain0.currentPicture == this)
+			{
 				GlobalFile.frmMain0.currentPicture = null;
+				GlobalFile.frmMain0.SetToolbarItems();
+			}
 		}
 	}
 }

@@ -182,6 +182,7 @@ namespace ValvoTra
 				{
 					frmMain0.makeMenuItemsVisible();
 					frmMain0.setCALROZOMode();
+					frmMain0.SetToolbarItems();
 				}
 				return true;
 			}

@@ -568,6 +568,7 @@ namespace ValvoTra
 					_dockPanel.DragEnter -= value_DragEnter;
 					_dockPanel.DragDrop -= value_DragDrop;
 					_dockPanel.ActivePaneChanged -= value_ActivePaneChanged;
+					_dockPanel.ActiveDocumentChanged -= value_ActivePaneChanged;
 				}
 				_dockPanel = value;
 				if (_dockPanel != null) {
@@ -575,6 +576,8 @@ namespace ValvoTra
 					_dockPanel.DragEnter += value_DragEnter;
 					_dockPanel.DragDrop += value_DragDrop;
 					_dockPanel.ActivePaneChanged += value_ActivePaneChanged;
+					// a picture activated by the program (Activate) changes the active document only
+					_dockPanel.ActiveDocumentChanged += value_ActivePaneChanged;
 				}
 			}
 		}

@@ -165,6 +165,24 @@ namespace ValvoTra
 			GlobalFile.SetChangeFlag(true);
 		}
 
+		/// <summary>
+		/// Die Knöpfe der Symbolleiste, die ein Bild brauchen (Bild bearbeiten, Feld neu, einfügen)
+		/// oder ein gewähltes Feld (bearbeiten, kopieren, ausschneiden, löschen), folgen dem aktiven
+		/// Bild und seiner Wahl.
+		/// </summary>
+		public void SetToolbarItems()
+		{
+			bool bild = currentPicture != null && !currentPicture.IsDisposed;
+			bool feld = bild && currentPicture.currentField != null;
+			Bild_Editieren.Enabled = bild;
+			Feld_Neu.Enabled = bild;
+			Feld_Paste.Enabled = bild && GlobalFile.FieldClipBoard.Count > 0;
+			Feld_Editieren.Enabled = feld;
+			Feld_kopieren.Enabled = feld;
+			Feld_Cut.Enabled = feld;
+			Feld_Löschen.Enabled = feld;
+		}
+
 		// Bringt das Bild auf die neue Größe: gestreckt, oder oben links stehend mit weißem Rand.
 		public static void ResizeImage(Size sz, ref Bitmap img, bool stretchImage)
 		{
