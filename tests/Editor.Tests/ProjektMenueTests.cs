@@ -374,7 +374,7 @@ namespace Editor.Tests
 			Getrennt(ordner =>
 			{
 				BildgrößeHalb();
-				Assert.Equal(new Size(320, 240), ImFenster(() => Haupt.dockPanel.Documents.OfType<ValvoTra.FrmBild>().First(b => b.Nr == 1).MyPicture.Image.Size));
+				Assert.True(Warten(() => ImFenster(() => Haupt.dockPanel.Documents.OfType<ValvoTra.FrmBild>().First(b => b.Nr == 1).MyPicture.Image.Size) == new Size(320, 240), 10), "Das offene Bild hat seine Größe noch");
 				Klicken("ProjectSaveToolStripMenuItem");
 				Assert.True(Warten(() => !Titel().EndsWith("*"), 30), "Projekt wird nicht gespeichert");
 				Assert.Equal(new Size(320, 240), Bildgröße(Path.Combine(ordner, "Beispiel", "BILD_001.png")));
@@ -393,6 +393,7 @@ namespace Editor.Tests
 			Getrennt(ordner =>
 			{
 				BildgrößeHalb();
+				Assert.True(Warten(() => Titel().EndsWith("*"), 10), "Keine Änderung");
 				Klicken("ProjectExitToolStripMenuItem");
 				Drücken(Fenster<ValvoTra.frmSaveDialog>(), "btnCancel");
 				Thread.Sleep(1000);
