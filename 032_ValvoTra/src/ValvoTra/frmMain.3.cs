@@ -156,6 +156,8 @@ namespace ValvoTra
 					GlobalFile.glbProject.fieldProperties.Clear();
 				}
 				_undoRedoStack.Clear();
+				// No project is open any more: the menus as at the start, until LoadProject opens the next one.
+				disableMenuItems();
 			}
 			catch (Exception ex)
 			{
