@@ -162,10 +162,12 @@ Partial Public Module ModGlobal
                 Projekt.HTML = data(1023)
                 Projekt.Aktualisierungszeit_HTML = B2I(data(515), data(516))
                 Projekt.Administrationstool = data(1024)
-                Projekt.Meldeordner = Encoding.Default.GetString(data, 1639, 60).TrimEnd()
+                Projekt.Meldeordner = IO.Path.Combine(m_ProjectFolder, Encoding.Default.GetString(data, 1639, 60).Trim())
                 ' A trailing separator is ensured so file names can be appended directly.
                 If Not Projekt.Meldeordner.EndsWith(IO.Path.DirectorySeparatorChar) Then Projekt.Meldeordner &= IO.Path.DirectorySeparatorChar
                 Projekt.MeldeArchiv = Encoding.Default.GetString(data, 1113, 60).Trim()
+                ' A relative picture-alarm prefix lies in the project folder, as the alarm folder does.
+                If Projekt.MeldeArchiv <> "" AndAlso Not IO.Path.IsPathRooted(Projekt.MeldeArchiv) Then Projekt.MeldeArchiv = IO.Path.Combine(m_ProjectFolder, Projekt.MeldeArchiv)
                 ' GR, PV and Offset of the alarm pointers lie in three parallel byte columns
                 ' starting at 1001, 1017 and 1033, indexed by the same slot. BitAnzahl lies in
                 ' 2-byte pairs from 1049. For example, slot 2 uses 1002, 1018, 1034 and 1051/1052.
@@ -333,8 +335,9 @@ Partial Public Module ModGlobal
                 Projekt.Protok5(4) = B2I(data(851), data(852))
                 Projekt.Protok5(5) = B2I(data(853), data(854))
                 Projekt.Protok5(6) = B2I(data(855), data(856))
-                ' Unlike the other text fields, Protok6 keeps its padding.
-                Projekt.Protok6 = Encoding.Default.GetString(data, 875, 60)
+                ' An empty or relative protocol folder lies in the project folder.
+                Projekt.Protok6 = IO.Path.Combine(m_ProjectFolder, Encoding.Default.GetString(data, 875, 60).Trim())
+                If Not Projekt.Protok6.EndsWith(IO.Path.DirectorySeparatorChar) Then Projekt.Protok6 &= IO.Path.DirectorySeparatorChar
                 Try
                     ' Bytes 935 to 994 hold "date|editor version", split at the first '|'. For
                     ' "abc|def", InStr gives 4, so the version is the last 3 characters, "def",
@@ -430,7 +433,8 @@ Partial Public Module ModGlobal
                 [Global].Rezeptur.Verkettungen = Projekt.Rezept5
                 [Global].Rezeptur.Initialisieren()
 
-                Projekt.RezeptOrdner = Encoding.Default.GetString(data, 637, 60).TrimEnd()
+                ' An empty or relative recipe folder lies in the project folder.
+                Projekt.RezeptOrdner = IO.Path.Combine(m_ProjectFolder, Encoding.Default.GetString(data, 637, 60).TrimEnd())
                 If Projekt.Rezept = 1 Then [Global].Rezeptur.GetDBConnection()
 
                 ' This runs after the password slots have their final values.
@@ -449,7 +453,7 @@ Partial Public Module ModGlobal
                 Projekt.SystemTimer_PV.Offset = data(1048)
                 Projekt.SystemTimer_PV.BitAnzahl = B2I(data(1079), data(1080))
 
-                Projekt.LOG_Kat = Encoding.Default.GetString(data, 83, 60).TrimEnd()
+                Projekt.LOG_Kat = IO.Path.Combine(m_ProjectFolder, Encoding.Default.GetString(data, 83, 60).Trim())
                 If Not Projekt.LOG_Kat.EndsWith(IO.Path.DirectorySeparatorChar) Then Projekt.LOG_Kat &= IO.Path.DirectorySeparatorChar
 
                 Projekt.Sys_LOG = data(143)

@@ -329,6 +329,15 @@ Public Class Bausteine
     End Sub
 
     <Fact>
+    Public Sub B074_Flank_count_MinAusPVNachKonstantemMax()
+        ' The editor writes PRE only for a parameter with a constant: the min input after the constant max reads its PV.
+        Lade("Flank_count.FB", {P(1, 1, 0, 1, 1), P(3, 0, 0, 0, 0, "5"), P(4, 1, 1)}, {P(0, 2, 0, 0, 32), P(2, 2, 2, 1, 1)})
+        cScriptVdf.WriteInt(1, 1, -3)
+        Bit(1, 0, 1, 1) : Lauf()
+        Assert.Equal({-1, 0}, {cScriptVdf.ReadDint(2, 0), Bit(2, 2, 1)})
+    End Sub
+
+    <Fact>
     Public Sub B163_OOA_Multi_Switch()
         Lade("OOA_Multi_Switch.FB", {P(0, 1, 0, 0, 3)}, {P(0, 2, 0, 0, 2)})
         Bit(1, 0, 1, 1) : Lauf()
@@ -610,6 +619,27 @@ Public Class Bausteine
         If Now.Minute = 0 AndAlso Now.Second < 5 Then Threading.Thread.Sleep(5000)
         Lauf()
         Assert.Equal({2007, 80}, {cScriptVdf.ReadDint(2, 0), cScriptVdf.ReadInt(2, 2)})
+    End Sub
+
+    <Fact>
+    Public Sub Hochlauf_ProjektOhneSystemereignisPV_HauptschleifeMeldetDenStart()
+        ' A project without a system-event PV, one channel whose first read has come back: the main loop notes the
+        ' start-up before a version-gated block asks for it.
+        If Kanal_Info Is Nothing Then KanäleAnlegen()
+        ModGlobal.Projekt.Systemereignisse_PV.BitAnzahl = 0
+        Kanal_Info(0).Aktiv = True
+        kAuftraege(0).Add(New kAuftraege_Struct With {.GR = 1, .PV = 39, .Erstesmal_zurück = True})
+        ErstesmalWurdeaufgefrischt = False
+        glbSystemsteuerwort = ClearBit16(glbSystemsteuerwort, 0)
+        Try
+            GetType(ModGlobal).GetMethod("MainSchleife", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, Nothing)
+            Assert.True(ErstesmalWurdeaufgefrischt)
+            Lade("CounterRevise.FB", {P(8, 1, 0, 8, 1), P(0, 0, 0, 0, 0, "100000")}, {P(0, 3, 0, 0, 32), P(3, 2, 0, 3, 1)})
+            Hochlauf()
+        Finally
+            Kanal_Info(0).Aktiv = False
+            kAuftraege(0).Clear()
+        End Try
     End Sub
 
     <Fact>
@@ -1013,10 +1043,11 @@ Public Class Bausteine
                              "<Database>calrozo_test</Database><Table>SAETZE</Table><Parameters>SslMode=None;Connection Timeout=5;Default Command Timeout=10;</Parameters></DBConnection_1></LanneTec_DB_Connections>")
         ModGlobal.Projekt.DB_Connections = DBConnection.LoadConnections(xml)
         IO.File.Delete(xml)
-        ' Eingänge 2..10 als Bits in 1/0, Soll-Satzzeiger 1/1; Ausgänge: Bits in 2/0, Anzahl 2/1, Satzzeiger 2/2.
-        Dim fb = Lade("DB_player.FB", {P(2, 1, 0, 0, 1), P(3, 1, 0, 1, 1), P(4, 1, 0, 2, 1), P(5, 1, 0, 3, 1), P(6, 1, 0, 4, 1), P(7, 1, 0, 5, 1), P(8, 1, 0, 6, 1), P(9, 1, 0, 7, 1), P(10, 1, 1),
-                                         P(0, 0, 0, 0, 0, "1"), P(1, 0, 0, 0, 0, "Saetze"), P(11, 0, 0, 0, 0, "10"), P(12, 0, 0, 0, 0, "2"), P(13, 0, 0, 0, 0, "SELECT NR, WERT FROM SAETZE ORDER BY NR")},
+        ' Eingänge 2..10 als Bits in 1/0, Soll-Satzzeiger 1/1, Verzögerung (ms) 1/2; Ausgänge: Bits in 2/0, Anzahl 2/1, Satzzeiger 2/2.
+        Dim fb = Lade("DB_player.FB", {P(2, 1, 0, 0, 1), P(3, 1, 0, 1, 1), P(4, 1, 0, 2, 1), P(5, 1, 0, 3, 1), P(6, 1, 0, 4, 1), P(7, 1, 0, 5, 1), P(8, 1, 0, 6, 1), P(9, 1, 0, 7, 1), P(10, 1, 1), P(11, 1, 2),
+                                         P(0, 0, 0, 0, 0, "1"), P(1, 0, 0, 0, 0, "Saetze"), P(12, 0, 0, 0, 0, "2"), P(13, 0, 0, 0, 0, "SELECT NR, WERT FROM SAETZE ORDER BY NR")},
                      {P(0, 2, 0, 0, 1), P(1, 2, 0, 1, 1), P(2, 2, 0, 2, 1), P(3, 2, 1), P(4, 2, 2)})
+        cScriptVdf.WriteInt(1, 2, 10)
         ' Das Laden läuft im Thread der Verbindung; höchstens 10 s warten.
         LaufBis(Function() Bit(2, 0, 2) = 0, 100, 100)
         Lauf()
@@ -1039,6 +1070,12 @@ Public Class Bausteine
         Bit(1, 0, 0, 1)
         LaufBis(Function() Bit(2, 0, 1) = 1, 50, 20)
         Assert.Equal({1, 0, 2}, {Bit(2, 0, 1), Bit(1, 0, 0), cScriptVdf.ReadInt(2, 2)})
+        ' Vom letzten Satz aus beginnt das Abspielen beim ersten.
+        cScriptVdf.WriteInt(1, 2, 500)
+        Bit(1, 0, 0, 1)
+        Lauf()
+        Assert.Equal(0, cScriptVdf.ReadInt(2, 2))
+        LaufBis(Function() Bit(2, 0, 1) = 1, 50, 50)
     End Sub
 
     <Fact>
@@ -1130,6 +1167,10 @@ Public Class Bausteine
         Dim Aus As String() = {P(0, 2, 0, 0, 32), P(1, 2, 2, 0, 32), P(3, 2, 4, 0, 32), P(5, 2, 6), P(6, 2, 7, 0, 32)}
         Lade("EXE_WORKLOAD.FB", {P(1, 0, 0, 0, 0, CStr(pid))}, Aus)
         Try
+            ' The block polls once a second from its start, by its PID input also before its first run.
+            Threading.Thread.Sleep(2500)
+            Lauf()
+            Assert.Equal(pid, cScriptVdf.ReadDint(2, 4))
             LaufBis(Function() cScriptVdf.ReadReal(2, 0) > 0 AndAlso cScriptVdf.ReadDint(2, 4) = pid)
             Assert.Equal(1, cScriptVdf.ReadInt(2, 6))
             Assert.True(cScriptVdf.ReadDint(2, 2) > 0)
@@ -1176,5 +1217,17 @@ Public Class Bausteine
         cScriptVdf.WriteASCII(1, 30, "04A1B2C3D4", 0, 20) : Lauf()
         Assert.Equal({0, 4711, 1}, {cScriptVdf.ReadInt(2, 3), cScriptVdf.ReadInt(2, 1), Bit(2, 2, 3)})
         Assert.Equal("Meier", cScriptVdf.ReadASCII(1, 0, 40).Trim)
+    End Sub
+
+    <Fact>
+    Public Sub B141_SYVALOR_SpeichernNimmtDieEingabenDesBenutzers()
+        Feld(4, 141, 128 * 70 + 1)
+        Lade("SYVALOR.FB", {P(0, 2, 0), P(3, 2, 1), P(4, 1, 0, 0, 320), P(6, 1, 30, 0, 160), P(11, 2, 2, 5, 1)}, {P(0, 4, 141)})
+        Lauf()
+        cScriptVdf.WriteInt(2, 1, 4800) : cScriptVdf.WriteASCII(1, 0, "Schulz", 0, 40) : cScriptVdf.WriteASCII(1, 30, "04AABBCCDD", 0, 20)
+        Lauf()
+        ' "Save" without a change of user: the list holds user 0 with the chip no. entered.
+        Bit(2, 2, 5, 1) : Lauf()
+        Assert.Equal({0, 4800}, {Bit(2, 2, 5), cScriptVdf.ReadArrayItem(4, 141, 0)})
     End Sub
 End Class
