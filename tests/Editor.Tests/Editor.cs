@@ -51,6 +51,8 @@ namespace Editor.Tests
 					}
 				}) { IsBackground = true };
 				lauf.Start();
+				// Monos Dateidialoge öffnen im Desktopordner und melden einen Fehler, wenn er fehlt.
+				Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory));
 				Application.Run(new ValvoTra.frmSplash());
 				return;
 			}

@@ -87,7 +87,7 @@ Public Class DatenbankTests
             ProtokollTests.Bild(50, 19)
             For Each wert As Short In New Short() {11, 25, 18}
                 ModGlobal.VDF(7, 150).Wert = wert
-                Klicken(Feld(Of cBitschalter)(10))
+                Klicken(Feld(Of CSchalter)(10))
                 Assert.True(Warten(Function() ModGlobal.VDF(6, 200).Wert = 0 AndAlso Zeilen("calrozo_messwerte", "Messwert1 = " & wert & " AND Messwert4 = 40") = 1, 10), "Protokoll schreibt keine Zeile " & wert)
             Next
             Assert.Equal(3, CInt(Abfrage("SELECT MAX(Nr) FROM calrozo_messwerte")))
@@ -114,7 +114,7 @@ Public Class DatenbankTests
         Abfrage("DROP TABLE IF EXISTS calrozo_messwerte")
         Getrennt(Befehlszeile, Sub(ordner)
             ProtokollTests.Bild(50, 19)
-            Klicken(Feld(Of cBitschalter)(10))
+            Klicken(Feld(Of CSchalter)(10))
             Assert.True(Warten(Function() Zeilen("calrozo_messwerte", "Messwert1 = 10") = 1, 10), "keine Zeile")
             ProtokollTests.Bild(53, 15)
             Dim con As DBConnection = Feld(Of DBDataProvider)(2).DBConnection
@@ -149,7 +149,7 @@ Public Class DatenbankTests
         End Sub, Neustart:=Sub(ordner)
             Assert.True(ModGlobal.DebugSQL, "DebugSQL aus VisAMVOK.ini nicht gelesen")
             ProtokollTests.Bild(50, 19)
-            Klicken(Feld(Of cBitschalter)(10))
+            Klicken(Feld(Of CSchalter)(10))
             Dim liste As frmDBErrorList = Nothing
             Assert.True(Warten(Function()
                                    liste = ImFenster(Function() Application.OpenForms.OfType(Of frmDBErrorList).FirstOrDefault)
@@ -217,7 +217,7 @@ Public Class DatenbankTests
             Dim csv As String = Path.Combine(ordner, "Beispiel", Now.ToString("ddMMyy") & "9.CSV")
             For Each wert As Short In New Short() {12, 34}
                 ModGlobal.VDF(7, 151).Wert = wert
-                Klicken(Feld(Of cBitschalter)(10))
+                Klicken(Feld(Of CSchalter)(10))
                 Assert.True(Warten(Function() File.Exists(csv) AndAlso File.ReadAllText(csv).Contains(";" & wert.ToString("00000") & ";"), 10), "CSV-Protokoll fehlt")
             Next
 
@@ -297,7 +297,7 @@ Public Class DatenbankTests
             Dim zeiten As New List(Of Date)
             For Each wert As Short In New Short() {11, 22, 33}
                 ModGlobal.VDF(7, 150).Wert = wert
-                Klicken(Feld(Of cBitschalter)(10))
+                Klicken(Feld(Of CSchalter)(10))
                 Assert.True(Warten(Function() Zeilen("calrozo_messwerte", "Messwert1 = " & wert) = 1, 10), "Protokoll schreibt keine Zeile " & wert)
                 zeiten.Add(CDate(Abfrage("SELECT Zeit FROM calrozo_messwerte WHERE Messwert1 = " & wert)))
                 Threading.Thread.Sleep(1100)
@@ -366,7 +366,7 @@ Public Class DatenbankTests
             Dim csv As String = Path.Combine(ordner, "Beispiel", Now.ToString("ddMMyy") & "9.CSV")
             For Each wert As Short In New Short() {14, 41}
                 ModGlobal.VDF(7, 150).Wert = wert
-                Klicken(Feld(Of cBitschalter)(10))
+                Klicken(Feld(Of CSchalter)(10))
                 Assert.True(Warten(Function() File.Exists(csv) AndAlso File.ReadAllText(csv).Contains(";" & wert.ToString("00000") & ";"), 10), "Protokoll läuft nicht")
             Next
             ProtokollTests.Bild(51, 13)
