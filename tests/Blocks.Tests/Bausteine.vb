@@ -1167,8 +1167,13 @@ Public Class Bausteine
         Dim Aus As String() = {P(0, 2, 0, 0, 32), P(1, 2, 2, 0, 32), P(3, 2, 4, 0, 32), P(5, 2, 6), P(6, 2, 7, 0, 32)}
         Lade("EXE_WORKLOAD.FB", {P(1, 0, 0, 0, 0, CStr(pid))}, Aus)
         Try
-            ' The block polls once a second from its start, by its PID input also before its first run.
-            Threading.Thread.Sleep(2500)
+            ' The block polls once a second from its start, by its PID input also before its first run: the run
+            ' waits for that first lookup (a pass over /proc, slow under load), which sets the block's Pid.
+            Dim Info As Reflection.FieldInfo = Baustein.GetType.GetField("glbProcessInfo", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            Dim Ende As Date = Now.AddSeconds(30)
+            Do While CInt(Info.FieldType.GetField("Pid").GetValue(Info.GetValue(Baustein))) = 0 AndAlso Now < Ende
+                Threading.Thread.Sleep(100)
+            Loop
             Lauf()
             Assert.Equal(pid, cScriptVdf.ReadDint(2, 4))
             LaufBis(Function() cScriptVdf.ReadReal(2, 0) > 0 AndAlso cScriptVdf.ReadDint(2, 4) = pid)
@@ -1180,7 +1185,7 @@ Public Class Bausteine
         End Try
         Lade("EXE_WORKLOAD.FB", {P(1, 0, 0, 0, 0, "9999999")}, Aus)
         Try
-            LaufBis(Function() cScriptVdf.ReadInt(2, 6) = 2)
+            LaufBis(Function() cScriptVdf.ReadInt(2, 6) = 2, 150)
             Assert.Equal({-1, 0}, {cScriptVdf.ReadDint(2, 4), cScriptVdf.ReadDint(2, 2)})
         Finally
             Baustein.FB_Close()

@@ -198,8 +198,17 @@ Public Class FelderTests
             Assert.True(Warten(Function() Wert(4, 150) = 77, 5), "Sollwert kommt nicht in die PV")
             Klick(Feld(Of CAppEnde)(21))
             Dim gesichert As String = Path.Combine(ordner, "Beispiel", "Vdf_Sav.BIN")
-            Assert.True(Warten(Function() ModGlobal.fr.IsDisposed AndAlso File.Exists(gesichert), 30), "Beenden endet nicht oder sichert die VDF nicht")
-            Assert.Equal(77S, BitConverter.ToInt16(File.ReadAllBytes(gesichert), 4 * 512 + 150 * 2))
+            ' MainEnde legt die Datei nach dem Schließen des Fensters an und schreibt sie; lesen lässt sie sich, wenn sie geschlossen ist
+            Dim inhalt() As Byte = Nothing
+            Assert.True(Warten(Function()
+                                   Try
+                                       inhalt = File.ReadAllBytes(gesichert)
+                                       Return ModGlobal.fr.IsDisposed
+                                   Catch ex As IOException
+                                       Return False
+                                   End Try
+                               End Function, 30), "Beenden endet nicht oder sichert die VDF nicht")
+            Assert.Equal(77S, BitConverter.ToInt16(inhalt, 4 * 512 + 150 * 2))
         End Sub)
     End Sub
 

@@ -40,7 +40,8 @@ Public Class ServerTests
         Dim antwort As New List(Of Byte)
         Using c As New TcpClient(New Net.IPEndPoint(Net.IPAddress.Parse(Absender), 0))
             c.Connect("127.0.0.1", Port)
-            c.ReceiveTimeout = 2000
+            ' Die Antwort endet mit "Z"; einen abgewiesenen Client schließt der Server sofort
+            c.ReceiveTimeout = 15000
             Try
                 For Each teil As Byte() In Teile
                     Thread.Sleep(300)
@@ -60,7 +61,7 @@ Public Class ServerTests
 
     ''' <summary>Ein Werkzeug des Pakets snmp; gibt Ausgabe und Fehlerausgabe.</summary>
     Private Shared Function Snmp(ByVal Programm As String, ByVal Argumente As String) As String
-        Using p As Process = Process.Start(New ProcessStartInfo(Programm, "-v 2c -c public -t 2 -r 0 " & Argumente) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+        Using p As Process = Process.Start(New ProcessStartInfo(Programm, "-v 2c -c public -t 10 -r 0 " & Argumente) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
             Dim aus As String = p.StandardOutput.ReadToEnd & p.StandardError.ReadToEnd
             p.WaitForExit()
             Return aus.Trim
@@ -77,7 +78,8 @@ Public Class ServerTests
         Public Sub New(ByVal Absender As String)
             c = New TcpClient(New Net.IPEndPoint(Net.IPAddress.Parse(Absender), 0))
             c.Connect("127.0.0.1", 20180)
-            c.ReceiveTimeout = 3000
+            ' Antworten kommen aus dem Takt des Servers, unter Last auch später; einen abgewiesenen Client schließt er sofort
+            c.ReceiveTimeout = 15000
             Dim kopf() As Byte = Text.Encoding.ASCII.GetBytes("GET /chat HTTP/1.1" & vbCrLf & "Host: 127.0.0.1:20180" & vbCrLf & "Upgrade: websocket" & vbCrLf &
                 "Connection: Upgrade" & vbCrLf & "Sec-WebSocket-Key: dGhlIHNhbXBsZSBub25jZQ==" & vbCrLf & "Sec-WebSocket-Version: 13" & vbCrLf & vbCrLf)
             c.GetStream.Write(kopf, 0, kopf.Length)
@@ -86,8 +88,6 @@ Public Class ServerTests
                 Handshake = Text.Encoding.ASCII.GetString(b, 0, c.GetStream.Read(b, 0, b.Length))
             Catch ex As IOException
             End Try
-            ' Antworten nach dem Handshake kommen aus dem Takt des Servers: unter Last auch später
-            c.ReceiveTimeout = 15000
         End Sub
 
         Private Function Verschluesseln(ByVal Nachricht As String) As String
@@ -231,7 +231,9 @@ Public Class ServerTests
                 Dim sitzung As String = b.Empfangen()
                 Assert.StartsWith("LOGIN_OK$", sitzung)
                 b.Senden("SESSIONID$" & sitzung.Split("$"c)(1))
-                b.Schluessel = b.Empfangen().Split("$"c)(1)
+                ' Der neue Schlüssel ist alles nach dem ersten "$" (er kann selbst "$" enthalten, wie im Skript der Webseiten)
+                Dim verifiziert As String = b.Empfangen()
+                b.Schluessel = verifiziert.Substring(verifiziert.IndexOf("$"c) + 1)
                 b.Senden("REGPV$1$7/200/0/16/0")
                 b.Senden("BEGINUPDATE")
                 Assert.StartsWith("UPDATEPV$1$$7/200/0/16/0=1234", b.Empfangen())
