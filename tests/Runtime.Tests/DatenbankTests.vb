@@ -246,6 +246,8 @@ Public Class DatenbankTests
             Assert.Equal(40.0, CDbl(diagramm.Invoke(Function() Privat(diagramm, "dblMaxA"))))
             diagramm.BeginInvoke(New MethodInvoker(Sub() diagramm.GetType.GetMethod("PicBoxKonf_Click1", Alle).Invoke(diagramm, New Object() {Nothing, EventArgs.Empty})))
             Dim setup As frmDiagrammSetup = Offen(Of frmDiagrammSetup)()
+            ' Unter Mono ist der Dialog sichtbar, bevor sein Load die Auswahllisten gefüllt hat
+            Warten(Function() CBool(setup.Invoke(Function() setup.CBoxAuswahl2.SelectedItem IsNot Nothing)), 10)
             setup.Invoke(Sub()
                              Assert.Equal("Messwert2", CStr(setup.CBoxAuswahl2.SelectedItem))
                              setup.CBoxAuswahl5.SelectedItem = "Messwert1"
