@@ -109,19 +109,29 @@ namespace ValvoTra
 			SetChangeFlag(true);
 		}
 
-		// Meldet Skripte, deren Quelle neuer ist als ihre übersetzte DLL (Ordner Scripte im Projekt).
+		/// <summary>
+		/// Übersetzt die Skripte des Projekts (Name.sci im Projektordner), deren DotNet\Name.SCC fehlt
+		/// oder älter ist, wie der Skript-Editor (Script_Converter); das Projekt gilt dann als geändert,
+		/// damit SaveProjectDotNet sie der Laufzeit gibt. Skripte mit Fehler werden mit Zeile gemeldet.
+		/// </summary>
 		public static void CheckForUncompiledScripts()
 		{
-			string ordner = Path.Combine(glbProject.Path, "Scripte");
-			if (!Directory.Exists(ordner)) return;
-			List<string> alt = new List<string>();
-			foreach (string vbs in Directory.GetFiles(ordner, "*.txt"))
+			if (!Directory.Exists(glbProject.Path)) return;
+			Directory.CreateDirectory(Path.Combine(glbProject.Path, "DotNet"));
+			List<string> fehler = new List<string>();
+			Form form = null;
+			GenerateGlobalNameHastable(ref form);
+			foreach (string sci in Directory.GetFiles(glbProject.Path, "*.sci"))
 			{
-				string dll = Path.ChangeExtension(vbs, ".dll");
-				if (!File.Exists(dll) || File.GetLastWriteTime(dll) < File.GetLastWriteTime(vbs)) alt.Add(Path.GetFileName(vbs));
+				string scc = Path.Combine(glbProject.Path, "DotNet", Path.GetFileNameWithoutExtension(sci) + ".SCC");
+				if (Path.GetFileName(sci).StartsWith("tmp___") || File.Exists(scc) && File.GetLastWriteTime(scc) >= File.GetLastWriteTime(sci)) continue;
+				string ergebnis = string.Empty;
+				new Script_Converter().SkriptKonvertieren(sci, sci + ".tmp", ref ergebnis);
+				if (ergebnis.Length > 0) fehler.Add(Path.GetFileName(sci) + ": " + ergebnis.Replace("\t", " "));
+				else SetChangeFlag(true);
 			}
-			if (alt.Count > 0)
-				Interaction.MsgBox(Language.GetString("*UncompiledScripts") + "\r\n" + string.Join("\r\n", alt), MsgBoxStyle.Exclamation);
+			if (fehler.Count > 0)
+				Interaction.MsgBox(Language.GetString("*UncompiledScripts") + "\r\n" + string.Join("\r\n", fehler), MsgBoxStyle.Exclamation);
 		}
 
 		// Gruppe und PV ("GGGPPP") aller Variablen, die an einen Bericht (RDLC) gekoppelt sind.

@@ -176,6 +176,9 @@ namespace ValvoTra
 					string erw = Datei(p.Path, "FeldE" + Microsoft.VisualBasic.Strings.Format(nr, "000"));
 					p.fieldProperties.AddRange(setFieldProperties(File.ReadAllBytes(feldDatei), erw == null ? null : File.ReadAllBytes(erw), null, nr));
 				}
+				// der Projektordner des Geräts (SaveProjectDotNet) und die Bausteine des Projekts
+				Directory.CreateDirectory(Path.Combine(p.Path, "DotNet"));
+				Load_FB_XML_from_Project(p);
 				SetMainTitle();
 				return true;
 			}
@@ -304,11 +307,18 @@ namespace ValvoTra
 			}
 		}
 
-		/// <summary>Die Datei, die nur die .NET-Laufzeit liest: Channels256.bin (alle Kanäle).</summary>
+		/// <summary>
+		/// Die Datei, die nur die .NET-Laufzeit liest: Channels256.bin (alle Kanäle). Was der Editor
+		/// in DotNet ablegt (übersetzte Skripte, FB.XML, HTML-Seiten, ...), ist der Projektordner des
+		/// Geräts: es kommt in den Projektordner, den die Laufzeit liest.
+		/// </summary>
 		public static void SaveProjectDotNet(Projekt_Type p, bool mitKanälen)
 		{
 			try
 			{
+				string dotNet = Path.Combine(p.Path, "DotNet");
+				Directory.CreateDirectory(dotNet);
+				copyDir(dotNet, p.Path);
 				int anzahl = Projekt_Type.MaxKanäle + 1;
 				byte[] c = new byte[anzahl * 220];
 				for (int k = 0; k < anzahl; k++)

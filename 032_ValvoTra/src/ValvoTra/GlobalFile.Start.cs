@@ -21,6 +21,7 @@ namespace ValvoTra
             Layer.LoadFromXML();
             recentProjects.loadFromXML();
             loadFieldDefaults();
+            Load_FB_Types();
             frmMain0 = new frmMain();
             frmPictureListe0 = new frmPictureListe();
             frmProperties0 = new frmProperties();

@@ -242,7 +242,11 @@ namespace ValvoTra
             }
             set
             {
-                RTF.SelectedRtf = value;
+                // In das leere Feld als ganzes RTF: Monos RichTextBox scheitert dort an der Auswahl.
+                if (RTF.TextLength == 0)
+                    RTF.Rtf = value;
+                else
+                    RTF.SelectedRtf = value;
             }
 		}
 

@@ -125,7 +125,7 @@ namespace ValvoTra
 				frm.Activate();
 				frm.TabText = Conversions.ToString(frm.Tag);
 				frm.Filename = p_Filename;
-				frm.Laden(GlobalFile.glbProject.Path + "\\" + p_Filename + ".sci");
+				frm.Laden(GlobalFile.glbProject.Path + Path.DirectorySeparatorChar + p_Filename + ".sci");
 				EnableFunctions(true);
 			} else {
 				string[] Dateien = System.IO.Directory.GetFiles(GlobalFile.glbProject.Path, "*.sci");
@@ -138,7 +138,7 @@ namespace ValvoTra
 					frm.Activate();
 					frm.TabText = Conversions.ToString(frm.Tag);
 					frm.Filename = Path.GetFileNameWithoutExtension(Dateien[0]);
-					frm.Laden(GlobalFile.glbProject.Path + "\\" + frm.Filename + ".sci");
+					frm.Laden(GlobalFile.glbProject.Path + Path.DirectorySeparatorChar + frm.Filename + ".sci");
 					EnableFunctions(true);
 				} else {
 					laden();
@@ -204,7 +204,7 @@ namespace ValvoTra
 					return;
 				m_NeuNummer += 1;
 				S = "Neu_" + m_NeuNummer.ToString();
-			} while (File.Exists(GlobalFile.glbProject.Path + "\\" + S + ".sci"));
+			} while (File.Exists(GlobalFile.glbProject.Path + Path.DirectorySeparatorChar + S + ".sci"));
 
 			SCRIPT_FRM_SCRIPT_CLIENT frm = new SCRIPT_FRM_SCRIPT_CLIENT(S);
 			frm.Tag = S;
@@ -494,12 +494,12 @@ namespace ValvoTra
 				// The conditions short-circuit from left to right. An empty name skips the file
 				// check, and a script that is already open is only brought to the front by SetTab;
 				// no second tab is created for it.
-				if (Filename.Length > 0 && Can_File_Be_Loaded(GlobalFile.glbProject.Path + "\\" + Filename + ".sci") && !SetTab(Filename)) {
+				if (Filename.Length > 0 && Can_File_Be_Loaded(GlobalFile.glbProject.Path + Path.DirectorySeparatorChar + Filename + ".sci") && !SetTab(Filename)) {
 					SCRIPT_FRM_SCRIPT_CLIENT frm = new SCRIPT_FRM_SCRIPT_CLIENT();
 					frm.Tag = Filename;
 					frm.TabText = Conversions.ToString(frm.Tag);
 					frm.Filename = Filename;
-					frm.Laden(GlobalFile.glbProject.Path + "\\" + frm.Filename + ".sci");
+					frm.Laden(GlobalFile.glbProject.Path + Path.DirectorySeparatorChar + frm.Filename + ".sci");
 					ScriptFilenameBox.Text = Conversions.ToString(frm.Tag);
 					frm.Show(dockPanel);
 					frm.Activate();
@@ -564,7 +564,7 @@ namespace ValvoTra
 					this.ScriptFilenameBox.Focus();
 				}
 				if (GetActiveFRM().Filename.Length > 0) {
-					GetActiveFRM().Speichern(GlobalFile.glbProject.Path + "\\" + GetActiveFRM().Filename + ".sci");
+					GetActiveFRM().Speichern(GlobalFile.glbProject.Path + Path.DirectorySeparatorChar + GetActiveFRM().Filename + ".sci");
 					GetActiveFRM().CodeBox1.HasChanged = false;
 					ModusSetzen();
 					// After the real file is written, it is compiled so that the status bar shows
@@ -622,7 +622,7 @@ namespace ValvoTra
 		private void Compilieren()
 		{
 			try {
-				string Filename = GlobalFile.glbProject.Path + "\\" + GetActiveFRM().Filename + ".sci";
+				string Filename = GlobalFile.glbProject.Path + Path.DirectorySeparatorChar + GetActiveFRM().Filename + ".sci";
 				this.ToolStripStatusLabel2.Text = GlobalFile.Language.GetString("*frmScriptEditor_Main_Script_Compile");
 				this.ToolStripStatusLabel2.ForeColor = Color.Black;
 				this.ToolStripStatusLabel2.BackColor = Color.FromName("Control");
@@ -630,7 +630,7 @@ namespace ValvoTra
 				string Es = "";
 				int Zeile = -1;
 				bool ret = false;
-				ret = GetActiveFRM().Compilieren(GlobalFile.glbProject.Path + "\\" + GetActiveFRM().Filename + ".sci", ref Zeile, ref Es, false);
+				ret = GetActiveFRM().Compilieren(GlobalFile.glbProject.Path + Path.DirectorySeparatorChar + GetActiveFRM().Filename + ".sci", ref Zeile, ref Es, false);
 				// An error is shown when compiling fails or when any message longer than one
 				// character comes back.
 				if (ret == false | Es.Trim().Length > 1) {
@@ -712,7 +712,7 @@ namespace ValvoTra
 			if (GetActiveFRM().Filename.Length > 0) {
 				// The syntax check compiles a copy with the "tmp___" prefix. This leaves the real
 				// .sci file and its save state untouched, and the copy is deleted afterwards.
-				tmpFilename = GlobalFile.glbProject.Path + "\\tmp___" + GetActiveFRM().Filename + ".sci";
+				tmpFilename = GlobalFile.glbProject.Path + Path.DirectorySeparatorChar + "tmp___" + GetActiveFRM().Filename + ".sci";
 				GetActiveFRM().Speichern(tmpFilename);
 				Compilieren(tmpFilename, true);
 				if (File.Exists(tmpFilename)) {
@@ -890,7 +890,7 @@ namespace ValvoTra
 			Name = Interaction.InputBox("Name", GlobalFile.Language.GetString("*frmScriptEditor_Main_Script_SaveAs"), Name);
 			if (Name.Length > 0) {
 				if (IsValidFilename(Name) == true) {
-					GetActiveFRM().Speichern(GlobalFile.glbProject.Path + "\\" + Name + ".sci");
+					GetActiveFRM().Speichern(GlobalFile.glbProject.Path + Path.DirectorySeparatorChar + Name + ".sci");
 					laden(Name);
 				} else {
 					Interaction.MsgBox(GlobalFile.Language.GetString("*frmScriptEditor_Main_Script_Invalid_Filename") + "\r\n\r\n" + Name, MsgBoxStyle.OkOnly);
@@ -914,7 +914,7 @@ namespace ValvoTra
 				System.Windows.Forms.DialogResult ret = frm.ShowDialog();
 				if (ret == System.Windows.Forms.DialogResult.OK) {
 					try {
-						File.Delete(GlobalFile.glbProject.Path + "\\" + frm.FileName + ".sci");
+						File.Delete(GlobalFile.glbProject.Path + Path.DirectorySeparatorChar + frm.FileName + ".sci");
 						// The open tab of the deleted script is closed, if there is one. Errors
 						// from deleting the file or closing the tab are swallowed.
 						foreach (var item in dockPanel.Contents) {
@@ -962,16 +962,16 @@ namespace ValvoTra
 		public void Scriptumbenennen()
 		{
 			try {
-				string Neu = GlobalFile.glbProject.Path + "\\" + ScriptFilenameBox.Text + ".sci";
+				string Neu = GlobalFile.glbProject.Path + Path.DirectorySeparatorChar + ScriptFilenameBox.Text + ".sci";
 				string Alt = GetActiveFRM().Filename;
-				string AltPF = GlobalFile.glbProject.Path + "\\" + GetActiveFRM().Filename + ".sci";
+				string AltPF = GlobalFile.glbProject.Path + Path.DirectorySeparatorChar + GetActiveFRM().Filename + ".sci";
 				// A rename only happens when the full path changes. The current text is saved
 				// first, then copied to the new name, and then the old file is deleted.
 				if (Operators.CompareString(AltPF, Neu, false) != 0) {
 					if (File.Exists(AltPF)) {
 						// If the old file does not exist yet, which is the case for a new unsaved
 						// script, only the name in the tab changes and nothing is written.
-						GetActiveFRM().Speichern(GlobalFile.glbProject.Path + "\\" + GetActiveFRM().Filename + ".sci");
+						GetActiveFRM().Speichern(GlobalFile.glbProject.Path + Path.DirectorySeparatorChar + GetActiveFRM().Filename + ".sci");
 						File.Copy(AltPF, Neu, true);
 						File.Delete(AltPF);
 					}
@@ -1010,7 +1010,7 @@ namespace ValvoTra
 			if (GetActiveFRM().Filename.Length > 0) {
 				// This is the same temporary-copy approach as the toolbar button, but the
 				// temporary flag is left at false.
-				ts = GlobalFile.glbProject.Path + "\\tmp___" + GetActiveFRM().Filename + ".sci";
+				ts = GlobalFile.glbProject.Path + Path.DirectorySeparatorChar + "tmp___" + GetActiveFRM().Filename + ".sci";
 				GetActiveFRM().Speichern(ts);
 				Compilieren(ts);
 				if (System.IO.File.Exists(ts)) {
@@ -1121,7 +1121,7 @@ namespace ValvoTra
 				if (!System.IO.File.Exists(newF)) {
 					return;
 				}
-				if (System.IO.File.Exists(GlobalFile.glbProject.Path + "\\" + OpenFileDialog1.SafeFileName)) {
+				if (System.IO.File.Exists(GlobalFile.glbProject.Path + Path.DirectorySeparatorChar + OpenFileDialog1.SafeFileName)) {
 					while (true) {
 						frmOverwriteDialog frm = new frmOverwriteDialog("IMPORT " + OpenFileDialog1.SafeFileName, GlobalFile.Language.GetString("*OverwriteNotificationFile").Replace("XXX", OpenFileDialog1.SafeFileName));
 						frm.btnYesAll.Visible = true;
@@ -1134,7 +1134,7 @@ namespace ValvoTra
 						// asks for a new name. Any other result cancels the import.
 						if (toret == System.Windows.Forms.DialogResult.Yes) {
 							try {
-								File.Copy(OpenFileDialog1.FileName, GlobalFile.glbProject.Path + "\\" + OpenFileDialog1.SafeFileName, true);
+								File.Copy(OpenFileDialog1.FileName, GlobalFile.glbProject.Path + Path.DirectorySeparatorChar + OpenFileDialog1.SafeFileName, true);
 								laden();
 							} catch (Exception ex) {
 								Interaction.MsgBox("error importing file " + OpenFileDialog1.FileName + "\r\n\r\n" + ex.ToString(), MsgBoxStyle.OkOnly);
@@ -1152,9 +1152,9 @@ namespace ValvoTra
 							newR = newR + ".sci";
 							// If the chosen name already exists, the loop shows the overwrite
 							// dialog again instead of copying.
-							if (!File.Exists(GlobalFile.glbProject.Path + "\\" + newR)) {
+							if (!File.Exists(GlobalFile.glbProject.Path + Path.DirectorySeparatorChar + newR)) {
 								try {
-									File.Copy(OpenFileDialog1.FileName, GlobalFile.glbProject.Path + "\\" + newR);
+									File.Copy(OpenFileDialog1.FileName, GlobalFile.glbProject.Path + Path.DirectorySeparatorChar + newR);
 									laden();
 								} catch (Exception ex) {
 									Interaction.MsgBox("error importing file " + OpenFileDialog1.FileName + "\r\n\r\n" + ex.ToString(), MsgBoxStyle.OkOnly);
@@ -1168,7 +1168,7 @@ namespace ValvoTra
 					}
 				} else {
 					try {
-						File.Copy(OpenFileDialog1.FileName, GlobalFile.glbProject.Path + "\\" + OpenFileDialog1.SafeFileName);
+						File.Copy(OpenFileDialog1.FileName, GlobalFile.glbProject.Path + Path.DirectorySeparatorChar + OpenFileDialog1.SafeFileName);
 						laden();
 					} catch (Exception) {
 					}

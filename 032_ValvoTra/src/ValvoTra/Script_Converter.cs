@@ -2382,7 +2382,7 @@ namespace ValvoTra
                 // the method returns -2.
                 if (!(SkriptKompilieren(Skript, strZieldatei, ref Ergebnis, temporär)))
                 {
-                    TextWriter tw = System.IO.File.CreateText(Application.StartupPath + @"\skriptdbg.txt");
+                    TextWriter tw = System.IO.File.CreateText(System.IO.Path.Combine(Application.StartupPath, "skriptdbg.txt"));
                     tw.Write(Skript);
                     tw.Close();
 
@@ -2453,7 +2453,7 @@ namespace ValvoTra
 
                 //' Skript mit VB-Compiler kompilieren und ausführbare Datei erstellen
 
-                CodeDomProvider objCodeCompiler = CodeDomProvider.CreateProvider("VisualBasic");
+                CodeDomProvider objCodeCompiler = new VBCodeDom.VBCodeProvider();
                 CompilerParameters objCompilerParameters = new CompilerParameters();
 
                 // Without the standard library, only the references added below are available.
@@ -2525,7 +2525,7 @@ namespace ValvoTra
                         break;
                 }
 
-                objCompilerParameters.ReferencedAssemblies.Add(sCF_RuntimePath + @"\ScriptingInterfaces.dll");
+                objCompilerParameters.ReferencedAssemblies.Add(System.IO.Path.Combine(sCF_RuntimePath, "ScriptingInterfaces.dll"));
 
                 // externe DLL's aus dem Skript
                 if (DLL_List.Count > 0)
@@ -2620,6 +2620,7 @@ namespace ValvoTra
                 {
 
                     CompilerError cerr = objResults.Errors[i3];
+                    if (cerr.IsWarning) continue;
                     string[] aSkriptZeilen = Strings.Split(Skript, "\n", -1, CompareMethod.Binary);
                     // Maps a compiler line back to a script line by subtracting the template
                     // header length. Example: with m_iSkriptStartZeile = 30, a compiler error on
@@ -2643,7 +2644,8 @@ namespace ValvoTra
 
                 }
 
-                if (objResults.Errors.Count > 0)
+                // Errors also holds the warnings; only errors fail the compile.
+                if (objResults.Errors.HasErrors)
                 {
                     try
                     {
@@ -2677,12 +2679,12 @@ namespace ValvoTra
 
                     // A compiled library goes to the DotNet subfolder with the extension .SCC when
                     // that folder exists. A temporary build is deleted instead.
-                    string newFilename = path + @"\DotNet\" + System.IO.Path.GetFileNameWithoutExtension(filename) + ".SCC";
+                    string newFilename = System.IO.Path.Combine(path, "DotNet", System.IO.Path.GetFileNameWithoutExtension(filename) + ".SCC");
 
                     string originalFilename = Zielpfad + ".dll";
 
  
-                    if (System.IO.Directory.Exists(path + "\\DotNet"))
+                    if (System.IO.Directory.Exists(System.IO.Path.Combine(path, "DotNet")))
                     {
                         
                         if (File.Exists(newFilename))
@@ -2711,7 +2713,7 @@ namespace ValvoTra
                             try
                             {
                                 // Löschen von evtl. temporären Dateien
-                                String deleteDLLPath = path + "\\DotNet\\";
+                                String deleteDLLPath = System.IO.Path.Combine(path, "DotNet");
 
                                 string[] dirs = Directory.GetFiles(deleteDLLPath, "tmp___*.SCC");
 

@@ -25,11 +25,38 @@ namespace ValvoTra
 		private const short EM_GETMODIFY = 0xB8;
 		private const short EM_SETMODIFY = 0xB9;
 
-		[DllImport("user32", EntryPoint = "SendMessageA", CharSet = CharSet.Ansi, SetLastError = true, ExactSpelling = true)]
-		private static extern int SendMessage(int hwnd, int wMsg, int wParam, int lParam);
+		// user32 gibt es unter Mono nicht: die Nachrichten beantwortet das Textfeld selbst.
+		private static int SendMessage(int hwnd, int wMsg, int wParam, int lParam)
+		{
+			RichTextBox rtf = (RichTextBox)Control.FromHandle(new IntPtr(hwnd));
+			int zeile = rtf.GetLineFromCharIndex(rtf.SelectionStart);
+			switch (wMsg)
+			{
+				case EM_LINEFROMCHAR:
+					return wParam == -1 ? zeile : rtf.GetLineFromCharIndex(wParam);
+				case EM_LINEINDEX:
+					return rtf.GetFirstCharIndexFromLine(wParam == -1 ? zeile : wParam);
+				case EM_LINELENGTH:
+					zeile = rtf.GetLineFromCharIndex(wParam);
+					return zeile < rtf.Lines.Length ? rtf.Lines[zeile].Length : 0;
+				case EM_GETLINECOUNT:
+					return Math.Max(1, rtf.Lines.Length);
+				case EM_GETFIRSTVISIBLELINE:
+					return rtf.GetLineFromCharIndex(rtf.GetCharIndexFromPosition(new System.Drawing.Point(1, 1)));
+				case EM_GETMODIFY:
+					return rtf.Modified ? 1 : 0;
+				case EM_SETMODIFY:
+					rtf.Modified = wParam != 0;
+					return 0;
+			}
+			return 0;
+		}
 
-		[DllImport("user32", CharSet = CharSet.Ansi, SetLastError = true, ExactSpelling = true)]
-		private static extern int LockWindowUpdate(int hWndLock);
+		// Das Neuzeichnen sperrt Windows; hier zeichnet das Feld wie sonst.
+		private static int LockWindowUpdate(int hWndLock)
+		{
+			return 1;
+		}
 
 		[DllImport("user32", CharSet = CharSet.Ansi, SetLastError = true, ExactSpelling = true)]
 		private static extern int GetDesktopWindow();
