@@ -29,8 +29,8 @@ namespace Editor.Tests
 		static T Feld<T>(object ziel, string name)
 		{
 			const BindingFlags alle = BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic;
-			FieldInfo f = ziel.GetType().GetField(name, alle);
-			return (T)(f != null ? f.GetValue(ziel) : ziel.GetType().GetProperty(name, alle).GetValue(ziel));
+			PropertyInfo p = ziel.GetType().GetProperty(name, alle);
+			return (T)(p != null ? p.GetValue(ziel) : ziel.GetType().GetField(name, alle).GetValue(ziel));
 		}
 
 		// Skript-Editor (Optionen -> Skript-Editor): ein neues Skript schreiben und speichern übersetzt
@@ -168,6 +168,70 @@ namespace Editor.Tests
 				foreach (object fb in (System.Collections.ArrayList)modFB.GetField("FB_LIST_ZYKLISCH", BindingFlags.Static | BindingFlags.NonPublic).GetValue(null))
 					((FB_Interfaces.Lannetec.IFB)fb.GetType().GetField("iFB").GetValue(fb)).FB_Execute();
 				Assert.Equal(2, ModGlobal.VDF[1, 21].Wert);
+			});
+		}
+
+		// Beantwortet die Meldung (MsgBox), sobald sie offen ist, mit der Schaltfläche antwort (Monos
+		// Meldung setzt DialogResult erst beim Klick, ihre Schaltflächen heißen wie das Ergebnis).
+		static void Antworten(DialogResult antwort)
+		{
+			Button b = null;
+			Assert.True(Warten(() => (b = ImFenster(() => Application.OpenForms.Cast<Form>().Where(f => f.Visible).SelectMany(f => Alle(f)).OfType<Button>().FirstOrDefault(k => k.FindForm().GetType().Name == "MessageBoxForm" && (k.DialogResult == antwort || k.Text == antwort.ToString())))) != null, 20), "keine Meldung");
+			ImFenster(() => { b.PerformClick(); return true; });
+		}
+
+		// Optionen -> Rezeptur, Protokollierung und Meldesystem: gespeichert liest die Laufzeit sie aus
+		// der Projektdatei und MeldeBer; die Rezeptur der Laufzeit speichert ein Rezept dann im
+		// Rezeptordner aus den Optionen.
+		[Fact]
+		public void Optionen_wirken_in_der_Laufzeit()
+		{
+			Getrennt(ordner =>
+			{
+				string rezepte = Path.Combine(ordner, "Rezepte") + Path.DirectorySeparatorChar;
+				Directory.CreateDirectory(rezepte);
+				Form f = Dialog<ValvoTra.frmOption_Recipe>(Haupt, "OptionReceptToolStripMenuItem_Click");
+				bool rezeptAus = ImFenster(() =>
+				{
+					Feld<TextBox>(f, "txtOrdner").Text = rezepte;
+					Feld<DataGridView>(f, "dgvSegments").Rows[0].Cells["clmPV"].Value = "6/20/0/208";
+					f.BeginInvoke(new Action(() => Klick(f, "btnOK_Click")));
+					return Modul<object>("glbProject").GetType().GetField("Rezept").GetValue(Modul<object>("glbProject")).Equals((byte)0);
+				});
+				if (rezeptAus) Antworten(DialogResult.Yes);
+				Assert.True(Warten(() => ImFenster(() => f.IsDisposed), 10));
+
+				f = Dialog<ValvoTra.frmOption_Protokoll>(Haupt, "OptionProtocollToolStripMenuItem_Click");
+				ImFenster(() => { Feld<Button>(f, "btnPVAdr").Text = "6/199/0/16"; Klick(f, "btnOK_Click"); return true; });
+
+				f = Dialog<ValvoTra.frmOption_MeldeSystem>(Haupt, "OptionMeldesystemToolStripMenuItem_Click");
+				bool meldeAus = ImFenster(() =>
+				{
+					Feld<TextBox>(f, "txtBez1").Text = "Halle 1";
+					Feld<TextBox>(f, "txtMeldeBits").Text = "6/230/0/16";
+					f.BeginInvoke(new Action(() => Klick(f, "btnOK_Click")));
+					return Modul<object>("glbProject").GetType().GetField("Melde").GetValue(Modul<object>("glbProject")).Equals((byte)0);
+				});
+				// Meldebits ohne Meldesystem: einschalten
+				if (meldeAus) Antworten(DialogResult.Yes);
+				Assert.True(Warten(() => ImFenster(() => f.IsDisposed), 10));
+				ImFenster(() => { Klick(Haupt, "ProjectSaveToolStripMenuItem_Click"); return true; });
+
+				// die Laufzeit liest das Projekt
+				ModGlobal.sLocale = new string[ModGlobal.MaxSLocale + 1];
+				ModGlobal.m_ProjectFolder = Path.Combine(ordner, "Beispiel") + Path.DirectorySeparatorChar;
+				ModGlobal.Projekt.PasswortverwaltungOrdner = ModGlobal.m_ProjectFolder;
+				Assert.True(ModGlobal.LoadProject(Path.Combine(ordner, "Beispiel.prj")));
+				Assert.Equal(new short[] { 6, 199, 0, 16 }, ModGlobal.Projekt.Protok4.Take(4));
+				Assert.Equal("Halle 1", ModGlobal.Projekt.MeldeBereiche[0]);
+				Assert.Equal(230, ModGlobal.Projekt.MeldeBits_PV.PV);
+
+				// Rezept "Test" von Segment 1 speichern, wie ein Rezeptschalter es anstößt
+				var segment = new ModGlobal.PVADR { GR = 6, PV = 20, BitAnzahl = 16 };
+				CALROZO.Global.SchreibeASCII("Test", new ModGlobal.PVADR { GR = 6, PV = 22, BitAnzahl = (short)(ModGlobal.AnzahlRezeptNameWorte * 16) });
+				CALROZO.Global.SchreibePV16(21328, segment);
+				CALROZO.Global.Rezeptur.PrüfeSegmente();
+				Assert.True(File.Exists(rezepte + "Test.R1"));
 			});
 		}
 	}

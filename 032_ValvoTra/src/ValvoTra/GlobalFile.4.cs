@@ -71,23 +71,45 @@ namespace ValvoTra
 			frm.Dispose();
 		}
 
-		// Web-Zugang des Projekts in WebRemote.xml (Projektordner), die die Laufzeit liest.
+		// Web-Zugang des Projekts in WebRemote.xml (Projektordner) unter den Namen, die die Laufzeit
+		// liest (modGlobal.6: Schalter als 1/0); Sprache, Bilder und Startbild liest nur der Editor.
 		public static void saveWebRemoteSettings()
 		{
 			WebRemoteSettings w = glbProject.webRemoteSettings;
 			XmlDocument doc = new XmlDocument();
-			XmlNode root = doc.AppendChild(doc.CreateElement("WebRemote"));
-			Action<string, string> add = (n, t) => root.AppendChild(doc.CreateElement(n)).InnerText = t;
-			add("language", w.language.ToString());
-			add("allowInput", w.allowInput.ToString());
-			add("pictures", string.Join(";", w.pictures));
-			add("initialPicture", w.initialPicture.ToString());
-			add("httpEnabled", w.httpEnabled.ToString());
-			add("httpSEnabled", w.httpSEnabled.ToString());
-			add("httpPort", w.httpPort.ToString());
-			add("wsServer", w.wsServer);
-			add("wsPort", w.wsPort.ToString());
+			XmlNode root = doc.AppendChild(doc.CreateElement("WebRemote_Settings"));
+			Action<string, object> add = (n, t) => root.AppendChild(doc.CreateElement(n)).InnerText = t is bool ? ((bool)t ? "1" : "0") : t.ToString();
+			add("WSServer", w.wsServer);
+			add("WSPort", w.wsPort);
+			add("HTTPPort", w.httpPort);
+			add("HTTPEnabled", w.httpEnabled);
+			add("HTTPSEnabled", w.httpSEnabled);
+			add("AllowInput", w.allowInput);
+			add("Language", w.language);
+			add("Pictures", string.Join(";", w.pictures));
+			add("InitialPicture", w.initialPicture);
 			doc.Save(Path.Combine(glbProject.Path, "WebRemote.xml"));
+		}
+
+		public static void loadWebRemoteSettings(Projekt_Type p)
+		{
+			WebRemoteSettings w = p.webRemoteSettings = new WebRemoteSettings();
+			string datei = Path.Combine(p.Path, "WebRemote.xml");
+			if (!File.Exists(datei)) return;
+			XmlDocument doc = new XmlDocument();
+			doc.Load(datei);
+			XmlNode r = doc["WebRemote_Settings"];
+			Func<string, string> t = n => r?[n]?.InnerText ?? string.Empty;
+			Func<string, int, int> zahl = (n, vorgabe) => int.TryParse(t(n), out int z) ? z : vorgabe;
+			w.wsServer = t("WSServer");
+			w.wsPort = zahl("WSPort", w.wsPort);
+			w.httpPort = zahl("HTTPPort", w.httpPort);
+			w.httpEnabled = zahl("HTTPEnabled", 0) != 0;
+			w.httpSEnabled = zahl("HTTPSEnabled", 0) != 0;
+			w.allowInput = zahl("AllowInput", 0) != 0;
+			w.language = zahl("Language", w.language);
+			w.pictures = t("Pictures").Split(new[] { ';' }, StringSplitOptions.RemoveEmptyEntries).Select(int.Parse).ToList();
+			w.initialPicture = zahl("InitialPicture", w.initialPicture);
 		}
 
 		// Schriftart der Sprache page (0-basiert) in allen Feldvorlagen setzen; Größe und Stil bleiben.

@@ -93,6 +93,8 @@ namespace ValvoTra
 				p.Idle_Blocker = (byte)((d[762] & 16) >> 4);
 				p.MenueInActive = (byte)((d[762] & 32) >> 5);
 				Array.Copy(d, 763, p.Protok1, 0, 16);
+				// das Steuerwort der Protokollierung (Protok4 der Laufzeit): GR, PV, Offset, Bits je Int16
+				p.ProtokollPV = new PVADR(B2I(d[811], d[812]), B2I(d[813], d[814]), B2I(d[815], d[816]), B2I(d[817], d[818]));
 				for (int i = 0; i <= 6; i++) p.Protok5[i] = B2I(d[843 + i * 2], d[844 + i * 2]);
 				p.Protok6[0] = Encoding.Default.GetString(d, 875, 60);
 				p.Protok8[0] = d[999];
@@ -179,6 +181,7 @@ namespace ValvoTra
 				// der Projektordner des Geräts (SaveProjectDotNet) und die Bausteine des Projekts
 				Directory.CreateDirectory(Path.Combine(p.Path, "DotNet"));
 				Load_FB_XML_from_Project(p);
+				loadWebRemoteSettings(p);
 				SetMainTitle();
 				// Ein Projekt ist offen: die Menüs werden benutzbar, wie die Edition des Projekts es erlaubt.
 				if (frmMain0 != null)
@@ -254,6 +257,7 @@ namespace ValvoTra
 				d[761] = p.useInfoText;
 				d[762] = Bits(p.MehrfachInstanzen, p.FB, p.SpeechRecognition, p.GSM_Receive, p.Idle_Blocker, p.MenueInActive);
 				Array.Copy(p.Protok1, 0, d, 763, 16);
+				for (int i = 0; i <= 3; i++) SchreibI(d, 811 + i * 2, new[] { p.ProtokollPV.GR, p.ProtokollPV.PV, p.ProtokollPV.Offset, p.ProtokollPV.BitAnzahl }[i]);
 				for (int i = 0; i <= 6; i++) SchreibI(d, 843 + i * 2, p.Protok5[i]);
 				SchreibText(d, 875, 60, p.Protok6[0]);
 				SchreibText(d, 935, 60, DateTime.Now.ToString("dd.MM.yyyy") + "|" + System.Reflection.Assembly.GetExecutingAssembly().GetName().Version);
@@ -288,6 +292,7 @@ namespace ValvoTra
 				}
 				SchreibText(d, 1639, 60, p.Meldeordner);
 				File.WriteAllBytes(p.Filename, d);
+				SpeichereMeldeBer(p);
 
 				List<string> namen = new List<string>();
 				for (int i = 0; i < p.BildNamen.Length; i++)
@@ -335,6 +340,13 @@ namespace ValvoTra
 		{
 			try
 			{
+				// die Web-Einstellungen und, wenn sich etwas geändert hat, die HTML-Seiten (DotNet\HTML)
+				if (p.useHTML != 0) saveWebRemoteSettings();
+				if (glb_saveHTML && p.useHTML != 0)
+				{
+					ModHTML.ConvertToHTML();
+					glb_saveHTML = false;
+				}
 				string dotNet = Path.Combine(p.Path, "DotNet");
 				Directory.CreateDirectory(dotNet);
 				copyDir(dotNet, p.Path);
@@ -386,12 +398,27 @@ namespace ValvoTra
 			}
 		}
 
+		// MeldeBer wie LadeMeldeBer es liest: Zeilen von/bis, Vorder- und Hintergrundfarben, Bereichsnamen.
+		private static void SpeichereMeldeBer(Projekt_Type p)
+		{
+			byte[] b = new byte[672];
+			for (int i = 0; i <= 15; i++)
+			{
+				SchreibI(b, i * 2, p.MeldeVonZeile[i]);
+				SchreibI(b, 32 + i * 2, p.MeldeBisZeile[i]);
+				BitConverter.GetBytes(p.MeldeVGFarbe[i]).CopyTo(b, 64 + i * 4);
+				BitConverter.GetBytes(p.MeldeHGFarbe[i]).CopyTo(b, 128 + i * 4);
+				SchreibText(b, 192 + i * 30, 30, p.MeldeBezBereich[i]);
+			}
+			File.WriteAllBytes(Path.Combine(p.Path, "MeldeBer"), b);
+		}
+
 		// VDF.bin: je Gruppe 3840 Byte in Spalten zu 256 PVs.
 		private static void LadeVDF(ref Projekt_Type p)
 		{
 			for (int g = 0; g <= 255; g++)
 				for (int v = 0; v <= 255; v++)
-					p.VDF[g, v] = new PV_Struct { GR = (byte)g, PV = (byte)v, BitNamen = new string[16], GlobalName = string.Empty };
+					p.VDF[g, v] = new PV_Struct { GR = (byte)g, PV = (byte)v, BitNamen = Enumerable.Repeat(string.Empty, 16).ToArray(), GlobalName = string.Empty };
 			string datei = Path.Combine(p.Path, "VDF.bin");
 			if (File.Exists(datei))
 			{

@@ -26,8 +26,8 @@ namespace ValvoTra
 
                 List<int> picNumbers = new List<int>();
 
-                path = System.IO.Path.Combine(GlobalFile.glbProject.Path, "DotNet\\HTML");
-                bildPath = System.IO.Path.Combine(path, "Bilder");
+                path = System.IO.Path.Combine(GlobalFile.glbProject.Path, "DotNet", "HTML");
+                bildPath = System.IO.Path.Combine(path, "bilder");
                 greySymbolPath = System.IO.Path.Combine(path, "Symbols");
                 imagesPath = System.IO.Path.Combine(path, "images");
                 ffsPath = System.IO.Path.Combine(path, "ffs");
@@ -114,8 +114,8 @@ namespace ValvoTra
                             if (picNr < 1000) { picName = Strings.Format(picNr, "000"); }
                             else    {  picName = picNr.ToString();   }
 
-                            System.IO.File.Copy(System.IO.Path.Combine(GlobalFile.glbProject.Path, "dotnet\\bild_" + picName + ".png"),
-                                                             System.IO.Path.Combine(path, "Bilder\\bild_" + picName + ".png"));
+                            System.IO.File.Copy(GlobalFile.glbProject.BildBackgroundPicture[picNr - 1],
+                                                             System.IO.Path.Combine(bildPath, "bild_" + picName + ".png"));
                         }
                         catch (Exception ex)
                         {
@@ -124,7 +124,7 @@ namespace ValvoTra
                     }
                 }
                 //copy vissymbo pictures
-                GlobalFile.copyDir(System.IO.Path.Combine(GlobalFile.glbProject.Path, "DotNet\\VISSYMBO"), greySymbolPath);
+                GlobalFile.copyDir(GlobalFile.SymbolPath, greySymbolPath);
 
 
                 // The HTML directory is deleted and rebuilt each run, so the output holds only
@@ -161,7 +161,7 @@ namespace ValvoTra
                             // the previous picture are reused. On the first picture they stay 0.
                             try
                             {
-                                imgResultPicture = Image.FromFile(System.IO.Path.Combine(GlobalFile.glbProject.Path, "dotnet\\bild_" + picName + ".png"));
+                                imgResultPicture = Image.FromFile(GlobalFile.glbProject.BildBackgroundPicture[picNr - 1]);
                                 picWidth = imgResultPicture.Size.Width;
                                 picHeight = imgResultPicture.Size.Height;
                             }
@@ -550,19 +550,17 @@ namespace ValvoTra
                 }
 
                 //Javascript Fehler in html Datei korrigieren/aufräumen!
-                string htmlPath = GlobalFile.glbProject.Path + "\\DotNet\\HTML";
+                string htmlPath = System.IO.Path.Combine(GlobalFile.glbProject.Path, "DotNet", "HTML");
                 
                 int htmlCount = 0;
-                // The pattern "Bild_*" matches the lowercase bild_ files only because Windows file
-                // names are case-insensitive.
-                string[] htmlFileList = Directory.GetFiles(htmlPath, "Bild_*.html");
+                string[] htmlFileList = Directory.GetFiles(htmlPath, "bild_*.html");
                 foreach (var htmlFile in htmlFileList)
                 {
                     htmlCount = RemoveUnneededStuffHTML(htmlFile);
                 }
 
                 //aktualisieren feld zu div zuweisung (Startbild!)
-                htmlCount = RemoveUnneededStuffJavaScript(htmlPath + "\\field_definitions.js");
+                htmlCount = RemoveUnneededStuffJavaScript(System.IO.Path.Combine(htmlPath, "field_definitions.js"));
             }
         }
 
@@ -694,13 +692,13 @@ namespace ValvoTra
                     lauf.Write(My.Resources.Resources.index);
 
                     //images
-                    ValvoTra.My.Resources.Resources.callaro_background_blue1.Save(System.IO.Path.Combine(path, "images\\callaro-background-blue1.jpg"));
-                    ValvoTra.My.Resources.Resources.callaro_logo_trans.Save(System.IO.Path.Combine(path, "images\\callaro-logo-trans.png"));
-                    ValvoTra.My.Resources.Resources.form_bg_password.Save(System.IO.Path.Combine(path, "images\\form-bg-password.png"));
-                    ValvoTra.My.Resources.Resources.form_bg_username.Save(System.IO.Path.Combine(path, "images\\form-bg-username.png"));
-                    ValvoTra.My.Resources.Resources.error_bubble.Save(System.IO.Path.Combine(path, "images\\error-bubble.png"));
-                    ValvoTra.My.Resources.Resources.connecting_bubble.Save(System.IO.Path.Combine(path, "images\\connecting-bubble.png"));
-                    ValvoTra.My.Resources.Resources.login_key.Save(System.IO.Path.Combine(path, "images\\login-key.png"));
+                    ValvoTra.My.Resources.Resources.callaro_background_blue1.Save(System.IO.Path.Combine(path, "images/callaro-background-blue1.jpg"));
+                    ValvoTra.My.Resources.Resources.callaro_logo_trans.Save(System.IO.Path.Combine(path, "images/callaro-logo-trans.png"));
+                    ValvoTra.My.Resources.Resources.form_bg_password.Save(System.IO.Path.Combine(path, "images/form-bg-password.png"));
+                    ValvoTra.My.Resources.Resources.form_bg_username.Save(System.IO.Path.Combine(path, "images/form-bg-username.png"));
+                    ValvoTra.My.Resources.Resources.error_bubble.Save(System.IO.Path.Combine(path, "images/error-bubble.png"));
+                    ValvoTra.My.Resources.Resources.connecting_bubble.Save(System.IO.Path.Combine(path, "images/connecting-bubble.png"));
+                    ValvoTra.My.Resources.Resources.login_key.Save(System.IO.Path.Combine(path, "images/login-key.png"));
                 }
             }
             catch(Exception ex)
@@ -733,7 +731,7 @@ namespace ValvoTra
                     lauf.Write(My.Resources.Resources.client_error);
 
                     //images
-                    ValvoTra.My.Resources.Resources.error_client_limit.Save(System.IO.Path.Combine(path, "images\\error-client-limit.png"));
+                    ValvoTra.My.Resources.Resources.error_client_limit.Save(System.IO.Path.Combine(path, "images/error-client-limit.png"));
                 }
             }
             catch (Exception ex)
@@ -766,8 +764,8 @@ namespace ValvoTra
                     lauf.Write(My.Resources.Resources.alarms_table);
 
                     //images
-                    ValvoTra.My.Resources.Resources.alarm_new.Save(System.IO.Path.Combine(path, "images\\alarm_new.png"));
-                    ValvoTra.My.Resources.Resources.alarm_ack.Save(System.IO.Path.Combine(path, "images\\alarm_ack.png"));
+                    ValvoTra.My.Resources.Resources.alarm_new.Save(System.IO.Path.Combine(path, "images/alarm_new.png"));
+                    ValvoTra.My.Resources.Resources.alarm_ack.Save(System.IO.Path.Combine(path, "images/alarm_ack.png"));
                 }
             }
             catch (Exception ex)

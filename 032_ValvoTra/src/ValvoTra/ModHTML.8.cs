@@ -49,15 +49,15 @@ namespace ValvoTra
                         // throws and the remaining images are skipped.
                         if (GlobalFile.glbProject.webRemoteSettings.allowInput)
                         {
-                            Resources.jquery_ui_bg_flat_75_ffffff_40x100.Save(Path.Combine(path, "images\\ui-bg_flat_75_ffffff_40x100.png"));
-                            Resources.jquery_ui_bg_glass_75_e6e6e6_1x400.Save(Path.Combine(path, "images\\ui-bg_glass_75_e6e6e6_1x400.png"));
-                            Resources.jquery_ui_icons_888888_256x240.Save(Path.Combine(path, "images\\ui-icons_888888_256x240.png"));
-                            Resources.jquery_ui_bg_flat_0_aaaaaa_40x100.Save(Path.Combine(path, "images\\ui-bg_flat_0_aaaaaa_40x100.png"));
-                            Resources.jquery_ui_bg_glass_65_ffffff_1x400.Save(Path.Combine(path, "images\\ui-bg_glass_65_ffffff_1x400.png"));
-                            Resources.jquery_ui_bg_glass_75_dadada_1x400.Save(Path.Combine(path, "images\\ui-bg_glass_75_dadada_1x400.png"));
-                            Resources.jquery_ui_bg_highlight_soft_75_cccccc_1x100.Save(Path.Combine(path, "images\\ui-bg_highlight-soft_75_cccccc_1x100.png"));
-                            Resources.jquery_ui_icons_222222_256x240.Save(Path.Combine(path, "images\\ui-icons_222222_256x240.png"));
-                            Resources.jquery_ui_icons_454545_256x240.Save(Path.Combine(path, "images\\ui-icons_454545_256x240.png"));
+                            Resources.jquery_ui_bg_flat_75_ffffff_40x100.Save(Path.Combine(path, "images/ui-bg_flat_75_ffffff_40x100.png"));
+                            Resources.jquery_ui_bg_glass_75_e6e6e6_1x400.Save(Path.Combine(path, "images/ui-bg_glass_75_e6e6e6_1x400.png"));
+                            Resources.jquery_ui_icons_888888_256x240.Save(Path.Combine(path, "images/ui-icons_888888_256x240.png"));
+                            Resources.jquery_ui_bg_flat_0_aaaaaa_40x100.Save(Path.Combine(path, "images/ui-bg_flat_0_aaaaaa_40x100.png"));
+                            Resources.jquery_ui_bg_glass_65_ffffff_1x400.Save(Path.Combine(path, "images/ui-bg_glass_65_ffffff_1x400.png"));
+                            Resources.jquery_ui_bg_glass_75_dadada_1x400.Save(Path.Combine(path, "images/ui-bg_glass_75_dadada_1x400.png"));
+                            Resources.jquery_ui_bg_highlight_soft_75_cccccc_1x100.Save(Path.Combine(path, "images/ui-bg_highlight-soft_75_cccccc_1x100.png"));
+                            Resources.jquery_ui_icons_222222_256x240.Save(Path.Combine(path, "images/ui-icons_222222_256x240.png"));
+                            Resources.jquery_ui_icons_454545_256x240.Save(Path.Combine(path, "images/ui-icons_454545_256x240.png"));
                         }
                     }
                 }

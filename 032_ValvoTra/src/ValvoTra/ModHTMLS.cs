@@ -21,7 +21,7 @@ namespace ValvoTra {
                     // Directory.Exists only checks the target folder, not its "images" subfolder.
                     // If that subfolder is missing, Save throws after the HTML has been written,
                     // so the page exists without its picture.
-                    Resources.error_websockets.Save(Path.Combine(path, "images\\error-websockets.png"));
+                    Resources.error_websockets.Save(Path.Combine(path, "images/error-websockets.png"));
                 }
             } catch (Exception ex) {
                 // Any failure is recorded and cleared at once, so the caller gets no signal that
@@ -48,7 +48,7 @@ namespace ValvoTra {
                     filename = Path.Combine(path, "logout.html");
                     ws = new StreamWriter(filename, false, System.Text.Encoding.UTF8);
                     ws.Write(Resources.logout);
-                    Resources.error_logout.Save(Path.Combine(path, "images\\error-logout.png"));
+                    Resources.error_logout.Save(Path.Combine(path, "images/error-logout.png"));
                 }
             } catch (Exception ex) {
                 ProjectData.SetProjectError(ex);
@@ -73,7 +73,7 @@ namespace ValvoTra {
                     ws.Write(Resources.connection_error.Replace("xxx.xxx.xxx.xxx", GlobalFile.glbProject.webRemoteSettings.wsServer.Trim() + ":" + GlobalFile.glbProject.webRemoteSettings.wsPort.ToString()));
                     // This saves the same image under the same file name as the websocket error
                     // page, so whichever page is written later overwrites the earlier copy.
-                    Resources.error_websockets.Save(Path.Combine(path, "images\\error-websockets.png"));
+                    Resources.error_websockets.Save(Path.Combine(path, "images/error-websockets.png"));
                 }
             } catch (Exception ex) {
                 ProjectData.SetProjectError(ex);
@@ -96,7 +96,7 @@ namespace ValvoTra {
                     filename = Path.Combine(path, "session_invalid.html");
                     ws = new StreamWriter(filename, false, System.Text.Encoding.UTF8);
                     ws.Write(Resources.session_invalid);
-                    Resources.error_session_id.Save(Path.Combine(path, "images\\error-session-id.png"));
+                    Resources.error_session_id.Save(Path.Combine(path, "images/error-session-id.png"));
                 }
             } catch (Exception ex) {
                 ProjectData.SetProjectError(ex);
@@ -136,7 +136,7 @@ namespace ValvoTra {
                     loopTo.WriteLine("</body>");
                     loopTo.WriteLine("</html>");
                     loopTo = null;
-                    Resources.authError.Save(Path.Combine(path, "images\\authError.png"));
+                    Resources.authError.Save(Path.Combine(path, "images/authError.png"));
                 }
             } catch (Exception ex) {
                 ProjectData.SetProjectError(ex);

@@ -8,6 +8,16 @@ namespace ValvoTra
 	// Adressfelder, Ablageart der Meldungen und Prüfung der Meldebereiche.
 	public partial class frmOption_MeldeSystem
 	{
+		public frmOption_MeldeSystem()
+		{
+			FormClosing += frmOption_MeldeSystem_FormClosing;
+			HelpRequested += frmOption_MeldeSystem_HelpRequested;
+			KeyPress += frmOption_MeldeSystem_KeyPress;
+			KeyUp += frmOption_MeldeSystem_KeyUp;
+			Load += frmOption_MeldeSystem_Load;
+			InitializeComponent();
+		}
+
 		// Ein Klick in ein Adressfeld öffnet die VDF zur Auswahl der PV.
 		private void PV_Click(object sender, EventArgs e)
 		{

@@ -501,12 +501,13 @@ namespace ValvoTra
 				dgvProtokoll.Columns["clmDB"].Visible = false;
 			}
 
-			//Protokolle mit Vorgaben füllen
+			//Protokolle mit Vorgaben füllen (die Bilder vor den Zeilen, wie die DB-Objekte: Mono gleicht
+			// die Auswahl jeder leeren Zelle ab und scheitert daran)
+			((DataGridViewComboBoxColumn)dgvProtokoll.Columns[0]).Items.AddRange(bilder.ToArray());
 			dgvProtokoll.RowCount = 16;
 			for (int i = 0; i <= 15; i++) {
 				dgvProtokoll.Rows[i].HeaderCell.Value = Conversions.ToString(i + 1);
 			}
-			((DataGridViewComboBoxColumn)dgvProtokoll.Columns[0]).Items.AddRange(bilder.ToArray());
 			bilder = null;
 			dgvProtokoll.Columns["clmPic"].HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter;
 			dgvProtokoll.Columns["clmASCII"].HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter;
@@ -957,7 +958,7 @@ namespace ValvoTra
 		{
 			string sFile = null;
 
-			if (GlobalFile.SysPath.EndsWith(@"\")) {
+			if (GlobalFile.SysPath.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString())) {
 				sFile = GlobalFile.SysPath + "VSettings.xml";
 			} else {
 				sFile = GlobalFile.SysPath + @"\" + "VSettings.xml";
@@ -1026,7 +1027,7 @@ namespace ValvoTra
 		{
 			string sFile = null;
 
-			if (GlobalFile.SysPath.EndsWith(@"\")) {
+			if (GlobalFile.SysPath.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString())) {
 				sFile = GlobalFile.SysPath + "VSettings.xml";
 			} else {
 				sFile = GlobalFile.SysPath + @"\" + "VSettings.xml";

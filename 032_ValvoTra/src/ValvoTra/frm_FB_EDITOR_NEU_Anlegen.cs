@@ -865,7 +865,7 @@ namespace ValvoTra
             string VSettingsPath;
             // This builds the same path that LoadCellWidths gets from Path.Combine. For example,
             // SysPath "C:\X" and "C:\X\" both give "C:\X\VSettings.xml".
-            if (GlobalFile.SysPath.EndsWith(@"\"))
+            if (GlobalFile.SysPath.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString()))
                 VSettingsPath = GlobalFile.SysPath + "VSettings.xml";
             else
                 VSettingsPath = GlobalFile.SysPath + @"\" + "VSettings.xml";

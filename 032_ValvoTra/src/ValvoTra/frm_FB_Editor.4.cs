@@ -476,7 +476,7 @@ namespace ValvoTra
         private void SaveCellWidths()
         {
             string configPath;
-            if (GlobalFile.SysPath.EndsWith("\\"))
+            if (GlobalFile.SysPath.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString()))
             {
                 configPath = GlobalFile.SysPath + "VSettings.xml";
             }

@@ -97,7 +97,7 @@ namespace ValvoTra
             string VSettingsFile;
             // SysPath may or may not end with a backslash. Both branches give the same full path
             // to VSettings.xml.
-            if (GlobalFile.SysPath.EndsWith(@"\"))
+            if (GlobalFile.SysPath.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString()))
             {
                 // vollständiger Dateiname von VSettings.xml
                 VSettingsFile = GlobalFile.SysPath + @"VSettings.xml";
