@@ -234,5 +234,32 @@ namespace Editor.Tests
 				Assert.True(File.Exists(rezepte + "Test.R1"));
 			});
 		}
+
+		// Optionen -> HTML: ein Bild gewählt, Projekt -> Speichern schreibt die HTML-Seiten nach
+		// DotNet/HTML und WebRemote.xml in den Projektordner.
+		[Fact]
+		public void HTML_Export_schreibt_die_Seiten()
+		{
+			Getrennt(ordner =>
+			{
+				Form f = Dialog<ValvoTra.frmOption_HTML>(Haupt, "OptionHTMLToolStripMenuItem_Click");
+				bool htmlAus = ImFenster(() =>
+				{
+					Feld<CheckedListBox>(f, "lstPictures").SetItemChecked(0, true);
+					f.BeginInvoke(new Action(() => Klick(f, "btnOK_Click")));
+					return Modul<object>("glbProject").GetType().GetField("useHTML").GetValue(Modul<object>("glbProject")).Equals((byte)0);
+				});
+				// HTML im Projekt noch aus: einschalten
+				if (htmlAus) Antworten(DialogResult.Yes);
+				Assert.True(Warten(() => ImFenster(() => f.IsDisposed), 10));
+				ImFenster(() => { Klick(Haupt, "ProjectSaveToolStripMenuItem_Click"); return true; });
+
+				string html = Path.Combine(ordner, "Beispiel", "DotNet", "HTML");
+				Assert.Contains("id=\"Feld_0\"", File.ReadAllText(Path.Combine(html, "bild_001.html")));
+				Assert.True(File.Exists(Path.Combine(html, "field_definitions.js")));
+				Assert.True(File.Exists(Path.Combine(html, "index.html")));
+				Assert.Contains("<Pictures>1</Pictures>", File.ReadAllText(Path.Combine(ordner, "Beispiel", "WebRemote.xml")));
+			});
+		}
 	}
 }
