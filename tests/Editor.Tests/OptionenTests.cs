@@ -261,5 +261,56 @@ namespace Editor.Tests
 				Assert.Contains("<Pictures>1</Pictures>", File.ReadAllText(Path.Combine(ordner, "Beispiel", "WebRemote.xml")));
 			});
 		}
+
+		// Ansicht: Zoom 4x und ein Klick ins Bild vergrößert es, Vollbild zeigt es wieder ganz; Raster 15
+		// zeigt das Raster und steht in VSettings.xml, Raster sichtbar schaltet es wieder aus.
+		[Fact]
+		public void Ansicht_Zoom_Vollbild_Raster()
+		{
+			Getrennt(ordner =>
+			{
+				ImFenster(() =>
+				{
+					ValvoTra.FrmBild bild = Haupt.currentPicture;
+					Haupt.GetType().GetMethod("AppearanceZoomToolStripMenuItem_DropDownItemClicked", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(Haupt, new object[] { null, new ToolStripItemClickedEventArgs(Feld<ToolStripItem>(Haupt, "AppearanceZoom4xToolStripMenuItem")) });
+					bild.GetType().GetMethod("Fläche_MouseDown", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(bild, new object[] { bild.MyPicture, new MouseEventArgs(MouseButtons.Left, 1, 20, 20, 0) });
+					Assert.Equal(bild.MyPicture.Image.Width * 4, bild.ScrollPanel.Controls["ZOOMEDIMAGE"].Width);
+					Klick(Haupt, "AppearanceFullScreenToolStripMenuItem_Click");
+					Assert.Null(bild.ScrollPanel.Controls["ZOOMEDIMAGE"]);
+					Assert.True(bild.MyPicture.Visible);
+
+					Haupt.GetType().GetMethod("RasterAbstand15ToolStripMenuItem_Click", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(Haupt, new object[] { Feld<ToolStripMenuItem>(Haupt, "RasterAbstand15ToolStripMenuItem"), EventArgs.Empty });
+					Assert.Equal(15, Modul<int>("RasterAbstand"));
+					Assert.True(Feld<bool>(bild, "m_Raster"));
+					Assert.Contains("<RasterAbstand>15</RasterAbstand>", File.ReadAllText(Path.Combine(Modul<string>("SysPath"), "VSettings.xml")));
+					Klick(Haupt, "AppearanceRasterVisibleToolStripMenuItem_Click");
+					Assert.False(Feld<bool>(bild, "m_Raster"));
+					return true;
+				});
+			});
+		}
+
+		// Hilfe: Systeminformation zeigt das Betriebssystem, Über ... die Version des Editors.
+		[Fact]
+		public void Hilfe_SysInfo_und_Ueber()
+		{
+			Getrennt(ordner =>
+			{
+				Form f = Dialog<ValvoTra.frmSysInfo>(Haupt, "HelpSysInfoToolStripMenuItem_Click");
+				ImFenster(() =>
+				{
+					Assert.Contains(Feld<ListView>(f, "lvInfo").Items.Cast<ListViewItem>(), i => i.SubItems[1].Text == Environment.OSVersion.ToString());
+					f.Close();
+					return true;
+				});
+				f = Dialog<ValvoTra.frmAbout>(Haupt, "HelpAboutToolStripMenuItem_Click");
+				ImFenster(() =>
+				{
+					Assert.Contains(typeof(ValvoTra.frmAbout).Assembly.GetName().Version.ToString(), Feld<Label>(f, "lblInfo").Text);
+					f.Close();
+					return true;
+				});
+			});
+		}
 	}
 }
