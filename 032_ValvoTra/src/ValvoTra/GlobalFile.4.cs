@@ -71,23 +71,45 @@ namespace ValvoTra
 			frm.Dispose();
 		}
 
-		// Web-Zugang des Projekts in WebRemote.xml (Projektordner), die die Laufzeit liest.
+		// Web-Zugang des Projekts in WebRemote.xml (Projektordner) unter den Namen, die die Laufzeit
+		// liest (modGlobal.6: Schalter als 1/0); Sprache, Bilder und Startbild liest nur der Editor.
 		public static void saveWebRemoteSettings()
 		{
 			WebRemoteSettings w = glbProject.webRemoteSettings;
 			XmlDocument doc = new XmlDocument();
-			XmlNode root = doc.AppendChild(doc.CreateElement("WebRemote"));
-			Action<string, string> add = (n, t) => root.AppendChild(doc.CreateElement(n)).InnerText = t;
-			add("language", w.language.ToString());
-			add("allowInput", w.allowInput.ToString());
-			add("pictures", string.Join(";", w.pictures));
-			add("initialPicture", w.initialPicture.ToString());
-			add("httpEnabled", w.httpEnabled.ToString());
-			add("httpSEnabled", w.httpSEnabled.ToString());
-			add("httpPort", w.httpPort.ToString());
-			add("wsServer", w.wsServer);
-			add("wsPort", w.wsPort.ToString());
+			XmlNode root = doc.AppendChild(doc.CreateElement("WebRemote_Settings"));
+			Action<string, object> add = (n, t) => root.AppendChild(doc.CreateElement(n)).InnerText = t is bool ? ((bool)t ? "1" : "0") : t.ToString();
+			add("WSServer", w.wsServer);
+			add("WSPort", w.wsPort);
+			add("HTTPPort", w.httpPort);
+			add("HTTPEnabled", w.httpEnabled);
+			add("HTTPSEnabled", w.httpSEnabled);
+			add("AllowInput", w.allowInput);
+			add("Language", w.language);
+			add("Pictures", string.Join(";", w.pictures));
+			add("InitialPicture", w.initialPicture);
 			doc.Save(Path.Combine(glbProject.Path, "WebRemote.xml"));
+		}
+
+		public static void loadWebRemoteSettings(Projekt_Type p)
+		{
+			WebRemoteSettings w = p.webRemoteSettings = new WebRemoteSettings();
+			string datei = Path.Combine(p.Path, "WebRemote.xml");
+			if (!File.Exists(datei)) return;
+			XmlDocument doc = new XmlDocument();
+			doc.Load(datei);
+			XmlNode r = doc["WebRemote_Settings"];
+			Func<string, string> t = n => r?[n]?.InnerText ?? string.Empty;
+			Func<string, int, int> zahl = (n, vorgabe) => int.TryParse(t(n), out int z) ? z : vorgabe;
+			w.wsServer = t("WSServer");
+			w.wsPort = zahl("WSPort", w.wsPort);
+			w.httpPort = zahl("HTTPPort", w.httpPort);
+			w.httpEnabled = zahl("HTTPEnabled", 0) != 0;
+			w.httpSEnabled = zahl("HTTPSEnabled", 0) != 0;
+			w.allowInput = zahl("AllowInput", 0) != 0;
+			w.language = zahl("Language", w.language);
+			w.pictures = t("Pictures").Split(new[] { ';' }, StringSplitOptions.RemoveEmptyEntries).Select(int.Parse).ToList();
+			w.initialPicture = zahl("InitialPicture", w.initialPicture);
 		}
 
 		// Schriftart der Sprache page (0-basiert) in allen Feldvorlagen setzen; Größe und Stil bleiben.
@@ -109,19 +131,29 @@ namespace ValvoTra
 			SetChangeFlag(true);
 		}
 
-		// Meldet Skripte, deren Quelle neuer ist als ihre übersetzte DLL (Ordner Scripte im Projekt).
+		/// <summary>
+		/// Übersetzt die Skripte des Projekts (Name.sci im Projektordner), deren DotNet\Name.SCC fehlt
+		/// oder älter ist, wie der Skript-Editor (Script_Converter); das Projekt gilt dann als geändert,
+		/// damit SaveProjectDotNet sie der Laufzeit gibt. Skripte mit Fehler werden mit Zeile gemeldet.
+		/// </summary>
 		public static void CheckForUncompiledScripts()
 		{
-			string ordner = Path.Combine(glbProject.Path, "Scripte");
-			if (!Directory.Exists(ordner)) return;
-			List<string> alt = new List<string>();
-			foreach (string vbs in Directory.GetFiles(ordner, "*.txt"))
+			if (!Directory.Exists(glbProject.Path)) return;
+			Directory.CreateDirectory(Path.Combine(glbProject.Path, "DotNet"));
+			List<string> fehler = new List<string>();
+			Form form = null;
+			GenerateGlobalNameHastable(ref form);
+			foreach (string sci in Directory.GetFiles(glbProject.Path, "*.sci"))
 			{
-				string dll = Path.ChangeExtension(vbs, ".dll");
-				if (!File.Exists(dll) || File.GetLastWriteTime(dll) < File.GetLastWriteTime(vbs)) alt.Add(Path.GetFileName(vbs));
+				string scc = Path.Combine(glbProject.Path, "DotNet", Path.GetFileNameWithoutExtension(sci) + ".SCC");
+				if (Path.GetFileName(sci).StartsWith("tmp___") || File.Exists(scc) && File.GetLastWriteTime(scc) >= File.GetLastWriteTime(sci)) continue;
+				string ergebnis = string.Empty;
+				new Script_Converter().SkriptKonvertieren(sci, sci + ".tmp", ref ergebnis);
+				if (ergebnis.Length > 0) fehler.Add(Path.GetFileName(sci) + ": " + ergebnis.Replace("\t", " "));
+				else SetChangeFlag(true);
 			}
-			if (alt.Count > 0)
-				Interaction.MsgBox(Language.GetString("*UncompiledScripts") + "\r\n" + string.Join("\r\n", alt), MsgBoxStyle.Exclamation);
+			if (fehler.Count > 0)
+				Interaction.MsgBox(Language.GetString("*UncompiledScripts") + "\r\n" + string.Join("\r\n", fehler), MsgBoxStyle.Exclamation);
 		}
 
 		// Gruppe und PV ("GGGPPP") aller Variablen, die an einen Bericht (RDLC) gekoppelt sind.
