@@ -75,7 +75,7 @@ namespace Editor.Tests
 			};
 			psi.EnvironmentVariables["EDITOR_TEST"] = aufrufer.DeclaringType.FullName + "." + aufrufer.Name;
 			psi.EnvironmentVariables["EDITOR_ORDNER"] = ordner;
-			string[] einstellungen = { "VSettings.xml", "dockWindows.xml", "\\dockWindows.xml" };
+			string[] einstellungen = { "VSettings.xml", "dockWindows.xml", "\\dockWindows.xml", "FontReplace" };
 			byte[][] vorher = einstellungen.Select(n => File.Exists(Path.Combine(Basis, n)) ? File.ReadAllBytes(Path.Combine(Basis, n)) : null).ToArray();
 			try
 			{

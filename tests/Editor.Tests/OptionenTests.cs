@@ -312,5 +312,63 @@ namespace Editor.Tests
 				});
 			});
 		}
+
+		// Optionen -> Editoreinstellungen (Markergröße, IntelliVDF, ein Tastenkürzel über frmShortcuts
+		// gelöscht), Druckschriften (Breite der Zeilenköpfe) und Schriftersetzung: gespeichert, liest der
+		// Editor sie wieder, wie beim nächsten Start (danach stellt die Einstellungen wieder her).
+		[Fact]
+		public void Schriften_und_Editoreinstellungen_gespeichert_und_wieder_gelesen()
+		{
+			Getrennt(ordner =>
+			{
+				Type global = typeof(ValvoTra.frmMain).Assembly.GetType("ValvoTra.GlobalFile");
+				Form es = Dialog<ValvoTra.frmEditorSettings>(Haupt, "OptionEditorSettingsToolStripMenuItem_Click");
+				ImFenster(() =>
+				{
+					Feld<NumericUpDown>(es, "nudMarkerSize").Value = 9;
+					Feld<CheckBox>(es, "chkIntelliVDFActive").Checked = true;
+					Feld<DataGridView>(es, "dgvShortCuts").CurrentCell = Feld<DataGridView>(es, "dgvShortCuts")[0, 1];
+					MethodInfo m = es.GetType().GetMethod("dgvShortCuts_CellClick", BindingFlags.Instance | BindingFlags.NonPublic);
+					return es.BeginInvoke(new Action(() => m.Invoke(es, new object[] { null, new DataGridViewCellEventArgs(0, 1) })));
+				});
+				Form sc = null;
+				Assert.True(Warten(() => (sc = ImFenster(() => Application.OpenForms.OfType<ValvoTra.frmShortcuts>().FirstOrDefault(x => x.Visible))) != null, 30));
+				ImFenster(() => { Feld<Button>(sc, "btnNoShortCut").PerformClick(); return true; });
+				Assert.True(Warten(() => ImFenster(() => !sc.Visible), 10));
+				ImFenster(() => { Klick(es, "btnOK_Click"); return true; });
+				Assert.Equal(Keys.None, ImFenster(() => Feld<ToolStripMenuItem>(Haupt, "ProjectPrintToolStripMenuItem").ShortcutKeys));
+
+				Form f = Dialog<ValvoTra.frmFonts>(Haupt, "OptionPrintFontsToolStripMenuItem_Click");
+				ImFenster(() => { Feld<DataGridView>(f, "dgvFonts").RowHeadersWidth = 77; f.Close(); return true; });
+				f = Dialog<ValvoTra.frmFonts>(Haupt, "OptionPrintFontsToolStripMenuItem_Click");
+				Assert.Equal(77, ImFenster(() => { int b = Feld<DataGridView>(f, "dgvFonts").RowHeadersWidth; f.Close(); return b; }));
+
+				var ersatz = Modul<System.Collections.Generic.Dictionary<string, string>>("FontReplacementTable");
+				ersatz["Arial"] = "?";
+				f = Dialog<ValvoTra.frmFontReplacement>(Haupt, "OptionFontReplacementToolStripMenuItem_Click");
+				string schrift = ImFenster(() =>
+				{
+					DataGridView dgv = Feld<DataGridView>(f, "dgvFonts");
+					dgv[1, 0].Value = ((DataGridViewComboBoxColumn)dgv.Columns[1]).Items[0];
+					Klick(f, "btnOK_Click");
+					return (string)dgv[1, 0].Value;
+				});
+				// wie beim Start: FontReplace und VSettings.xml neben dem Editor lesen
+				ersatz.Clear();
+				global.GetField("MarkerSize").SetValue(null, 5);
+				global.GetField("IntelliVDFActive").SetValue(null, false);
+				ImFenster(() =>
+				{
+					Feld<ToolStripMenuItem>(Haupt, "ProjectPrintToolStripMenuItem").ShortcutKeys = Keys.Control | Keys.P;
+					global.GetMethod("BuildFontReplacementTable").Invoke(null, null);
+					global.GetMethod("LoadEditorSettings").Invoke(null, null);
+					return true;
+				});
+				Assert.Equal(schrift, ersatz["Arial"]);
+				Assert.Equal(9, Modul<int>("MarkerSize"));
+				Assert.True(Modul<bool>("IntelliVDFActive"));
+				Assert.Equal(Keys.None, ImFenster(() => Feld<ToolStripMenuItem>(Haupt, "ProjectPrintToolStripMenuItem").ShortcutKeys));
+			}, danach: ordner => Assert.StartsWith("Arial:", File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "FontReplace"))));
+		}
 	}
 }

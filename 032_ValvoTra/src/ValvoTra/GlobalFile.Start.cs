@@ -29,6 +29,8 @@ namespace ValvoTra
             loadFieldDefaults();
             Load_FB_Types();
             frmMain0 = new frmMain();
+            BuildFontReplacementTable();
+            LoadEditorSettings();
             frmPictureListe0 = new frmPictureListe();
             frmProperties0 = new frmProperties();
             frmFeldExplorer0 = new frmFeldExplorer();
@@ -55,6 +57,67 @@ namespace ValvoTra
             }
             Language.Sprache = (Lang)sprache;
             Language.ReLoad_Sprache(Path.Combine(AppPath, "Sprachen.txt"));
+        }
+
+        /// <summary>
+        /// Die übrigen Editoreinstellungen, wie frmEditorSettings.storeSettings sie in VSettings.xml
+        /// schreibt (Schalter als -1/0); ohne Eintrag bleibt die Vorgabe.
+        /// </summary>
+        public static void LoadEditorSettings()
+        {
+            string datei = Path.Combine(SysPath, "VSettings.xml");
+            if (!File.Exists(datei)) return;
+            System.Xml.XmlDocument doc = new System.Xml.XmlDocument();
+            doc.Load(datei);
+            System.Xml.XmlNode es = doc["ValvoTra_Settings"]?["EditorSettings"];
+            if (es == null) return;
+            Func<string, string> t = pfad =>
+            {
+                System.Xml.XmlNode n = es;
+                foreach (string teil in pfad.Split('/')) n = n?[teil];
+                return n?.InnerText;
+            };
+            Func<string, int, int> zahl = (pfad, vorgabe) => int.TryParse(t(pfad), out int z) ? z : vorgabe;
+            Func<string, bool, bool> schalter = (pfad, vorgabe) => zahl(pfad, vorgabe ? -1 : 0) != 0;
+            RasterVisible = schalter("RasterAktiv", RasterVisible);
+            RasterAbstand = zahl("RasterAbstand", RasterAbstand);
+            SnapToGrid = schalter("SnapToGrid", SnapToGrid);
+            MarkerSize = zahl("FieldMarker/Size", MarkerSize);
+            MarkerColor = System.Drawing.Color.FromArgb(zahl("FieldMarker/Color", MarkerColor.ToArgb()));
+            MarkerMode = zahl("FieldMarker/Mode", MarkerMode);
+            ShowToolTips = schalter("ToolTips", ShowToolTips);
+            RubberBandMode = zahl("RubberBand", RubberBandMode);
+            IntelliVDFActive = schalter("IntelliVDF/Active", IntelliVDFActive);
+            IntelliVDFScope = zahl("IntelliVDF/Scope", IntelliVDFScope);
+            IntelliVDFSensitivity = (byte)zahl("IntelliVDF/Sensitivity", IntelliVDFSensitivity);
+            DefaultProjectDirectory = t("DefaultProjectDirectory") ?? DefaultProjectDirectory;
+            StyleDirectory = t("StyleDirectory") ?? StyleDirectory;
+            SymbolDirectory = t("SymbolDirectory") ?? SymbolDirectory;
+            RemoteDisplayExecutablePath = t("RemoteDisplayExecutablePath") ?? RemoteDisplayExecutablePath;
+            EditSymbolsDefaultApp = schalter("SymbolLibrary/editSymbolsDefaultApp", EditSymbolsDefaultApp);
+            ConfirmOverwriteSymbols = schalter("SymbolLibrary/confirmOverwriteSymbols", ConfirmOverwriteSymbols);
+            ConfirmDeleteSymbols = schalter("SymbolLibrary/confirmDeleteSymbols", ConfirmDeleteSymbols);
+            VarWiz_CreateGlobalnames = schalter("AdressierungsAssistent/CreateGlobalnames", VarWiz_CreateGlobalnames);
+            VarWiz_OverwriteGlobalnames = schalter("AdressierungsAssistent/OverwriteGlobalnames", VarWiz_OverwriteGlobalnames);
+            VarWiz_active = schalter("AdressierungsAssistent/Active", VarWiz_active);
+            VarWiz_ExpertMode = schalter("AdressierungsAssistent/ExpertMode", VarWiz_ExpertMode);
+            VarWiz_DataRangeManually = schalter("AdressierungsAssistent/DataRangeManually", VarWiz_DataRangeManually);
+            VarWiz_RegisterPlaceholder = schalter("AdressierungsAssistent/RegisterPlaceholder", VarWiz_RegisterPlaceholder);
+            UseProxy = schalter("ProxySettings/UseProxy", UseProxy);
+            ProxyIP = t("ProxySettings/IP") ?? ProxyIP;
+            ProxyUser = t("ProxySettings/Usr") ?? ProxyUser;
+            ProxyPwd = t("ProxySettings/Pwd") ?? ProxyPwd;
+            ProxyDomain = t("ProxySettings/Domain") ?? ProxyDomain;
+            NoOnlineConnection = schalter("ProxySettings/NoOnlineConnection", NoOnlineConnection);
+            // Tastenkürzel der Menüpunkte unter den Namen, die storeSettings schreibt (Keys.ToString)
+            foreach (var k in new (string, ToolStripMenuItem)[] {
+                ("Project_Save", frmMain0.ProjectSaveToolStripMenuItem), ("Project_Print", frmMain0.ProjectPrintToolStripMenuItem),
+                ("Project_Test", frmMain0.ProjectTestToolStripMenuItem), ("Picture_Edit", frmMain0.PictureEditToolStripMenuItem),
+                ("Picture_Edit_StdApp", frmMain0.PictureEditStdAppToolStripMenuItem), ("Communication_Channel", frmMain0.CommunicationChannelToolStripMenuItem),
+                ("Communication_VDF", frmMain0.CommunicationVDFToolStripMenuItem), ("PageView", frmMain0.AppearanceFullScreenToolStripMenuItem),
+                ("Zoom2X", frmMain0.AppearanceZoom2xToolStripMenuItem), ("Zoom4X", frmMain0.AppearanceZoom4xToolStripMenuItem),
+                ("SearchFields", frmMain0.FieldSearchToolStripMenuItem) })
+                if (t("ShortCuts/" + k.Item1) != null) k.Item2.ShortcutKeys = (Keys)Enum.Parse(typeof(Keys), t("ShortCuts/" + k.Item1));
         }
 
         /// <summary>

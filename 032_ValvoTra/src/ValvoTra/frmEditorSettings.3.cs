@@ -384,7 +384,7 @@ namespace ValvoTra {
             if (GlobalFile.frmToolbox0 != null)
                 GlobalFile.frmToolbox0.Toolbox1.showItemToolTips = active;
 
-            string curPath = GlobalFile.SysPath.EndsWith("\\") ? GlobalFile.SysPath + "VSettings.xml" : GlobalFile.SysPath + "\\VSettings.xml";
+            string curPath = System.IO.Path.Combine(GlobalFile.SysPath, "VSettings.xml");
             try {
                 XmlDocument curXMLDoc = new XmlDocument();
                 XmlNode tmpXMLNode = null;

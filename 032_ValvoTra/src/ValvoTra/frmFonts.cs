@@ -186,7 +186,7 @@ namespace ValvoTra
         private void SaveCellWidths()
         {
             string path = "";
-            if (GlobalFile.SysPath.EndsWith("\\") == true)
+            if (GlobalFile.SysPath.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString()) == true)
                 path = GlobalFile.SysPath + "VSettings.xml";
             else
                 path = GlobalFile.SysPath + @"\" + "VSettings.xml";
@@ -246,7 +246,7 @@ namespace ValvoTra
         private void LoadCellWidths()
         {
             string path = "";
-            if (GlobalFile.SysPath.EndsWith("\\") == true)
+            if (GlobalFile.SysPath.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString()) == true)
                 path = GlobalFile.SysPath + "VSettings.xml";
             else
                 path = GlobalFile.SysPath + @"\" + "VSettings.xml";

@@ -297,9 +297,9 @@ namespace ValvoTra
 
         private void dgvShortCuts_EditinControlShowing(object sender, DataGridViewEditingControlShowingEventArgs e)
         {
-            // Column 12 is the only editable column, so the editing control shown is the letter
-            // combo.
-            var combo = (ComboBox)e.Control;
+            // Column 12 is the only editable column with the letter combo; the first cell also
+            // shows a text box while the rows are made, before Load sets it read-only.
+            var combo = e.Control as ComboBox;
             if (combo != null)
             {
                 combo.SelectedIndexChanged += comboBoxSelectionChanged;
