@@ -370,5 +370,43 @@ namespace Editor.Tests
 				Assert.Equal(Keys.None, ImFenster(() => Feld<ToolStripMenuItem>(Haupt, "ProjectPrintToolStripMenuItem").ShortcutKeys));
 			}, danach: ordner => Assert.StartsWith("Arial:", File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "FontReplace"))));
 		}
+
+		// Skript-Editor: Bearbeiten -> Suchen markiert den Treffer im offenen Skript, Ersetzen -> Alle
+		// ersetzen tauscht jeden Treffer aus.
+		[Fact]
+		public void Skript_Suchen_und_Ersetzen()
+		{
+			Getrennt(ordner =>
+			{
+				ImFenster(() => { Klick(Haupt, "ScriptEditor_Aufrufen_Click"); return true; });
+				ValvoTra.SCRIPT_FRM se = null;
+				Assert.True(Warten(() => (se = ImFenster(() => Application.OpenForms.OfType<ValvoTra.SCRIPT_FRM>().FirstOrDefault())) != null && ImFenster(() => se.ScriptClient != null), 30));
+				string[] ergebnis = ImFenster(() =>
+				{
+					Control box = Feld<Control>(se.ScriptClient, "CodeBox1");
+					RichTextBox rtf = Feld<RichTextBox>(box, "RTF");
+					box.Text = "wert = vdf.ReadInt(1, 2)\r\nvdf.WriteInt 1, 3, wert + 1, 0\r\n";
+					rtf.Select(0, 0);
+					Klick(se, "SuchenToolStripMenuItem_Click");
+					Form suchen = Application.OpenForms.OfType<ValvoTra.SCRIPT_FRM_FindReplace>().Single();
+					Feld<TextBox>(suchen, "txtFind").Text = "WriteInt";
+					Klick(suchen, "cmdFind_Click");
+					string gefunden = rtf.SelectedText;
+					suchen.Close();
+					Klick(se, "ErsetzenToolStripMenuItem_Click");
+					Form ersetzen = Application.OpenForms.OfType<ValvoTra.SCRIPT_FRM_FindReplace>().Single();
+					Feld<TextBox>(ersetzen, "txtFindWhat").Text = "wert";
+					Feld<TextBox>(ersetzen, "txtReplace").Text = "zahl";
+					Klick(ersetzen, "cmdReplaceAll_Click");
+					ersetzen.Close();
+					string text = rtf.Text;
+					Klick(se, "BeendenToolStripMenuItem_Click");
+					return new[] { gefunden, text };
+				});
+				Assert.Equal("WriteInt", ergebnis[0]);
+				Assert.DoesNotContain("wert", ergebnis[1]);
+				Assert.Equal(2, ergebnis[1].Split(new[] { "zahl" }, StringSplitOptions.None).Length - 1);
+			});
+		}
 	}
 }
