@@ -33,6 +33,15 @@ namespace Editor.Tests
 			return (T)(p != null ? p.GetValue(ziel) : ziel.GetType().GetField(name, alle).GetValue(ziel));
 		}
 
+		// Öffnet Optionen -> Skript-Editor mit einem neuen Skript.
+		static ValvoTra.SCRIPT_FRM SkriptEditor()
+		{
+			ImFenster(() => { Klick(Haupt, "ScriptEditor_Aufrufen_Click"); return true; });
+			ValvoTra.SCRIPT_FRM se = null;
+			Assert.True(Warten(() => (se = ImFenster(() => Application.OpenForms.OfType<ValvoTra.SCRIPT_FRM>().FirstOrDefault())) != null && ImFenster(() => se.ScriptClient != null), 30));
+			return se;
+		}
+
 		// Skript-Editor (Optionen -> Skript-Editor): ein neues Skript schreiben und speichern übersetzt
 		// es nach DotNet\Name.SCC; Projekt -> Speichern gibt es der Laufzeit, die es lädt und ausführt.
 		[Fact]
@@ -40,9 +49,7 @@ namespace Editor.Tests
 		{
 			Getrennt(ordner =>
 			{
-				ImFenster(() => { Klick(Haupt, "ScriptEditor_Aufrufen_Click"); return true; });
-				ValvoTra.SCRIPT_FRM se = null;
-				Assert.True(Warten(() => (se = ImFenster(() => Application.OpenForms.OfType<ValvoTra.SCRIPT_FRM>().FirstOrDefault())) != null && ImFenster(() => se.ScriptClient != null), 30));
+				ValvoTra.SCRIPT_FRM se = SkriptEditor();
 				string status = ImFenster(() =>
 				{
 					Feld<Control>(se.ScriptClient, "CodeBox1").Text = "wert = vdf.ReadInt(1, 2)\r\nvdf.WriteInt 1, 3, wert + 1, 0\r\n";
@@ -74,9 +81,7 @@ namespace Editor.Tests
 		{
 			Getrennt(ordner =>
 			{
-				ImFenster(() => { Klick(Haupt, "ScriptEditor_Aufrufen_Click"); return true; });
-				ValvoTra.SCRIPT_FRM se = null;
-				Assert.True(Warten(() => (se = ImFenster(() => Application.OpenForms.OfType<ValvoTra.SCRIPT_FRM>().FirstOrDefault())) != null && ImFenster(() => se.ScriptClient != null), 30));
+				ValvoTra.SCRIPT_FRM se = SkriptEditor();
 				string[] status = ImFenster(() =>
 				{
 					Control box = Feld<Control>(se.ScriptClient, "CodeBox1");
@@ -378,9 +383,7 @@ namespace Editor.Tests
 		{
 			Getrennt(ordner =>
 			{
-				ImFenster(() => { Klick(Haupt, "ScriptEditor_Aufrufen_Click"); return true; });
-				ValvoTra.SCRIPT_FRM se = null;
-				Assert.True(Warten(() => (se = ImFenster(() => Application.OpenForms.OfType<ValvoTra.SCRIPT_FRM>().FirstOrDefault())) != null && ImFenster(() => se.ScriptClient != null), 30));
+				ValvoTra.SCRIPT_FRM se = SkriptEditor();
 				string[] ergebnis = ImFenster(() =>
 				{
 					Control box = Feld<Control>(se.ScriptClient, "CodeBox1");
