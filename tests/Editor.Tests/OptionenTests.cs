@@ -411,5 +411,52 @@ namespace Editor.Tests
 				Assert.Equal(2, ergebnis[1].Split(new[] { "zahl" }, StringSplitOptions.None).Length - 1);
 			});
 		}
+
+		// Ansicht: IntelliVDF und Tooltips schalten um; Feld- und Bildleiste, Feldeigenschaften,
+		// Werkzeugkasten und Baum blenden aus und ein, die Symbolleiste aus, Zurücksetzen zeigt alles; Z-Reihenfolge
+		// legt die Felder nach ihrer Nummer übereinander (die höchste oben).
+		[Fact]
+		public void Ansicht_Schalter_Zuruecksetzen_und_Z_Reihenfolge()
+		{
+			Getrennt(ordner =>
+			{
+				string[] fenster = { "frmFeldExplorer0", "frmPictureListe0", "frmProperties0", "frmToolbox0", "frm_ProjectTreeview0" };
+				string[] schalter = { "AppearanceFieldBarToolStripMenuItem", "AppearancePictureBarToolStripMenuItem", "AppearanceFieldPropertiesToolStripMenuItem", "AppearanceToolboxToolStripMenuItem", "AppearanceTreeviewToolStripMenuItem" };
+				ImFenster(() =>
+				{
+					bool intelli = Modul<bool>("IntelliVDFActive");
+					Klick(Haupt, "Appearance_IntelliVDF_Click");
+					Assert.NotEqual(intelli, Modul<bool>("IntelliVDFActive"));
+					bool tips = Modul<bool>("ShowToolTips");
+					Feld<ToolStripMenuItem>(Haupt, "Appearance_ToolTipsToolStripMenuItem").PerformClick();
+					Assert.NotEqual(tips, Modul<bool>("ShowToolTips"));
+					Feld<ToolStripMenuItem>(Haupt, "AppearanceSymbolBarToolStripMenuItem").PerformClick();
+					Assert.False(Feld<ToolStrip>(Haupt, "ToolStrip1").Visible);
+					// aus- und wieder einblenden (Monos Fensterverwaltung scheitert, wenn Zurücksetzen
+					// ausgeblendete Andockfenster zeigt)
+					foreach (bool aus in new[] { true, false })
+					{
+						foreach (string n in schalter) Feld<ToolStripMenuItem>(Haupt, n).PerformClick();
+						Assert.All(fenster, n => Assert.Equal(aus, Modul<WeifenLuo.WinFormsUI.Docking.DockContent>(n).IsHidden));
+					}
+					Haupt.BeginInvoke(new Action(() => Klick(Haupt, "AppearanceResetToolStripMenuItem_Click")));
+					return true;
+				});
+				Antworten(DialogResult.Yes);
+				Assert.True(Warten(() => ImFenster(() => Feld<ToolStrip>(Haupt, "ToolStrip1").Visible), 10));
+				ImFenster(() =>
+				{
+					Assert.All(fenster, n => Assert.False(Modul<WeifenLuo.WinFormsUI.Docking.DockContent>(n).IsHidden, n));
+
+					Control bild = Haupt.currentPicture.MyPicture;
+					bild.Controls.OfType<ValvoTra.Feld>().OrderBy(x => x.FeldNummer).First().BringToFront();
+					Klick(Haupt, "RefreshFieldsInPicture_ZORDER");
+					var nummern = bild.Controls.OfType<ValvoTra.Feld>().Select(x => (int)x.FeldNummer).ToList();
+					Assert.True(nummern.Count > 1);
+					Assert.Equal(nummern.OrderByDescending(x => x), nummern);
+					return true;
+				});
+			}, danach: ordner => { }); // Zurücksetzen leert VSettings.xml: danach stellt sie wieder her
+		}
 	}
 }
