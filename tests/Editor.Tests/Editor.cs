@@ -48,6 +48,8 @@ namespace Editor.Tests
 					}
 				}) { IsBackground = true };
 				lauf.Start();
+				// Ohne die Projektliste eines früheren Tests (dessen Ordner es nicht mehr gibt) öffnet der Editor kein altes Projekt.
+				File.Delete(Path.Combine(Basis, "VSettings.xml"));
 				Application.Run(new ValvoTra.frmSplash());
 				return;
 			}

@@ -71,7 +71,7 @@ namespace ValvoTra
         public static void updatePaths()
         {
             if (glbProject.Path.Length > 0)
-                SymbolPath = Path.Combine(glbProject.Path, "DotNet", "VISSYMBO") + Path.DirectorySeparatorChar;
+                SymbolPath = Path.Combine(glbProject.Path, "VISSYMBO") + Path.DirectorySeparatorChar;
         }
 
         public static void SetMainTitle()

@@ -25,6 +25,7 @@ namespace ValvoTra
 			{
 				if (!File.Exists(p.Filename)) return false;
 				m_DateiOrdner = null;
+				if (p.Path.Length > 0) SymbolPath = Path.Combine(p.Path, "VISSYMBO") + Path.DirectorySeparatorChar;
 				byte[] d = File.ReadAllBytes(p.Filename);
 				if (d.Length < PrjLänge) Array.Resize(ref d, PrjLänge);
 				p.Startbild = d[0] + 1;

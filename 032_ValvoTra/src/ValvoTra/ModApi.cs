@@ -212,8 +212,16 @@ namespace ValvoTra{
 	#endregion
 
 		#region "Cursor Stuff"
-		[DllImport("user32.dll")]
-		public static extern IntPtr LoadCursorFromFile(string lpFileName);
+		[DllImport("user32.dll", EntryPoint = "LoadCursorFromFile")]
+		private static extern IntPtr LoadCursorFromFileUser32(string lpFileName);
+
+		// Ohne user32 (Mono unter Linux) bleibt der Zeiger Null, wie bei einer fehlenden Datei.
+		public static IntPtr LoadCursorFromFile(string lpFileName)
+		{
+			try { return LoadCursorFromFileUser32(lpFileName); }
+			catch (EntryPointNotFoundException) { return IntPtr.Zero; }
+			catch (DllNotFoundException) { return IntPtr.Zero; }
+		}
 		#endregion
 
 		#region "Region Stuff"

@@ -355,10 +355,16 @@ namespace ValvoTra
 				EventHandler handler = pnlSymbol_MouseEnter;
 				if (_pnlSymbol != null) {
 					_pnlSymbol.MouseEnter -= handler;
+					_pnlSymbol.MouseDown -= pnlSymbol_MouseDown;
+					_pnlSymbol.MouseMove -= pnlSymbol_MouseMove;
+					_pnlSymbol.MouseUp -= pnlSymbol_MouseUp;
 				}
 				_pnlSymbol = value;
 				if (_pnlSymbol != null) {
 					_pnlSymbol.MouseEnter += handler;
+					_pnlSymbol.MouseDown += pnlSymbol_MouseDown;
+					_pnlSymbol.MouseMove += pnlSymbol_MouseMove;
+					_pnlSymbol.MouseUp += pnlSymbol_MouseUp;
 				}
 			}
         }

@@ -18,6 +18,11 @@ namespace ValvoTra
             HelpRequested += frmSymbolEditor_HelpRequested;
             Resize += frmSymbolEditor_Resize;
             InitializeComponent();
+            _zoomfactor = 1;
+            _UndoStack = new System.Collections.Stack();
+            _RedoStack = new System.Collections.Stack();
+            _pointList = new System.Collections.Generic.List<System.Drawing.Point>();
+            LoadImage(pfad, true);
         }
     }
 }

@@ -61,7 +61,7 @@ namespace ValvoTra
                                         // editSymbolDefaultApp add .wmf, .bmp, .png or .gif and
                                         // pick the first one that exists. Example: group 2, cell
                                         // 34 gives "<root>\02\34".
-                                        path = Path.Combine(_callaroSymbolPath, Strings.Format(grpIndex, "00") + "\\" + Strings.Format(colRowIndex, "00"));
+                                        path = Path.Combine(_callaroSymbolPath, Strings.Format(grpIndex, "00") + Path.DirectorySeparatorChar + Strings.Format(colRowIndex, "00"));
                                         pngOnly = false;
                                     }
                                     else if (string.Compare(dgv.Name, dgvProjectSymbols.Name, true) == 0)
@@ -71,7 +71,7 @@ namespace ValvoTra
                                             grpIndex = dgvProjectGroups.CurrentCell.RowIndex;
                                         }
                                         dt = _dtProjectSymbols;
-                                        path = Path.Combine(_projectSymbolPath, Strings.Format(grpIndex, "00") + "\\" + Strings.Format(colRowIndex, "00"));
+                                        path = Path.Combine(_projectSymbolPath, Strings.Format(grpIndex, "00") + Path.DirectorySeparatorChar + Strings.Format(colRowIndex, "00"));
                                         pngOnly = true;
                                     }
                                     // grpIndex stays -1 when the groups grid has no current cell.
