@@ -51,6 +51,11 @@ namespace Editor.Tests
 			using (Process p = Process.Start("import", "-window root /tmp/" + name + ".png")) p.WaitForExit();
 		}
 
+		static readonly Type GlobalFile = typeof(ValvoTra.frmMain).Assembly.GetType("ValvoTra.GlobalFile");
+
+		// Speichert das Projekt wie der Editor (GlobalFile.SaveProject).
+		static void Speichern() => ImFenster(() => Rufe(GlobalFile, "SaveProject", Wert(GlobalFile, "glbProject")));
+
 		static MouseEventArgs Maus(int x, int y) => new MouseEventArgs(MouseButtons.Left, 1, x, y, 0);
 
 		static void Raise(Form f)
@@ -102,10 +107,75 @@ namespace Editor.Tests
 					Assert.Equal(Color.FromArgb(200, 30, 140).ToArgb(), b.GetPixel(16, 16).ToArgb());
 					Assert.Equal(0, b.GetPixel(1, 1).A);
 				}
-				Raise(sm);
-				Bildschirm("sm5");
 				ImFenster(() => { sm.Close(); return true; });
+
+				// Eine neue Symbolanimation (Feld -> Neu) auf dem Startbild zeigt für ihren Wert 0 das neue Symbol: Darstellung -> Symbolwahl.
+				var feld = ImFenster(() =>
+				{
+					var start = Haupt.dockPanel.Documents.OfType<ValvoTra.FrmBild>().First();
+					start.SetActive();
+					Rufe(Haupt, "newField_SymbolAnimation_Click", null, EventArgs.Empty);
+					var f = start.MyPicture.Controls.OfType<ValvoTra.Feld_SymbolAnimation>().Single();
+					f.Location = new Point(600, 400);
+					return f;
+				});
+				var dar = Dialog<ValvoTra.frmDarstellung>(() => new ValvoTra.frmDarstellung(feld).ShowDialog());
+				var wahl = Dialog<ValvoTra.frmSymbolManager>(() => Rufe(dar, "DGVImageButtonCellClicked", new ValvoTra.DataGridViewImageButtonCellMouseEventArgs(new DataGridViewCellMouseEventArgs(0, 0, 5, 5, Maus(5, 5)), ValvoTra.DataGridViewImageButtonCellClickedObj.SelectButton)));
+				var wgruppen = ImFenster(() => Wert<DataGridView>(wahl, "dgvProjectGroups"));
+				var wsymbole = ImFenster(() => Wert<DataGridView>(wahl, "dgvProjectSymbols"));
+				ImFenster(() => { wgruppen.CurrentCell = wgruppen[0, 14]; wsymbole.CurrentCell = wsymbole[6, 0]; Rufe(wahl, "btnOK_Click", null, EventArgs.Empty); return true; });
+				Assert.True(Warten(() => ImFenster(() => !wahl.Visible), 10), "Symbolwahl schließt nicht");
+				Raise(dar);
+				Bildschirm("dar");
+				ImFenster(() => { Rufe(dar, "btnOK_Click", null, EventArgs.Empty); return true; });
+				Assert.Equal(1406, ImFenster(() => feld[0]));
+				Speichern();
+				Laufzeitsystem(ordner, nameof(Symbol_in_der_Laufzeit));
 			});
 		}
+
+		// Im Laufzeitsystem: das Startbild zeigt in der Symbolanimation das im Editor gemalte Symbol.
+		public void Symbol_in_der_Laufzeit()
+		{
+			Laufzeit(() =>
+			{
+				var symbol = LaufzeitFenster(() => CALROZO.ModGlobal.fr.Controls.OfType<CALROZO.CSymbolAnimation>().Single().Symbole[0] as Bitmap);
+				Assert.Equal(Color.FromArgb(200, 30, 140).ToArgb(), LaufzeitFenster(() => symbol.GetPixel(16, 16).ToArgb()));
+			});
+		}
+
+		// Startet dieses Programm als Laufzeitsystem auf dem Projekt im Ordner (Befehlszeile wie Projekt -> Test,
+		// offline) und führt dort die Prüfung (eine Methode dieser Klasse) aus.
+		static void Laufzeitsystem(string ordner, string prüfung)
+		{
+			ProcessStartInfo psi = new ProcessStartInfo("mono", "--debug \"" + typeof(SymbolSendenTests).Assembly.Location + "\" \\path=\"" + Path.Combine(ordner, "Beispiel") + "\" \"Beispiel\"\\Offline")
+			{
+				UseShellExecute = false,
+				RedirectStandardOutput = true,
+				RedirectStandardError = true,
+				WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory
+			};
+			psi.EnvironmentVariables["EDITOR_TEST"] = typeof(SymbolSendenTests).FullName + "." + prüfung;
+			using (Process p = Process.Start(psi))
+			{
+				var fehler = p.StandardError.ReadToEndAsync();
+				var ausgabe = p.StandardOutput.ReadToEndAsync();
+				if (!p.WaitForExit(120000)) p.Kill();
+				Assert.True(p.HasExited && p.ExitCode == 0, "Laufzeitsystem: " + ausgabe.Result + fehler.Result);
+			}
+		}
+
+		static void Laufzeit(Action prüfung)
+		{
+			Thread lauf = new Thread(CALROZO.ModGlobal.Main2) { IsBackground = true };
+			lauf.SetApartmentState(ApartmentState.STA);
+			lauf.Start();
+			Assert.True(Warten(() => CALROZO.ModGlobal.fr != null && CALROZO.ModGlobal.fr.IsHandleCreated && CALROZO.ModGlobal.fr.BildIndex == CALROZO.ModGlobal.Projekt.Startbild, 60), "Startbild wurde nicht gebaut");
+			prüfung();
+			Console.Out.Flush();
+			Environment.Exit(0);
+		}
+
+		static T LaufzeitFenster<T>(Func<T> f) => (T)CALROZO.ModGlobal.fr.Invoke(f);
 	}
 }

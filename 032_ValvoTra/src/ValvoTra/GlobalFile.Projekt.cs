@@ -290,7 +290,7 @@ namespace ValvoTra
 
 				// Felder je Bild
 				foreach (IGrouping<int, Feld> bild in p.fieldProperties.Where(f => f.BildNr > 0 && !f.IsDisposed).GroupBy(f => f.BildNr))
-					using (FileStream fs = File.Create(Path.Combine(p.Path, "FeldB" + Microsoft.VisualBasic.Strings.Format(bild.Key, "000"))))
+					using (FileStream fs = File.Create(Path.Combine(p.Path, "FELDB" + Microsoft.VisualBasic.Strings.Format(bild.Key, "000"))))
 						foreach (Feld f in bild)
 						{
 							byte[] satz = getFieldProperties(f);

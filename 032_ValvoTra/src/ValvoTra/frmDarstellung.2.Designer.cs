@@ -465,7 +465,7 @@ namespace ValvoTra
 						int y = point.Y;
 						if (x != -1 && y != -1)
 						{
-							string text = GlobalFile.SymbolPath + Strings.Format(x, "00") + "\\" + Strings.Format(y, "00");
+							string text = GlobalFile.SymbolPath + Strings.Format(x, "00") + Path.DirectorySeparatorChar + Strings.Format(y, "00");
 							if (File.Exists(text + ".wmf"))
 							{
 								text += ".wmf";
