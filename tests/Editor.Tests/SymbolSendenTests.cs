@@ -134,6 +134,58 @@ namespace Editor.Tests
 			});
 		}
 
+		// Malwerkzeug (Bild -> Bearbeiten) auf dem Startbild: ein gefülltes Rechteck malen, einen Teil davon auswählen
+		// und in die Zwischenablage kopieren; Schließen legt den Hintergrund ab, Speichern gibt ihn der Laufzeit.
+		[Fact]
+		public void Hintergrund_im_Malwerkzeug_gemalt()
+		{
+			Getrennt(ordner =>
+			{
+				var bild = ImFenster(() => Haupt.dockPanel.Documents.OfType<ValvoTra.FrmBild>().First());
+				var malen = ImFenster(() =>
+				{
+					bild.SetActive();
+					Rufe(Haupt, "PictureEditToolStripMenuItem_Click", null, EventArgs.Empty);
+					return ValvoTra.frmLanneTecPaint.HasInstance();
+				});
+				Assert.NotNull(malen);
+				Thread.Sleep(2000);
+				Bildschirm("mal1");
+				Assert.True(ImFenster(() => Wert<Panel>(malen, "pnlTools").Visible && Wert<Control>(malen, "grpColorSelection").Visible), "Werkzeugleiste fehlt");
+				var fläche = ImFenster(() => bild.MyPicture);
+				ImFenster(() =>
+				{
+					Clipboard.Clear();
+					Rufe(malen, "tlbRectangle_Click", null, EventArgs.Empty);
+					Wert<RadioButton>(malen, "rdbFilling").Checked = true;
+					Wert<Label>(malen, "lblPrimaryColor").BackColor = Color.FromArgb(30, 160, 90);
+					Rufe(malen, "Draw_MouseDown", fläche, Maus(500, 350));
+					Rufe(malen, "Draw_MouseMove", fläche, Maus(530, 380));
+					Rufe(malen, "Draw_MouseUp", fläche, Maus(560, 410));
+					Rufe(malen, "tlbRectangleSelect_Click", null, EventArgs.Empty);
+					Rufe(malen, "Draw_MouseDown", fläche, Maus(510, 360));
+					Rufe(malen, "Draw_MouseUp", fläche, Maus(520, 370));
+					Rufe(malen, "CopySelectionToClipBoard");
+					return true;
+				});
+				Thread.Sleep(1000);
+				Bildschirm("mal2");
+				// Monos X11-Zwischenablage gibt Bilder nicht zurück (GetImage ist null), meldet sie aber.
+				Assert.True(ImFenster(() => Clipboard.ContainsImage()), "Auswahl nicht in der Zwischenablage");
+				ImFenster(() => { malen.Close(); return true; });
+				Speichern();
+				using (Bitmap b = new Bitmap(Path.Combine(ordner, "Beispiel", "BILD_001.png")))
+					Assert.Equal(Color.FromArgb(30, 160, 90).ToArgb(), b.GetPixel(530, 380).ToArgb());
+				Laufzeitsystem(ordner, nameof(Hintergrund_in_der_Laufzeit));
+			});
+		}
+
+		// Im Laufzeitsystem: das Startbild hat den im Malwerkzeug gemalten Hintergrund.
+		public void Hintergrund_in_der_Laufzeit()
+		{
+			Laufzeit(() => Assert.Equal(Color.FromArgb(30, 160, 90).ToArgb(), LaufzeitFenster(() => CALROZO.ModGlobal.fr.m_Hintergrundbild.GetPixel(530, 380).ToArgb())));
+		}
+
 		// Im Laufzeitsystem: das Startbild zeigt in der Symbolanimation das im Editor gemalte Symbol.
 		public void Symbol_in_der_Laufzeit()
 		{

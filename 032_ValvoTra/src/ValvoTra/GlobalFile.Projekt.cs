@@ -296,6 +296,15 @@ namespace ValvoTra
 							byte[] satz = getFieldProperties(f);
 							fs.Write(satz, 0, satz.Length);
 						}
+				// Hintergrundbilder, die das Malwerkzeug (und Spiegeln) in tmpImg ablegt, kommen unter den Namen, den die Laufzeit liest.
+				string tmp = Path.Combine(p.Path, "tmpImg");
+				foreach (string bild in Directory.Exists(tmp) ? Directory.GetFiles(tmp, "Bild_*.png") : new string[0])
+				{
+					string name = Path.GetFileName(bild);
+					File.Copy(bild, Datei(p.Path, name) ?? Path.Combine(p.Path, "BILD_" + name.Substring(5)), true);
+					File.Delete(bild);
+					File.Delete(Path.ChangeExtension(bild, ".bmp"));
+				}
 				SetChangeFlag(false);
 			}
 			catch (Exception ex)

@@ -376,7 +376,9 @@ namespace ValvoTra
 
         private void frmLanneTecPaint_Shown(object sender, EventArgs e)
         {
-            // Field properties stay locked from the moment the window is shown until it closes.
+            // Field properties stay locked from the moment the window is shown until it closes;
+            // the dock sizes taken here come back in FormClosing.
+            GetDockPaneSizes();
             LockFieldProperties();
         }
 

@@ -420,6 +420,9 @@ namespace ValvoTra
         internal frmLanneTecPaint()
         {
             InitializeComponent();
+            _zoomfactor = 1;
+            _UndoStack = new System.Collections.Stack();
+            _RedoStack = new System.Collections.Stack();
         }
 
         // Malfenster für das Bild pic (ohne Bild: bis SetImage eines setzt).
@@ -513,31 +516,34 @@ namespace ValvoTra
             this._DescToolTip = new System.Windows.Forms.ToolTip(this.components);
             this._cmbTexture = new ImageComboBox();
             this._cmbImageTexture = new ImageComboBox();
-            this._tlbRedo = new System.Windows.Forms.ToolStripButton();
-            this._tlbDiscard = new System.Windows.Forms.ToolStripButton();
-            this._tlbRubber = new System.Windows.Forms.ToolStripButton();
-            this._tlbUndo = new System.Windows.Forms.ToolStripButton();
+            this.tlbRedo = new System.Windows.Forms.ToolStripButton();
+            this.tlbDiscard = new System.Windows.Forms.ToolStripButton();
+            this.tlbRubber = new System.Windows.Forms.ToolStripButton();
+            this.tlbUndo = new System.Windows.Forms.ToolStripButton();
             this._ToolStripSeparator5 = new System.Windows.Forms.ToolStripSeparator();
-            this._tlbFreeHandSelect = new System.Windows.Forms.ToolStripButton();
-            this._tlbRectangleSelect = new System.Windows.Forms.ToolStripButton();
+            this.tlbFreeHandSelect = new System.Windows.Forms.ToolStripButton();
+            this.tlbRectangleSelect = new System.Windows.Forms.ToolStripButton();
             this._ToolStripSeparator4 = new System.Windows.Forms.ToolStripSeparator();
-            this._tlbPipette = new System.Windows.Forms.ToolStripButton();
-            this._tlbBucket = new System.Windows.Forms.ToolStripButton();
+            this.tlbPipette = new System.Windows.Forms.ToolStripButton();
+            this.tlbBucket = new System.Windows.Forms.ToolStripButton();
             this._ToolStripSeparator3 = new System.Windows.Forms.ToolStripSeparator();
-            this._tlbText = new System.Windows.Forms.ToolStripButton();
-            this._tlbImageImport = new System.Windows.Forms.ToolStripButton();
+            this.tlbText = new System.Windows.Forms.ToolStripButton();
+            this.tlbImageImport = new System.Windows.Forms.ToolStripButton();
             this._ToolStripSeparator2 = new System.Windows.Forms.ToolStripSeparator();
-            this._tlbPen = new System.Windows.Forms.ToolStripButton();
-            this._tlbLine = new System.Windows.Forms.ToolStripButton();
-            this._tlbPolygon = new System.Windows.Forms.ToolStripButton();
-            this._tlbRectangle = new System.Windows.Forms.ToolStripButton();
-            this._tlbEllipse = new System.Windows.Forms.ToolStripButton();
+            this.tlbPen = new System.Windows.Forms.ToolStripButton();
+            this.tlbLine = new System.Windows.Forms.ToolStripButton();
+            this.tlbPolygon = new System.Windows.Forms.ToolStripButton();
+            this.tlbRectangle = new System.Windows.Forms.ToolStripButton();
+            this.tlbEllipse = new System.Windows.Forms.ToolStripButton();
             this._ToolStripSeparator1 = new System.Windows.Forms.ToolStripSeparator();
-            this._tlbReplaceColor = new System.Windows.Forms.ToolStripButton();
+            this.tlbReplaceColor = new System.Windows.Forms.ToolStripButton();
             this._ToolStripSeparator8 = new System.Windows.Forms.ToolStripSeparator();
-            this._tlbZoomNone = new System.Windows.Forms.ToolStripButton();
-            this._tlbZoom2X = new System.Windows.Forms.ToolStripButton();
-            this._tlbZoom4X = new System.Windows.Forms.ToolStripButton();
+            this.tlbZoomNone = new System.Windows.Forms.ToolStripButton();
+            this.tlbZoom2X = new System.Windows.Forms.ToolStripButton();
+            this.tlbZoom4X = new System.Windows.Forms.ToolStripButton();
+            this._tlsPaintingTools = new LanneTecToolStrip();
+            this._tlsPaintingTools.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden;
+            this._tlsPaintingTools.Items.AddRange(new System.Windows.Forms.ToolStripItem[] { this._tlbPen, this._ToolStripSeparator2, this._tlbRectangleSelect, this._tlbFreeHandSelect, this._ToolStripSeparator5, this._tlbLine, this._tlbRectangle, this._tlbEllipse, this._tlbPolygon, this._ToolStripSeparator1, this._tlbText, this._tlbImageImport, this._tlbBucket, this._tlbReplaceColor, this._tlbPipette, this._ToolStripSeparator3, this._tlbRubber, this._tlbDiscard, this._tlbRedo, this._tlbUndo, this._ToolStripSeparator4, this._ToolStripSeparator8, this._tlbZoomNone, this._tlbZoom2X, this._tlbZoom4X });
             this._rdbGradientNone.Click += new System.EventHandler(this.rdbGradientStyle_Click);
             this._rdbGradientDiagonal2.Click += new System.EventHandler(this.rdbGradientStyle_Click);
             this._rdbGradientDiagonal1.Click += new System.EventHandler(this.rdbGradientStyle_Click);
@@ -562,6 +568,8 @@ namespace ValvoTra
             this.pnlTools.VerticalScroll.Maximum = 0;
             this.pnlTools.VerticalScroll.Minimum = 0;
             this.pnlTools.VerticalScroll.Visible = false;
+            this.pnlTools.Dock = System.Windows.Forms.DockStyle.Fill;
+            this.Controls.Add(this.pnlTools);
             // 
             // _grpColorSelection
             // 
@@ -1368,6 +1376,24 @@ namespace ValvoTra
             this._tlbZoom4X.Size = new System.Drawing.Size(23, 14);
             this._tlbZoom4X.Text = "Zoom x4";
             this._tlbZoom4X.ToolTipText = "Picture x4";
+            // 
+            // frmLanneTecPaint: ein Werkzeugfenster über dem Bild, das gemalt wird (nicht an seiner Stelle)
+            // 
+            this.ClientSize = new System.Drawing.Size(711, 121);
+            this.DockAreas = WeifenLuo.WinFormsUI.Docking.DockAreas.Float | WeifenLuo.WinFormsUI.Docking.DockAreas.DockLeft | WeifenLuo.WinFormsUI.Docking.DockAreas.DockRight | WeifenLuo.WinFormsUI.Docking.DockAreas.DockTop | WeifenLuo.WinFormsUI.Docking.DockAreas.DockBottom;
+            this.ShowHint = WeifenLuo.WinFormsUI.Docking.DockState.DockTop;
+            this.KeyPreview = true;
+            this.Name = "frmLanneTecPaint";
+            this.TabText = "*Picture_Edit";
+            this.Text = "*Picture_Edit";
+            this.Load += new System.EventHandler(this.frmLanneTecPaint_Load);
+            this.Shown += new System.EventHandler(this.frmLanneTecPaint_Shown);
+            this.FormClosing += new System.Windows.Forms.FormClosingEventHandler(this.frmLanneTecPaint_FormClosing);
+            this.DockStateChanged += new System.EventHandler(this.frmLanneTecPaint_DockStateChanged);
+            this.LocationChanged += new System.EventHandler(this.frmLanneTecPaint_LocationChanged);
+            this.KeyDown += new System.Windows.Forms.KeyEventHandler(this.frmLanneTecPaint_KeyDown);
+            this.KeyUp += new System.Windows.Forms.KeyEventHandler(this.frmLanneTecPaint_KeyUp);
+            this.HelpRequested += new System.Windows.Forms.HelpEventHandler(this.frmLanneTecPaint_HelpRequested);
         }
     }
 }
