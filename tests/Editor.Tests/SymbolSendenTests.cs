@@ -186,6 +186,77 @@ namespace Editor.Tests
 			Laufzeit(() => Assert.Equal(Color.FromArgb(30, 160, 90).ToArgb(), LaufzeitFenster(() => CALROZO.ModGlobal.fr.m_Hintergrundbild.GetPixel(530, 380).ToArgb())));
 		}
 
+		// Das Gerät: der FTP-Server von .ci/run (Benutzer geraet, Wurzel HardDisk) und sein Telnet-Dienst (stubs/TelnetGeraet).
+		const string Gerät = "/srv/geraet";
+
+		// Schließt ein Fenster; Meldungen, die es dabei zeigt, werden bestätigt.
+		static void Schließen(Form f)
+		{
+			ImFenster(() => { f.BeginInvoke(new MethodInvoker(f.Close)); return true; });
+			Assert.True(Warten(() => ImFenster(() =>
+			{
+				foreach (Form m in Application.OpenForms.Cast<Form>().Where(m => m.GetType().Name == "MessageBoxForm").ToList()) m.Close();
+				return f.IsDisposed || !f.Visible;
+			}), 20), f.GetType().Name + " schließt nicht");
+		}
+
+		static string[] Dateien(string ordner) => Directory.GetFiles(ordner, "*", SearchOption.AllDirectories).Select(d => d.Substring(ordner.Length + 1)).OrderBy(d => d).ToArray();
+
+		// Projekt -> An Gerät senden (FTP zum Gerät 127.0.0.1 aus den Listen des Projekts): das Projekt liegt danach in
+		// calrozo des Geräts, Telnet beendet die Laufzeit (KillCALROZO) und startet sie; Projekt -> Vom Gerät holen in einen
+		// neuen Ordner bringt dieselben Dateien zurück.
+		[Fact]
+		public void Senden_und_Holen()
+		{
+			Getrennt(ordner =>
+			{
+				string ziel = Path.Combine(Gerät, "HardDisk", "calrozo");
+				foreach (string alt in Directory.GetFileSystemEntries(ziel, "Beispiel*"))
+					if (Directory.Exists(alt)) Directory.Delete(alt, true); else File.Delete(alt);
+				using (TelnetGeraet telnet = new TelnetGeraet(Gerät, "geraet", "geraet"))
+				{
+					var senden = Dialog<ValvoTra.frmSendToDevice>(() => Rufe(Haupt, "ProjectSendFilesToolStripMenuItem_Click", null, EventArgs.Empty));
+					Assert.Equal("127.0.0.1", ImFenster(() => Wert<ComboBox>(senden, "cmbFTP_Server").Text));
+					ImFenster(() => { Wert<TextBox>(senden, "TextBox_FTP_PASS").Text = "geraet"; senden.BeginInvoke(new MethodInvoker(() => Rufe(senden, "btnSend_Click", null, EventArgs.Empty))); return true; });
+					Assert.True(Warten(() => ImFenster(() => Wert<bool>(senden, "_PerformingTransaction")), 10), "Senden beginnt nicht");
+					Assert.True(Warten(() => ImFenster(() => !Wert<bool>(senden, "_PerformingTransaction")), 120), "Senden endet nicht");
+					Raise(senden);
+					Bildschirm("senden");
+					string[] gesendet = Dateien(Path.Combine(ziel, "Beispiel"));
+					foreach (string d in new[] { "FELDB001", "VDF.bin", "Feldtexte.txt", Path.Combine("VISSYMBO", "14", "00.png") })
+						Assert.Contains(d, gesendet);
+					foreach (string d in gesendet.Where(d => d != "FileInfo.xml"))
+						Assert.True(File.ReadAllBytes(Path.Combine(ordner, "Beispiel", d)).SequenceEqual(File.ReadAllBytes(Path.Combine(ziel, "Beispiel", d))), d);
+					Assert.True(File.ReadAllBytes(Path.Combine(ordner, "Beispiel.prj")).SequenceEqual(File.ReadAllBytes(Path.Combine(ziel, "Beispiel.prj"))));
+					lock (telnet.Befehle)
+					{
+						Assert.Contains("start \"\\HardDisk\\calrozo\\KillCALROZO.exe\"", telnet.Befehle);
+						Assert.Contains("start \"\\HardDisk\\calrozo\\calrozo.exe\"", telnet.Befehle);
+					}
+					Schließen(senden);
+				}
+
+				string neu = Path.Combine(ordner, "geholt");
+				var holen = Dialog<ValvoTra.frmGetFromDevice>(() => Rufe(Haupt, "ProjectGetFilesToolStripMenuItem_Click", null, EventArgs.Empty));
+				ImFenster(() =>
+				{
+					Wert<TextBox>(holen, "txtFTP_Password").Text = "geraet";
+					Rufe(holen, "btnRefreshList_Click", null, EventArgs.Empty);
+					Wert<ListBox>(holen, "lstProjects").SelectedItem = "Beispiel";
+					Wert<TextBox>(holen, "txtFolder").Text = neu;
+					Rufe(holen, "btnGet_Click", null, EventArgs.Empty);
+					return true;
+				});
+				Raise(holen);
+				Bildschirm("holen");
+				Assert.Equal(Dateien(Path.Combine(ziel, "Beispiel")), Dateien(Path.Combine(neu, "Beispiel")));
+				foreach (string d in Dateien(Path.Combine(neu, "Beispiel")))
+					Assert.True(File.ReadAllBytes(Path.Combine(ziel, "Beispiel", d)).SequenceEqual(File.ReadAllBytes(Path.Combine(neu, "Beispiel", d))), d);
+				Assert.True(File.ReadAllBytes(Path.Combine(ordner, "Beispiel.prj")).SequenceEqual(File.ReadAllBytes(Path.Combine(neu, "Beispiel.prj"))));
+				Schließen(holen);
+			});
+		}
+
 		// Im Laufzeitsystem: das Startbild zeigt in der Symbolanimation das im Editor gemalte Symbol.
 		public void Symbol_in_der_Laufzeit()
 		{

@@ -203,7 +203,17 @@ namespace ValvoTra
 			foreach (Feld f in glbProject.fieldProperties)
 			{
 				if (name != string.Empty && f.BildNr.ToString() != name) continue;
-				foreach (string s in f.GetType().GetProperties().Where(p => p.Name.StartsWith("Symbol") && p.PropertyType == typeof(Point)).Select(p => p.GetValue(f, null)).OfType<Point>().Select(p => p.X + ":" + p.Y))
+				// Symbole als Punkt (Gruppe, Nummer) oder, wie die Darstellung sie setzt, als Gruppe * 100 + Nummer im Indexer SymbolNr des Felds.
+				List<Point> symbole = f.GetType().GetProperties().Where(p => p.Name.StartsWith("Symbol") && p.PropertyType == typeof(Point)).Select(p => p.GetValue(f, null)).OfType<Point>().ToList();
+				System.Reflection.PropertyInfo nr = f.GetType().GetProperty("SymbolNr", typeof(int), new[] { typeof(int) });
+				for (int i = 0; nr != null && i < 8; i++)
+				{
+					int n;
+					try { n = (int)nr.GetValue(f, new object[] { i }); }
+					catch (System.Reflection.TargetInvocationException) { break; }
+					if (n >= 0) symbole.Add(new Point(n / 100, n % 100));
+				}
+				foreach (string s in symbole.Select(p => p.X + ":" + p.Y))
 				{
 					string[] t = s.Split(':');
 					int g = int.Parse(t[0]), n = int.Parse(t[1]);

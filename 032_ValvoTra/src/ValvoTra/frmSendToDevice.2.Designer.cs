@@ -61,9 +61,9 @@ namespace ValvoTra
                     filelistname = ftpserver + GlobalFile.glbProject.Projectname + "/FileInfo.xml";
                     vokfilelist = ftpserver + "CALROZOInfo.xml";
                     string localFile;
-                    localFile = System.IO.Path.Combine(GlobalFile.glbProject.Path, @"DotNet\RemoteFileInfo.xml");
+                    localFile = System.IO.Path.Combine(GlobalFile.glbProject.Path, "RemoteFileInfo.xml");
                     string localCALROZODirectory;
-                    localCALROZODirectory = System.IO.Path.Combine(GlobalFile.glbProject.Path, @"DotNet\RemoteCALROZOInfo.xml");
+                    localCALROZODirectory = System.IO.Path.Combine(GlobalFile.glbProject.Path, "RemoteCALROZOInfo.xml");
 
                     System.Xml.XmlDocument xmlremoteInfo = null;
                     if (ChkOldProjects.Checked == false)
@@ -77,10 +77,10 @@ namespace ValvoTra
 
                     // Compare remote and local files (.Net) and create list of files whick should be updated
                     // Returns list in _filelist (Project)
-                    CompareXMLFiles(System.IO.Path.Combine(GlobalFile.glbProject.Path, @"DotNet\FileInfo.xml"), localFile, ref _filelist);
+                    CompareXMLFiles(System.IO.Path.Combine(GlobalFile.glbProject.Path, "FileInfo.xml"), localFile, ref _filelist);
 
                     // Returns list in _calrozoList (CALROZO)
-                    CompareXMLFiles(System.IO.Path.Combine(GlobalFile.AppPath, @"DotNet\CALROZO\CALROZOInfo.xml"), localCALROZODirectory, ref _calrozoList);
+                    CompareXMLFiles(System.IO.Path.Combine(GlobalFile.AppPath, "CALROZOInfo.xml"), localCALROZODirectory, ref _calrozoList);
 
                     bool hasCALROZOFilesToCopy;
                     hasCALROZOFilesToCopy = (_calrozoList is not null) && _calrozoList.Count > 0;
@@ -630,14 +630,14 @@ namespace ValvoTra
                     }
 
                     // Ok, now iterate through all files...
-                    if (System.IO.Directory.Exists(System.IO.Path.Combine(GlobalFile.glbProject.Path, @"DotNet")))
+                    if (System.IO.Directory.Exists(GlobalFile.glbProject.Path))
                     {
                         {
-                            var dotnetdir = new System.IO.DirectoryInfo(System.IO.Path.Combine(GlobalFile.glbProject.Path, @"DotNet"));
+                            var dotnetdir = new System.IO.DirectoryInfo(GlobalFile.glbProject.Path);
                             System.IO.FileInfo[] dotnetfiles;
                             dotnetfiles = dotnetdir.GetFiles();
                             string remotePathPart;
-                            remotePathPart = System.IO.Path.Combine(GlobalFile.glbProject.Path, @"DotNet") + @"\";
+                            remotePathPart = GlobalFile.glbProject.Path + System.IO.Path.DirectorySeparatorChar;
                             foreach (System.IO.FileInfo f in dotnetfiles)
                             {
                                 bool NeedToCopy;
@@ -706,11 +706,11 @@ namespace ValvoTra
 
                             // Process subfolders
 
-                            if (System.IO.Directory.Exists(System.IO.Path.Combine(GlobalFile.glbProject.Path, @"DotNet\FB")))
+                            if (System.IO.Directory.Exists(System.IO.Path.Combine(GlobalFile.glbProject.Path, "FB")))
                             {
                                 CreateFTPDirectory(ref objFTPRequest, ftpserver + GlobalFile.glbProject.Projectname + "/FB");
                                 {
-                                    var withBlock = new System.IO.DirectoryInfo(System.IO.Path.Combine(GlobalFile.glbProject.Path, @"DotNet\FB"));
+                                    var withBlock = new System.IO.DirectoryInfo(System.IO.Path.Combine(GlobalFile.glbProject.Path, "FB"));
                                     if (withBlock is not null)
                                     {
                                         System.IO.FileInfo[] dotnetfilesfb;
@@ -759,11 +759,11 @@ namespace ValvoTra
                             }
 
                             // Check if we need to upload set of symbols (Vissymbo)
-                            if (System.IO.Directory.Exists(System.IO.Path.Combine(GlobalFile.glbProject.Path, @"DotNet\VISSYMBO")))
+                            if (System.IO.Directory.Exists(System.IO.Path.Combine(GlobalFile.glbProject.Path, "VISSYMBO")))
                             {
                                 CreateFTPDirectory(ref objFTPRequest, ftpserver + GlobalFile.glbProject.Projectname + "/VISSYMBO");
                                 {
-                                    var withBlock = new System.IO.DirectoryInfo(System.IO.Path.Combine(GlobalFile.glbProject.Path, @"DotNet\VISSYMBO"));
+                                    var withBlock = new System.IO.DirectoryInfo(System.IO.Path.Combine(GlobalFile.glbProject.Path, "VISSYMBO"));
                                     if (withBlock is not null)
                                     {
                                         var _directories = withBlock.GetDirectories();
@@ -899,10 +899,10 @@ namespace ValvoTra
 
                             if (GlobalFile.glbProject.useHTML != 0)
                             {
-                                if (System.IO.Directory.Exists(System.IO.Path.Combine(GlobalFile.glbProject.Path, @"DotNet\HTML")))
+                                if (System.IO.Directory.Exists(System.IO.Path.Combine(GlobalFile.glbProject.Path, "HTML")))
                                 {
                                     CreateFTPDirectory(ref objFTPRequest, ftpserver + GlobalFile.glbProject.Projectname + "/HTML");
-                                    UploadDirectoryFTP(ref objFTPRequest, ftpserver + GlobalFile.glbProject.Projectname + @"/HTML", System.IO.Path.Combine(GlobalFile.glbProject.Path, @"DotNet\HTML"), ref llist, ref xmlremoteInfo, ref crc32Table, remotePathPart);
+                                    UploadDirectoryFTP(ref objFTPRequest, ftpserver + GlobalFile.glbProject.Projectname + @"/HTML", System.IO.Path.Combine(GlobalFile.glbProject.Path, "HTML"), ref llist, ref xmlremoteInfo, ref crc32Table, remotePathPart);
                                 }
                             }
                         }
@@ -936,7 +936,7 @@ namespace ValvoTra
                                         fName2 = fName;
                                         string pathDir;
                                         string fullpathToLocalFile;
-                                        pathDir = System.IO.Path.Combine(GlobalFile.glbProject.Path, @"DotNet") + @"\";
+                                        pathDir = GlobalFile.glbProject.Path + System.IO.Path.DirectorySeparatorChar;
                                         fullpathToLocalFile = System.IO.Path.Combine(pathDir, fName2);
 
                                         // Check if we reached a user file...
@@ -989,7 +989,7 @@ namespace ValvoTra
                     // Finally update the FileInfo.xml
                     {
                         string fileListFile;
-                        fileListFile = System.IO.Path.Combine(GlobalFile.glbProject.Path, @"DotNet\FileInfo.xml");
+                        fileListFile = System.IO.Path.Combine(GlobalFile.glbProject.Path, "FileInfo.xml");
                         if (fileListFile is not null && System.IO.File.Exists(fileListFile))
                         {
                             // If not all files were transferred..., we cannot update the FileInfo.XML

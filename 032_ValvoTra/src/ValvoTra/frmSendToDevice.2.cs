@@ -224,10 +224,10 @@ namespace ValvoTra
 					{
 						try
 							{
-								string rootPath = System.IO.Path.Combine(GlobalFile.glbProject.Path, "DotNet");
-								string vissymbosPath = System.IO.Path.Combine(GlobalFile.glbProject.Path, "DotNet\\VISSYMBO");
-								string htmlPath = System.IO.Path.Combine(GlobalFile.glbProject.Path, "DotNet\\HTML");
-								string fbPath = System.IO.Path.Combine(GlobalFile.glbProject.Path, "DotNet\\FB");
+								string rootPath = GlobalFile.glbProject.Path;
+								string vissymbosPath = System.IO.Path.Combine(GlobalFile.glbProject.Path, "VISSYMBO");
+								string htmlPath = System.IO.Path.Combine(GlobalFile.glbProject.Path, "HTML");
+								string fbPath = System.IO.Path.Combine(GlobalFile.glbProject.Path, "FB");
 								if (System.IO.Directory.Exists(rootPath))
 									{
 										int[] crc32Table = GlobalFile.CreateCRC32Table();
@@ -335,7 +335,7 @@ namespace ValvoTra
 												GetDirectoryFileInfos(fbPath, ref count, ref xmlRootNode, ref xmlDoc, ref crc32Table);
 											}
 
-										xmlDoc.Save(System.IO.Path.Combine(GlobalFile.glbProject.Path, "DotNet\\FileInfo.xml"));
+										xmlDoc.Save(System.IO.Path.Combine(GlobalFile.glbProject.Path, "FileInfo.xml"));
 									}
 
 								rootPath = null;
@@ -370,7 +370,7 @@ namespace ValvoTra
 							{
 								if (dir != null && System.IO.Directory.Exists(dir) && xmlDoc != null)
 									{
-										rootDir = System.IO.Path.Combine(GlobalFile.glbProject.Path, "DotNet\\");
+										rootDir = GlobalFile.glbProject.Path + System.IO.Path.DirectorySeparatorChar;
 										entries = System.IO.Directory.GetDirectories(dir);
 										fileEntries = System.IO.Directory.GetFiles(dir);
 										//Directory

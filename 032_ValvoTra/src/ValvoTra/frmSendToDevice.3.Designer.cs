@@ -111,8 +111,8 @@ namespace ValvoTra
                         trimspace = new[] { '/', '\\', ' ', '\0' };
 
                         connectString = "ftp://" + _ftpIP.TrimEnd(trimspace) + ":" + _ftpPort.ToString() + "/" + "calrozo/" + GlobalFile.glbProject.Projectname + "/FileInfo.xml";
-                        localPath1 = System.IO.Path.Combine(GlobalFile.glbProject.Path, @"DotNet\FileInfo.xml");
-                        localPath2 = System.IO.Path.Combine(GlobalFile.glbProject.Path, @"DotNet\RemoteFileInfo.xml");
+                        localPath1 = System.IO.Path.Combine(GlobalFile.glbProject.Path, "FileInfo.xml");
+                        localPath2 = System.IO.Path.Combine(GlobalFile.glbProject.Path, "RemoteFileInfo.xml");
 
                         GenerateFileInfo();
 

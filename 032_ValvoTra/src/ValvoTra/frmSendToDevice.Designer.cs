@@ -659,7 +659,7 @@ namespace ValvoTra
                                 }
                             case TelnetCommand.KillCALROZO:
                                 {
-                                    tc.WriteLine("start \"" + path + @"\calrozo\killvok.exe""");
+                                    tc.WriteLine("start \"" + path + @"\calrozo\KillCALROZO.exe""");
                                     LfMessage = tc.Read();
                                     break;
                                 }
