@@ -200,6 +200,17 @@ namespace Editor.Tests
 			}), 20), f.GetType().Name + " schließt nicht");
 		}
 
+		// Projekt -> An Gerät senden: das Gerät 127.0.0.1 steht in den Listen des Projekts, das Passwort wird eingegeben.
+		static ValvoTra.frmSendToDevice Senden()
+		{
+			var senden = Dialog<ValvoTra.frmSendToDevice>(() => Rufe(Haupt, "ProjectSendFilesToolStripMenuItem_Click", null, EventArgs.Empty));
+			Assert.Equal("127.0.0.1", ImFenster(() => Wert<ComboBox>(senden, "cmbFTP_Server").Text));
+			ImFenster(() => { Wert<TextBox>(senden, "TextBox_FTP_PASS").Text = "geraet"; senden.BeginInvoke(new MethodInvoker(() => Rufe(senden, "btnSend_Click", null, EventArgs.Empty))); return true; });
+			Assert.True(Warten(() => ImFenster(() => Wert<bool>(senden, "_PerformingTransaction")), 10), "Senden beginnt nicht");
+			Assert.True(Warten(() => ImFenster(() => !Wert<bool>(senden, "_PerformingTransaction")), 120), "Senden endet nicht");
+			return senden;
+		}
+
 		static string[] Dateien(string ordner) => Directory.GetFiles(ordner, "*", SearchOption.AllDirectories).Select(d => d.Substring(ordner.Length + 1)).OrderBy(d => d).ToArray();
 
 		// Projekt -> An Gerät senden (FTP zum Gerät 127.0.0.1 aus den Listen des Projekts): das Projekt liegt danach in
@@ -215,11 +226,7 @@ namespace Editor.Tests
 					if (Directory.Exists(alt)) Directory.Delete(alt, true); else File.Delete(alt);
 				using (TelnetGeraet telnet = new TelnetGeraet(Gerät, "geraet", "geraet"))
 				{
-					var senden = Dialog<ValvoTra.frmSendToDevice>(() => Rufe(Haupt, "ProjectSendFilesToolStripMenuItem_Click", null, EventArgs.Empty));
-					Assert.Equal("127.0.0.1", ImFenster(() => Wert<ComboBox>(senden, "cmbFTP_Server").Text));
-					ImFenster(() => { Wert<TextBox>(senden, "TextBox_FTP_PASS").Text = "geraet"; senden.BeginInvoke(new MethodInvoker(() => Rufe(senden, "btnSend_Click", null, EventArgs.Empty))); return true; });
-					Assert.True(Warten(() => ImFenster(() => Wert<bool>(senden, "_PerformingTransaction")), 10), "Senden beginnt nicht");
-					Assert.True(Warten(() => ImFenster(() => !Wert<bool>(senden, "_PerformingTransaction")), 120), "Senden endet nicht");
+					var senden = Senden();
 					Raise(senden);
 					Bildschirm("senden");
 					string[] gesendet = Dateien(Path.Combine(ziel, "Beispiel"));
@@ -254,6 +261,66 @@ namespace Editor.Tests
 					Assert.True(File.ReadAllBytes(Path.Combine(ziel, "Beispiel", d)).SequenceEqual(File.ReadAllBytes(Path.Combine(neu, "Beispiel", d))), d);
 				Assert.True(File.ReadAllBytes(Path.Combine(ordner, "Beispiel.prj")).SequenceEqual(File.ReadAllBytes(Path.Combine(neu, "Beispiel.prj"))));
 				Schließen(holen);
+			});
+		}
+
+		// Nach dem Senden ein Feld verschieben und einen Text ändern, speichern: "Projekt vergleichen" im Sendedialog
+		// (frmCompareProject) nennt die Felddatei des Bildes und die Textdatei, nicht die unveränderten.
+		[Fact]
+		public void Vergleichen_zeigt_Feld_und_Text()
+		{
+			Getrennt(ordner =>
+			{
+				Speichern();
+				using (new TelnetGeraet(Gerät, "geraet", "geraet"))
+				{
+					var senden = Senden();
+					ImFenster(() =>
+					{
+						var feld = Haupt.dockPanel.Documents.OfType<ValvoTra.FrmBild>().First().MyPicture.Controls.OfType<ValvoTra.Feld>().First();
+						feld.Left += 8;
+						var texte = (System.Collections.Hashtable)Wert(Wert(GlobalFile, "glbProject"), "FieldTextList");
+						texte[new ValvoTra.TextKey(1, 1)] = "CALROZO Beispielprojekt - Bild 1, geändert";
+						return true;
+					});
+					Speichern();
+					var vergleich = Dialog<ValvoTra.frmCompareProject>(() => Rufe(senden, "btnCompareProject_Click", null, EventArgs.Empty));
+					Raise(vergleich);
+					Bildschirm("vergleich");
+					string[] namen = ImFenster(() => Wert<DataGridView>(vergleich, "dgvFiles").Rows.Cast<DataGridViewRow>().Select(r => (string)r.Cells[0].Value).ToArray());
+					Assert.Contains("FELDB001", namen);
+					Assert.Contains("Feldtexte.txt", namen);
+					foreach (string gleich in new[] { "FELDB002", "VDF.bin", "Beispiel.prj", "PictureNames.TXT" })
+						Assert.DoesNotContain(gleich, namen);
+					ImFenster(() => { vergleich.Close(); return true; });
+					Schließen(senden);
+				}
+			});
+		}
+
+		// Projekteigenschaften -> Änderungsprotokoll: ein neuer Eintrag wird mit OK im Projektordner gespeichert und beim
+		// nächsten Öffnen wieder gezeigt.
+		[Fact]
+		public void Aenderungsprotokoll_des_Projekts()
+		{
+			Getrennt(ordner =>
+			{
+				var eigenschaften = ImFenster(() => new ValvoTra.frmProjektEigenschaften());
+				var protokoll = Dialog<ValvoTra.frmProjectChangeLog>(() => Rufe(eigenschaften, "txtChangeLog_Click", null, EventArgs.Empty));
+				ImFenster(() =>
+				{
+					Rufe(protokoll, "btnNew_Click", null, EventArgs.Empty);
+					Wert<TextBox>(protokoll, "txtComment").Text = "Symbol 14/06 und Hintergrund von Bild 1";
+					return true;
+				});
+				Raise(protokoll);
+				Bildschirm("protokoll");
+				ImFenster(() => { protokoll.AcceptButton.PerformClick(); return true; });
+				Assert.True(Warten(() => ImFenster(() => !protokoll.Visible), 10), "Änderungsprotokoll schließt nicht");
+				Assert.Contains("Symbol 14/06 und Hintergrund von Bild 1", File.ReadAllText(Path.Combine(ordner, "Beispiel", "ProjectChangeLog.txt"), System.Text.Encoding.Unicode));
+				var wieder = Dialog<ValvoTra.frmProjectChangeLog>(() => Rufe(eigenschaften, "txtChangeLog_Click", null, EventArgs.Empty));
+				Assert.Equal("Symbol 14/06 und Hintergrund von Bild 1", ImFenster(() => Wert<TextBox>(wieder, "txtComment").Text));
+				ImFenster(() => { wieder.Close(); return true; });
 			});
 		}
 

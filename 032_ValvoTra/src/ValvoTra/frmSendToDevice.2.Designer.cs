@@ -937,7 +937,7 @@ namespace ValvoTra
                                         string pathDir;
                                         string fullpathToLocalFile;
                                         pathDir = GlobalFile.glbProject.Path + System.IO.Path.DirectorySeparatorChar;
-                                        fullpathToLocalFile = System.IO.Path.Combine(pathDir, fName2);
+                                        fullpathToLocalFile = System.IO.Path.Combine(pathDir, fName2.Replace('\\', System.IO.Path.DirectorySeparatorChar));
 
                                         // Check if we reached a user file...
                                         var noUserFile = false;

@@ -547,7 +547,7 @@ namespace ValvoTra
 							{
 								if (relativeFilePath != null && string.Compare(relativeFilePath, string.Empty) != 0)
 									{
-										string filePath = System.IO.Path.Combine(rootPath, relativeFilePath);
+										string filePath = System.IO.Path.Combine(rootPath, relativeFilePath.Replace('\\', System.IO.Path.DirectorySeparatorChar));
 										if (System.IO.File.Exists(filePath) && xmlDoc != null)
 											{
 												// FirstChild is taken as the root holding the File_n
