@@ -11,6 +11,9 @@ using static Editor.Tests.Editor;
 
 namespace Editor.Tests
 {
+	// Symbole, Malwerkzeug, An Gerät senden, Vom Gerät holen, Projekt vergleichen und das Änderungsprotokoll: die
+	// Handler der Formulare (über Reflection, sie sind privat); was der Editor speichert, prüft das Laufzeitsystem
+	// in einem eigenen Prozess.
 	public class SymbolSendenTests
 	{
 		const BindingFlags Alle_ = BindingFlags.Instance | BindingFlags.Static | BindingFlags.Public | BindingFlags.NonPublic;
@@ -46,11 +49,6 @@ namespace Editor.Tests
 			return d;
 		}
 
-		static void Bildschirm(string name)
-		{
-			using (Process p = Process.Start("import", "-window root /tmp/" + name + ".png")) p.WaitForExit();
-		}
-
 		static readonly Type GlobalFile = typeof(ValvoTra.frmMain).Assembly.GetType("ValvoTra.GlobalFile");
 
 		// Speichert das Projekt wie der Editor (GlobalFile.SaveProject).
@@ -58,15 +56,9 @@ namespace Editor.Tests
 
 		static MouseEventArgs Maus(int x, int y) => new MouseEventArgs(MouseButtons.Left, 1, x, y, 0);
 
-		static void Raise(Form f)
-		{
-			string id = ImFenster(() => f.Handle.ToString());
-			using (Process p = Process.Start("xdotool", "windowraise " + id)) p.WaitForExit();
-			Thread.Sleep(1500);
-		}
-
-		// Symbolverwaltung (Feld -> Symbol-Manager): in der Projektgruppe 14 wird Symbol 06 neu angelegt
-		// (Kontextmenü "Neu", Größe 32 x 32) und im Symbol-Editor mit einem gefüllten Rechteck bemalt.
+		// Symbolverwaltung (Feld -> Symbol-Manager): in der Projektgruppe 14 wird Symbol 06 neu angelegt (Kontextmenü
+		// "Neu", Größe 32 x 32), im Symbol-Editor mit einem gefüllten Rechteck bemalt und in der Vorschau gezeigt; eine
+		// neue Symbolanimation auf dem Startbild wählt es in ihrer Darstellung, und das Laufzeitsystem zeigt es.
 		[Fact]
 		public void Symbol_im_Symboleditor_gemalt()
 		{
@@ -83,8 +75,6 @@ namespace Editor.Tests
 				var größe = Dialog<ValvoTra.frmSymbolSize>(() => neu.PerformClick());
 				ImFenster(() => { Wert<Button>(größe, "btnOK").PerformClick(); return true; });
 				var se = Dialog<ValvoTra.frmSymbolEditor>(() => { });
-				Raise(se);
-				Bildschirm("se1");
 				ImFenster(() =>
 				{
 					Rufe(se, "tlbRectangle_Click", null, EventArgs.Empty);
@@ -96,8 +86,6 @@ namespace Editor.Tests
 					Rufe(se, "pnlSymbol_MouseUp", pnl, Maus(28, 28));
 					return true;
 				});
-				Thread.Sleep(1000);
-				Bildschirm("se2");
 				ImFenster(() => { Rufe(se, "tlbSave_Click", null, EventArgs.Empty); se.Close(); return true; });
 				Assert.True(Warten(() => ImFenster(() => !se.Visible), 10));
 				string datei = Path.Combine(ordner, "Beispiel", "VISSYMBO", "14", "06.png");
@@ -107,7 +95,20 @@ namespace Editor.Tests
 					Assert.Equal(Color.FromArgb(200, 30, 140).ToArgb(), b.GetPixel(16, 16).ToArgb());
 					Assert.Equal(0, b.GetPixel(1, 1).A);
 				}
-				ImFenster(() => { sm.Close(); return true; });
+				// "In Originalgröße anzeigen" zeigt das neue Symbol in der Vorschau (frmSymbolPreview).
+				ImFenster(() =>
+				{
+					var bibliothek = Wert<DataGridView>(sm, "dgvCALLAROGroups");
+					bibliothek.CurrentCell = bibliothek[0, 0];
+					symbole.CurrentCell = symbole[6, 0];
+					Rufe(menü, "SetSourceControl", symbole);
+					menü.Show(symbole, 10, 10);
+					Wert<ToolStripMenuItem>(sm, "InOrignalgrößeAnzeigenToolStripMenuItem").PerformClick();
+					return true;
+				});
+				var vorschau = ImFenster(() => Application.OpenForms.OfType<ValvoTra.frmSymbolPreview>().Single());
+				Assert.Equal(Color.FromArgb(200, 30, 140).ToArgb(), ImFenster(() => ((Bitmap)Wert<PictureBox>(vorschau, "PictureBox1").BackgroundImage).GetPixel(16, 16).ToArgb()));
+				ImFenster(() => { vorschau.Close(); sm.Close(); return true; });
 
 				// Eine neue Symbolanimation (Feld -> Neu) auf dem Startbild zeigt für ihren Wert 0 das neue Symbol: Darstellung -> Symbolwahl.
 				var feld = ImFenster(() =>
@@ -125,8 +126,6 @@ namespace Editor.Tests
 				var wsymbole = ImFenster(() => Wert<DataGridView>(wahl, "dgvProjectSymbols"));
 				ImFenster(() => { wgruppen.CurrentCell = wgruppen[0, 14]; wsymbole.CurrentCell = wsymbole[6, 0]; Rufe(wahl, "btnOK_Click", null, EventArgs.Empty); return true; });
 				Assert.True(Warten(() => ImFenster(() => !wahl.Visible), 10), "Symbolwahl schließt nicht");
-				Raise(dar);
-				Bildschirm("dar");
 				ImFenster(() => { Rufe(dar, "btnOK_Click", null, EventArgs.Empty); return true; });
 				Assert.Equal(1406, ImFenster(() => feld[0]));
 				Speichern();
@@ -149,9 +148,7 @@ namespace Editor.Tests
 					return ValvoTra.frmLanneTecPaint.HasInstance();
 				});
 				Assert.NotNull(malen);
-				Thread.Sleep(2000);
-				Bildschirm("mal1");
-				Assert.True(ImFenster(() => Wert<Panel>(malen, "pnlTools").Visible && Wert<Control>(malen, "grpColorSelection").Visible), "Werkzeugleiste fehlt");
+				Assert.True(Warten(() => ImFenster(() => Wert<Panel>(malen, "pnlTools").Visible && Wert<Control>(malen, "grpColorSelection").Visible), 20), "Werkzeugleiste fehlt");
 				var fläche = ImFenster(() => bild.MyPicture);
 				ImFenster(() =>
 				{
@@ -168,8 +165,6 @@ namespace Editor.Tests
 					Rufe(malen, "CopySelectionToClipBoard");
 					return true;
 				});
-				Thread.Sleep(1000);
-				Bildschirm("mal2");
 				// Monos X11-Zwischenablage gibt Bilder nicht zurück (GetImage ist null), meldet sie aber.
 				Assert.True(ImFenster(() => Clipboard.ContainsImage()), "Auswahl nicht in der Zwischenablage");
 				ImFenster(() => { malen.Close(); return true; });
@@ -227,8 +222,6 @@ namespace Editor.Tests
 				using (TelnetGeraet telnet = new TelnetGeraet(Gerät, "geraet", "geraet"))
 				{
 					var senden = Senden();
-					Raise(senden);
-					Bildschirm("senden");
 					string[] gesendet = Dateien(Path.Combine(ziel, "Beispiel"));
 					foreach (string d in new[] { "FELDB001", "VDF.bin", "Feldtexte.txt", Path.Combine("VISSYMBO", "14", "00.png") })
 						Assert.Contains(d, gesendet);
@@ -254,8 +247,6 @@ namespace Editor.Tests
 					Rufe(holen, "btnGet_Click", null, EventArgs.Empty);
 					return true;
 				});
-				Raise(holen);
-				Bildschirm("holen");
 				Assert.Equal(Dateien(Path.Combine(ziel, "Beispiel")), Dateien(Path.Combine(neu, "Beispiel")));
 				foreach (string d in Dateien(Path.Combine(neu, "Beispiel")))
 					Assert.True(File.ReadAllBytes(Path.Combine(ziel, "Beispiel", d)).SequenceEqual(File.ReadAllBytes(Path.Combine(neu, "Beispiel", d))), d);
@@ -285,8 +276,6 @@ namespace Editor.Tests
 					});
 					Speichern();
 					var vergleich = Dialog<ValvoTra.frmCompareProject>(() => Rufe(senden, "btnCompareProject_Click", null, EventArgs.Empty));
-					Raise(vergleich);
-					Bildschirm("vergleich");
 					string[] namen = ImFenster(() => Wert<DataGridView>(vergleich, "dgvFiles").Rows.Cast<DataGridViewRow>().Select(r => (string)r.Cells[0].Value).ToArray());
 					Assert.Contains("FELDB001", namen);
 					Assert.Contains("Feldtexte.txt", namen);
@@ -313,8 +302,6 @@ namespace Editor.Tests
 					Wert<TextBox>(protokoll, "txtComment").Text = "Symbol 14/06 und Hintergrund von Bild 1";
 					return true;
 				});
-				Raise(protokoll);
-				Bildschirm("protokoll");
 				ImFenster(() => { protokoll.AcceptButton.PerformClick(); return true; });
 				Assert.True(Warten(() => ImFenster(() => !protokoll.Visible), 10), "Änderungsprotokoll schließt nicht");
 				Assert.Contains("Symbol 14/06 und Hintergrund von Bild 1", File.ReadAllText(Path.Combine(ordner, "Beispiel", "ProjectChangeLog.txt"), System.Text.Encoding.Unicode));
