@@ -331,6 +331,8 @@ Public Module [Global]
                         ReDim Preserve INI(INI.Length)
                     End If
                 End While
+                ' Freigeben, sonst bleibt die Datei für ihr Schreiben (SchreibeDBReportINI) gesperrt.
+                instreamtx.Close()
 
                 ' Removes the spare slot. A file with no non-empty lines leaves a zero-length
                 ' array.
@@ -704,6 +706,10 @@ Public Module [Global]
                 DB_LOG_Error = False
                 If temp = "0" Then DB_LOG_Error = False
                 If temp = "1" Then DB_LOG_Error = True
+
+                ' Datenbankfehler in der DB-Fehlerliste (frmDBErrorList) zeigen
+                temp = LeseINIWert(strCALROZOIniPath, "Debug", "DebugSQL")
+                DebugSQL = (temp = "1")
 
                 'DRANETRA Log
                 temp = LeseINIWert(strCALROZOIniPath, "Debug", "DRANETRA_LOG")

@@ -33,7 +33,7 @@ Public Class StartTests
         Assert.True(Warten(Function() Not ImFenster(Function() Application.OpenForms.OfType(Of frmNumerisch).Any), 10), "Zahleneingabe schließt nicht")
     End Sub
 
-    Private Shared Function Feld(ByVal Nummer As Integer) As CDezimal
+    Friend Shared Function Feld(ByVal Nummer As Integer) As CDezimal
         Return ImFenster(Function() ModGlobal.fr.Controls.OfType(Of CDezimal).First(Function(c) c.Feldnummer = Nummer))
     End Function
 

@@ -178,6 +178,13 @@ namespace ValvoTra
 					p.fieldProperties.AddRange(setFieldProperties(File.ReadAllBytes(feldDatei), erw == null ? null : File.ReadAllBytes(erw), null, nr));
 				}
 				SetMainTitle();
+				// Ein Projekt ist offen: die Menüs werden benutzbar, wie die Edition des Projekts es erlaubt.
+				if (frmMain0 != null)
+				{
+					frmMain0.makeMenuItemsVisible();
+					frmMain0.setCALROZOMode();
+					frmMain0.SetToolbarItems();
+				}
 				return true;
 			}
 			catch (Exception ex)
@@ -197,7 +204,7 @@ namespace ValvoTra
 				byte[] d = File.Exists(p.Filename) ? File.ReadAllBytes(p.Filename) : new byte[0];
 				if (d.Length < PrjLänge) Array.Resize(ref d, PrjLänge);
 				d[0] = (byte)Math.Max(0, p.Startbild - 1);
-				d[1] = (byte)(p.TCPIP_Server | p.IsoServer << 1 | p.Modbusserver << 2 | p.SNMPServer << 3 | p.SNMPTrapServer << 4 | p.SCServer << 5 | p.BACNETServer << 6);
+				d[1] = Bits(p.TCPIP_Server, p.IsoServer, p.Modbusserver, p.SNMPServer, p.SNMPTrapServer, p.SCServer, p.BACNETServer);
 				d[2] = p.SprachUmSchaltung;
 				SchreibPV(d, p.Sprache_PV, 3, 4, 5, 6);
 				d[8] = p.PasswortVerwaltung;
@@ -240,9 +247,10 @@ namespace ValvoTra
 				SchreibText(d, 637, 60, p.RezeptOrdner);
 				SchreibText(d, 697, 60, p.Tastenkombination_StatusLeiste);
 				SchreibPV(d, p.Layer_PV, 757, 758, -1, -1);
-				d[759] = (byte)((p.Layer_PV.BitAnzahl > 0 ? 1 : 0) | p.VDF_GlobalMemory << 1 | p.VDF_Remanent << 2 | p.EingaberahmenUnSichtbar << 3 | p.HideMouse << 4 | p.WindowMode << 5 | p.markInvalidOnlineValues << 6 | p.logoutUser << 7);
+				// Bits: ein Wert ungleich 0 setzt sie (der Eigenschaftendialog speichert 255)
+				d[759] = Bits(p.Layer_PV.BitAnzahl, p.VDF_GlobalMemory, p.VDF_Remanent, p.EingaberahmenUnSichtbar, p.HideMouse, p.WindowMode, p.markInvalidOnlineValues, p.logoutUser);
 				d[761] = p.useInfoText;
-				d[762] = (byte)(p.MehrfachInstanzen | p.FB << 1 | p.SpeechRecognition << 2 | p.GSM_Receive << 3 | p.Idle_Blocker << 4 | p.MenueInActive << 5);
+				d[762] = Bits(p.MehrfachInstanzen, p.FB, p.SpeechRecognition, p.GSM_Receive, p.Idle_Blocker, p.MenueInActive);
 				Array.Copy(p.Protok1, 0, d, 763, 16);
 				for (int i = 0; i <= 6; i++) SchreibI(d, 843 + i * 2, p.Protok5[i]);
 				SchreibText(d, 875, 60, p.Protok6[0]);
@@ -288,23 +296,25 @@ namespace ValvoTra
 				File.WriteAllLines(Path.Combine(p.Path, "Feldtexte.txt"), texte.Keys.Cast<TextKey>().OrderBy(k => k.TextNr).ThenBy(k => k.LangNr).Select(k => k.TextNr + ":" + k.LangNr + ":" + texte[k]), Encoding.Unicode);
 				SpeichereVDF(p);
 
-				// Felder je Bild
-				foreach (IGrouping<int, Feld> bild in p.fieldProperties.Where(f => f.BildNr > 0 && !f.IsDisposed).GroupBy(f => f.BildNr))
-					using (FileStream fs = File.Create(Path.Combine(p.Path, "FELDB" + Microsoft.VisualBasic.Strings.Format(bild.Key, "000"))))
-						foreach (Feld f in bild)
-						{
-							byte[] satz = getFieldProperties(f);
-							fs.Write(satz, 0, satz.Length);
-						}
-				// Hintergrundbilder, die das Malwerkzeug (und Spiegeln) in tmpImg ablegt, kommen unter den Namen, den die Laufzeit liest.
-				string tmp = Path.Combine(p.Path, "tmpImg");
-				foreach (string bild in Directory.Exists(tmp) ? Directory.GetFiles(tmp, "Bild_*.png") : new string[0])
+				// Arbeitskopien der Bilder (tmpImg) ersetzen die Bilder des Projekts
+				string tmpImg = Path.Combine(p.Path, "tmpImg");
+				if (Directory.Exists(tmpImg))
 				{
-					string name = Path.GetFileName(bild);
-					File.Copy(bild, Datei(p.Path, name) ?? Path.Combine(p.Path, "BILD_" + name.Substring(5)), true);
-					File.Delete(bild);
-					File.Delete(Path.ChangeExtension(bild, ".bmp"));
+					foreach (string f in Directory.GetFiles(tmpImg))
+						File.Copy(f, VorhandeneDatei(Path.Combine(p.Path, Path.GetFileName(f))), true);
+					Directory.Delete(tmpImg, true);
 				}
+
+				// Felder je Bild unter dem Namen, den die Laufzeit liest; ein Bild ohne Felder bekommt
+				// eine leere Datei, ohne sie baut die Laufzeit das Bild nicht
+				for (int nr = 1; nr <= p.BildBackgroundPicture.Length; nr++)
+					if (p.BildBackgroundPicture[nr - 1] != null)
+						using (FileStream fs = File.Create(Path.Combine(p.Path, "FELDB" + Microsoft.VisualBasic.Strings.Format(nr, "000"))))
+							foreach (Feld f in p.fieldProperties.Where(f => f.BildNr == nr && !f.IsDisposed))
+							{
+								byte[] satz = getFieldProperties(f);
+								fs.Write(satz, 0, satz.Length);
+							}
 				SetChangeFlag(false);
 			}
 			catch (Exception ex)
@@ -466,6 +476,17 @@ namespace ValvoTra
 			return m_DateiListe.FirstOrDefault(f => string.Compare(Path.GetFileName(f), name, true) == 0);
 		}
 
+		/// <summary>
+		/// Der Pfad, wie die Datei im Ordner heißt, ohne Rücksicht auf Groß-/Kleinschreibung (der
+		/// Projektdialog hängt ".Prj" an, das Beispiel heißt ".prj"); pfad, wenn keine passt.
+		/// </summary>
+		public static string VorhandeneDatei(string pfad)
+		{
+			string ordner = pfad == null ? null : Path.GetDirectoryName(pfad);
+			if (string.IsNullOrEmpty(ordner) || !Directory.Exists(ordner)) return pfad;
+			return Directory.GetFiles(ordner).FirstOrDefault(f => string.Compare(f, pfad, true) == 0) ?? pfad;
+		}
+
 		private static string Text(byte[] d, int start, int länge)
 		{
 			return Encoding.Default.GetString(d, start, länge).Replace("\0", "").Trim();
@@ -475,6 +496,14 @@ namespace ValvoTra
 		{
 			byte[] t = Encoding.Default.GetBytes((s ?? string.Empty).PadRight(länge));
 			Array.Copy(t, 0, d, start, länge);
+		}
+
+		private static byte Bits(params int[] werte)
+		{
+			int b = 0;
+			for (int i = 0; i < werte.Length; i++)
+				if (werte[i] != 0) b |= 1 << i;
+			return (byte)b;
 		}
 
 		private static void SchreibI(byte[] d, int start, int wert)
