@@ -53,6 +53,8 @@ namespace Editor.Tests
 				lauf.Start();
 				// Ohne die Projektliste eines früheren Tests (dessen Ordner es nicht mehr gibt) öffnet der Editor kein altes Projekt.
 				File.Delete(Path.Combine(Basis, "VSettings.xml"));
+				// Monos Dateidialoge öffnen im Desktopordner und melden einen Fehler, wenn er fehlt.
+				Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory));
 				Application.Run(new ValvoTra.frmSplash());
 				return;
 			}
