@@ -121,6 +121,45 @@ namespace Editor.Tests
 			}
 		}
 
+		// Startet dieses Programm als Laufzeitsystem auf dem Projekt prj, mit der Befehlszeile, die Projekt -> Testen
+		// baut (offline), und führt dort die Methode prüfung der Klasse aus (sie beginnt mit Laufzeit); gibt ihre Ausgabe zurück.
+		public static string Laufzeitsystem(string prj, Type klasse, string prüfung)
+		{
+			string ordner = Path.Combine(Path.GetDirectoryName(prj), Path.GetFileNameWithoutExtension(prj));
+			ProcessStartInfo psi = new ProcessStartInfo("mono", "--debug \"" + new Uri(typeof(Editor).Assembly.CodeBase).LocalPath + "\" \\path=\"" + ordner + "\" \"" + Path.GetFileNameWithoutExtension(prj) + "\"\\Offline")
+			{
+				UseShellExecute = false,
+				RedirectStandardOutput = true,
+				RedirectStandardError = true,
+				WorkingDirectory = Basis
+			};
+			psi.EnvironmentVariables["EDITOR_TEST"] = klasse.FullName + "." + prüfung;
+			using (Process p = Process.Start(psi))
+			{
+				var fehler = p.StandardError.ReadToEndAsync();
+				var ausgabe = p.StandardOutput.ReadToEndAsync();
+				if (!p.WaitForExit(120000))
+				{
+					p.Kill();
+					Assert.True(false, "Laufzeit endet nicht: " + ausgabe.Result + fehler.Result);
+				}
+				Assert.True(p.ExitCode == 0, ausgabe.Result + fehler.Result);
+				return ausgabe.Result;
+			}
+		}
+
+		// Im Prozess des Laufzeitsystems: Main2 mit der Befehlszeile dieses Prozesses; prüfung, sobald das Startbild steht.
+		public static void Laufzeit(Action prüfung)
+		{
+			Thread lauf = new Thread(CALROZO.ModGlobal.Main2) { IsBackground = true };
+			lauf.SetApartmentState(ApartmentState.STA);
+			lauf.Start();
+			Assert.True(Warten(() => CALROZO.ModGlobal.fr != null && CALROZO.ModGlobal.fr.IsHandleCreated && CALROZO.ModGlobal.fr.BildIndex == CALROZO.ModGlobal.Projekt.Startbild, 60), "Startbild wurde nicht gebaut");
+			prüfung();
+			Console.Out.Flush();
+			Environment.Exit(0);
+		}
+
 		public static bool Warten(Func<bool> bedingung, int sekunden)
 		{
 			DateTime ende = DateTime.Now.AddSeconds(sekunden);

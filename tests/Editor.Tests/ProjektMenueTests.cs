@@ -133,59 +133,36 @@ namespace Editor.Tests
 		// Projekt -> Testen baut (offline); je Bild des Projekts, das es baut, die Felder, die es zeigt.
 		static string LaufzeitZeigt(string prj)
 		{
-			string ordner = Path.Combine(Path.GetDirectoryName(prj), Path.GetFileNameWithoutExtension(prj));
-			ProcessStartInfo psi = new ProcessStartInfo("mono", "--debug \"" + new Uri(typeof(Editor).Assembly.CodeBase).LocalPath + "\" \\path=\"" + ordner + "\" \"" + Path.GetFileNameWithoutExtension(prj) + "\"\\Offline")
-			{
-				UseShellExecute = false,
-				RedirectStandardOutput = true,
-				RedirectStandardError = true,
-				WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory
-			};
-			psi.EnvironmentVariables["EDITOR_TEST"] = typeof(ProjektMenueTests).FullName + "." + nameof(Laufzeit);
-			using (Process p = Process.Start(psi))
-			{
-				var fehler = p.StandardError.ReadToEndAsync();
-				var ausgabe = p.StandardOutput.ReadToEndAsync();
-				if (!p.WaitForExit(120000))
-				{
-					p.Kill();
-					Assert.True(false, "Laufzeit endet nicht: " + ausgabe.Result + fehler.Result);
-				}
-				Assert.True(p.ExitCode == 0, ausgabe.Result + fehler.Result);
-				return string.Join("\n", ausgabe.Result.Split('\n').Where(z => z.StartsWith("BILD ")));
-			}
+			return string.Join("\n", Laufzeitsystem(prj, typeof(ProjektMenueTests), nameof(Laufzeit)).Split('\n').Where(z => z.StartsWith("BILD ")));
 		}
 
 		// Im Prozess des Laufzeitsystems (LaufzeitZeigt): Main2 mit der Befehlszeile dieses Prozesses.
 		public void Laufzeit()
 		{
-			Thread lauf = new Thread(CALROZO.ModGlobal.Main2) { IsBackground = true };
-			lauf.SetApartmentState(ApartmentState.STA);
-			lauf.Start();
-			Assert.True(Warten(() => CALROZO.ModGlobal.fr != null && CALROZO.ModGlobal.fr.IsHandleCreated && CALROZO.ModGlobal.fr.BildIndex == CALROZO.ModGlobal.Projekt.Startbild, 60), "Startbild wurde nicht gebaut");
-			CALROZO.frmRuntime fr = CALROZO.ModGlobal.fr;
-			Console.WriteLine("BILD Start " + fr.BildIndex);
-			foreach (string feldB in Directory.GetFiles(CALROZO.ModGlobal.m_ProjectFolder, "FELDB*").OrderBy(d => d))
+			Editor.Laufzeit(() =>
 			{
-				int nr = int.Parse(Path.GetFileName(feldB).Substring(5));
-				string felder;
-				try
+				CALROZO.frmRuntime fr = CALROZO.ModGlobal.fr;
+				Console.WriteLine("BILD Start " + fr.BildIndex);
+				foreach (string feldB in Directory.GetFiles(CALROZO.ModGlobal.m_ProjectFolder, "FELDB*").OrderBy(d => d))
 				{
-					felder = (string)fr.Invoke(new Func<string>(() =>
+					int nr = int.Parse(Path.GetFileName(feldB).Substring(5));
+					string felder;
+					try
 					{
-						fr.BildErstellen(nr);
-						return fr.BildIndex + ": " + string.Join(" ", fr.Controls.Cast<Control>().Select(c => c.GetType().Name + "@" + c.Left + "," + c.Top + "," + c.Width + "," + c.Height).OrderBy(t => t)) + " Beschriftungen " + fr.labelliste.Count;
-					}));
+						felder = (string)fr.Invoke(new Func<string>(() =>
+						{
+							fr.BildErstellen(nr);
+							return fr.BildIndex + ": " + string.Join(" ", fr.Controls.Cast<Control>().Select(c => c.GetType().Name + "@" + c.Left + "," + c.Top + "," + c.Width + "," + c.Height).OrderBy(t => t)) + " Beschriftungen " + fr.labelliste.Count;
+						}));
+					}
+					catch (Exception ex)
+					{
+						// ein Bild, das die Laufzeit nicht baut, nennt sie beim Original wie bei der Kopie
+						felder = nr + ": " + (ex.InnerException ?? ex).GetType().Name;
+					}
+					Console.WriteLine("BILD " + felder);
 				}
-				catch (Exception ex)
-				{
-					// ein Bild, das die Laufzeit nicht baut, nennt sie beim Original wie bei der Kopie
-					felder = nr + ": " + (ex.InnerException ?? ex).GetType().Name;
-				}
-				Console.WriteLine("BILD " + felder);
-			}
-			Console.Out.Flush();
-			Environment.Exit(0);
+			});
 		}
 
 		// Ohne Projekt sind die Menüs grau; Projekt -> Öffnen (frmProjektDialog) öffnet das Beispiel und

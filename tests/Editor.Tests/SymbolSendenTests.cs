@@ -129,7 +129,7 @@ namespace Editor.Tests
 				ImFenster(() => { Rufe(dar, "btnOK_Click", null, EventArgs.Empty); return true; });
 				Assert.Equal(1406, ImFenster(() => feld[0]));
 				Speichern();
-				Laufzeitsystem(ordner, nameof(Symbol_in_der_Laufzeit));
+				Laufzeitsystem(Path.Combine(ordner, "Beispiel.prj"), typeof(SymbolSendenTests), nameof(Symbol_in_der_Laufzeit));
 			});
 		}
 
@@ -171,7 +171,7 @@ namespace Editor.Tests
 				Speichern();
 				using (Bitmap b = new Bitmap(Path.Combine(ordner, "Beispiel", "BILD_001.png")))
 					Assert.Equal(Color.FromArgb(30, 160, 90).ToArgb(), b.GetPixel(530, 380).ToArgb());
-				Laufzeitsystem(ordner, nameof(Hintergrund_in_der_Laufzeit));
+				Laufzeitsystem(Path.Combine(ordner, "Beispiel.prj"), typeof(SymbolSendenTests), nameof(Hintergrund_in_der_Laufzeit));
 			});
 		}
 
@@ -319,38 +319,6 @@ namespace Editor.Tests
 				var symbol = LaufzeitFenster(() => CALROZO.ModGlobal.fr.Controls.OfType<CALROZO.CSymbolAnimation>().Single().Symbole[0] as Bitmap);
 				Assert.Equal(Color.FromArgb(200, 30, 140).ToArgb(), LaufzeitFenster(() => symbol.GetPixel(16, 16).ToArgb()));
 			});
-		}
-
-		// Startet dieses Programm als Laufzeitsystem auf dem Projekt im Ordner (Befehlszeile wie Projekt -> Test,
-		// offline) und führt dort die Prüfung (eine Methode dieser Klasse) aus.
-		static void Laufzeitsystem(string ordner, string prüfung)
-		{
-			ProcessStartInfo psi = new ProcessStartInfo("mono", "--debug \"" + typeof(SymbolSendenTests).Assembly.Location + "\" \\path=\"" + Path.Combine(ordner, "Beispiel") + "\" \"Beispiel\"\\Offline")
-			{
-				UseShellExecute = false,
-				RedirectStandardOutput = true,
-				RedirectStandardError = true,
-				WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory
-			};
-			psi.EnvironmentVariables["EDITOR_TEST"] = typeof(SymbolSendenTests).FullName + "." + prüfung;
-			using (Process p = Process.Start(psi))
-			{
-				var fehler = p.StandardError.ReadToEndAsync();
-				var ausgabe = p.StandardOutput.ReadToEndAsync();
-				if (!p.WaitForExit(120000)) p.Kill();
-				Assert.True(p.HasExited && p.ExitCode == 0, "Laufzeitsystem: " + ausgabe.Result + fehler.Result);
-			}
-		}
-
-		static void Laufzeit(Action prüfung)
-		{
-			Thread lauf = new Thread(CALROZO.ModGlobal.Main2) { IsBackground = true };
-			lauf.SetApartmentState(ApartmentState.STA);
-			lauf.Start();
-			Assert.True(Warten(() => CALROZO.ModGlobal.fr != null && CALROZO.ModGlobal.fr.IsHandleCreated && CALROZO.ModGlobal.fr.BildIndex == CALROZO.ModGlobal.Projekt.Startbild, 60), "Startbild wurde nicht gebaut");
-			prüfung();
-			Console.Out.Flush();
-			Environment.Exit(0);
 		}
 
 		static T LaufzeitFenster<T>(Func<T> f) => (T)CALROZO.ModGlobal.fr.Invoke(f);
