@@ -16,7 +16,7 @@ Public Class CSymbolAnimation
     Public Event OnSymbolAnimation(ByVal sender As CSymbolAnimation)
 
     Private m_3DDarstellung As Boolean
-    Private m_Symbole() As Object
+    Private m_Symbole(7) As Object
     Private m_animations() As string
     Private m_MinWert As Int16
     Private m_MaxWert As Int16

@@ -758,6 +758,8 @@ Partial Public Class DBReportPro
     Public Sub New(ByVal mode As Byte)
         MyBase.New()
         init()
+        ' Die Felder je Kurve (MAX), die resetConfig vorbelegt.
+        ReDim pr_lineColors(MAX - 1), pr_lineStyles(MAX - 1), pr_factors(MAX - 1), pr_offsets(MAX - 1), pr_lineModes(MAX - 1), pr_displayValues(MAX - 1), pr_ScaleFieldsNr(MAX - 1)
         resetConfig()
         pr_mode = CType(mode, DBReportMode)
         AddHandler MouseDown, AddressOf DBReportPro_MouseDown

@@ -60,7 +60,7 @@ Public Class cBitschalter
     Public Overrides Property Text() As String
         Get
             If Me.AlsSymbol = False Then
-                Return m_Texte(IndexSetzen(m_Texte, 0), Projekt.AktuelleSprache)
+                Return If(m_Texte(IndexSetzen(m_Texte, 0), Projekt.AktuelleSprache), String.Empty)
             Else
                 Return String.Empty
             End If

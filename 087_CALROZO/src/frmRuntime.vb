@@ -21,7 +21,7 @@ Partial Public Class frmRuntime
     Public m_statusleiste As New frmStatusleiste
     ' Grafik- und Bildeigenschaften
     Private m_bmpOff As System.Drawing.Bitmap = Nothing
-    Private m_pixelBuf As Byte() = Nothing
+    Private m_pixelBuf As Byte() = New Byte() {}
     Private m_bBildFormat As Boolean = False
     Private m_bBildFormatPoint As Point
     Public m_FormSize As System.Drawing.Size

@@ -446,7 +446,7 @@ namespace ValvoTra
 				}
 				// The working copy in tmpImg is preferred over the saved file. If neither file
 				// exists, there is nothing to open.
-				string cntrPath = Path.Combine(GlobalFile.glbProject.Path, @"tmpImg\Cntr_" + Strings.Format(this.nr, "000") + ".bmp");
+				string cntrPath = Path.Combine(GlobalFile.glbProject.Path, @"tmpImg/Cntr_" + Strings.Format(this.nr, "000") + ".bmp");
 				if (File.Exists(cntrPath) == false)
 				{
 					cntrPath = Path.Combine(GlobalFile.glbProject.Path, "Cntr_" + Strings.Format(this.nr, "000") + ".bmp");
@@ -563,24 +563,24 @@ namespace ValvoTra
 					//nothing to do
 					return;
 			}
-			if (!Directory.Exists(GlobalFile.glbProject.Path + "\\tmpImg"))
+			if (!Directory.Exists(GlobalFile.glbProject.Path + "/tmpImg"))
 			{
-				Directory.CreateDirectory(GlobalFile.glbProject.Path + "\\tmpImg");
+				Directory.CreateDirectory(GlobalFile.glbProject.Path + "/tmpImg");
 			}
 
 			getData().RefreshData();
 
 			// Saving rewrites the tmpImg copies, which Edit and getFirstFreeContainer both treat
 			// as existing.
-			getData().BackgroundImage.Save(GlobalFile.glbProject.Path + "\\tmpImg\\Cntr_" + Strings.Format(this.nr, "000") + ".bmp");
-			getData().FieldImage.Save(GlobalFile.glbProject.Path + "\\tmpImg\\CntrV" + Strings.Format(this.nr, "000") + ".bmp");
+			getData().BackgroundImage.Save(GlobalFile.glbProject.Path + "/tmpImg/Cntr_" + Strings.Format(this.nr, "000") + ".bmp");
+			getData().FieldImage.Save(GlobalFile.glbProject.Path + "/tmpImg/CntrV" + Strings.Format(this.nr, "000") + ".bmp");
 
 			// FrmBild found and loaded ?
 			FrmBild loadedFrm = GlobalFile.frmMain0.getLoadedPicture(-this.nr);
 			if (loadedFrm != null)
 			{
 				// reload image
-				loadedFrm.CreatePicture(GlobalFile.glbProject.Path + "\\tmpImg\\Cntr_" + Strings.Format(this.nr, "000") + ".bmp");
+				loadedFrm.CreatePicture(GlobalFile.glbProject.Path + "/tmpImg/Cntr_" + Strings.Format(this.nr, "000") + ".bmp");
 			}
 
 		}
@@ -621,20 +621,20 @@ namespace ValvoTra
 				this.getData().FieldImage = new Bitmap(this.getData().BackgroundImage);
 
 				this.getData().RefreshData();
-				if (!Directory.Exists(GlobalFile.glbProject.Path + "\\tmpImg"))
+				if (!Directory.Exists(GlobalFile.glbProject.Path + "/tmpImg"))
 				{
-					Directory.CreateDirectory(GlobalFile.glbProject.Path + "\\tmpImg");
+					Directory.CreateDirectory(GlobalFile.glbProject.Path + "/tmpImg");
 				}
 
-				this.getData().BackgroundImage.Save(GlobalFile.glbProject.Path + "\\tmpImg\\Cntr_" + Strings.Format(this.nr, "000") + ".bmp");
-				this.getData().FieldImage.Save(GlobalFile.glbProject.Path + "\\tmpImg\\CntrV" + Strings.Format(this.nr, "000") + ".bmp");
+				this.getData().BackgroundImage.Save(GlobalFile.glbProject.Path + "/tmpImg/Cntr_" + Strings.Format(this.nr, "000") + ".bmp");
+				this.getData().FieldImage.Save(GlobalFile.glbProject.Path + "/tmpImg/CntrV" + Strings.Format(this.nr, "000") + ".bmp");
 
 				// FrmBild found and loaded ?
 				FrmBild loadedFrm = GlobalFile.frmMain0.getLoadedPicture(-this.nr);
 				if (loadedFrm != null)
 				{
 					// reload image
-					loadedFrm.CreatePicture(GlobalFile.glbProject.Path + "\\tmpImg\\Cntr_" + Strings.Format(this.nr, "000") + ".bmp");
+					loadedFrm.CreatePicture(GlobalFile.glbProject.Path + "/tmpImg/Cntr_" + Strings.Format(this.nr, "000") + ".bmp");
 				}
 			}
 		}
@@ -648,7 +648,7 @@ namespace ValvoTra
 				// tmpImg. The name uses at least three digits, so 7 gives "Cntr_007" and 1234
 				// gives "Cntr_1234".
 				string path = Path.Combine(GlobalFile.glbProject.Path, "Cntr_" + Strings.Format(i, "000") + ".bmp");
-				string tmppath = Path.Combine(GlobalFile.glbProject.Path, @"tmpImg\Cntr_" + Strings.Format(i, "000") + ".bmp");
+				string tmppath = Path.Combine(GlobalFile.glbProject.Path, @"tmpImg/Cntr_" + Strings.Format(i, "000") + ".bmp");
 				if (!File.Exists(path) && !File.Exists(tmppath))
 				{
 					return i;
@@ -661,8 +661,8 @@ namespace ValvoTra
 		static public List<int> getUsedContainers()
 		{
 			string path = GlobalFile.glbProject.Path;
-			if (!path .EndsWith("\\")) 
-				path += "\\";
+			if (!path .EndsWith("/")) 
+				path += "/";
 
 			List<int> used = new List<int>();
 			// get all Container files

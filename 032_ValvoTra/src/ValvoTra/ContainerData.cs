@@ -79,9 +79,9 @@ namespace ValvoTra
         public void LoadData(int containerNr)
         {
             string pPath = GlobalFile.glbProject.Path;
-            if (!(pPath.EndsWith("\\")))
+            if (!(pPath.EndsWith("/")))
             {
-                pPath += "\\";
+                pPath += "/";
             }
 
             string numStr = "";
@@ -160,9 +160,9 @@ namespace ValvoTra
                 _BackgrndImg = Image.FromStream(fl);
                 fl.Close();
             }
-            else if (File.Exists(pPath + "tmpImg\\Cntr_" + numStr + ".bmp"))
+            else if (File.Exists(pPath + "tmpImg/Cntr_" + numStr + ".bmp"))
             {
-                fl = new FileStream(pPath + "\\tmpImg\\Cntr_" + numStr + ".bmp", FileMode.Open, FileAccess.Read);
+                fl = new FileStream(pPath + "/tmpImg/Cntr_" + numStr + ".bmp", FileMode.Open, FileAccess.Read);
                 _BackgrndImg = Image.FromStream(fl);
                 fl.Close();
             }
@@ -184,7 +184,7 @@ namespace ValvoTra
                     }
 
                     // A failed save is only logged, and the placeholder stays in memory.
-                    _BackgrndImg.Save(Path.Combine(GlobalFile.glbProject.Path, "tmpImg\\Cntr_" + numStr + ".bmp"));
+                    _BackgrndImg.Save(Path.Combine(GlobalFile.glbProject.Path, "tmpImg/Cntr_" + numStr + ".bmp"));
                 }
                 catch (Exception ex)
                 {
@@ -199,9 +199,9 @@ namespace ValvoTra
                 _fieldImg = Image.FromStream(fl);
                 fl.Close();
             }
-            else if (File.Exists(pPath + "tmpImg\\CntrV" + numStr + ".bmp"))
+            else if (File.Exists(pPath + "tmpImg/CntrV" + numStr + ".bmp"))
             {
-                fl = new FileStream(pPath + "tmpImg\\CntrV" + numStr + ".bmp", FileMode.Open, FileAccess.Read);
+                fl = new FileStream(pPath + "tmpImg/CntrV" + numStr + ".bmp", FileMode.Open, FileAccess.Read);
                 _fieldImg = Image.FromStream(fl);
                 fl.Close();
             }
@@ -218,7 +218,7 @@ namespace ValvoTra
                 try
                 {
                     Path.Combine(GlobalFile.glbProject.Path, "tmpImg");
-                    _fieldImg.Save(Path.Combine(GlobalFile.glbProject.Path, "tmpImg\\CntrV" + numStr + ".bmp"));
+                    _fieldImg.Save(Path.Combine(GlobalFile.glbProject.Path, "tmpImg/CntrV" + numStr + ".bmp"));
                 }
                 catch (Exception ex)
                 {
@@ -267,9 +267,9 @@ namespace ValvoTra
             try
             {
                 string targPath = GlobalFile.glbProject.Path;
-                if (!(targPath.EndsWith("\\")))
+                if (!(targPath.EndsWith("/")))
                 {
-                    targPath += "\\";
+                    targPath += "/";
                 }
 
                 string numStr = "";
@@ -513,30 +513,30 @@ namespace ValvoTra
                     //'------------------------
                     try
                     {
-                        if (File.Exists(GlobalFile.glbProject.Path + "\\CntrV" + numStr + ".bmp"))
+                        if (File.Exists(GlobalFile.glbProject.Path + "/CntrV" + numStr + ".bmp"))
                         {
-                            File.Delete(GlobalFile.glbProject.Path + "\\CntrV" + numStr + ".bmp");
+                            File.Delete(GlobalFile.glbProject.Path + "/CntrV" + numStr + ".bmp");
                         }
-                        if (File.Exists(GlobalFile.glbProject.Path + "\\Cntr_" + numStr + ".bmp"))
+                        if (File.Exists(GlobalFile.glbProject.Path + "/Cntr_" + numStr + ".bmp"))
                         {
-                            File.Delete(GlobalFile.glbProject.Path + "\\Cntr_" + numStr + ".bmp");
+                            File.Delete(GlobalFile.glbProject.Path + "/Cntr_" + numStr + ".bmp");
                         }
-                        if (File.Exists(GlobalFile.glbProject.Path + "\\FeldC" + numStr))
+                        if (File.Exists(GlobalFile.glbProject.Path + "/FeldC" + numStr))
                         {
-                            File.Delete(GlobalFile.glbProject.Path + "\\FeldC" + numStr);
+                            File.Delete(GlobalFile.glbProject.Path + "/FeldC" + numStr);
                         }
                         // extended properties
-                        if (File.Exists(GlobalFile.glbProject.Path + "\\FeldF" + numStr))
+                        if (File.Exists(GlobalFile.glbProject.Path + "/FeldF" + numStr))
                         {
-                            File.Delete(GlobalFile.glbProject.Path + "\\FeldF" + numStr);
+                            File.Delete(GlobalFile.glbProject.Path + "/FeldF" + numStr);
                         }
-                        if (File.Exists(GlobalFile.glbProject.Path + "\\tmpImg\\CntrV" + numStr + ".bmp"))
+                        if (File.Exists(GlobalFile.glbProject.Path + "/tmpImg/CntrV" + numStr + ".bmp"))
                         {
-                            File.Delete(GlobalFile.glbProject.Path + "\\tmpImg\\CntrV" + numStr + ".bmp");
+                            File.Delete(GlobalFile.glbProject.Path + "/tmpImg/CntrV" + numStr + ".bmp");
                         }
-                        if (File.Exists(GlobalFile.glbProject.Path + "\\tmpImg\\Cntr_" + numStr + ".bmp"))
+                        if (File.Exists(GlobalFile.glbProject.Path + "/tmpImg/Cntr_" + numStr + ".bmp"))
                         {
-                            File.Delete(GlobalFile.glbProject.Path + "\\tmpImg\\Cntr_" + numStr + ".bmp");
+                            File.Delete(GlobalFile.glbProject.Path + "/tmpImg/Cntr_" + numStr + ".bmp");
                         }
 
                         GlobalFile.glbProject.ContainerNames[containerNr] = "";

@@ -29,8 +29,8 @@ namespace ValvoTra
 			pr_Sprache = new List<Font>();
 			for (int i = 0; i <= 2; i++)
 				pr_Sprache.Add(new Font(FontFamily.GenericSansSerif, 8f));
-			// Die Vorlage des Linienschreibers steht unter seiner Typnummer in fieldDefaults.
-			setViewSettings(GlobalFile.fieldDefaults.Count > (int)Feldtypen.DBReportPro ? GlobalFile.fieldDefaults[(int)Feldtypen.DBReportPro] : null);
+			// Die Vorlage des Linienschreibers steht an Platz 32 der Vorlagenliste (CALLAROFieldStyle).
+			setViewSettings(GlobalFile.fieldDefaults.Count > 32 ? GlobalFile.fieldDefaults[32] : null);
 		}
 
 		// Umkehrung von toOldFeldDaten (Fall Linienschreiber).

@@ -499,7 +499,7 @@ namespace ValvoTra.UserSettings
 	// Plätze der Feldvorlagen in GlobalFile.fieldDefaults.
 	public enum NewFieldDefault
 	{
-		MeldeText = 5,
+		MeldeText = 4,
 		Statistik = 19
 	}
 }

@@ -836,21 +836,21 @@ namespace ValvoTra
                 {
                     if (pic.Nr < 1000)
                     {
-                        nbmp = Path.Combine(GlobalFile.glbProject.Path, "tmpImg\\Bild_" + Strings.Format(pic.Nr, "000") + ".bmp");
-                        npng = Path.Combine(GlobalFile.glbProject.Path, "tmpImg\\Bild_" + Strings.Format(pic.Nr, "000") + ".png");
+                        nbmp = Path.Combine(GlobalFile.glbProject.Path, "tmpImg/BILD_" + Strings.Format(pic.Nr, "000") + ".bmp");
+                        npng = Path.Combine(GlobalFile.glbProject.Path, "tmpImg/BILD_" + Strings.Format(pic.Nr, "000") + ".png");
                     }
                     else
                     {
 
-                        nbmp = Path.Combine(GlobalFile.glbProject.Path, "tmpImg\\Bild_" + pic.Nr + ".bmp");
-                        npng = Path.Combine(GlobalFile.glbProject.Path, "tmpImg\\Bild_" + pic.Nr + ".png");
+                        nbmp = Path.Combine(GlobalFile.glbProject.Path, "tmpImg/BILD_" + pic.Nr + ".bmp");
+                        npng = Path.Combine(GlobalFile.glbProject.Path, "tmpImg/BILD_" + pic.Nr + ".png");
                     }
                 }
                 else
                 {
                     // Zero or negative numbers are saved as Cntr files with the sign removed, for
                     // example -5 becomes Cntr_005, and no PNG is written for them.
-                    nbmp = Path.Combine(GlobalFile.glbProject.Path, "tmpImg\\Cntr_" + Strings.Format(pic.Nr * -1, "000") + ".bmp");
+                    nbmp = Path.Combine(GlobalFile.glbProject.Path, "tmpImg/Cntr_" + Strings.Format(pic.Nr * -1, "000") + ".bmp");
                 }
 				// The tag of the picture holds the BMP path just written.
 				pic.Tag = nbmp;

@@ -50,8 +50,8 @@ namespace ValvoTra {
 			pr_InputMethod = InputMethod.NoInput;
 			pr_Farbwahl = new List<Color> { Color.White, Color.Green, Color.Blue, Color.Red, Color.Black, Color.Yellow };
 			Size = new Size(30, 100);
-			// Die Vorlage der Analogbalken steht unter ihrer Typnummer in fieldDefaults.
-			setViewSettings(GlobalFile.fieldDefaults.Count > (int)Feldtypen.Analog_Balken ? GlobalFile.fieldDefaults[(int)Feldtypen.Analog_Balken] : null);
+			// Die Vorlage der Analogbalken steht an Platz 5 der Vorlagenliste (CALLAROFieldStyle).
+			setViewSettings(GlobalFile.fieldDefaults.Count > 5 ? GlobalFile.fieldDefaults[5] : null);
 		}
 
 		public Feld_AnalogBalken(int pic) : this() {
@@ -246,6 +246,10 @@ namespace ValvoTra {
 			set { pr_Farbwahl = value; GlobalFile.SetChangeFlag(true); Invalidate(); }
 		}
 		#endregion
+
+		public override string ToString() {
+			return GlobalFile.Language.GetString("*field_type_analogbalken");
+		}
 
 		public override void setViewSettings(Feld tmp, bool existingField = false) {
 			if (tmp == null || !(tmp is Feld_AnalogBalken quelle)) return;

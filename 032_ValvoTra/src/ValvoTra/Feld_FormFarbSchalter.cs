@@ -1119,7 +1119,7 @@ namespace ValvoTra
 
             string bildDatei = System.IO.Path.Combine(GlobalFile.glbProject.Path, "Bild_"
                     + Strings.Format(BildNr, "000"));
-            string strTemp = System.IO.Path.Combine(GlobalFile.glbProject.Path, "tmpImg\\Bild_"
+            string strTemp = System.IO.Path.Combine(GlobalFile.glbProject.Path, "tmpImg/BILD_"
                     + Strings.Format(BildNr, "000"));
             if (System.IO.File.Exists(strTemp + ".png"))
             {

@@ -103,6 +103,8 @@ namespace ValvoTra
 			KeyPreview = true;
 			KeyDown += FrmBild_KeyDown;
 			Activated += (s, e) => SetActive();
+			// Der Reiter, den das DockPanel zeigt, ist das aktive Bild (Activated kommt für Dokumente nicht).
+			VisibleChanged += (s, e) => { if (Visible) SetActive(); };
 			FormClosed += FrmBild_FormClosed;
 			UpdateTabText();
 		}

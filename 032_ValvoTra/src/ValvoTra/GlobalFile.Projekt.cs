@@ -174,7 +174,8 @@ namespace ValvoTra
 					string feldDatei = Datei(p.Path, "FeldB" + Microsoft.VisualBasic.Strings.Format(nr, "000"));
 					if (feldDatei == null) continue;
 					string erw = Datei(p.Path, "FeldE" + Microsoft.VisualBasic.Strings.Format(nr, "000"));
-					p.fieldProperties.AddRange(setFieldProperties(File.ReadAllBytes(feldDatei), erw == null ? null : File.ReadAllBytes(erw), null, nr));
+					// Felder ab 10000 sind die beim Speichern eingefügten Felder der Container (FeldC).
+					p.fieldProperties.AddRange(setFieldProperties(File.ReadAllBytes(feldDatei), erw == null ? null : File.ReadAllBytes(erw), null, nr).Where(f => f.FeldNummer < 10000));
 				}
 				SetMainTitle();
 				return true;
@@ -287,14 +288,37 @@ namespace ValvoTra
 				File.WriteAllLines(Path.Combine(p.Path, "Feldtexte.txt"), texte.Keys.Cast<TextKey>().OrderBy(k => k.TextNr).ThenBy(k => k.LangNr).Select(k => k.TextNr + ":" + k.LangNr + ":" + texte[k]), Encoding.Unicode);
 				SpeichereVDF(p);
 
-				// Felder je Bild
+				// Bilder aus tmpImg (Assistent, Malprogramm, Spiegeln) in den Projektordner
+				string tmpImg = Path.Combine(p.Path, "tmpImg");
+				if (Directory.Exists(tmpImg))
+				{
+					foreach (string datei in Directory.GetFiles(tmpImg))
+						File.Copy(datei, Path.Combine(p.Path, Path.GetFileName(datei)), true);
+					Directory.Delete(tmpImg, true);
+				}
+				if (p.loadedContainers != null)
+					foreach (ContainerData c in p.loadedContainers)
+						c.SaveData();
+
+				// Felder je Bild: FELDBnnn und FELDEnnn, wie die Laufzeit sie liest (BildErstellen). Auf
+				// einen Container folgen seine Felder mit den Nummern 10000 + 100 * laufende Nummer + Feldnummer.
 				foreach (IGrouping<int, Feld> bild in p.fieldProperties.Where(f => f.BildNr > 0 && !f.IsDisposed).GroupBy(f => f.BildNr))
-					using (FileStream fs = File.Create(Path.Combine(p.Path, "FeldB" + Microsoft.VisualBasic.Strings.Format(bild.Key, "000"))))
-						foreach (Feld f in bild)
+				{
+					string nr = Microsoft.VisualBasic.Strings.Format(bild.Key, "000");
+					int lfd = 0;
+					using (FileStream fs = File.Create(Path.Combine(p.Path, "FELDB" + nr)))
+					using (FileStream fe = File.Create(Path.Combine(p.Path, "FELDE" + nr)))
+						foreach (Feld f in bild.OrderBy(x => x.FeldNummer))
 						{
-							byte[] satz = getFieldProperties(f);
-							fs.Write(satz, 0, satz.Length);
+							fs.Write(getFieldProperties(f), 0, FeldSatzLänge);
+							fe.Write(f.GetExtendedFieldProperties(), 0, FeldErweitertLänge);
+							Container c = f as Container;
+							if (c == null || c.getData() == null) continue;
+							foreach (Feld k in c.getData().FieldList)
+								SchreibContainerFeld(fs, fe, c, k, lfd);
+							lfd++;
 						}
+				}
 				SetChangeFlag(false);
 			}
 			catch (Exception ex)
@@ -302,6 +326,28 @@ namespace ValvoTra
 				WriteToErrorLog(ex.ToString());
 				Microsoft.VisualBasic.Interaction.MsgBox(ex.Message, Microsoft.VisualBasic.MsgBoxStyle.Exclamation);
 			}
+		}
+
+		// Ein Feld des Containers c (laufende Nummer lfd im Bild) als Feld des Bildes: an der Stelle des
+		// Containers, auf seine Größe gestreckt, mit seinen Offsets auf Gruppe und PV, und der
+		// Containernummer in den Zusatzdaten (Byte 17).
+		private static void SchreibContainerFeld(FileStream fs, FileStream fe, Container c, Feld k, int lfd)
+		{
+			System.Drawing.Size s = c.getData().ContainerSize;
+			double w = s.Width > 0 ? (double)c.Width / s.Width : 1, h = s.Height > 0 ? (double)c.Height / s.Height : 1;
+			byte[] b = getFieldProperties(k);
+			SchreibI(b, 0, 10000 + 100 * lfd + k.FeldNummer % 100);
+			SchreibI(b, 34, c.Left + (int)Math.Round(k.Left * w));
+			SchreibI(b, 36, c.Top + (int)Math.Round(k.Top * h));
+			SchreibI(b, 38, (int)Math.Round(k.Width * w));
+			SchreibI(b, 40, (int)Math.Round(k.Height * h));
+			int adr = b[42] * 256 + b[43] + c.Offset_GR * 256 + c.Offset_PV;
+			b[42] = (byte)Math.Min(255, adr / 256);
+			b[43] = (byte)(adr % 256);
+			fs.Write(b, 0, FeldSatzLänge);
+			byte[] e = k.GetExtendedFieldProperties();
+			SchreibI(e, 17, c.Nummer);
+			fe.Write(e, 0, FeldErweitertLänge);
 		}
 
 		/// <summary>Die Datei, die nur die .NET-Laufzeit liest: Channels256.bin (alle Kanäle).</summary>

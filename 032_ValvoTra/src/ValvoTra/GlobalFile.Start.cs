@@ -20,8 +20,8 @@ namespace ValvoTra
                 Layers[i] = new Layer(i);
             Layer.LoadFromXML();
             recentProjects.loadFromXML();
-            loadFieldDefaults();
             frmMain0 = new frmMain();
+            loadFieldDefaults();
             frmPictureListe0 = new frmPictureListe();
             frmProperties0 = new frmProperties();
             frmFeldExplorer0 = new frmFeldExplorer();
@@ -51,19 +51,15 @@ namespace ValvoTra
         }
 
         /// <summary>
-        /// Feldvorlagen (Felder.default im Systemordner, Sätze wie FeldB): je Feldtyp unter seiner
-        /// Typnummer; Typen ohne Vorlage bleiben leer.
+        /// Feldvorlagen (Felder.default im Systemordner, eine Feldvorlage wie Felder/Stile sie
+        /// speichern): je Feldtyp an seinem Platz der Vorlagenliste (CALLAROFieldStyle).
         /// </summary>
         public static void loadFieldDefaults()
         {
             fieldDefaults = new List<Feld>(new Feld[100]);
             string datei = Path.Combine(SysPath, "Felder.default");
-            if (!File.Exists(datei)) return;
-            foreach (Feld f in setFieldProperties(File.ReadAllBytes(datei), null, null, -1))
-            {
-                int typ = f.numericValue();
-                if (typ >= 0 && typ < fieldDefaults.Count) fieldDefaults[typ] = f;
-            }
+            List<Feld> vorlagen = File.Exists(datei) ? new CALLAROFieldStyle(datei).Fieldlist : null;
+            fieldDefaults = vorlagen ?? new List<Feld>(new Feld[100]);
         }
 
         // Kanalpasswörter: jedes Zeichen mit 129 verknüpft, wie die Treiber sie lesen (zweimal angewandt gibt den Text zurück).

@@ -194,12 +194,12 @@ namespace ValvoTra
                 {
                     // Bilder aufrüsten und Felder darüberlegen
                     var fB = (FrmBild)Parent.Parent.Parent;
-                    if (!Directory.Exists(GlobalFile.glbProject.Path + @"\tmpImg"))
-                        Directory.CreateDirectory(GlobalFile.glbProject.Path + @"\tmpImg");
+                    if (!Directory.Exists(GlobalFile.glbProject.Path + @"/tmpImg"))
+                        Directory.CreateDirectory(GlobalFile.glbProject.Path + @"/tmpImg");
                     string Pfad = GlobalFile.glbProject.Path;
                     if (!Pfad.EndsWith(@"\"))
                         Pfad += @"\";
-                    Pfad += @"tmpImg\Bild_" + Strings.Format(BildNr, "000");
+                    Pfad += @"tmpImg/BILD_" + Strings.Format(BildNr, "000");
                     // On first use, the screen's current picture is snapshotted to
                     // tmpImg\Bild_NNN.bmp. BildNr 7 gives "Bild_007". The raster is turned off
                     // during the snapshot so its grid lines are not saved into the file.

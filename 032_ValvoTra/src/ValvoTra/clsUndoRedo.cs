@@ -154,16 +154,16 @@ namespace ValvoTra
                                 {
                                     if (this._BildNR < 1000)
                                     {
-                                        imagePath = Path.Combine(GlobalFile.glbProject.Path, "tmpImg\\Bild_" + Strings.Format(this._BildNR, "000"));
+                                        imagePath = Path.Combine(GlobalFile.glbProject.Path, "tmpImg/BILD_" + Strings.Format(this._BildNR, "000"));
                                     }
                                     else
                                     {
-                                        imagePath = Path.Combine(GlobalFile.glbProject.Path, "tmpImg\\Bild_" + this._BildNR.ToString());
+                                        imagePath = Path.Combine(GlobalFile.glbProject.Path, "tmpImg/BILD_" + this._BildNR.ToString());
                                     }
                                 }
                                 else
                                 {
-                                    imagePath = Path.Combine(GlobalFile.glbProject.Path, "tmpImg\\Cntr_" + Strings.Format(this._BildNR * -1, "000"));
+                                    imagePath = Path.Combine(GlobalFile.glbProject.Path, "tmpImg/Cntr_" + Strings.Format(this._BildNR * -1, "000"));
                                 }
                                 this._OldImage.Save(imagePath + ".png", System.Drawing.Imaging.ImageFormat.Png);
                                 // The images are swapped through a fresh copy, so the next call

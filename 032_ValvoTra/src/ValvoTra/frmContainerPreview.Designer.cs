@@ -438,7 +438,7 @@ namespace ValvoTra
 					{
 						string path = GlobalFile.glbProject.Path;
 						string number = Strings.Format(i, "000");
-						if (!File.Exists(path + "\\CntrV" + number + ".bmp") && !File.Exists(path + "\\tmpImg\\CntrV" + number + ".bmp"))
+						if (!File.Exists(path + "/CntrV" + number + ".bmp") && !File.Exists(path + "/tmpImg/CntrV" + number + ".bmp"))
 						{
 							continue;
 						}

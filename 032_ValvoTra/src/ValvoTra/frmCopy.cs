@@ -336,13 +336,13 @@ namespace ValvoTra
 				//// source und target arrays bilden
 				disSArr[0] = srcProjectFolder + "\\FeldA" + index_src;
 				disSArr[1] = srcProjectFolder + "\\FeldB" + index_src;
-				disSArr[2] = srcProjectFolder + "\\Bild_" + index_src + ".bmp";
-				disSArr[3] = srcProjectFolder + "\\Bild_" + index_src + ".png";
+				disSArr[2] = srcProjectFolder + "/BILD_" + index_src + ".bmp";
+				disSArr[3] = srcProjectFolder + "/BILD_" + index_src + ".png";
 				disSArr[4] = srcProjectFolder + "\\FeldE" + index_src;
 				disTArr[0] = tarProjectFolder + "\\FeldA" + index_tar;
 				disTArr[1] = tarProjectFolder + "\\FeldB" + index_tar;
-				disTArr[2] = tarProjectFolder + "\\Bild_" + index_tar + ".bmp";
-				disTArr[3] = tarProjectFolder + "\\Bild_" + index_tar + ".png";
+				disTArr[2] = tarProjectFolder + "/BILD_" + index_tar + ".bmp";
+				disTArr[3] = tarProjectFolder + "/BILD_" + index_tar + ".png";
 				disTArr[4] = tarProjectFolder + "\\FeldE" + index_tar;
 				//// wenn nicht alle wichtigen dateien vorhanden sind
 				if (!(File.Exists(disSArr[0]) && File.Exists(disSArr[1]) && (File.Exists(disSArr[2]) || File.Exists(disSArr[3])))) {
@@ -918,7 +918,7 @@ namespace ValvoTra
 				//schaut ob das Fenster mit dem target Bild geöffnet ist
 				FrmBild FBC = GlobalFile.frmMain0.getLoadedPicture(nr_tar);
 				if (FBC != null) {
-					FBC.CreatePicture(tarProjectFolder + "\\Bild_" + index_tar + ".bmp");
+					FBC.CreatePicture(tarProjectFolder + "/BILD_" + index_tar + ".bmp");
 					FBC.reloadFields();
 					FBC.UpdateTabText();
 				}
@@ -934,10 +934,10 @@ namespace ValvoTra
 					tmpA = lstTarContainer.SelectedItem.ToString();
 				}
 				// The background path prefers PNG, matching the order used by the previews.
-				if (File.Exists(tarProjectFolder + "\\Bild_" + index_tar + ".png")) {
-					GlobalFile.glbProject.BildBackgroundPicture[nr_tar - 1] = tarProjectFolder + "\\Bild_" + index_tar + ".png";
+				if (File.Exists(tarProjectFolder + "/BILD_" + index_tar + ".png")) {
+					GlobalFile.glbProject.BildBackgroundPicture[nr_tar - 1] = tarProjectFolder + "/BILD_" + index_tar + ".png";
 				} else {
-					GlobalFile.glbProject.BildBackgroundPicture[nr_tar - 1] = tarProjectFolder + "\\Bild_" + index_tar + ".bmp";
+					GlobalFile.glbProject.BildBackgroundPicture[nr_tar - 1] = tarProjectFolder + "/BILD_" + index_tar + ".bmp";
 				}
 				if (GlobalFile.frmPictureListe0 != null && GlobalFile.frmPictureListe0.CurrentMode == EditingMode.Picture) {
 					GlobalFile.frmPictureListe0.AddProjekt2List();
@@ -1223,14 +1223,14 @@ namespace ValvoTra
 				} else {
 					string[] disSArr = new string[3 + 1];
 					string[] disTArr = new string[3 + 1];
-					disSArr[0] = srcProjectFolder + "\\FeldC" + index_src;
-					disSArr[1] = srcProjectFolder + "\\CntrV" + index_src + ".bmp";
-					disSArr[2] = srcProjectFolder + "\\Cntr_" + index_src + ".bmp";
-					disSArr[3] = srcProjectFolder + "\\FeldF" + index_src;
-					disTArr[0] = tarProjectFolder + "\\FeldC" + index_tar;
-					disTArr[1] = tarProjectFolder + "\\CntrV" + index_tar + ".bmp";
-					disTArr[2] = tarProjectFolder + "\\Cntr_" + index_tar + ".bmp";
-					disTArr[3] = tarProjectFolder + "\\FeldF" + index_tar;
+					disSArr[0] = srcProjectFolder + "/FeldC" + index_src;
+					disSArr[1] = srcProjectFolder + "/CntrV" + index_src + ".bmp";
+					disSArr[2] = srcProjectFolder + "/Cntr_" + index_src + ".bmp";
+					disSArr[3] = srcProjectFolder + "/FeldF" + index_src;
+					disTArr[0] = tarProjectFolder + "/FeldC" + index_tar;
+					disTArr[1] = tarProjectFolder + "/CntrV" + index_tar + ".bmp";
+					disTArr[2] = tarProjectFolder + "/Cntr_" + index_tar + ".bmp";
+					disTArr[3] = tarProjectFolder + "/FeldF" + index_tar;
 					// Optional files are copied only if present. A missing source file leaves any
 					// same-named target file in place.
 					for (int zi = 0; zi <= disSArr.Length - 1; zi++) {
@@ -1250,7 +1250,7 @@ namespace ValvoTra
 							Interaction.MsgBox("fehler beim laden der texte");
 						}
 						//// kopierten Container im Zielprojekt laden
-						string containerPath = tarProjectFolder + "\\FeldC" + index_tar;
+						string containerPath = tarProjectFolder + "/FeldC" + index_tar;
 						FileStream fsField = new FileStream(containerPath, FileMode.Open, FileAccess.Read);
 						byte[] feldC = new byte[(int)(fsField.Length - 1) + 1];
 						fsField.Read(feldC, 0, (int)fsField.Length);
@@ -1794,12 +1794,12 @@ namespace ValvoTra
 				string postfix = ".png";
 				if (string.Compare(m_Mode, "Bild", StringComparison.Ordinal) == 0) {
 					//// if file exists
-					if (File.Exists(srcProjectFolder + "\\Bild_" + index + postfix)) {
+					if (File.Exists(srcProjectFolder + "/BILD_" + index + postfix)) {
 						try {
-							FileStream fs = new FileStream(srcProjectFolder + "\\Bild_" + index + postfix, FileMode.Open, FileAccess.Read);
+							FileStream fs = new FileStream(srcProjectFolder + "/BILD_" + index + postfix, FileMode.Open, FileAccess.Read);
 							// The file stream only checks that the image can be opened. The
 							// preview is drawn from the path by DrawFieldsToPicture.
-							Bitmap preview = (Bitmap)DrawFieldsToPicture(srcProjectFolder + "\\Bild_" + index + postfix, srcProjectFolder + "\\FeldB" + index);
+							Bitmap preview = (Bitmap)DrawFieldsToPicture(srcProjectFolder + "/BILD_" + index + postfix, srcProjectFolder + "\\FeldB" + index);
 							if (preview != null) {
 								picSrcPreview.Image = fitImage(preview);
 							}
@@ -1813,10 +1813,10 @@ namespace ValvoTra
 					} else {
 						postfix = ".bmp";
 						//// if file exists
-						if (File.Exists(srcProjectFolder + "\\Bild_" + index + postfix)) {
+						if (File.Exists(srcProjectFolder + "/BILD_" + index + postfix)) {
 							try {
-								FileStream fs = new FileStream(srcProjectFolder + "\\Bild_" + index + postfix, FileMode.Open, FileAccess.Read);
-								Bitmap preview = (Bitmap)DrawFieldsToPicture(srcProjectFolder + "\\Bild_" + index + postfix, srcProjectFolder + "\\FeldB" + index);
+								FileStream fs = new FileStream(srcProjectFolder + "/BILD_" + index + postfix, FileMode.Open, FileAccess.Read);
+								Bitmap preview = (Bitmap)DrawFieldsToPicture(srcProjectFolder + "/BILD_" + index + postfix, srcProjectFolder + "\\FeldB" + index);
 								if (preview != null) {
 									picSrcPreview.Image = fitImage(preview);
 								}
@@ -1831,9 +1831,9 @@ namespace ValvoTra
 					}
 				} else if (string.Compare(m_Mode, "Container", StringComparison.Ordinal) == 0) {
 					//// if file exists
-					if (File.Exists(srcProjectFolder + "\\CntrV" + index + postfix)) {
+					if (File.Exists(srcProjectFolder + "/CntrV" + index + postfix)) {
 						try {
-							FileStream fs = new FileStream(srcProjectFolder + "\\CntrV" + index + postfix, FileMode.Open, FileAccess.Read);
+							FileStream fs = new FileStream(srcProjectFolder + "/CntrV" + index + postfix, FileMode.Open, FileAccess.Read);
 							picSrcPreview.Image = fitImage(Image.FromStream(fs));
 							fs.Close();
 						} catch (Exception ex) {
@@ -1844,9 +1844,9 @@ namespace ValvoTra
 					} else {
 						postfix = ".bmp";
 						//// if file exists
-						if (File.Exists(srcProjectFolder + "\\CntrV" + index + postfix)) {
+						if (File.Exists(srcProjectFolder + "/CntrV" + index + postfix)) {
 							try {
-								FileStream fs = new FileStream(srcProjectFolder + "\\CntrV" + index + postfix, FileMode.Open, FileAccess.Read);
+								FileStream fs = new FileStream(srcProjectFolder + "/CntrV" + index + postfix, FileMode.Open, FileAccess.Read);
 								picSrcPreview.Image = fitImage(Image.FromStream(fs));
 								fs.Close();
 							} catch (Exception ex) {
@@ -1888,10 +1888,10 @@ namespace ValvoTra
 						index = nr.ToString();
 					}
 					//// if file exists
-					if (File.Exists(GlobalFile.glbProject.Path + "\\Bild_" + index + postfix)) {
+					if (File.Exists(GlobalFile.glbProject.Path + "/BILD_" + index + postfix)) {
 						try {
-							FileStream fs = new FileStream(GlobalFile.glbProject.Path + "\\Bild_" + index + postfix, FileMode.Open, FileAccess.Read);
-							Bitmap preview = (Bitmap)DrawFieldsToPicture(tarProjectFolder + "\\Bild_" + index + postfix, tarProjectFolder + "\\FeldB" + index);
+							FileStream fs = new FileStream(GlobalFile.glbProject.Path + "/BILD_" + index + postfix, FileMode.Open, FileAccess.Read);
+							Bitmap preview = (Bitmap)DrawFieldsToPicture(tarProjectFolder + "/BILD_" + index + postfix, tarProjectFolder + "\\FeldB" + index);
 							if (preview != null) {
 								picTarPreview.Image = fitImage(preview);
 							}
@@ -1904,10 +1904,10 @@ namespace ValvoTra
 					} else {
 						postfix = ".bmp";
 						//// if file exists
-						if (File.Exists(GlobalFile.glbProject.Path + "\\Bild_" + index + postfix)) {
+						if (File.Exists(GlobalFile.glbProject.Path + "/BILD_" + index + postfix)) {
 							try {
-								FileStream fs = new FileStream(GlobalFile.glbProject.Path + "\\Bild_" + index + postfix, FileMode.Open, FileAccess.Read);
-								Bitmap preview = (Bitmap)DrawFieldsToPicture(tarProjectFolder + "\\Bild_" + index + postfix, tarProjectFolder + "\\FeldB" + index);
+								FileStream fs = new FileStream(GlobalFile.glbProject.Path + "/BILD_" + index + postfix, FileMode.Open, FileAccess.Read);
+								Bitmap preview = (Bitmap)DrawFieldsToPicture(tarProjectFolder + "/BILD_" + index + postfix, tarProjectFolder + "\\FeldB" + index);
 								if (preview != null) {
 									picTarPreview.Image = fitImage(preview);
 								}
@@ -1928,9 +1928,9 @@ namespace ValvoTra
 						index = nr.ToString();
 					}
 					//// if file exists
-					if (File.Exists(tarProjectFolder + "\\CntrV" + index + postfix)) {
+					if (File.Exists(tarProjectFolder + "/CntrV" + index + postfix)) {
 						try {
-							FileStream fs = new FileStream(tarProjectFolder + "\\CntrV" + index + postfix, FileMode.Open, FileAccess.Read);
+							FileStream fs = new FileStream(tarProjectFolder + "/CntrV" + index + postfix, FileMode.Open, FileAccess.Read);
 							picTarPreview.Image = fitImage(Image.FromStream(fs));
 							fs.Close();
 						} catch (Exception ex) {
@@ -1941,9 +1941,9 @@ namespace ValvoTra
 					} else {
 						postfix = ".bmp";
 						//// if file exists
-						if (File.Exists(tarProjectFolder + "\\CntrV" + index + postfix)) {
+						if (File.Exists(tarProjectFolder + "/CntrV" + index + postfix)) {
 							try {
-								FileStream fs = new FileStream(tarProjectFolder + "\\CntrV" + index + postfix, FileMode.Open, FileAccess.Read);
+								FileStream fs = new FileStream(tarProjectFolder + "/CntrV" + index + postfix, FileMode.Open, FileAccess.Read);
 								picTarPreview.Image = fitImage(Image.FromStream(fs));
 								fs.Close();
 							} catch (Exception ex) {
@@ -2137,9 +2137,9 @@ namespace ValvoTra
 							tmpList.Add(tmpStringArrayNested[1]);
 						}
 					}
-				} else if (File.Exists(prjPath + "\\CntrName1")) {
+				} else if (File.Exists(prjPath + "/CntrName1")) {
 					//Container-Namen-File vorhanden?
-					BinaryReader brField = new BinaryReader(new FileStream(prjPath + "\\CntrName1", FileMode.Open, FileAccess.Read));
+					BinaryReader brField = new BinaryReader(new FileStream(prjPath + "/CntrName1", FileMode.Open, FileAccess.Read));
 					byte[] tmpContNames = new byte[(int)(brField.BaseStream.Length - 1) + 1];
 					brField.Read(tmpContNames, 0, (int)brField.BaseStream.Length);
 					brField.Close();

@@ -358,10 +358,10 @@ namespace ValvoTra
                     System.IO.File.Delete(System.IO.Path.Combine(GlobalFile.glbProject.Path, "Bild_" + fileName + ".bmp"));
                 if (System.IO.File.Exists(System.IO.Path.Combine(GlobalFile.glbProject.Path, "Bild_" + fileName + ".png")))
                     System.IO.File.Delete(System.IO.Path.Combine(GlobalFile.glbProject.Path, "Bild_" + fileName + ".png"));
-                if (System.IO.File.Exists(System.IO.Path.Combine(GlobalFile.glbProject.Path, @"tmpImg\Bild_" + fileName + ".bmp")))
-                    System.IO.File.Delete(System.IO.Path.Combine(GlobalFile.glbProject.Path, @"tmpImg\Bild_" + fileName + ".bmp"));
-                if (System.IO.File.Exists(System.IO.Path.Combine(GlobalFile.glbProject.Path, @"tmpImg\Bild_" + fileName + ".png")))
-                    System.IO.File.Delete(System.IO.Path.Combine(GlobalFile.glbProject.Path, @"tmpImg\Bild_" + fileName + ".png"));
+                if (System.IO.File.Exists(System.IO.Path.Combine(GlobalFile.glbProject.Path, @"tmpImg/BILD_" + fileName + ".bmp")))
+                    System.IO.File.Delete(System.IO.Path.Combine(GlobalFile.glbProject.Path, @"tmpImg/BILD_" + fileName + ".bmp"));
+                if (System.IO.File.Exists(System.IO.Path.Combine(GlobalFile.glbProject.Path, @"tmpImg/BILD_" + fileName + ".png")))
+                    System.IO.File.Delete(System.IO.Path.Combine(GlobalFile.glbProject.Path, @"tmpImg/BILD_" + fileName + ".png"));
                 if (System.IO.File.Exists(System.IO.Path.Combine(GlobalFile.glbProject.Path, @"DotNet\FeldB" + fileName)))
                     System.IO.File.Delete(System.IO.Path.Combine(GlobalFile.glbProject.Path, @"DotNet\FeldB" + fileName));
                 if (System.IO.File.Exists(System.IO.Path.Combine(GlobalFile.glbProject.Path, @"DotNet\FeldE" + fileName)))

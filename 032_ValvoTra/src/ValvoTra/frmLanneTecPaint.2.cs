@@ -213,16 +213,16 @@ namespace ValvoTra
                     {
                         if (_pic.Nr < 1000)
                         {
-                            _pic.Tag = Path.Combine(GlobalFile.glbProject.Path, "tmpImg\\Bild_" + Strings.Format(_pic.Nr, "000"));
+                            _pic.Tag = Path.Combine(GlobalFile.glbProject.Path, "tmpImg/BILD_" + Strings.Format(_pic.Nr, "000"));
                         }
                         else
                         {
-                            _pic.Tag = Path.Combine(GlobalFile.glbProject.Path, "tmpImg\\Bild_" + _pic.Nr);
+                            _pic.Tag = Path.Combine(GlobalFile.glbProject.Path, "tmpImg/BILD_" + _pic.Nr);
                         }
                     }
                     else
                     {
-                        _pic.Tag = Path.Combine(GlobalFile.glbProject.Path, "tmpImg\\Cntr_" + Strings.Format(_pic.Nr * -1, "000"));
+                        _pic.Tag = Path.Combine(GlobalFile.glbProject.Path, "tmpImg/Cntr_" + Strings.Format(_pic.Nr * -1, "000"));
                     }
 
                     // The image is copied into a new Bitmap, and the copy is written twice, as

@@ -172,7 +172,7 @@ namespace ValvoTra
 					Directory.CreateDirectory(sFolder);
 
 				// Dateipfad bilden
-				string fp = Path.Combine(GlobalFile.glbProject.Path, "tmpImg\\Bild_");
+				string fp = Path.Combine(GlobalFile.glbProject.Path, "tmpImg/BILD_");
 				if (currentPicture.Nr < 1000)
 					// Normales Bild mit 3-stelliger Nummer im Dateinamen
 					fp = fp + Strings.Format(currentPicture.Nr, "000");
@@ -221,7 +221,7 @@ namespace ValvoTra
 					Directory.CreateDirectory(sFolder);
 
 				// Dateipfad bilden
-				fp = Path.Combine(GlobalFile.glbProject.Path, "tmpImg\\Bild_");
+				fp = Path.Combine(GlobalFile.glbProject.Path, "tmpImg/BILD_");
 				if (currentPicture.Nr < 1000)
 					// Normales Bild mit 3-stelliger Nummer im Dateinamen
 					fp = fp + Strings.Format(currentPicture.Nr, "000");
@@ -270,11 +270,11 @@ namespace ValvoTra
 				string basePath = GlobalFile.glbProject.Path + Path.GetDirectoryName(GlobalFile.glbProject.Projectname);
 
 				// Hintergrundbild des Views
-				string fp = basePath + "\\Cntr_" + Strings.Format(currentPicture.TabText, "000") + ".bmp";
+				string fp = basePath + "/Cntr_" + Strings.Format(currentPicture.TabText, "000") + ".bmp";
 				FlipPicture(fp, RotateFlipType.RotateNoneFlipX);
 
 				// Hintergrundbild des Views mit Navigationselementen
-				fp = basePath + "\\CntrV" + Strings.Format(currentPicture.TabText, "000") + ".bmp";
+				fp = basePath + "/CntrV" + Strings.Format(currentPicture.TabText, "000") + ".bmp";
 				FlipPicture(fp, RotateFlipType.RotateNoneFlipX);
 				currentPicture.CreatePicture(fp);
 			}
@@ -342,7 +342,7 @@ namespace ValvoTra
 				int i = 0;
 				FieldSaveasContainerToolStripMenuItem.DropDownItems.Add(GlobalFile.Language.GetString("*Container_New"));
 				FieldSaveasContainerToolStripMenuItem.DropDownItems[FieldSaveasContainerToolStripMenuItem.DropDownItems.Count - 1].Click += currentPicture.createContainer_Click;
-				while (File.Exists(GlobalFile.glbProject.Path + "\\CntrV" + Strings.Format(i, "000") + ".bmp"))
+				while (File.Exists(GlobalFile.glbProject.Path + "/CntrV" + Strings.Format(i, "000") + ".bmp"))
 				{
 					FieldSaveasContainerToolStripMenuItem.DropDownItems.Add(GlobalFile.Language.GetString("*Container_Generell") + " " + Strings.Format(i, "000"));
 					FieldSaveasContainerToolStripMenuItem.DropDownItems[FieldSaveasContainerToolStripMenuItem.DropDownItems.Count - 1].Click += currentPicture.createContainer_Click;

@@ -416,7 +416,7 @@ namespace ValvoTra
 						// Container files are named by a three-digit index. Index 7 is looked up
 						// as "CntrV007.bmp", first in the project folder and then in its tmpImg
 						// folder. The first container found is enough to enable insertion.
-						if (File.Exists(GlobalFile.glbProject.Path + "\\CntrV" + Strings.Format(num6, "000").ToString() + ".bmp") || File.Exists(GlobalFile.glbProject.Path + "\\tmpImg\\CntrV" + Strings.Format(num6, "000").ToString() + ".bmp"))
+						if (File.Exists(GlobalFile.glbProject.Path + "/CntrV" + Strings.Format(num6, "000").ToString() + ".bmp") || File.Exists(GlobalFile.glbProject.Path + "/tmpImg/CntrV" + Strings.Format(num6, "000").ToString() + ".bmp"))
 						{
 							this.PictureInsertContainerToolStripMenuItem.Enabled = true;
 							break;
@@ -564,7 +564,7 @@ namespace ValvoTra
 						// This width pass also counts containers that exist only as .png files.
 						// The list below includes only .bmp files, so a .png-only container can
 						// widen the boxes without getting an entry.
-						if (File.Exists(GlobalFile.glbProject.Path + "\\CntrV" + Strings.Format(num4, "000").ToString() + ".bmp") || File.Exists(GlobalFile.glbProject.Path + "\\tmpImg\\CntrV" + Strings.Format(num4, "000").ToString() + ".bmp") || File.Exists(GlobalFile.glbProject.Path + "\\CntrV" + Strings.Format(num4, "000").ToString() + ".png"))
+						if (File.Exists(GlobalFile.glbProject.Path + "/CntrV" + Strings.Format(num4, "000").ToString() + ".bmp") || File.Exists(GlobalFile.glbProject.Path + "/tmpImg/CntrV" + Strings.Format(num4, "000").ToString() + ".bmp") || File.Exists(GlobalFile.glbProject.Path + "/CntrV" + Strings.Format(num4, "000").ToString() + ".png"))
 						{
 							if (Operators.CompareString(GlobalFile.glbProject.ContainerNames[num4], "", false) != 0 && GlobalFile.glbProject.ContainerNames[num4] != null && num < GlobalFile.glbProject.ContainerNames[num4].Length)
 							{
@@ -580,7 +580,7 @@ namespace ValvoTra
 					// is added only on screens with Nr above 0.
 					while (num9 <= num8)
 					{
-						if (System.IO.File.Exists(GlobalFile.glbProject.Path + "\\CntrV" + Strings.Format(num9, "000").ToString() + ".bmp") || System.IO.File.Exists(GlobalFile.glbProject.Path + "\\tmpImg\\CntrV" + Strings.Format(num9, "000").ToString() + ".bmp"))
+						if (System.IO.File.Exists(GlobalFile.glbProject.Path + "/CntrV" + Strings.Format(num9, "000").ToString() + ".bmp") || System.IO.File.Exists(GlobalFile.glbProject.Path + "/tmpImg/CntrV" + Strings.Format(num9, "000").ToString() + ".bmp"))
 						{
 							string text2;
 							if (Operators.CompareString(GlobalFile.glbProject.ContainerNames[num9], "", false) != 0)

@@ -130,14 +130,14 @@ namespace ValvoTra
 						System.IO.File.Delete(System.IO.Path.Combine(GlobalFile.glbProject.Path, "Bild_" + filenameNumber + ".png"));
 					}
 					
-					if (System.IO.File.Exists(System.IO.Path.Combine(GlobalFile.glbProject.Path, @"tmpImg\Bild_" + filenameNumber + ".bmp")))
+					if (System.IO.File.Exists(System.IO.Path.Combine(GlobalFile.glbProject.Path, @"tmpImg/BILD_" + filenameNumber + ".bmp")))
 					{
-						System.IO.File.Delete(System.IO.Path.Combine(GlobalFile.glbProject.Path, @"tmpImg\Bild_" + filenameNumber + ".bmp"));
+						System.IO.File.Delete(System.IO.Path.Combine(GlobalFile.glbProject.Path, @"tmpImg/BILD_" + filenameNumber + ".bmp"));
 					}
 					
-					if (System.IO.File.Exists(System.IO.Path.Combine(GlobalFile.glbProject.Path, @"tmpImg\Bild_" + filenameNumber + ".png")))
+					if (System.IO.File.Exists(System.IO.Path.Combine(GlobalFile.glbProject.Path, @"tmpImg/BILD_" + filenameNumber + ".png")))
 					{
-						System.IO.File.Delete(System.IO.Path.Combine(GlobalFile.glbProject.Path, @"tmpImg\Bild_" + filenameNumber + ".png"));
+						System.IO.File.Delete(System.IO.Path.Combine(GlobalFile.glbProject.Path, @"tmpImg/BILD_" + filenameNumber + ".png"));
 					}
 					
 					

@@ -99,10 +99,10 @@ namespace ValvoTra
                     // The background image is looked up in this order: tmpImg PNG, tmpImg BMP,
                     // project PNG, and finally the project BMP, which is taken without checking
                     // that it exists.
-                    if (File.Exists(Path.Combine(GlobalFile.glbProject.Path, "tmpImg\\Bild_" + tempSTR + ".png")))
-                        tempImagePath = Path.Combine(GlobalFile.glbProject.Path, "tmpImg\\Bild_" + tempSTR + ".png");
-                    else if (File.Exists(Path.Combine(GlobalFile.glbProject.Path, "tmpImg\\Bild_" + tempSTR + ".bmp")))
-                        tempImagePath = Path.Combine(GlobalFile.glbProject.Path, "tmpImg\\Bild_" + tempSTR + ".bmp");
+                    if (File.Exists(Path.Combine(GlobalFile.glbProject.Path, "tmpImg/BILD_" + tempSTR + ".png")))
+                        tempImagePath = Path.Combine(GlobalFile.glbProject.Path, "tmpImg/BILD_" + tempSTR + ".png");
+                    else if (File.Exists(Path.Combine(GlobalFile.glbProject.Path, "tmpImg/BILD_" + tempSTR + ".bmp")))
+                        tempImagePath = Path.Combine(GlobalFile.glbProject.Path, "tmpImg/BILD_" + tempSTR + ".bmp");
                     else if (File.Exists(Path.Combine(GlobalFile.glbProject.Path, "Bild_" + tempSTR + ".png")))
                         tempImagePath = Path.Combine(GlobalFile.glbProject.Path, "Bild_" + tempSTR + ".png");
                     else

@@ -726,7 +726,7 @@ namespace ValvoTra
 				}
 				else if (rdbPic.Checked)
 				{
-					string imgName = Path.Combine(GlobalFile.glbProject.Path, "tmpImg\\BILD_" + numer);
+					string imgName = Path.Combine(GlobalFile.glbProject.Path, "tmpImg/BILD_" + numer);
 					try
 					{
 						// The stream is closed right after decoding. The decoded image is then
@@ -775,7 +775,7 @@ namespace ValvoTra
 				GlobalFile.glbProject.BildNamen[Nr] = txtName.Text;
 				// The stored path points to the project folder, not to tmpImg where the files were
 				// just written.
-				GlobalFile.glbProject.BildBackgroundPicture[Nr] = GlobalFile.glbProject.Path + "\\BILD_" + numer + ".png";
+				GlobalFile.glbProject.BildBackgroundPicture[Nr] = GlobalFile.glbProject.Path + "/BILD_" + numer + ".png";
 
 				//wenn Bildliste nicht neu erstellt wurde, dann neuen Eintrag einfügen
 				if (GlobalFile.frmPictureListe0 != null && GlobalFile.frmPictureListe0.Visible)
@@ -1036,11 +1036,11 @@ namespace ValvoTra
 
 				// Each container is written four times: Cntr_ and CntrV, each as bmp and png. Per
 				// the note below, the paint tool reads the bmp copy.
-				img.Save(GlobalFile.glbProject.Path + "\\tmpImg\\Cntr_" + Nr_S + ".bmp", ImageFormat.Bmp);
-				img.Save(GlobalFile.glbProject.Path + "\\tmpImg\\Cntr_" + Nr_S + ".png", System.Drawing.Imaging.ImageFormat.Png);
+				img.Save(GlobalFile.glbProject.Path + "/tmpImg/Cntr_" + Nr_S + ".bmp", ImageFormat.Bmp);
+				img.Save(GlobalFile.glbProject.Path + "/tmpImg/Cntr_" + Nr_S + ".png", System.Drawing.Imaging.ImageFormat.Png);
 				//LanneTec cannot read containers in format .png, therefore create these files in both Save Format s
-				img.Save(GlobalFile.glbProject.Path + "\\tmpImg\\CntrV" + Nr_S + ".bmp", ImageFormat.Bmp);
-				img.Save(GlobalFile.glbProject.Path + "\\tmpImg\\CntrV" + Nr_S + ".png", System.Drawing.Imaging.ImageFormat.Png);
+				img.Save(GlobalFile.glbProject.Path + "/tmpImg/CntrV" + Nr_S + ".bmp", ImageFormat.Bmp);
+				img.Save(GlobalFile.glbProject.Path + "/tmpImg/CntrV" + Nr_S + ".png", System.Drawing.Imaging.ImageFormat.Png);
 				img.Dispose();
 			}
 			else if (rdbPic.Checked)
@@ -1063,11 +1063,11 @@ namespace ValvoTra
 						g.DrawImage(img2, new Rectangle(0, 0, img.Width, img.Height), imgRect, GraphicsUnit.Pixel);
 					}
 
-					img.Save(GlobalFile.glbProject.Path + "\\tmpImg\\Cntr_" + Nr_S + ".bmp", ImageFormat.Bmp);
-					img.Save(GlobalFile.glbProject.Path + "\\tmpImg\\Cntr_" + Nr_S + ".png", System.Drawing.Imaging.ImageFormat.Png);
+					img.Save(GlobalFile.glbProject.Path + "/tmpImg/Cntr_" + Nr_S + ".bmp", ImageFormat.Bmp);
+					img.Save(GlobalFile.glbProject.Path + "/tmpImg/Cntr_" + Nr_S + ".png", System.Drawing.Imaging.ImageFormat.Png);
 					//LanneTec cannot read containers in format .png, therefore create these files in both Save Format s
-					img.Save(GlobalFile.glbProject.Path + "\\tmpImg\\CntrV" + Nr_S + ".bmp", ImageFormat.Bmp);
-					img.Save(GlobalFile.glbProject.Path + "\\tmpImg\\CntrV" + Nr_S + ".png", System.Drawing.Imaging.ImageFormat.Png);
+					img.Save(GlobalFile.glbProject.Path + "/tmpImg/CntrV" + Nr_S + ".bmp", ImageFormat.Bmp);
+					img.Save(GlobalFile.glbProject.Path + "/tmpImg/CntrV" + Nr_S + ".png", System.Drawing.Imaging.ImageFormat.Png);
 				}
 				catch (System.IO.FileNotFoundException ex)
 				{
@@ -1734,8 +1734,8 @@ namespace ValvoTra
 
 					string bmpFile = Path.Combine(GlobalFile.glbProject.Path, "BILD_" + strNr + ".bmp");
 					string pngFile = Path.Combine(GlobalFile.glbProject.Path, "BILD_" + strNr + ".png");
-					string tmp_bmpFile = Path.Combine(GlobalFile.glbProject.Path, "tmpImg\\BILD_" + strNr + ".bmp");
-					string tmp_pngFile = Path.Combine(GlobalFile.glbProject.Path, "tmpImg\\BILD_" + strNr + ".png");
+					string tmp_bmpFile = Path.Combine(GlobalFile.glbProject.Path, "tmpImg/BILD_" + strNr + ".bmp");
+					string tmp_pngFile = Path.Combine(GlobalFile.glbProject.Path, "tmpImg/BILD_" + strNr + ".png");
 
 					if (!File.Exists(bmpFile) && !File.Exists(pngFile) &&
 						!File.Exists(tmp_bmpFile) && !File.Exists(tmp_pngFile))
