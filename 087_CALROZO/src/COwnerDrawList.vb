@@ -367,8 +367,8 @@ Public MustInherit Class COwnerDrawnList
         End If
 
         ' A new bitmap is created on every resize. A client area no larger than the visible bars
-        ' gives a zero or negative size, which Bitmap rejects with an exception.
-        m_offScreen = New Bitmap(ClientSize.Width - sbv, ClientSize.Height - sbh, Drawing.Imaging.PixelFormat.Format32bppRgb)
+        ' (Mono gives a new handle a 1 x 1 client area) keeps the old bitmap.
+        If ClientSize.Width > sbv AndAlso ClientSize.Height > sbh Then m_offScreen = New Bitmap(ClientSize.Width - sbv, ClientSize.Height - sbh, Drawing.Imaging.PixelFormat.Format32bppRgb)
         '*** Die folgende Abfrage wurde auch hier eingefügt - (Abfrage im ReDim)
         If sbv > 0 And sbh > 0 Then
             m_bCornerRect = True '20.05.2008

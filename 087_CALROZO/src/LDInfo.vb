@@ -317,10 +317,10 @@ Public Class CLinienAnimation
                 GDIWinCE.DeleteObject(hBitmap)
                 GDIWinCE.DeleteObject(hBitmap2)
             Else
-                GDIWin32.DeleteObject(m_penHighlight)
-                GDIWin32.DeleteObject(m_penBorder)
-                GDIWin32.DeleteObject(hBitmap)
-                GDIWin32.DeleteObject(hBitmap2)
+                ModAPIWrapper.DeleteObject(m_penHighlight)
+                ModAPIWrapper.DeleteObject(m_penBorder)
+                ModAPIWrapper.DeleteObject(hBitmap)
+                ModAPIWrapper.DeleteObject(hBitmap2)
             End If
             m_HGFarbe = Nothing
             m_LAList.Clear()

@@ -53,6 +53,8 @@ Partial Public Class frmRuntime
                 Case FeldTypen.DBReport : AufrufHinzufügen(ctl, AufrufFunktion.DBReport)
                 Case FeldTypen.ProtokollBlock : ProtokollBlockHinzuFügen(ctl)
                 Case FeldTypen.Meldestatistik : AufrufHinzufügen(ctl, AufrufFunktion.Meldestatistik)
+                Case FeldTypen.KreisZeiger : KreisZeigerHinzufügen(ctl)
+                Case FeldTypen.Tabelle : TabelleHinzufügen(ctl)
                 Case FeldTypen.Bezeichnung
                     ' Beschriftungen mit Status werden Felder, die anderen zeichnet AdjustLabelLayerRefresh;
                     ' sie sind anfangs sichtbar, Ebene und Script schalten sie danach.
@@ -84,6 +86,57 @@ Partial Public Class frmRuntime
         Me.Invalidate()
         BildErstellen_ende(Bildindex)
     End Sub
+
+    ''' <summary>
+    ''' Kreiszeiger: der Zeiger über dem Skalensymbol (TextVote 0 = Ordner * 100 + Datei in VISSYMBO),
+    ''' Zeigerlänge und -breite in TextVote 1 und 2, Anzeigeform in Nachkomma, unsichtbarer Bereich in
+    ''' FüNull, Zeigerfarbe in Farbwahl 0; Min- und Max-Adresse geben den Bereich.
+    ''' </summary>
+    Public Function KreisZeigerHinzufügen(ByVal ctl As [Global].CControl) As Control
+        Dim c As New CKreisZeiger
+        c.LayerNR = ctl.LayerNR
+        c.Feldnummer = ctl.FeldNum
+        c.Feldname = ctl.FeldNam.Trim
+        c.InfoText = ctl.TextPara(5) * 256 + ctl.TextPara(4)
+        c.Location = New Point(ctl.Position1, ctl.Position2)
+        c.Size = New Size(ctl.Position3, ctl.Position4)
+        c.PVADResse = New PVADR With {.GR = ctl.Adresse1, .PV = ctl.Adresse2, .Offset = ctl.Adresse3, .BitAnzahl = ctl.Adresse4, .ArrayIndex = ctl.BildOffset_Array}
+        c.MinAdresse = New PVADR With {.GR = ctl.MinAdr1, .PV = ctl.MinAdr2, .Offset = ctl.MinAdr3, .BitAnzahl = ctl.MinAdr4, .ArrayIndex = ctl.MinArrayIndex}
+        c.MaxAdresse = New PVADR With {.GR = ctl.MaxAdr1, .PV = ctl.MaxAdr2, .Offset = ctl.MaxAdr3, .BitAnzahl = ctl.MaxAdr4, .ArrayIndex = ctl.MaxArrayIndex}
+        c.Faktor = ConvertString2Double(ctl.Formel.Trim)
+        If c.Faktor = 0 Then c.Faktor = 1
+        c.Offset = ctl.Offset
+        c.AnzeigeTyp = ctl.Nachkomma
+        c.UnsichtbarerBereich = ctl.FüNull
+        c.Winkel = ctl.Winkel
+        c.Zeigerlänge = ctl.TextVote(1)
+        c.Zeigerbreite = ctl.TextVote(2)
+        c.Darstellung_3D = ctl.D3Darst <> 0
+        c.ForeColor = Color.FromArgb(Red(ctl.Farbwahl(0)), Green(ctl.Farbwahl(0)), Blue(ctl.Farbwahl(0)))
+        c.Symbole = New Object() {GetSymbolFromCache(m_ProjectFolder & "VISSYMBO" & Path.DirectorySeparatorChar & (ctl.TextVote(0) \ 100).ToString("D2") & Path.DirectorySeparatorChar & (ctl.TextVote(0) Mod 100).ToString("D2") & ".png")}
+        c.ArrayItem = ctl.BildOffset_Array
+        c.Aktualisieren()
+        Me.Controls.Add(c)
+        Return c
+    End Function
+
+    ''' <summary>
+    ''' Tabelle: Scripte füllen sie über ihre Feldnummer (TabInit, TabWriteCel); EinFeld 1 schreibt die
+    ''' gewählte Zeile in die PV.
+    ''' </summary>
+    Public Function TabelleHinzufügen(ByVal ctl As [Global].CControl) As Control
+        Dim c As New CTabelle
+        c.LayerNR = ctl.LayerNR
+        c.Feldnummer = ctl.FeldNum
+        c.Feldname = ctl.FeldNam.Trim
+        c.InfoText = ctl.TextPara(5) * 256 + ctl.TextPara(4)
+        ' Größe vor der Lage: die Liste legt ihr Bild bei jeder Größenänderung neu an.
+        c.Bounds = New Rectangle(ctl.Position1, ctl.Position2, ctl.Position3, ctl.Position4)
+        c.PVADResse = New PVADR With {.GR = ctl.Adresse1, .PV = ctl.Adresse2, .Offset = ctl.Adresse3, .BitAnzahl = ctl.Adresse4, .ArrayIndex = ctl.BildOffset_Array}
+        c.SingleClickPV = ctl.EinFeld <> 0
+        Me.Controls.Add(c)
+        Return c
+    End Function
 
     ''' <summary>
     ''' Zusatzdaten eines Feldes aus seinem 128-Byte-Satz in FELDE (Byte 0 bleibt ungelesen), wie
