@@ -166,6 +166,8 @@ Partial Public Module ModGlobal
                 ' A trailing separator is ensured so file names can be appended directly.
                 If Not Projekt.Meldeordner.EndsWith(IO.Path.DirectorySeparatorChar) Then Projekt.Meldeordner &= IO.Path.DirectorySeparatorChar
                 Projekt.MeldeArchiv = Encoding.Default.GetString(data, 1113, 60).Trim()
+                ' A relative picture-alarm prefix lies in the project folder, as the alarm folder does.
+                If Projekt.MeldeArchiv <> "" AndAlso Not IO.Path.IsPathRooted(Projekt.MeldeArchiv) Then Projekt.MeldeArchiv = IO.Path.Combine(m_ProjectFolder, Projekt.MeldeArchiv)
                 ' GR, PV and Offset of the alarm pointers lie in three parallel byte columns
                 ' starting at 1001, 1017 and 1033, indexed by the same slot. BitAnzahl lies in
                 ' 2-byte pairs from 1049. For example, slot 2 uses 1002, 1018, 1034 and 1051/1052.
@@ -431,7 +433,8 @@ Partial Public Module ModGlobal
                 [Global].Rezeptur.Verkettungen = Projekt.Rezept5
                 [Global].Rezeptur.Initialisieren()
 
-                Projekt.RezeptOrdner = Encoding.Default.GetString(data, 637, 60).TrimEnd()
+                ' An empty or relative recipe folder lies in the project folder.
+                Projekt.RezeptOrdner = IO.Path.Combine(m_ProjectFolder, Encoding.Default.GetString(data, 637, 60).TrimEnd())
                 If Projekt.Rezept = 1 Then [Global].Rezeptur.GetDBConnection()
 
                 ' This runs after the password slots have their final values.
