@@ -201,22 +201,32 @@ namespace ValvoTra
 			return n;
 		}
 
+		// Stellt f an ort ins Bild und ins Projekt; ein Feld, das zurückkommt (Rückgängig, Makro),
+		// behält seine Nummer, wenn sie im Bild frei ist. rückgängig legt das Einfügen auf den
+		// Rückgängig-Stapel.
 		public void addNewField(Feld f, Point ort, bool rückgängig)
 		{
-			addNewField(f);
-			if (f != null) f.Location = ort;
-		}
-
-		public void addNewField(Feld f)
-		{
 			if (f == null) return;
+			bool frei = f.FeldNummer > 0 && !UsedFieldNumberList.Contains(f.FeldNummer);
 			f.BildNr = m_Nr;
-			f.FeldNummer = FreieFeldnummer();
-			f.Location = new Point(m_Cursor.X, m_Cursor.Y);
+			if (!frei) f.FeldNummer = FreieFeldnummer();
+			f.Location = ort;
 			addExistingField(f, true);
 			GlobalFile.glbProject.fieldProperties.Add(f);
 			SetFeld(f.FeldNummer, true);
 			GlobalFile.SetChangeFlag(true);
+			if (rückgängig) Rückgängig(new List<Feld> { f }, UndoRedoType.NewFieldsInserted);
+		}
+
+		public void addNewField(Feld f)
+		{
+			addNewField(f, new Point(m_Cursor.X, m_Cursor.Y), true);
+		}
+
+		private void Rückgängig(List<Feld> felder, UndoRedoType typ)
+		{
+			if (felder.Count > 0 && GlobalFile.frmMain0 != null)
+				GlobalFile.frmMain0.PushToUndoStack(new UndoRedoObject(felder, typ, string.Empty, null));
 		}
 
 		/// <summary>Stellt ein Feld des Projekts auf die Fläche (ohne es dem Projekt hinzuzufügen).</summary>
@@ -245,7 +255,7 @@ namespace ValvoTra
 			{
 				neu.Location = alt.Location;
 				neu.FeldNummer = alt.FeldNummer;
-				deleteObject(alt, true);
+				deleteObject(alt, false);
 			}
 			neu.BildNr = m_Nr;
 			addExistingField(neu, true);
@@ -253,15 +263,16 @@ namespace ValvoTra
 			GlobalFile.SetChangeFlag(true);
 		}
 
-		public void deleteObject(object o, bool ausProjekt = true)
+		// Nimmt das Feld aus Bild und Projekt; rückgängig legt das Löschen auf den Rückgängig-Stapel.
+		public void deleteObject(object o, bool rückgängig = true)
 		{
 			Feld f = o as Feld;
 			if (f == null) return;
+			if (rückgängig) Rückgängig(new List<Feld> { f }, UndoRedoType.FieldsDeleted);
 			MyPicture.Controls.Remove(f);
 			selectedFields.Remove(f);
 			UsedFieldNumberList.Remove(f.FeldNummer);
-			if (ausProjekt)
-				GlobalFile.glbProject.fieldProperties.Remove(f);
+			GlobalFile.glbProject.fieldProperties.Remove(f);
 			if (currentField == f)
 			{
 				currentField = null;
@@ -272,17 +283,17 @@ namespace ValvoTra
 
 		public void DeleteSelectedObject()
 		{
-			foreach (Feld f in selectedFields.ToList())
-				deleteObject(f, true);
-			if (currentField != null)
-				deleteObject(currentField, true);
+			List<Feld> felder = Auswahl().ToList();
+			Rückgängig(felder, UndoRedoType.FieldsDeleted);
+			foreach (Feld f in felder)
+				deleteObject(f, false);
 			AktualisiereFeldListe();
 		}
 
 		public void RemoveDragDropFields(List<Feld> felder)
 		{
 			foreach (Feld f in felder)
-				deleteObject(f, true);
+				deleteObject(f, false);
 		}
 
 		// Macht das Feld mit dieser Nummer zum aktuellen; autoscroll rollt es in den sichtbaren Bereich.
@@ -400,28 +411,26 @@ namespace ValvoTra
 		public void cutFields()
 		{
 			copyFields();
-			foreach (Feld f in GlobalFile.FieldClipBoard)
-				deleteObject(f, true);
+			DeleteSelectedObject();
 		}
 
 		// Fügt Kopien der Felder der Zwischenablage ein, um versatz Punkte verschoben.
 		public void pasteFields(int versatz)
 		{
-			foreach (Feld f in GlobalFile.FieldClipBoard)
-				Kopie(f, versatz);
+			Rückgängig(GlobalFile.FieldClipBoard.Select(f => Kopie(f, versatz)).ToList(), UndoRedoType.NewFieldsInserted);
 		}
 
 		public void DirectCopyFields()
 		{
-			foreach (Feld f in Auswahl().ToList())
-				Kopie(f, GlobalFile.RasterAbstand);
+			Rückgängig(Auswahl().ToList().Select(f => Kopie(f, GlobalFile.RasterAbstand)).ToList(), UndoRedoType.NewFieldsInserted);
 		}
 
 		public void DuplicateMultiple(int anzahl)
 		{
+			List<Feld> felder = Auswahl().ToList(), neu = new List<Feld>();
 			for (int i = 1; i <= anzahl; i++)
-				foreach (Feld f in Auswahl().ToList())
-					Kopie(f, i * GlobalFile.RasterAbstand);
+				neu.AddRange(felder.Select(f => Kopie(f, i * GlobalFile.RasterAbstand)).ToList());
+			Rückgängig(neu, UndoRedoType.NewFieldsInserted);
 		}
 
 		private IEnumerable<Feld> Auswahl()
@@ -430,12 +439,12 @@ namespace ValvoTra
 			return currentField == null ? new Feld[0] : new[] { currentField };
 		}
 
-		private void Kopie(Feld f, int versatz)
+		private Feld Kopie(Feld f, int versatz)
 		{
 			Feld neu = null;
 			f.Copy(ref neu);
-			addNewField(neu);
-			neu.Location = new Point(f.Left + versatz, f.Top + versatz);
+			addNewField(neu, new Point(f.Left + versatz, f.Top + versatz), false);
+			return neu;
 		}
 
 		#endregion

@@ -1,0 +1,177 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using Xunit;
+using static Editor.Tests.Editor;
+
+namespace Editor.Tests
+{
+	// Bilder, Container, Ebenen und Felder (Menüs Bild, Container, Ebene, Feld): jeder Test ruft die
+	// Handler der Menüpunkte und Dialoge und prüft das gespeicherte Projekt, wie die Laufzeit es liest.
+	public class BildFeldTests
+	{
+		const BindingFlags Alles = BindingFlags.Instance | BindingFlags.Static | BindingFlags.Public | BindingFlags.NonPublic;
+
+		// Ein Satz von FELDBnnn (316 Byte, frmRuntime FeldDateiZuordnen) und die Ebene aus FELDEnnn.
+		public class Satz
+		{
+			public int Nummer, Typ, X, Y, B, H, GR, PV, Bits, Ebene, Container;
+		}
+
+		static List<Satz> Sätze(string ordner, int bild)
+		{
+			string nr = bild.ToString("000");
+			byte[] b = File.ReadAllBytes(Path.Combine(ordner, "Beispiel", "FELDB" + nr));
+			byte[] e = File.ReadAllBytes(Path.Combine(ordner, "Beispiel", "FELDE" + nr));
+			var l = new List<Satz>();
+			for (int i = 0; (i + 1) * 316 <= b.Length; i++)
+			{
+				int o = i * 316;
+				l.Add(new Satz
+				{
+					Nummer = BitConverter.ToInt16(b, o), Typ = BitConverter.ToInt16(b, o + 32),
+					X = BitConverter.ToInt16(b, o + 34), Y = BitConverter.ToInt16(b, o + 36), B = BitConverter.ToInt16(b, o + 38), H = BitConverter.ToInt16(b, o + 40),
+					GR = b[o + 42], PV = b[o + 43], Bits = BitConverter.ToInt16(b, o + 45),
+					Ebene = e[i * 128 + 1], Container = BitConverter.ToInt16(e, i * 128 + 17)
+				});
+			}
+			return l;
+		}
+
+		// Ruft den Handler name des Formulars f (wie ein Klick auf den Menüpunkt oder Knopf).
+		static void Klick(object f, string name)
+		{
+			f.GetType().GetMethod(name, Alles).Invoke(f, new object[] { null, EventArgs.Empty });
+		}
+
+		static T Feld<T>(object f, string name)
+		{
+			FieldInfo fi = f.GetType().GetField(name, Alles);
+			return (T)(fi != null ? fi.GetValue(f) : f.GetType().GetProperty(name, Alles).GetValue(f));
+		}
+
+		static Type GlobalFile => typeof(ValvoTra.frmMain).Assembly.GetType("ValvoTra.GlobalFile");
+
+		static T Global<T>(string name)
+		{
+			return (T)GlobalFile.GetField(name, Alles).GetValue(null);
+		}
+
+		// Öffnet einen modalen Dialog über den Handler des Hauptfensters und gibt ihn zurück.
+		static T Dialog<T>(string handler) where T : Form
+		{
+			ImFenster(() => { Haupt.BeginInvoke(new Action(() => Klick(Haupt, handler))); return true; });
+			T dlg = null;
+			Assert.True(Warten(() => (dlg = ImFenster(() => Application.OpenForms.OfType<T>().FirstOrDefault(x => x.Visible))) != null, 30), typeof(T).Name + " erscheint nicht");
+			return dlg;
+		}
+
+		static void Speichern()
+		{
+			ImFenster(() => { Klick(Haupt, "ProjectSaveToolStripMenuItem_Click"); return true; });
+		}
+
+		static IEnumerable<ToolStripMenuItem> Blätter(ToolStripMenuItem m)
+		{
+			foreach (ToolStripMenuItem k in m.DropDownItems.OfType<ToolStripMenuItem>())
+				if (k.DropDownItems.Count == 0) yield return k;
+				else foreach (ToolStripMenuItem b in Blätter(k)) yield return b;
+		}
+
+		static IEnumerable<GridItem> Zeilen(GridItem g)
+		{
+			foreach (GridItem k in g.GridItems)
+			{
+				yield return k;
+				foreach (GridItem u in Zeilen(k)) yield return u;
+			}
+		}
+
+		// Trägt im Eigenschaftsfenster (frmProperties) in die Zeile der Eigenschaft name den Text ein,
+		// wie der Benutzer ihn tippt (der Konverter der Eigenschaft liest ihn); false, wenn das
+		// gewählte Feld die Eigenschaft nicht hat oder den Wert nicht nimmt.
+		static bool Eintragen(string name, string text)
+		{
+			var grid = Feld<PropertyGrid>(Global<ValvoTra.frmProperties>("frmProperties0"), "PropertyGrid");
+			GridItem g = grid.SelectedGridItem;
+			if (g == null) return false;
+			while (g.Parent != null) g = g.Parent;
+			GridItem zeile = Zeilen(g).FirstOrDefault(z => z.PropertyDescriptor != null && z.PropertyDescriptor.Name == name);
+			if (zeile == null) return false;
+			return (bool)zeile.GetType().GetMethod("SetValue", Alles).Invoke(zeile, new object[] { text, null });
+		}
+
+		// Bild -> Neu: der Bildassistent legt Bild nr (800 x 600, eine Farbe) an; es öffnet sich.
+		static ValvoTra.FrmBild NeuesBild(int nr, string name)
+		{
+			var wiz = Dialog<ValvoTra.frmPictureWizard>("PictureNewToolStripMenuItem_Click");
+			ImFenster(() =>
+			{
+				Feld<TextBox>(wiz, "txtName").Text = name;
+				Feld<NumericUpDown>(wiz, "nudNumber").Value = nr;
+				Feld<RadioButton>(wiz, "rdbColor").Checked = true;
+				Feld<Label>(wiz, "lblBackgroundColor").BackColor = System.Drawing.Color.White;
+				Feld<RadioButton>(wiz, "rdbFormatUser").Checked = true;
+				Feld<TextBox>(wiz, "txtFormatWidth").Text = "800";
+				Feld<TextBox>(wiz, "txtFormatHeight").Text = "600";
+				Klick(wiz, "btnCreatePicture_Click");
+				return true;
+			});
+			Assert.True(Warten(() => ImFenster(() => Haupt.getLoadedPicture(nr) != null && Haupt.currentPicture == Haupt.getLoadedPicture(nr)), 30), "Bild " + nr + " öffnet nicht");
+			return ImFenster(() => Haupt.currentPicture);
+		}
+
+		// Bild -> Neu, dann jeder Eintrag von Feld -> Neu: das neue Feld steht im Bild; Lage, Größe und
+		// PV (GR 4, PV 25 ...) kommen über das Eigenschaftsfenster. Projekt -> Speichern schreibt
+		// FELDB250/FELDE250 mit Typ, Lage und PV jedes Feldes, BILD_250.png und den Bildnamen. (So
+		// entstand Bild 25 des Beispielprojekts, das Runtime.Tests BildFeldTests in der Laufzeit zeigt.)
+		[Fact]
+		public void Neues_Bild_mit_jedem_Feldtyp_wird_gespeichert()
+		{
+			Getrennt(ordner =>
+			{
+				var bild = NeuesBild(250, "Editorbild");
+				var erwartet = ImFenster(() =>
+				{
+					var l = new List<Satz>();
+					int x = 10, y = 50, zeile = 0, i = 0;
+					foreach (ToolStripMenuItem m in Blätter(Feld<ToolStripMenuItem>(Haupt, "FieldNewToolStripMenuItem")))
+					{
+						ValvoTra.Feld vorher = bild.currentField;
+						typeof(ToolStripItem).GetMethod("OnClick", Alles).Invoke(m, new object[] { EventArgs.Empty });
+						ValvoTra.Feld f = bild.currentField;
+						Assert.True(f != null && f != vorher && f.Parent == bild.MyPicture, m.Name + " legt kein Feld an");
+						Eintragen("FieldWidth", Math.Min(f.Width, 200).ToString());
+						Eintragen("FieldHeight", Math.Min(f.Height, 100).ToString());
+						if (x + f.Width > 790) { x = 10; y += zeile + 10; zeile = 0; }
+						Assert.True(Eintragen("XPos", x.ToString()) && Eintragen("YPos", y.ToString()), m.Name);
+						bool pv = Eintragen("Adresse", "4/" + (25 + i) + "/0/16") || Eintragen("Adresse", "4/" + (25 + i) + "/0/1");
+						l.Add(new Satz { Nummer = f.FeldNummer, Typ = f.numericValue(), X = x, Y = y, B = f.Width, H = f.Height, GR = pv ? 4 : -1, PV = pv ? 25 + i : -1 });
+						x += f.Width + 10;
+						zeile = Math.Max(zeile, f.Height);
+						i++;
+					}
+					return l;
+				});
+				Assert.Equal(38, erwartet.Count);
+				Speichern();
+
+				var sätze = Sätze(ordner, 250);
+				Assert.Equal(erwartet.Select(s => s.Nummer), sätze.Select(s => s.Nummer));
+				foreach (var s in erwartet)
+				{
+					var g = sätze.Single(t => t.Nummer == s.Nummer);
+					Assert.Equal(new[] { s.Typ, s.X, s.Y, s.B, s.H }, new[] { g.Typ, g.X, g.Y, g.B, g.H });
+					if (s.GR >= 0) Assert.Equal(new[] { 4, s.PV }, new[] { g.GR, g.PV });
+				}
+				// Jeder Feldtyp der Laufzeit (Feldtypen 0 bis 40 ohne 15, 18, 32) kommt vor.
+				Assert.Equal(Enumerable.Range(0, 41).Except(new[] { 15, 18, 32 }), sätze.Select(s => s.Typ).Distinct().OrderBy(t => t));
+				Assert.True(File.Exists(Path.Combine(ordner, "Beispiel", "BILD_250.png")));
+				Assert.Contains("249:Editorbild", File.ReadAllLines(Path.Combine(ordner, "Beispiel", "PictureNames.TXT")));
+			});
+		}
+	}
+}
