@@ -25,7 +25,8 @@ namespace Editor.Tests
 		{
 			string nr = bild.ToString("000");
 			byte[] b = File.ReadAllBytes(Path.Combine(ordner, "Beispiel", "FELDB" + nr));
-			byte[] e = File.ReadAllBytes(Path.Combine(ordner, "Beispiel", "FELDE" + nr));
+			string erw = Path.Combine(ordner, "Beispiel", "FELDE" + nr);
+			byte[] e = File.Exists(erw) ? File.ReadAllBytes(erw) : new byte[b.Length / 316 * 128];
 			var l = new List<Satz>();
 			for (int i = 0; (i + 1) * 316 <= b.Length; i++)
 			{
@@ -45,6 +46,11 @@ namespace Editor.Tests
 		static void Klick(object f, string name)
 		{
 			f.GetType().GetMethod(name, Alles).Invoke(f, new object[] { null, EventArgs.Empty });
+		}
+
+		static void Klick2(object f, string name, EventArgs e)
+		{
+			f.GetType().GetMethod(name, Alles).Invoke(f, new object[] { null, e });
 		}
 
 		static T Feld<T>(object f, string name)
@@ -171,6 +177,94 @@ namespace Editor.Tests
 				Assert.Equal(Enumerable.Range(0, 41).Except(new[] { 15, 18, 32 }), sätze.Select(s => s.Typ).Distinct().OrderBy(t => t));
 				Assert.True(File.Exists(Path.Combine(ordner, "Beispiel", "BILD_250.png")));
 				Assert.Contains("249:Editorbild", File.ReadAllLines(Path.Combine(ordner, "Beispiel", "PictureNames.TXT")));
+			});
+		}
+
+		static ValvoTra.Projekt_Type Projekt => Global<ValvoTra.Projekt_Type>("glbProject");
+
+		// Öffnet Bild nr des Projekts (wie ein Doppelklick in der Bildliste) und wählt Feld feld.
+		static ValvoTra.FrmBild Bild(int nr, int feld)
+		{
+			return ImFenster(() =>
+			{
+				var b = Haupt.Load_Existing_Picture(Projekt.Filename, nr);
+				b.SetFeld(feld, false);
+				return b;
+			});
+		}
+
+		// Feld -> Kopieren und Einfügen auf Bild 2, dann Rückgängig, Wiederherstellen, Ausschneiden und
+		// Rückgängig: nach jedem Schritt speichert Projekt -> Speichern FELDB002 mit der Kopie oder ohne sie.
+		[Fact]
+		public void Kopieren_Einfuegen_Rueckgaengig_und_Wiederherstellen_stehen_im_gespeicherten_Bild()
+		{
+			Getrennt(ordner =>
+			{
+				var vorher = Sätze(ordner, 2);
+				var wert = vorher.Single(s => s.Typ == 3);
+				var bild = Bild(2, wert.Nummer);
+				Func<string, List<Satz>> schritt = handler =>
+				{
+					ImFenster(() => { Klick(Haupt, handler); return true; });
+					Speichern();
+					return Sätze(ordner, 2);
+				};
+				ImFenster(() => { Klick(Haupt, "Feld_kopieren_Click"); return true; });
+				var eingefügt = schritt("Feld_Paste_Click");
+				Assert.Equal(vorher.Count + 1, eingefügt.Count);
+				var kopie = eingefügt.Single(s => !vorher.Any(v => v.Nummer == s.Nummer));
+				Assert.Equal(new[] { 3, wert.GR, wert.PV, wert.X, wert.Y }, new[] { kopie.Typ, kopie.GR, kopie.PV, kopie.X, kopie.Y });
+				Assert.Equal(vorher.Select(s => s.Nummer), schritt("mnuUndo_Click").Select(s => s.Nummer));
+				Assert.Equal(eingefügt.Select(s => s.Nummer), schritt("mnuRedo_Click").Select(s => s.Nummer));
+				ImFenster(() => { bild.SetFeld(kopie.Nummer, false); return true; });
+				Assert.Equal(vorher.Select(s => s.Nummer), schritt("Feld_Cut_Click").Select(s => s.Nummer));
+				Assert.Equal(eingefügt.Select(s => s.Nummer).OrderBy(n => n), schritt("mnuUndo_Click").Select(s => s.Nummer).OrderBy(n => n));
+			});
+		}
+
+		// Die Nummer eines anderen Feldes im Eigenschaftsfenster: das Feld behält seine Nummer (der
+		// Setter von Feld.FeldNummer weist eine im Bild vergebene Nummer ab); eine freie nimmt es.
+		[Fact]
+		public void Vergebene_Feldnummer_wird_abgewiesen()
+		{
+			Getrennt(ordner =>
+			{
+				var vorher = Sätze(ordner, 2);
+				int nr = vorher[0].Nummer, andere = vorher[1].Nummer;
+				var bild = Bild(2, nr);
+				ImFenster(() => Eintragen("FeldNummer", andere.ToString()));
+				Assert.Equal(nr, ImFenster(() => bild.currentField.FeldNummer));
+				Speichern();
+				Assert.Equal(vorher.Select(s => s.Nummer), Sätze(ordner, 2).Select(s => s.Nummer));
+				Assert.True(ImFenster(() => Eintragen("FeldNummer", "77")));
+				Speichern();
+				Assert.Contains(77, Sätze(ordner, 2).Select(s => s.Nummer));
+			});
+		}
+
+		// Ebene 3 im Eigenschaftsfenster: FELDE002 hält sie (Byte 1, wie die Laufzeit sie liest); Ebene
+		// -> 3 blendet das Feld aus und wieder ein, Ebene -> Alle aus und Alle ebenso.
+		[Fact]
+		public void Ebene_des_Feldes_wird_gespeichert_und_schaltet_es()
+		{
+			Getrennt(ordner =>
+			{
+				int nr = Sätze(ordner, 2).Single(s => s.Typ == 3).Nummer;
+				var bild = Bild(2, nr);
+				var feld = ImFenster(() => bild.currentField);
+				Assert.True(ImFenster(() => Eintragen("Layer", "3")));
+				Speichern();
+				Assert.Equal(3, Sätze(ordner, 2).Single(s => s.Nummer == nr).Ebene);
+				Func<string, bool> ebene = punkt => ImFenster(() =>
+				{
+					Klick(Haupt, "LayerGenerellToolStripMenuItem_DropDownOpening");
+					Klick2(Haupt, "LayerGenerellToolStripMenuItem_DropDownItemClicked", new ToolStripItemClickedEventArgs(Feld<ToolStripMenuItem>(Haupt, punkt)));
+					return feld.Visible;
+				});
+				Assert.False(ebene("Layer3ToolStripMenuItem"));
+				Assert.True(ebene("Layer3ToolStripMenuItem"));
+				Assert.False(ebene("LayerAllOffToolStripMenuItem"));
+				Assert.True(ebene("LayerAllToolStripMenuItem"));
 			});
 		}
 	}
