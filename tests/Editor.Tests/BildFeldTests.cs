@@ -21,11 +21,11 @@ namespace Editor.Tests
 			public int Nummer, Typ, X, Y, B, H, GR, PV, Bits, Ebene, Container;
 		}
 
-		static List<Satz> Sätze(string ordner, int bild)
+		static List<Satz> Sätze(string ordner, int bild, string felder = "FELDB", string zusatz = "FELDE")
 		{
-			string nr = bild.ToString("000");
-			byte[] b = File.ReadAllBytes(Path.Combine(ordner, "Beispiel", "FELDB" + nr));
-			string erw = Path.Combine(ordner, "Beispiel", "FELDE" + nr);
+			string nr = bild > 0 ? bild.ToString("000") : string.Empty;
+			byte[] b = File.ReadAllBytes(Path.Combine(ordner, "Beispiel", felder + nr));
+			string erw = Path.Combine(ordner, "Beispiel", zusatz + nr);
 			byte[] e = File.Exists(erw) ? File.ReadAllBytes(erw) : new byte[b.Length / 316 * 128];
 			var l = new List<Satz>();
 			for (int i = 0; (i + 1) * 316 <= b.Length; i++)
@@ -265,6 +265,52 @@ namespace Editor.Tests
 				Assert.True(ebene("Layer3ToolStripMenuItem"));
 				Assert.False(ebene("LayerAllOffToolStripMenuItem"));
 				Assert.True(ebene("LayerAllToolStripMenuItem"));
+			});
+		}
+
+		// Container -> Neu legt den ersten freien Container an und öffnet ihn; ein Dezimalfeld (PV 4/90)
+		// kommt hinein. Bild -> Container einfügen setzt ihn in Bild 2. Projekt -> Speichern schreibt FeldCnnn und in
+		// FELDB002 den Container (Typ 99, Nummer in Winkel) mit seinem Feld an seiner Stelle, Nummer
+		// 10000 + Feldnummer, Containernummer in FELDE002.
+		[Fact]
+		public void Neuer_Container_im_Bild_wird_mit_seinen_Feldern_gespeichert()
+		{
+			Getrennt(ordner =>
+			{
+				var wiz = Dialog<ValvoTra.frmPictureWizard>("Container_NewToolStripMenuItem_Click");
+				ImFenster(() =>
+				{
+					Feld<TextBox>(wiz, "txtName").Text = "Pumpe";
+					Feld<RadioButton>(wiz, "rdbColor").Checked = true;
+					Feld<RadioButton>(wiz, "rdbFormatUser").Checked = true;
+					Feld<TextBox>(wiz, "txtFormatWidth").Text = "200";
+					Feld<TextBox>(wiz, "txtFormatHeight").Text = "100";
+					Klick(wiz, "btnCreatePicture_Click");
+					return true;
+				});
+				Assert.True(Warten(() => ImFenster(() => Haupt.currentPicture != null && Haupt.currentPicture.Mode == ValvoTra.EditingMode.Container), 30), "Der Container öffnet nicht");
+				int nr = ImFenster(() => -Haupt.currentPicture.Nr);
+				ImFenster(() =>
+				{
+					Klick(Haupt, "newField_Dezimal_Click");
+					Assert.True(Eintragen("XPos", "20") && Eintragen("YPos", "30") && Eintragen("Adresse", "4/90/0/16"));
+					return true;
+				});
+				var bild = Bild(2, 0);
+				var vorschau = Dialog<ValvoTra.frmContainerPreview>("PictureInsertContainerToolStripMenuItem_Click");
+				ImFenster(() => { Klick(vorschau, "btnOK_Click"); return true; });
+				var container = ImFenster(() => bild.currentField);
+				Assert.IsType<ValvoTra.Container>(container);
+				ImFenster(() => Eintragen("XPos", "300") && Eintragen("YPos", "200"));
+				Speichern();
+
+				Assert.Single(Sätze(ordner, 0, "FeldC" + nr.ToString("000"), "FeldF" + nr.ToString("000")));
+				var sätze = Sätze(ordner, 2);
+				var c = sätze.Single(s => s.Typ == 99);
+				var k = sätze.Single(s => s.Nummer >= 10000);
+				Assert.Equal(new[] { 300, 200 }, new[] { c.X, c.Y });
+				Assert.Equal(new[] { 3, 320, 230, 4, 90, nr }, new[] { k.Typ, k.X, k.Y, k.GR, k.PV, k.Container });
+				Assert.Equal(sätze.IndexOf(c) + 1, sätze.IndexOf(k));
 			});
 		}
 	}

@@ -476,7 +476,6 @@ namespace ValvoTra
 				// changed, so the flag is saved here and restored at the end.
 				bool changeFlag = GlobalFile.ChangeFlag();
 				FrmBild frm = new FrmBild(cntrPath, -this.nr, true);
-				frm.MdiParent = GlobalFile.frmMain0;
 				frm.Tag = cntrPath;
 				frm.TabText = Strings.Format(this.nr, "000");
 

@@ -211,8 +211,9 @@ namespace ValvoTra
 			f.BildNr = m_Nr;
 			if (!frei) f.FeldNummer = FreieFeldnummer();
 			f.Location = ort;
-			addExistingField(f, true);
+			// Erst ins Projekt: im Containereditor übernimmt ControlAdded das Feld in den Container.
 			GlobalFile.glbProject.fieldProperties.Add(f);
+			addExistingField(f, true);
 			SetFeld(f.FeldNummer, true);
 			GlobalFile.SetChangeFlag(true);
 			if (rückgängig) Rückgängig(new List<Feld> { f }, UndoRedoType.NewFieldsInserted);
@@ -738,7 +739,7 @@ namespace ValvoTra
 
 		public void loadContainer(int nr)
 		{
-			Container c = new Container(nr);
+			Container c = new Container(nr, true);
 			addNewField(c);
 		}
 

@@ -977,7 +977,7 @@ namespace ValvoTra
 
 			//Kontrollieren ob _tmpImg-Verzeichnis exisitiert
 			string tmpImgPath = GlobalFile.glbProject.Path;
-			if (!tmpImgPath.EndsWith(@"\")) tmpImgPath += @"\";
+			if (!tmpImgPath.EndsWith("/")) tmpImgPath += "/";
 			tmpImgPath += "tmpImg";
 			if (!Directory.Exists(tmpImgPath))
 			{
