@@ -313,5 +313,50 @@ namespace Editor.Tests
 				Assert.Equal(sätze.IndexOf(c) + 1, sätze.IndexOf(k));
 			});
 		}
+
+		// Bild -> Name ändern, Felder fixieren, Spiegeln (horizontal, vertikal) und Größe ändern auf
+		// Bild 2: gespeichert stehen der neue Name in PictureNames.TXT, die gespiegelten Feldlagen in
+		// FELDB002 und BILD_002.png in der neuen Größe.
+		[Fact]
+		public void Bild_umbenennen_spiegeln_und_Groesse_aendern()
+		{
+			Getrennt(ordner =>
+			{
+				var vorher = Sätze(ordner, 2);
+				var bild = Bild(2, vorher[0].Nummer);
+				ImFenster(() =>
+				{
+					Klick(Haupt, "PictureGenerellToolStripMenuItem_DropDownOpening");
+					Feld<ToolStripMenuItem>(Haupt, "PictureChangeNameToolStripMenuItem").DropDownItems.OfType<ToolStripTextBox>().Single(t => t.Name == "txt2").Text = "Bits neu";
+					Klick(Haupt, "PictureFixFieldsToolStripMenuItem_Click");
+					Assert.True(bild.fieldsFixed);
+					Klick(Haupt, "PictureMirrorHorizontalToolStripMenuItem_Click");
+					Klick(Haupt, "PictureMirrorVerticalToolStripMenuItem_Click");
+					return true;
+				});
+				var größe = Dialog<ValvoTra.frmPictureSize>("PictureChangeSizeToolStripMenuItem_Click");
+				ImFenster(() =>
+				{
+					Feld<RadioButton>(größe, "rdbFormatUser").Checked = true;
+					Feld<TextBox>(größe, "txtFormatWidth").Text = "1000";
+					Feld<TextBox>(größe, "txtFormatHeight").Text = "700";
+					Feld<CheckBox>(größe, "chkConvertFields").Checked = false;
+					Feld<Button>(größe, "btnCreatePicture").PerformClick();
+					return true;
+				});
+				Assert.True(Warten(() => ImFenster(() => bild.MyPicture.Image.Width == 1000), 10));
+				Speichern();
+
+				Assert.Contains("1:Bits neu", File.ReadAllLines(Path.Combine(ordner, "Beispiel", "PictureNames.TXT")));
+				var nachher = Sätze(ordner, 2);
+				foreach (var s in vorher)
+				{
+					var n = nachher.Single(t => t.Nummer == s.Nummer);
+					Assert.Equal(new[] { 640 - s.X - s.B, 480 - s.Y - s.H }, new[] { n.X, n.Y });
+				}
+				using (var png = System.Drawing.Image.FromFile(Path.Combine(ordner, "Beispiel", "BILD_002.png")))
+					Assert.Equal(new System.Drawing.Size(1000, 700), png.Size);
+			});
+		}
 	}
 }

@@ -85,7 +85,8 @@ namespace ValvoTra
 				m.Size = new Size(GlobalFile.MarkerSize, GlobalFile.MarkerSize);
 				m.BackColor = GlobalFile.MarkerColor;
 				m.Visible = false;
-				MyPicture.Controls.Add(m);
+				// Die Marker liegen über dem Bild, nicht darin: MyPicture.Controls hält nur Felder.
+				ScrollPanel.Controls.Add(m);
 			}
 			LadeBild(bilddatei);
 			ToolStripMenuItem3 = new ToolStripMenuItem(GlobalFile.Language.GetString("*Field_New"));
@@ -475,9 +476,9 @@ namespace ValvoTra
 				Marker_Visible(false);
 				return;
 			}
-			int s = ObjectMarker_Left_Top.Width;
-			int l = f.Left - s, m = f.Left + (f.Width - s) / 2, r = f.Right;
-			int o = f.Top - s, mi = f.Top + (f.Height - s) / 2, u = f.Bottom;
+			int s = ObjectMarker_Left_Top.Width, x = MyPicture.Left, y = MyPicture.Top;
+			int l = x + f.Left - s, m = x + f.Left + (f.Width - s) / 2, r = x + f.Right;
+			int o = y + f.Top - s, mi = y + f.Top + (f.Height - s) / 2, u = y + f.Bottom;
 			ObjectMarker_Left_Top.Location = new Point(l, o);
 			ObjectMarker_Left_Middle.Location = new Point(l, mi);
 			ObjectMarker_Left_Bottom.Location = new Point(l, u);

@@ -142,6 +142,9 @@ namespace ValvoTra
 				double hMult = (double)sizeDlg.getSize.Height / img.Height;
 				ResizeImage(sizeDlg.getSize, ref img, sizeDlg.StretchImage);
 				bild.MyPicture.Image = img;
+				// Wie beim Spiegeln: das Bild in tmpImg, Projekt -> Speichern übernimmt es.
+				Directory.CreateDirectory(Path.Combine(GlobalFile.glbProject.Path, "tmpImg"));
+				img.Save(Path.Combine(GlobalFile.glbProject.Path, "tmpImg/BILD_" + Strings.Format(bild.Nr, "000") + ".png"), System.Drawing.Imaging.ImageFormat.Png);
 				if (sizeDlg.ConvertFields)
 					foreach (Feld f in bild.MyPicture.Controls.OfType<Feld>())
 					{
