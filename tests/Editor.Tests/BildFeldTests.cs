@@ -358,5 +358,57 @@ namespace Editor.Tests
 					Assert.Equal(new System.Drawing.Size(1000, 700), png.Size);
 			});
 		}
+
+		// Antwortet auf die Meldung (MsgBox) des Editors mit dem Knopf antwort.
+		static void Antworten(DialogResult antwort)
+		{
+			Button b = null;
+			Assert.True(Warten(() => (b = ImFenster(() => Application.OpenForms.Cast<Form>().Where(f => f.Visible && f.GetType().Name == "MessageBoxForm").SelectMany(f => Alle(f)).OfType<Button>().FirstOrDefault(k => k.DialogResult == antwort || k.Text == antwort.ToString()))) != null, 20), "keine Meldung");
+			ImFenster(() => { b.PerformClick(); return true; });
+		}
+
+		// Feld -> Alles auswählen, Auswahl umkehren, Direkt kopieren, Verschieben/Duplizieren,
+		// Nummerierung horizontal (mit Ja) und Löschen auf Bild 2, gespeichert in FELDB002.
+		[Fact]
+		public void Feldmenue_Auswahl_Kopien_Nummerierung_und_Loeschen()
+		{
+			Getrennt(ordner =>
+			{
+				var vorher = Sätze(ordner, 2);
+				var wert = vorher.Single(s => s.Typ == 3);
+				var bild = Bild(2, wert.Nummer);
+				int raster = Global<int>("RasterAbstand");
+				ImFenster(() =>
+				{
+					Klick(Haupt, "field_SelectAll_Click");
+					Assert.Equal(vorher.Count, bild.selectedFields.Count);
+					Klick(Haupt, "field_InvertSelection_Click");
+					Assert.Empty(bild.selectedFields);
+					bild.SetFeld(wert.Nummer, false);
+					Klick(Haupt, "FieldCopyDirectToolStripMenuItem_Click");
+					bild.SetFeld(wert.Nummer, false);
+					Klick(Haupt, "FrmFieldMoveDuplicateToolStripMenuItem_Click");
+					Haupt.BeginInvoke(new Action(() => Klick(Haupt, "FieldNumberingHorizontalToolStripMenuItem_Click")));
+					return true;
+				});
+				Antworten(DialogResult.Yes);
+				int n = vorher.Count + 2;
+				Assert.True(Warten(() => ImFenster(() => bild.MyPicture.Controls.OfType<ValvoTra.Feld>().Select(f => f.FeldNummer).OrderBy(x => x).SequenceEqual(Enumerable.Range(1, n))), 10), "nicht nummeriert");
+				ImFenster(() =>
+				{
+					bild.SetFeld(1, false);
+					Klick(Haupt, "Feld_Löschen_Click");
+					return true;
+				});
+				Speichern();
+
+				var nachher = Sätze(ordner, 2);
+				Assert.Equal(Enumerable.Range(2, n - 1), nachher.Select(s => s.Nummer).OrderBy(x => x));
+				Assert.DoesNotContain(nachher, s => s.Y == vorher.Min(v => v.Y));
+				var kopien = nachher.Where(s => s.Typ == 3 && s.X == wert.X + raster).ToList();
+				Assert.Equal(2, kopien.Count);
+				Assert.All(kopien, k => Assert.Equal(new[] { wert.Y + raster, wert.GR, wert.PV }, new[] { k.Y, k.GR, k.PV }));
+			});
+		}
 	}
 }

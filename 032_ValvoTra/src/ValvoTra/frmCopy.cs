@@ -60,7 +60,7 @@ namespace ValvoTra
 			//// Pfad des aktuellen Projektes holen
 			tarProjectFolder = GlobalFile.glbProject.Path;
 			//// ROOT-Ordner aller Projekte holen
-			string aktProjektPath = GlobalFile.glbProject.Path.Substring(0, GlobalFile.glbProject.Path.LastIndexOf("\\"));
+			string aktProjektPath = GlobalFile.glbProject.Path.Substring(0, GlobalFile.glbProject.Path.LastIndexOf(Path.DirectorySeparatorChar));
 			//// Projekte mit Containern holen wenn Mode Container
 			if (string.Compare(m_Mode, "Container", StringComparison.Ordinal) == 0) {
 				// In container mode only projects containing FeldC files are offered. In picture
@@ -171,7 +171,7 @@ namespace ValvoTra
 			}
 			string[] files = Directory.GetFiles(srcProjectFolder);
 			foreach (string item in files) {
-				string name = item.Substring(item.LastIndexOf("\\") + 1, item.Length - item.LastIndexOf("\\") - 1);
+				string name = item.Substring(item.LastIndexOf(Path.DirectorySeparatorChar) + 1, item.Length - item.LastIndexOf(Path.DirectorySeparatorChar) - 1);
 				if (name.ToLower().StartsWith("feldc")) {
 					int nr = (int)Math.Round(Conversion.Val(name.Substring(5)));
 					string tmpName = GlobalFile.Language.GetString("*Container_Generell") + " " + Strings.Format(nr, "0000");
@@ -1701,7 +1701,7 @@ namespace ValvoTra
 					}
 					string[] files = Directory.GetFiles(srcProjectFolder);
 					foreach (string item in files) {
-						string name = item.Substring(item.LastIndexOf("\\") + 1, item.Length - item.LastIndexOf("\\") - 1);
+						string name = item.Substring(item.LastIndexOf(Path.DirectorySeparatorChar) + 1, item.Length - item.LastIndexOf(Path.DirectorySeparatorChar) - 1);
 						int nr = 0;
 						// Only names with a numeric suffix after "feldc" are listed, so stray
 						// files are ignored.
