@@ -410,5 +410,53 @@ namespace Editor.Tests
 				Assert.All(kopien, k => Assert.Equal(new[] { wert.Y + raster, wert.GR, wert.PV }, new[] { k.Y, k.GR, k.PV }));
 			});
 		}
+
+		// Feld -> Makro speichern (den Namen nimmt die Eingabe) mit den Feldern von Bild 2, Makro laden
+		// fügt sie in Bild 1 ein (gespeichert in FELDB001), Makro löschen entfernt seine Dateien.
+		[Fact]
+		public void Makro_speichern_laden_und_loeschen()
+		{
+			Getrennt(ordner =>
+			{
+				var quelle = Sätze(ordner, 2);
+				string name = "Makro" + Guid.NewGuid().ToString("N").Substring(0, 8), mkr = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "VisMakro", name + ".Mkr");
+				var bild = Bild(2, quelle[0].Nummer);
+				ImFenster(() => { bild.SelectAllFields(); Haupt.BeginInvoke(new Action(() => Klick(Haupt, "FieldMacroSaveToolStripMenuItem_Click"))); return true; });
+				Form eingabe = null;
+				Assert.True(Warten(() => (eingabe = ImFenster(() => Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Visible && f != Haupt && !(f is WeifenLuo.WinFormsUI.Docking.DockContent) && Alle(f).OfType<TextBox>().Any()))) != null, 20), "keine Eingabe");
+				ImFenster(() =>
+				{
+					Alle(eingabe).OfType<TextBox>().First().Text = name;
+					Alle(eingabe).OfType<Button>().First(b => b.DialogResult == DialogResult.OK || b.Text.Replace("&", "") == "OK").PerformClick();
+					return true;
+				});
+				Assert.True(Warten(() => File.Exists(mkr), 10), "Makro nicht gespeichert");
+				Assert.Equal(quelle.Count * 316, new FileInfo(mkr).Length);
+
+				int vorher = Sätze(ordner, 1).Count;
+				Bild(1, 0);
+				var laden = Dialog<ValvoTra.frmMakroPreview>("FieldMacroLoadToolStripMenuItem_Click");
+				ImFenster(() =>
+				{
+					var liste = Feld<DataGridView>(laden, "dgvMakroList");
+					liste.CurrentCell = liste.Rows.Cast<DataGridViewRow>().First(r => (string)r.Cells[0].Value == name).Cells[0];
+					Klick(laden, "btnOK_Click");
+					return true;
+				});
+				Speichern();
+				Assert.Equal(vorher + quelle.Count, Sätze(ordner, 1).Count);
+
+				var löschen = Dialog<ValvoTra.frmMakroPreview>("FieldMacroDeleteToolStripMenuItem_Click");
+				ImFenster(() =>
+				{
+					var liste = Feld<DataGridView>(löschen, "dgvMakroList");
+					liste.CurrentCell = liste.Rows.Cast<DataGridViewRow>().First(r => (string)r.Cells[0].Value == name).Cells[0];
+					löschen.BeginInvoke(new Action(() => Klick(löschen, "btnDeleteMakro_Click")));
+					return true;
+				});
+				Antworten(DialogResult.Yes);
+				Assert.True(Warten(() => !File.Exists(mkr) && !File.Exists(Path.ChangeExtension(mkr, ".bmp")), 10), "Makro nicht gelöscht");
+			});
+		}
 	}
 }

@@ -30,9 +30,9 @@ namespace ValvoTra
 
                 Layer = layerNo;
 
-                if (File.Exists(InpPath + @"\" + name + ".bmp") == true)
+                if (File.Exists(InpPath + "/" + name + ".bmp") == true)
                 {
-                    var _fs = File.OpenRead(InpPath + @"\" + name + ".bmp");
+                    var _fs = File.OpenRead(InpPath + "/" + name + ".bmp");
                     // The stream is closed right after loading, while the image is still in use.
                     // GDI+ may need that stream open for as long as the image lives.
                     Image = Image.FromStream(_fs);
@@ -44,9 +44,9 @@ namespace ValvoTra
                     Height = Image.Height;
                 }
 
-                if (File.Exists(InpPath + @"\" + name + ".Mkr") == true)
+                if (File.Exists(InpPath + "/" + name + ".Mkr") == true)
                 {
-                    FileStream fs = new FileStream(InpPath + @"\" + name + ".Mkr", FileMode.Open, FileAccess.Read);
+                    FileStream fs = new FileStream(InpPath + "/" + name + ".Mkr", FileMode.Open, FileAccess.Read);
                     // Sized as Length - 1 + 1, that is exactly Length bytes. A 100-byte file gives
                     // a 100-byte buffer.
                     var Mkr = new byte[Convert.ToInt32(fs.Length - 1) + 1];
@@ -58,9 +58,9 @@ namespace ValvoTra
                     fs = null;
                     // The .Mke data is optional, and stays null when its file is missing.
                     byte[] Mke = null;
-                    if (File.Exists(InpPath + @"\" + name + ".Mke") == true)
+                    if (File.Exists(InpPath + "/" + name + ".Mke") == true)
                     {
-                        fs = new FileStream(InpPath + @"\" + name + ".Mke", FileMode.Open, FileAccess.Read);
+                        fs = new FileStream(InpPath + "/" + name + ".Mke", FileMode.Open, FileAccess.Read);
                         Mke = new byte[Convert.ToInt32(fs.Length - 1) + 1];
                         fs.Read(Mke, 0, Mke.Length);
                         fs.Close();
@@ -143,27 +143,27 @@ namespace ValvoTra
             {
                 // This uses Application.StartupPath, while the constructor loads from
                 // GlobalFile.AppPath.
-                string OutPfad = Application.StartupPath + "\\" + "VisMakro";
+                string OutPfad = Application.StartupPath + "/" + "VisMakro";
                 try
                 {
-                    if (File.Exists(OutPfad + @"\" + name + ".bmp") == true)
+                    if (File.Exists(OutPfad + "/" + name + ".bmp") == true)
                     {
-                        File.Delete(OutPfad + @"\" + name + ".bmp");
+                        File.Delete(OutPfad + "/" + name + ".bmp");
                     }
 
-                    if (File.Exists(OutPfad + @"\" + name + ".Mko") == true)
+                    if (File.Exists(OutPfad + "/" + name + ".Mko") == true)
                     {
-                        File.Delete(OutPfad + @"\" + name + ".Mko");
+                        File.Delete(OutPfad + "/" + name + ".Mko");
                     }
 
-                    if (File.Exists(OutPfad + @"\" + name + ".Mkr") == true)
+                    if (File.Exists(OutPfad + "/" + name + ".Mkr") == true)
                     {
-                        File.Delete(OutPfad + @"\" + name + ".Mkr");
+                        File.Delete(OutPfad + "/" + name + ".Mkr");
                     }
 
-                    if (File.Exists(OutPfad + @"\" + name + ".Mke") == true)
+                    if (File.Exists(OutPfad + "/" + name + ".Mke") == true)
                     {
-                        File.Delete(OutPfad + @"\" + name + ".Mke");
+                        File.Delete(OutPfad + "/" + name + ".Mke");
                     }
                 }
                 catch (Exception ex)
@@ -197,8 +197,8 @@ namespace ValvoTra
                     if (!Directory.Exists(GlobalFile.glbProject.Path + @"/tmpImg"))
                         Directory.CreateDirectory(GlobalFile.glbProject.Path + @"/tmpImg");
                     string Pfad = GlobalFile.glbProject.Path;
-                    if (!Pfad.EndsWith(@"\"))
-                        Pfad += @"\";
+                    if (!Pfad.EndsWith("/"))
+                        Pfad += "/";
                     Pfad += @"tmpImg/BILD_" + Strings.Format(BildNr, "000");
                     // On first use, the screen's current picture is snapshotted to
                     // tmpImg\Bild_NNN.bmp. BildNr 7 gives "Bild_007". The raster is turned off
