@@ -458,5 +458,32 @@ namespace Editor.Tests
 				Assert.True(Warten(() => !File.Exists(mkr) && !File.Exists(Path.ChangeExtension(mkr, ".bmp")), 10), "Makro nicht gelöscht");
 			});
 		}
+
+		// Bild -> Löschen: Bild 2 in der Liste gewählt und bestätigt; FELDB002 und BILD_002.png sind
+		// fort, nach Projekt -> Speichern auch sein Name in PictureNames.TXT.
+		[Fact]
+		public void Bild_loeschen()
+		{
+			Getrennt(ordner =>
+			{
+				var dlg = Dialog<ValvoTra.frmDeletePictures>("PictureDeleteToolStripMenuItem_Click");
+				ImFenster(() =>
+				{
+					var liste = Feld<ListBox>(dlg, "lstPictures");
+					liste.SelectedItem = liste.Items.Cast<object>().First(p => p.ToString().StartsWith("0002"));
+					dlg.BeginInvoke(new Action(() => Klick(dlg, "btnDelete_Click")));
+					return true;
+				});
+				Assert.True(Warten(() => ImFenster(() => Application.OpenForms.OfType<ValvoTra.frmDeleteDialog>().Any(f => f.Visible)), 20), "keine Rückfrage");
+				ImFenster(() => { Feld<Button>(Application.OpenForms.OfType<ValvoTra.frmDeleteDialog>().First(), "btnSave").PerformClick(); return true; });
+				string b = Path.Combine(ordner, "Beispiel");
+				Assert.True(Warten(() => !File.Exists(Path.Combine(b, "FELDB002")), 10), "FELDB002 bleibt");
+				Assert.False(File.Exists(Path.Combine(b, "BILD_002.png")));
+				ImFenster(() => { dlg.Close(); return true; });
+				Speichern();
+				Assert.DoesNotContain(File.ReadAllLines(Path.Combine(b, "PictureNames.TXT")), z => z.StartsWith("1:"));
+				Assert.True(File.Exists(Path.Combine(b, "FELDB001")));
+			});
+		}
 	}
 }

@@ -350,14 +350,14 @@ namespace ValvoTra
                     fileName = picNr.ToString();
                 if (System.IO.File.Exists(System.IO.Path.Combine(GlobalFile.glbProject.Path, "FeldA" + fileName)))
                     System.IO.File.Delete(System.IO.Path.Combine(GlobalFile.glbProject.Path, "FeldA" + fileName));
-                if (System.IO.File.Exists(System.IO.Path.Combine(GlobalFile.glbProject.Path, "FeldB" + fileName)))
-                    System.IO.File.Delete(System.IO.Path.Combine(GlobalFile.glbProject.Path, "FeldB" + fileName));
-                if (System.IO.File.Exists(System.IO.Path.Combine(GlobalFile.glbProject.Path, "FeldE" + fileName)))
-                    System.IO.File.Delete(System.IO.Path.Combine(GlobalFile.glbProject.Path, "FeldE" + fileName));
-                if (System.IO.File.Exists(System.IO.Path.Combine(GlobalFile.glbProject.Path, "Bild_" + fileName + ".bmp")))
-                    System.IO.File.Delete(System.IO.Path.Combine(GlobalFile.glbProject.Path, "Bild_" + fileName + ".bmp"));
-                if (System.IO.File.Exists(System.IO.Path.Combine(GlobalFile.glbProject.Path, "Bild_" + fileName + ".png")))
-                    System.IO.File.Delete(System.IO.Path.Combine(GlobalFile.glbProject.Path, "Bild_" + fileName + ".png"));
+                if (System.IO.File.Exists(System.IO.Path.Combine(GlobalFile.glbProject.Path, "FELDB" + fileName)))
+                    System.IO.File.Delete(System.IO.Path.Combine(GlobalFile.glbProject.Path, "FELDB" + fileName));
+                if (System.IO.File.Exists(System.IO.Path.Combine(GlobalFile.glbProject.Path, "FELDE" + fileName)))
+                    System.IO.File.Delete(System.IO.Path.Combine(GlobalFile.glbProject.Path, "FELDE" + fileName));
+                if (System.IO.File.Exists(System.IO.Path.Combine(GlobalFile.glbProject.Path, "BILD_" + fileName + ".bmp")))
+                    System.IO.File.Delete(System.IO.Path.Combine(GlobalFile.glbProject.Path, "BILD_" + fileName + ".bmp"));
+                if (System.IO.File.Exists(System.IO.Path.Combine(GlobalFile.glbProject.Path, "BILD_" + fileName + ".png")))
+                    System.IO.File.Delete(System.IO.Path.Combine(GlobalFile.glbProject.Path, "BILD_" + fileName + ".png"));
                 if (System.IO.File.Exists(System.IO.Path.Combine(GlobalFile.glbProject.Path, @"tmpImg/BILD_" + fileName + ".bmp")))
                     System.IO.File.Delete(System.IO.Path.Combine(GlobalFile.glbProject.Path, @"tmpImg/BILD_" + fileName + ".bmp"));
                 if (System.IO.File.Exists(System.IO.Path.Combine(GlobalFile.glbProject.Path, @"tmpImg/BILD_" + fileName + ".png")))
