@@ -485,5 +485,35 @@ namespace Editor.Tests
 				Assert.True(File.Exists(Path.Combine(b, "FELDB001")));
 			});
 		}
+
+		// Feld -> Als Container speichern -> Neu mit Beschriftung und Wert von Bild 2: FeldCnnn hält die
+		// beiden Felder, FELDB002 den Container an ihrer Stelle und (für die Laufzeit) die beiden Felder
+		// mit den Nummern ab 10000 an ihrem alten Platz.
+		[Fact]
+		public void Felder_als_Container_speichern()
+		{
+			Getrennt(ordner =>
+			{
+				var vorher = Sätze(ordner, 2);
+				var felder = vorher.Where(s => s.Typ == 3 || s.Y == 110).ToList();
+				var bild = Bild(2, felder[0].Nummer);
+				int nr = ImFenster(() =>
+				{
+					bild.selectedFields = bild.MyPicture.Controls.OfType<ValvoTra.Feld>().Where(f => felder.Any(s => s.Nummer == f.FeldNummer)).ToList();
+					Klick(Haupt, "FieldGenerellToolStripMenuItem_DropDownOpening");
+					var neu = Feld<ToolStripMenuItem>(Haupt, "FieldSaveasContainerToolStripMenuItem").DropDownItems[0];
+					typeof(ToolStripItem).GetMethod("OnClick", Alles).Invoke(neu, new object[] { EventArgs.Empty });
+					return ((ValvoTra.Container)bild.currentField).Nummer;
+				});
+				Speichern();
+
+				Assert.Equal(2, Sätze(ordner, 0, "FeldC" + nr.ToString("000"), "FeldF" + nr.ToString("000")).Count);
+				var nachher = Sätze(ordner, 2);
+				Assert.Single(nachher, s => s.Typ == 99);
+				Assert.Equal(vorher.Count + 1, nachher.Count);
+				foreach (var f in felder)
+					Assert.Single(nachher, s => s.Nummer >= 10000 && s.Typ == f.Typ && s.X == f.X && s.Y == f.Y && s.Container == nr);
+			});
+		}
 	}
 }

@@ -766,38 +766,39 @@ namespace ValvoTra
 				}
 		}
 
-		// Speichert die gewählten Felder als neuen Container; der Menüeintrag nennt seinen Namen.
+		// Feld -> Als Container speichern: "Neu" nimmt die erste freie Nummer, "Container nnn" ersetzt
+		// Container nnn. Der Container bekommt die gewählten Felder und den Ausschnitt des Bildes
+		// unter ihnen als Hintergrund und tritt im Bild an ihre Stelle.
 		public void createContainer_Click(object sender, EventArgs e)
 		{
 			List<Feld> felder = Auswahl().ToList();
 			if (felder.Count == 0) return;
-			string[] namen = GlobalFile.glbProject.ContainerNames;
-			int nr = Array.FindIndex(namen, 1, n => n == null);
-			if (nr < 1)
-			{
-				nr = Math.Max(1, namen.Length);
-				GlobalFile.glbProject.ContainerNames = (string[])Utils.CopyArray(namen, new string[nr + 1]);
-			}
-			GlobalFile.glbProject.ContainerNames[nr] = ((ToolStripItem)sender).Text;
+			string text = ((ToolStripItem)sender).Text;
+			int nr = text == GlobalFile.Language.GetString("*Container_New") ? ValvoTra.Container.getFirstFreeContainer() : (int)Conversion.Val(text.Substring(text.Length - 3));
+			if (nr < 0) return;
 			Rectangle r = felder.Select(f => f.Bounds).Aggregate(Rectangle.Union);
-			foreach (Feld f in felder)
-			{
-				deleteObject(f, true);
-				f.BildNr = -nr;
-				f.Location = new Point(f.Left - r.Left, f.Top - r.Top);
-				GlobalFile.glbProject.fieldProperties.Add(f);
-			}
-			string bild = Path.Combine(GlobalFile.glbProject.Path, "Cntr_" + Strings.Format(nr, "000") + ".bmp");
+			string tmpImg = Path.Combine(GlobalFile.glbProject.Path, "tmpImg");
+			Directory.CreateDirectory(tmpImg);
 			using (Bitmap b = new Bitmap(Math.Max(1, r.Width), Math.Max(1, r.Height)))
 			{
 				using (Graphics g = Graphics.FromImage(b))
 					if (MyPicture.Image != null) g.DrawImage(MyPicture.Image, new Rectangle(0, 0, r.Width, r.Height), r, GraphicsUnit.Pixel);
-				b.Save(bild, ImageFormat.Bmp);
+				b.Save(Path.Combine(tmpImg, "Cntr_" + Strings.Format(nr, "000") + ".bmp"), ImageFormat.Bmp);
+				b.Save(Path.Combine(tmpImg, "CntrV" + Strings.Format(nr, "000") + ".bmp"), ImageFormat.Bmp);
 			}
-			GlobalFile.saveContainerNames();
-			Container c = new Container(nr);
-			c.Location = r.Location;
-			addNewField(c);
+			if (GlobalFile.glbProject.loadedContainers != null)
+				GlobalFile.glbProject.loadedContainers.RemoveAll(d => d.ContainerNr == nr);
+			Container c = new Container(nr, true);
+			c.getData().FieldList.Clear();
+			foreach (Feld f in felder)
+			{
+				deleteObject(f, false);
+				f.BildNr = -nr;
+				f.Location = new Point(f.Left - r.Left, f.Top - r.Top);
+				c.getData().FieldList.Add(f);
+			}
+			c.getData().RefreshData();
+			addNewField(c, r.Location, true);
 		}
 
 		// Fügt die Felder des Makros ein, das der Dialog (sender) in seinem Text nennt.
