@@ -515,5 +515,35 @@ namespace Editor.Tests
 					Assert.Single(nachher, s => s.Nummer >= 10000 && s.Typ == f.Typ && s.X == f.X && s.Y == f.Y && s.Container == nr);
 			});
 		}
+
+		// Feld -> Zählen zählt die Felder des aktuellen Bildes 2; Feld -> Suchen findet das Feld
+		// "Bits" im Projekt, ein Klick auf den Treffer öffnet Bild 2 und wählt das Feld.
+		[Fact]
+		public void Felder_zaehlen_und_suchen()
+		{
+			Getrennt(ordner =>
+			{
+				var bits = Sätze(ordner, 2).Single(s => s.Typ == 3);
+				Bild(2, bits.Nummer);
+				var zählen = Dialog<ValvoTra.frmCountFields>("FieldCountToolStripMenuItem_Click");
+				Assert.StartsWith(Sätze(ordner, 2).Count + " ", ImFenster(() => Feld<Label>(zählen, "lblCount").Text));
+				ImFenster(() => { zählen.Close(); Haupt.Load_Existing_Picture(Projekt.Filename, 1); return true; });
+
+				var suchen = Dialog<ValvoTra.frmSearchField>("FieldSearchToolStripMenuItem_Click");
+				ImFenster(() =>
+				{
+					Feld<CheckBox>(suchen, "chkName").Checked = true;
+					Feld<TextBox>(suchen, "txtName").Text = "Bits";
+					Feld<RadioButton>(suchen, "rdbProject").Checked = true;
+					Klick(suchen, "btnSearch_Click");
+					var treffer = Feld<DataGridView>(suchen, "dgvMatches");
+					int zeile = treffer.Rows.Cast<DataGridViewRow>().Single(r => ((string)r.Cells[0].Value).EndsWith("\"Bits\"")).Index;
+					Klick2(suchen, "dgvMatches_CellMouseClick", new DataGridViewCellMouseEventArgs(0, zeile, 1, 1, new MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)));
+					Assert.Equal(new[] { 2, bits.Nummer }, new[] { Haupt.currentPicture.Nr, Haupt.currentPicture.currentField.FeldNummer });
+					suchen.Close();
+					return true;
+				});
+			});
+		}
 	}
 }
