@@ -178,6 +178,13 @@ namespace ValvoTra
 					p.fieldProperties.AddRange(setFieldProperties(File.ReadAllBytes(feldDatei), erw == null ? null : File.ReadAllBytes(erw), null, nr).Where(f => f.FeldNummer < 10000));
 				}
 				SetMainTitle();
+				// Ein Projekt ist offen: die Menüs werden benutzbar, wie die Edition des Projekts es erlaubt.
+				if (frmMain0 != null)
+				{
+					frmMain0.makeMenuItemsVisible();
+					frmMain0.setCALROZOMode();
+					frmMain0.SetToolbarItems();
+				}
 				return true;
 			}
 			catch (Exception ex)
@@ -197,7 +204,7 @@ namespace ValvoTra
 				byte[] d = File.Exists(p.Filename) ? File.ReadAllBytes(p.Filename) : new byte[0];
 				if (d.Length < PrjLänge) Array.Resize(ref d, PrjLänge);
 				d[0] = (byte)Math.Max(0, p.Startbild - 1);
-				d[1] = (byte)(p.TCPIP_Server | p.IsoServer << 1 | p.Modbusserver << 2 | p.SNMPServer << 3 | p.SNMPTrapServer << 4 | p.SCServer << 5 | p.BACNETServer << 6);
+				d[1] = Bits(p.TCPIP_Server, p.IsoServer, p.Modbusserver, p.SNMPServer, p.SNMPTrapServer, p.SCServer, p.BACNETServer);
 				d[2] = p.SprachUmSchaltung;
 				SchreibPV(d, p.Sprache_PV, 3, 4, 5, 6);
 				d[8] = p.PasswortVerwaltung;
@@ -240,9 +247,10 @@ namespace ValvoTra
 				SchreibText(d, 637, 60, p.RezeptOrdner);
 				SchreibText(d, 697, 60, p.Tastenkombination_StatusLeiste);
 				SchreibPV(d, p.Layer_PV, 757, 758, -1, -1);
-				d[759] = (byte)((p.Layer_PV.BitAnzahl > 0 ? 1 : 0) | p.VDF_GlobalMemory << 1 | p.VDF_Remanent << 2 | p.EingaberahmenUnSichtbar << 3 | p.HideMouse << 4 | p.WindowMode << 5 | p.markInvalidOnlineValues << 6 | p.logoutUser << 7);
+				// Bits: ein Wert ungleich 0 setzt sie (der Eigenschaftendialog speichert 255)
+				d[759] = Bits(p.Layer_PV.BitAnzahl, p.VDF_GlobalMemory, p.VDF_Remanent, p.EingaberahmenUnSichtbar, p.HideMouse, p.WindowMode, p.markInvalidOnlineValues, p.logoutUser);
 				d[761] = p.useInfoText;
-				d[762] = (byte)(p.MehrfachInstanzen | p.FB << 1 | p.SpeechRecognition << 2 | p.GSM_Receive << 3 | p.Idle_Blocker << 4 | p.MenueInActive << 5);
+				d[762] = Bits(p.MehrfachInstanzen, p.FB, p.SpeechRecognition, p.GSM_Receive, p.Idle_Blocker, p.MenueInActive);
 				Array.Copy(p.Protok1, 0, d, 763, 16);
 				for (int i = 0; i <= 6; i++) SchreibI(d, 843 + i * 2, p.Protok5[i]);
 				SchreibText(d, 875, 60, p.Protok6[0]);
@@ -288,27 +296,30 @@ namespace ValvoTra
 				File.WriteAllLines(Path.Combine(p.Path, "Feldtexte.txt"), texte.Keys.Cast<TextKey>().OrderBy(k => k.TextNr).ThenBy(k => k.LangNr).Select(k => k.TextNr + ":" + k.LangNr + ":" + texte[k]), Encoding.Unicode);
 				SpeichereVDF(p);
 
-				// Bilder aus tmpImg (Assistent, Malprogramm, Spiegeln) in den Projektordner
+				// Arbeitskopien der Bilder (tmpImg: Assistent, Malprogramm, Spiegeln) ersetzen die Bilder des Projekts
 				string tmpImg = Path.Combine(p.Path, "tmpImg");
 				if (Directory.Exists(tmpImg))
 				{
-					foreach (string datei in Directory.GetFiles(tmpImg))
-						File.Copy(datei, Path.Combine(p.Path, Path.GetFileName(datei)), true);
+					foreach (string f in Directory.GetFiles(tmpImg))
+						File.Copy(f, VorhandeneDatei(Path.Combine(p.Path, Path.GetFileName(f))), true);
 					Directory.Delete(tmpImg, true);
 				}
 				if (p.loadedContainers != null)
 					foreach (ContainerData c in p.loadedContainers)
 						c.SaveData();
 
-				// Felder je Bild: FELDBnnn und FELDEnnn, wie die Laufzeit sie liest (BildErstellen). Auf
-				// einen Container folgen seine Felder mit den Nummern 10000 + 100 * laufende Nummer + Feldnummer.
-				foreach (IGrouping<int, Feld> bild in p.fieldProperties.Where(f => f.BildNr > 0 && !f.IsDisposed).GroupBy(f => f.BildNr))
+				// Felder je Bild: FELDBnnn und FELDEnnn, wie die Laufzeit sie liest (BildErstellen); ein Bild
+				// ohne Felder bekommt leere Dateien, ohne sie baut die Laufzeit das Bild nicht. Auf einen
+				// Container folgen seine Felder mit den Nummern 10000 + 100 * laufende Nummer + Feldnummer.
+				HashSet<int> mitFeldern = new HashSet<int>(p.fieldProperties.Where(f => f.BildNr > 0 && !f.IsDisposed).Select(f => f.BildNr));
+				for (int nr = 1; nr <= p.BildBackgroundPicture.Length; nr++)
 				{
-					string nr = Microsoft.VisualBasic.Strings.Format(bild.Key, "000");
+					if (p.BildBackgroundPicture[nr - 1] == null && !mitFeldern.Contains(nr)) continue;
+					string bildNr = Microsoft.VisualBasic.Strings.Format(nr, "000");
 					int lfd = 0;
-					using (FileStream fs = File.Create(Path.Combine(p.Path, "FELDB" + nr)))
-					using (FileStream fe = File.Create(Path.Combine(p.Path, "FELDE" + nr)))
-						foreach (Feld f in bild.OrderBy(x => x.FeldNummer))
+					using (FileStream fs = File.Create(Path.Combine(p.Path, "FELDB" + bildNr)))
+					using (FileStream fe = File.Create(Path.Combine(p.Path, "FELDE" + bildNr)))
+						foreach (Feld f in p.fieldProperties.Where(x => x.BildNr == nr && !x.IsDisposed).OrderBy(x => x.FeldNummer))
 						{
 							fs.Write(getFieldProperties(f), 0, FeldSatzLänge);
 							fe.Write(f.GetExtendedFieldProperties(), 0, FeldErweitertLänge);
@@ -502,6 +513,17 @@ namespace ValvoTra
 			return m_DateiListe.FirstOrDefault(f => string.Compare(Path.GetFileName(f), name, true) == 0);
 		}
 
+		/// <summary>
+		/// Der Pfad, wie die Datei im Ordner heißt, ohne Rücksicht auf Groß-/Kleinschreibung (der
+		/// Projektdialog hängt ".Prj" an, das Beispiel heißt ".prj"); pfad, wenn keine passt.
+		/// </summary>
+		public static string VorhandeneDatei(string pfad)
+		{
+			string ordner = pfad == null ? null : Path.GetDirectoryName(pfad);
+			if (string.IsNullOrEmpty(ordner) || !Directory.Exists(ordner)) return pfad;
+			return Directory.GetFiles(ordner).FirstOrDefault(f => string.Compare(f, pfad, true) == 0) ?? pfad;
+		}
+
 		private static string Text(byte[] d, int start, int länge)
 		{
 			return Encoding.Default.GetString(d, start, länge).Replace("\0", "").Trim();
@@ -511,6 +533,14 @@ namespace ValvoTra
 		{
 			byte[] t = Encoding.Default.GetBytes((s ?? string.Empty).PadRight(länge));
 			Array.Copy(t, 0, d, start, länge);
+		}
+
+		private static byte Bits(params int[] werte)
+		{
+			int b = 0;
+			for (int i = 0; i < werte.Length; i++)
+				if (werte[i] != 0) b |= 1 << i;
+			return (byte)b;
 		}
 
 		private static void SchreibI(byte[] d, int start, int wert)
