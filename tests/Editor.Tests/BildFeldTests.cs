@@ -545,5 +545,23 @@ namespace Editor.Tests
 				});
 			});
 		}
+
+		// Feld -> Einbrennen -> Voll malt das gewählte Feld in das Hintergrundbild; Projekt -> Speichern
+		// schreibt es in BILD_002.png.
+		[Fact]
+		public void Feld_einbrennen()
+		{
+			Getrennt(ordner =>
+			{
+				var bits = Sätze(ordner, 2).Single(s => s.Typ == 3);
+				string png = Path.Combine(ordner, "Beispiel", "BILD_002.png");
+				Func<System.Drawing.Color> mitte = () => { using (var b = new System.Drawing.Bitmap(png)) return b.GetPixel(bits.X + bits.B / 2, bits.Y + bits.H / 2); };
+				var vorher = mitte();
+				Bild(2, bits.Nummer);
+				ImFenster(() => { Klick(Haupt, "FieldBurnInFullToolStripMenuItem_Click"); return true; });
+				Speichern();
+				Assert.NotEqual(vorher.ToArgb(), mitte().ToArgb());
+			});
+		}
 	}
 }

@@ -730,17 +730,12 @@ namespace ValvoTra
 				System.Diagnostics.Process.Start(m_Bilddatei);
 		}
 
-		/// <summary>Malt die Felder in das Hintergrundbild ein; mit speichern wird die Bilddatei überschrieben.</summary>
-		public void BurnInFields(bool speichern)
+		/// <summary>Malt die gewählten Felder ganz (voll) oder nur ihren Rahmen in das Hintergrundbild (Feld.burnIn, das es in tmpImg ablegt).</summary>
+		public void BurnInFields(bool voll)
 		{
-			if (MyPicture.Image == null) return;
-			Marker_Visible(false);
-			Bitmap b = new Bitmap(MyPicture.Image);
-			foreach (Feld f in Felder.Where(x => x.Visible).OrderBy(x => MyPicture.Controls.GetChildIndex(x)).Reverse())
-				f.DrawToBitmap(b, f.Bounds);
-			MyPicture.Image = b;
-			if (speichern && m_Bilddatei != null)
-				b.Save(m_Bilddatei, m_Bilddatei.ToLower().EndsWith(".png") ? ImageFormat.Png : ImageFormat.Bmp);
+			FrmBild ich = this;
+			foreach (Feld f in Auswahl().ToList())
+				f.burnIn(ref ich, voll);
 		}
 
 		public void loadContainer(int nr)
