@@ -563,5 +563,21 @@ namespace Editor.Tests
 				Assert.NotEqual(vorher.ToArgb(), mitte().ToArgb());
 			});
 		}
+
+		// Projekt -> Speichern ohne Änderung: jedes Feld der Bilder 10-29 steht danach mit Nummer, Typ,
+		// Lage und PV in FELDBnnn wie vorher, auch Feld 10001 im Container auf Bild 12, der keine
+		// eigenen Felder (FeldC) hat.
+		[Fact]
+		public void Unveraendert_gespeichert_bleiben_die_Felder()
+		{
+			Getrennt(ordner =>
+			{
+				var bilder = Enumerable.Range(10, 20).Where(n => File.Exists(Path.Combine(ordner, "Beispiel", "FELDB" + n.ToString("000")))).ToList();
+				Func<string> stand = () => string.Join("\n", bilder.SelectMany(n => Sätze(ordner, n).Select(s => n + ":" + s.Nummer + ":" + s.Typ + ":" + s.X + ":" + s.Y + ":" + s.GR + ":" + s.PV + ":" + s.Bits)));
+				string vorher = stand();
+				Speichern();
+				Assert.Equal(vorher, stand());
+			});
+		}
 	}
 }

@@ -174,8 +174,11 @@ namespace ValvoTra
 					string feldDatei = Datei(p.Path, "FeldB" + Microsoft.VisualBasic.Strings.Format(nr, "000"));
 					if (feldDatei == null) continue;
 					string erw = Datei(p.Path, "FeldE" + Microsoft.VisualBasic.Strings.Format(nr, "000"));
-					// Felder ab 10000 sind die beim Speichern eingefügten Felder der Container (FeldC).
-					p.fieldProperties.AddRange(setFieldProperties(File.ReadAllBytes(feldDatei), erw == null ? null : File.ReadAllBytes(erw), null, nr).Where(f => f.FeldNummer < 10000));
+					// Felder ab 10000 (10000 + 100 * laufende Nummer) sind die beim Speichern eingefügten Felder
+					// der Container (FeldC); hat der Container keine eigenen, bleiben sie Felder des Bildes.
+					List<Feld> felder = setFieldProperties(File.ReadAllBytes(feldDatei), erw == null ? null : File.ReadAllBytes(erw), null, nr);
+					List<Container> cont = felder.OfType<Container>().OrderBy(f => f.FeldNummer).ToList();
+					p.fieldProperties.AddRange(felder.Where(f => f.FeldNummer < 10000 || (f.FeldNummer - 10000) / 100 >= cont.Count || cont[(f.FeldNummer - 10000) / 100].getData().FieldList.Count == 0));
 				}
 				SetMainTitle();
 				// Ein Projekt ist offen: die Menüs werden benutzbar, wie die Edition des Projekts es erlaubt.
@@ -319,7 +322,7 @@ namespace ValvoTra
 					int lfd = 0;
 					using (FileStream fs = File.Create(Path.Combine(p.Path, "FELDB" + bildNr)))
 					using (FileStream fe = File.Create(Path.Combine(p.Path, "FELDE" + bildNr)))
-						foreach (Feld f in p.fieldProperties.Where(x => x.BildNr == nr && !x.IsDisposed).OrderBy(x => x.FeldNummer))
+						foreach (Feld f in p.fieldProperties.Where(x => x.BildNr == nr && !x.IsDisposed))
 						{
 							fs.Write(getFieldProperties(f), 0, FeldSatzLänge);
 							fe.Write(f.GetExtendedFieldProperties(), 0, FeldErweitertLänge);
