@@ -565,15 +565,16 @@ namespace Editor.Tests
 		}
 
 		// Projekt -> Speichern ohne Änderung: jedes Feld der Bilder 10-29 steht danach mit Nummer, Typ,
-		// Lage und PV in FELDBnnn wie vorher, auch Feld 10001 im Container auf Bild 12, der keine
-		// eigenen Felder (FeldC) hat.
+		// Lage, Größe und PV in FELDBnnn wie vorher, auch Feld 10001 im Container auf Bild 12, der keine
+		// eigenen Felder (FeldC) hat, und der halbrunde Kreiszeiger (200 x 100). Formfarbschalter,
+		// Bildformat und Container ohne Größe bekommen im Editor ihre Mindestgröße.
 		[Fact]
 		public void Unveraendert_gespeichert_bleiben_die_Felder()
 		{
 			Getrennt(ordner =>
 			{
 				var bilder = Enumerable.Range(10, 20).Where(n => File.Exists(Path.Combine(ordner, "Beispiel", "FELDB" + n.ToString("000")))).ToList();
-				Func<string> stand = () => string.Join("\n", bilder.SelectMany(n => Sätze(ordner, n).Select(s => n + ":" + s.Nummer + ":" + s.Typ + ":" + s.X + ":" + s.Y + ":" + s.GR + ":" + s.PV + ":" + s.Bits)));
+				Func<string> stand = () => string.Join("\n", bilder.SelectMany(n => Sätze(ordner, n).Select(s => n + ":" + s.Nummer + ":" + s.Typ + ":" + s.X + ":" + s.Y + ":" + (s.Typ == 0 || s.Typ == 23 || s.Typ == 99 ? "" : s.B + "x" + s.H) + ":" + s.GR + ":" + s.PV + ":" + s.Bits)));
 				string vorher = stand();
 				Speichern();
 				Assert.Equal(vorher, stand());

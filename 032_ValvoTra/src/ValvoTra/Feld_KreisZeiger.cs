@@ -734,6 +734,8 @@ namespace ValvoTra
             pr_Feldnummer = f.FeldNum;
             FeldName = f.FeldNam.TrimEnd();
             InfoText = 256 * f.get_TextPara(5) + f.get_TextPara(4);
+            // Die Anzeigeart vor der Lage: CheckSize richtet die Seiten nach ihr aus.
+            pr_Anzeigetyp = f.Nachkomma;
             Position = new Rectangle(f.Position1, f.Position2, f.Position3, f.Position4);
             BildNr = f.BildNr;
             Layer = f.Layer >= 0 & f.Layer <= 15 ? f.Layer : 0;
@@ -745,7 +747,6 @@ namespace ValvoTra
             pr_Faktor = (float)Conversion.Val(f.Formel);
             pr_UnsichtbarerBereich = f.FüNull;
             pr_Winkel = f.Winkel;
-            pr_Anzeigetyp = f.Nachkomma;
             pr_Zeigerbreite = f.get_TextVote(2);
             pr_Zeigerlänge = f.get_TextVote(1);
             pr_Mode3D = f.D3Darst != 0;
