@@ -76,6 +76,9 @@ namespace ValvoTra
 				}
 				p.RezeptOrdner = Text(d, 637, 60);
 				p.Tastenkombination_StatusLeiste = Text(d, 697, 60);
+				// "Datum|Editorversion" (935-994), wie die Laufzeit es liest: ab welcher Version die Felder ihre Ausrichtung tragen
+				string version = Text(d, 935, 60);
+				glbSavedEditorVersion = version.Contains("|") ? version.Substring(version.IndexOf('|') + 1) : string.Empty;
 				p.Layer_PV = LiesPV(d, 757, 758, -1, -1);
 				p.Layer_PV.BitAnzahl = (short)((d[759] & 1) != 0 ? 16 : 0);
 				p.VDF_GlobalMemory = (byte)((d[759] & 2) >> 1);
