@@ -85,7 +85,8 @@ namespace ValvoTra
 				m.Size = new Size(GlobalFile.MarkerSize, GlobalFile.MarkerSize);
 				m.BackColor = GlobalFile.MarkerColor;
 				m.Visible = false;
-				MyPicture.Controls.Add(m);
+				// Die Marker liegen über dem Bild, nicht darin: MyPicture.Controls hält nur Felder.
+				ScrollPanel.Controls.Add(m);
 			}
 			LadeBild(bilddatei);
 			ToolStripMenuItem3 = new ToolStripMenuItem(GlobalFile.Language.GetString("*Field_New"));
@@ -103,6 +104,8 @@ namespace ValvoTra
 			KeyPreview = true;
 			KeyDown += FrmBild_KeyDown;
 			Activated += (s, e) => SetActive();
+			// Der Reiter, den das DockPanel zeigt, ist das aktive Bild (Activated kommt für Dokumente nicht).
+			VisibleChanged += (s, e) => { if (Visible) SetActive(); };
 			FormClosed += FrmBild_FormClosed;
 			UpdateTabText();
 		}
@@ -202,22 +205,33 @@ namespace ValvoTra
 			return n;
 		}
 
+		// Stellt f an ort ins Bild und ins Projekt; ein Feld, das zurückkommt (Rückgängig, Makro),
+		// behält seine Nummer, wenn sie im Bild frei ist. rückgängig legt das Einfügen auf den
+		// Rückgängig-Stapel.
 		public void addNewField(Feld f, Point ort, bool rückgängig)
 		{
-			addNewField(f);
-			if (f != null) f.Location = ort;
+			if (f == null) return;
+			bool frei = f.FeldNummer > 0 && !UsedFieldNumberList.Contains(f.FeldNummer);
+			f.BildNr = m_Nr;
+			if (!frei) f.FeldNummer = FreieFeldnummer();
+			f.Location = ort;
+			// Erst ins Projekt: im Containereditor übernimmt ControlAdded das Feld in den Container.
+			GlobalFile.glbProject.fieldProperties.Add(f);
+			addExistingField(f, true);
+			SetFeld(f.FeldNummer, true);
+			GlobalFile.SetChangeFlag(true);
+			if (rückgängig) Rückgängig(new List<Feld> { f }, UndoRedoType.NewFieldsInserted);
 		}
 
 		public void addNewField(Feld f)
 		{
-			if (f == null) return;
-			f.BildNr = m_Nr;
-			f.FeldNummer = FreieFeldnummer();
-			f.Location = new Point(m_Cursor.X, m_Cursor.Y);
-			addExistingField(f, true);
-			GlobalFile.glbProject.fieldProperties.Add(f);
-			SetFeld(f.FeldNummer, true);
-			GlobalFile.SetChangeFlag(true);
+			addNewField(f, new Point(m_Cursor.X, m_Cursor.Y), true);
+		}
+
+		private void Rückgängig(List<Feld> felder, UndoRedoType typ)
+		{
+			if (felder.Count > 0 && GlobalFile.frmMain0 != null)
+				GlobalFile.frmMain0.PushToUndoStack(new UndoRedoObject(felder, typ, string.Empty, null));
 		}
 
 		/// <summary>Stellt ein Feld des Projekts auf die Fläche (ohne es dem Projekt hinzuzufügen).</summary>
@@ -246,7 +260,7 @@ namespace ValvoTra
 			{
 				neu.Location = alt.Location;
 				neu.FeldNummer = alt.FeldNummer;
-				deleteObject(alt, true);
+				deleteObject(alt, false);
 			}
 			neu.BildNr = m_Nr;
 			addExistingField(neu, true);
@@ -254,15 +268,16 @@ namespace ValvoTra
 			GlobalFile.SetChangeFlag(true);
 		}
 
-		public void deleteObject(object o, bool ausProjekt = true)
+		// Nimmt das Feld aus Bild und Projekt; rückgängig legt das Löschen auf den Rückgängig-Stapel.
+		public void deleteObject(object o, bool rückgängig = true)
 		{
 			Feld f = o as Feld;
 			if (f == null) return;
+			if (rückgängig) Rückgängig(new List<Feld> { f }, UndoRedoType.FieldsDeleted);
 			MyPicture.Controls.Remove(f);
 			selectedFields.Remove(f);
 			UsedFieldNumberList.Remove(f.FeldNummer);
-			if (ausProjekt)
-				GlobalFile.glbProject.fieldProperties.Remove(f);
+			GlobalFile.glbProject.fieldProperties.Remove(f);
 			if (currentField == f)
 			{
 				currentField = null;
@@ -273,17 +288,17 @@ namespace ValvoTra
 
 		public void DeleteSelectedObject()
 		{
-			foreach (Feld f in selectedFields.ToList())
-				deleteObject(f, true);
-			if (currentField != null)
-				deleteObject(currentField, true);
+			List<Feld> felder = Auswahl().ToList();
+			Rückgängig(felder, UndoRedoType.FieldsDeleted);
+			foreach (Feld f in felder)
+				deleteObject(f, false);
 			AktualisiereFeldListe();
 		}
 
 		public void RemoveDragDropFields(List<Feld> felder)
 		{
 			foreach (Feld f in felder)
-				deleteObject(f, true);
+				deleteObject(f, false);
 		}
 
 		// Macht das Feld mit dieser Nummer zum aktuellen; autoscroll rollt es in den sichtbaren Bereich.
@@ -401,28 +416,26 @@ namespace ValvoTra
 		public void cutFields()
 		{
 			copyFields();
-			foreach (Feld f in GlobalFile.FieldClipBoard)
-				deleteObject(f, true);
+			DeleteSelectedObject();
 		}
 
 		// Fügt Kopien der Felder der Zwischenablage ein, um versatz Punkte verschoben.
 		public void pasteFields(int versatz)
 		{
-			foreach (Feld f in GlobalFile.FieldClipBoard)
-				Kopie(f, versatz);
+			Rückgängig(GlobalFile.FieldClipBoard.Select(f => Kopie(f, versatz)).ToList(), UndoRedoType.NewFieldsInserted);
 		}
 
 		public void DirectCopyFields()
 		{
-			foreach (Feld f in Auswahl().ToList())
-				Kopie(f, GlobalFile.RasterAbstand);
+			Rückgängig(Auswahl().ToList().Select(f => Kopie(f, GlobalFile.RasterAbstand)).ToList(), UndoRedoType.NewFieldsInserted);
 		}
 
 		public void DuplicateMultiple(int anzahl)
 		{
+			List<Feld> felder = Auswahl().ToList(), neu = new List<Feld>();
 			for (int i = 1; i <= anzahl; i++)
-				foreach (Feld f in Auswahl().ToList())
-					Kopie(f, i * GlobalFile.RasterAbstand);
+				neu.AddRange(felder.Select(f => Kopie(f, i * GlobalFile.RasterAbstand)).ToList());
+			Rückgängig(neu, UndoRedoType.NewFieldsInserted);
 		}
 
 		private IEnumerable<Feld> Auswahl()
@@ -431,12 +444,12 @@ namespace ValvoTra
 			return currentField == null ? new Feld[0] : new[] { currentField };
 		}
 
-		private void Kopie(Feld f, int versatz)
+		private Feld Kopie(Feld f, int versatz)
 		{
 			Feld neu = null;
 			f.Copy(ref neu);
-			addNewField(neu);
-			neu.Location = new Point(f.Left + versatz, f.Top + versatz);
+			addNewField(neu, new Point(f.Left + versatz, f.Top + versatz), false);
+			return neu;
 		}
 
 		#endregion
@@ -468,9 +481,9 @@ namespace ValvoTra
 				Marker_Visible(false);
 				return;
 			}
-			int s = ObjectMarker_Left_Top.Width;
-			int l = f.Left - s, m = f.Left + (f.Width - s) / 2, r = f.Right;
-			int o = f.Top - s, mi = f.Top + (f.Height - s) / 2, u = f.Bottom;
+			int s = ObjectMarker_Left_Top.Width, x = MyPicture.Left, y = MyPicture.Top;
+			int l = x + f.Left - s, m = x + f.Left + (f.Width - s) / 2, r = x + f.Right;
+			int o = y + f.Top - s, mi = y + f.Top + (f.Height - s) / 2, u = y + f.Bottom;
 			ObjectMarker_Left_Top.Location = new Point(l, o);
 			ObjectMarker_Left_Middle.Location = new Point(l, mi);
 			ObjectMarker_Left_Bottom.Location = new Point(l, u);
@@ -717,22 +730,17 @@ namespace ValvoTra
 				System.Diagnostics.Process.Start(m_Bilddatei);
 		}
 
-		/// <summary>Malt die Felder in das Hintergrundbild ein; mit speichern wird die Bilddatei überschrieben.</summary>
-		public void BurnInFields(bool speichern)
+		/// <summary>Malt die gewählten Felder ganz (voll) oder nur ihren Rahmen in das Hintergrundbild (Feld.burnIn, das es in tmpImg ablegt).</summary>
+		public void BurnInFields(bool voll)
 		{
-			if (MyPicture.Image == null) return;
-			Marker_Visible(false);
-			Bitmap b = new Bitmap(MyPicture.Image);
-			foreach (Feld f in Felder.Where(x => x.Visible).OrderBy(x => MyPicture.Controls.GetChildIndex(x)).Reverse())
-				f.DrawToBitmap(b, f.Bounds);
-			MyPicture.Image = b;
-			if (speichern && m_Bilddatei != null)
-				b.Save(m_Bilddatei, m_Bilddatei.ToLower().EndsWith(".png") ? ImageFormat.Png : ImageFormat.Bmp);
+			FrmBild ich = this;
+			foreach (Feld f in Auswahl().ToList())
+				f.burnIn(ref ich, voll);
 		}
 
 		public void loadContainer(int nr)
 		{
-			Container c = new Container(nr);
+			Container c = new Container(nr, true);
 			addNewField(c);
 		}
 
@@ -758,38 +766,39 @@ namespace ValvoTra
 				}
 		}
 
-		// Speichert die gewählten Felder als neuen Container; der Menüeintrag nennt seinen Namen.
+		// Feld -> Als Container speichern: "Neu" nimmt die erste freie Nummer, "Container nnn" ersetzt
+		// Container nnn. Der Container bekommt die gewählten Felder und den Ausschnitt des Bildes
+		// unter ihnen als Hintergrund und tritt im Bild an ihre Stelle.
 		public void createContainer_Click(object sender, EventArgs e)
 		{
 			List<Feld> felder = Auswahl().ToList();
 			if (felder.Count == 0) return;
-			string[] namen = GlobalFile.glbProject.ContainerNames;
-			int nr = Array.FindIndex(namen, 1, n => n == null);
-			if (nr < 1)
-			{
-				nr = Math.Max(1, namen.Length);
-				GlobalFile.glbProject.ContainerNames = (string[])Utils.CopyArray(namen, new string[nr + 1]);
-			}
-			GlobalFile.glbProject.ContainerNames[nr] = ((ToolStripItem)sender).Text;
+			string text = ((ToolStripItem)sender).Text;
+			int nr = text == GlobalFile.Language.GetString("*Container_New") ? ValvoTra.Container.getFirstFreeContainer() : (int)Conversion.Val(text.Substring(text.Length - 3));
+			if (nr < 0) return;
 			Rectangle r = felder.Select(f => f.Bounds).Aggregate(Rectangle.Union);
-			foreach (Feld f in felder)
-			{
-				deleteObject(f, true);
-				f.BildNr = -nr;
-				f.Location = new Point(f.Left - r.Left, f.Top - r.Top);
-				GlobalFile.glbProject.fieldProperties.Add(f);
-			}
-			string bild = Path.Combine(GlobalFile.glbProject.Path, "Cntr_" + Strings.Format(nr, "000") + ".bmp");
+			string tmpImg = Path.Combine(GlobalFile.glbProject.Path, "tmpImg");
+			Directory.CreateDirectory(tmpImg);
 			using (Bitmap b = new Bitmap(Math.Max(1, r.Width), Math.Max(1, r.Height)))
 			{
 				using (Graphics g = Graphics.FromImage(b))
 					if (MyPicture.Image != null) g.DrawImage(MyPicture.Image, new Rectangle(0, 0, r.Width, r.Height), r, GraphicsUnit.Pixel);
-				b.Save(bild, ImageFormat.Bmp);
+				b.Save(Path.Combine(tmpImg, "Cntr_" + Strings.Format(nr, "000") + ".bmp"), ImageFormat.Bmp);
+				b.Save(Path.Combine(tmpImg, "CntrV" + Strings.Format(nr, "000") + ".bmp"), ImageFormat.Bmp);
 			}
-			GlobalFile.saveContainerNames();
-			Container c = new Container(nr);
-			c.Location = r.Location;
-			addNewField(c);
+			if (GlobalFile.glbProject.loadedContainers != null)
+				GlobalFile.glbProject.loadedContainers.RemoveAll(d => d.ContainerNr == nr);
+			Container c = new Container(nr, true);
+			c.getData().FieldList.Clear();
+			foreach (Feld f in felder)
+			{
+				deleteObject(f, false);
+				f.BildNr = -nr;
+				f.Location = new Point(f.Left - r.Left, f.Top - r.Top);
+				c.getData().FieldList.Add(f);
+			}
+			c.getData().RefreshData();
+			addNewField(c, r.Location, true);
 		}
 
 		// Fügt die Felder des Makros ein, das der Dialog (sender) in seinem Text nennt.
