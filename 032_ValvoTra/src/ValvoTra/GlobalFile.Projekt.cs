@@ -25,6 +25,7 @@ namespace ValvoTra
 			{
 				if (!File.Exists(p.Filename)) return false;
 				m_DateiOrdner = null;
+				if (p.Path.Length > 0) SymbolPath = Path.Combine(p.Path, "VISSYMBO") + Path.DirectorySeparatorChar;
 				byte[] d = File.ReadAllBytes(p.Filename);
 				if (d.Length < PrjLänge) Array.Resize(ref d, PrjLänge);
 				p.Startbild = d[0] + 1;
@@ -76,6 +77,9 @@ namespace ValvoTra
 				}
 				p.RezeptOrdner = Text(d, 637, 60);
 				p.Tastenkombination_StatusLeiste = Text(d, 697, 60);
+				// "Datum|Editorversion" (935-994), wie die Laufzeit es liest: ab welcher Version die Felder ihre Ausrichtung tragen
+				string version = Text(d, 935, 60);
+				glbSavedEditorVersion = version.Contains("|") ? version.Substring(version.IndexOf('|') + 1) : string.Empty;
 				p.Layer_PV = LiesPV(d, 757, 758, -1, -1);
 				p.Layer_PV.BitAnzahl = (short)((d[759] & 1) != 0 ? 16 : 0);
 				p.VDF_GlobalMemory = (byte)((d[759] & 2) >> 1);
@@ -176,7 +180,11 @@ namespace ValvoTra
 					string feldDatei = Datei(p.Path, "FeldB" + Microsoft.VisualBasic.Strings.Format(nr, "000"));
 					if (feldDatei == null) continue;
 					string erw = Datei(p.Path, "FeldE" + Microsoft.VisualBasic.Strings.Format(nr, "000"));
-					p.fieldProperties.AddRange(setFieldProperties(File.ReadAllBytes(feldDatei), erw == null ? null : File.ReadAllBytes(erw), null, nr));
+					// Felder ab 10000 (10000 + 100 * laufende Nummer) sind die beim Speichern eingefügten Felder
+					// der Container (FeldC); hat der Container keine eigenen, bleiben sie Felder des Bildes.
+					List<Feld> felder = setFieldProperties(File.ReadAllBytes(feldDatei), erw == null ? null : File.ReadAllBytes(erw), null, nr);
+					List<Container> cont = felder.OfType<Container>().OrderBy(f => f.FeldNummer).ToList();
+					p.fieldProperties.AddRange(felder.Where(f => f.FeldNummer < 10000 || (f.FeldNummer - 10000) / 100 >= cont.Count || cont[(f.FeldNummer - 10000) / 100].getData().FieldList.Count == 0));
 				}
 				// der Projektordner des Geräts (SaveProjectDotNet) und die Bausteine des Projekts
 				Directory.CreateDirectory(Path.Combine(p.Path, "DotNet"));
@@ -303,7 +311,7 @@ namespace ValvoTra
 				File.WriteAllLines(Path.Combine(p.Path, "Feldtexte.txt"), texte.Keys.Cast<TextKey>().OrderBy(k => k.TextNr).ThenBy(k => k.LangNr).Select(k => k.TextNr + ":" + k.LangNr + ":" + texte[k]), Encoding.Unicode);
 				SpeichereVDF(p);
 
-				// Arbeitskopien der Bilder (tmpImg) ersetzen die Bilder des Projekts
+				// Arbeitskopien der Bilder (tmpImg: Assistent, Malprogramm, Spiegeln) ersetzen die Bilder des Projekts
 				string tmpImg = Path.Combine(p.Path, "tmpImg");
 				if (Directory.Exists(tmpImg))
 				{
@@ -311,17 +319,32 @@ namespace ValvoTra
 						File.Copy(f, VorhandeneDatei(Path.Combine(p.Path, Path.GetFileName(f))), true);
 					Directory.Delete(tmpImg, true);
 				}
+				if (p.loadedContainers != null)
+					foreach (ContainerData c in p.loadedContainers)
+						c.SaveData();
 
-				// Felder je Bild unter dem Namen, den die Laufzeit liest; ein Bild ohne Felder bekommt
-				// eine leere Datei, ohne sie baut die Laufzeit das Bild nicht
+				// Felder je Bild: FELDBnnn und FELDEnnn, wie die Laufzeit sie liest (BildErstellen); ein Bild
+				// ohne Felder bekommt leere Dateien, ohne sie baut die Laufzeit das Bild nicht. Auf einen
+				// Container folgen seine Felder mit den Nummern 10000 + 100 * laufende Nummer + Feldnummer.
+				HashSet<int> mitFeldern = new HashSet<int>(p.fieldProperties.Where(f => f.BildNr > 0 && !f.IsDisposed).Select(f => f.BildNr));
 				for (int nr = 1; nr <= p.BildBackgroundPicture.Length; nr++)
-					if (p.BildBackgroundPicture[nr - 1] != null)
-						using (FileStream fs = File.Create(Path.Combine(p.Path, "FELDB" + Microsoft.VisualBasic.Strings.Format(nr, "000"))))
-							foreach (Feld f in p.fieldProperties.Where(f => f.BildNr == nr && !f.IsDisposed))
-							{
-								byte[] satz = getFieldProperties(f);
-								fs.Write(satz, 0, satz.Length);
-							}
+				{
+					if (p.BildBackgroundPicture[nr - 1] == null && !mitFeldern.Contains(nr)) continue;
+					string bildNr = Microsoft.VisualBasic.Strings.Format(nr, "000");
+					int lfd = 0;
+					using (FileStream fs = File.Create(Path.Combine(p.Path, "FELDB" + bildNr)))
+					using (FileStream fe = File.Create(Path.Combine(p.Path, "FELDE" + bildNr)))
+						foreach (Feld f in p.fieldProperties.Where(x => x.BildNr == nr && !x.IsDisposed))
+						{
+							fs.Write(getFieldProperties(f), 0, FeldSatzLänge);
+							fe.Write(f.GetExtendedFieldProperties(), 0, FeldErweitertLänge);
+							Container c = f as Container;
+							if (c == null || c.getData() == null) continue;
+							foreach (Feld k in c.getData().FieldList)
+								SchreibContainerFeld(fs, fe, c, k, lfd);
+							lfd++;
+						}
+				}
 				SetChangeFlag(false);
 			}
 			catch (Exception ex)
@@ -329,6 +352,28 @@ namespace ValvoTra
 				WriteToErrorLog(ex.ToString());
 				Microsoft.VisualBasic.Interaction.MsgBox(ex.Message, Microsoft.VisualBasic.MsgBoxStyle.Exclamation);
 			}
+		}
+
+		// Ein Feld des Containers c (laufende Nummer lfd im Bild) als Feld des Bildes: an der Stelle des
+		// Containers, auf seine Größe gestreckt, mit seinen Offsets auf Gruppe und PV, und der
+		// Containernummer in den Zusatzdaten (Byte 17).
+		private static void SchreibContainerFeld(FileStream fs, FileStream fe, Container c, Feld k, int lfd)
+		{
+			System.Drawing.Size s = c.getData().ContainerSize;
+			double w = s.Width > 0 ? (double)c.Width / s.Width : 1, h = s.Height > 0 ? (double)c.Height / s.Height : 1;
+			byte[] b = getFieldProperties(k);
+			SchreibI(b, 0, 10000 + 100 * lfd + k.FeldNummer % 100);
+			SchreibI(b, 34, c.Left + (int)Math.Round(k.Left * w));
+			SchreibI(b, 36, c.Top + (int)Math.Round(k.Top * h));
+			SchreibI(b, 38, (int)Math.Round(k.Width * w));
+			SchreibI(b, 40, (int)Math.Round(k.Height * h));
+			int adr = b[42] * 256 + b[43] + c.Offset_GR * 256 + c.Offset_PV;
+			b[42] = (byte)Math.Min(255, adr / 256);
+			b[43] = (byte)(adr % 256);
+			fs.Write(b, 0, FeldSatzLänge);
+			byte[] e = k.GetExtendedFieldProperties();
+			SchreibI(e, 17, c.Nummer);
+			fe.Write(e, 0, FeldErweitertLänge);
 		}
 
 		/// <summary>

@@ -26,9 +26,9 @@ namespace ValvoTra
                 Layers[i] = new Layer(i);
             Layer.LoadFromXML();
             recentProjects.loadFromXML();
-            loadFieldDefaults();
             Load_FB_Types();
             frmMain0 = new frmMain();
+            loadFieldDefaults();
             BuildFontReplacementTable();
             LoadEditorSettings();
             frmPictureListe0 = new frmPictureListe();
@@ -121,19 +121,15 @@ namespace ValvoTra
         }
 
         /// <summary>
-        /// Feldvorlagen (Felder.default im Systemordner, Sätze wie FeldB): je Feldtyp unter seiner
-        /// Typnummer; Typen ohne Vorlage bleiben leer.
+        /// Feldvorlagen (Felder.default im Systemordner, eine Feldvorlage wie Felder/Stile sie
+        /// speichern): je Feldtyp an seinem Platz der Vorlagenliste (CALLAROFieldStyle).
         /// </summary>
         public static void loadFieldDefaults()
         {
             fieldDefaults = new List<Feld>(new Feld[100]);
             string datei = Path.Combine(SysPath, "Felder.default");
-            if (!File.Exists(datei)) return;
-            foreach (Feld f in setFieldProperties(File.ReadAllBytes(datei), null, null, -1))
-            {
-                int typ = f.numericValue();
-                if (typ >= 0 && typ < fieldDefaults.Count) fieldDefaults[typ] = f;
-            }
+            List<Feld> vorlagen = File.Exists(datei) ? new CALLAROFieldStyle(datei).Fieldlist : null;
+            fieldDefaults = vorlagen ?? new List<Feld>(new Feld[100]);
         }
 
         // Kanalpasswörter: jedes Zeichen mit 129 verknüpft, wie die Treiber sie lesen (zweimal angewandt gibt den Text zurück).

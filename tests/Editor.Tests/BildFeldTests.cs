@@ -1,0 +1,584 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using Xunit;
+using static Editor.Tests.Editor;
+
+namespace Editor.Tests
+{
+	// Bilder, Container, Ebenen und Felder (Menüs Bild, Container, Ebene, Feld): jeder Test ruft die
+	// Handler der Menüpunkte und Dialoge und prüft das gespeicherte Projekt, wie die Laufzeit es liest.
+	public class BildFeldTests
+	{
+		const BindingFlags Alles = BindingFlags.Instance | BindingFlags.Static | BindingFlags.Public | BindingFlags.NonPublic;
+
+		// Ein Satz von FELDBnnn (316 Byte, frmRuntime FeldDateiZuordnen) und die Ebene aus FELDEnnn.
+		public class Satz
+		{
+			public int Nummer, Typ, X, Y, B, H, GR, PV, Bits, Ebene, Container;
+		}
+
+		static List<Satz> Sätze(string ordner, int bild, string felder = "FELDB", string zusatz = "FELDE")
+		{
+			string nr = bild > 0 ? bild.ToString("000") : string.Empty;
+			byte[] b = File.ReadAllBytes(Path.Combine(ordner, "Beispiel", felder + nr));
+			string erw = Path.Combine(ordner, "Beispiel", zusatz + nr);
+			byte[] e = File.Exists(erw) ? File.ReadAllBytes(erw) : new byte[b.Length / 316 * 128];
+			var l = new List<Satz>();
+			for (int i = 0; (i + 1) * 316 <= b.Length; i++)
+			{
+				int o = i * 316;
+				l.Add(new Satz
+				{
+					Nummer = BitConverter.ToInt16(b, o), Typ = BitConverter.ToInt16(b, o + 32),
+					X = BitConverter.ToInt16(b, o + 34), Y = BitConverter.ToInt16(b, o + 36), B = BitConverter.ToInt16(b, o + 38), H = BitConverter.ToInt16(b, o + 40),
+					GR = b[o + 42], PV = b[o + 43], Bits = BitConverter.ToInt16(b, o + 45),
+					Ebene = e[i * 128 + 1], Container = BitConverter.ToInt16(e, i * 128 + 17)
+				});
+			}
+			return l;
+		}
+
+		// Ruft den Handler name des Formulars f (wie ein Klick auf den Menüpunkt oder Knopf).
+		static void Klick(object f, string name)
+		{
+			f.GetType().GetMethod(name, Alles).Invoke(f, new object[] { null, EventArgs.Empty });
+		}
+
+		static void Klick2(object f, string name, EventArgs e)
+		{
+			f.GetType().GetMethod(name, Alles).Invoke(f, new object[] { null, e });
+		}
+
+		static T Feld<T>(object f, string name)
+		{
+			FieldInfo fi = f.GetType().GetField(name, Alles);
+			return (T)(fi != null ? fi.GetValue(f) : f.GetType().GetProperty(name, Alles).GetValue(f));
+		}
+
+		static Type GlobalFile => typeof(ValvoTra.frmMain).Assembly.GetType("ValvoTra.GlobalFile");
+
+		static T Global<T>(string name)
+		{
+			return (T)GlobalFile.GetField(name, Alles).GetValue(null);
+		}
+
+		// Öffnet einen modalen Dialog über den Handler des Hauptfensters und gibt ihn zurück.
+		static T Dialog<T>(string handler) where T : Form
+		{
+			ImFenster(() => { Haupt.BeginInvoke(new Action(() => Klick(Haupt, handler))); return true; });
+			T dlg = null;
+			Assert.True(Warten(() => (dlg = ImFenster(() => Application.OpenForms.OfType<T>().FirstOrDefault(x => x.Visible))) != null, 30), typeof(T).Name + " erscheint nicht");
+			return dlg;
+		}
+
+		static void Speichern()
+		{
+			ImFenster(() => { Klick(Haupt, "ProjectSaveToolStripMenuItem_Click"); return true; });
+		}
+
+		static IEnumerable<ToolStripMenuItem> Blätter(ToolStripMenuItem m)
+		{
+			foreach (ToolStripMenuItem k in m.DropDownItems.OfType<ToolStripMenuItem>())
+				if (k.DropDownItems.Count == 0) yield return k;
+				else foreach (ToolStripMenuItem b in Blätter(k)) yield return b;
+		}
+
+		static IEnumerable<GridItem> Zeilen(GridItem g)
+		{
+			foreach (GridItem k in g.GridItems)
+			{
+				yield return k;
+				foreach (GridItem u in Zeilen(k)) yield return u;
+			}
+		}
+
+		// Trägt im Eigenschaftsfenster (frmProperties) in die Zeile der Eigenschaft name den Text ein,
+		// wie der Benutzer ihn tippt (der Konverter der Eigenschaft liest ihn); false, wenn das
+		// gewählte Feld die Eigenschaft nicht hat oder den Wert nicht nimmt.
+		static bool Eintragen(string name, string text)
+		{
+			var grid = Feld<PropertyGrid>(Global<ValvoTra.frmProperties>("frmProperties0"), "PropertyGrid");
+			GridItem g = grid.SelectedGridItem;
+			if (g == null) return false;
+			while (g.Parent != null) g = g.Parent;
+			GridItem zeile = Zeilen(g).FirstOrDefault(z => z.PropertyDescriptor != null && z.PropertyDescriptor.Name == name);
+			if (zeile == null) return false;
+			return (bool)zeile.GetType().GetMethod("SetValue", Alles).Invoke(zeile, new object[] { text, null });
+		}
+
+		// Bild -> Neu: der Bildassistent legt Bild nr (800 x 600, eine Farbe) an; es öffnet sich.
+		static ValvoTra.FrmBild NeuesBild(int nr, string name)
+		{
+			var wiz = Dialog<ValvoTra.frmPictureWizard>("PictureNewToolStripMenuItem_Click");
+			ImFenster(() =>
+			{
+				Feld<TextBox>(wiz, "txtName").Text = name;
+				Feld<NumericUpDown>(wiz, "nudNumber").Value = nr;
+				Feld<RadioButton>(wiz, "rdbColor").Checked = true;
+				Feld<Label>(wiz, "lblBackgroundColor").BackColor = System.Drawing.Color.White;
+				Feld<RadioButton>(wiz, "rdbFormatUser").Checked = true;
+				Feld<TextBox>(wiz, "txtFormatWidth").Text = "800";
+				Feld<TextBox>(wiz, "txtFormatHeight").Text = "600";
+				Klick(wiz, "btnCreatePicture_Click");
+				return true;
+			});
+			Assert.True(Warten(() => ImFenster(() => Haupt.getLoadedPicture(nr) != null && Haupt.currentPicture == Haupt.getLoadedPicture(nr)), 30), "Bild " + nr + " öffnet nicht");
+			return ImFenster(() => Haupt.currentPicture);
+		}
+
+		// Bild -> Neu, dann jeder Eintrag von Feld -> Neu: das neue Feld steht im Bild; Lage, Größe und
+		// PV (GR 4, PV 25 ...) kommen über das Eigenschaftsfenster. Projekt -> Speichern schreibt
+		// FELDB250/FELDE250 mit Typ, Lage und PV jedes Feldes, BILD_250.png und den Bildnamen. (So
+		// entstand Bild 25 des Beispielprojekts, das Runtime.Tests BildFeldTests in der Laufzeit zeigt.)
+		[Fact]
+		public void Neues_Bild_mit_jedem_Feldtyp_wird_gespeichert()
+		{
+			Getrennt(ordner =>
+			{
+				var bild = NeuesBild(250, "Editorbild");
+				var erwartet = ImFenster(() =>
+				{
+					var l = new List<Satz>();
+					int x = 10, y = 50, zeile = 0, i = 0;
+					foreach (ToolStripMenuItem m in Blätter(Feld<ToolStripMenuItem>(Haupt, "FieldNewToolStripMenuItem")))
+					{
+						ValvoTra.Feld vorher = bild.currentField;
+						typeof(ToolStripItem).GetMethod("OnClick", Alles).Invoke(m, new object[] { EventArgs.Empty });
+						ValvoTra.Feld f = bild.currentField;
+						Assert.True(f != null && f != vorher && f.Parent == bild.MyPicture, m.Name + " legt kein Feld an");
+						Eintragen("FieldWidth", Math.Min(f.Width, 200).ToString());
+						Eintragen("FieldHeight", Math.Min(f.Height, 100).ToString());
+						if (x + f.Width > 790) { x = 10; y += zeile + 10; zeile = 0; }
+						Assert.True(Eintragen("XPos", x.ToString()) && Eintragen("YPos", y.ToString()), m.Name);
+						bool pv = Eintragen("Adresse", "4/" + (25 + i) + "/0/16") || Eintragen("Adresse", "4/" + (25 + i) + "/0/1");
+						l.Add(new Satz { Nummer = f.FeldNummer, Typ = f.numericValue(), X = x, Y = y, B = f.Width, H = f.Height, GR = pv ? 4 : -1, PV = pv ? 25 + i : -1 });
+						x += f.Width + 10;
+						zeile = Math.Max(zeile, f.Height);
+						i++;
+					}
+					return l;
+				});
+				Assert.Equal(38, erwartet.Count);
+				Speichern();
+
+				var sätze = Sätze(ordner, 250);
+				Assert.Equal(erwartet.Select(s => s.Nummer), sätze.Select(s => s.Nummer));
+				foreach (var s in erwartet)
+				{
+					var g = sätze.Single(t => t.Nummer == s.Nummer);
+					Assert.Equal(new[] { s.Typ, s.X, s.Y, s.B, s.H }, new[] { g.Typ, g.X, g.Y, g.B, g.H });
+					if (s.GR >= 0) Assert.Equal(new[] { 4, s.PV }, new[] { g.GR, g.PV });
+				}
+				// Jeder Feldtyp der Laufzeit (Feldtypen 0 bis 40 ohne 15, 18, 32) kommt vor.
+				Assert.Equal(Enumerable.Range(0, 41).Except(new[] { 15, 18, 32 }), sätze.Select(s => s.Typ).Distinct().OrderBy(t => t));
+				Assert.True(File.Exists(Path.Combine(ordner, "Beispiel", "BILD_250.png")));
+				Assert.Contains("249:Editorbild", File.ReadAllLines(Path.Combine(ordner, "Beispiel", "PictureNames.TXT")));
+			});
+		}
+
+		static ValvoTra.Projekt_Type Projekt => Global<ValvoTra.Projekt_Type>("glbProject");
+
+		// Öffnet Bild nr des Projekts (wie ein Doppelklick in der Bildliste) und wählt Feld feld.
+		static ValvoTra.FrmBild Bild(int nr, int feld)
+		{
+			return ImFenster(() =>
+			{
+				var b = Haupt.Load_Existing_Picture(Projekt.Filename, nr);
+				b.SetFeld(feld, false);
+				return b;
+			});
+		}
+
+		// Feld -> Kopieren und Einfügen auf Bild 2, dann Rückgängig, Wiederherstellen, Ausschneiden und
+		// Rückgängig: nach jedem Schritt speichert Projekt -> Speichern FELDB002 mit der Kopie oder ohne sie.
+		[Fact]
+		public void Kopieren_Einfuegen_Rueckgaengig_und_Wiederherstellen_stehen_im_gespeicherten_Bild()
+		{
+			Getrennt(ordner =>
+			{
+				var vorher = Sätze(ordner, 2);
+				var wert = vorher.Single(s => s.Typ == 3);
+				var bild = Bild(2, wert.Nummer);
+				Func<string, List<Satz>> schritt = handler =>
+				{
+					ImFenster(() => { Klick(Haupt, handler); return true; });
+					Speichern();
+					return Sätze(ordner, 2);
+				};
+				ImFenster(() => { Klick(Haupt, "Feld_kopieren_Click"); return true; });
+				var eingefügt = schritt("Feld_Paste_Click");
+				Assert.Equal(vorher.Count + 1, eingefügt.Count);
+				var kopie = eingefügt.Single(s => !vorher.Any(v => v.Nummer == s.Nummer));
+				Assert.Equal(new[] { 3, wert.GR, wert.PV, wert.X, wert.Y }, new[] { kopie.Typ, kopie.GR, kopie.PV, kopie.X, kopie.Y });
+				Assert.Equal(vorher.Select(s => s.Nummer), schritt("mnuUndo_Click").Select(s => s.Nummer));
+				Assert.Equal(eingefügt.Select(s => s.Nummer), schritt("mnuRedo_Click").Select(s => s.Nummer));
+				ImFenster(() => { bild.SetFeld(kopie.Nummer, false); return true; });
+				Assert.Equal(vorher.Select(s => s.Nummer), schritt("Feld_Cut_Click").Select(s => s.Nummer));
+				Assert.Equal(eingefügt.Select(s => s.Nummer).OrderBy(n => n), schritt("mnuUndo_Click").Select(s => s.Nummer).OrderBy(n => n));
+			});
+		}
+
+		// Die Nummer eines anderen Feldes im Eigenschaftsfenster: das Feld behält seine Nummer (der
+		// Setter von Feld.FeldNummer weist eine im Bild vergebene Nummer ab); eine freie nimmt es.
+		[Fact]
+		public void Vergebene_Feldnummer_wird_abgewiesen()
+		{
+			Getrennt(ordner =>
+			{
+				var vorher = Sätze(ordner, 2);
+				int nr = vorher[0].Nummer, andere = vorher[1].Nummer;
+				var bild = Bild(2, nr);
+				ImFenster(() => Eintragen("FeldNummer", andere.ToString()));
+				Assert.Equal(nr, ImFenster(() => bild.currentField.FeldNummer));
+				Speichern();
+				Assert.Equal(vorher.Select(s => s.Nummer), Sätze(ordner, 2).Select(s => s.Nummer));
+				Assert.True(ImFenster(() => Eintragen("FeldNummer", "77")));
+				Speichern();
+				Assert.Contains(77, Sätze(ordner, 2).Select(s => s.Nummer));
+			});
+		}
+
+		// Ebene 3 im Eigenschaftsfenster: FELDE002 hält sie (Byte 1, wie die Laufzeit sie liest); Ebene
+		// -> 3 blendet das Feld aus und wieder ein, Ebene -> Alle aus und Alle ebenso.
+		[Fact]
+		public void Ebene_des_Feldes_wird_gespeichert_und_schaltet_es()
+		{
+			Getrennt(ordner =>
+			{
+				int nr = Sätze(ordner, 2).Single(s => s.Typ == 3).Nummer;
+				var bild = Bild(2, nr);
+				var feld = ImFenster(() => bild.currentField);
+				Assert.True(ImFenster(() => Eintragen("Layer", "3")));
+				Speichern();
+				Assert.Equal(3, Sätze(ordner, 2).Single(s => s.Nummer == nr).Ebene);
+				Func<string, bool> ebene = punkt => ImFenster(() =>
+				{
+					Klick(Haupt, "LayerGenerellToolStripMenuItem_DropDownOpening");
+					Klick2(Haupt, "LayerGenerellToolStripMenuItem_DropDownItemClicked", new ToolStripItemClickedEventArgs(Feld<ToolStripMenuItem>(Haupt, punkt)));
+					return feld.Visible;
+				});
+				Assert.False(ebene("Layer3ToolStripMenuItem"));
+				Assert.True(ebene("Layer3ToolStripMenuItem"));
+				Assert.False(ebene("LayerAllOffToolStripMenuItem"));
+				Assert.True(ebene("LayerAllToolStripMenuItem"));
+			});
+		}
+
+		// Container -> Neu legt den ersten freien Container an und öffnet ihn; ein Dezimalfeld (PV 4/90)
+		// kommt hinein. Bild -> Container einfügen setzt ihn in Bild 2. Projekt -> Speichern schreibt FeldCnnn und in
+		// FELDB002 den Container (Typ 99, Nummer in Winkel) mit seinem Feld an seiner Stelle, Nummer
+		// 10000 + Feldnummer, Containernummer in FELDE002.
+		[Fact]
+		public void Neuer_Container_im_Bild_wird_mit_seinen_Feldern_gespeichert()
+		{
+			Getrennt(ordner =>
+			{
+				var wiz = Dialog<ValvoTra.frmPictureWizard>("Container_NewToolStripMenuItem_Click");
+				ImFenster(() =>
+				{
+					Feld<TextBox>(wiz, "txtName").Text = "Pumpe";
+					Feld<RadioButton>(wiz, "rdbColor").Checked = true;
+					Feld<RadioButton>(wiz, "rdbFormatUser").Checked = true;
+					Feld<TextBox>(wiz, "txtFormatWidth").Text = "200";
+					Feld<TextBox>(wiz, "txtFormatHeight").Text = "100";
+					Klick(wiz, "btnCreatePicture_Click");
+					return true;
+				});
+				Assert.True(Warten(() => ImFenster(() => Haupt.currentPicture != null && Haupt.currentPicture.Mode == ValvoTra.EditingMode.Container), 30), "Der Container öffnet nicht");
+				int nr = ImFenster(() => -Haupt.currentPicture.Nr);
+				ImFenster(() =>
+				{
+					Klick(Haupt, "newField_Dezimal_Click");
+					Assert.True(Eintragen("XPos", "20") && Eintragen("YPos", "30") && Eintragen("Adresse", "4/90/0/16"));
+					return true;
+				});
+				var bild = Bild(2, 0);
+				var vorschau = Dialog<ValvoTra.frmContainerPreview>("PictureInsertContainerToolStripMenuItem_Click");
+				ImFenster(() => { Klick(vorschau, "btnOK_Click"); return true; });
+				var container = ImFenster(() => bild.currentField);
+				Assert.IsType<ValvoTra.Container>(container);
+				ImFenster(() => Eintragen("XPos", "300") && Eintragen("YPos", "200"));
+				Speichern();
+
+				Assert.Single(Sätze(ordner, 0, "FeldC" + nr.ToString("000"), "FeldF" + nr.ToString("000")));
+				var sätze = Sätze(ordner, 2);
+				var c = sätze.Single(s => s.Typ == 99);
+				var k = sätze.Single(s => s.Nummer >= 10000);
+				Assert.Equal(new[] { 300, 200 }, new[] { c.X, c.Y });
+				Assert.Equal(new[] { 3, 320, 230, 4, 90, nr }, new[] { k.Typ, k.X, k.Y, k.GR, k.PV, k.Container });
+				Assert.Equal(sätze.IndexOf(c) + 1, sätze.IndexOf(k));
+			});
+		}
+
+		// Bild -> Name ändern, Felder fixieren, Spiegeln (horizontal, vertikal) und Größe ändern auf
+		// Bild 2: gespeichert stehen der neue Name in PictureNames.TXT, die gespiegelten Feldlagen in
+		// FELDB002 und BILD_002.png in der neuen Größe.
+		[Fact]
+		public void Bild_umbenennen_spiegeln_und_Groesse_aendern()
+		{
+			Getrennt(ordner =>
+			{
+				var vorher = Sätze(ordner, 2);
+				var bild = Bild(2, vorher[0].Nummer);
+				ImFenster(() =>
+				{
+					Klick(Haupt, "PictureGenerellToolStripMenuItem_DropDownOpening");
+					Feld<ToolStripMenuItem>(Haupt, "PictureChangeNameToolStripMenuItem").DropDownItems.OfType<ToolStripTextBox>().Single(t => t.Name == "txt2").Text = "Bits neu";
+					Klick(Haupt, "PictureFixFieldsToolStripMenuItem_Click");
+					Assert.True(bild.fieldsFixed);
+					Klick(Haupt, "PictureMirrorHorizontalToolStripMenuItem_Click");
+					Klick(Haupt, "PictureMirrorVerticalToolStripMenuItem_Click");
+					return true;
+				});
+				var größe = Dialog<ValvoTra.frmPictureSize>("PictureChangeSizeToolStripMenuItem_Click");
+				ImFenster(() =>
+				{
+					Feld<RadioButton>(größe, "rdbFormatUser").Checked = true;
+					Feld<TextBox>(größe, "txtFormatWidth").Text = "1000";
+					Feld<TextBox>(größe, "txtFormatHeight").Text = "700";
+					Feld<CheckBox>(größe, "chkConvertFields").Checked = false;
+					Feld<Button>(größe, "btnCreatePicture").PerformClick();
+					return true;
+				});
+				Assert.True(Warten(() => ImFenster(() => bild.MyPicture.Image.Width == 1000), 10));
+				Speichern();
+
+				Assert.Contains("1:Bits neu", File.ReadAllLines(Path.Combine(ordner, "Beispiel", "PictureNames.TXT")));
+				var nachher = Sätze(ordner, 2);
+				foreach (var s in vorher)
+				{
+					var n = nachher.Single(t => t.Nummer == s.Nummer);
+					Assert.Equal(new[] { 640 - s.X - s.B, 480 - s.Y - s.H }, new[] { n.X, n.Y });
+				}
+				using (var png = System.Drawing.Image.FromFile(Path.Combine(ordner, "Beispiel", "BILD_002.png")))
+					Assert.Equal(new System.Drawing.Size(1000, 700), png.Size);
+			});
+		}
+
+		// Antwortet auf die Meldung (MsgBox) des Editors mit dem Knopf antwort.
+		static void Antworten(DialogResult antwort)
+		{
+			Button b = null;
+			Assert.True(Warten(() => (b = ImFenster(() => Application.OpenForms.Cast<Form>().Where(f => f.Visible && f.GetType().Name == "MessageBoxForm").SelectMany(f => Alle(f)).OfType<Button>().FirstOrDefault(k => k.DialogResult == antwort || k.Text == antwort.ToString()))) != null, 20), "keine Meldung");
+			ImFenster(() => { b.PerformClick(); return true; });
+		}
+
+		// Feld -> Alles auswählen, Auswahl umkehren, Direkt kopieren, Verschieben/Duplizieren,
+		// Nummerierung horizontal (mit Ja) und Löschen auf Bild 2, gespeichert in FELDB002.
+		[Fact]
+		public void Feldmenue_Auswahl_Kopien_Nummerierung_und_Loeschen()
+		{
+			Getrennt(ordner =>
+			{
+				var vorher = Sätze(ordner, 2);
+				var wert = vorher.Single(s => s.Typ == 3);
+				var bild = Bild(2, wert.Nummer);
+				int raster = Global<int>("RasterAbstand");
+				ImFenster(() =>
+				{
+					Klick(Haupt, "field_SelectAll_Click");
+					Assert.Equal(vorher.Count, bild.selectedFields.Count);
+					Klick(Haupt, "field_InvertSelection_Click");
+					Assert.Empty(bild.selectedFields);
+					bild.SetFeld(wert.Nummer, false);
+					Klick(Haupt, "FieldCopyDirectToolStripMenuItem_Click");
+					bild.SetFeld(wert.Nummer, false);
+					Klick(Haupt, "FrmFieldMoveDuplicateToolStripMenuItem_Click");
+					Haupt.BeginInvoke(new Action(() => Klick(Haupt, "FieldNumberingHorizontalToolStripMenuItem_Click")));
+					return true;
+				});
+				Antworten(DialogResult.Yes);
+				int n = vorher.Count + 2;
+				Assert.True(Warten(() => ImFenster(() => bild.MyPicture.Controls.OfType<ValvoTra.Feld>().Select(f => f.FeldNummer).OrderBy(x => x).SequenceEqual(Enumerable.Range(1, n))), 10), "nicht nummeriert");
+				ImFenster(() =>
+				{
+					bild.SetFeld(1, false);
+					Klick(Haupt, "Feld_Löschen_Click");
+					return true;
+				});
+				Speichern();
+
+				var nachher = Sätze(ordner, 2);
+				Assert.Equal(Enumerable.Range(2, n - 1), nachher.Select(s => s.Nummer).OrderBy(x => x));
+				Assert.DoesNotContain(nachher, s => s.Y == vorher.Min(v => v.Y));
+				var kopien = nachher.Where(s => s.Typ == 3 && s.X == wert.X + raster).ToList();
+				Assert.Equal(2, kopien.Count);
+				Assert.All(kopien, k => Assert.Equal(new[] { wert.Y + raster, wert.GR, wert.PV }, new[] { k.Y, k.GR, k.PV }));
+			});
+		}
+
+		// Feld -> Makro speichern (den Namen nimmt die Eingabe) mit den Feldern von Bild 2, Makro laden
+		// fügt sie in Bild 1 ein (gespeichert in FELDB001), Makro löschen entfernt seine Dateien.
+		[Fact]
+		public void Makro_speichern_laden_und_loeschen()
+		{
+			Getrennt(ordner =>
+			{
+				var quelle = Sätze(ordner, 2);
+				string name = "Makro" + Guid.NewGuid().ToString("N").Substring(0, 8), mkr = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "VisMakro", name + ".Mkr");
+				var bild = Bild(2, quelle[0].Nummer);
+				ImFenster(() => { bild.SelectAllFields(); Haupt.BeginInvoke(new Action(() => Klick(Haupt, "FieldMacroSaveToolStripMenuItem_Click"))); return true; });
+				Form eingabe = null;
+				Assert.True(Warten(() => (eingabe = ImFenster(() => Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Visible && f != Haupt && !(f is WeifenLuo.WinFormsUI.Docking.DockContent) && Alle(f).OfType<TextBox>().Any()))) != null, 20), "keine Eingabe");
+				ImFenster(() =>
+				{
+					Alle(eingabe).OfType<TextBox>().First().Text = name;
+					Alle(eingabe).OfType<Button>().First(b => b.DialogResult == DialogResult.OK || b.Text.Replace("&", "") == "OK").PerformClick();
+					return true;
+				});
+				Assert.True(Warten(() => File.Exists(mkr), 10), "Makro nicht gespeichert");
+				Assert.Equal(quelle.Count * 316, new FileInfo(mkr).Length);
+
+				int vorher = Sätze(ordner, 1).Count;
+				Bild(1, 0);
+				var laden = Dialog<ValvoTra.frmMakroPreview>("FieldMacroLoadToolStripMenuItem_Click");
+				ImFenster(() =>
+				{
+					var liste = Feld<DataGridView>(laden, "dgvMakroList");
+					liste.CurrentCell = liste.Rows.Cast<DataGridViewRow>().First(r => (string)r.Cells[0].Value == name).Cells[0];
+					Klick(laden, "btnOK_Click");
+					return true;
+				});
+				Speichern();
+				Assert.Equal(vorher + quelle.Count, Sätze(ordner, 1).Count);
+
+				var löschen = Dialog<ValvoTra.frmMakroPreview>("FieldMacroDeleteToolStripMenuItem_Click");
+				ImFenster(() =>
+				{
+					var liste = Feld<DataGridView>(löschen, "dgvMakroList");
+					liste.CurrentCell = liste.Rows.Cast<DataGridViewRow>().First(r => (string)r.Cells[0].Value == name).Cells[0];
+					löschen.BeginInvoke(new Action(() => Klick(löschen, "btnDeleteMakro_Click")));
+					return true;
+				});
+				Antworten(DialogResult.Yes);
+				Assert.True(Warten(() => !File.Exists(mkr) && !File.Exists(Path.ChangeExtension(mkr, ".bmp")), 10), "Makro nicht gelöscht");
+			});
+		}
+
+		// Bild -> Löschen: Bild 2 in der Liste gewählt und bestätigt; FELDB002 und BILD_002.png sind
+		// fort, nach Projekt -> Speichern auch sein Name in PictureNames.TXT.
+		[Fact]
+		public void Bild_loeschen()
+		{
+			Getrennt(ordner =>
+			{
+				var dlg = Dialog<ValvoTra.frmDeletePictures>("PictureDeleteToolStripMenuItem_Click");
+				ImFenster(() =>
+				{
+					var liste = Feld<ListBox>(dlg, "lstPictures");
+					liste.SelectedItem = liste.Items.Cast<object>().First(p => p.ToString().StartsWith("0002"));
+					dlg.BeginInvoke(new Action(() => Klick(dlg, "btnDelete_Click")));
+					return true;
+				});
+				Assert.True(Warten(() => ImFenster(() => Application.OpenForms.OfType<ValvoTra.frmDeleteDialog>().Any(f => f.Visible)), 20), "keine Rückfrage");
+				ImFenster(() => { Feld<Button>(Application.OpenForms.OfType<ValvoTra.frmDeleteDialog>().First(), "btnSave").PerformClick(); return true; });
+				string b = Path.Combine(ordner, "Beispiel");
+				Assert.True(Warten(() => !File.Exists(Path.Combine(b, "FELDB002")), 10), "FELDB002 bleibt");
+				Assert.False(File.Exists(Path.Combine(b, "BILD_002.png")));
+				ImFenster(() => { dlg.Close(); return true; });
+				Speichern();
+				Assert.DoesNotContain(File.ReadAllLines(Path.Combine(b, "PictureNames.TXT")), z => z.StartsWith("1:"));
+				Assert.True(File.Exists(Path.Combine(b, "FELDB001")));
+			});
+		}
+
+		// Feld -> Als Container speichern -> Neu mit Beschriftung und Wert von Bild 2: FeldCnnn hält die
+		// beiden Felder, FELDB002 den Container an ihrer Stelle und (für die Laufzeit) die beiden Felder
+		// mit den Nummern ab 10000 an ihrem alten Platz.
+		[Fact]
+		public void Felder_als_Container_speichern()
+		{
+			Getrennt(ordner =>
+			{
+				var vorher = Sätze(ordner, 2);
+				var felder = vorher.Where(s => s.Typ == 3 || s.Y == 110).ToList();
+				var bild = Bild(2, felder[0].Nummer);
+				int nr = ImFenster(() =>
+				{
+					bild.selectedFields = bild.MyPicture.Controls.OfType<ValvoTra.Feld>().Where(f => felder.Any(s => s.Nummer == f.FeldNummer)).ToList();
+					Klick(Haupt, "FieldGenerellToolStripMenuItem_DropDownOpening");
+					var neu = Feld<ToolStripMenuItem>(Haupt, "FieldSaveasContainerToolStripMenuItem").DropDownItems[0];
+					typeof(ToolStripItem).GetMethod("OnClick", Alles).Invoke(neu, new object[] { EventArgs.Empty });
+					return ((ValvoTra.Container)bild.currentField).Nummer;
+				});
+				Speichern();
+
+				Assert.Equal(2, Sätze(ordner, 0, "FeldC" + nr.ToString("000"), "FeldF" + nr.ToString("000")).Count);
+				var nachher = Sätze(ordner, 2);
+				Assert.Single(nachher, s => s.Typ == 99);
+				Assert.Equal(vorher.Count + 1, nachher.Count);
+				foreach (var f in felder)
+					Assert.Single(nachher, s => s.Nummer >= 10000 && s.Typ == f.Typ && s.X == f.X && s.Y == f.Y && s.Container == nr);
+			});
+		}
+
+		// Feld -> Zählen zählt die Felder des aktuellen Bildes 2; Feld -> Suchen findet das Feld
+		// "Bits" im Projekt, ein Klick auf den Treffer öffnet Bild 2 und wählt das Feld.
+		[Fact]
+		public void Felder_zaehlen_und_suchen()
+		{
+			Getrennt(ordner =>
+			{
+				var bits = Sätze(ordner, 2).Single(s => s.Typ == 3);
+				Bild(2, bits.Nummer);
+				var zählen = Dialog<ValvoTra.frmCountFields>("FieldCountToolStripMenuItem_Click");
+				Assert.StartsWith(Sätze(ordner, 2).Count + " ", ImFenster(() => Feld<Label>(zählen, "lblCount").Text));
+				ImFenster(() => { zählen.Close(); Haupt.Load_Existing_Picture(Projekt.Filename, 1); return true; });
+
+				var suchen = Dialog<ValvoTra.frmSearchField>("FieldSearchToolStripMenuItem_Click");
+				ImFenster(() =>
+				{
+					Feld<CheckBox>(suchen, "chkName").Checked = true;
+					Feld<TextBox>(suchen, "txtName").Text = "Bits";
+					Feld<RadioButton>(suchen, "rdbProject").Checked = true;
+					Klick(suchen, "btnSearch_Click");
+					var treffer = Feld<DataGridView>(suchen, "dgvMatches");
+					int zeile = treffer.Rows.Cast<DataGridViewRow>().Single(r => ((string)r.Cells[0].Value).EndsWith("\"Bits\"")).Index;
+					Klick2(suchen, "dgvMatches_CellMouseClick", new DataGridViewCellMouseEventArgs(0, zeile, 1, 1, new MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)));
+					Assert.Equal(new[] { 2, bits.Nummer }, new[] { Haupt.currentPicture.Nr, Haupt.currentPicture.currentField.FeldNummer });
+					suchen.Close();
+					return true;
+				});
+			});
+		}
+
+		// Feld -> Einbrennen -> Voll malt das gewählte Feld in das Hintergrundbild; Projekt -> Speichern
+		// schreibt es in BILD_002.png.
+		[Fact]
+		public void Feld_einbrennen()
+		{
+			Getrennt(ordner =>
+			{
+				var bits = Sätze(ordner, 2).Single(s => s.Typ == 3);
+				string png = Path.Combine(ordner, "Beispiel", "BILD_002.png");
+				Func<System.Drawing.Color> mitte = () => { using (var b = new System.Drawing.Bitmap(png)) return b.GetPixel(bits.X + bits.B / 2, bits.Y + bits.H / 2); };
+				var vorher = mitte();
+				Bild(2, bits.Nummer);
+				ImFenster(() => { Klick(Haupt, "FieldBurnInFullToolStripMenuItem_Click"); return true; });
+				Speichern();
+				Assert.NotEqual(vorher.ToArgb(), mitte().ToArgb());
+			});
+		}
+
+		// Projekt -> Speichern ohne Änderung: jedes Feld der Bilder 10-29 steht danach mit Nummer, Typ,
+		// Lage, Größe und PV in FELDBnnn wie vorher, auch Feld 10001 im Container auf Bild 12, der keine
+		// eigenen Felder (FeldC) hat, und der halbrunde Kreiszeiger (200 x 100). Formfarbschalter,
+		// Bildformat und Container ohne Größe bekommen im Editor ihre Mindestgröße.
+		[Fact]
+		public void Unveraendert_gespeichert_bleiben_die_Felder()
+		{
+			Getrennt(ordner =>
+			{
+				var bilder = Enumerable.Range(10, 20).Where(n => File.Exists(Path.Combine(ordner, "Beispiel", "FELDB" + n.ToString("000")))).ToList();
+				Func<string> stand = () => string.Join("\n", bilder.SelectMany(n => Sätze(ordner, n).Select(s => n + ":" + s.Nummer + ":" + s.Typ + ":" + s.X + ":" + s.Y + ":" + (s.Typ == 0 || s.Typ == 23 || s.Typ == 99 ? "" : s.B + "x" + s.H) + ":" + s.GR + ":" + s.PV + ":" + s.Bits)));
+				string vorher = stand();
+				Speichern();
+				Assert.Equal(vorher, stand());
+			});
+		}
+	}
+}
