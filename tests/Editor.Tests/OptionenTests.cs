@@ -318,6 +318,29 @@ namespace Editor.Tests
 			});
 		}
 
+		// Hilfe -> Inhalt öffnet Help/Help.pdf neben dem Editor, Webseite, Forum und E-Mail ihre Adressen,
+		// mit dem Programm des Systems: xdg-open gibt sie an BROWSER, hier ein Skript im Testordner.
+		[Fact]
+		public void Hilfe_Inhalt_Web_Forum_und_Mail_starten_das_Programm_des_Systems()
+		{
+			Getrennt(ordner =>
+			{
+				string browser = Path.Combine(ordner, "browser");
+				File.WriteAllText(browser, "#!/bin/sh\nsleep 10\n");
+				System.Diagnostics.Process.Start("chmod", "+x " + browser).WaitForExit();
+				Environment.SetEnvironmentVariable("BROWSER", browser);
+				foreach (string[] h in new[] {
+					new[] { "HelpContentToolStripMenuItem_Click", Path.Combine(Modul<string>("AppPath"), "Help", "Help.pdf") },
+					new[] { "HelpWebsiteToolStripMenuItem_Click", "http://www.vendor.example" },
+					new[] { "HelpForumToolStripMenuItem_Click", "http://www.vendor.example/forum/" },
+					new[] { "HelpEmailToolStripMenuItem_Click", "mailto:support@editor-vendor.example" } })
+				{
+					ImFenster(() => { Klick(Haupt, h[0]); return true; });
+					ProjektMenueTests.Gestartet(browser + " " + h[1]);
+				}
+			});
+		}
+
 		// Optionen -> Editoreinstellungen (Markergröße, IntelliVDF, ein Tastenkürzel über frmShortcuts
 		// gelöscht), Druckschriften (Breite der Zeilenköpfe) und Schriftersetzung: gespeichert, liest der
 		// Editor sie wieder, wie beim nächsten Start (danach stellt die Einstellungen wieder her).

@@ -382,7 +382,17 @@ namespace ValvoTra
                 Interaction.MsgBox(Language.GetString("*FileNotFound") + " " + datei, MsgBoxStyle.Exclamation);
                 return;
             }
-            System.Diagnostics.Process.Start(datei);
+            OpenWithDefaultApp(datei);
+        }
+
+        /// <summary>Öffnet eine Datei oder Adresse mit dem Programm des Systems (Monos Process.Start
+        /// startet unter Linux keines: dort xdg-open).</summary>
+        public static void OpenWithDefaultApp(string ziel)
+        {
+            if (Environment.OSVersion.Platform == PlatformID.Unix)
+                System.Diagnostics.Process.Start("xdg-open", "\"" + ziel + "\"");
+            else
+                System.Diagnostics.Process.Start(ziel);
         }
 
         /// <summary>Kopiert die markierten Zellen tabulatorgetrennt in die Zwischenablage.</summary>

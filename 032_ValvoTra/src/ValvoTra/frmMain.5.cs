@@ -632,7 +632,7 @@ namespace ValvoTra
 		{
 			try
 			{
-				System.Diagnostics.Process.Start("http://www.vendor.example");
+				GlobalFile.OpenWithDefaultApp("http://www.vendor.example");
 			}
 			catch (Exception ex)
 			{
@@ -644,7 +644,7 @@ namespace ValvoTra
 		{
 			try
 			{
-				System.Diagnostics.Process.Start("http://www.vendor.example/forum/");
+				GlobalFile.OpenWithDefaultApp("http://www.vendor.example/forum/");
 			}
 			catch (Exception ex)
 			{

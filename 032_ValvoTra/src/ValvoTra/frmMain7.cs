@@ -299,7 +299,7 @@ namespace ValvoTra
 				proc.StartInfo.FileName = "mailto:support@editor-vendor.example";
 				proc.StartInfo.UseShellExecute = true;
 				proc.StartInfo.RedirectStandardOutput = false;
-				proc.Start();
+				GlobalFile.OpenWithDefaultApp(proc.StartInfo.FileName);
 			}
 			catch (Exception ex)
 			{
