@@ -341,6 +341,36 @@ namespace Editor.Tests
 			});
 		}
 
+		// Hilfe -> Update gegen einen Ordner dieses Rechners, den die Einstellung UpdateURL nennt: die
+		// Versionsliste bietet zwei neue Dateien an, Aktualisieren lädt sie, prüft ihre CRC (eine ist
+		// beschädigt) und meldet, dass der Updater fehlt.
+		[Fact]
+		public void Hilfe_Update_aus_der_eingestellten_Quelle()
+		{
+			Getrennt(ordner =>
+			{
+				string quelle = Path.Combine(ordner, "Update");
+				Directory.CreateDirectory(quelle);
+				File.WriteAllText(Path.Combine(quelle, "Liesmich.txt"), "Liesmich\n");
+				File.WriteAllText(Path.Combine(quelle, "Kaputt.txt"), "Liesmich\n");
+				File.WriteAllText(Path.Combine(quelle, "CALLAROVersionInfo.txt"), "## Datei#Version#CRC\nLiesmich.txt#01.01.2030 00:00:00#65DF35BD\nKaputt.txt#01.01.2030 00:00:00#12345678\n");
+				File.WriteAllText(Path.Combine(Modul<string>("SysPath"), "VSettings.xml"), "<ValvoTra_Settings><EditorSettings><UpdateURL>" + new Uri(quelle + "/").AbsoluteUri + "</UpdateURL></EditorSettings></ValvoTra_Settings>");
+				ImFenster(() => { typeof(ValvoTra.frmMain).Assembly.GetType("ValvoTra.GlobalFile").GetMethod("LoadEditorSettings").Invoke(null, null); return true; });
+				ValvoTra.frmUpdate f = Dialog<ValvoTra.frmUpdate>(Haupt, "UpdateToolStripMenuItem_Click");
+				RichTextBox ausgabe = Feld<RichTextBox>(f, "rtbOutput");
+				Assert.True(Warten(() => ImFenster(() => Feld<Button>(f, "btnUpdate").Enabled), 30), ImFenster(() => ausgabe.Text));
+				Assert.Equal(2, ImFenster(() => Feld<DataGridView>(f, "dgvVersionInfo").RowCount));
+				ImFenster(() => f.BeginInvoke(new Action(() => Klick(f, "btnUpdate_Click"))));
+				Antworten(DialogResult.OK);
+				string text = ImFenster(() => ausgabe.Text);
+				Assert.Contains("Liesmich.txt... OK", text);
+				Assert.Contains("Kaputt.txt... Corrupt", text);
+				Assert.Equal("Liesmich\n", File.ReadAllText(Path.Combine(Modul<string>("AppPath"), "temp", "Liesmich.txt")));
+				ImFenster(() => { Klick(f, "btnClose_Click"); return true; });
+				File.Delete(Path.Combine(Modul<string>("AppPath"), "update.bat"));
+			});
+		}
+
 		// Optionen -> Editoreinstellungen (Markergröße, IntelliVDF, ein Tastenkürzel über frmShortcuts
 		// gelöscht), Druckschriften (Breite der Zeilenköpfe) und Schriftersetzung: gespeichert, liest der
 		// Editor sie wieder, wie beim nächsten Start (danach stellt die Einstellungen wieder her).

@@ -109,6 +109,7 @@ namespace ValvoTra
             ProxyPwd = t("ProxySettings/Pwd") ?? ProxyPwd;
             ProxyDomain = t("ProxySettings/Domain") ?? ProxyDomain;
             NoOnlineConnection = schalter("ProxySettings/NoOnlineConnection", NoOnlineConnection);
+            UpdateURL = t("UpdateURL") ?? UpdateURL;
             // Tastenkürzel der Menüpunkte unter den Namen, die storeSettings schreibt (Keys.ToString)
             foreach (var k in new (string, ToolStripMenuItem)[] {
                 ("Project_Save", frmMain0.ProjectSaveToolStripMenuItem), ("Project_Print", frmMain0.ProjectPrintToolStripMenuItem),

@@ -75,6 +75,8 @@ namespace ValvoTra
         public static string ProxyUser = string.Empty;
         public static string ProxyPwd = string.Empty;
         public static string ProxyDomain = string.Empty;
+        // Hilfe -> Update: Adresse der Updatedateien (CALLAROVersionInfo.txt und die Dateien)
+        public static string UpdateURL = "https://updates.example/update_callaro/";
 
         // Editoreinstellungen
         public static int RasterAbstand = 10;

@@ -325,6 +325,9 @@ namespace ValvoTra {
                 tmpXMLSubNode = tmpXMLNode.AppendChild(curXMLDoc.CreateElement("RemoteDisplayExecutablePath"));
                 tmpXMLSubNode.InnerText = GlobalFile.RemoteDisplayExecutablePath;
 
+                tmpXMLSubNode = tmpXMLNode.AppendChild(curXMLDoc.CreateElement("UpdateURL"));
+                tmpXMLSubNode.InnerText = GlobalFile.UpdateURL;
+
                 curXMLDoc.Save(curPath);
             } catch (System.UnauthorizedAccessException ex) {
                 GlobalFile.WriteToErrorLog(ex.ToString());

@@ -162,7 +162,7 @@ namespace ValvoTra
 
         #region Properties
 
-        private string url = "https://updates.example/update_callaro/";
+        private string url = GlobalFile.UpdateURL;
         private string vInfo = "CALLAROVersionInfo.txt";
 
         private int fileCount = 0;
@@ -294,7 +294,7 @@ namespace ValvoTra
                 this.dgvVersionInfo[1, this.dgvVersionInfo.RowCount - 1].Value = _onlineVersion;
                 this.dgvVersionInfo[2, this.dgvVersionInfo.RowCount - 1].Value = true;
                 filePaths.Add(_finalPath);
-                updateFiles.Add(new UpdateFile(_finalPath, _filename, Path.Combine(GlobalFile.AppPath, "temp\\" + _filename), _crc));
+                updateFiles.Add(new UpdateFile(_finalPath, _filename, Path.Combine(GlobalFile.AppPath, "temp", _filename), _crc));
             }
             catch (Exception ex)
             {
@@ -425,12 +425,12 @@ namespace ValvoTra
                 }
 
                 //load update info file
-                wc.DownloadFile(url + vInfo, GlobalFile.AppPath + "temp\\CALLAROVersionInfo.txt");
+                wc.DownloadFile(url + vInfo, Path.Combine(GlobalFile.AppPath, "temp", "CALLAROVersionInfo.txt"));
 
                 //open update info file and read each line and compare version info
                 //if version is similar or less than current version -> no update
                 //if version is higher -> update is available, add to update list and version list
-                reader = new StreamReader(GlobalFile.AppPath + "temp\\CALLAROVersionInfo.txt");
+                reader = new StreamReader(Path.Combine(GlobalFile.AppPath, "temp", "CALLAROVersionInfo.txt"));
                 while (reader.Peek() != -1)
                 {
                     string line = reader.ReadLine();
@@ -494,8 +494,8 @@ namespace ValvoTra
                     {
                         string LinkDE = url + "ChangeLogs/" + uf.FileName + "_de.txt";
                         string LinkEN = url + "ChangeLogs/" + uf.FileName + "_en.txt";
-                        string WriteDE = Path.Combine(GlobalFile.AppPath, "ChangeLogs\\" + uf.FileName + "_de.txt");
-                        string WriteEN = Path.Combine(GlobalFile.AppPath, "ChangeLogs\\" + uf.FileName + "_en.txt");
+                        string WriteDE = Path.Combine(GlobalFile.AppPath, "ChangeLogs", uf.FileName + "_de.txt");
+                        string WriteEN = Path.Combine(GlobalFile.AppPath, "ChangeLogs", uf.FileName + "_en.txt");
 
                         // nur Dateien downloaden die es auf dem SERVER auch gibt, wenn nicht -> FEHLER!!
                         try
@@ -729,7 +729,7 @@ namespace ValvoTra
 
                         _notification = "\r\n" + GlobalFile.Language.GetString("*Downloading") + " " + fileName + "...";
                         OnThreadSetOutput();
-                        wc.DownloadFile(url + fileName, GlobalFile.AppPath + "temp\\" + fileName);
+                        wc.DownloadFile(url + fileName, Path.Combine(GlobalFile.AppPath, "temp", fileName));
                         _progress = (int)Math.Round(i / (double)fileCount * 100d);
                         OnThreadSetProgress();
                         i = i + 1;
