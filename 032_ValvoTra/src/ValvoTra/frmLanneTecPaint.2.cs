@@ -213,11 +213,11 @@ namespace ValvoTra
                     {
                         if (_pic.Nr < 1000)
                         {
-                            _pic.Tag = Path.Combine(GlobalFile.glbProject.Path, "tmpImg", "Bild_" + Strings.Format(_pic.Nr, "000"));
+                            _pic.Tag = Path.Combine(GlobalFile.glbProject.Path, "tmpImg", "BILD_" + Strings.Format(_pic.Nr, "000"));
                         }
                         else
                         {
-                            _pic.Tag = Path.Combine(GlobalFile.glbProject.Path, "tmpImg", "Bild_" + _pic.Nr);
+                            _pic.Tag = Path.Combine(GlobalFile.glbProject.Path, "tmpImg", "BILD_" + _pic.Nr);
                         }
                     }
                     else

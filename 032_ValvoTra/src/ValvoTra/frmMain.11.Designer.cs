@@ -172,7 +172,7 @@ namespace ValvoTra
 					Directory.CreateDirectory(sFolder);
 
 				// Dateipfad bilden
-				string fp = Path.Combine(GlobalFile.glbProject.Path, "tmpImg", "Bild_");
+				string fp = Path.Combine(GlobalFile.glbProject.Path, "tmpImg", "BILD_");
 				if (currentPicture.Nr < 1000)
 					// Normales Bild mit 3-stelliger Nummer im Dateinamen
 					fp = fp + Strings.Format(currentPicture.Nr, "000");
@@ -221,7 +221,7 @@ namespace ValvoTra
 					Directory.CreateDirectory(sFolder);
 
 				// Dateipfad bilden
-				fp = Path.Combine(GlobalFile.glbProject.Path, "tmpImg", "Bild_");
+				fp = Path.Combine(GlobalFile.glbProject.Path, "tmpImg", "BILD_");
 				if (currentPicture.Nr < 1000)
 					// Normales Bild mit 3-stelliger Nummer im Dateinamen
 					fp = fp + Strings.Format(currentPicture.Nr, "000");
