@@ -12,7 +12,7 @@ namespace ValvoTra
 	/// Projekt laden und speichern, in den Dateien, die die Laufzeit liest (ModGlobal LoadProject):
 	/// die .Prj-Datei neben dem Projektordner (feste Byte-Stellen), im Ordner MeldeBer,
 	/// DBConnections.xml, Channels256.bin, VDF.bin mit VDF_Globalnamen.txt und VDF_Gruppennamen.txt,
-	/// Feldtexte.txt, PictureNames.TXT, Container.txt und je Bild FeldBnnn.
+	/// Feldtexte.txt, Infotexte.txt, Meldetexte.TXT, PictureNames.TXT, Container.txt und je Bild FeldBnnn.
 	/// </summary>
 	internal static partial class GlobalFile
 	{
@@ -147,6 +147,8 @@ namespace ValvoTra
 				p.dbConnections = File.Exists(dbDatei) ? DBConnection.LoadConnections(dbDatei) : new List<DBConnection>();
 				LadeVDF(ref p);
 				LoadTexte(p.Path, 0, ref p.FieldTextList);
+				LoadTexte(p.Path, 1, ref p.InfoTextList);
+				LoadTexte(p.Path, 2, ref p.NotificationTextList);
 
 				// Bilder: je Nummer die Bilddatei (BILD_nnn.png, sonst .bmp) und ihr Name aus PictureNames.TXT ("Nummer - 1:Name")
 				p.BildNamen = new string[9999];
@@ -283,8 +285,9 @@ namespace ValvoTra
 					if (p.BildNamen[i] != null) namen.Add(i + ":" + p.BildNamen[i]);
 				File.WriteAllLines(Path.Combine(p.Path, "PictureNames.TXT"), namen, Encoding.Unicode);
 				saveContainerNames();
-				Hashtable texte = p.FieldTextList;
-				File.WriteAllLines(Path.Combine(p.Path, "Feldtexte.txt"), texte.Keys.Cast<TextKey>().OrderBy(k => k.TextNr).ThenBy(k => k.LangNr).Select(k => k.TextNr + ":" + k.LangNr + ":" + texte[k]), Encoding.Unicode);
+				SchreibTexte(p.Path, TextTypen.FeldTexte, p.FieldTextList);
+				SchreibTexte(p.Path, TextTypen.InfoTexte, p.InfoTextList);
+				SchreibTexte(p.Path, TextTypen.MeldeTexte, p.NotificationTextList);
 				SpeichereVDF(p);
 
 				// Felder je Bild
@@ -326,12 +329,20 @@ namespace ValvoTra
 			}
 		}
 
-		/// <summary>Liest Feldtexte.txt ("Nummer:Sprache:Text") im Ordner pfad in liste (TextKey -> Text).</summary>
+		// Die Textdateien der Laufzeit je TextTypen: Feld-, Info- und Meldetexte.
+		private static readonly string[] TextDateien = { "Feldtexte.txt", "Infotexte.txt", "Meldetexte.TXT" };
+
+		private static void SchreibTexte(string pfad, TextTypen typ, Hashtable texte)
+		{
+			File.WriteAllLines(Path.Combine(pfad, TextDateien[(int)typ]), texte.Keys.Cast<TextKey>().OrderBy(k => k.TextNr).ThenBy(k => k.LangNr).Select(k => k.TextNr + ":" + k.LangNr + ":" + texte[k]), Encoding.Unicode);
+		}
+
+		/// <summary>Liest die Textdatei des Typs typ ("Nummer:Sprache:Text") im Ordner pfad in liste (TextKey -> Text).</summary>
 		public static bool LoadTexte(string pfad, int typ, ref Hashtable liste)
 		{
-			string datei = Path.Combine(pfad, "Feldtexte.txt");
-			if (!File.Exists(datei)) return false;
 			liste.Clear();
+			string datei = Path.Combine(pfad, TextDateien[typ]);
+			if (!File.Exists(datei)) return false;
 			foreach (string z in Zeilen(datei))
 			{
 				string[] t = z.Split(new[] { ':' }, 3);
