@@ -3,6 +3,8 @@ using System.IO;
 using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
+using DocumentFormat.OpenXml.Packaging;
+using DocumentFormat.OpenXml.Spreadsheet;
 using ValvoTra;
 using Xunit;
 using static Editor.Tests.Editor;
@@ -14,15 +16,26 @@ namespace Editor.Tests
 	public class TexteKommunikationTests
 	{
 		// Ruft den Ereignishandler name von ziel auf, wie es ein Klick tut.
-		static void Klick(object ziel, string name)
+		static void Klick(object ziel, string name, EventArgs e = null)
 		{
-			ziel.GetType().GetMethod(name, BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public).Invoke(ziel, new object[] { ziel, EventArgs.Empty });
+			ziel.GetType().GetMethod(name, BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public).Invoke(ziel, new object[] { ziel, e ?? EventArgs.Empty });
 		}
 
 		// Öffnet mit dem Handler des Hauptfensters einen (modalen) Dialog und gibt ihn zurück, sobald er sichtbar ist.
 		static T Dialog<T>(string handler) where T : Form
 		{
-			ImFenster(() => { Haupt.BeginInvoke(new Action(() => Klick(Haupt, handler))); return true; });
+			return Dialog<T>(Haupt, handler);
+		}
+
+		static T Dialog<T>(Form von, string handler) where T : Form
+		{
+			ImFenster(() => { von.BeginInvoke(new Action(() => Klick(von, handler))); return true; });
+			return Offen<T>();
+		}
+
+		// Wartet auf das sichtbare Formular T (einen Dialog, den ein Handler geöffnet hat).
+		static T Offen<T>() where T : Form
+		{
 			T f = null;
 			Assert.True(Warten(() => (f = ImFenster(() => Application.OpenForms.OfType<T>().FirstOrDefault(x => x.Visible))) != null, 30), typeof(T).Name + " öffnet nicht");
 			return f;
@@ -54,6 +67,52 @@ namespace Editor.Tests
 				CALROZO.ModGlobal.LoadFieldtext(Laufzeitordner(ordner) + "Feldtexte.txt");
 				Assert.Equal("Geändert im Editor", CALROZO.ModGlobal.GetFieldtext(1, 1));
 				Assert.Equal("Wert (Eingabe, Eingang INT_to_Bits)", CALROZO.ModGlobal.GetFieldtext(2, 1));
+			});
+		}
+	
+
+		// Texte -> Infotexte: Export in eine XLSX-Datei (001 JalneLia), die Datei geändert, wieder
+		// importiert und aus der Importtabelle in die Texte eingefügt; nach dem Speichern liest die
+		// Laufzeit den geänderten Text (LoadInfotext).
+		[Fact]
+		public void Infotexte_XLSX_Export_geaendert_Import_aendert_die_Texte()
+		{
+			Getrennt(ordner =>
+			{
+				string xlsx = Path.Combine(ordner, "Export", "Texte.xlsx");
+				frmInfotexte info = Dialog<frmInfotexte>("TextInfoToolStripMenuItem_Click");
+				ImFenster(() => { info.dgvInfoTexte[0, 4].Value = "Pumpe"; info.dgvInfoTexte[1, 4].Value = "pump"; return true; });
+
+				frmExportTexte export = Dialog<frmExportTexte>(info, "FrmVDFGruppeExportXLSToolStripMenuItem_Click");
+				ImFenster(() => { export.TextBox1.Text = xlsx; Klick(export, "OK_Button_Click"); return true; });
+				Assert.True(Warten(() => ImFenster(() => export.IsDisposed || !export.Visible), 30), "Export endet nicht");
+
+				// In der Datei wird "Pumpe" zu "Kesselpumpe".
+				using (SpreadsheetDocument doc = SpreadsheetDocument.Open(xlsx, true))
+					foreach (Cell c in doc.WorkbookPart.WorksheetParts.SelectMany(w => w.Worksheet.Descendants<Cell>()).Where(c => c.CellValue?.Text == "Pumpe").ToList())
+						c.CellValue = new CellValue("Kesselpumpe");
+
+				frmImportTexte import = Dialog<frmImportTexte>(info, "FrmVDFGruppeImportXLSToolStripMenuItem_Click");
+				ImFenster(() => { import.ComboBox1.Text = xlsx; Klick(import, "Button1_Click"); return true; });
+				Assert.True(Warten(() => ImFenster(() => import.Button1.Enabled && import.DataGridView1.RowCount > 4), 60), "Import liest die Datei nicht");
+				ImFenster(() =>
+				{
+					// Zeile von Text 5, beide Sprachen, kopieren und in den Infotexten bei Text 5 einfügen (Kontextmenü der Zelle).
+					import.DataGridView1.ClearSelection();
+					import.DataGridView1[0, 4].Selected = import.DataGridView1[1, 4].Selected = true;
+					Klick(import, "KopierenToolStripMenuItem_Click");
+					System.Drawing.Rectangle r = info.dgvInfoTexte.GetCellDisplayRectangle(0, 4, false);
+					Klick(info, "dgvInfoTexte_MouseUp", new MouseEventArgs(MouseButtons.Right, 1, r.X + 2, r.Y + 2, 0));
+					Klick(info, "EinfügenToolStripMenuItem_Click");
+					import.Close();
+					return true;
+				});
+				Assert.Equal("Kesselpumpe", ImFenster(() => info.dgvInfoTexte[0, 4].Value));
+				ImFenster(() => { Klick(info, "btnOK_Click"); return true; });
+				Speichern();
+				CALROZO.ModGlobal.LoadInfotext(Laufzeitordner(ordner) + "Infotexte.txt");
+				Assert.Equal("Kesselpumpe", CALROZO.ModGlobal.GetInfotext(5, 1));
+				Assert.Equal("pump", CALROZO.ModGlobal.GetInfotext(5, 2));
 			});
 		}
 	}

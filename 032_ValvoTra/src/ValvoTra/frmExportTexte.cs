@@ -102,8 +102,8 @@ namespace ValvoTra
 			selectedFile = TextBox1.Text;
 			// This takes the directory part of the path. For "C:\Export\a.xlsx" that is
 			// "C:\Export". A bare file name yields "", which IsValidFileNameOrPath rejects, so a
-			// path without a backslash is refused.
-			int separatorPos = TextBox1.Text.LastIndexOf("\\");
+			// path without a directory separator is refused.
+			int separatorPos = TextBox1.Text.LastIndexOf(Path.DirectorySeparatorChar);
 			string selectedPath = separatorPos >= 0 ? TextBox1.Text.Substring(0, separatorPos) : "";
 			if (IsValidFileNameOrPath(selectedPath) && selectedFile.ToLower().EndsWith(".xlsx"))
 			{
@@ -142,9 +142,9 @@ namespace ValvoTra
 					return false;
 				}
 			}
-			// This checks only the text after the last backslash. With no backslash, -1 + 1 gives
+			// This checks only the text after the last separator. With no separator, -1 + 1 gives
 			// index 0, so the whole string is checked.
-			string fileName = name.Substring(name.LastIndexOf(@"\") + 1);
+			string fileName = name.Substring(name.LastIndexOf(Path.DirectorySeparatorChar) + 1);
 			char[] fileNameCharArr = Path.GetInvalidFileNameChars();
 			foreach (char c in fileNameCharArr)
 			{
@@ -219,7 +219,7 @@ namespace ValvoTra
 				}
 				else
 				{
-					sSettingsPath = GlobalFile.SysPath + @"\VSettings.xml";
+					sSettingsPath = Path.Combine(GlobalFile.SysPath, "VSettings.xml");
 				}
 				var xmlDocument = new XmlDocument();
 				XmlNode newWindow = null;
@@ -314,7 +314,7 @@ namespace ValvoTra
 				}
 				else
 				{
-					sSettingsPath = GlobalFile.SysPath + @"\VSettings.xml";
+					sSettingsPath = Path.Combine(GlobalFile.SysPath, "VSettings.xml");
 				}
 
 				if (File.Exists(sSettingsPath))

@@ -1248,7 +1248,7 @@ namespace ValvoTra
                 }
                 else
                 {
-                    documentName = GlobalFile.SysPath + "\\VSettings.xml";
+                    documentName = Path.Combine(GlobalFile.SysPath, "VSettings.xml");
                 }
 
                 XmlDocument xDoc = new XmlDocument();
@@ -1351,7 +1351,7 @@ namespace ValvoTra
                 }
                 else
                 {
-                    documentName = GlobalFile.SysPath + "\\VSettings.xml";
+                    documentName = Path.Combine(GlobalFile.SysPath, "VSettings.xml");
                 }
 
                 // Überprüfen, ob Datei existiert

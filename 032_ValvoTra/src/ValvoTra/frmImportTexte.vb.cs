@@ -51,9 +51,9 @@ namespace ValvoTra
 
             prjPath = GlobalFile.glbProject.Path; // prj files path (Project folder)
             // The folder that holds the project path is treated as the parent whose subfolders are
-            // listed as other projects; a path with no backslash makes LastIndexOf return -1 and
+            // listed as other projects; a path with no separator makes LastIndexOf return -1 and
             // Substring throw.
-            tp = GlobalFile.glbProject.Path.Substring(0, GlobalFile.glbProject.Path.LastIndexOf(@"\")); // installation path (other texts folder)
+            tp = GlobalFile.glbProject.Path.Substring(0, GlobalFile.glbProject.Path.LastIndexOf(Path.DirectorySeparatorChar)); // installation path (other texts folder)
             // Item order is fixed: index 0 is the choose-from-file entry, index 1 the last import
             // path, index 2 and up the project folders. ComboBox1_DrawItem colours the first two
             // differently, and LoadFile writes into index 1.
@@ -174,7 +174,7 @@ namespace ValvoTra
             }
 
             // Test for invalid file name chars
-            string sFileName = name.Substring(name.LastIndexOf(@"\") + 1);
+            string sFileName = name.Substring(name.LastIndexOf(Path.DirectorySeparatorChar) + 1);
             char[] invalidFileNameChars = Path.GetInvalidFileNameChars();
             foreach (var c in invalidFileNameChars)
             {
@@ -829,7 +829,7 @@ namespace ValvoTra
             }
             else
             {
-                settingsPath = GlobalFile.SysPath + @"\" + "VSettings.xml";
+                settingsPath = Path.Combine(GlobalFile.SysPath, "VSettings.xml");
             }
 
             var xmlDocument = new XmlDocument();
