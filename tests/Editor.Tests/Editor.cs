@@ -48,6 +48,8 @@ namespace Editor.Tests
 					}
 				}) { IsBackground = true };
 				lauf.Start();
+				// Einstellungen (VSettings.xml, zuletzt geöffnete Projekte) je Test in dessen Ordner.
+				ValvoTra.GlobalFile.SysPath = Path.Combine(ordner, "System");
 				Application.Run(new ValvoTra.frmSplash());
 				return;
 			}

@@ -54,6 +54,15 @@ namespace Editor.Tests
 			return CALROZO.ModGlobal.m_ProjectFolder;
 		}
 
+		// Das Laufzeitsystem (out/CALROZO) lädt das Projekt wie Main2: Programmordner, Texte, Benutzerordner, LoadProject.
+		static void LaufzeitLädtProjekt(string ordner)
+		{
+			CALROZO.ModGlobal.m_appPath = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../out/CALROZO")) + Path.DirectorySeparatorChar;
+			CALROZO.ModGlobal.sLocale = new string[CALROZO.ModGlobal.MaxSLocale + 1];
+			CALROZO.ModGlobal.Projekt.PasswortverwaltungOrdner = Laufzeitordner(ordner);
+			Assert.True(CALROZO.ModGlobal.LoadProject(Path.Combine(ordner, "Beispiel.prj")));
+		}
+
 		// Texte -> Feldtexte: ein geänderter Text steht nach dem Speichern in Feldtexte.txt, wie ihn
 		// die Laufzeit liest (LoadFieldtext, GetFieldtext).
 		[Fact]
@@ -113,6 +122,84 @@ namespace Editor.Tests
 				CALROZO.ModGlobal.LoadInfotext(Laufzeitordner(ordner) + "Infotexte.txt");
 				Assert.Equal("Kesselpumpe", CALROZO.ModGlobal.GetInfotext(5, 1));
 				Assert.Equal("pump", CALROZO.ModGlobal.GetInfotext(5, 2));
+			});
+		}
+	
+
+		// Setzt im Eigenschaftenfenster des Kanaldialogs die Eigenschaft name und meldet die Änderung dem Dialog.
+		static void Eigenschaft(frmKanäle kanäle, string name, object wert)
+		{
+			GridItem wurzel = kanäle.pgrChannelProperties.SelectedGridItem;
+			while (wurzel.Parent != null) wurzel = wurzel.Parent;
+			GridItem item = Alle(wurzel).First(g => g.PropertyDescriptor != null && g.PropertyDescriptor.Name == name);
+			object alt = item.Value;
+			item.PropertyDescriptor.SetValue(kanäle.pgrChannelProperties.SelectedObject, wert);
+			Klick(kanäle, "pgrChannelProperties_PropertyValueChanged", new PropertyValueChangedEventArgs(item, alt));
+		}
+
+		static System.Collections.Generic.IEnumerable<GridItem> Alle(GridItem g)
+		{
+			foreach (GridItem k in g.GridItems)
+			{
+				yield return k;
+				foreach (GridItem u in Alle(k)) yield return u;
+			}
+		}
+
+		// Kommunikation -> Kanäle: Kanal 2 wird ein Modbus-TCP-Kanal; Kommunikation -> VDF: Gruppe 26
+		// bekommt einen Namen und zwei Variablen an diesem Kanal. Nach dem Speichern liest die Laufzeit
+		// das Projekt (LoadProject), die VDF (LoadVDF_Setup) und startet den Kanal (initKanäle).
+		[Fact]
+		public void Kanal_und_VDF_Gruppe_laedt_die_Laufzeit()
+		{
+			Getrennt(ordner =>
+			{
+				frmKanäle kanäle = Dialog<frmKanäle>("CommunicationChannelToolStripMenuItem_Click");
+				ImFenster(() =>
+				{
+					// Kanal 2 (Zeile 2) wählen und in seiner Liste den Treiber (wie mit der Maus).
+					kanäle.dgvVKK.CurrentCell = kanäle.dgvVKK[1, 2];
+					kanäle.dgvVKK.BeginEdit(true);
+					((ComboBox)kanäle.dgvVKK.EditingControl).SelectedItem = "Modbus over TCP/IP";
+					Eigenschaft(kanäle, "RemoteName", "127.0.0.1");
+					Eigenschaft(kanäle, "Port", "1526");
+					Eigenschaft(kanäle, "Channel_Alias_Name", "Lüftung");
+					Klick(kanäle, "btnOK_Click");
+					return true;
+				});
+
+				frmVDFGruppe vdf = Dialog<frmVDFGruppe>("CommunicationVDFToolStripMenuItem_Click");
+				ImFenster(() =>
+				{
+					vdf.dgvGroups.CurrentCell = vdf.dgvGroups[0, 26];
+					vdf.dgvGroups[0, 26].Value = "Lüftung";
+					Klick(vdf, "dgvGroups_CellEndEdit", new DataGridViewCellEventArgs(0, 26));
+					foreach (int pv in new[] { 1, 2 })
+					{
+						vdf.Gruppe_Einzel[0, pv].Value = "Zuluft" + pv;
+						vdf.Gruppe_Einzel[1, pv].Value = "INTEGER";
+						vdf.Gruppe_Einzel[2, pv].Value = "2 - Lüftung - Modbus over TCP/IP";
+						vdf.Gruppe_Einzel[5, pv].Value = (100 + pv).ToString();
+					}
+					Klick(vdf, "btnOK_Click");
+					return true;
+				});
+				Speichern();
+
+				LaufzeitLädtProjekt(ordner);
+				Assert.Equal(41, CALROZO.ModGlobal.Projekt.Kanal[1, 0]);
+				Assert.Equal("127.0.0.1", CALROZO.ModGlobal.Projekt.RemoteName[1]);
+				Assert.Equal("1526", CALROZO.ModGlobal.Projekt.RemotePort[1]);
+				Assert.Equal("Lüftung", CALROZO.ModGlobal.Projekt.Channel_Alias_Names[1]);
+				CALROZO.ModGlobal.KanäleAnlegen();
+				CALROZO.ModGlobal.LoadVDF_Setup();
+				var aufträge = CALROZO.ModGlobal.kAuftraegeAll[1].Cast<CALROZO.ModGlobal.kAuftraege_Struct>().Select(a => a.GR + "/" + a.PV).ToArray();
+				Assert.Equal(new[] { "26/1", "26/2" }, aufträge);
+				Assert.Equal(102, CALROZO.ModGlobal.VDF[26, 2].Offset);
+				Assert.Equal("Zuluft1", CALROZO.ModGlobal.VDF[26, 1].GlobalName);
+				CALROZO.ModGlobal.initKanäle(1);
+				Assert.True(CALROZO.ModGlobal.Kanal_Info[1].Aktiv);
+				Assert.EndsWith("DRANETRA_41.dll", CALROZO.ModGlobal.Kanal_Info[1].DLLName);
 			});
 		}
 	}

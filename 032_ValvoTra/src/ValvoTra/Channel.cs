@@ -152,7 +152,7 @@ namespace ValvoTra
             this.m_ServerName = ch_type.RemoteName[channelNr].TrimEnd(new char[]
             {
                 ' ',
-                Conversions.ToChar(0)
+                '\0'
             });
             // The refresh interval reuses column 5, which baud-rate drivers read as rate / 10, so
             // it is read here without the factor of 10.
@@ -160,30 +160,30 @@ namespace ValvoTra
             this.m_PhoenixProjektPfad = ch_type.RemoteName[channelNr].TrimEnd(new char[]
             {
                 ' ',
-                Conversions.ToChar(0)
+                '\0'
             });
             this.m_RemoteName = ch_type.RemoteName[channelNr].TrimEnd(new char[]
             {
                 ' ',
-                Conversions.ToChar(0)
+                '\0'
             });
             // The RemotePort slot likewise feeds the port, local remote port, local IP, read/write
             // port, TSAP, client ID and community.
             this.m_Port = ch_type.RemotePort[channelNr].TrimEnd(new char[]
             {
                 ' ',
-                Conversions.ToChar(0)
+                '\0'
             });
             this.m_LokalRemotePort = ch_type.RemotePort[channelNr].TrimEnd(new char[]
             {
                 ' ',
-                Conversions.ToChar(0)
+                '\0'
             });
 
             this.m_LokalIPAdresse = ch_type.RemotePort[channelNr].TrimEnd(new char[]
             {
                 ' ',
-                Conversions.ToChar(0)
+                '\0'
             });
 
             // When the stored port text is just "3671", the local IP property starts empty, so
@@ -216,19 +216,19 @@ namespace ValvoTra
             this.m_DeviceName = ch_type.RemoteName[channelNr].TrimEnd(new char[]
             {
                 ' ',
-                Conversions.ToChar(0)
+                '\0'
             });
             this.m_S7Typ = (int)ch_type.Kanal[channelNr, 7];
             this.m_VerbindungsNr = (int)ch_type.Kanal[channelNr, 1];
             this.m_ReadWritePort = ch_type.RemotePort[channelNr].TrimEnd(new char[]
             {
                 ' ',
-                Conversions.ToChar(0)
+                '\0'
             });
             this.m_TSAP = ch_type.RemotePort[channelNr].TrimEnd(new char[]
             {
                 ' ',
-                Conversions.ToChar(0)
+                '\0'
             });
             this.m_StationsNr = (int)ch_type.Kanal[channelNr, 3];
             this.m_PPIAdr = (int)ch_type.Kanal[channelNr, 7];
@@ -237,34 +237,34 @@ namespace ValvoTra
             this.m_ClientID = ch_type.RemotePort[channelNr].TrimEnd(new char[]
             {
                 ' ',
-                Conversions.ToChar(0)
+                '\0'
             });
             // This self-assignment has no effect. The client ID keeps the trimmed RemotePort text.
             this.m_ClientID = this.m_ClientID;
             this.m_Username = ch_type.Username[channelNr].TrimEnd(new char[]
             {
                 ' ',
-                Conversions.ToChar(0)
+                '\0'
             });
             this.m_Password = ch_type.Password[channelNr].TrimEnd(new char[]
             {
                 ' ',
-                Conversions.ToChar(0)
+                '\0'
             });
             // The token and the password share the same Password slot of the record.
             this.m_Token = ch_type.Password[channelNr].TrimEnd(new char[]
             {
                 ' ',
-                Conversions.ToChar(0)
+                '\0'
             });
 
             this.m_Community = ch_type.RemotePort[channelNr].TrimEnd(new char[] {
                 ' ',
-                Conversions.ToChar(0)
+                '\0'
             });
             this.m_ReportName = ch_type.RemoteName[channelNr].TrimEnd(new char[] {
                 ' ',
-                Conversions.ToChar(0)
+                '\0'
             });
         }
 

@@ -16,6 +16,7 @@ namespace ValvoTra
         {
             Directory.CreateDirectory(SysPath);
             LoadEditorLanguage();
+            LoadChannelNames();
             for (int i = 0; i < Layers.Length; i++)
                 Layers[i] = new Layer(i);
             Layer.LoadFromXML();

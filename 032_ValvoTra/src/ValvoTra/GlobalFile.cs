@@ -108,7 +108,8 @@ namespace ValvoTra
         // Projektdaten
         public static Projekt_Type glbProject = new Projekt_Type();
         public static Layer[] Layers = new Layer[16];
-        public static ChannelName[] ChannelNames = new ChannelName[constMaxChannels];
+        // Die Kanaltypen (Treiber) nach ihrer Nummer, Namen aus Channel.DRANETRANumberToName (LoadChannelNames).
+        public static ChannelName[] ChannelNames = new ChannelName[115];
         public static RecentProjectList recentProjects = new RecentProjectList();
         public static ArrayList GLB_FB_LIST = new ArrayList();
         public static List<Feld> fieldDefaults = new List<Feld>();
@@ -229,9 +230,19 @@ namespace ValvoTra
             return retValue;
         }
 
+        // Kanäle des Projekts: die zehn der .Prj-Datei, die die Laufzeit liest (constMaxChannels 10).
         public static int GetChannelCount()
         {
-            return ChannelNames.Length;
+            return 10;
+        }
+
+        public static void LoadChannelNames()
+        {
+            for (int i = 0; i < ChannelNames.Length; i++)
+            {
+                string name = Channel.DRANETRANumberToName(i);
+                ChannelNames[i] = new ChannelName { Name = name == "-" ? string.Empty : name, KanalNR = i, SortNR = i, IniFileName = string.Empty };
+            }
         }
 
         public static int[] CreateCRC32Table()

@@ -141,9 +141,10 @@ namespace ValvoTra
 		private static frmVDFGruppe CurrentInstance = null;
 		private int tFBNR;
 		private List<string> lstRDLC = null;
-		private string[] Intervall_Stringfield = null;
-		private string[] Modus_Stringfield = null;
-		private string[] VarTyp_Stringfield = null;
+		private string[] Intervall_Stringfield = new string[10];
+		private string[] Modus_Stringfield = new string[9];
+		// Die Variablentypen nach ihrer Nummer (VariablenTyp), wie frmPrint sie nennt.
+		private string[] VarTyp_Stringfield = new[] {"VDF Absolut", "BOOLEAN", "BYTE", "INTEGER", "DINT", "REAL", "STRING", "WORD", "ARRAY OF INTEGER"};
 		private string[] Kanal_Stringfield = null;
 		private bool ListboxFertig = false;
 		private int localGruppe;
@@ -200,7 +201,7 @@ namespace ValvoTra
         /// Each entry is an int array rather than a fixed type, so the meaning of each index must
         /// be kept the same wherever entries are built and read.
         /// </summary>
-        private List<int[]> NameList;
+        private List<int[]> NameList = new List<int[]>();
 
         private bool WarDatenbereichAuswahl;
 
