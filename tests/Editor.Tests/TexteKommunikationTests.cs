@@ -202,5 +202,47 @@ namespace Editor.Tests
 				Assert.EndsWith("DRANETRA_41.dll", CALROZO.ModGlobal.Kanal_Info[1].DLLName);
 			});
 		}
+	
+
+		// Kommunikation -> DB-Verbindungen: eine MySQL-Verbindung zur MariaDB von CI; nach dem Speichern
+		// liest die Laufzeit DBConnections.xml (DBConnection.LoadConnections) und holt mit der
+		// Verbindung die Sätze ihrer Tabelle (FetchData).
+		[Fact]
+		public void DB_Verbindung_nutzt_die_Laufzeit()
+		{
+			Getrennt(ordner =>
+			{
+				using (var con = new MySql.Data.MySqlClient.MySqlConnection("Server=localhost;Uid=calrozo;Pwd=calrozo;SslMode=None;"))
+				{
+					con.Open();
+					var cmd = con.CreateCommand();
+					cmd.CommandText = "CREATE DATABASE IF NOT EXISTS calrozo_test; DROP TABLE IF EXISTS calrozo_test.ED26_TEXTE; CREATE TABLE calrozo_test.ED26_TEXTE (NR INT PRIMARY KEY, TEXT VARCHAR(40)); INSERT INTO calrozo_test.ED26_TEXTE VALUES (1, 'Kessel'), (2, 'Pumpe')";
+					cmd.ExecuteNonQuery();
+				}
+				frmDBConnections db = Dialog<frmDBConnections>("CommunicationDBConnections_Click");
+				ImFenster(() =>
+				{
+					Klick(db, "btnAddConnection_Click");
+					db.txtName.Text = "Texte26";
+					Klick(db, "txtName_Leave");
+					db.cmbDBMS.SelectedItem = "MySQL";
+					db.cmbServer.Text = "localhost";
+					db.txtUser.Text = "calrozo";
+					db.txtPassword.Text = "calrozo";
+					db.txtDatabase.Text = "calrozo_test";
+					db.txtTable.Text = "ED26_TEXTE";
+					db.txtParameter.Text = "SslMode=None;";
+					Klick(db, "btnOK_Click");
+					return true;
+				});
+				Speichern();
+
+				var verbindungen = CALROZO.DBConnection.LoadConnections(Path.Combine(ordner, "Beispiel", "DBConnections.xml"));
+				CALROZO.DBConnection texte = verbindungen.Single(v => v.Name == "Texte26");
+				texte.FetchData();
+				Assert.True(Warten(() => !texte.DBBusy, 30));
+				Assert.Equal(new[] { "Kessel", "Pumpe" }, texte.DataTable.Rows.Cast<System.Data.DataRow>().Select(r => (string)r["TEXT"]).ToArray());
+			});
+		}
 	}
 }

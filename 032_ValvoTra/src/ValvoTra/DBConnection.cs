@@ -454,6 +454,41 @@ namespace ValvoTra
 			return connections;
         }
 
+		/// <summary>
+		/// Schreibt die Verbindungen als DBConnection_n und die Verbindungen des Meldesystems, des
+		/// Protokolls und der Rezepte in DBConnections.xml, wie LoadConnections sie liest; Benutzer und
+		/// Passwort gehen durch EncryptString wie sie beim Lesen durch DecryptString_DES gehen.
+		/// </summary>
+		public static void SaveConnections(string path, List<DBConnection> connections)
+		{
+			XmlDocument xmlDocument = new XmlDocument();
+			XmlNode rootNode = xmlDocument.AppendChild(xmlDocument.CreateElement("LanneTec_DB_Connections"));
+			for (int i = 0; i < connections.Count; i++)
+			{
+				DBConnection c = connections[i];
+				XmlNode entryNode = rootNode.AppendChild(xmlDocument.CreateElement("DBConnection_" + i));
+				Element(entryNode, "Name", c.Name);
+				Element(entryNode, "DBMS", ((int)c.DBMS).ToString());
+				Element(entryNode, "Server", c.Server);
+				Element(entryNode, "User", GlobalFile.EncryptString(c.User ?? string.Empty));
+				Element(entryNode, "Password", GlobalFile.EncryptString(c.Password ?? string.Empty));
+				Element(entryNode, "Database", c.Database);
+				Element(entryNode, "Schema", c.Schema);
+				Element(entryNode, "Table", c.Table);
+				Element(entryNode, "Parameters", c.Parameters);
+				Element(entryNode, "SelectString", c.SelectString);
+			}
+			Element(rootNode.AppendChild(xmlDocument.CreateElement("AlarmSystem")), "DBConnection", GlobalFile.glbProject.MeldeDBConnection);
+			Element(rootNode.AppendChild(xmlDocument.CreateElement("LOG")), "DBConnection", GlobalFile.glbProject.LOG_DBConnection);
+			Element(rootNode.AppendChild(xmlDocument.CreateElement("Recipe")), "DBConnection", GlobalFile.glbProject.Rezept_DBConnection);
+			xmlDocument.Save(path);
+		}
+
+		private static void Element(XmlNode parent, string name, string text)
+		{
+			parent.AppendChild(parent.OwnerDocument.CreateElement(name)).InnerText = text ?? string.Empty;
+		}
+
 		public static List<string> LoadConnectionNames(string path)
 		{
 			List<string> names = new List<string>();

@@ -231,7 +231,8 @@ namespace ValvoTra
 			return dt;
 		}
 
-		// Verbindungsdaten der DB-Verbindungen; der Schlüssel ist ein Platzhalter (siehe cla3des).
+		// Verbindungsdaten der DB-Verbindungen und das FTP-Passwort mit dem Schlüssel von cla3des. Er ist
+		// kein gültiger 3DES-Schlüssel (acht Byte); dann bleibt der Text, wie er ist, und so liest ihn die Laufzeit.
 		public static string DecryptString_DES(string text)
 		{
 			try
@@ -246,7 +247,14 @@ namespace ValvoTra
 
 		public static string EncryptString(string text)
 		{
-			return cla3des.Encrypt(text);
+			try
+			{
+				return cla3des.Encrypt(text);
+			}
+			catch (Exception)
+			{
+				return text;
+			}
 		}
 
 		public static string DecryptString(string text)

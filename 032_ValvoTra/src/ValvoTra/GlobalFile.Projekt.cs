@@ -297,6 +297,7 @@ namespace ValvoTra
 				SchreibTexte(p.Path, TextTypen.InfoTexte, p.InfoTextList);
 				SchreibTexte(p.Path, TextTypen.MeldeTexte, p.NotificationTextList);
 				SpeichereVDF(p);
+				DBConnection.SaveConnections(Path.Combine(p.Path, "DBConnections.xml"), p.dbConnections);
 
 				// Felder je Bild
 				foreach (IGrouping<int, Feld> bild in p.fieldProperties.Where(f => f.BildNr > 0 && !f.IsDisposed).GroupBy(f => f.BildNr))
