@@ -244,5 +244,58 @@ namespace Editor.Tests
 				Assert.Equal(new[] { "Kessel", "Pumpe" }, texte.DataTable.Rows.Cast<System.Data.DataRow>().Select(r => (string)r["TEXT"]).ToArray());
 			});
 		}
+	
+
+		// Kommunikation -> VDF, Import SNMP: der Browser findet Debians snmpd (auf einem freien Port
+		// von 127.0.0.1) und listet die Objekte unter 1.3.6.1.2.1.1 mit Typ und Wert.
+		[Fact]
+		public void SNMP_Browser_listet_die_Objekte_des_Agenten()
+		{
+			Getrennt(ordner =>
+			{
+				int port;
+				using (var u = new System.Net.Sockets.UdpClient(new System.Net.IPEndPoint(System.Net.IPAddress.Loopback, 0)))
+					port = ((System.Net.IPEndPoint)u.Client.LocalEndPoint).Port;
+				File.WriteAllText(Path.Combine(ordner, "snmpd.conf"), "rocommunity public 127.0.0.1\nsysName Editor26\nsysLocation Heizraum\n");
+				var psi = new System.Diagnostics.ProcessStartInfo("/usr/sbin/snmpd", "-f -Lf /dev/null -C -c " + Path.Combine(ordner, "snmpd.conf") + " udp:127.0.0.1:" + port) { UseShellExecute = false };
+				psi.EnvironmentVariables["SNMP_PERSISTENT_DIR"] = ordner;
+				using (var agent = System.Diagnostics.Process.Start(psi))
+				{
+					try
+					{
+						System.Threading.Thread.Sleep(1000);
+						frmVDFGruppe vdf = Dialog<frmVDFGruppe>("CommunicationVDFToolStripMenuItem_Click");
+						frm_SNMP_Browser snmp = null;
+						ImFenster(() =>
+						{
+							// Das Menü öffnet den Browser (nicht modal); sein Zeitgeber, der gleich danach den
+							// Adressbereich des Designers (172.172.0.1-30) abfragt, geht aus, bevor er läuft.
+							Klick(vdf, "FrmVDFGruppeSNMPToolStripMenuItem_Click");
+							snmp = Application.OpenForms.OfType<frm_SNMP_Browser>().Single();
+							snmp.Timer1.Enabled = false;
+							snmp.NamedAddress.Text = "127.0.0.1";
+							snmp.Port.Text = port.ToString();
+							snmp.txtbcommunity.Text = "public";
+							snmp.StartOID.Text = "1.3.6.1.2.1.1";
+							Klick(snmp, "btnRefresh_Click");
+							return true;
+						});
+						Assert.Equal(1, ImFenster(() => snmp.ListBox1.Items.Count));
+						Assert.StartsWith("127.0.0.1:" + port, ImFenster(() => snmp.ListBox1.Items[0].ToString()));
+						ImFenster(() => { snmp.ListBox1.SelectedIndex = 0; return true; });
+						string[] zeilen = ImFenster(() => snmp.ListView1.Items.Cast<ListViewItem>().Select(i => i.SubItems[1].Text + " " + i.SubItems[2].Text).ToArray());
+						Assert.Contains("OctetString Editor26", zeilen);
+						Assert.Contains("OctetString Heizraum", zeilen);
+						// Offene Fenster zu (Monos Finalizer eines Werkzeugleisten-Textfelds stürzt sonst beim Ende ab).
+						ImFenster(() => { snmp.Close(); vdf.Close(); return true; });
+					}
+					finally
+					{
+						agent.Kill();
+						agent.WaitForExit();
+					}
+				}
+			});
+		}
 	}
 }

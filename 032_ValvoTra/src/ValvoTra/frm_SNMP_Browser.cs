@@ -348,6 +348,7 @@ namespace ValvoTra
 					Community = "public";
 				}
 				SimpleSnmp simpleSnmp = new SimpleSnmp(Host, Community);
+				simpleSnmp.PeerPort = Port;
 				if (!simpleSnmp.Valid)
 				{
 					result = "";
@@ -409,6 +410,7 @@ namespace ValvoTra
 				Oid oid2 = oid;
 				bool flag = true;
 				SimpleSnmp simpleSnmp = new SimpleSnmp(Host, Community);
+				simpleSnmp.PeerPort = Port;
 				if (simpleSnmp.Valid)
 				{
 					bool cancelled = false;
