@@ -18,6 +18,8 @@ namespace Editor.Tests
 	{
 		static readonly string Basis = AppDomain.CurrentDomain.BaseDirectory;
 
+		const string Bestanden = "EDITORTEST BESTANDEN";
+
 		public static ValvoTra.frmMain Haupt => Application.OpenForms.OfType<ValvoTra.frmMain>().FirstOrDefault();
 
 		// Test(ordner): ordner hält Beispiel.prj und Beispiel/; mitProjekt = false startet ohne Projekt.
@@ -37,6 +39,7 @@ namespace Editor.Tests
 							Assert.True(Warten(() => ImFenster(() => Haupt.dockPanel.Documents.OfType<ValvoTra.FrmBild>().Any()), 60), "Projekt öffnet nicht");
 						}
 						test(ordner);
+						Console.WriteLine(Bestanden);
 						Console.Out.Flush();
 						Environment.Exit(0);
 					}
@@ -83,7 +86,9 @@ namespace Editor.Tests
 						p.Kill();
 						Assert.True(false, "Editortest endet nicht: " + ausgabe.Result + fehler.Result);
 					}
-					Assert.True(p.ExitCode == 0, ausgabe.Result + fehler.Result);
+					// Nach dem Testkörper stürzen unter Mono bisweilen Finalizer der Formulare (Graphics,
+					// ToolStripTextBox) beim Ende des Prozesses ab; der Test gilt, wenn sein Körper durchlief.
+					Assert.True(p.ExitCode == 0 || ausgabe.Result.Contains(Bestanden), ausgabe.Result + fehler.Result);
 				}
 			}
 			finally

@@ -286,14 +286,42 @@ namespace Editor.Tests
 						string[] zeilen = ImFenster(() => snmp.ListView1.Items.Cast<ListViewItem>().Select(i => i.SubItems[1].Text + " " + i.SubItems[2].Text).ToArray());
 						Assert.Contains("OctetString Editor26", zeilen);
 						Assert.Contains("OctetString Heizraum", zeilen);
-						// Offene Fenster zu (Monos Finalizer eines Werkzeugleisten-Textfelds stürzt sonst beim Ende ab).
-						ImFenster(() => { snmp.Close(); vdf.Close(); return true; });
 					}
 					finally
 					{
 						agent.Kill();
 						agent.WaitForExit();
 					}
+				}
+			});
+		}
+	
+
+		// Kommunikation -> VDF, Import BACnet: der Browser sucht ab 127.0.0.1 und zeigt das Gerät des
+		// Stand-ins (stubs/BACnet, 127.0.0.26) mit seinen Objekten; frmSearchBacNet findet ein Objekt im Baum.
+		[Fact]
+		public void BACnet_Browser_listet_die_Objekte_des_Geraets()
+		{
+			Getrennt(ordner =>
+			{
+				using (var gerät = new System.IO.BACnet.BacnetDeviceStandIn(2626, "Lueftung26", "127.0.0.26"))
+				{
+					gerät.Setzen(new System.IO.BACnet.BacnetObjectId(System.IO.BACnet.BacnetObjectTypes.OBJECT_ANALOG_INPUT, 1), "Zulufttemperatur", 19.5f);
+					gerät.Setzen(new System.IO.BACnet.BacnetObjectId(System.IO.BACnet.BacnetObjectTypes.OBJECT_BINARY_OUTPUT, 2), "Ventilator", 1u);
+					frmVDFGruppe vdf = Dialog<frmVDFGruppe>("CommunicationVDFToolStripMenuItem_Click");
+					frmBACnet_ITEM_LIST bacnet = Dialog<frmBACnet_ITEM_LIST>(vdf, "FrmVDFGruppeBACnetToolStripMenuItem_Click");
+					ImFenster(() => { bacnet.txtLokaleAdresse.Text = "127.0.0.1"; bacnet.btnSuchen.PerformClick(); return true; });
+					TreeNode geräteKnoten = null;
+					Assert.True(Warten(() => (geräteKnoten = ImFenster(() => bacnet.tvMain.Nodes[0].Nodes.Cast<TreeNode>().FirstOrDefault(n => n.Text.StartsWith("2626 Lueftung26") && n.Nodes.Count >= 2))) != null, 30), "Gerät 2626 nicht gefunden");
+					string[] objekte = ImFenster(() => geräteKnoten.Nodes.Cast<TreeNode>().Select(n => n.Text).ToArray());
+					Assert.Contains(objekte, t => t.StartsWith("Zulufttemperatur"));
+					Assert.Contains(objekte, t => t.StartsWith("Ventilator"));
+
+					ImFenster(() => { bacnet.btnTextSuchen.PerformClick(); return true; });
+					frmSearchBacNet suche = Offen<frmSearchBacNet>();
+					ImFenster(() => { suche.txtSearch.Text = "ventil"; Klick(suche, "btnSearch_Click"); return true; });
+					Assert.StartsWith("Ventilator", ImFenster(() => bacnet.tvMain.SelectedNode.Text));
+					ImFenster(() => { suche.Close(); bacnet.Close(); vdf.Close(); return true; });
 				}
 			});
 		}
