@@ -325,5 +325,47 @@ namespace Editor.Tests
 				}
 			});
 		}
+	
+
+		// Kommunikation -> Whitelist: ein Client mit Schreibrecht am Modbus-Server und Leserecht in
+		// Gruppe 0 am ISO-Server; die Laufzeit liest DotNet/Whitelist.CFG (cWhiteList.ReadClients) und
+		// gibt ihm diese Rechte, der Editor liest die Datei wieder ein.
+		[Fact]
+		public void Whitelist_liest_die_Laufzeit()
+		{
+			Getrennt(ordner =>
+			{
+				ImFenster(() => { Haupt.FrmWhitelistToolStripMenuItem_Click(Haupt, EventArgs.Empty); return true; });
+				frmWhitelistEditor liste = Offen<frmWhitelistEditor>();
+				ImFenster(() =>
+				{
+					Klick(liste, "btnNewClient_Click");
+					liste.txtName.Text = "Leitstelle";
+					Klick(liste, "txtName_Leave");
+					liste.txtIp.Text = "127.0.0.1";
+					liste.chkWhiteClientAktiv.Checked = true;
+					liste.tcServer.SelectedIndex = 4;
+					liste.DGVModbusTCP.SelectAll();
+					Klick(liste, "miWhiteListReadWrite_Click");
+					liste.tcServer.SelectedIndex = 3;
+					liste.dgvISO.ClearSelection();
+					liste.dgvISO[0, 0].Selected = true;
+					Klick(liste, "miWhiteListRead_Click");
+					Klick(liste, "btnOK_Click");
+					return true;
+				});
+				string datei = Path.Combine(ordner, "Beispiel", "DotNet", "Whitelist.CFG");
+				var whitelist = new CALROZO.cWhiteList();
+				whitelist.ReadClients(datei);
+				Assert.Equal("W", whitelist.GetRights_MOD("127.0.0.1", 0));
+				Assert.Equal("R", whitelist.GetRights_ISO("127.0.0.1", 0));
+				Assert.Equal("N", whitelist.GetRights_WEB("127.0.0.1", 0));
+				Assert.Equal("Deny", whitelist.GetRights_MOD("127.0.0.2", 0));
+
+				ImFenster(() => { Haupt.FrmWhitelistToolStripMenuItem_Click(Haupt, EventArgs.Empty); return true; });
+				liste = Offen<frmWhitelistEditor>();
+				Assert.Equal(new[] { "Leitstelle" }, ImFenster(() => liste.dgvClients.Rows.Cast<DataGridViewRow>().Select(r => r.Cells[0].Value.ToString()).ToArray()));
+			});
+		}
 	}
 }

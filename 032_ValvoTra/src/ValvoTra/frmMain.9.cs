@@ -762,7 +762,7 @@ namespace ValvoTra
         public void FrmWhitelistToolStripMenuItem_Click(object sender, EventArgs e)
         {
             frmWhitelistEditor mf = frmWhitelistEditor.getInstance();
-            mf.SetPath(Path.Combine(GlobalFile.glbProject.Path, "Dotnet\\"));
+            mf.SetPath(Path.Combine(GlobalFile.glbProject.Path, "DotNet"));
             mf.ShowInTaskbar = true;
             if (mf.WindowState == FormWindowState.Minimized)
                 mf.WindowState = FormWindowState.Normal;

@@ -687,7 +687,7 @@ namespace ValvoTra
             // stored on one line.
             string txt = sr.ReadLine();
 
-            clientsListing = cla3des.Decrypt(txt);
+            clientsListing = GlobalFile.DecryptString_DES(txt);
             sr.Close();
             // ASCII encoding turns every non-ASCII character into '?'. Names or addresses outside
             // ASCII therefore do not survive the load.

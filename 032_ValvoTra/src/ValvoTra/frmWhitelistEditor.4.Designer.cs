@@ -164,10 +164,10 @@ namespace ValvoTra
 
         public void SetPath(string Path)
         {
-            lstrPath = Path.Trim();
-            if (lstrPath.Substring(lstrPath.Length - 2, 1) != "\\\\")
+            lstrPath = Path.Trim().Replace('\\', System.IO.Path.DirectorySeparatorChar);
+            if (!lstrPath.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString()))
             {
-                lstrPath = lstrPath + "\\\\";
+                lstrPath = lstrPath + System.IO.Path.DirectorySeparatorChar;
             }
         }
 
@@ -183,6 +183,8 @@ namespace ValvoTra
 
         private void frmWhitelistEditor_FormClosing(object sender, FormClosingEventArgs e)
         {
+            // Beim Schließen wird nichts mehr aus den Rastern übernommen (Mono meldet beim Freigeben der Raster noch Auswahlwechsel).
+            NoSave = true;
             GlobalFile.SaveFormState(this, "");
             SaveSplitterWidth(this.Name);
         }

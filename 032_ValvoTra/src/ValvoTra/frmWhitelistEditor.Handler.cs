@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.Data;
 using System.Drawing;
 using System.IO;
+using System.Linq;
 using System.Text;
 using System.Windows.Forms;
 using System.Xml;
@@ -31,7 +32,21 @@ namespace ValvoTra
 		private string lstrFilename = "Whitelist.CFG";
 		private bool NoSave;
 
-		/// <summary>Schreibt alle Clients als XML (Projekt, Clients) verschlüsselt in eine Zeile.</summary>
+		public frmWhitelistEditor()
+		{
+			Load += frmWhitelistEditor_Load;
+			FormClosing += frmWhitelistEditor_FormClosing;
+			HelpRequested += frmWhitelistEditor_HelpRequested;
+			Resize += frmWhitelistEditor_Resize;
+			InitializeComponent();
+		}
+
+		/// <summary>
+		/// Schreibt alle Clients als XML (Projekt, Clients) in eine Zeile, durch EncryptString mit dem
+		/// Schlüssel von cla3des (er verschlüsselt nicht, siehe dort). Jeder Client trägt dazu die Attribute,
+		/// die cWhiteList.ReadClients der Laufzeit liest: IP4, Enabled, Name und AccessLevel, je Dienst
+		/// (0 ISO, 1 Modbus, 2 TCP/IP, 3 SNMP, 4 BACnet, 7 Web, 9 CALLARO) das höchste Recht seiner Gruppen.
+		/// </summary>
 		public void SaveClients()
 		{
 			StringBuilder sb = new StringBuilder();
@@ -45,6 +60,13 @@ namespace ValvoTra
 				foreach (claClient c in ldicClients.Values)
 				{
 					w.WriteStartElement("Client");
+					w.WriteAttributeString("IP4", c.Address);
+					w.WriteAttributeString("Enabled", c.Active.ToString());
+					w.WriteAttributeString("AccessLevel", string.Concat(new[] { c.IsoServer, c.ModBusTcpServer, c.CalrozoServer, c.SnmpServer, c.BACNETServer, "", "", c.WebServer, "", c.CALLAROServer }.Select(r => r.Contains("W") ? 'W' : r.Contains("R") ? 'R' : 'N')));
+					w.WriteAttributeString("Name", c.AliasName);
+					w.WriteAttributeString("Username", string.Empty);
+					w.WriteAttributeString("Passwort", string.Empty);
+					w.WriteAttributeString("MAC_Adresse", string.Empty);
 					w.WriteElementString("Aliasname", c.AliasName);
 					w.WriteElementString("Address", c.Address);
 					w.WriteElementString("Active", c.Active.ToString());
@@ -60,7 +82,7 @@ namespace ValvoTra
 				w.WriteEndElement();
 			}
 			Directory.CreateDirectory(lstrPath);
-			File.WriteAllText(Path.Combine(lstrPath, lstrFilename), cla3des.Encrypt(sb.ToString()) + Environment.NewLine);
+			File.WriteAllText(Path.Combine(lstrPath, lstrFilename), GlobalFile.EncryptString(sb.ToString()) + Environment.NewLine);
 		}
 
 		// Doppelklick: die gewählten Gruppen eines Rasters von N über R nach W und wieder N.
