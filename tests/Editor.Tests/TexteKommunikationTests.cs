@@ -41,6 +41,19 @@ namespace Editor.Tests
 			return f;
 		}
 
+		// Wartet auf eine Meldung (MsgBox), gibt ihren Text zurück und schließt sie.
+		static string Meldung()
+		{
+			Form box = null;
+			Assert.True(Warten(() => (box = ImFenster(() => Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.GetType().Name == "MessageBoxForm"))) != null, 30), "keine Meldung");
+			return ImFenster(() =>
+			{
+				string text = (string)box.GetType().GetField("msgbox_text", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(box);
+				box.Close();
+				return text;
+			});
+		}
+
 		// Projekt -> Speichern.
 		static void Speichern()
 		{
@@ -365,6 +378,38 @@ namespace Editor.Tests
 				ImFenster(() => { Haupt.FrmWhitelistToolStripMenuItem_Click(Haupt, EventArgs.Empty); return true; });
 				liste = Offen<frmWhitelistEditor>();
 				Assert.Equal(new[] { "Leitstelle" }, ImFenster(() => liste.dgvClients.Rows.Cast<DataGridViewRow>().Select(r => r.Cells[0].Value.ToString()).ToArray()));
+			});
+		}
+	
+
+		// Kommunikation -> VDF, Import OPC und Beckhoff: die Browser lesen Server und Port ihres Kanals
+		// (OPC-Client, TwinCAT) und melden den Fehler ihrer Stand-ins (kein DCOM, kein ADS-Router).
+		[Fact]
+		public void OPC_und_TwinCAT_Browser_melden_den_Fehler_der_Verbindung()
+		{
+			Getrennt(ordner =>
+			{
+				frmVDFGruppe vdf = Dialog<frmVDFGruppe>("CommunicationVDFToolStripMenuItem_Click");
+				ImFenster(() => { vdf.BeginInvoke(new Action(() => Klick(vdf, "OPCBrowserToolStripMenuItem1_Click"))); return true; });
+				Assert.Contains("OPC-Client", Meldung());
+
+				ImFenster(() =>
+				{
+					GlobalFile.glbProject.Kanal[2, 0] = 12;
+					GlobalFile.glbProject.RemoteName[2] = "Matrikon.OPC.Simulation.1";
+					GlobalFile.glbProject.Kanal[3, 0] = 15;
+					GlobalFile.glbProject.RemoteName[3] = "5.1.2.3.1.1";
+					GlobalFile.glbProject.RemotePort[3] = "851";
+					vdf.BeginInvoke(new Action(() => Klick(vdf, "OPCBrowserToolStripMenuItem1_Click")));
+					return true;
+				});
+				string opc = Meldung();
+				Assert.Equal(3, ImFenster(() => Application.OpenForms.OfType<frmOPC_ITEM_LIST>().Single().KanalNr));
+				Assert.Contains("Matrikon.OPC.Simulation.1", opc);
+				Assert.Contains("not registered", opc);
+
+				ImFenster(() => { vdf.BeginInvoke(new Action(() => Klick(vdf, "FrmVDFGruppeBeckhofToolStripMenuItem_Click"))); return true; });
+				Assert.Contains("TargetNotReachable", Meldung());
 			});
 		}
 	}

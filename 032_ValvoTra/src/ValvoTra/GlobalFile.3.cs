@@ -125,14 +125,26 @@ namespace ValvoTra
             new Frm_CodeSys_TextImport().Show();
         }
 
+        // Die Online-Browser lesen Server und Port ihres Kanals (KanalNr, ab 1): der erste Kanal mit
+        // ihrem Treiber (12 OPC-Client, 15 Beckhoff TwinCAT).
         public static void Show_OPC_ITEM_Browser()
         {
-            new frmOPC_ITEM_LIST().Show();
+            int kanal = ErsterKanal(12);
+            if (kanal > 0) new frmOPC_ITEM_LIST { KanalNr = kanal }.Show();
         }
 
         public static void Show_Beckhoff_Online_ITEMS()
         {
-            new frmBeckHoff_TwinCat_ITEM_LIST().Show();
+            int kanal = ErsterKanal(15);
+            if (kanal > 0) new frmBeckHoff_TwinCat_ITEM_LIST { KanalNr = kanal }.Show();
+        }
+
+        private static int ErsterKanal(int treiber)
+        {
+            for (int i = 0; i < GetChannelCount(); i++)
+                if (glbProject.Kanal[i, 0] == treiber) return i + 1;
+            Interaction.MsgBox(Language.GetString("*frmChannels") + ": " + Channel.DRANETRANumberToName(treiber) + " ?", MsgBoxStyle.Exclamation);
+            return 0;
         }
 
         public static void Show_KNX_Projekt_Import()
