@@ -93,6 +93,29 @@ namespace Editor.Tests
 		}
 	
 
+		// Texte -> Meldetexte und Texte -> Berechtigungen: ein Meldetext und der Name einer
+		// Berechtigungsstufe; nach dem Speichern liest die Laufzeit beide (LeseMeldetexte, GetMeldetext;
+		// LoadProject mit der Benutzerverwaltung, VREBEZ.TXT).
+		[Fact]
+		public void Meldetext_und_Berechtigung_liest_die_Laufzeit()
+		{
+			Getrennt(ordner =>
+			{
+				frmMeldetexte melde = Dialog<frmMeldetexte>("TextAlarmToolStripMenuItem_Click");
+				ImFenster(() => { melde.dgvMeldeTexte[0, 6].Value = "Kesseldruck zu hoch"; Klick(melde, "btnOK_Click"); return true; });
+				frmBerechtigungen rechte = Dialog<frmBerechtigungen>("TextAuthToolStripMenuItem_Click");
+				ImFenster(() => { rechte.dgvBerechtigungen[0, 0].Value = "Bediener"; rechte.dgvBerechtigungen[0, 1].Value = "Meister"; ((Button)rechte.AcceptButton).PerformClick(); return true; });
+				Speichern();
+
+				LaufzeitLädtProjekt(ordner);
+				CALROZO.Global.LeseMeldetexte();
+				string bild = "";
+				Assert.StartsWith("Kesseldruck zu hoch", CALROZO.Global.GetMeldetext(6, 1, true, ref bild));
+				Assert.Equal("Bediener", CALROZO.Global.BenutzerVerwaltung.RechteBezeichnungen[1]);
+				Assert.Equal("Meister", CALROZO.Global.BenutzerVerwaltung.RechteBezeichnungen[2]);
+			});
+		}
+
 		// Texte -> Infotexte: Export in eine XLSX-Datei (001 JalneLia), die Datei geändert, wieder
 		// importiert und aus der Importtabelle in die Texte eingefügt; nach dem Speichern liest die
 		// Laufzeit den geänderten Text (LoadInfotext).

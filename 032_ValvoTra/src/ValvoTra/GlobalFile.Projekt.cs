@@ -12,7 +12,7 @@ namespace ValvoTra
 	/// Projekt laden und speichern, in den Dateien, die die Laufzeit liest (ModGlobal LoadProject):
 	/// die .Prj-Datei neben dem Projektordner (feste Byte-Stellen), im Ordner MeldeBer,
 	/// DBConnections.xml, Channels256.bin, VDF.bin mit VDF_Globalnamen.txt und VDF_Gruppennamen.txt,
-	/// Feldtexte.txt, Infotexte.txt, Meldetexte.TXT, ChannelsAlias.txt, PictureNames.TXT, Container.txt und je Bild FeldBnnn.
+	/// Feldtexte.txt, Infotexte.txt, Meldetexte.TXT, ChannelsAlias.txt, VREBEZ.TXT, PictureNames.TXT, Container.txt und je Bild FeldBnnn.
 	/// </summary>
 	internal static partial class GlobalFile
 	{
@@ -149,6 +149,9 @@ namespace ValvoTra
 					int i = z.IndexOf(':');
 					if (i > 0 && int.TryParse(z.Substring(0, i), out int k) && k >= 0 && k <= Projekt_Type.MaxKanäle) p.Channel_Alias_Names[k] = z.Substring(i + 1);
 				}
+				// Namen der Berechtigungsstufen 1 bis 32, eine Zeile je Stufe (BenutzerrechteBezeichnungen_Laden der Laufzeit)
+				string[] rechte = File.Exists(Path.Combine(p.Path, "VREBEZ.TXT")) ? File.ReadAllLines(Path.Combine(p.Path, "VREBEZ.TXT"), Encoding.Default) : new string[0];
+				for (int i = 0; i < p.Berechtigung.Length; i++) p.Berechtigung[i] = i < rechte.Length ? rechte[i] : string.Empty;
 				LadeMeldeBer(ref p);
 				string dbDatei = Path.Combine(p.Path, "DBConnections.xml");
 				p.dbConnections = File.Exists(dbDatei) ? DBConnection.LoadConnections(dbDatei) : new List<DBConnection>();
@@ -292,6 +295,7 @@ namespace ValvoTra
 					if (p.BildNamen[i] != null) namen.Add(i + ":" + p.BildNamen[i]);
 				File.WriteAllLines(Path.Combine(p.Path, "PictureNames.TXT"), namen, Encoding.Unicode);
 				saveContainerNames();
+				File.WriteAllLines(Path.Combine(p.Path, "VREBEZ.TXT"), p.Berechtigung.Select(b => b ?? string.Empty), Encoding.Default);
 				File.WriteAllLines(Path.Combine(p.Path, "ChannelsAlias.txt"), p.Channel_Alias_Names.Select((n, k) => string.IsNullOrEmpty(n) ? null : k + ":" + n).Where(z => z != null), Encoding.Unicode);
 				SchreibTexte(p.Path, TextTypen.FeldTexte, p.FieldTextList);
 				SchreibTexte(p.Path, TextTypen.InfoTexte, p.InfoTextList);

@@ -139,7 +139,7 @@ namespace ValvoTra
         public byte MenueInActive;
         public byte PasswortVerwaltung;
         public string[] PassWort = new string[11];
-        public string[] Berechtigung = new string[10];
+        public string[] Berechtigung = new string[32];
         public string TempOrd = System.IO.Path.GetTempPath();
         public byte useInfoText;
         public byte useHTML;
