@@ -240,7 +240,8 @@ namespace Editor.Tests
 		}
 	
 
-		// Kommunikation -> DB-Verbindungen: eine MySQL-Verbindung zur MariaDB von CI; nach dem Speichern
+		// Kommunikation -> DB-Verbindungen: eine MySQL-Verbindung zur MariaDB von CI und eine aus einem
+		// anderen Projekt importierte (frmDBConnections_Import); nach dem Speichern
 		// liest die Laufzeit DBConnections.xml (DBConnection.LoadConnections) und holt mit der
 		// Verbindung die Sätze ihrer Tabelle (FetchData).
 		[Fact]
@@ -268,12 +269,23 @@ namespace Editor.Tests
 					db.txtDatabase.Text = "calrozo_test";
 					db.txtTable.Text = "ED26_TEXTE";
 					db.txtParameter.Text = "SslMode=None;";
-					Klick(db, "btnOK_Click");
 					return true;
 				});
+				// Importieren aus dem Nachbarprojekt Server, dessen DBConnections.xml eine Verbindung "Archiv" hält (sie kommt als "Archiv_1").
+				File.WriteAllText(Path.Combine(ordner, "Server", "DBConnections.xml"), "<LanneTec_DB_Connections><DBConnection_0><Name>Archiv</Name><DBMS>0</DBMS><Server>localhost</Server><Database>archiv.fdb</Database></DBConnection_0></LanneTec_DB_Connections>");
+				frmDBConnections_Import import = Dialog<frmDBConnections_Import>(db, "Button2_Click");
+				ImFenster(() =>
+				{
+					import.cmbProject.SelectedItem = import.cmbProject.Items.Cast<string>().Single(p => p.EndsWith("Server"));
+					import.lstConnections.SelectedIndex = 0;
+					import.btnOK.PerformClick();
+					return true;
+				});
+				ImFenster(() => { Klick(db, "btnOK_Click"); return true; });
 				Speichern();
 
 				var verbindungen = CALROZO.DBConnection.LoadConnections(Path.Combine(ordner, "Beispiel", "DBConnections.xml"));
+				Assert.Equal(CALROZO.DBMS.Firebird, verbindungen.Single(v => v.Name == "Archiv_1").DBMS);
 				CALROZO.DBConnection texte = verbindungen.Single(v => v.Name == "Texte26");
 				texte.FetchData();
 				Assert.True(Warten(() => !texte.DBBusy, 30));

@@ -198,14 +198,14 @@ namespace ValvoTra
                 File.SetAttributes(f, FileAttributes.Normal);
         }
 
-        /// <summary>Namen der Projekte (Unterordner), die eine Datei des Musters enthalten.</summary>
+        /// <summary>Die Projektordner (Unterordner, ganzer Pfad), die eine Datei des Musters enthalten.</summary>
         public static object[] AddProjects(string ordner, string muster)
         {
             List<object> l = new List<object>();
             if (Directory.Exists(ordner))
                 foreach (string d in Directory.GetDirectories(ordner))
                     if (Directory.GetFiles(d, muster).Length > 0)
-                        l.Add(Path.GetFileName(d));
+                        l.Add(d);
             return l.ToArray();
         }
 

@@ -71,9 +71,9 @@ namespace ValvoTra
             //----------------------- Projeckt liste ----------------------
             tarProjectFolder = GlobalFile.glbProject.Path;                                          // aktuelles Projekt
             // The parent folder of the current project is searched for sibling projects, e.g.
-            // "C:\Proj\A" gives "C:\Proj"; a path without a backslash makes LastIndexOf return -1
+            // "C:\Proj\A" gives "C:\Proj"; a path without a separator makes LastIndexOf return -1
             // and Substring throw.
-            string tmpPath = GlobalFile.glbProject.Path.Substring(0, GlobalFile.glbProject.Path.LastIndexOf("\\"));
+            string tmpPath = GlobalFile.glbProject.Path.Substring(0, GlobalFile.glbProject.Path.LastIndexOf(Path.DirectorySeparatorChar));
             cmbProject.Items.AddRange(GlobalFile.AddProjects(tmpPath, "DBConnections.xml"));
             // FindString matches by prefix and returns -1 when nothing matches, which leaves the
             // combo without a selection and does not raise the load of connections.
