@@ -447,5 +447,40 @@ namespace Editor.Tests
 				Assert.Contains("TargetNotReachable", Meldung());
 			});
 		}
+
+		// Öffnet aus der VDF einen Import, bricht die Dateiauswahl ab, die er ohne Datei gleich zeigt, und liest datei ein.
+		static string[] Importieren<T>(frmVDFGruppe vdf, string handler, string datei) where T : Form
+		{
+			ImFenster(() => { vdf.BeginInvoke(new Action(() => Klick(vdf, handler))); return true; });
+			Form auswahl = null;
+			Assert.True(Warten(() => (auswahl = ImFenster(() => Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Visible && f.GetType().FullName.Contains("CommonDialog")))) != null, 30), "keine Dateiauswahl");
+			ImFenster(() => { auswahl.Close(); return true; });
+			T import = Offen<T>();
+			return ImFenster(() =>
+			{
+				((TextBox)import.GetType().GetProperty("TextBox1", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(import)).Text = datei;
+				Klick(import, "Button1_Click");
+				DataGridView liste = (DataGridView)import.GetType().GetProperty("dgvResults", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(import);
+				return liste.Rows.Cast<DataGridViewRow>().Where(r => r.Cells[0].Value != null).Select(r => string.Join("|", r.Cells.Cast<DataGridViewCell>().Select(c => c.Value))).ToArray();
+			});
+		}
+
+		// Kommunikation -> VDF, Import KNX und CODESYS: die Gruppenadressen einer ETS-Exportdatei (ESF:
+		// Kopfzeile, dann "Haupt.Mitte.a/b/c", Name und Kommentar durch Tabulator getrennt) und die
+		// globalen Variablen eines Wago-Projektexports (EXP: VAR_GLOBAL, Name AT %Adresse : Typ; (* Kommentar *))
+		// stehen in der Liste des Imports.
+		[Fact]
+		public void Textimport_liest_KNX_und_CODESYS_Dateien()
+		{
+			Getrennt(ordner =>
+			{
+				string esf = Path.Combine(ordner, "Haus.esf"), exp = Path.Combine(ordner, "Anlage.EXP");
+				File.WriteAllText(esf, "Haus.esf 2026-12-14\r\nHeizung.Kessel.1/2/3\tKesselpumpe\tEIS 1 'Schalten' (1 Bit)\tLow\r\nHeizung.Kessel.1/2/4\tVorlauf\tUncertain (2 Byte)\tLow\r\n", System.Text.Encoding.Default);
+				File.WriteAllText(exp, "VAR_GLOBAL\r\n\tKesselpumpe AT %QX0.1 : BOOL; (* Pumpe Heizung *)\r\n\tTemperatur AT %MW10 : INT; (* Kesseltemperatur *)\r\nEND_VAR\r\n", System.Text.Encoding.Default);
+				frmVDFGruppe vdf = Dialog<frmVDFGruppe>("CommunicationVDFToolStripMenuItem_Click");
+				Assert.Equal(new[] { "1/2/3|Heizung.Kessel|Kesselpumpe|EIS 1 'Schalten' (1 Bit) Low", "1/2/4|Heizung.Kessel|Vorlauf|Uncertain (2 Byte) Low" }, Importieren<frm_textimport_knx>(vdf, "FrmVDFGruppeKNXToolStripMenuItem_Click", esf));
+				Assert.Equal(new[] { "GLOBAL.Temperatur|%MW10|INT|Kesseltemperatur", "GLOBAL.Kesselpumpe|%QX0.1|BOOL|Pumpe Heizung" }, Importieren<Frm_CodeSys_TextImport>(vdf, "CodeSysToolStripMenuItem1_Click", exp));
+			});
+		}
 	}
 }
