@@ -417,6 +417,58 @@ namespace Editor.Tests
 		}
 	
 
+		// Kommunikation -> Whitelist, SNMP-Eigenschaften: eine SNMP-Variable für GR 7 PV 200; der
+		// SNMP-Server der Laufzeit liest DotNet/SNMP_VARS.CSV (und SNMP_CFG.CSV mit seinem Port) und
+		// gibt snmpget den Wert der PV.
+		[Fact]
+		public void SNMP_Variable_gibt_der_Server_der_Laufzeit()
+		{
+			Getrennt(ordner =>
+			{
+				int port;
+				using (var u = new System.Net.Sockets.UdpClient(new System.Net.IPEndPoint(System.Net.IPAddress.Loopback, 0)))
+					port = ((System.Net.IPEndPoint)u.Client.LocalEndPoint).Port;
+				string dotnet = Path.Combine(ordner, "Beispiel", "DotNet");
+				Directory.CreateDirectory(dotnet);
+				File.WriteAllText(Path.Combine(dotnet, "SNMP_CFG.CSV"), "Port;Version;Name;Description;Contact;Location;ObjectID\r\n" + port + ";3;Anlage26;Editor;Leitstand;Heizraum;1.3.6.1.4.1.26\r\n");
+				ImFenster(() => { Haupt.FrmWhitelistToolStripMenuItem_Click(Haupt, EventArgs.Empty); return true; });
+				frmSnmpKonfigurator snmp = Dialog<frmSnmpKonfigurator>(Offen<frmWhitelistEditor>(), "btn_SNMP_Eigenschaften_Click");
+				ImFenster(() =>
+				{
+					Klick(snmp, "btnSnmpConfNewVariable_Click");
+					snmp.txtVarName.Text = "Kessel";
+					snmp.txtVarOid.Text = "1.3.6.1.4.1.26.7.200";
+					snmp.txtVarType.Text = "INT";
+					snmp.txtVarPV.Text = "7/200/0/16";
+					Klick(snmp, "btnOK_Click");
+					return true;
+				});
+
+				CALROZO.ModGlobal.m_ProjectFolder = dotnet + Path.DirectorySeparatorChar;
+				CALROZO.ModGlobal.VDF[7, 200].Wert = 2626;
+				var server = new CALROZO.c_SNMP_Server();
+				try
+				{
+					string wert = null;
+					Assert.True(Warten(() => (wert = SnmpGet(port, "1.3.6.1.4.1.26.7.200")) == "2626", 15), wert);
+				}
+				finally
+				{
+					server.StopServer();
+				}
+			});
+		}
+
+		static string SnmpGet(int port, string oid)
+		{
+			using (var p = System.Diagnostics.Process.Start(new System.Diagnostics.ProcessStartInfo("snmpget", "-v 2c -c public -t 1 -r 0 -Oqv 127.0.0.1:" + port + " " + oid) { UseShellExecute = false, RedirectStandardOutput = true, RedirectStandardError = true }))
+			{
+				string aus = p.StandardOutput.ReadToEnd() + p.StandardError.ReadToEnd();
+				p.WaitForExit();
+				return aus.Trim();
+			}
+		}
+
 		// Kommunikation -> VDF, Import OPC und Beckhoff: die Browser lesen Server und Port ihres Kanals
 		// (OPC-Client, TwinCAT) und melden den Fehler ihrer Stand-ins (kein DCOM, kein ADS-Router).
 		[Fact]

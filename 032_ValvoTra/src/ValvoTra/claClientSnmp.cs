@@ -70,10 +70,10 @@ namespace ValvoTra
 
         public void SetPath(string Path)
         {
-            lstrPath = Path.Trim();
-            if (Strings.Asc(lstrPath.Substring(lstrPath.Length - 2, 1)) != 92)
+            lstrPath = Path.Trim().Replace('\\', System.IO.Path.DirectorySeparatorChar);
+            if (!lstrPath.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString()))
             {
-                lstrPath = lstrPath + @"\\";
+                lstrPath = lstrPath + System.IO.Path.DirectorySeparatorChar;
             }
         }
 
@@ -91,7 +91,7 @@ namespace ValvoTra
             lstrPath = "";
             lstrFilenameServer = "SNMP_CFG.CSV";
             lstrFilenameClients = "SNMP_USERS.CSV";
-            lstrFilenameVariablen = "SNMP_VARS.csv";
+            lstrFilenameVariablen = "SNMP_VARS.CSV";
             lstrTrennzeichen = ";";
             pr_Snmp_Port = 161;
             pr_Snmp_version = 4;

@@ -1705,9 +1705,9 @@ namespace ValvoTra
         /// </summary>
         public void SetPath(string Path)
         {
-            lstrPath = Path.Trim();
-            if (Operators.CompareString(lstrPath.Substring(lstrPath.Length - 2, 1), @"\\", false) != 0)
-                lstrPath += @"\\";
+            lstrPath = Path.Trim().Replace('\\', System.IO.Path.DirectorySeparatorChar);
+            if (!lstrPath.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString()))
+                lstrPath += System.IO.Path.DirectorySeparatorChar;
         }
 
         /// <summary>
@@ -1998,6 +1998,9 @@ namespace ValvoTra
         /// </summary>
         private void btnOK_Click(object sender, EventArgs e)
         {
+            // Der Benutzer und die Variable, die gerade bearbeitet werden, gehen mit in die Dateien.
+            SaveUserData();
+            SaveVariData();
             lclaClientSnmp.WriteSnmpData();
             Close();
         }

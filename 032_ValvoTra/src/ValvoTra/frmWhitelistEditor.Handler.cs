@@ -237,7 +237,9 @@ namespace ValvoTra
 
 		private void btn_SNMP_Eigenschaften_Click(object sender, EventArgs e)
 		{
-			new frmSnmpKonfigurator().ShowDialog();
+			frmSnmpKonfigurator f = new frmSnmpKonfigurator();
+			f.SetPath(lstrPath);
+			f.ShowDialog();
 		}
 
 		private void btn_SNMPTrap_Eigenschaften_Click(object sender, EventArgs e)
