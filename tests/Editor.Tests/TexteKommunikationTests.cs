@@ -419,7 +419,7 @@ namespace Editor.Tests
 
 		// Kommunikation -> Whitelist, SNMP-Eigenschaften: eine SNMP-Variable für GR 7 PV 200; der
 		// SNMP-Server der Laufzeit liest DotNet/SNMP_VARS.CSV (und SNMP_CFG.CSV mit seinem Port) und
-		// gibt snmpget den Wert der PV.
+		// gibt snmpget den Wert der PV. Der Port des SNMP-Trap-Servers kommt in die Projektdatei.
 		[Fact]
 		public void SNMP_Variable_gibt_der_Server_der_Laufzeit()
 		{
@@ -456,6 +456,13 @@ namespace Editor.Tests
 				{
 					server.StopServer();
 				}
+
+				// SNMP-Trap-Server, Eigenschaften: sein Port steht nach dem Speichern in der Projektdatei der Laufzeit.
+				frm_SNMP_TRAPServer_Properties trap = Dialog<frm_SNMP_TRAPServer_Properties>(Offen<frmWhitelistEditor>(), "btn_SNMPTrap_Eigenschaften_Click");
+				ImFenster(() => { trap.nudPort.Value = 20126; ((Button)trap.AcceptButton).PerformClick(); return true; });
+				Speichern();
+				LaufzeitLädtProjekt(ordner);
+				Assert.Equal(20126, CALROZO.ModGlobal.Projekt.SNMPTrap_Server_Port);
 			});
 		}
 
