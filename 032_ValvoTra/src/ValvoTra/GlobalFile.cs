@@ -108,8 +108,8 @@ namespace ValvoTra
         // Projektdaten
         public static Projekt_Type glbProject = new Projekt_Type();
         public static Layer[] Layers = new Layer[16];
-        // Die Kanaltypen (Treiber) nach ihrer Nummer, Namen aus Channel.DRANETRANumberToName (LoadChannelNames).
-        public static ChannelName[] ChannelNames = new ChannelName[115];
+        // die Kanaltreiber unter ihrer Treibernummer
+        public static ChannelName[] ChannelNames = new ChannelName[256];
         public static RecentProjectList recentProjects = new RecentProjectList();
         public static ArrayList GLB_FB_LIST = new ArrayList();
         public static List<Feld> fieldDefaults = new List<Feld>();
@@ -230,19 +230,10 @@ namespace ValvoTra
             return retValue;
         }
 
-        // Kanäle des Projekts: die zehn der .Prj-Datei, die die Laufzeit liest (constMaxChannels 10).
+        // die Kanäle eines Projekts (Projekt_Type.Kanal)
         public static int GetChannelCount()
         {
-            return 10;
-        }
-
-        public static void LoadChannelNames()
-        {
-            for (int i = 0; i < ChannelNames.Length; i++)
-            {
-                string name = Channel.DRANETRANumberToName(i);
-                ChannelNames[i] = new ChannelName { Name = name == "-" ? string.Empty : name, KanalNR = i, SortNR = i, IniFileName = string.Empty };
-            }
+            return Projekt_Type.MaxKanäle + 1;
         }
 
         public static int[] CreateCRC32Table()

@@ -156,6 +156,8 @@ namespace ValvoTra
 					GlobalFile.glbProject.fieldProperties.Clear();
 				}
 				_undoRedoStack.Clear();
+				// No project is open any more: the menus as at the start, until LoadProject opens the next one.
+				disableMenuItems();
 			}
 			catch (Exception ex)
 			{
@@ -171,6 +173,7 @@ namespace ValvoTra
 		{
 			try
 			{
+				prjPath = GlobalFile.VorhandeneDatei(prjPath);
 				if (prjPath != null && File.Exists(prjPath))
 				{
 					// Pictures and symbol cache are cleared before the new project's name and path

@@ -34,9 +34,9 @@ namespace ValvoTra
 
 		public frmWhitelistEditor()
 		{
-			Load += frmWhitelistEditor_Load;
 			FormClosing += frmWhitelistEditor_FormClosing;
 			HelpRequested += frmWhitelistEditor_HelpRequested;
+			Load += frmWhitelistEditor_Load;
 			Resize += frmWhitelistEditor_Resize;
 			InitializeComponent();
 		}
