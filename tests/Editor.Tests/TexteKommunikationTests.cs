@@ -541,5 +541,29 @@ namespace Editor.Tests
 				Assert.Equal(new[] { "GLOBAL.Temperatur|%MW10|INT|Kesseltemperatur", "GLOBAL.Kesselpumpe|%QX0.1|BOOL|Pumpe Heizung" }, Importieren<Frm_CodeSys_TextImport>(vdf, "CodeSysToolStripMenuItem1_Click", exp));
 			});
 		}
+
+		// Projekt -> Eigenschaften -> Sprachen kopieren (frmSprachenKopieren): Größe und Stil der Schrift
+		// der ersten Sprache gehen an jedem Feld auf die letzte über, ihr Name bleibt.
+		[Fact]
+		public void Sprache_kopiert_die_Schrift_der_Felder()
+		{
+			Getrennt(ordner =>
+			{
+				Feld feld = ImFenster(() => GlobalFile.glbProject.fieldProperties.First(f => f.getSprache(2) != null));
+				ImFenster(() => { feld.setSprache(0, new System.Drawing.Font(feld.getSprache(0).FontFamily, 21f, System.Drawing.FontStyle.Bold)); return true; });
+				string name = ImFenster(() => feld.getSprache(2).Name);
+				Form eigenschaften = Dialog<frmProjektEigenschaften>("ProjectPropertiesMenuToolStripMenuItem_Click");
+				frmSprachenKopieren kopieren = Dialog<frmSprachenKopieren>(eigenschaften, "Button2_Click_1");
+				ImFenster(() =>
+				{
+					foreach (string k in new[] { "chkFontSize", "chkFontStyle" })
+						((CheckBox)kopieren.GetType().GetProperty(k, BindingFlags.Instance | BindingFlags.NonPublic).GetValue(kopieren)).Checked = true;
+					Klick(kopieren, "btnOK_Click");
+					return true;
+				});
+				Assert.Equal("21 Bold " + name, ImFenster(() => feld.getSprache(2).Size + " " + feld.getSprache(2).Style + " " + feld.getSprache(2).Name));
+			});
+		}
+
 	}
 }
