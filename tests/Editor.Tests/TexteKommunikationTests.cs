@@ -507,13 +507,14 @@ namespace Editor.Tests
 			});
 		}
 
-		// Öffnet aus der VDF einen Import, bricht die Dateiauswahl ab, die er ohne Datei gleich zeigt, und liest datei ein.
-		static string[] Importieren<T>(frmVDFGruppe vdf, string handler, string datei) where T : Form
+		// Öffnet aus der VDF einen Import, bricht die Dateiauswahl ab, die er ohne Datei gleich zeigt (der S7-Import
+		// zeigt keine), und liest datei ein.
+		static string[] Importieren<T>(frmVDFGruppe vdf, string handler, string datei, bool dateiauswahl = true) where T : Form
 		{
 			ImFenster(() => { vdf.BeginInvoke(new Action(() => Klick(vdf, handler))); return true; });
 			Form auswahl = null;
-			Assert.True(Warten(() => (auswahl = ImFenster(() => Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Visible && f.GetType().FullName.Contains("CommonDialog")))) != null, 30), "keine Dateiauswahl");
-			ImFenster(() => { auswahl.Close(); return true; });
+			Assert.True(!dateiauswahl || Warten(() => (auswahl = ImFenster(() => Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Visible && f.GetType().FullName.Contains("CommonDialog")))) != null, 30), "keine Dateiauswahl");
+			ImFenster(() => { auswahl?.Close(); return true; });
 			T import = Offen<T>();
 			return ImFenster(() =>
 			{
@@ -539,6 +540,56 @@ namespace Editor.Tests
 				frmVDFGruppe vdf = Dialog<frmVDFGruppe>("CommunicationVDFToolStripMenuItem_Click");
 				Assert.Equal(new[] { "1/2/3|Heizung.Kessel|Kesselpumpe|EIS 1 'Schalten' (1 Bit) Low", "1/2/4|Heizung.Kessel|Vorlauf|Uncertain (2 Byte) Low" }, Importieren<frm_textimport_knx>(vdf, "FrmVDFGruppeKNXToolStripMenuItem_Click", esf));
 				Assert.Equal(new[] { "GLOBAL.Temperatur|%MW10|INT|Kesseltemperatur", "GLOBAL.Kesselpumpe|%QX0.1|BOOL|Pumpe Heizung" }, Importieren<Frm_CodeSys_TextImport>(vdf, "CodeSysToolStripMenuItem1_Click", exp));
+			});
+		}
+
+		// Eine dBase-Tabelle, wie cDBASE sie liest: Kopf, je Feld ein Eintrag (Zeichenfeld), 0x0D, dann die
+		// Sätze mit ihrem Löschkennzeichen.
+		static void Dbf(string datei, string[] felder, int[] längen, params string[][] sätze)
+		{
+			Directory.CreateDirectory(Path.GetDirectoryName(datei));
+			using (BinaryWriter w = new BinaryWriter(File.Create(datei)))
+			{
+				w.Write(new byte[] { 3, 126, 12, 14 });
+				w.Write(sätze.Length);
+				w.Write((short)(33 + 32 * felder.Length));
+				w.Write((short)(1 + längen.Sum()));
+				w.Write(new byte[20]);
+				for (int i = 0; i < felder.Length; i++)
+				{
+					w.Write(System.Text.Encoding.ASCII.GetBytes(felder[i].PadRight(11, '\0') + "C"));
+					w.Write(0);
+					w.Write((byte)längen[i]);
+					w.Write(new byte[15]);
+				}
+				w.Write((byte)13);
+				foreach (string[] satz in sätze)
+					w.Write(System.Text.Encoding.ASCII.GetBytes(" " + string.Concat(satz.Select((t, i) => t.PadRight(längen[i])))));
+			}
+		}
+
+		// Kommunikation -> VDF, Import Siemens Step 7: aus dem Projektordner die Deklaration eines
+		// Datenbausteins (ombstx/offline: Bausteinbehälter, SUBBLK mit Memo) und die Symboltabelle
+		// (YDBS/.../SYMLIST.DBF) mit Adresse, Typ und Kommentar in der Liste des Imports.
+		[Fact]
+		public void Textimport_liest_ein_S7_Projekt()
+		{
+			Getrennt(ordner =>
+			{
+				string s7 = Path.Combine(ordner, "S7Projekt"), offline = Path.Combine(s7, "ombstx", "offline");
+				Dbf(Path.Combine(offline, "BSTCNTOF.DBF"), new[] { "ID" }, new[] { 8 }, new[] { "1" });
+				Dbf(Path.Combine(offline, "00000001", "SUBBLK.DBF"), new[] { "SUBBLKTYP", "BLKNUMBER", "MC5CODE", "MC5LEN" }, new[] { 5, 5, 10, 5 }, new[] { "6", "5", "1", "100" });
+				string deklaration = "Kessel : STRUCT\t\r\nPumpe : BOOL ;\t//Pumpe an\r\nSollwert : INT ;\t//Sollwert Kessel\r\nEND_STRUCT ;\t\r\n";
+				using (BinaryWriter w = new BinaryWriter(File.Create(Path.Combine(offline, "00000001", "SUBBLK.DBT"))))
+				{
+					w.Write(new byte[512]);
+					w.Write(0x0008FFFF);
+					w.Write(deklaration.Length);
+					w.Write(System.Text.Encoding.ASCII.GetBytes(deklaration));
+				}
+				Dbf(Path.Combine(s7, "YDBS", "00000001", "SYMLIST.DBF"), new[] { "_SKZ", "_OPIEC", "_DATATYP", "_COMMENT" }, new[] { 24, 12, 10, 40 }, new[] { "Licht", "M 10.1", "BOOL", "Licht Flur" });
+				frmVDFGruppe vdf = Dialog<frmVDFGruppe>("CommunicationVDFToolStripMenuItem_Click");
+				Assert.Equal(new[] { "Kessel.Pumpe|DB.5.DBX0.0|BOOL|Pumpe an", "Kessel.Sollwert|DB.5.DBW2|INT|Sollwert Kessel", "Licht|M10.1|BOOL|Licht Flur" }, Importieren<Frm_S7_TextImport>(vdf, "SiemensStep7ToolStripMenuItem1_Click", s7, false));
 			});
 		}
 

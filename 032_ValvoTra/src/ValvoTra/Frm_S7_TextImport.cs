@@ -618,7 +618,7 @@ namespace ValvoTra
 				SortedList s7_vars = new SortedList();
 				string s7_sect = "";
 
-				s7_sect = sDirectory + "\\ombstx\\offline";
+				s7_sect = Path.Combine(sDirectory, "ombstx", "offline");
 				if (!System.IO.Directory.Exists(s7_sect))
 				{
 					// The wait cursor was already switched on, so it must be cleared before this
@@ -634,7 +634,7 @@ namespace ValvoTra
 				// BSTCNTOF.DBF lists the block containers. The first field whose name contains
 				// "ID" gives the container number.
 				cDBASE StoDBF = new cDBASE();
-				StoDBF.dbfOpen(s7_sect + "\\BSTCNTOF.DBF");
+				StoDBF.dbfOpen(Path.Combine(s7_sect, "BSTCNTOF.DBF"));
 				// dBase record numbers used here are 1-based, so the loops run from 1 to tRecs
 				// inclusive.
 				if (StoDBF.tRecs > 0)
@@ -662,10 +662,10 @@ namespace ValvoTra
 								db_nr = Conversions.ToLong(s);
 								// The container folder name is the ID in hex, left-padded with
 								// zeros to 8 characters. For example, ID 26 becomes "0000001A".
-								db_path = s7_sect + "\\" + Strings.Right("00000000" + Conversion.Hex(db_nr), 8);
+								db_path = Path.Combine(s7_sect, Strings.Right("00000000" + Conversion.Hex(db_nr), 8));
 
 								cDBASE SubBLK = new cDBASE();
-								SubBLK.dbfOpen(db_path + "\\SUBBLK.DBF");
+								SubBLK.dbfOpen(Path.Combine(db_path, "SUBBLK.DBF"));
 								int Cnter = 0;
 								if (SubBLK.tRecs > 0)
 								{
@@ -1154,13 +1154,13 @@ namespace ValvoTra
 
 
 				string Tmp = "";
-				DirectoryInfo dir2 = new DirectoryInfo(sDirectory + "\\YDBS");
+				DirectoryInfo dir2 = new DirectoryInfo(Path.Combine(sDirectory, "YDBS"));
 				// GetDirectories throws if YDBS is missing. The outer catch then shows the error,
 				// and rows from the first pass are not displayed.
 				DirectoryInfo[] folders = dir2.GetDirectories();
 				foreach (DirectoryInfo folder in folders)
 				{
-					Tmp = dir2.ToString() + "\\" + folder.ToString() + "\\SYMLIST.DBF";
+					Tmp = Path.Combine(folder.FullName, "SYMLIST.DBF");
 					if (Tmp != "")
 					{
 						if (System.IO.File.Exists(Tmp))
@@ -1617,7 +1617,7 @@ namespace ValvoTra
 				Button1.Enabled = false;
 				return;
 			}
-			else if (!System.IO.Directory.Exists(TextBox1.Text + "\\ombstx\\offline"))
+			else if (!System.IO.Directory.Exists(Path.Combine(TextBox1.Text, "ombstx", "offline")))
 			{
 				Button1.Enabled = false;
 				return;

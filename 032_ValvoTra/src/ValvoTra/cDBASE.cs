@@ -55,7 +55,7 @@ namespace ValvoTra
 				return;
 			}
 			dbHandle = FileSystem.FreeFile();
-			DBF_Name = Path.GetDirectoryName(fName) + "\\" + Path.GetFileNameWithoutExtension(fName);
+			DBF_Name = Path.Combine(Path.GetDirectoryName(fName), Path.GetFileNameWithoutExtension(fName));
 			FileSystem.FileOpen(dbHandle, fName, OpenMode.Binary, OpenAccess.Read, OpenShare.Shared, -1);
 			if (FileSystem.LOF(dbHandle) == 0L) {
 				FileSystem.FileClose(new int[] { dbHandle });
