@@ -93,6 +93,30 @@ namespace Editor.Tests
 		}
 	
 
+		// Texte -> Feldtexte verschieben (frmFeldtexte_Verschieben): Text 1 geht an die Nummer 3000; nach
+		// dem Speichern liest die Laufzeit ihn dort, Text 2 bleibt.
+		[Fact]
+		public void Feldtext_verschoben_liest_die_Laufzeit_unter_der_neuen_Nummer()
+		{
+			Getrennt(ordner =>
+			{
+				frmFeldtexte_Verschieben f = Dialog<frmFeldtexte_Verschieben>("FrmFeldtexteVerschiebenToolStripMenuItem_Click");
+				ImFenster(() =>
+				{
+					string[] werte = { "1", "1", "3000" };
+					for (int i = 0; i < 3; i++)
+						((TextBox)f.GetType().GetProperty("TextBox" + (i + 1), BindingFlags.Instance | BindingFlags.NonPublic).GetValue(f)).Text = werte[i];
+					Klick(f, "btnOK_Click");
+					return true;
+				});
+				Speichern();
+				CALROZO.ModGlobal.LoadFieldtext(Laufzeitordner(ordner) + "Feldtexte.txt");
+				Assert.Equal("CALROZO Beispielprojekt - Bild 1", CALROZO.ModGlobal.GetFieldtext(3000, 1));
+				Assert.NotEqual("CALROZO Beispielprojekt - Bild 1", CALROZO.ModGlobal.GetFieldtext(1, 1));
+				Assert.Equal("Wert (Eingabe, Eingang INT_to_Bits)", CALROZO.ModGlobal.GetFieldtext(2, 1));
+			});
+		}
+
 		// Texte -> Meldetexte und Texte -> Berechtigungen: ein Meldetext und der Name einer
 		// Berechtigungsstufe; nach dem Speichern liest die Laufzeit beide (LeseMeldetexte, GetMeldetext;
 		// LoadProject mit der Benutzerverwaltung, VREBEZ.TXT).
