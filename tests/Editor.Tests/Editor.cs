@@ -54,8 +54,6 @@ namespace Editor.Tests
 					}
 				}) { IsBackground = true };
 				lauf.Start();
-				// Einstellungen (VSettings.xml, zuletzt geöffnete Projekte) je Test in dessen Ordner.
-				ValvoTra.GlobalFile.SysPath = Path.Combine(ordner, "System");
 				// Monos Dateidialoge öffnen im Desktopordner und melden einen Fehler, wenn er fehlt.
 				Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory));
 				Application.Run(new ValvoTra.frmSplash());
