@@ -567,6 +567,37 @@ namespace Editor.Tests
 			});
 		}
 
+		// Kommunikation -> PV verschieben (frmMovePV): die PV einer Feldadresse geht nach Rückfrage an eine
+		// andere PV ihrer Gruppe; das Feld trägt danach die neue Adresse.
+		[Fact]
+		public void PV_verschieben_aendert_die_Adresse_des_Feldes()
+		{
+			Getrennt(ordner =>
+			{
+				var (feld, eigenschaft, gruppe, pv) = ImFenster(() => GlobalFile.glbProject.fieldProperties.SelectMany(f => System.ComponentModel.TypeDescriptor.GetProperties(f).Cast<System.ComponentModel.PropertyDescriptor>()
+					.Where(e => e.PropertyType == typeof(PVADR) && e.GetValue(f) is PVADR a && a.GR > 0 && a.PV < 200).Select(e => (f, e, ((PVADR)e.GetValue(f)).GR, ((PVADR)e.GetValue(f)).PV))).First());
+				frmMovePV verschieben = Dialog<frmMovePV>("CommunicationPVMoveToolStripMenuItem_Click");
+				ImFenster(() =>
+				{
+					T Teil<T>(string name) => (T)(object)global::Editor.Tests.Editor.Alle(verschieben).First(c => c.Name == name);
+					Teil<CheckBox>("Chk_Pictures").Checked = true;
+					Teil<NumericUpDown>("nudPicFrom").Value = 1;
+					Teil<NumericUpDown>("nudPicTo").Value = Teil<NumericUpDown>("nudPicTo").Maximum;
+					Teil<ComboBox>("cmbSourceGroup").SelectedIndex = Teil<ComboBox>("cmbTargetGroup").SelectedIndex = gruppe;
+					Teil<NumericUpDown>("nudSourcePV1").Value = Teil<NumericUpDown>("nudSourcePV2").Value = pv;
+					Teil<NumericUpDown>("nudTargetPV1").Value = Teil<NumericUpDown>("nudTargetPV2").Value = 250;
+					Klick(verschieben, "btnAdd_Click");
+					verschieben.BeginInvoke(new Action(() => Klick(verschieben, "btnStart_Click")));
+					return true;
+				});
+				Form frage = null;
+				Assert.True(Warten(() => (frage = ImFenster(() => Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.GetType().Name == "MessageBoxForm"))) != null, 30), "keine Rückfrage");
+				ImFenster(() => { frage.DialogResult = DialogResult.Yes; return true; });
+				Assert.True(Warten(() => ImFenster(() => ((PVADR)eigenschaft.GetValue(feld)).PV == 250), 30), "PV nicht verschoben");
+				Assert.Equal(gruppe, ImFenster(() => ((PVADR)eigenschaft.GetValue(feld)).GR));
+			});
+		}
+
 		// Eine dBase-Tabelle, wie cDBASE sie liest: Kopf, je Feld ein Eintrag (Zeichenfeld), 0x0D, dann die
 		// Sätze mit ihrem Löschkennzeichen.
 		static void Dbf(string datei, string[] felder, int[] längen, params string[][] sätze)
