@@ -76,6 +76,14 @@ namespace Editor.Tests
 			Assert.True(CALROZO.ModGlobal.LoadProject(Path.Combine(ordner, "Beispiel.prj")));
 		}
 
+		// Projekt -> Speichern; die Feldtexte nr (Sprache 1), wie die Laufzeit sie liest (LoadFieldtext, GetFieldtext).
+		static string[] GespeicherteFeldtexte(string ordner, params int[] nr)
+		{
+			Speichern();
+			CALROZO.ModGlobal.LoadFieldtext(Laufzeitordner(ordner) + "Feldtexte.txt");
+			return nr.Select(n => CALROZO.ModGlobal.GetFieldtext(n, 1)).ToArray();
+		}
+
 		// Texte -> Feldtexte: ein geänderter Text steht nach dem Speichern in Feldtexte.txt, wie ihn
 		// die Laufzeit liest (LoadFieldtext, GetFieldtext).
 		[Fact]
@@ -85,10 +93,7 @@ namespace Editor.Tests
 			{
 				frmFeldTexte f = Dialog<frmFeldTexte>("TextFieldToolStripMenuItem_Click");
 				ImFenster(() => { f.dgvFeldTexte[0, 0].Value = "Geändert im Editor"; ((Button)f.AcceptButton).PerformClick(); return true; });
-				Speichern();
-				CALROZO.ModGlobal.LoadFieldtext(Laufzeitordner(ordner) + "Feldtexte.txt");
-				Assert.Equal("Geändert im Editor", CALROZO.ModGlobal.GetFieldtext(1, 1));
-				Assert.Equal("Wert (Eingabe, Eingang INT_to_Bits)", CALROZO.ModGlobal.GetFieldtext(2, 1));
+				Assert.Equal(new[] { "Geändert im Editor", "Wert (Eingabe, Eingang INT_to_Bits)" }, GespeicherteFeldtexte(ordner, 1, 2));
 			});
 		}
 	
@@ -109,11 +114,10 @@ namespace Editor.Tests
 					Klick(f, "btnOK_Click");
 					return true;
 				});
-				Speichern();
-				CALROZO.ModGlobal.LoadFieldtext(Laufzeitordner(ordner) + "Feldtexte.txt");
-				Assert.Equal("CALROZO Beispielprojekt - Bild 1", CALROZO.ModGlobal.GetFieldtext(3000, 1));
-				Assert.NotEqual("CALROZO Beispielprojekt - Bild 1", CALROZO.ModGlobal.GetFieldtext(1, 1));
-				Assert.Equal("Wert (Eingabe, Eingang INT_to_Bits)", CALROZO.ModGlobal.GetFieldtext(2, 1));
+				string[] texte = GespeicherteFeldtexte(ordner, 3000, 1, 2);
+				Assert.Equal("CALROZO Beispielprojekt - Bild 1", texte[0]);
+				Assert.NotEqual(texte[0], texte[1]);
+				Assert.Equal("Wert (Eingabe, Eingang INT_to_Bits)", texte[2]);
 			});
 		}
 
@@ -318,6 +322,13 @@ namespace Editor.Tests
 		}
 	
 
+		// Ein freier UDP-Port auf 127.0.0.1.
+		static int FreierUdpPort()
+		{
+			using (var u = new System.Net.Sockets.UdpClient(new System.Net.IPEndPoint(System.Net.IPAddress.Loopback, 0)))
+				return ((System.Net.IPEndPoint)u.Client.LocalEndPoint).Port;
+		}
+
 		// Kommunikation -> VDF, Import SNMP: der Browser findet Debians snmpd (auf einem freien Port
 		// von 127.0.0.1) und listet die Objekte unter 1.3.6.1.2.1.1 mit Typ und Wert.
 		[Fact]
@@ -325,9 +336,7 @@ namespace Editor.Tests
 		{
 			Getrennt(ordner =>
 			{
-				int port;
-				using (var u = new System.Net.Sockets.UdpClient(new System.Net.IPEndPoint(System.Net.IPAddress.Loopback, 0)))
-					port = ((System.Net.IPEndPoint)u.Client.LocalEndPoint).Port;
+				int port = FreierUdpPort();
 				File.WriteAllText(Path.Combine(ordner, "snmpd.conf"), "rocommunity public 127.0.0.1\nsysName Editor26\nsysLocation Heizraum\n");
 				var psi = new System.Diagnostics.ProcessStartInfo("/usr/sbin/snmpd", "-f -Lf /dev/null -C -c " + Path.Combine(ordner, "snmpd.conf") + " udp:127.0.0.1:" + port) { UseShellExecute = false };
 				psi.EnvironmentVariables["SNMP_PERSISTENT_DIR"] = ordner;
@@ -449,9 +458,7 @@ namespace Editor.Tests
 		{
 			Getrennt(ordner =>
 			{
-				int port;
-				using (var u = new System.Net.Sockets.UdpClient(new System.Net.IPEndPoint(System.Net.IPAddress.Loopback, 0)))
-					port = ((System.Net.IPEndPoint)u.Client.LocalEndPoint).Port;
+				int port = FreierUdpPort();
 				string dotnet = Path.Combine(ordner, "Beispiel", "DotNet");
 				Directory.CreateDirectory(dotnet);
 				File.WriteAllText(Path.Combine(dotnet, "SNMP_CFG.CSV"), "Port;Version;Name;Description;Contact;Location;ObjectID\r\n" + port + ";3;Anlage26;Editor;Leitstand;Heizraum;1.3.6.1.4.1.26\r\n");
