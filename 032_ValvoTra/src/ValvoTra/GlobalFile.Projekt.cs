@@ -12,7 +12,7 @@ namespace ValvoTra
 	/// Projekt laden und speichern, in den Dateien, die die Laufzeit liest (ModGlobal LoadProject):
 	/// die .Prj-Datei neben dem Projektordner (feste Byte-Stellen), im Ordner MeldeBer,
 	/// DBConnections.xml, Channels256.bin, VDF.bin mit VDF_Globalnamen.txt und VDF_Gruppennamen.txt,
-	/// Feldtexte.txt, PictureNames.TXT, Container.txt und je Bild FeldBnnn.
+	/// Feldtexte.txt, Infotexte.txt, Meldetexte.TXT, ChannelsAlias.txt, VREBEZ.TXT, PictureNames.TXT, Container.txt und je Bild FeldBnnn.
 	/// </summary>
 	internal static partial class GlobalFile
 	{
@@ -148,11 +148,23 @@ namespace ValvoTra
 					}
 				}
 
+				// Kanalnamen "Kanal:Name" (load_ChannelAliasName der Laufzeit)
+				p.Channel_Alias_Names = new string[Projekt_Type.MaxKanäle + 1];
+				foreach (string z in Zeilen(Path.Combine(p.Path, "ChannelsAlias.txt")))
+				{
+					int i = z.IndexOf(':');
+					if (i > 0 && int.TryParse(z.Substring(0, i), out int k) && k >= 0 && k <= Projekt_Type.MaxKanäle) p.Channel_Alias_Names[k] = z.Substring(i + 1);
+				}
+				// Namen der Berechtigungsstufen 1 bis 32, eine Zeile je Stufe (BenutzerrechteBezeichnungen_Laden der Laufzeit)
+				string[] rechte = File.Exists(Path.Combine(p.Path, "VREBEZ.TXT")) ? File.ReadAllLines(Path.Combine(p.Path, "VREBEZ.TXT"), Encoding.Default) : new string[0];
+				for (int i = 0; i < p.Berechtigung.Length; i++) p.Berechtigung[i] = i < rechte.Length ? rechte[i] : string.Empty;
 				LadeMeldeBer(ref p);
 				string dbDatei = Path.Combine(p.Path, "DBConnections.xml");
 				p.dbConnections = File.Exists(dbDatei) ? DBConnection.LoadConnections(dbDatei) : new List<DBConnection>();
 				LadeVDF(ref p);
 				LoadTexte(p.Path, 0, ref p.FieldTextList);
+				LoadTexte(p.Path, 1, ref p.InfoTextList);
+				LoadTexte(p.Path, 2, ref p.NotificationTextList);
 
 				// Bilder: je Nummer die Bilddatei (BILD_nnn.png, sonst .bmp) und ihr Name aus PictureNames.TXT ("Nummer - 1:Name")
 				p.BildNamen = new string[9999];
@@ -307,9 +319,13 @@ namespace ValvoTra
 					if (p.BildNamen[i] != null) namen.Add(i + ":" + p.BildNamen[i]);
 				File.WriteAllLines(Path.Combine(p.Path, "PictureNames.TXT"), namen, Encoding.Unicode);
 				saveContainerNames();
-				Hashtable texte = p.FieldTextList;
-				File.WriteAllLines(Path.Combine(p.Path, "Feldtexte.txt"), texte.Keys.Cast<TextKey>().OrderBy(k => k.TextNr).ThenBy(k => k.LangNr).Select(k => k.TextNr + ":" + k.LangNr + ":" + texte[k]), Encoding.Unicode);
+				File.WriteAllLines(Path.Combine(p.Path, "VREBEZ.TXT"), p.Berechtigung.Select(b => b ?? string.Empty), Encoding.Default);
+				File.WriteAllLines(Path.Combine(p.Path, "ChannelsAlias.txt"), p.Channel_Alias_Names.Select((n, k) => string.IsNullOrEmpty(n) ? null : k + ":" + n).Where(z => z != null), Encoding.Unicode);
+				SchreibTexte(p.Path, TextTypen.FeldTexte, p.FieldTextList);
+				SchreibTexte(p.Path, TextTypen.InfoTexte, p.InfoTextList);
+				SchreibTexte(p.Path, TextTypen.MeldeTexte, p.NotificationTextList);
 				SpeichereVDF(p);
+				DBConnection.SaveConnections(Path.Combine(p.Path, "DBConnections.xml"), p.dbConnections);
 
 				// Arbeitskopien der Bilder (tmpImg: Assistent, Malprogramm, Spiegeln) ersetzen die Bilder des Projekts
 				string tmpImg = Path.Combine(p.Path, "tmpImg");
@@ -412,12 +428,20 @@ namespace ValvoTra
 			}
 		}
 
-		/// <summary>Liest Feldtexte.txt ("Nummer:Sprache:Text") im Ordner pfad in liste (TextKey -> Text).</summary>
+		// Die Textdateien der Laufzeit je TextTypen: Feld-, Info- und Meldetexte.
+		private static readonly string[] TextDateien = { "Feldtexte.txt", "Infotexte.txt", "Meldetexte.TXT" };
+
+		private static void SchreibTexte(string pfad, TextTypen typ, Hashtable texte)
+		{
+			File.WriteAllLines(Path.Combine(pfad, TextDateien[(int)typ]), texte.Keys.Cast<TextKey>().OrderBy(k => k.TextNr).ThenBy(k => k.LangNr).Select(k => k.TextNr + ":" + k.LangNr + ":" + texte[k]), Encoding.Unicode);
+		}
+
+		/// <summary>Liest die Textdatei des Typs typ ("Nummer:Sprache:Text") im Ordner pfad in liste (TextKey -> Text).</summary>
 		public static bool LoadTexte(string pfad, int typ, ref Hashtable liste)
 		{
-			string datei = Path.Combine(pfad, "Feldtexte.txt");
-			if (!File.Exists(datei)) return false;
 			liste.Clear();
+			string datei = Path.Combine(pfad, TextDateien[typ]);
+			if (!File.Exists(datei)) return false;
 			foreach (string z in Zeilen(datei))
 			{
 				string[] t = z.Split(new[] { ':' }, 3);

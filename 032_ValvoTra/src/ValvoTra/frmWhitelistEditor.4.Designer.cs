@@ -183,6 +183,8 @@ namespace ValvoTra
 
         private void frmWhitelistEditor_FormClosing(object sender, FormClosingEventArgs e)
         {
+            // Beim Schließen wird nichts mehr aus den Rastern übernommen (Mono meldet beim Freigeben der Raster noch Auswahlwechsel).
+            NoSave = true;
             GlobalFile.SaveFormState(this, "");
             SaveSplitterWidth(this.Name);
         }

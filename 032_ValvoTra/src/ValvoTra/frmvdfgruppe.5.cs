@@ -441,7 +441,7 @@ namespace ValvoTra
 			if (GlobalFile.SysPath.EndsWith("\\"))
 				filePath = GlobalFile.SysPath + "VSettings.xml";
 			else
-				filePath = GlobalFile.SysPath + "\\VSettings.xml"; 
+				filePath = System.IO.Path.Combine(GlobalFile.SysPath, "VSettings.xml"); 
             
 			// XML-Dokument laden
 			System.Xml.XmlDocument vxmlDoc = new System.Xml.XmlDocument();
