@@ -309,6 +309,8 @@ namespace Editor.Tests
 					import.btnOK.PerformClick();
 					return true;
 				});
+				// Die Verbindung kommt in die Liste, wenn ShowDialog zurückkehrt
+				Assert.True(Warten(() => ImFenster(() => db.lstConnections.Items.Cast<object>().Any(v => v.ToString() == "Archiv_1")), 10), "Import fügt keine Verbindung hinzu");
 				ImFenster(() => { Klick(db, "btnOK_Click"); return true; });
 				Speichern();
 
