@@ -268,6 +268,29 @@ namespace Editor.Tests
 			});
 		}
 
+		// Container -> Neu (200 x 100) mit einem Dezimalfeld (PV 4/90 bei 20/30); gibt die Nummer des offenen Containers.
+		static int NeuerContainer()
+		{
+			var wiz = Dialog<ValvoTra.frmPictureWizard>("Container_NewToolStripMenuItem_Click");
+			ImFenster(() =>
+			{
+				Feld<TextBox>(wiz, "txtName").Text = "Pumpe";
+				Feld<RadioButton>(wiz, "rdbColor").Checked = true;
+				Feld<RadioButton>(wiz, "rdbFormatUser").Checked = true;
+				Feld<TextBox>(wiz, "txtFormatWidth").Text = "200";
+				Feld<TextBox>(wiz, "txtFormatHeight").Text = "100";
+				Klick(wiz, "btnCreatePicture_Click");
+				return true;
+			});
+			Assert.True(Warten(() => ImFenster(() => Haupt.currentPicture != null && Haupt.currentPicture.Mode == ValvoTra.EditingMode.Container), 30), "Der Container öffnet nicht");
+			return ImFenster(() =>
+			{
+				Klick(Haupt, "newField_Dezimal_Click");
+				Assert.True(Eintragen("XPos", "20") && Eintragen("YPos", "30") && Eintragen("Adresse", "4/90/0/16"));
+				return -Haupt.currentPicture.Nr;
+			});
+		}
+
 		// Container -> Neu legt den ersten freien Container an und öffnet ihn; ein Dezimalfeld (PV 4/90)
 		// kommt hinein. Bild -> Container einfügen setzt ihn in Bild 2. Projekt -> Speichern schreibt FeldCnnn und in
 		// FELDB002 den Container (Typ 99, Nummer in Winkel) mit seinem Feld an seiner Stelle, Nummer
@@ -277,25 +300,7 @@ namespace Editor.Tests
 		{
 			Getrennt(ordner =>
 			{
-				var wiz = Dialog<ValvoTra.frmPictureWizard>("Container_NewToolStripMenuItem_Click");
-				ImFenster(() =>
-				{
-					Feld<TextBox>(wiz, "txtName").Text = "Pumpe";
-					Feld<RadioButton>(wiz, "rdbColor").Checked = true;
-					Feld<RadioButton>(wiz, "rdbFormatUser").Checked = true;
-					Feld<TextBox>(wiz, "txtFormatWidth").Text = "200";
-					Feld<TextBox>(wiz, "txtFormatHeight").Text = "100";
-					Klick(wiz, "btnCreatePicture_Click");
-					return true;
-				});
-				Assert.True(Warten(() => ImFenster(() => Haupt.currentPicture != null && Haupt.currentPicture.Mode == ValvoTra.EditingMode.Container), 30), "Der Container öffnet nicht");
-				int nr = ImFenster(() => -Haupt.currentPicture.Nr);
-				ImFenster(() =>
-				{
-					Klick(Haupt, "newField_Dezimal_Click");
-					Assert.True(Eintragen("XPos", "20") && Eintragen("YPos", "30") && Eintragen("Adresse", "4/90/0/16"));
-					return true;
-				});
+				int nr = NeuerContainer();
 				var bild = Bild(2, 0);
 				var vorschau = Dialog<ValvoTra.frmContainerPreview>("PictureInsertContainerToolStripMenuItem_Click");
 				ImFenster(() => { Klick(vorschau, "btnOK_Click"); return true; });
@@ -578,6 +583,66 @@ namespace Editor.Tests
 				string vorher = stand();
 				Speichern();
 				Assert.Equal(vorher, stand());
+			});
+		}
+
+		// Bild -> Liste und Container -> Liste zeigen frmPictureListe mit den Bildern und dem neuen Container;
+		// Container -> Name ändern, Spiegeln (horizontal), Größe ändern und Hintergrund bearbeiten (frmLanneTecPaint)
+		// auf dem offenen Container, gespeichert in Container.txt, FeldCnnn und CntrVnnn.bmp; Container -> Löschen
+		// (frmContainerPreview) nimmt seine Dateien fort.
+		[Fact]
+		public void Container_umbenennen_spiegeln_Groesse_aendern_und_loeschen()
+		{
+			Getrennt(ordner =>
+			{
+				int nr = NeuerContainer();
+				string n3 = nr.ToString("000"), b = Path.Combine(ordner, "Beispiel");
+				int breite = ImFenster(() =>
+				{
+					int w = Haupt.currentPicture.currentField.Width;
+					Klick(Haupt, "ContainerGenerellToolStripMenuItem_DropDownOpening");
+					Feld<ToolStripMenuItem>(Haupt, "ContainerChangeNameToolStripMenuItem").DropDownItems.OfType<ToolStripTextBox>().Single(t => t.Name == "txtRenameContainer" + n3).Text = "Kessel neu";
+					Klick(Haupt, "ContainerMirrorHorizontalToolStripMenuItem_Click");
+					Klick(Haupt, "ContainerEditBackGroundPictureToolStripMenuItem_Click");
+					Assert.Contains(Haupt.dockPanel.Contents, c => c is ValvoTra.frmLanneTecPaint);
+					Klick(Haupt, "ContainerListToolStripMenuItem_Click");
+					var liste = Global<ValvoTra.frmPictureListe>("frmPictureListe0");
+					Assert.True(liste.Visible && liste.CurrentMode == ValvoTra.EditingMode.Container);
+					Assert.Contains(Feld<DataGridView>(liste, "dgvPictures").Rows.Cast<DataGridViewRow>(), r => r.Cells.Cast<DataGridViewCell>().Any(c => (c.Value ?? "").ToString() == "Kessel neu"));
+					Klick(Haupt, "PictureListToolStripMenuItem_Click");
+					Assert.Equal(ValvoTra.EditingMode.Picture, liste.CurrentMode);
+					Assert.Equal(Projekt.BildBackgroundPicture.Count(p => p != null), Feld<DataGridView>(liste, "dgvPictures").RowCount);
+					Klick(Haupt, "ContainerListToolStripMenuItem_Click");
+					return w;
+				});
+				var größe = Dialog<ValvoTra.frmPictureSize>("ContainerChangeSizeToolStripMenuItem_Click");
+				ImFenster(() =>
+				{
+					Feld<RadioButton>(größe, "rdbFormatUser").Checked = true;
+					Feld<TextBox>(größe, "txtFormatWidth").Text = "300";
+					Feld<TextBox>(größe, "txtFormatHeight").Text = "150";
+					Feld<CheckBox>(größe, "chkConvertFields").Checked = false;
+					Feld<Button>(größe, "btnCreatePicture").PerformClick();
+					return true;
+				});
+				Speichern();
+
+				Assert.Equal("Kessel neu", File.ReadAllLines(Path.Combine(b, "Container.txt"))[nr]);
+				Assert.Equal(200 - 20 - breite, Sätze(ordner, 0, "FeldC" + n3, "FeldF" + n3).Single().X);
+				using (var bmp = System.Drawing.Image.FromFile(Path.Combine(b, "CntrV" + n3 + ".bmp")))
+					Assert.Equal(new System.Drawing.Size(300, 150), bmp.Size);
+
+				var löschen = Dialog<ValvoTra.frmContainerPreview>("ContainerDeleteToolStripMenuItem_Click");
+				ImFenster(() =>
+				{
+					var liste = Feld<DataGridView>(löschen, "dgvContainerList");
+					liste.CurrentCell = liste.Rows.Cast<DataGridViewRow>().First(r => (int)r.Cells[0].Tag == nr).Cells[0];
+					löschen.BeginInvoke(new Action(() => Klick(löschen, "btnDeleteContainer_Click")));
+					return true;
+				});
+				Assert.True(Warten(() => ImFenster(() => Application.OpenForms.OfType<ValvoTra.frmDeleteDialog>().Any(f => f.Visible)), 20), "keine Rückfrage");
+				ImFenster(() => { Feld<Button>(Application.OpenForms.OfType<ValvoTra.frmDeleteDialog>().First(), "btnSave").PerformClick(); return true; });
+				Assert.True(Warten(() => !File.Exists(Path.Combine(b, "CntrV" + n3 + ".bmp")) && !File.Exists(Path.Combine(b, "FeldC" + n3)), 10), "Container bleibt");
 			});
 		}
 	}

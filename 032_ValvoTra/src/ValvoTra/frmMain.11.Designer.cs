@@ -267,14 +267,14 @@ namespace ValvoTra
 				foreach (Feld atField in currentPicture.MyPicture.Controls)
 					atField.Left = currentPicture.MyPicture.Image.Width - atField.Left - atField.Width;
 
-				string basePath = GlobalFile.glbProject.Path + Path.GetDirectoryName(GlobalFile.glbProject.Projectname);
+				string nr = Strings.Format(-currentPicture.Nr, "000");
 
 				// Hintergrundbild des Views
-				string fp = basePath + "\\Cntr_" + Strings.Format(currentPicture.TabText, "000") + ".bmp";
+				string fp = ContainerDatei("Cntr_" + nr + ".bmp");
 				FlipPicture(fp, RotateFlipType.RotateNoneFlipX);
 
 				// Hintergrundbild des Views mit Navigationselementen
-				fp = basePath + "\\CntrV" + Strings.Format(currentPicture.TabText, "000") + ".bmp";
+				fp = ContainerDatei("CntrV" + nr + ".bmp");
 				FlipPicture(fp, RotateFlipType.RotateNoneFlipX);
 				currentPicture.CreatePicture(fp);
 			}

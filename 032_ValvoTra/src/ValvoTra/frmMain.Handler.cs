@@ -25,11 +25,18 @@ namespace ValvoTra
 				foreach (Feld atField in currentPicture.MyPicture.Controls.OfType<Feld>())
 					atField.Top = currentPicture.MyPicture.Image.Height - atField.Top - atField.Height;
 				string nr = Strings.Format(-currentPicture.Nr, "000");
-				FlipPicture(Path.Combine(GlobalFile.glbProject.Path, "Cntr_" + nr + ".bmp"), RotateFlipType.Rotate180FlipX);
-				string fp = Path.Combine(GlobalFile.glbProject.Path, "CntrV" + nr + ".bmp");
+				FlipPicture(ContainerDatei("Cntr_" + nr + ".bmp"), RotateFlipType.Rotate180FlipX);
+				string fp = ContainerDatei("CntrV" + nr + ".bmp");
 				FlipPicture(fp, RotateFlipType.Rotate180FlipX);
 				currentPicture.CreatePicture(fp);
 			}
+		}
+
+		// Bilddatei eines Containers: die Arbeitskopie in tmpImg (neuer oder geänderter Container), sonst die des Projekts.
+		private static string ContainerDatei(string name)
+		{
+			string kopie = Path.Combine(GlobalFile.glbProject.Path, "tmpImg", name);
+			return File.Exists(kopie) ? kopie : Path.Combine(GlobalFile.glbProject.Path, name);
 		}
 
 		private void ContainerChangeSizeToolStripMenuItem_Click(object sender, EventArgs e)

@@ -173,7 +173,7 @@ namespace ValvoTra
                 for (int i = 0; i <= loopTo; i++)
                 {
                     // Container in Verzeichnis
-                    if (System.IO.File.Exists(GlobalFile.glbProject.Path + @"\" + "Cntr_" + Strings.Format(i, "000").ToString() + ".bmp"))
+                    if (System.IO.File.Exists(System.IO.Path.Combine(GlobalFile.glbProject.Path, "Cntr_" + Strings.Format(i, "000").ToString() + ".bmp")))
                     {
                         dgvPictures.Rows.Add();
                         var cell = dgvPictures;
@@ -183,7 +183,7 @@ namespace ValvoTra
                         rowIndex = checked(rowIndex + 1);
                     }
                     // Container nur im Arbeitsspeicher
-                    else if (System.IO.File.Exists(GlobalFile.glbProject.Path + @"\tmpImg\" + "Cntr_" + Strings.Format(i, "000").ToString() + ".bmp"))
+                    else if (System.IO.File.Exists(System.IO.Path.Combine(GlobalFile.glbProject.Path, "tmpImg", "Cntr_" + Strings.Format(i, "000").ToString() + ".bmp")))
                     {
                         dgvPictures.Rows.Add();
                         var cell = dgvPictures;
