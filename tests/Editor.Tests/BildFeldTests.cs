@@ -645,5 +645,29 @@ namespace Editor.Tests
 				Assert.True(Warten(() => !File.Exists(Path.Combine(b, "CntrV" + n3 + ".bmp")) && !File.Exists(Path.Combine(b, "FeldC" + n3)), 10), "Container bleibt");
 			});
 		}
+
+		// Ebene -> Eigenschaften (frmLayerProperties, angedockt): Name und Sichtbarkeit von Ebene 3 in der Liste;
+		// Projekt -> Speichern schreibt LayerSettings.xml, das Öffnen des Projekts liest es wieder.
+		[Fact]
+		public void Ebeneneigenschaften_werden_gespeichert()
+		{
+			Getrennt(ordner =>
+			{
+				var ebenen = Global<ValvoTra.Layer[]>("Layers");
+				ImFenster(() =>
+				{
+					Klick(Haupt, "LayereigenschaftenToolStripMenuItem_Click");
+					var dlg = Haupt.dockPanel.Contents.OfType<ValvoTra.frmLayerProperties>().Single();
+					var liste = Feld<DataGridView>(dlg, "dgvLayers");
+					liste[liste.Columns["clmName"].Index, 3].Value = "Pumpen";
+					liste[liste.Columns["clmVisible"].Index, 3].Value = false;
+					Assert.False(ebenen[3].isVisible);
+					return true;
+				});
+				Speichern();
+				ImFenster(() => { ebenen[3].LayerName = "x"; ebenen[3].isVisible = true; Haupt.openProjectFile(Path.Combine(ordner, "Beispiel.prj")); return true; });
+				Assert.True(Warten(() => ImFenster(() => ebenen[3].LayerName == "Pumpen" && !ebenen[3].isVisible), 30), "LayerSettings.xml nicht gelesen");
+			});
+		}
 	}
 }

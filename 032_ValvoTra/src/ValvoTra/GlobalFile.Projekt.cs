@@ -171,6 +171,7 @@ namespace ValvoTra
 				}
 				string[] container = Zeilen(Path.Combine(p.Path, "Container.txt"));
 				p.ContainerNames = container.Length > 0 ? container : new string[1] { string.Empty };
+				Layer.LoadFromXML();
 
 				// Felder aller Bilder
 				p.fieldProperties = new List<Feld>();
@@ -307,6 +308,7 @@ namespace ValvoTra
 					if (p.BildNamen[i] != null) namen.Add(i + ":" + p.BildNamen[i]);
 				File.WriteAllLines(Path.Combine(p.Path, "PictureNames.TXT"), namen, Encoding.Unicode);
 				saveContainerNames();
+				Layer.SaveAsXML();
 				Hashtable texte = p.FieldTextList;
 				File.WriteAllLines(Path.Combine(p.Path, "Feldtexte.txt"), texte.Keys.Cast<TextKey>().OrderBy(k => k.TextNr).ThenBy(k => k.LangNr).Select(k => k.TextNr + ":" + k.LangNr + ":" + texte[k]), Encoding.Unicode);
 				SpeichereVDF(p);

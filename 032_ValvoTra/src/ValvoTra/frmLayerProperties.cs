@@ -198,7 +198,8 @@ namespace ValvoTra
 
                 // Layer numbers outside 0 to RowCount-1 are ignored without any message; before
                 // the grid has rows, every call is ignored.
-                if (layerNr >= 0 && layerNr <= dgvLayers.RowCount - 1)
+                // Mono meldet CellValueChanged auch für den gleichen Wert: nur ein neuer Wert wird gesetzt.
+                if (layerNr >= 0 && layerNr <= dgvLayers.RowCount - 1 && !Equals(dgvLayers[column, layerNr].Value, visible))
                 {
                     dgvLayers[column, layerNr].Value = visible;
                 }
