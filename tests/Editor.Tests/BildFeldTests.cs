@@ -669,5 +669,53 @@ namespace Editor.Tests
 				Assert.True(Warten(() => ImFenster(() => ebenen[3].LayerName == "Pumpen" && !ebenen[3].isVisible), 30), "LayerSettings.xml nicht gelesen");
 			});
 		}
+
+		// Die angedockten Feld-Explorer und Werkzeugkasten auf Bild 2: ein Klick auf ein Feld des Explorers wählt es im
+		// Bild, ein Doppelklick auf das erste Element des Werkzeugkastens fügt ein Feld ein; Feld -> Nummerierung
+		// vertikal (mit Ja) nummeriert Spalte für Spalte; Feld -> Stile legt einen Stil mit den Vorgaben jedes
+		// Feldtyps an (Stilordner aus den Editoreinstellungen). Gespeichert in FELDB002 und der Stildatei.
+		[Fact]
+		public void Feldexplorer_Werkzeugkasten_Nummerierung_vertikal_und_Stile()
+		{
+			Getrennt(ordner =>
+			{
+				var vorher = Sätze(ordner, 2);
+				var bild = Bild(2, vorher[0].Nummer);
+				ImFenster(() => Haupt.BeginInvoke(new Action(() => Klick(Haupt, "FieldNumberingVertikalToolStripMenuItem_Click"))));
+				Antworten(DialogResult.Yes);
+				var spalten = vorher.OrderBy(s => s.X).ThenBy(s => s.Y).ToList();
+				Assert.True(Warten(() => ImFenster(() => bild.MyPicture.Controls.OfType<ValvoTra.Feld>().Single(f => f.Left == spalten[0].X && f.Top == spalten[0].Y).FeldNummer == 1), 10), "nicht nummeriert");
+				ImFenster(() =>
+				{
+					var explorer = Global<ValvoTra.frmFeldExplorer>("frmFeldExplorer0");
+					var werkzeug = Global<ValvoTra.frmToolBox>("frmToolbox0");
+					Assert.All(new WeifenLuo.WinFormsUI.Docking.DockContent[] { explorer, werkzeug }, d => Assert.Contains(d, Haupt.dockPanel.Contents));
+					var liste = Feld<DataGridView>(explorer, "dgvFields");
+					int nr = bild.currentField.FeldNummer == 2 ? 3 : 2;
+					liste.CurrentCell = liste.Rows.Cast<DataGridViewRow>().Single(r => Convert.ToInt32(r.Cells["clmNr"].Value) == nr).Cells[0];
+					Klick2(explorer, "dgvFields_CellClick", new DataGridViewCellEventArgs(0, liste.CurrentCell.RowIndex));
+					Assert.Equal(nr, bild.currentField.FeldNummer);
+
+					var kasten = Feld<IP.Components.Toolbox>(werkzeug, "Toolbox1");
+					var tab = kasten.Categories[0];
+					foreach (var t in kasten.Categories.Concat(tab.Categories)) t.Opened = t == tab;
+					int y = (1 + tab.Categories.Count) * kasten.ItemHeight + 1;
+					typeof(Control).GetMethod("OnMouseDown", Alles).Invoke(kasten, new object[] { new MouseEventArgs(MouseButtons.Left, 1, 5, y, 0) });
+					Assert.Same(tab.Items[0], kasten.SelectedItem);
+					Klick2(werkzeug, "Toolbox1_MouseDoubleClick", new MouseEventArgs(MouseButtons.Left, 2, 5, y, 0));
+					return true;
+				});
+				Speichern();
+				var nachher = Sätze(ordner, 2);
+				Assert.Equal(vorher.Count + 1, nachher.Count);
+				Assert.Equal(Enumerable.Range(1, vorher.Count), spalten.Select(v => nachher.Single(s => s.X == v.X && s.Y == v.Y && s.Typ == v.Typ).Nummer));
+
+				string stile = Path.Combine(ordner, "Stile");
+				GlobalFile.GetField("StyleDirectory").SetValue(null, stile);
+				var dlg = Dialog<ValvoTra.frmStyles>("FieldStylesToolStripMenuItem_Click");
+				ImFenster(() => { Klick(dlg, "btnAddStyle_Click"); Klick(dlg, "btnOK_Click"); dlg.Close(); return true; });
+				Assert.Equal(Global<System.Collections.IList>("fieldDefaults").Count * 316, new FileInfo(Directory.GetFiles(stile).Single()).Length);
+			});
+		}
 	}
 }

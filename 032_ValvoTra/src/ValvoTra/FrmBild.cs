@@ -370,8 +370,9 @@ namespace ValvoTra
 			List<Feld> l = modus == FieldSortMode.Vertical
 				? Felder.OrderBy(f => f.Left).ThenBy(f => f.Top).ToList()
 				: Felder.OrderBy(f => f.Top).ThenBy(f => f.Left).ToList();
+			// erst alle Nummern frei (f ohne die Prüfung von FeldNummer), dann neu vergeben
 			for (int i = 0; i < l.Count; i++)
-				l[i].FeldNummer = 0;
+				l[i].f = 0;
 			for (int i = 0; i < l.Count; i++)
 				l[i].FeldNummer = i + 1;
 			UpdateFieldNumberList();

@@ -686,8 +686,8 @@ public class frmStyles : Form
                     if (_lstStyles[i] is { })
                     {
                         // Existing style files smaller than 12008 bytes are rewritten even when
-                        // unchanged. Styles with an empty Filename are saved only if Changed.
-                        if (_lstStyles[i].Filename.Length > 0)
+                        // unchanged. New styles (no file yet) are saved only if Changed.
+                        if (_lstStyles[i].Filename.Length > 0 && File.Exists(_lstStyles[i].Filename))
                         {
                             FileStream fileStream = null;
                             fileStream = new FileStream(_lstStyles[i].Filename, FileMode.Open, FileAccess.Read);
