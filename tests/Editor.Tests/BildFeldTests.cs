@@ -717,5 +717,23 @@ namespace Editor.Tests
 				Assert.Equal(Global<System.Collections.IList>("fieldDefaults").Count * 316, new FileInfo(Directory.GetFiles(stile).Single()).Length);
 			});
 		}
+
+		// Bild -> Im Standardprogramm bearbeiten und Container -> Hintergrund im Standardprogramm bearbeiten öffnen
+		// BILD_002.png und das Bild des neuen Containers mit dem Bildprogramm des Systems (xdg-open).
+		[Fact]
+		public void Bild_und_Container_im_Standardprogramm_bearbeiten()
+		{
+			Getrennt(ordner =>
+			{
+				Bild(2, 0);
+				ImFenster(() => { Klick(Haupt, "PictureEditStdAppToolStripMenuItem_Click"); return true; });
+				Assert.EndsWith("BILD_002.png", ProjektMenueTests.Gestartet(Path.Combine(ordner, "Beispiel")).Value.Trim());
+				int nr = NeuerContainer();
+				ImFenster(() => { Klick(Haupt, "ContainerEditBackGroundPictureStdAppToolStripMenuItem_Click"); return true; });
+				Assert.Contains("Cntr_" + nr.ToString("000"), ProjektMenueTests.Gestartet("Cntr_" + nr.ToString("000")).Value);
+				foreach (var p in System.Diagnostics.Process.GetProcesses())
+					try { if (File.ReadAllText("/proc/" + p.Id + "/cmdline").Contains(ordner)) p.Kill(); } catch { }
+			});
+		}
 	}
 }

@@ -108,7 +108,7 @@ namespace Editor.Tests
 		}
 
 		// Ein gestartetes Programm, dessen Befehlszeile teil enthält (aus /proc): Prozessnummer und Befehlszeile.
-		static KeyValuePair<int, string> Gestartet(string teil)
+		internal static KeyValuePair<int, string> Gestartet(string teil)
 		{
 			KeyValuePair<int, string> p = default(KeyValuePair<int, string>);
 			Assert.True(Warten(() => (p = Directory.GetDirectories("/proc").Select(d =>

@@ -727,8 +727,12 @@ namespace ValvoTra
 
 		public void editPictureWithStandardApp()
 		{
+			// Mono öffnet ein Dokument nicht mit dem zugeordneten Programm; unter Linux tut das xdg-open.
 			if (File.Exists(m_Bilddatei))
-				System.Diagnostics.Process.Start(m_Bilddatei);
+				if (Path.DirectorySeparatorChar == '/')
+					System.Diagnostics.Process.Start("xdg-open", "\"" + m_Bilddatei + "\"");
+				else
+					System.Diagnostics.Process.Start(m_Bilddatei);
 		}
 
 		/// <summary>Malt die gewählten Felder ganz (voll) oder nur ihren Rahmen in das Hintergrundbild (Feld.burnIn, das es in tmpImg ablegt).</summary>
