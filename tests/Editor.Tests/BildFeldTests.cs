@@ -735,5 +735,32 @@ namespace Editor.Tests
 					try { if (File.ReadAllText("/proc/" + p.Id + "/cmdline").Contains(ordner)) p.Kill(); } catch { }
 			});
 		}
+
+		// Der Bildaufruf des Menüknopfs von Bild 2 im Eigenschaftsfenster (BildAufrufSelector öffnet frmBildaufruf):
+		// Bild im Bild, Bild 2 in der Liste gewählt, gibt "BiB1"; FELDB002 hält ihn ab Byte 107, wo die Laufzeit ihn liest.
+		[Fact]
+		public void Bildaufruf_wird_gespeichert()
+		{
+			Getrennt(ordner =>
+			{
+				var menü = Sätze(ordner, 2).Single(s => s.Typ == 6);
+				var bild = Bild(2, menü.Nummer);
+				ImFenster(() =>
+				{
+					var dlg = new ValvoTra.frmBildaufruf(((ValvoTra.Feld_Menü)bild.currentField).Bildaufruf);
+					Feld<RadioButton>(dlg, "rdbBildInBild").Checked = true;
+					var liste = Feld<ListBox>(dlg, "lstPicture");
+					liste.SelectedIndex = liste.FindString("0002");
+					Klick(dlg, "lstPicture_Click");
+					Assert.Equal(DialogResult.OK, dlg.DialogResult);
+					Assert.True(Eintragen("Bildaufruf", dlg.Aufruf));
+					return true;
+				});
+				Speichern();
+				byte[] b = File.ReadAllBytes(Path.Combine(ordner, "Beispiel", "FELDB002"));
+				int i = Sätze(ordner, 2).FindIndex(s => s.Nummer == menü.Nummer);
+				Assert.Equal("BiB1", System.Text.Encoding.ASCII.GetString(b, i * 316 + 107, 30).Trim());
+			});
+		}
 	}
 }
