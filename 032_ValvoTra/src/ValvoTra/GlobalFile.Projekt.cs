@@ -313,11 +313,11 @@ namespace ValvoTra
 				File.WriteAllLines(Path.Combine(p.Path, "Feldtexte.txt"), texte.Keys.Cast<TextKey>().OrderBy(k => k.TextNr).ThenBy(k => k.LangNr).Select(k => k.TextNr + ":" + k.LangNr + ":" + texte[k]), Encoding.Unicode);
 				SpeichereVDF(p);
 
-				// Arbeitskopien der Bilder (tmpImg: Assistent, Malprogramm, Spiegeln) ersetzen die Bilder des Projekts
+				// Arbeitskopien der Bilder (tmpImg: Assistent, Malprogramm, Spiegeln) ersetzen die Bilder des Projekts, die jüngste zuletzt
 				string tmpImg = Path.Combine(p.Path, "tmpImg");
 				if (Directory.Exists(tmpImg))
 				{
-					foreach (string f in Directory.GetFiles(tmpImg))
+					foreach (string f in Directory.GetFiles(tmpImg).OrderBy(File.GetLastWriteTimeUtc))
 						File.Copy(f, VorhandeneDatei(Path.Combine(p.Path, Path.GetFileName(f))), true);
 					Directory.Delete(tmpImg, true);
 				}
