@@ -268,6 +268,29 @@ namespace Editor.Tests
 			});
 		}
 
+		// Container -> Neu (200 x 100) mit einem Dezimalfeld (PV 4/90 bei 20/30); gibt die Nummer des offenen Containers.
+		static int NeuerContainer()
+		{
+			var wiz = Dialog<ValvoTra.frmPictureWizard>("Container_NewToolStripMenuItem_Click");
+			ImFenster(() =>
+			{
+				Feld<TextBox>(wiz, "txtName").Text = "Pumpe";
+				Feld<RadioButton>(wiz, "rdbColor").Checked = true;
+				Feld<RadioButton>(wiz, "rdbFormatUser").Checked = true;
+				Feld<TextBox>(wiz, "txtFormatWidth").Text = "200";
+				Feld<TextBox>(wiz, "txtFormatHeight").Text = "100";
+				Klick(wiz, "btnCreatePicture_Click");
+				return true;
+			});
+			Assert.True(Warten(() => ImFenster(() => Haupt.currentPicture != null && Haupt.currentPicture.Mode == ValvoTra.EditingMode.Container), 30), "Der Container öffnet nicht");
+			return ImFenster(() =>
+			{
+				Klick(Haupt, "newField_Dezimal_Click");
+				Assert.True(Eintragen("XPos", "20") && Eintragen("YPos", "30") && Eintragen("Adresse", "4/90/0/16"));
+				return -Haupt.currentPicture.Nr;
+			});
+		}
+
 		// Container -> Neu legt den ersten freien Container an und öffnet ihn; ein Dezimalfeld (PV 4/90)
 		// kommt hinein. Bild -> Container einfügen setzt ihn in Bild 2. Projekt -> Speichern schreibt FeldCnnn und in
 		// FELDB002 den Container (Typ 99, Nummer in Winkel) mit seinem Feld an seiner Stelle, Nummer
@@ -277,25 +300,7 @@ namespace Editor.Tests
 		{
 			Getrennt(ordner =>
 			{
-				var wiz = Dialog<ValvoTra.frmPictureWizard>("Container_NewToolStripMenuItem_Click");
-				ImFenster(() =>
-				{
-					Feld<TextBox>(wiz, "txtName").Text = "Pumpe";
-					Feld<RadioButton>(wiz, "rdbColor").Checked = true;
-					Feld<RadioButton>(wiz, "rdbFormatUser").Checked = true;
-					Feld<TextBox>(wiz, "txtFormatWidth").Text = "200";
-					Feld<TextBox>(wiz, "txtFormatHeight").Text = "100";
-					Klick(wiz, "btnCreatePicture_Click");
-					return true;
-				});
-				Assert.True(Warten(() => ImFenster(() => Haupt.currentPicture != null && Haupt.currentPicture.Mode == ValvoTra.EditingMode.Container), 30), "Der Container öffnet nicht");
-				int nr = ImFenster(() => -Haupt.currentPicture.Nr);
-				ImFenster(() =>
-				{
-					Klick(Haupt, "newField_Dezimal_Click");
-					Assert.True(Eintragen("XPos", "20") && Eintragen("YPos", "30") && Eintragen("Adresse", "4/90/0/16"));
-					return true;
-				});
+				int nr = NeuerContainer();
 				var bild = Bild(2, 0);
 				var vorschau = Dialog<ValvoTra.frmContainerPreview>("PictureInsertContainerToolStripMenuItem_Click");
 				ImFenster(() => { Klick(vorschau, "btnOK_Click"); return true; });
@@ -578,6 +583,183 @@ namespace Editor.Tests
 				string vorher = stand();
 				Speichern();
 				Assert.Equal(vorher, stand());
+			});
+		}
+
+		// Bild -> Liste und Container -> Liste zeigen frmPictureListe mit den Bildern und dem neuen Container;
+		// Container -> Name ändern, Spiegeln (horizontal), Größe ändern und Hintergrund bearbeiten (frmLanneTecPaint)
+		// auf dem offenen Container, gespeichert in Container.txt, FeldCnnn und CntrVnnn.bmp; Container -> Löschen
+		// (frmContainerPreview) nimmt seine Dateien fort.
+		[Fact]
+		public void Container_umbenennen_spiegeln_Groesse_aendern_und_loeschen()
+		{
+			Getrennt(ordner =>
+			{
+				int nr = NeuerContainer();
+				string n3 = nr.ToString("000"), b = Path.Combine(ordner, "Beispiel");
+				int breite = ImFenster(() =>
+				{
+					int w = Haupt.currentPicture.currentField.Width;
+					Klick(Haupt, "ContainerGenerellToolStripMenuItem_DropDownOpening");
+					Feld<ToolStripMenuItem>(Haupt, "ContainerChangeNameToolStripMenuItem").DropDownItems.OfType<ToolStripTextBox>().Single(t => t.Name == "txtRenameContainer" + n3).Text = "Kessel neu";
+					Klick(Haupt, "ContainerMirrorHorizontalToolStripMenuItem_Click");
+					Klick(Haupt, "ContainerEditBackGroundPictureToolStripMenuItem_Click");
+					Assert.Contains(Haupt.dockPanel.Contents, c => c is ValvoTra.frmLanneTecPaint);
+					Klick(Haupt, "ContainerListToolStripMenuItem_Click");
+					var liste = Global<ValvoTra.frmPictureListe>("frmPictureListe0");
+					Assert.True(liste.Visible && liste.CurrentMode == ValvoTra.EditingMode.Container);
+					Assert.Contains(Feld<DataGridView>(liste, "dgvPictures").Rows.Cast<DataGridViewRow>(), r => r.Cells.Cast<DataGridViewCell>().Any(c => (c.Value ?? "").ToString() == "Kessel neu"));
+					Klick(Haupt, "PictureListToolStripMenuItem_Click");
+					Assert.Equal(ValvoTra.EditingMode.Picture, liste.CurrentMode);
+					Assert.Equal(Projekt.BildBackgroundPicture.Count(p => p != null), Feld<DataGridView>(liste, "dgvPictures").RowCount);
+					Klick(Haupt, "ContainerListToolStripMenuItem_Click");
+					return w;
+				});
+				var größe = Dialog<ValvoTra.frmPictureSize>("ContainerChangeSizeToolStripMenuItem_Click");
+				ImFenster(() =>
+				{
+					Feld<RadioButton>(größe, "rdbFormatUser").Checked = true;
+					Feld<TextBox>(größe, "txtFormatWidth").Text = "300";
+					Feld<TextBox>(größe, "txtFormatHeight").Text = "150";
+					Feld<CheckBox>(größe, "chkConvertFields").Checked = false;
+					Feld<Button>(größe, "btnCreatePicture").PerformClick();
+					return true;
+				});
+				Speichern();
+
+				Assert.Equal("Kessel neu", File.ReadAllLines(Path.Combine(b, "Container.txt"))[nr]);
+				Assert.Equal(200 - 20 - breite, Sätze(ordner, 0, "FeldC" + n3, "FeldF" + n3).Single().X);
+				using (var bmp = System.Drawing.Image.FromFile(Path.Combine(b, "CntrV" + n3 + ".bmp")))
+					Assert.Equal(new System.Drawing.Size(300, 150), bmp.Size);
+
+				var löschen = Dialog<ValvoTra.frmContainerPreview>("ContainerDeleteToolStripMenuItem_Click");
+				ImFenster(() =>
+				{
+					var liste = Feld<DataGridView>(löschen, "dgvContainerList");
+					liste.CurrentCell = liste.Rows.Cast<DataGridViewRow>().First(r => (int)r.Cells[0].Tag == nr).Cells[0];
+					löschen.BeginInvoke(new Action(() => Klick(löschen, "btnDeleteContainer_Click")));
+					return true;
+				});
+				Assert.True(Warten(() => ImFenster(() => Application.OpenForms.OfType<ValvoTra.frmDeleteDialog>().Any(f => f.Visible)), 20), "keine Rückfrage");
+				ImFenster(() => { Feld<Button>(Application.OpenForms.OfType<ValvoTra.frmDeleteDialog>().First(), "btnSave").PerformClick(); return true; });
+				Assert.True(Warten(() => !File.Exists(Path.Combine(b, "CntrV" + n3 + ".bmp")) && !File.Exists(Path.Combine(b, "FeldC" + n3)), 10), "Container bleibt");
+			});
+		}
+
+		// Ebene -> Eigenschaften (frmLayerProperties, angedockt): Name und Sichtbarkeit von Ebene 3 in der Liste;
+		// Projekt -> Speichern schreibt LayerSettings.xml, das Öffnen des Projekts liest es wieder.
+		[Fact]
+		public void Ebeneneigenschaften_werden_gespeichert()
+		{
+			Getrennt(ordner =>
+			{
+				var ebenen = Global<ValvoTra.Layer[]>("Layers");
+				ImFenster(() =>
+				{
+					Klick(Haupt, "LayereigenschaftenToolStripMenuItem_Click");
+					var dlg = Haupt.dockPanel.Contents.OfType<ValvoTra.frmLayerProperties>().Single();
+					var liste = Feld<DataGridView>(dlg, "dgvLayers");
+					liste[liste.Columns["clmName"].Index, 3].Value = "Pumpen";
+					liste[liste.Columns["clmVisible"].Index, 3].Value = false;
+					Assert.False(ebenen[3].isVisible);
+					return true;
+				});
+				Speichern();
+				ImFenster(() => { ebenen[3].LayerName = "x"; ebenen[3].isVisible = true; Haupt.openProjectFile(Path.Combine(ordner, "Beispiel.prj")); return true; });
+				Assert.True(Warten(() => ImFenster(() => ebenen[3].LayerName == "Pumpen" && !ebenen[3].isVisible), 30), "LayerSettings.xml nicht gelesen");
+			});
+		}
+
+		// Die angedockten Feld-Explorer und Werkzeugkasten auf Bild 2: ein Klick auf ein Feld des Explorers wählt es im
+		// Bild, ein Doppelklick auf das erste Element des Werkzeugkastens fügt ein Feld ein; Feld -> Nummerierung
+		// vertikal (mit Ja) nummeriert Spalte für Spalte; Feld -> Stile legt einen Stil mit den Vorgaben jedes
+		// Feldtyps an (Stilordner aus den Editoreinstellungen). Gespeichert in FELDB002 und der Stildatei.
+		[Fact]
+		public void Feldexplorer_Werkzeugkasten_Nummerierung_vertikal_und_Stile()
+		{
+			Getrennt(ordner =>
+			{
+				var vorher = Sätze(ordner, 2);
+				var bild = Bild(2, vorher[0].Nummer);
+				ImFenster(() => Haupt.BeginInvoke(new Action(() => Klick(Haupt, "FieldNumberingVertikalToolStripMenuItem_Click"))));
+				Antworten(DialogResult.Yes);
+				var spalten = vorher.OrderBy(s => s.X).ThenBy(s => s.Y).ToList();
+				Assert.True(Warten(() => ImFenster(() => bild.MyPicture.Controls.OfType<ValvoTra.Feld>().Single(f => f.Left == spalten[0].X && f.Top == spalten[0].Y).FeldNummer == 1), 10), "nicht nummeriert");
+				ImFenster(() =>
+				{
+					var explorer = Global<ValvoTra.frmFeldExplorer>("frmFeldExplorer0");
+					var werkzeug = Global<ValvoTra.frmToolBox>("frmToolbox0");
+					Assert.All(new WeifenLuo.WinFormsUI.Docking.DockContent[] { explorer, werkzeug }, d => Assert.Contains(d, Haupt.dockPanel.Contents));
+					var liste = Feld<DataGridView>(explorer, "dgvFields");
+					int nr = bild.currentField.FeldNummer == 2 ? 3 : 2;
+					liste.CurrentCell = liste.Rows.Cast<DataGridViewRow>().Single(r => Convert.ToInt32(r.Cells["clmNr"].Value) == nr).Cells[0];
+					Klick2(explorer, "dgvFields_CellClick", new DataGridViewCellEventArgs(0, liste.CurrentCell.RowIndex));
+					Assert.Equal(nr, bild.currentField.FeldNummer);
+
+					var kasten = Feld<IP.Components.Toolbox>(werkzeug, "Toolbox1");
+					var tab = kasten.Categories[0];
+					foreach (var t in kasten.Categories.Concat(tab.Categories)) t.Opened = t == tab;
+					int y = (1 + tab.Categories.Count) * kasten.ItemHeight + 1;
+					typeof(Control).GetMethod("OnMouseDown", Alles).Invoke(kasten, new object[] { new MouseEventArgs(MouseButtons.Left, 1, 5, y, 0) });
+					Assert.Same(tab.Items[0], kasten.SelectedItem);
+					Klick2(werkzeug, "Toolbox1_MouseDoubleClick", new MouseEventArgs(MouseButtons.Left, 2, 5, y, 0));
+					return true;
+				});
+				Speichern();
+				var nachher = Sätze(ordner, 2);
+				Assert.Equal(vorher.Count + 1, nachher.Count);
+				Assert.Equal(Enumerable.Range(1, vorher.Count), spalten.Select(v => nachher.Single(s => s.X == v.X && s.Y == v.Y && s.Typ == v.Typ).Nummer));
+
+				string stile = Path.Combine(ordner, "Stile");
+				GlobalFile.GetField("StyleDirectory").SetValue(null, stile);
+				var dlg = Dialog<ValvoTra.frmStyles>("FieldStylesToolStripMenuItem_Click");
+				ImFenster(() => { Klick(dlg, "btnAddStyle_Click"); Klick(dlg, "btnOK_Click"); dlg.Close(); return true; });
+				Assert.Equal(Global<System.Collections.IList>("fieldDefaults").Count * 316, new FileInfo(Directory.GetFiles(stile).Single()).Length);
+			});
+		}
+
+		// Bild -> Im Standardprogramm bearbeiten und Container -> Hintergrund im Standardprogramm bearbeiten öffnen
+		// BILD_002.png und das Bild des neuen Containers mit dem Bildprogramm des Systems (xdg-open).
+		[Fact]
+		public void Bild_und_Container_im_Standardprogramm_bearbeiten()
+		{
+			Getrennt(ordner =>
+			{
+				Bild(2, 0);
+				ImFenster(() => { Klick(Haupt, "PictureEditStdAppToolStripMenuItem_Click"); return true; });
+				Assert.EndsWith("BILD_002.png", ProjektMenueTests.Gestartet(Path.Combine(ordner, "Beispiel")).Value.Trim());
+				int nr = NeuerContainer();
+				ImFenster(() => { Klick(Haupt, "ContainerEditBackGroundPictureStdAppToolStripMenuItem_Click"); return true; });
+				Assert.Contains("Cntr_" + nr.ToString("000"), ProjektMenueTests.Gestartet("Cntr_" + nr.ToString("000")).Value);
+				foreach (var p in System.Diagnostics.Process.GetProcesses())
+					try { if (File.ReadAllText("/proc/" + p.Id + "/cmdline").Contains(ordner)) p.Kill(); } catch { }
+			});
+		}
+
+		// Der Bildaufruf des Menüknopfs von Bild 2 im Eigenschaftsfenster (BildAufrufSelector öffnet frmBildaufruf):
+		// Bild im Bild, Bild 2 in der Liste gewählt, gibt "BiB1"; FELDB002 hält ihn ab Byte 107, wo die Laufzeit ihn liest.
+		[Fact]
+		public void Bildaufruf_wird_gespeichert()
+		{
+			Getrennt(ordner =>
+			{
+				var menü = Sätze(ordner, 2).Single(s => s.Typ == 6);
+				var bild = Bild(2, menü.Nummer);
+				ImFenster(() =>
+				{
+					var dlg = new ValvoTra.frmBildaufruf(((ValvoTra.Feld_Menü)bild.currentField).Bildaufruf);
+					Feld<RadioButton>(dlg, "rdbBildInBild").Checked = true;
+					var liste = Feld<ListBox>(dlg, "lstPicture");
+					liste.SelectedIndex = liste.FindString("0002");
+					Klick(dlg, "lstPicture_Click");
+					Assert.Equal(DialogResult.OK, dlg.DialogResult);
+					Assert.True(Eintragen("Bildaufruf", dlg.Aufruf));
+					return true;
+				});
+				Speichern();
+				byte[] b = File.ReadAllBytes(Path.Combine(ordner, "Beispiel", "FELDB002"));
+				int i = Sätze(ordner, 2).FindIndex(s => s.Nummer == menü.Nummer);
+				Assert.Equal("BiB1", System.Text.Encoding.ASCII.GetString(b, i * 316 + 107, 30).Trim());
 			});
 		}
 	}

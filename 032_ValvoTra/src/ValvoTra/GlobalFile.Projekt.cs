@@ -183,6 +183,7 @@ namespace ValvoTra
 				}
 				string[] container = Zeilen(Path.Combine(p.Path, "Container.txt"));
 				p.ContainerNames = container.Length > 0 ? container : new string[1] { string.Empty };
+				Layer.LoadFromXML();
 
 				// Felder aller Bilder
 				p.fieldProperties = new List<Feld>();
@@ -319,6 +320,7 @@ namespace ValvoTra
 					if (p.BildNamen[i] != null) namen.Add(i + ":" + p.BildNamen[i]);
 				File.WriteAllLines(Path.Combine(p.Path, "PictureNames.TXT"), namen, Encoding.Unicode);
 				saveContainerNames();
+				Layer.SaveAsXML();
 				File.WriteAllLines(Path.Combine(p.Path, "VREBEZ.TXT"), p.Berechtigung.Select(b => b ?? string.Empty), Encoding.Default);
 				File.WriteAllLines(Path.Combine(p.Path, "ChannelsAlias.txt"), p.Channel_Alias_Names.Select((n, k) => string.IsNullOrEmpty(n) ? null : k + ":" + n).Where(z => z != null), Encoding.Unicode);
 				SchreibTexte(p.Path, TextTypen.FeldTexte, p.FieldTextList);
@@ -327,11 +329,11 @@ namespace ValvoTra
 				SpeichereVDF(p);
 				DBConnection.SaveConnections(Path.Combine(p.Path, "DBConnections.xml"), p.dbConnections);
 
-				// Arbeitskopien der Bilder (tmpImg: Assistent, Malprogramm, Spiegeln) ersetzen die Bilder des Projekts
+				// Arbeitskopien der Bilder (tmpImg: Assistent, Malprogramm, Spiegeln) ersetzen die Bilder des Projekts, die jüngste zuletzt
 				string tmpImg = Path.Combine(p.Path, "tmpImg");
 				if (Directory.Exists(tmpImg))
 				{
-					foreach (string f in Directory.GetFiles(tmpImg))
+					foreach (string f in Directory.GetFiles(tmpImg).OrderBy(File.GetLastWriteTimeUtc))
 						File.Copy(f, VorhandeneDatei(Path.Combine(p.Path, Path.GetFileName(f))), true);
 					Directory.Delete(tmpImg, true);
 				}
