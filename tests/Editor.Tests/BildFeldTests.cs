@@ -435,8 +435,8 @@ namespace Editor.Tests
 					Alle(eingabe).OfType<Button>().First(b => b.DialogResult == DialogResult.OK || b.Text.Replace("&", "") == "OK").PerformClick();
 					return true;
 				});
-				Assert.True(Warten(() => File.Exists(mkr), 10), "Makro nicht gespeichert");
-				Assert.Equal(quelle.Count * 316, new FileInfo(mkr).Length);
+				// CreateMakro schreibt die Datei nach dem Anlegen
+				Assert.True(Warten(() => File.Exists(mkr) && new FileInfo(mkr).Length == quelle.Count * 316, 10), "Makro nicht gespeichert");
 
 				int vorher = Sätze(ordner, 1).Count;
 				Bild(1, 0);

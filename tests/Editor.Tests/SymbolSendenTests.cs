@@ -126,6 +126,8 @@ namespace Editor.Tests
 				var wsymbole = ImFenster(() => Wert<DataGridView>(wahl, "dgvProjectSymbols"));
 				ImFenster(() => { wgruppen.CurrentCell = wgruppen[0, 14]; wsymbole.CurrentCell = wsymbole[6, 0]; Rufe(wahl, "btnOK_Click", null, EventArgs.Empty); return true; });
 				Assert.True(Warten(() => ImFenster(() => !wahl.Visible), 10), "Symbolwahl schließt nicht");
+				// die Wahl übernimmt der Darstellungsdialog, wenn ShowDialog zurückkehrt
+				Assert.True(Warten(() => ImFenster(() => ((int[])typeof(ValvoTra.frmDarstellung).GetField("SymbolWahl", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(dar))[0] == 1406), 10), "Darstellung übernimmt das Symbol nicht");
 				ImFenster(() => { Rufe(dar, "btnOK_Click", null, EventArgs.Empty); return true; });
 				Assert.Equal(1406, ImFenster(() => feld[0]));
 				Speichern();
