@@ -1,7 +1,9 @@
 // Stand-in for explorer.exe, the Windows file manager that the editor starts to show the project
 // folder (032 Projekt -> Projektordner öffnen: explorer.exe "<folder>"): a window that lists the
-// folder's subfolders and files; a double click on a subfolder shows that one.
+// folder's subfolders and files; a double click on a subfolder shows that one. A file (032 Bild ->
+// Navigation: explorer.exe "<graph>.pdf") is opened with the system's program for it (xdg-open).
 using System;
+using System.Diagnostics;
 using System.IO;
 using System.Linq;
 using System.Windows.Forms;
@@ -11,6 +13,11 @@ static class Explorer
 	[STAThread]
 	static void Main(string[] args)
 	{
+		if (args.Length > 0 && File.Exists(args[0]))
+		{
+			Process.Start("xdg-open", "\"" + args[0] + "\"").WaitForExit();
+			return;
+		}
 		ListView liste = new ListView { Dock = DockStyle.Fill, View = View.Details };
 		liste.Columns.Add("Name", 300);
 		liste.Columns.Add("Größe", 100, HorizontalAlignment.Right);

@@ -736,6 +736,22 @@ namespace Editor.Tests
 			});
 		}
 
+		// Bild -> Navigation zeichnet die Bildaufrufe mit dot.exe (Sonstiges_Setup) als PDF und öffnet es mit explorer.exe.
+		[Fact]
+		public void Bild_Navigation()
+		{
+			Getrennt(ordner =>
+			{
+				ImFenster(() => { Klick(Haupt, "PictureNavigationToolStripMenuItem_Click"); return true; });
+				var explorer = ProjektMenueTests.Gestartet("explorer.exe");
+				string pdf = explorer.Value.Substring(explorer.Value.IndexOf("explorer.exe") + 12).Trim();
+				Assert.EndsWith(".pdf", pdf);
+				Assert.Equal("%PDF", new string(File.ReadAllText(pdf).Take(4).ToArray()));
+				try { System.Diagnostics.Process.GetProcessById(explorer.Key).Kill(); } catch { }
+				File.Delete(pdf);
+			});
+		}
+
 		// Der Bildaufruf des Menüknopfs von Bild 2 im Eigenschaftsfenster (BildAufrufSelector öffnet frmBildaufruf):
 		// Bild im Bild, Bild 2 in der Liste gewählt, gibt "BiB1"; FELDB002 hält ihn ab Byte 107, wo die Laufzeit ihn liest.
 		[Fact]

@@ -588,7 +588,7 @@ namespace ValvoTra
             System.IO.File.WriteAllText(txtDatei, txt);
 
             DateTime jetzt;
-            string fileExe = GlobalFile.AppPath + "\\Sonstiges_Setup\\dot.exe";
+            string fileExe = Path.Combine(GlobalFile.AppPath, "Sonstiges_Setup", "dot.exe");
 
             string strCmdText;
             string fileOut = "";
