@@ -680,5 +680,67 @@ namespace Editor.Tests
 			});
 		}
 
+
+		// Kommunikation -> VDF, F2 in der Spalte Vorgabe (frmVDF_Vorgabe): eine INTEGER-PV der Gruppe 26 bekommt
+		// die Vorgabe 1234; nach dem Speichern liest die Laufzeit sie mit der VDF (LoadVDF_Setup).
+		[Fact]
+		public void VDF_Vorgabe_liest_die_Laufzeit()
+		{
+			Getrennt(ordner =>
+			{
+				frmVDFGruppe vdf = Dialog<frmVDFGruppe>("CommunicationVDFToolStripMenuItem_Click");
+				ImFenster(() =>
+				{
+					vdf.dgvGroups.CurrentCell = vdf.dgvGroups[0, 26];
+					vdf.Gruppe_Einzel[1, 3].Value = "INTEGER";
+					vdf.Gruppe_Einzel.CurrentCell = vdf.Gruppe_Einzel[vdf.Gruppe_Einzel.Columns["clmVorgabe"].Index, 3];
+					vdf.BeginInvoke(new Action(() => Klick(vdf, "Gruppe_Einzel_KeyDown", new KeyEventArgs(Keys.F2))));
+					return true;
+				});
+				frmVDF_Vorgabe vorgabe = Offen<frmVDF_Vorgabe>();
+				Assert.NotEmpty(Meldung()); // das Beispiel sichert die VDF (VDFSichern): der Dialog sagt es
+				ImFenster(() => { vorgabe.txtVorgabe.Text = "1234"; Klick(vorgabe, "btnOK_Click"); return true; });
+				Assert.True(Warten(() => ImFenster(() => vorgabe.IsDisposed || !vorgabe.Visible), 10), "Vorgabe schließt nicht");
+				ImFenster(() => { Klick(vdf, "btnOK_Click"); return true; });
+				Speichern();
+
+				LaufzeitLädtProjekt(ordner);
+				CALROZO.ModGlobal.KanäleAnlegen();
+				CALROZO.ModGlobal.LoadVDF_Setup();
+				Assert.Equal(1234, CALROZO.ModGlobal.VDF[26, 3].Vorgabe);
+			});
+		}
+
+		// Kommunikation -> VDF, PV-Querverweis (frmPVQuerVerweis) listet die Felder, die eine PV nutzen, mit Bild
+		// und Feldnummer; Kommunikation -> Kanal-Querverweis (frmKanal_Querverweis) listet die PVs eines Kanals.
+		[Fact]
+		public void PV_und_Kanal_Querverweis_listen_Felder_und_PVs()
+		{
+			Getrennt(ordner =>
+			{
+				var (bild, feld, gruppe, pv) = ImFenster(() => GlobalFile.glbProject.fieldProperties.SelectMany(f => System.ComponentModel.TypeDescriptor.GetProperties(f).Cast<System.ComponentModel.PropertyDescriptor>()
+					.Where(e => e.PropertyType == typeof(PVADR) && e.GetValue(f) is PVADR a && a.GR > 0).Select(e => (f.BildNr, f.FeldNummer, ((PVADR)e.GetValue(f)).GR, ((PVADR)e.GetValue(f)).PV))).First());
+				frmVDFGruppe vdf = Dialog<frmVDFGruppe>("CommunicationVDFToolStripMenuItem_Click");
+				ImFenster(() =>
+				{
+					vdf.dgvGroups.CurrentCell = vdf.dgvGroups[0, gruppe];
+					vdf.Gruppe_Einzel.CurrentCell = vdf.Gruppe_Einzel[0, pv];
+					Klick(vdf, "PVQuerverweisToolStripMenuItem_Click");
+					return true;
+				});
+				frmPVQuerVerweis quer = Offen<frmPVQuerVerweis>();
+				string[] zeilen = ImFenster(() => quer.dgvEinträge.Rows.Cast<DataGridViewRow>().Select(r => r.Cells[0].Value + "/" + r.Cells[1].Value + " " + r.Cells[4].Value + "/" + r.Cells[5].Value).ToArray());
+				Assert.Contains(gruppe + "/" + pv + " " + bild + "/" + feld, zeilen);
+
+				// Kanal 2 bekommt eine PV der Gruppe 26; sie steht unter seinem Knoten.
+				ImFenster(() => { GlobalFile.glbProject.Kanal[1, 0] = 41; GlobalFile.glbProject.VDF[26, 7].Kopplung = 2; GlobalFile.glbProject.VDF[26, 7].GlobalName = "Abluft"; return true; });
+				ImFenster(() => { Klick(Haupt, "CommunicationChannelQueryToolStripMenuItem_Click"); return true; });
+				frmKanal_Querverweis kanäle = Offen<frmKanal_Querverweis>();
+								TreeNode kanal = ImFenster(() => kanäle.TreeView2.Nodes.Cast<TreeNode>().Single(k => k.Text.StartsWith("[DRANETRA 2]")));
+				Func<TreeNode, System.Collections.Generic.IEnumerable<TreeNode>> unter = null;
+				unter = k => k.Nodes.Cast<TreeNode>().SelectMany(n => new[] { n }.Concat(unter(n)));
+				Assert.Contains(ImFenster(() => unter(kanal).Select(n => n.Text).ToArray()), t => t.StartsWith("[026/007] Abluft"));
+			});
+		}
 	}
 }

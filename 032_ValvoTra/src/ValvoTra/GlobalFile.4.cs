@@ -59,9 +59,14 @@ namespace ValvoTra
 			}
 		}
 
-		// Die Kanalnamen werden beim Start gelesen; für die Online-Einträge ist nichts weiter vorzubereiten.
+		// Die Online-Einträge eines Kanals: die PVs der VDF, die an ihm hängen (der Kanal-Querverweis liest ihre Stationen).
 		public static void Generate_Online_entrys()
 		{
+			for (int k = 0; k < Online_Entrys.Length; k++)
+				Online_Entrys[k] = new List<PV_Struct>();
+			foreach (PV_Struct pv in glbProject.VDF)
+				if (pv.Kopplung > 0 && pv.Kopplung <= Online_Entrys.Length)
+					Online_Entrys[pv.Kopplung - 1].Add(pv);
 		}
 
 		public static void VarWizard()

@@ -16,11 +16,11 @@ namespace ValvoTra
         {
             Directory.CreateDirectory(SysPath);
             LoadEditorLanguage();
-            // die Kanaltreiber mit ihren Namen (Channel), angeboten in der Reihenfolge ihrer Nummern
+            // die Kanaltreiber mit ihren Namen (Channel), angeboten in der Reihenfolge ihrer Nummern; eine Einstellungsdatei kennt der Editor zu keinem
             for (int i = 0; i < ChannelNames.Length; i++)
             {
                 string name = Channel.DRANETRANumberToName(i);
-                ChannelNames[i] = new ChannelName { Name = name == "-" ? string.Empty : name, KanalNR = i, SortNR = i };
+                ChannelNames[i] = new ChannelName { Name = name == "-" ? string.Empty : name, KanalNR = i, SortNR = i, IniFileName = string.Empty };
             }
             for (int i = 0; i < Layers.Length; i++)
                 Layers[i] = new Layer(i);

@@ -80,6 +80,8 @@ namespace ValvoTra
 			//ImageList1
 			//
 			this.ImageList1.ImageStream = (System.Windows.Forms.ImageListStreamer)resources.GetObject("ImageList1.ImageStream");
+			// The .resx with the list's images is missing: blank placeholders stand for its 25 images.
+			for (int i = 0; i < 25; i++) this.ImageList1.Images.Add(new System.Drawing.Bitmap(16, 16));
 			this.ImageList1.TransparentColor = System.Drawing.Color.Transparent;
 			this.ImageList1.Images.SetKeyName(0, "Struktur.png");
 			this.ImageList1.Images.SetKeyName(1, "Prozessbild.png");
