@@ -742,5 +742,33 @@ namespace Editor.Tests
 				Assert.Contains(ImFenster(() => unter(kanal).Select(n => n.Text).ToArray()), t => t.StartsWith("[026/007] Abluft"));
 			});
 		}
+
+		// Kommunikation -> VDF, Kanal tauschen (Frm_ChannelExChange): die Variablen der Gruppe 26 an Kanal 2 gehen
+		// an Kanal 3; nach dem Speichern liest die Laufzeit sie dort (LoadVDF_Setup).
+		[Fact]
+		public void Kanal_tauschen_liest_die_Laufzeit()
+		{
+			Getrennt(ordner =>
+			{
+				ImFenster(() => { foreach (int pv in new[] { 1, 2 }) { GlobalFile.glbProject.VDF[26, pv].Kopplung = 2; GlobalFile.glbProject.VDF[26, pv].VariablenTyp = 3; } return true; });
+				frmVDFGruppe vdf = Dialog<frmVDFGruppe>("CommunicationVDFToolStripMenuItem_Click");
+				ImFenster(() => { vdf.dgvGroups.CurrentCell = vdf.dgvGroups[0, 26]; return true; });
+				Frm_ChannelExChange tausch = Dialog<Frm_ChannelExChange>(vdf, "ChannelexchangeToolStripMenuItem_Click");
+				ImFenster(() =>
+				{
+					((NumericUpDown)typeof(Frm_ChannelExChange).GetField("nudNach", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(tausch)).Value = 3;
+					((Button)tausch.AcceptButton).PerformClick();
+					return true;
+				});
+				Assert.True(Warten(() => ImFenster(() => tausch.IsDisposed || !tausch.Visible), 10), "Kanal tauschen schließt nicht");
+				ImFenster(() => { Klick(vdf, "btnOK_Click"); return true; });
+				Speichern();
+
+				LaufzeitLädtProjekt(ordner);
+				CALROZO.ModGlobal.KanäleAnlegen();
+				CALROZO.ModGlobal.LoadVDF_Setup();
+				Assert.Equal(new[] { 3, 3 }, new[] { 1, 2 }.Select(pv => (int)CALROZO.ModGlobal.VDF[26, pv].Kopplung).ToArray());
+			});
+		}
 	}
 }
