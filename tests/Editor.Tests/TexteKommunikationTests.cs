@@ -770,5 +770,39 @@ namespace Editor.Tests
 				Assert.Equal(new[] { 3, 3 }, new[] { 1, 2 }.Select(pv => (int)CALROZO.ModGlobal.VDF[26, pv].Kopplung).ToArray());
 			});
 		}
+
+		// Kommunikation -> Whitelist, Netzwerksuche (frmNetworkDeviceList): die Suche im Netz 127.0.0 findet das
+		// Gerät mit FTP-Port (127.0.0.26:21); aus dem Baum gewählt, steht seine Adresse im Client der Whitelist.
+		[Fact]
+		public void Netzwerksuche_findet_das_Geraet_fuer_die_Whitelist()
+		{
+			Getrennt(ordner =>
+			{
+				var ftp = new System.Net.Sockets.TcpListener(System.Net.IPAddress.Parse("127.0.0.26"), 21);
+				ftp.Start();
+				try
+				{
+					ImFenster(() => { Haupt.FrmWhitelistToolStripMenuItem_Click(Haupt, EventArgs.Empty); return true; });
+					frmWhitelistEditor liste = Offen<frmWhitelistEditor>();
+					ImFenster(() => { Klick(liste, "btnNewClient_Click"); return true; });
+					frmNetworkDeviceList suche = Dialog<frmNetworkDeviceList>(liste, "btnGetArp_Click");
+					TreeNode gerät = ImFenster(() =>
+					{
+						suche.txtIP1.Text = "127";
+						suche.txtIP2.Text = "0";
+						suche.txtIP3.Text = "0";
+						Klick(suche, "btnStart_Click");
+						return suche.TreeView1.Nodes.Cast<TreeNode>().SingleOrDefault(n => n.Text == "127.0.0.26");
+					});
+					Assert.NotNull(gerät);
+					ImFenster(() => { Klick(suche, "TreeView1_AfterSelect", new TreeViewEventArgs(gerät, TreeViewAction.ByMouse)); suche.btnOK.PerformClick(); return true; });
+					Assert.True(Warten(() => ImFenster(() => liste.txtIp.Text == "127.0.0.26"), 10), "Adresse kommt nicht in die Whitelist");
+				}
+				finally
+				{
+					ftp.Stop();
+				}
+			});
+		}
 	}
 }

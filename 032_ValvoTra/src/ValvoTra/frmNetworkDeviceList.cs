@@ -233,8 +233,16 @@ namespace ValvoTra
 			// PhyAddrLen is in/out: the buffer size going in, the length SendARP wrote coming out.
 			byte[] PhyAddr = new byte[7];
 			int PhyAddrLen = PhyAddr.Length;
-			uint IpAddr = inet_addr(ref IPAddress);
-			SendARP(IpAddr, 0, PhyAddr, ref PhyAddrLen);
+			try
+			{
+				uint IpAddr = inet_addr(ref IPAddress);
+				SendARP(IpAddr, 0, PhyAddr, ref PhyAddrLen);
+			}
+			catch (DllNotFoundException)
+			{
+				// wsock32/iphlpapi are Windows DLLs: without them the MAC ID stays empty.
+				PhyAddrLen = 0;
+			}
 
 			// Two hex digits per byte, joined by hyphens. Six bytes give 17 characters.
 			string PhyAddrs = BitConverter.ToString(PhyAddr, 0, PhyAddrLen);
