@@ -804,5 +804,23 @@ namespace Editor.Tests
 				}
 			});
 		}
+
+		// Texte -> Linienschreiber-Köpfe (frmOption_DBHeaders): die Köpfe gehen in DBKopf.ini des Projekts und
+		// seines DotNet-Ordners (eine Zeile je Kopf) und kommen beim nächsten Öffnen wieder.
+		[Fact]
+		public void Linienschreiber_Koepfe_schreibt_DBKopf_ini()
+		{
+			Getrennt(ordner =>
+			{
+				string projekt = Path.Combine(ordner, "Beispiel");
+				Directory.CreateDirectory(Path.Combine(projekt, "DotNet"));
+				frmOption_DBHeaders köpfe = Dialog<frmOption_DBHeaders>("TextLWHeadersToolStripMenuItem_Click");
+				ImFenster(() => { köpfe.dgvDBHeaders[0, 0].Value = "Datum"; köpfe.dgvDBHeaders[0, 1].Value = "Kessel"; Klick(köpfe, "btnOK_Click"); return true; });
+				foreach (string datei in new[] { Path.Combine(projekt, "DBKopf.ini"), Path.Combine(projekt, "DotNet", "DBKopf.ini") })
+					Assert.Equal(new[] { "Datum", "Kessel", "" }, File.ReadAllLines(datei).Take(3).ToArray());
+				köpfe = Dialog<frmOption_DBHeaders>("TextLWHeadersToolStripMenuItem_Click");
+				Assert.Equal("Kessel", ImFenster(() => köpfe.dgvDBHeaders[0, 1].Value));
+			});
+		}
 	}
 }

@@ -88,7 +88,7 @@ namespace ValvoTra
             if (GlobalFile.glbProject.Path.EndsWith(@"\"))
                 strFilename = GlobalFile.glbProject.Path + "DBKopf.ini";
             else
-                strFilename = GlobalFile.glbProject.Path + @"\DBKopf.ini";
+                strFilename = GlobalFile.glbProject.Path + Path.DirectorySeparatorChar + "DBKopf.ini";
             try
             {
                 FileStream oStream = new FileStream(strFilename, FileMode.Create, FileAccess.Write);
@@ -112,7 +112,7 @@ namespace ValvoTra
 
                 // The copy goes to the DotNet subfolder; FileMode.Create fails if that folder does
                 // not exist, and the first file has then already been overwritten.
-                strFilename = Path.Combine(GlobalFile.glbProject.Path, @"DotNet\DBKopf.ini");
+                strFilename = Path.Combine(GlobalFile.glbProject.Path, "DotNet", "DBKopf.ini");
 
                 oStream = new FileStream(strFilename, FileMode.Create, FileAccess.Write);
                 oWriter = new StreamWriter(oStream);
@@ -145,7 +145,7 @@ namespace ValvoTra
             if (GlobalFile.glbProject.Path.EndsWith(@"\"))
                 strFilename = GlobalFile.glbProject.Path + "DBKopf.ini";
             else
-                strFilename = GlobalFile.glbProject.Path + @"\DBKopf.ini";
+                strFilename = GlobalFile.glbProject.Path + Path.DirectorySeparatorChar + "DBKopf.ini";
 
             if (File.Exists(strFilename))
             {
