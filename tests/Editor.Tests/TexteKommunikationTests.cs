@@ -822,5 +822,23 @@ namespace Editor.Tests
 				Assert.Equal("Kessel", ImFenster(() => köpfe.dgvDBHeaders[0, 1].Value));
 			});
 		}
+
+		// Texte -> Report (frmOption_MeldeStatistik): die Texte der Meldestatistik beginnen beim gewählten Feldtext 5;
+		// der Dialog zeigt ihn, und nach dem Speichern liest die Laufzeit den Beginn aus der Projektdatei.
+		[Fact]
+		public void Reporttexte_Beginn_liest_die_Laufzeit()
+		{
+			Getrennt(ordner =>
+			{
+				frmOption_MeldeStatistik report = Dialog<frmOption_MeldeStatistik>("TextReportToolStripMenuItem_Click");
+				frmFeldTexte texte = Dialog<frmFeldTexte>(report, "btnStatistik_Click");
+				string text5 = ImFenster(() => { texte.dgvFeldTexte.CurrentCell = texte.dgvFeldTexte[0, 4]; return (string)texte.dgvFeldTexte[0, 4].Value; });
+				ImFenster(() => { ((Button)texte.AcceptButton).PerformClick(); return true; });
+				Assert.True(Warten(() => ImFenster(() => Equals(report.dgvStat[2, 0].Value, text5)), 10), "Report zeigt den Text nicht");
+				Speichern();
+				LaufzeitLädtProjekt(ordner);
+				Assert.Equal(5, CALROZO.ModGlobal.Projekt.Beginn_MeldestatistikTexte);
+			});
+		}
 	}
 }
