@@ -680,5 +680,165 @@ namespace Editor.Tests
 			});
 		}
 
+
+		// Kommunikation -> VDF, F2 in der Spalte Vorgabe (frmVDF_Vorgabe): eine INTEGER-PV der Gruppe 26 bekommt
+		// die Vorgabe 1234; nach dem Speichern liest die Laufzeit sie mit der VDF (LoadVDF_Setup).
+		[Fact]
+		public void VDF_Vorgabe_liest_die_Laufzeit()
+		{
+			Getrennt(ordner =>
+			{
+				frmVDFGruppe vdf = Dialog<frmVDFGruppe>("CommunicationVDFToolStripMenuItem_Click");
+				ImFenster(() =>
+				{
+					vdf.dgvGroups.CurrentCell = vdf.dgvGroups[0, 26];
+					vdf.Gruppe_Einzel[1, 3].Value = "INTEGER";
+					vdf.Gruppe_Einzel.CurrentCell = vdf.Gruppe_Einzel[vdf.Gruppe_Einzel.Columns["clmVorgabe"].Index, 3];
+					vdf.BeginInvoke(new Action(() => Klick(vdf, "Gruppe_Einzel_KeyDown", new KeyEventArgs(Keys.F2))));
+					return true;
+				});
+				frmVDF_Vorgabe vorgabe = Offen<frmVDF_Vorgabe>();
+				Assert.NotEmpty(Meldung()); // das Beispiel sichert die VDF (VDFSichern): der Dialog sagt es
+				ImFenster(() => { vorgabe.txtVorgabe.Text = "1234"; Klick(vorgabe, "btnOK_Click"); return true; });
+				Assert.True(Warten(() => ImFenster(() => vorgabe.IsDisposed || !vorgabe.Visible), 10), "Vorgabe schließt nicht");
+				ImFenster(() => { Klick(vdf, "btnOK_Click"); return true; });
+				Speichern();
+
+				LaufzeitLädtProjekt(ordner);
+				CALROZO.ModGlobal.KanäleAnlegen();
+				CALROZO.ModGlobal.LoadVDF_Setup();
+				Assert.Equal(1234, CALROZO.ModGlobal.VDF[26, 3].Vorgabe);
+			});
+		}
+
+		// Kommunikation -> VDF, PV-Querverweis (frmPVQuerVerweis) listet die Felder, die eine PV nutzen, mit Bild
+		// und Feldnummer; Kommunikation -> Kanal-Querverweis (frmKanal_Querverweis) listet die PVs eines Kanals.
+		[Fact]
+		public void PV_und_Kanal_Querverweis_listen_Felder_und_PVs()
+		{
+			Getrennt(ordner =>
+			{
+				var (bild, feld, gruppe, pv) = ImFenster(() => GlobalFile.glbProject.fieldProperties.SelectMany(f => System.ComponentModel.TypeDescriptor.GetProperties(f).Cast<System.ComponentModel.PropertyDescriptor>()
+					.Where(e => e.PropertyType == typeof(PVADR) && e.GetValue(f) is PVADR a && a.GR > 0).Select(e => (f.BildNr, f.FeldNummer, ((PVADR)e.GetValue(f)).GR, ((PVADR)e.GetValue(f)).PV))).First());
+				frmVDFGruppe vdf = Dialog<frmVDFGruppe>("CommunicationVDFToolStripMenuItem_Click");
+				ImFenster(() =>
+				{
+					vdf.dgvGroups.CurrentCell = vdf.dgvGroups[0, gruppe];
+					vdf.Gruppe_Einzel.CurrentCell = vdf.Gruppe_Einzel[0, pv];
+					Klick(vdf, "PVQuerverweisToolStripMenuItem_Click");
+					return true;
+				});
+				frmPVQuerVerweis quer = Offen<frmPVQuerVerweis>();
+				string[] zeilen = ImFenster(() => quer.dgvEinträge.Rows.Cast<DataGridViewRow>().Select(r => r.Cells[0].Value + "/" + r.Cells[1].Value + " " + r.Cells[4].Value + "/" + r.Cells[5].Value).ToArray());
+				Assert.Contains(gruppe + "/" + pv + " " + bild + "/" + feld, zeilen);
+
+				// Kanal 2 bekommt eine PV der Gruppe 26; sie steht unter seinem Knoten.
+				ImFenster(() => { GlobalFile.glbProject.Kanal[1, 0] = 41; GlobalFile.glbProject.VDF[26, 7].Kopplung = 2; GlobalFile.glbProject.VDF[26, 7].GlobalName = "Abluft"; return true; });
+				ImFenster(() => { Klick(Haupt, "CommunicationChannelQueryToolStripMenuItem_Click"); return true; });
+				frmKanal_Querverweis kanäle = Offen<frmKanal_Querverweis>();
+								TreeNode kanal = ImFenster(() => kanäle.TreeView2.Nodes.Cast<TreeNode>().Single(k => k.Text.StartsWith("[DRANETRA 2]")));
+				Func<TreeNode, System.Collections.Generic.IEnumerable<TreeNode>> unter = null;
+				unter = k => k.Nodes.Cast<TreeNode>().SelectMany(n => new[] { n }.Concat(unter(n)));
+				Assert.Contains(ImFenster(() => unter(kanal).Select(n => n.Text).ToArray()), t => t.StartsWith("[026/007] Abluft"));
+			});
+		}
+
+		// Kommunikation -> VDF, Kanal tauschen (Frm_ChannelExChange): die Variablen der Gruppe 26 an Kanal 2 gehen
+		// an Kanal 3; nach dem Speichern liest die Laufzeit sie dort (LoadVDF_Setup).
+		[Fact]
+		public void Kanal_tauschen_liest_die_Laufzeit()
+		{
+			Getrennt(ordner =>
+			{
+				ImFenster(() => { foreach (int pv in new[] { 1, 2 }) { GlobalFile.glbProject.VDF[26, pv].Kopplung = 2; GlobalFile.glbProject.VDF[26, pv].VariablenTyp = 3; } return true; });
+				frmVDFGruppe vdf = Dialog<frmVDFGruppe>("CommunicationVDFToolStripMenuItem_Click");
+				ImFenster(() => { vdf.dgvGroups.CurrentCell = vdf.dgvGroups[0, 26]; return true; });
+				Frm_ChannelExChange tausch = Dialog<Frm_ChannelExChange>(vdf, "ChannelexchangeToolStripMenuItem_Click");
+				ImFenster(() =>
+				{
+					((NumericUpDown)typeof(Frm_ChannelExChange).GetField("nudNach", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(tausch)).Value = 3;
+					((Button)tausch.AcceptButton).PerformClick();
+					return true;
+				});
+				Assert.True(Warten(() => ImFenster(() => tausch.IsDisposed || !tausch.Visible), 10), "Kanal tauschen schließt nicht");
+				ImFenster(() => { Klick(vdf, "btnOK_Click"); return true; });
+				Speichern();
+
+				LaufzeitLädtProjekt(ordner);
+				CALROZO.ModGlobal.KanäleAnlegen();
+				CALROZO.ModGlobal.LoadVDF_Setup();
+				Assert.Equal(new[] { 3, 3 }, new[] { 1, 2 }.Select(pv => (int)CALROZO.ModGlobal.VDF[26, pv].Kopplung).ToArray());
+			});
+		}
+
+		// Kommunikation -> Whitelist, Netzwerksuche (frmNetworkDeviceList): die Suche im Netz 127.0.0 findet das
+		// Gerät mit FTP-Port (127.0.0.26:21); aus dem Baum gewählt, steht seine Adresse im Client der Whitelist.
+		[Fact]
+		public void Netzwerksuche_findet_das_Geraet_fuer_die_Whitelist()
+		{
+			Getrennt(ordner =>
+			{
+				var ftp = new System.Net.Sockets.TcpListener(System.Net.IPAddress.Parse("127.0.0.26"), 21);
+				ftp.Start();
+				try
+				{
+					ImFenster(() => { Haupt.FrmWhitelistToolStripMenuItem_Click(Haupt, EventArgs.Empty); return true; });
+					frmWhitelistEditor liste = Offen<frmWhitelistEditor>();
+					ImFenster(() => { Klick(liste, "btnNewClient_Click"); return true; });
+					frmNetworkDeviceList suche = Dialog<frmNetworkDeviceList>(liste, "btnGetArp_Click");
+					TreeNode gerät = ImFenster(() =>
+					{
+						suche.txtIP1.Text = "127";
+						suche.txtIP2.Text = "0";
+						suche.txtIP3.Text = "0";
+						Klick(suche, "btnStart_Click");
+						return suche.TreeView1.Nodes.Cast<TreeNode>().SingleOrDefault(n => n.Text == "127.0.0.26");
+					});
+					Assert.NotNull(gerät);
+					ImFenster(() => { Klick(suche, "TreeView1_AfterSelect", new TreeViewEventArgs(gerät, TreeViewAction.ByMouse)); suche.btnOK.PerformClick(); return true; });
+					Assert.True(Warten(() => ImFenster(() => liste.txtIp.Text == "127.0.0.26"), 10), "Adresse kommt nicht in die Whitelist");
+				}
+				finally
+				{
+					ftp.Stop();
+				}
+			});
+		}
+
+		// Texte -> Linienschreiber-Köpfe (frmOption_DBHeaders): die Köpfe gehen in DBKopf.ini des Projekts und
+		// seines DotNet-Ordners (eine Zeile je Kopf) und kommen beim nächsten Öffnen wieder.
+		[Fact]
+		public void Linienschreiber_Koepfe_schreibt_DBKopf_ini()
+		{
+			Getrennt(ordner =>
+			{
+				string projekt = Path.Combine(ordner, "Beispiel");
+				Directory.CreateDirectory(Path.Combine(projekt, "DotNet"));
+				frmOption_DBHeaders köpfe = Dialog<frmOption_DBHeaders>("TextLWHeadersToolStripMenuItem_Click");
+				ImFenster(() => { köpfe.dgvDBHeaders[0, 0].Value = "Datum"; köpfe.dgvDBHeaders[0, 1].Value = "Kessel"; Klick(köpfe, "btnOK_Click"); return true; });
+				foreach (string datei in new[] { Path.Combine(projekt, "DBKopf.ini"), Path.Combine(projekt, "DotNet", "DBKopf.ini") })
+					Assert.Equal(new[] { "Datum", "Kessel", "" }, File.ReadAllLines(datei).Take(3).ToArray());
+				köpfe = Dialog<frmOption_DBHeaders>("TextLWHeadersToolStripMenuItem_Click");
+				Assert.Equal("Kessel", ImFenster(() => köpfe.dgvDBHeaders[0, 1].Value));
+			});
+		}
+
+		// Texte -> Report (frmOption_MeldeStatistik): die Texte der Meldestatistik beginnen beim gewählten Feldtext 5;
+		// der Dialog zeigt ihn, und nach dem Speichern liest die Laufzeit den Beginn aus der Projektdatei.
+		[Fact]
+		public void Reporttexte_Beginn_liest_die_Laufzeit()
+		{
+			Getrennt(ordner =>
+			{
+				frmOption_MeldeStatistik report = Dialog<frmOption_MeldeStatistik>("TextReportToolStripMenuItem_Click");
+				frmFeldTexte texte = Dialog<frmFeldTexte>(report, "btnStatistik_Click");
+				string text5 = ImFenster(() => { texte.dgvFeldTexte.CurrentCell = texte.dgvFeldTexte[0, 4]; return (string)texte.dgvFeldTexte[0, 4].Value; });
+				ImFenster(() => { ((Button)texte.AcceptButton).PerformClick(); return true; });
+				Assert.True(Warten(() => ImFenster(() => Equals(report.dgvStat[2, 0].Value, text5)), 10), "Report zeigt den Text nicht");
+				Speichern();
+				LaufzeitLädtProjekt(ordner);
+				Assert.Equal(5, CALROZO.ModGlobal.Projekt.Beginn_MeldestatistikTexte);
+			});
+		}
 	}
 }
