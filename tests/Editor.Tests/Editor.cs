@@ -104,6 +104,14 @@ namespace Editor.Tests
 				for (int i = 0; danach != null && i < einstellungen.Length; i++)
 					if (vorher[i] != null) File.WriteAllBytes(Path.Combine(Basis, einstellungen[i]), vorher[i]);
 					else File.Delete(Path.Combine(Basis, einstellungen[i]));
+				// Ein Editor, den der Test neu starten ließ (frmMain_FormClosed bei GlobalRestartFlag), erbt dessen Umgebung: er endet mit ihm.
+				foreach (string pid in Directory.GetDirectories("/proc").Select(Path.GetFileName).Where(n => n.All(char.IsDigit)))
+					try
+					{
+						if (File.ReadAllText("/proc/" + pid + "/environ").Split('\0').Contains("EDITOR_ORDNER=" + ordner))
+							Process.GetProcessById(int.Parse(pid)).Kill();
+					}
+					catch { }
 				try { Directory.Delete(ordner, true); } catch { }
 			}
 		}
