@@ -566,6 +566,7 @@ kack:
             MyArray(13) = gAuftrag.GR
             MyArray(14) = gAuftrag.PV
             MyArray(25) = gAuftrag.Anzahl
+            If gAuftrag.Auftragstyp = 2 Then MyArray(25) = 0 'Lesedaten melden Auswertung und der Hashtable mit ihrer ID; MyArray hält die Worte eines anderen Satzes
 
             bError = True
             'erfülle den Auftrag

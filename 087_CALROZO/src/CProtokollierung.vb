@@ -967,14 +967,15 @@ Public Class CProtokollierung
                 End If
 
 
-                ' On success the control bit for this slot is cleared under the VDF lock. The word
-                ' is read fresh inside the lock, so bits changed by other code since the record
-                ' started are kept.
+                ' On success under SQLNORESET the control bit for this slot is cleared under the VDF
+                ' lock; otherwise SteuerwortPrüfen cleared it when the rows were buffered, and a bit
+                ' set since then is a new request. The word is read fresh inside the lock, so bits
+                ' changed by other code since the record started are kept.
                 If Me.InsertIntoTable(slot) Then
                     SyncLock (ModGlobal.VDF)
                         Dim SW As Short = LesePV16(Me.m_steuerWort)
                         Dim mySW As Short = SetBits16(Convert.ToInt16(SW), 0, Convert.ToByte(slot), 1)
-                        Global.CALROZO.Global.SchreibePV16(mySW, Me.m_steuerWort, -1)
+                        If ModGlobal.SQLNORESET Then Global.CALROZO.Global.SchreibePV16(mySW, Me.m_steuerWort, -1)
                     End SyncLock
 
                     ' Clearing m_SQLActive lets SteuerwortPrüfen start the next SQL record for

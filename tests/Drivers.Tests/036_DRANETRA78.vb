@@ -65,6 +65,8 @@ Public Class DRANETRA_78_Tests
                                          Laufzeit.Auftrag(0, 2, 6, 28, 0, 500, 1, "", 0)
                                          Return CALROZO.ModGlobal.VDF(6, 28).Wert = 4711
                                      End Function))
+            ' Die Antwort auf die letzte Leseanfrage von 500 steht an, wenn der Auftrag 600 läuft
+            Threading.Thread.Sleep(200)
             Laufzeit.Auftrag(0, 2, 6, 29, 0, 600, 1, "", 0)
             Assert.Equal(815, CALROZO.ModGlobal.VDF(6, 29).Wert)
             Laufzeit.Beenden(0)

@@ -218,7 +218,7 @@ Public Class DatenbankTests
             For Each wert As Short In New Short() {12, 34}
                 ModGlobal.VDF(7, 151).Wert = wert
                 Klicken(Feld(Of CSchalter)(10))
-                Assert.True(Warten(Function() File.Exists(csv) AndAlso File.ReadAllText(csv).Contains(";" & wert.ToString("00000") & ";"), 10), "CSV-Protokoll fehlt")
+                Assert.True(Warten(Function() ModGlobal.VDF(6, 200).Wert = 0 AndAlso File.Exists(csv) AndAlso File.ReadAllText(csv).Contains(";" & wert.ToString("00000") & ";"), 10), "CSV-Protokoll fehlt")
             Next
 
             Klicken(Feld(Of CAufruf)(11))
@@ -300,7 +300,7 @@ Public Class DatenbankTests
             For Each wert As Short In New Short() {11, 22, 33}
                 ModGlobal.VDF(7, 150).Wert = wert
                 Klicken(Feld(Of CSchalter)(10))
-                Assert.True(Warten(Function() Zeilen("calrozo_messwerte", "Messwert1 = " & wert) = 1, 10), "Protokoll schreibt keine Zeile " & wert)
+                Assert.True(Warten(Function() ModGlobal.VDF(6, 200).Wert = 0 AndAlso Zeilen("calrozo_messwerte", "Messwert1 = " & wert) = 1, 10), "Protokoll schreibt keine Zeile " & wert)
                 zeiten.Add(CDate(Abfrage("SELECT Zeit FROM calrozo_messwerte WHERE Messwert1 = " & wert)))
                 Threading.Thread.Sleep(1100)
             Next
@@ -369,7 +369,7 @@ Public Class DatenbankTests
             For Each wert As Short In New Short() {14, 41}
                 ModGlobal.VDF(7, 150).Wert = wert
                 Klicken(Feld(Of CSchalter)(10))
-                Assert.True(Warten(Function() File.Exists(csv) AndAlso File.ReadAllText(csv).Contains(";" & wert.ToString("00000") & ";"), 10), "Protokoll läuft nicht")
+                Assert.True(Warten(Function() ModGlobal.VDF(6, 200).Wert = 0 AndAlso File.Exists(csv) AndAlso File.ReadAllText(csv).Contains(";" & wert.ToString("00000") & ";"), 10), "Protokoll läuft nicht")
             Next
             ProtokollTests.Bild(51, 13)
             Dim lw As DBReportPro = Feld(Of DBReportPro)(2)
