@@ -156,8 +156,8 @@ Public Class BenutzerTests
             Assert.True(BenutzerVerwaltung(1)(1))
             Assert.False(BenutzerVerwaltung(1)(2))
 
-            ' Anmelden am Benutzer-Knopf der Statusleiste
-            Assert.True(ImFenster(Function() ModGlobal.fr.m_statusleiste.MyBenutzerverwaltung))
+            ' Anmelden am Benutzer-Knopf der Statusleiste, sobald die Anmeldung geschlossen und die Statusleiste wieder da ist
+            Assert.True(Warten(Function() Not Offen(Of frmAlphaCode)() AndAlso ImFenster(Function() ModGlobal.fr.m_statusleiste.MyBenutzerverwaltung), 10))
             ModGlobal.fr.BeginInvoke(New MethodInvoker(Sub() GetType(frmStatusleiste).GetMethod("btnBenutzer_Click", Privat).Invoke(ModGlobal.fr.m_statusleiste, New Object() {Nothing, EventArgs.Empty})))
             Anmelden("MEIER", "1357")
             Assert.True(Warten(Function() BenutzerVerwaltung.Akt_Benutzer.Benutzername = "MEIER", 10), "MEIER nicht angemeldet")
