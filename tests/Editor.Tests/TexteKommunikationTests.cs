@@ -54,6 +54,17 @@ namespace Editor.Tests
 			});
 		}
 
+		// Bearbeitet die Zelle wie der Benutzer: Bearbeitung beginnen (CellBeginEdit, EditingControlShowing), den Text
+		// oder Listeneintrag ins Bearbeitungselement, Bearbeitung beenden.
+		static void Bearbeiten(DataGridView dgv, int spalte, int zeile, string wert)
+		{
+			dgv.CurrentCell = dgv[spalte, zeile];
+			Assert.True(dgv.BeginEdit(true));
+			if (dgv.EditingControl is ComboBox liste) liste.SelectedItem = wert;
+			else dgv.EditingControl.Text = wert;
+			dgv.EndEdit();
+		}
+
 		// Projekt -> Speichern.
 		static void Speichern()
 		{
@@ -121,7 +132,7 @@ namespace Editor.Tests
 			});
 		}
 
-		// Texte -> Meldetexte und Texte -> Berechtigungen: ein Meldetext und der Name einer
+		// Texte -> Meldetexte und Texte -> Berechtigungen: ein Meldetext (in seiner Zelle bearbeitet) und der Name einer
 		// Berechtigungsstufe; nach dem Speichern liest die Laufzeit beide (LeseMeldetexte, GetMeldetext;
 		// LoadProject mit der Benutzerverwaltung, VREBEZ.TXT).
 		[Fact]
@@ -130,7 +141,7 @@ namespace Editor.Tests
 			Getrennt(ordner =>
 			{
 				frmMeldetexte melde = Dialog<frmMeldetexte>("TextAlarmToolStripMenuItem_Click");
-				ImFenster(() => { melde.dgvMeldeTexte[0, 6].Value = "Kesseldruck zu hoch"; Klick(melde, "btnOK_Click"); return true; });
+				ImFenster(() => { Bearbeiten(melde.dgvMeldeTexte, 0, 6, "Kesseldruck zu hoch"); Klick(melde, "btnOK_Click"); return true; });
 				frmBerechtigungen rechte = Dialog<frmBerechtigungen>("TextAuthToolStripMenuItem_Click");
 				ImFenster(() => { rechte.dgvBerechtigungen[0, 0].Value = "Bediener"; rechte.dgvBerechtigungen[0, 1].Value = "Meister"; ((Button)rechte.AcceptButton).PerformClick(); return true; });
 				Speichern();
@@ -211,7 +222,7 @@ namespace Editor.Tests
 		}
 
 		// Kommunikation -> Kanäle: Kanal 2 wird ein Modbus-TCP-Kanal; Kommunikation -> VDF: Gruppe 26
-		// bekommt einen Namen und zwei Variablen an diesem Kanal. Nach dem Speichern liest die Laufzeit
+		// bekommt einen Namen und zwei Variablen an diesem Kanal (in ihren Zellen bearbeitet). Nach dem Speichern liest die Laufzeit
 		// das Projekt (LoadProject), die VDF (LoadVDF_Setup) und startet den Kanal (initKanäle).
 		[Fact]
 		public void Kanal_und_VDF_Gruppe_laedt_die_Laufzeit()
@@ -240,10 +251,10 @@ namespace Editor.Tests
 					Klick(vdf, "dgvGroups_CellEndEdit", new DataGridViewCellEventArgs(0, 26));
 					foreach (int pv in new[] { 1, 2 })
 					{
-						vdf.Gruppe_Einzel[0, pv].Value = "Zuluft" + pv;
-						vdf.Gruppe_Einzel[1, pv].Value = "INTEGER";
-						vdf.Gruppe_Einzel[2, pv].Value = "2 - Lüftung - Modbus over TCP/IP";
-						vdf.Gruppe_Einzel[5, pv].Value = (100 + pv).ToString();
+						Bearbeiten(vdf.Gruppe_Einzel, 0, pv, "Zuluft" + pv);
+						Bearbeiten(vdf.Gruppe_Einzel, 1, pv, "INTEGER");
+						Bearbeiten(vdf.Gruppe_Einzel, 2, pv, "2 - Lüftung - Modbus over TCP/IP");
+						Bearbeiten(vdf.Gruppe_Einzel, 5, pv, (100 + pv).ToString());
 					}
 					Klick(vdf, "btnOK_Click");
 					return true;

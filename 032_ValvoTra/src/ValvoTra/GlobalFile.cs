@@ -397,6 +397,14 @@ namespace ValvoTra
                 System.Diagnostics.Process.Start(ziel);
         }
 
+        /// <summary>Das Panel, in dem das Raster die Zelle bearbeitet (EditingPanel). Monos DataGridView hat keins
+        /// (NotImplementedException) und legt das Bearbeitungselement selbst ins Raster: dort trägt dieses die Knöpfe.</summary>
+        public static Control EditingPanel(DataGridView grid)
+        {
+            if (Type.GetType("Mono.Runtime") == null) return grid.EditingPanel;
+            return grid.EditingControl ?? grid;
+        }
+
         /// <summary>Kopiert die markierten Zellen tabulatorgetrennt in die Zwischenablage.</summary>
         public static void copyFromGridToClipBoard(ref DataGridView grid)
         {

@@ -1271,11 +1271,11 @@ namespace ValvoTra
         {
             if (dgvMeldeTexte.CurrentCell.ColumnIndex < dgvMeldeTexte.ColumnCount - 2)
             {
-                foreach (Control c in dgvMeldeTexte.EditingPanel.Controls)
+                foreach (Control c in GlobalFile.EditingPanel(dgvMeldeTexte).Controls)
                 {
                     if (c is Button)
                     {
-                        dgvMeldeTexte.EditingPanel.Controls.Remove(c);
+                        GlobalFile.EditingPanel(dgvMeldeTexte).Controls.Remove(c);
                     }
                 }
             }
@@ -1698,7 +1698,7 @@ namespace ValvoTra
             {
                 if (dgvMeldeTexte.CurrentCell.ColumnIndex >= dgvMeldeTexte.ColumnCount - 2)
                 {
-                    if (!dgvMeldeTexte.EditingPanel.Controls.ContainsKey("btnVDF"))
+                    if (!GlobalFile.EditingPanel(dgvMeldeTexte).Controls.ContainsKey("btnVDF"))
                     {
                         btnVDF.Dock = DockStyle.Right;
                         btnVDF.TextAlign = ContentAlignment.TopCenter;
@@ -1707,14 +1707,14 @@ namespace ValvoTra
                         btnVDF.Text = "VDF";
                         btnVDF.BackColor = Color.FromKnownColor(KnownColor.Control);
                         btnVDF.Width = 30;
-                        dgvMeldeTexte.EditingPanel.Controls.Add(btnVDF);
+                        GlobalFile.EditingPanel(dgvMeldeTexte).Controls.Add(btnVDF);
                         btnVDF.Click -= new System.EventHandler(SelectPVFromVDF);
                         btnVDF.Click += new System.EventHandler(SelectPVFromVDF);
                         btnVDF.BringToFront();
                     }
                     btnVDF.Visible = true;
                 }
-                else if (dgvMeldeTexte.EditingPanel.Controls.ContainsKey("btnExtra"))
+                else if (GlobalFile.EditingPanel(dgvMeldeTexte).Controls.ContainsKey("btnExtra"))
                 {
                     btnVDF.Visible = false;
                 }

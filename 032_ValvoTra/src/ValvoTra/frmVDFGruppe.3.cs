@@ -140,6 +140,9 @@ namespace ValvoTra
 				for (int idx = intervalFirst; idx <= intervalLast; idx++)
 					((DataGridViewComboBoxColumn)(object)Gruppe_Einzel.Columns[8]).Items.Add(Intervall_Stringfield[idx]);
 
+				// Monos Auswahlzelle legt beim ersten Aufklappen den BindingContext des Formulars an, und das setzt die
+				// aktuelle Zelle jedes Rasters zurück (ClearBinding): er entsteht hier, bevor die Raster eine haben.
+				_ = BindingContext;
 				// Both grids are in virtual row count of 256, matching the 256 groups and 256
 				// entries per group used throughout.
 				Gruppe_Einzel.RowCount = 256;

@@ -16,11 +16,11 @@ namespace ValvoTra
             // Reset Changes in Bool defaults
             if (e.ColumnIndex != 0)
             {
-                foreach (global::System.Windows.Forms.Control ctrl in Gruppe_Einzel.EditingPanel.Controls)
+                foreach (global::System.Windows.Forms.Control ctrl in GlobalFile.EditingPanel(Gruppe_Einzel).Controls)
                 {            
                     if (ctrl is global::System.Windows.Forms.Button)
                     {
-                        Gruppe_Einzel.EditingPanel.Controls.Remove(ctrl);
+                        GlobalFile.EditingPanel(Gruppe_Einzel).Controls.Remove(ctrl);
                     }
                 }
             }

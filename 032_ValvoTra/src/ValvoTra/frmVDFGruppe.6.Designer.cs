@@ -293,9 +293,9 @@ namespace ValvoTra
 				button.Text = "BITS";
 				button.BackColor = Color.FromKnownColor(KnownColor.Control);
 				button.Width = 30;
-				if (!Gruppe_Einzel.EditingPanel.Controls.ContainsKey(button.Name))
+				if (!GlobalFile.EditingPanel(Gruppe_Einzel).Controls.ContainsKey(button.Name))
 				{
-					Gruppe_Einzel.EditingPanel.Controls.Add(button);
+					GlobalFile.EditingPanel(Gruppe_Einzel).Controls.Add(button);
 				}
 				button.Click += new EventHandler(btnClick);
 				button.BringToFront();
