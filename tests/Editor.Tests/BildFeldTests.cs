@@ -372,6 +372,43 @@ namespace Editor.Tests
 			ImFenster(() => { b.PerformClick(); return true; });
 		}
 
+		// Eigenschaftsfenster, Adresse "…" eines Dezimalfelds von Bild 1 (PVEditor öffnet frmVDFGruppe als Adressdialog):
+		// ein Klick in die Zeile PV 13, Return, OK im Dialog von Offset und Bitanzahl; FELDB001 trägt die neue PV.
+		[Fact]
+		public void Adressdialog_setzt_die_PV_des_Feldes()
+		{
+			Getrennt(ordner =>
+			{
+				var wert = Sätze(ordner, 1).First(s => s.Typ == 3 && s.PV != 13);
+				Bild(1, wert.Nummer);
+				ImFenster(() =>
+				{
+					var grid = Feld<PropertyGrid>(Global<ValvoTra.frmProperties>("frmProperties0"), "PropertyGrid");
+					GridItem g = grid.SelectedGridItem;
+					while (g.Parent != null) g = g.Parent;
+					Zeilen(g).First(z => z.PropertyDescriptor != null && z.PropertyDescriptor.Name == "Adresse").Select();
+					Control ansicht = Alle(grid).First(c => c is System.Windows.Forms.Design.IWindowsFormsEditorService);
+					grid.BeginInvoke(new Action(() => Klick(ansicht, "DialogButtonClicked")));
+					return true;
+				});
+				ValvoTra.frmVDFGruppe vdf = null;
+				Assert.True(Warten(() => (vdf = ImFenster(() => Application.OpenForms.OfType<ValvoTra.frmVDFGruppe>().FirstOrDefault(f => f.Visible))) != null, 30), "Adressdialog erscheint nicht");
+				ImFenster(() =>
+				{
+					vdf.Gruppe_Einzel.CurrentCell = vdf.Gruppe_Einzel[0, 13];
+					vdf.BeginInvoke(new Action(() => Klick2(vdf, "Gruppe_Einzel_KeyDown", new KeyEventArgs(Keys.Return))));
+					return true;
+				});
+				ValvoTra.frmOffSet_BitCount bits = null;
+				Assert.True(Warten(() => (bits = ImFenster(() => Application.OpenForms.OfType<ValvoTra.frmOffSet_BitCount>().FirstOrDefault(f => f.Visible))) != null, 30), "Offset und Bitanzahl erscheinen nicht");
+				ImFenster(() => { Feld<Button>(bits, "btnOK").PerformClick(); return true; });
+				Assert.True(Warten(() => ImFenster(() => vdf.IsDisposed || !vdf.Visible), 10), "Adressdialog schließt nicht");
+				Speichern();
+				var neu = Sätze(ordner, 1).Single(s => s.Nummer == wert.Nummer);
+				Assert.Equal(new[] { wert.GR, 13 }, new[] { neu.GR, neu.PV });
+			});
+		}
+
 		// Feld -> Alles auswählen, Auswahl umkehren, Direkt kopieren, Verschieben/Duplizieren,
 		// Nummerierung horizontal (mit Ja) und Löschen auf Bild 2, gespeichert in FELDB002.
 		[Fact]

@@ -158,12 +158,13 @@ namespace ValvoTra
 
 		public static bool operator ==(PVRestrictions res1, PVRestrictions res2)
 		{
+			if (res1 is null || res2 is null) return res1 is null && res2 is null;
 			return res1.allowedBitCount == res2.allowedBitCount && res1.allowedOffset == res2.allowedOffset;
 		}
 
 		public static bool operator !=(PVRestrictions res1, PVRestrictions res2)
 		{
-			return (res1.allowedBitCount != res2.allowedBitCount || res1.allowedOffset != res2.allowedOffset) ? true : false;
+			return !(res1 == res2);
 		}
 
 		public OffsetMode getOffset
