@@ -65,6 +65,22 @@ namespace Editor.Tests
 			dgv.EndEdit();
 		}
 
+		// Ob das Raster in der Zelle Text zeichnet: dunkle Punkte in ihrem Bild (Monos Raster lässt eine Zeile aus,
+		// die höher ist als die Zelle).
+		static bool ZeigtText(DataGridView dgv, int spalte, int zeile)
+		{
+			dgv.ClearSelection();
+			System.Drawing.Rectangle r = dgv.GetCellDisplayRectangle(spalte, zeile, false);
+			using (var bild = new System.Drawing.Bitmap(dgv.Width, dgv.Height))
+			{
+				dgv.DrawToBitmap(bild, new System.Drawing.Rectangle(0, 0, dgv.Width, dgv.Height));
+				for (int x = r.Left + 1; x < r.Right - 1; x++)
+					for (int y = r.Top + 1; y < r.Bottom - 1; y++)
+						if (bild.GetPixel(x, y).GetBrightness() < 0.5f) return true;
+			}
+			return false;
+		}
+
 		// Projekt -> Speichern.
 		static void Speichern()
 		{
@@ -132,7 +148,7 @@ namespace Editor.Tests
 			});
 		}
 
-		// Texte -> Meldetexte und Texte -> Berechtigungen: ein Meldetext (in seiner Zelle bearbeitet) und der Name einer
+		// Texte -> Meldetexte zeigt die Texte aus Meldetexte.TXT. Texte -> Meldetexte und Texte -> Berechtigungen: ein Meldetext (in seiner Zelle bearbeitet) und der Name einer
 		// Berechtigungsstufe; nach dem Speichern liest die Laufzeit beide (LeseMeldetexte, GetMeldetext;
 		// LoadProject mit der Benutzerverwaltung, VREBEZ.TXT).
 		[Fact]
@@ -141,6 +157,7 @@ namespace Editor.Tests
 			Getrennt(ordner =>
 			{
 				frmMeldetexte melde = Dialog<frmMeldetexte>("TextAlarmToolStripMenuItem_Click");
+				Assert.True(ImFenster(() => ZeigtText(melde.dgvMeldeTexte, 0, 0)), "Meldetext 1 nicht gezeichnet");
 				ImFenster(() => { Bearbeiten(melde.dgvMeldeTexte, 0, 6, "Kesseldruck zu hoch"); Klick(melde, "btnOK_Click"); return true; });
 				frmBerechtigungen rechte = Dialog<frmBerechtigungen>("TextAuthToolStripMenuItem_Click");
 				ImFenster(() => { rechte.dgvBerechtigungen[0, 0].Value = "Bediener"; rechte.dgvBerechtigungen[0, 1].Value = "Meister"; ((Button)rechte.AcceptButton).PerformClick(); return true; });
