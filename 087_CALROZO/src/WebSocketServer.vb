@@ -911,6 +911,8 @@ ex:
                 networkStream = New NetworkStream(socket)
                 reader = New StreamReader(networkStream)
                 writer = New StreamWriter(networkStream)
+                ' HTTP ends each line of the reply with CRLF (WriteLine writes LF alone under Mono)
+                writer.NewLine = vbCrLf
                 LogLine("Reading client handshake:", ServerLogLevel.Verbose)
                 ' Reads only while data is already buffered, so the header block must arrive
                 ' before the loop drains it. An empty line is skipped rather than treated as the

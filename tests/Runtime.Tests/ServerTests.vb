@@ -227,6 +227,9 @@ Public Class ServerTests
 
             Using b As New Browser("127.0.0.1")
                 Assert.StartsWith("HTTP/1.1 101", b.Handshake)
+                ' jede Zeile der Antwort endet mit CRLF, wie ein Browser es verlangt
+                Assert.DoesNotMatch("[^\r]\n", b.Handshake)
+                Assert.EndsWith(vbCrLf & vbCrLf, b.Handshake)
                 b.Senden("LOGIN$admin$<DEFAULT-PASSWORD>")
                 Dim sitzung As String = b.Empfangen()
                 Assert.StartsWith("LOGIN_OK$", sitzung)
