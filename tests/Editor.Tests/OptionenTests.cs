@@ -262,7 +262,9 @@ namespace Editor.Tests
 				string html = Path.Combine(ordner, "Beispiel", "DotNet", "HTML");
 				Assert.Contains("id=\"Feld_0\"", File.ReadAllText(Path.Combine(html, "bild_001.html")));
 				Assert.True(File.Exists(Path.Combine(html, "field_definitions.js")));
-				Assert.True(File.Exists(Path.Combine(html, "index.html")));
+				// die eigenen Seiten und die Bibliotheken aus npm, die der Build einbettet
+				Assert.Contains("login.js", File.ReadAllText(Path.Combine(html, "index.html")));
+				Assert.Contains("jQuery", File.ReadAllText(Path.Combine(html, "jquery.min.js")));
 				Assert.Contains("<Pictures>1</Pictures>", File.ReadAllText(Path.Combine(ordner, "Beispiel", "WebRemote.xml")));
 			});
 		}
