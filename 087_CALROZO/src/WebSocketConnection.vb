@@ -20,7 +20,7 @@ Public Class WebSocketConnection
     Private _socket As Socket
 
     Private _sessionID As String
-    Private _key As String = "T>LMD:T0P6JQW<Q>V"
+    Private _key As String = "<INITIAL-KEY>"
 
 
     Private _user As String

@@ -72,7 +72,7 @@ Public Class ServerTests
     Private Class Browser
         Implements IDisposable
         Private ReadOnly c As TcpClient
-        Public Schluessel As String = "T>LMD:T0P6JQW<Q>V"
+        Public Schluessel As String = "<INITIAL-KEY>"
         Public ReadOnly Handshake As String = ""
 
         Public Sub New(ByVal Absender As String)
