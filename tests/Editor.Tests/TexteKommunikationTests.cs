@@ -411,8 +411,9 @@ namespace Editor.Tests
 	
 
 		// Kommunikation -> Whitelist: ein Client mit Schreibrecht am Modbus-Server und Leserecht in
-		// Gruppe 0 am ISO-Server; die Laufzeit liest DotNet/Whitelist.CFG (cWhiteList.ReadClients) und
-		// gibt ihm diese Rechte, der Editor liest die Datei wieder ein.
+		// Gruppe 0 am ISO-Server, mit OK gespeichert; nach Projekt -> Speichern liest die Laufzeit
+		// Whitelist.CFG im Projektordner (cWhiteList.ReadClients) und gibt ihm diese Rechte, der Editor
+		// liest die Datei wieder ein.
 		[Fact]
 		public void Whitelist_liest_die_Laufzeit()
 		{
@@ -429,15 +430,17 @@ namespace Editor.Tests
 					liste.chkWhiteClientAktiv.Checked = true;
 					liste.tcServer.SelectedIndex = 4;
 					liste.DGVModbusTCP.SelectAll();
-					Klick(liste, "miWhiteListReadWrite_Click");
+					liste.miWhiteListReadWrite.PerformClick();
 					liste.tcServer.SelectedIndex = 3;
 					liste.dgvISO.ClearSelection();
 					liste.dgvISO[0, 0].Selected = true;
-					Klick(liste, "miWhiteListRead_Click");
-					Klick(liste, "btnOK_Click");
+					liste.miWhiteListRead.PerformClick();
+					liste.btnOK.PerformClick();
 					return true;
 				});
-				string datei = Path.Combine(ordner, "Beispiel", "DotNet", "Whitelist.CFG");
+				Assert.True(ImFenster(() => liste.IsDisposed), "OK schließt die Whitelist nicht");
+				Speichern();
+				string datei = Path.Combine(ordner, "Beispiel", "Whitelist.CFG");
 				var whitelist = new CALROZO.cWhiteList();
 				whitelist.ReadClients(datei);
 				Assert.Equal("W", whitelist.GetRights_MOD("127.0.0.1", 0));

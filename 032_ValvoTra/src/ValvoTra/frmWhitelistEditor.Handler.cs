@@ -39,6 +39,12 @@ namespace ValvoTra
 			Load += frmWhitelistEditor_Load;
 			Resize += frmWhitelistEditor_Resize;
 			InitializeComponent();
+			// OK, Abbrechen und das Kontextmenü der Rechte: ihre Deklarationen hängen keine Ereignisse an.
+			btnOK.Click += btnOK_Click;
+			btnClose.Click += btnClose_Click;
+			miWhiteListOff.Click += miWhiteListOff_Click;
+			miWhiteListRead.Click += miWhiteListRead_Click;
+			miWhiteListReadWrite.Click += miWhiteListReadWrite_Click;
 		}
 
 		/// <summary>
