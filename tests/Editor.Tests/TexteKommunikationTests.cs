@@ -660,26 +660,35 @@ namespace Editor.Tests
 			});
 		}
 
-		// Projekt -> Eigenschaften -> Sprachen kopieren (frmSprachenKopieren): Größe und Stil der Schrift
-		// der ersten Sprache gehen an jedem Feld auf die letzte über, ihr Name bleibt.
+		// Projekt -> Eigenschaften -> Schriften, Sprachen kopieren (frmSprachenKopieren, einmal geöffnet):
+		// Größe und Stil der Schrift der ersten Sprache gehen an jedem Feld auf die letzte über, ihr Name
+		// bleibt; gespeichert steht sie in FELDB001 als dritte Schrift (TextHöhe(2), TextPara(2) Bit 0).
 		[Fact]
 		public void Sprache_kopiert_die_Schrift_der_Felder()
 		{
 			Getrennt(ordner =>
 			{
-				Feld feld = ImFenster(() => GlobalFile.glbProject.fieldProperties.First(f => f.getSprache(2) != null));
+				Feld feld = ImFenster(() => GlobalFile.glbProject.fieldProperties.First(f => f.BildNr == 1 && f.getSprache(2) != null));
 				ImFenster(() => { feld.setSprache(0, new System.Drawing.Font(feld.getSprache(0).FontFamily, 21f, System.Drawing.FontStyle.Bold)); return true; });
 				string name = ImFenster(() => feld.getSprache(2).Name);
-				Form eigenschaften = Dialog<frmProjektEigenschaften>("ProjectPropertiesMenuToolStripMenuItem_Click");
-				frmSprachenKopieren kopieren = Dialog<frmSprachenKopieren>(eigenschaften, "Button2_Click_1");
+				frmProjektEigenschaften eigenschaften = Dialog<frmProjektEigenschaften>("ProjectPropertiesMenuToolStripMenuItem_Click");
+				ImFenster(() => { eigenschaften.TabControl1.SelectedTab = eigenschaften.TabPage6; return eigenschaften.BeginInvoke(new Action(eigenschaften.btnSpracheFontKopieren.PerformClick)); });
+				frmSprachenKopieren kopieren = Offen<frmSprachenKopieren>();
 				ImFenster(() =>
 				{
 					foreach (string k in new[] { "chkFontSize", "chkFontStyle" })
 						((CheckBox)kopieren.GetType().GetProperty(k, BindingFlags.Instance | BindingFlags.NonPublic).GetValue(kopieren)).Checked = true;
-					Klick(kopieren, "btnOK_Click");
+					kopieren.btnOK.PerformClick();
 					return true;
 				});
+				System.Threading.Thread.Sleep(1000);
+				Assert.False(ImFenster(() => Application.OpenForms.OfType<frmSprachenKopieren>().Any(f => f.Visible)), "Sprachen kopieren öffnet zweimal");
 				Assert.Equal("21 Bold " + name, ImFenster(() => feld.getSprache(2).Size + " " + feld.getSprache(2).Style + " " + feld.getSprache(2).Name));
+				ImFenster(() => { eigenschaften.btnOK.PerformClick(); return true; });
+				Speichern();
+				byte[] b = File.ReadAllBytes(Path.Combine(ordner, "Beispiel", "FELDB001"));
+				int o = Enumerable.Range(0, b.Length / 316).Select(i => i * 316).First(i => BitConverter.ToInt16(b, i) == feld.FeldNummer);
+				Assert.Equal(new byte[] { 21, 1 }, new[] { b[o + 293], (byte)(b[o + 296] & 1) });
 			});
 		}
 

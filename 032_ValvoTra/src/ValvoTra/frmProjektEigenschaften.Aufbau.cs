@@ -70,16 +70,6 @@ namespace ValvoTra
 			dgvFonts.Columns.AddRange(new DataGridViewColumn[] { clmSchrift, clmActive });
 			dgvFonts.Size = new Size(440, 220);
 			dgvFonts.AllowUserToAddRows = false;
-			cmbStyle.SelectedIndexChanged += cmbStyle_SelectedIndexChanged;
-			btnStyle.Click += btnStyle_Click;
-			btnSprachEingabe.Click += btnSprachEingabe_Click;
-			btnSpracheFontKopieren.Click += Button2_Click_1;
-			Btn_GSM_Liste.Click += Button2_Click_2;
-			chkInfoTextePlusGlobalNamen.CheckedChanged += chkInfoTextePlusGlobalNamen_CheckedChanged;
-			chkOhneStatusleiste.CheckedChanged += chkOhneStatusleiste_CheckedChanged;
-			frmOption_chk_GSM_Receive.CheckedChanged += frmOption_chk_GSM_Receive_CheckedChanged;
-			foreach (RadioButton r in new[] { rdbLOGASCII, rdbLOGMGD, rdbLOGDBConnection })
-				r.CheckedChanged += rdbLOG_CheckedChanged;
 
 			Seite(tabProjectInfo, "Frame1: Label8 txtBez | Label9 txtFirma | Label10 txtSitz | Label11 txtName", "grpProjectInfo: lblZielsystem cmbZielsysteme | lblResolution txtResolutionX Label35 txtResolutionY | lblStyle cmbStyle btnStyle | txtChangeLog");
 			Seite(TabPage1, "grpGeneral: lblStartbild cmbStartBild | lblIdle1 cmbIdlePicture lblIdle2 nudIdleTime | lblCALROZOTakt nudCALROZOTakt | lblTempOrdner txtTempOrdner btnTempOrdner | lblSprachen nudSprachen | chkSprachUmschaltung | lblSprachsteuerung cmdSprache");
