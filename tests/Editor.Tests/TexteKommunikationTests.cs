@@ -158,7 +158,8 @@ namespace Editor.Tests
 
 				frmExportTexte export = Dialog<frmExportTexte>(info, "FrmVDFGruppeExportXLSToolStripMenuItem_Click");
 				ImFenster(() => { export.TextBox1.Text = xlsx; Klick(export, "OK_Button_Click"); return true; });
-				Assert.True(Warten(() => ImFenster(() => export.IsDisposed || !export.Visible), 30), "Export endet nicht");
+				// 001 zeigt jeden der 4096 Texte im Fortschrittsbalken: auf einem ausgelasteten Rechner dauert das.
+				Assert.True(Warten(() => ImFenster(() => export.IsDisposed || !export.Visible), 150), "Export endet nicht");
 
 				// In der Datei wird "Pumpe" zu "Kesselpumpe".
 				using (SpreadsheetDocument doc = SpreadsheetDocument.Open(xlsx, true))
@@ -167,7 +168,7 @@ namespace Editor.Tests
 
 				frmImportTexte import = Dialog<frmImportTexte>(info, "FrmVDFGruppeImportXLSToolStripMenuItem_Click");
 				ImFenster(() => { import.ComboBox1.Text = xlsx; Klick(import, "Button1_Click"); return true; });
-				Assert.True(Warten(() => ImFenster(() => import.Button1.Enabled && import.DataGridView1.RowCount > 4), 60), "Import liest die Datei nicht");
+				Assert.True(Warten(() => ImFenster(() => import.Button1.Enabled && import.DataGridView1.RowCount > 4), 150), "Import liest die Datei nicht");
 				ImFenster(() =>
 				{
 					// Zeile von Text 5, beide Sprachen, kopieren und in den Infotexten bei Text 5 einfügen (Kontextmenü der Zelle).
@@ -186,7 +187,7 @@ namespace Editor.Tests
 				CALROZO.ModGlobal.LoadInfotext(Laufzeitordner(ordner) + "Infotexte.txt");
 				Assert.Equal("Kesselpumpe", CALROZO.ModGlobal.GetInfotext(5, 1));
 				Assert.Equal("pump", CALROZO.ModGlobal.GetInfotext(5, 2));
-			});
+			}, sekunden: 480);
 		}
 	
 

@@ -97,7 +97,10 @@ namespace ValvoTra
 			TextBox1.Enabled = false;
 			GroupBox1.Enabled = false;
 			var bw = new BackgroundWorker();
-			bw.DoWork += bw_DoWork;
+			// 001 zeigt Fortschritt und Meldungen selbst und ruft Application.DoEvents: die Arbeit
+			// läuft auf dem Thread des Dialogs (auf dem des BackgroundWorkers wartet Monos DoEvents
+			// auf X-Ereignisse, und ein Dialog dort zerstört die Fenster des Editors).
+			bw.DoWork += (s, a) => Invoke(new DoWorkEventHandler(bw_DoWork), s, a);
 			bw.RunWorkerCompleted += bw_RunWorkerCompleted;
 			selectedFile = TextBox1.Text;
 			// This takes the directory part of the path. For "C:\Export\a.xlsx" that is

@@ -184,9 +184,9 @@ namespace ValvoTra
                 }
             }
 
-            // If there is no backslash, LastIndexOf returns -1 and the whole string is treated as
+            // If there is no separator, LastIndexOf returns -1 and the whole string is treated as
             // the file name.
-            string fileName = name.Substring(name.LastIndexOf(@"\") + 1);
+            string fileName = name.Substring(name.LastIndexOf(Path.DirectorySeparatorChar) + 1);
 
             foreach (char badChar in Path.GetInvalidFileNameChars())
             {
@@ -265,7 +265,10 @@ namespace ValvoTra
 
             if (mode == ImExDialogMode.ExportVDFExcel)
             {
-                bw.DoWork += new DoWorkEventHandler(bw_DoWork);
+                // 001 zeigt Fortschritt und Meldungen selbst und ruft Application.DoEvents: die Arbeit
+                // läuft auf dem Thread des Dialogs (auf dem des BackgroundWorkers wartet Monos DoEvents
+                // auf X-Ereignisse, und ein Dialog dort zerstört die Fenster des Editors).
+                bw.DoWork += (s, a) => Invoke(new DoWorkEventHandler(bw_DoWork), s, a);
                 bw.RunWorkerCompleted += new RunWorkerCompletedEventHandler(bw_RunWorkerCompleted);
 
                 // The timestamp comes from the current culture's date format. Spaces become "_"
@@ -289,7 +292,7 @@ namespace ValvoTra
                     {
                         System.IO.Directory.CreateDirectory(selectedFile);
                     }
-                    selectedFile = selectedFile + "\\" + "export_" + test + ".xlsx";
+                    selectedFile = selectedFile + Path.DirectorySeparatorChar + "export_" + test + ".xlsx";
                 }
 
 
@@ -476,7 +479,7 @@ namespace ValvoTra
             if (mode == ImExDialogMode.ImportVDFExcel)
             {
 
-                bw.DoWork += new DoWorkEventHandler(bw_DoWorkImport);
+                bw.DoWork += (s, a) => Invoke(new DoWorkEventHandler(bw_DoWorkImport), s, a);
                 bw.RunWorkerCompleted += new RunWorkerCompletedEventHandler(bw_RunWorkerCompleted);
                 selectedFile = TextBox1.Text;
 

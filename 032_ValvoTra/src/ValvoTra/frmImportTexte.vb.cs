@@ -82,9 +82,8 @@ namespace ValvoTra
             }
             catch (Exception ex)
             {
-                // This runs on the worker thread, so touching Button1 here is a cross-thread
-                // access; langTab stays null, and the completion handler then leaves the grid
-                // empty and enables Button1 again.
+                // langTab stays null, and the completion handler then leaves the grid empty and
+                // enables Button1 again.
                 Button1.Enabled = true;
                 GlobalFile.WriteToErrorLog(ex.ToString());
                 Interaction.MsgBox(ex.ToString());
@@ -296,7 +295,10 @@ namespace ValvoTra
             SaveCellWidths();
             ComboBox1.Enabled = true;
             bw = new BackgroundWorker();
-            bw.DoWork += bw_DoWorkImport;
+            // 001 zeigt Fortschritt und Meldungen selbst und ruft Application.DoEvents: die Arbeit
+            // läuft auf dem Thread des Dialogs (auf dem des BackgroundWorkers wartet Monos DoEvents
+            // auf X-Ereignisse, und ein Dialog dort zerstört die Fenster des Editors).
+            bw.DoWork += (s, a) => Invoke(new DoWorkEventHandler(bw_DoWorkImport), s, a);
             bw.RunWorkerCompleted += bw_RunWorkerCompleted;
             selectedFile = ComboBox1.Text;
             if (selectedFile.ToLower().EndsWith(".xlsx"))
