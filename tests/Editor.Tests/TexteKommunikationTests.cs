@@ -191,6 +191,37 @@ namespace Editor.Tests
 		}
 	
 
+		// Kommunikation -> VDF, Import XLS aus einem Pfad mit '/': die Datei hat keine Gruppe. 001 fragt (Ja),
+		// meldet die fehlenden Gruppen im ErrorViewer auf dem Thread des Editors, der sich schließen lässt,
+		// und der Dialog endet.
+		[Fact]
+		public void VDF_XLSX_Import_mit_Fehler_zeigt_den_ErrorViewer()
+		{
+			Getrennt(ordner =>
+			{
+				string xlsx = Path.Combine(ordner, "Import", "Leer.xlsx");
+				Directory.CreateDirectory(Path.GetDirectoryName(xlsx));
+				using (SpreadsheetDocument doc = SpreadsheetDocument.Create(xlsx, DocumentFormat.OpenXml.SpreadsheetDocumentType.Workbook))
+				{
+					WorksheetPart blatt = doc.AddWorkbookPart().AddNewPart<WorksheetPart>();
+					blatt.Worksheet = new Worksheet(new SheetData());
+					doc.WorkbookPart.Workbook = new Workbook(new Sheets(new Sheet { Id = doc.WorkbookPart.GetIdOfPart(blatt), SheetId = 1, Name = "Leer" }));
+				}
+				frmVDFGruppe vdf = Dialog<frmVDFGruppe>("CommunicationVDFToolStripMenuItem_Click");
+				frmImportExportDialog import = Dialog<frmImportExportDialog>(vdf, "FrmVDFGruppeImportXLSToolStripMenuItem_Click");
+				ImFenster(() => { import.TextBox1.Text = xlsx; return import.BeginInvoke(new Action(import.btnOK.PerformClick)); });
+				Form frage = null;
+				Assert.True(Warten(() => (frage = ImFenster(() => Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.GetType().Name == "MessageBoxForm"))) != null, 30), "keine Frage");
+				ImFenster(() => { Editor.Alle(frage).OfType<Button>().First(b => b.Text.Replace("&", "") == "Yes" || b.Text.Replace("&", "") == "Ja").PerformClick(); return true; });
+				JalneLia.ErrorViewer fehler = Offen<JalneLia.ErrorViewer>();
+				Assert.False(ImFenster(() => fehler.InvokeRequired), "ErrorViewer läuft nicht auf dem Thread des Editors");
+				ImFenster(() => { fehler.Close(); return true; });
+				Assert.True(Warten(() => ImFenster(() => import.IsDisposed || !import.Visible), 60), "Import endet nicht");
+				ImFenster(() => { vdf.Close(); return true; });
+			});
+		}
+
+
 		// Setzt im Eigenschaftenfenster des Kanaldialogs die Eigenschaft name und meldet die Änderung dem Dialog.
 		static void Eigenschaft(frmKanäle kanäle, string name, object wert)
 		{
