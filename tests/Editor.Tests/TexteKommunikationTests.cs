@@ -186,7 +186,8 @@ namespace Editor.Tests
 
 				frmExportTexte export = Dialog<frmExportTexte>(info, "FrmVDFGruppeExportXLSToolStripMenuItem_Click");
 				ImFenster(() => { export.TextBox1.Text = xlsx; Klick(export, "OK_Button_Click"); return true; });
-				Assert.True(Warten(() => ImFenster(() => export.IsDisposed || !export.Visible), 30), "Export endet nicht");
+				// 001 zeigt jeden der 4096 Texte im Fortschrittsbalken: auf einem ausgelasteten Rechner dauert das.
+				Assert.True(Warten(() => ImFenster(() => export.IsDisposed || !export.Visible), 150), "Export endet nicht");
 
 				// In der Datei wird "Pumpe" zu "Kesselpumpe".
 				using (SpreadsheetDocument doc = SpreadsheetDocument.Open(xlsx, true))
@@ -195,7 +196,7 @@ namespace Editor.Tests
 
 				frmImportTexte import = Dialog<frmImportTexte>(info, "FrmVDFGruppeImportXLSToolStripMenuItem_Click");
 				ImFenster(() => { import.ComboBox1.Text = xlsx; Klick(import, "Button1_Click"); return true; });
-				Assert.True(Warten(() => ImFenster(() => import.Button1.Enabled && import.DataGridView1.RowCount > 4), 60), "Import liest die Datei nicht");
+				Assert.True(Warten(() => ImFenster(() => import.Button1.Enabled && import.DataGridView1.RowCount > 4), 150), "Import liest die Datei nicht");
 				ImFenster(() =>
 				{
 					// Zeile von Text 5, beide Sprachen, kopieren und in den Infotexten bei Text 5 einfügen (Kontextmenü der Zelle).
@@ -214,9 +215,40 @@ namespace Editor.Tests
 				CALROZO.ModGlobal.LoadInfotext(Laufzeitordner(ordner) + "Infotexte.txt");
 				Assert.Equal("Kesselpumpe", CALROZO.ModGlobal.GetInfotext(5, 1));
 				Assert.Equal("pump", CALROZO.ModGlobal.GetInfotext(5, 2));
-			});
+			}, sekunden: 480);
 		}
 	
+
+		// Kommunikation -> VDF, Import XLS aus einem Pfad mit '/': die Datei hat keine Gruppe. 001 fragt (Ja),
+		// meldet die fehlenden Gruppen im ErrorViewer auf dem Thread des Editors, der sich schließen lässt,
+		// und der Dialog endet.
+		[Fact]
+		public void VDF_XLSX_Import_mit_Fehler_zeigt_den_ErrorViewer()
+		{
+			Getrennt(ordner =>
+			{
+				string xlsx = Path.Combine(ordner, "Import", "Leer.xlsx");
+				Directory.CreateDirectory(Path.GetDirectoryName(xlsx));
+				using (SpreadsheetDocument doc = SpreadsheetDocument.Create(xlsx, DocumentFormat.OpenXml.SpreadsheetDocumentType.Workbook))
+				{
+					WorksheetPart blatt = doc.AddWorkbookPart().AddNewPart<WorksheetPart>();
+					blatt.Worksheet = new Worksheet(new SheetData());
+					doc.WorkbookPart.Workbook = new Workbook(new Sheets(new Sheet { Id = doc.WorkbookPart.GetIdOfPart(blatt), SheetId = 1, Name = "Leer" }));
+				}
+				frmVDFGruppe vdf = Dialog<frmVDFGruppe>("CommunicationVDFToolStripMenuItem_Click");
+				frmImportExportDialog import = Dialog<frmImportExportDialog>(vdf, "FrmVDFGruppeImportXLSToolStripMenuItem_Click");
+				ImFenster(() => { import.TextBox1.Text = xlsx; return import.BeginInvoke(new Action(import.btnOK.PerformClick)); });
+				Form frage = null;
+				Assert.True(Warten(() => (frage = ImFenster(() => Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.GetType().Name == "MessageBoxForm"))) != null, 30), "keine Frage");
+				ImFenster(() => { Editor.Alle(frage).OfType<Button>().First(b => b.Text.Replace("&", "") == "Yes" || b.Text.Replace("&", "") == "Ja").PerformClick(); return true; });
+				JalneLia.ErrorViewer fehler = Offen<JalneLia.ErrorViewer>();
+				Assert.False(ImFenster(() => fehler.InvokeRequired), "ErrorViewer läuft nicht auf dem Thread des Editors");
+				ImFenster(() => { fehler.Close(); return true; });
+				Assert.True(Warten(() => ImFenster(() => import.IsDisposed || !import.Visible), 60), "Import endet nicht");
+				ImFenster(() => { vdf.Close(); return true; });
+			});
+		}
+
 
 		// Setzt im Eigenschaftenfenster des Kanaldialogs die Eigenschaft name und meldet die Änderung dem Dialog.
 		static void Eigenschaft(frmKanäle kanäle, string name, object wert)
@@ -439,8 +471,9 @@ namespace Editor.Tests
 	
 
 		// Kommunikation -> Whitelist: ein Client mit Schreibrecht am Modbus-Server und Leserecht in
-		// Gruppe 0 am ISO-Server; die Laufzeit liest DotNet/Whitelist.CFG (cWhiteList.ReadClients) und
-		// gibt ihm diese Rechte, der Editor liest die Datei wieder ein.
+		// Gruppe 0 am ISO-Server, mit OK gespeichert; nach Projekt -> Speichern liest die Laufzeit
+		// Whitelist.CFG im Projektordner (cWhiteList.ReadClients) und gibt ihm diese Rechte, der Editor
+		// liest die Datei wieder ein.
 		[Fact]
 		public void Whitelist_liest_die_Laufzeit()
 		{
@@ -457,15 +490,17 @@ namespace Editor.Tests
 					liste.chkWhiteClientAktiv.Checked = true;
 					liste.tcServer.SelectedIndex = 4;
 					liste.DGVModbusTCP.SelectAll();
-					Klick(liste, "miWhiteListReadWrite_Click");
+					liste.miWhiteListReadWrite.PerformClick();
 					liste.tcServer.SelectedIndex = 3;
 					liste.dgvISO.ClearSelection();
 					liste.dgvISO[0, 0].Selected = true;
-					Klick(liste, "miWhiteListRead_Click");
-					Klick(liste, "btnOK_Click");
+					liste.miWhiteListRead.PerformClick();
+					liste.btnOK.PerformClick();
 					return true;
 				});
-				string datei = Path.Combine(ordner, "Beispiel", "DotNet", "Whitelist.CFG");
+				Assert.True(ImFenster(() => liste.IsDisposed), "OK schließt die Whitelist nicht");
+				Speichern();
+				string datei = Path.Combine(ordner, "Beispiel", "Whitelist.CFG");
 				var whitelist = new CALROZO.cWhiteList();
 				whitelist.ReadClients(datei);
 				Assert.Equal("W", whitelist.GetRights_MOD("127.0.0.1", 0));
@@ -685,26 +720,35 @@ namespace Editor.Tests
 			});
 		}
 
-		// Projekt -> Eigenschaften -> Sprachen kopieren (frmSprachenKopieren): Größe und Stil der Schrift
-		// der ersten Sprache gehen an jedem Feld auf die letzte über, ihr Name bleibt.
+		// Projekt -> Eigenschaften -> Schriften, Sprachen kopieren (frmSprachenKopieren, einmal geöffnet):
+		// Größe und Stil der Schrift der ersten Sprache gehen an jedem Feld auf die letzte über, ihr Name
+		// bleibt; gespeichert steht sie in FELDB001 als dritte Schrift (TextHöhe(2), TextPara(2) Bit 0).
 		[Fact]
 		public void Sprache_kopiert_die_Schrift_der_Felder()
 		{
 			Getrennt(ordner =>
 			{
-				Feld feld = ImFenster(() => GlobalFile.glbProject.fieldProperties.First(f => f.getSprache(2) != null));
+				Feld feld = ImFenster(() => GlobalFile.glbProject.fieldProperties.First(f => f.BildNr == 1 && f.getSprache(2) != null));
 				ImFenster(() => { feld.setSprache(0, new System.Drawing.Font(feld.getSprache(0).FontFamily, 21f, System.Drawing.FontStyle.Bold)); return true; });
 				string name = ImFenster(() => feld.getSprache(2).Name);
-				Form eigenschaften = Dialog<frmProjektEigenschaften>("ProjectPropertiesMenuToolStripMenuItem_Click");
-				frmSprachenKopieren kopieren = Dialog<frmSprachenKopieren>(eigenschaften, "Button2_Click_1");
+				frmProjektEigenschaften eigenschaften = Dialog<frmProjektEigenschaften>("ProjectPropertiesMenuToolStripMenuItem_Click");
+				ImFenster(() => { eigenschaften.TabControl1.SelectedTab = eigenschaften.TabPage6; return eigenschaften.BeginInvoke(new Action(eigenschaften.btnSpracheFontKopieren.PerformClick)); });
+				frmSprachenKopieren kopieren = Offen<frmSprachenKopieren>();
 				ImFenster(() =>
 				{
 					foreach (string k in new[] { "chkFontSize", "chkFontStyle" })
 						((CheckBox)kopieren.GetType().GetProperty(k, BindingFlags.Instance | BindingFlags.NonPublic).GetValue(kopieren)).Checked = true;
-					Klick(kopieren, "btnOK_Click");
+					kopieren.btnOK.PerformClick();
 					return true;
 				});
+				System.Threading.Thread.Sleep(1000);
+				Assert.False(ImFenster(() => Application.OpenForms.OfType<frmSprachenKopieren>().Any(f => f.Visible)), "Sprachen kopieren öffnet zweimal");
 				Assert.Equal("21 Bold " + name, ImFenster(() => feld.getSprache(2).Size + " " + feld.getSprache(2).Style + " " + feld.getSprache(2).Name));
+				ImFenster(() => { eigenschaften.btnOK.PerformClick(); return true; });
+				Speichern();
+				byte[] b = File.ReadAllBytes(Path.Combine(ordner, "Beispiel", "FELDB001"));
+				int o = Enumerable.Range(0, b.Length / 316).Select(i => i * 316).First(i => BitConverter.ToInt16(b, i) == feld.FeldNummer);
+				Assert.Equal(new byte[] { 21, 1 }, new[] { b[o + 293], (byte)(b[o + 296] & 1) });
 			});
 		}
 
