@@ -319,6 +319,44 @@ namespace Editor.Tests
 			});
 		}
 
+		// Feld -> Neu -> Text auf Bild 2 (GR 5, PV 140, 16 Bit, Eingabefeld), gespeichert: in der Laufzeit nimmt das Feld über
+		// die Tastatur (frmAlpha) "XD", das in PV 5/140 steht, und zeigt es lesbar (Schrift nicht in der Farbe des Grundes).
+		[Fact]
+		public void Textfeld_aus_dem_Editor_nimmt_Text_in_der_Laufzeit()
+		{
+			Getrennt(ordner =>
+			{
+				var bild = Bild(2, 0);
+				Assert.True(ImFenster(() =>
+				{
+					Klick(Haupt, "newField_ASCII_Click");
+					return Eintragen("Adresse", "5/140/0/16") && Eintragen("Eingabefeld", "Ja");
+				}));
+				Speichern();
+				Assert.Contains("TEXT XD lesbar", Laufzeitsystem(Path.Combine(ordner, "Beispiel.prj"), typeof(BildFeldTests), nameof(LaufzeitText)));
+			});
+		}
+
+		// Im Prozess des Laufzeitsystems: ein Tipp auf das Textfeld von Bild 2, CLR, "XD" und OK auf der Tastatur.
+		public void LaufzeitText()
+		{
+			Laufzeit(() =>
+			{
+				var fr = CALROZO.ModGlobal.fr;
+				var feld = (CALROZO.CASCIIZeichenkette)fr.Invoke(new Func<object>(() => { fr.BildErstellen(2); return fr.Controls.OfType<CALROZO.CASCIIZeichenkette>().Single(); }));
+				fr.BeginInvoke(new Action(feld.RaiseOnClick));
+				CALROZO.frmAlpha alpha = null;
+				Assert.True(Warten(() => (alpha = (CALROZO.frmAlpha)fr.Invoke(new Func<object>(() => Application.OpenForms.OfType<CALROZO.frmAlpha>().FirstOrDefault(f => f.Visible)))) != null, 20), "keine Tastatur");
+				// Die Tastatur nimmt Tasten erst, wenn sie geladen ist (Timer2).
+				Assert.True(Warten(() => (bool)typeof(CALROZO.frmAlpha).GetField("FertischGeladen", Alles).GetValue(alpha), 10));
+				alpha.Invoke(new Action(() => { foreach (string t in new[] { "CLR", "X", "D", "OK" }) alpha.exTasteGedrückt(t); }));
+				var adresse = new CALROZO.ModGlobal.PVADR { GR = 5, PV = 140, BitAnzahl = 16 };
+				Warten(() => CALROZO.Global.LeseASCII(adresse) == "XD", 5);
+				bool lesbar = Math.Abs(feld.Vordergrundfarbe.GetBrightness() - feld.Hintergrundfarbe.GetBrightness()) > 0.5;
+				Console.WriteLine("TEXT " + CALROZO.Global.LeseASCII(adresse) + (lesbar ? " lesbar" : " unlesbar"));
+			});
+		}
+
 		// Bild -> Name ändern, Felder fixieren, Spiegeln (horizontal, vertikal) und Größe ändern auf
 		// Bild 2: gespeichert stehen der neue Name in PictureNames.TXT, die gespiegelten Feldlagen in
 		// FELDB002 und BILD_002.png in der neuen Größe.
@@ -364,6 +402,75 @@ namespace Editor.Tests
 			});
 		}
 
+		// Bild -> Name ändern (ein Textfeld je Bild im Untermenü) mit dem Fokus im Textfeld, dann wieder Bild, wie vor
+		// Bild -> Kopieren: das Menü zeichnet sich ohne Ausnahme (zuvor zeichnete das alte Textfeld ohne Besitzer und der
+		// Editor wurde schwarz).
+		[Fact]
+		public void Bild_umbenennen_und_das_Bildmenue_wieder_oeffnen()
+		{
+			Getrennt(ordner =>
+			{
+				var fehler = new List<Exception>();
+				var bildMenü = ImFenster(() => Feld<ToolStripMenuItem>(Haupt, "PictureGenerellToolStripMenuItem"));
+				ImFenster(() =>
+				{
+					Application.ThreadException += (s, e) => fehler.Add(e.Exception);
+					bildMenü.ShowDropDown();
+					var name = Feld<ToolStripMenuItem>(Haupt, "PictureChangeNameToolStripMenuItem");
+					name.ShowDropDown();
+					var txt = name.DropDownItems.OfType<ToolStripTextBox>().Single(t => t.Name == "txt2");
+					txt.Focus();
+					txt.Text = "Bits neu";
+					bildMenü.HideDropDown();
+					return true;
+				});
+				ImFenster(() => { bildMenü.ShowDropDown(); return true; });
+				System.Threading.Thread.Sleep(2000);
+				ImFenster(() => { bildMenü.HideDropDown(); return true; });
+				Assert.Empty(fehler);
+				Assert.Equal("Bits neu", ImFenster(() => Projekt.BildNamen[1]));
+			});
+		}
+
+		// Bild -> Kopieren (frmCopy) von Bild 2 als neues Bild 3: fehlt FELDB002, meldet er es und Bild 3 bleibt frei (kein
+		// leerer Name in PictureNames.TXT); sonst hält FELDB003 nach Projekt -> Speichern die Felder von Bild 2, und die
+		// Laufzeit baut Bild 3 wie Bild 2.
+		[Fact]
+		public void Bild_kopieren()
+		{
+			Getrennt(ordner =>
+			{
+				string felder = Path.Combine(ordner, "Beispiel", "FELDB002");
+				var dlg = Dialog<ValvoTra.frmCopy>("PictureCopyToolStripMenuItem_Click");
+				// Bild 2 gewählt (die Vorschau liest FELDB002), dann vorher, dann der Knopf Kopieren.
+				Action<Action> kopieren = vorher =>
+				{
+					ImFenster(() =>
+					{
+						var quelle = Feld<ListBox>(dlg, "lstSrcContainer");
+						quelle.SelectedItem = quelle.Items.Cast<object>().First(p => p.ToString().Contains(" 0002"));
+						Assert.Equal(3, (int)Feld<NumericUpDown>(dlg, "nudNew").Value);
+						vorher();
+						dlg.BeginInvoke(new Action(() => Klick(dlg, "btnCopy_Click")));
+						return true;
+					});
+					Antworten(DialogResult.OK);
+				};
+				kopieren(() => File.Move(felder, felder + ".weg"));
+				Assert.Null(ImFenster(() => Projekt.BildNamen[2]));
+				File.Move(felder + ".weg", felder);
+				kopieren(() => { });
+				ImFenster(() => { dlg.Close(); return true; });
+				Speichern();
+
+				Func<Satz, string> satz = s => s.Nummer + ":" + s.Typ + ":" + s.X + ":" + s.Y + ":" + s.GR + ":" + s.PV;
+				Assert.Equal(Sätze(ordner, 2).Select(satz), Sätze(ordner, 3).Select(satz));
+				Assert.Contains(File.ReadAllLines(Path.Combine(ordner, "Beispiel", "PictureNames.TXT")), z => z.StartsWith("2:Bits "));
+				var laufzeit = ProjektMenueTests.LaufzeitZeigt(Path.Combine(ordner, "Beispiel.prj")).Split('\n');
+				Assert.Equal(laufzeit.Single(z => z.StartsWith("BILD 2: ")).Substring(8), laufzeit.Single(z => z.StartsWith("BILD 3: ")).Substring(8));
+			});
+		}
+
 		// Antwortet auf die Meldung (MsgBox) des Editors mit dem Knopf antwort.
 		static void Antworten(DialogResult antwort)
 		{
@@ -373,7 +480,7 @@ namespace Editor.Tests
 		}
 
 		// Feld -> Alles auswählen, Auswahl umkehren, Direkt kopieren, Verschieben/Duplizieren,
-		// Nummerierung horizontal (mit Ja) und Löschen auf Bild 2, gespeichert in FELDB002.
+		// Nummerierung horizontal (mit Ja) und Löschen (eines mit einem Klick gewählten Feldes) auf Bild 2, gespeichert in FELDB002.
 		[Fact]
 		public void Feldmenue_Auswahl_Kopien_Nummerierung_und_Loeschen()
 		{
@@ -399,10 +506,13 @@ namespace Editor.Tests
 				Antworten(DialogResult.Yes);
 				int n = vorher.Count + 2;
 				Assert.True(Warten(() => ImFenster(() => bild.MyPicture.Controls.OfType<ValvoTra.Feld>().Select(f => f.FeldNummer).OrderBy(x => x).SequenceEqual(Enumerable.Range(1, n))), 10), "nicht nummeriert");
+				// Ein Klick wählt Feld 1; Feld -> Löschen (wie Kopieren und Ausschneiden) ist dann freigegeben.
 				ImFenster(() =>
 				{
-					bild.SetFeld(1, false);
-					Klick(Haupt, "Feld_Löschen_Click");
+					typeof(ValvoTra.FrmBild).GetMethod("Feld_MouseDown", Alles).Invoke(bild, new object[] { bild.MyPicture.Controls.OfType<ValvoTra.Feld>().Single(f => f.FeldNummer == 1), new MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0) });
+					Klick(Haupt, "FieldGenerellToolStripMenuItem_DropDownOpening");
+					Assert.All(new[] { "FieldDeleteToolStripMenuItem", "FieldCopytoClipToolStripMenuItem", "FieldCutToolStripMenuItem" }, m => Assert.True(Feld<ToolStripMenuItem>(Haupt, m).Enabled, m));
+					Feld<ToolStripMenuItem>(Haupt, "FieldDeleteToolStripMenuItem").PerformClick();
 					return true;
 				});
 				Speichern();
@@ -673,7 +783,7 @@ namespace Editor.Tests
 		// Die angedockten Feld-Explorer und Werkzeugkasten auf Bild 2: ein Klick auf ein Feld des Explorers wählt es im
 		// Bild, ein Doppelklick auf das erste Element des Werkzeugkastens fügt ein Feld ein; Feld -> Nummerierung
 		// vertikal (mit Ja) nummeriert Spalte für Spalte; Feld -> Stile legt einen Stil mit den Vorgaben jedes
-		// Feldtyps an (Stilordner aus den Editoreinstellungen). Gespeichert in FELDB002 und der Stildatei.
+		// Feldtyps an (ohne Einstellung im Ordner Styles neben dem Editor). Gespeichert in FELDB002 und der Stildatei.
 		[Fact]
 		public void Feldexplorer_Werkzeugkasten_Nummerierung_vertikal_und_Stile()
 		{
@@ -710,11 +820,12 @@ namespace Editor.Tests
 				Assert.Equal(vorher.Count + 1, nachher.Count);
 				Assert.Equal(Enumerable.Range(1, vorher.Count), spalten.Select(v => nachher.Single(s => s.X == v.X && s.Y == v.Y && s.Typ == v.Typ).Nummer));
 
-				string stile = Path.Combine(ordner, "Stile");
-				GlobalFile.GetField("StyleDirectory").SetValue(null, stile);
+				string stile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Styles");
+				if (Directory.Exists(stile)) Directory.Delete(stile, true);
 				var dlg = Dialog<ValvoTra.frmStyles>("FieldStylesToolStripMenuItem_Click");
 				ImFenster(() => { Klick(dlg, "btnAddStyle_Click"); Klick(dlg, "btnOK_Click"); dlg.Close(); return true; });
 				Assert.Equal(Global<System.Collections.IList>("fieldDefaults").Count * 316, new FileInfo(Directory.GetFiles(stile).Single()).Length);
+				Directory.Delete(stile, true);
 			});
 		}
 

@@ -131,7 +131,7 @@ namespace Editor.Tests
 
 		// Das Laufzeitsystem in einem eigenen Prozess dieses Programms, mit der Befehlszeile, die
 		// Projekt -> Testen baut (offline); je Bild des Projekts, das es baut, die Felder, die es zeigt.
-		static string LaufzeitZeigt(string prj)
+		internal static string LaufzeitZeigt(string prj)
 		{
 			return string.Join("\n", Laufzeitsystem(prj, typeof(ProjektMenueTests), nameof(Laufzeit)).Split('\n').Where(z => z.StartsWith("BILD ")));
 		}

@@ -139,10 +139,10 @@ namespace ValvoTra
 			get { return m_RubberbandValid; }
 		}
 
-		// Ist ein Rahmen gezogen oder mehr als ein Feld gewählt?
+		// Ist ein Rahmen gezogen oder ein Feld gewählt?
 		public bool getSelection
 		{
-			get { return m_RubberbandValid || selectedFields.Count > 1; }
+			get { return m_RubberbandValid || selectedFields.Count > 0; }
 		}
 
 		public void UpdateTabText()

@@ -54,7 +54,8 @@ namespace ValvoTra
         public static string SysPath = AppPath;
         public static string SymbolPath = string.Empty;
         public static string DefaultProjectDirectory = string.Empty;
-        public static string StyleDirectory = string.Empty;
+        // Feldstile (Feld -> Stile): ein Ordner im Systemordner, da frmStyles jede Datei seines Ordners als Stil liest und schreibt
+        public static string StyleDirectory = Path.Combine(SysPath, "Styles");
         public static string SymbolDirectory = string.Empty;
         public static string importToPath = string.Empty;
         public static string importPath = string.Empty;

@@ -310,8 +310,6 @@ namespace ValvoTra
 				} else {
 					index_tar = nudNew.Value.ToString();
 				}
-				//// entsprechenden bildnamen leeren
-				GlobalFile.glbProject.BildNamen[Convert.ToInt32(nudNew.Value - 1)] = string.Empty;
 				//// wenn existing radio button checked
 			} else if (rdbExisting.Checked) {
 				//// index des ausgewählten eintrages
@@ -334,20 +332,24 @@ namespace ValvoTra
 				string[] disSArr = new string[5];
 				string[] disTArr = new string[5];
 				//// source und target arrays bilden
-				disSArr[0] = srcProjectFolder + "\\FeldA" + index_src;
-				disSArr[1] = srcProjectFolder + "\\FeldB" + index_src;
+				disSArr[0] = GlobalFile.VorhandeneDatei(srcProjectFolder + "/FeldA" + index_src);
+				disSArr[1] = GlobalFile.VorhandeneDatei(srcProjectFolder + "/FELDB" + index_src);
 				disSArr[2] = srcProjectFolder + "/BILD_" + index_src + ".bmp";
 				disSArr[3] = srcProjectFolder + "/BILD_" + index_src + ".png";
-				disSArr[4] = srcProjectFolder + "\\FeldE" + index_src;
-				disTArr[0] = tarProjectFolder + "\\FeldA" + index_tar;
-				disTArr[1] = tarProjectFolder + "\\FeldB" + index_tar;
+				disSArr[4] = GlobalFile.VorhandeneDatei(srcProjectFolder + "/FELDE" + index_src);
+				disTArr[0] = GlobalFile.VorhandeneDatei(tarProjectFolder + "/FeldA" + index_tar);
+				disTArr[1] = GlobalFile.VorhandeneDatei(tarProjectFolder + "/FELDB" + index_tar);
 				disTArr[2] = tarProjectFolder + "/BILD_" + index_tar + ".bmp";
 				disTArr[3] = tarProjectFolder + "/BILD_" + index_tar + ".png";
-				disTArr[4] = tarProjectFolder + "\\FeldE" + index_tar;
-				//// wenn nicht alle wichtigen dateien vorhanden sind
-				if (!(File.Exists(disSArr[0]) && File.Exists(disSArr[1]) && (File.Exists(disSArr[2]) || File.Exists(disSArr[3])))) {
+				disTArr[4] = GlobalFile.VorhandeneDatei(tarProjectFolder + "/FELDE" + index_tar);
+				//// wenn nicht alle wichtigen dateien vorhanden sind (FeldA schreibt weder der Editor noch liest ihn die Laufzeit)
+				if (!(File.Exists(disSArr[1]) && (File.Exists(disSArr[2]) || File.Exists(disSArr[3])))) {
 					Interaction.MsgBox(GlobalFile.Language.GetString("*FilesMissing"), MsgBoxStyle.Exclamation);
 					return;
+				}
+				//// entsprechenden bildnamen leeren
+				if (rdbNew.Checked) {
+					GlobalFile.glbProject.BildNamen[nr_tar - 1] = string.Empty;
 				}
 				string[] arrDT = disTArr;
 				// All target files are removed first so that a format the source lacks, such as an
@@ -1799,7 +1801,7 @@ namespace ValvoTra
 							FileStream fs = new FileStream(srcProjectFolder + "/BILD_" + index + postfix, FileMode.Open, FileAccess.Read);
 							// The file stream only checks that the image can be opened. The
 							// preview is drawn from the path by DrawFieldsToPicture.
-							Bitmap preview = (Bitmap)DrawFieldsToPicture(srcProjectFolder + "/BILD_" + index + postfix, srcProjectFolder + "\\FeldB" + index);
+							Bitmap preview = (Bitmap)DrawFieldsToPicture(srcProjectFolder + "/BILD_" + index + postfix, srcProjectFolder + "/FeldB" + index);
 							if (preview != null) {
 								picSrcPreview.Image = fitImage(preview);
 							}
@@ -1816,7 +1818,7 @@ namespace ValvoTra
 						if (File.Exists(srcProjectFolder + "/BILD_" + index + postfix)) {
 							try {
 								FileStream fs = new FileStream(srcProjectFolder + "/BILD_" + index + postfix, FileMode.Open, FileAccess.Read);
-								Bitmap preview = (Bitmap)DrawFieldsToPicture(srcProjectFolder + "/BILD_" + index + postfix, srcProjectFolder + "\\FeldB" + index);
+								Bitmap preview = (Bitmap)DrawFieldsToPicture(srcProjectFolder + "/BILD_" + index + postfix, srcProjectFolder + "/FeldB" + index);
 								if (preview != null) {
 									picSrcPreview.Image = fitImage(preview);
 								}
@@ -1891,7 +1893,7 @@ namespace ValvoTra
 					if (File.Exists(GlobalFile.glbProject.Path + "/BILD_" + index + postfix)) {
 						try {
 							FileStream fs = new FileStream(GlobalFile.glbProject.Path + "/BILD_" + index + postfix, FileMode.Open, FileAccess.Read);
-							Bitmap preview = (Bitmap)DrawFieldsToPicture(tarProjectFolder + "/BILD_" + index + postfix, tarProjectFolder + "\\FeldB" + index);
+							Bitmap preview = (Bitmap)DrawFieldsToPicture(tarProjectFolder + "/BILD_" + index + postfix, tarProjectFolder + "/FeldB" + index);
 							if (preview != null) {
 								picTarPreview.Image = fitImage(preview);
 							}
@@ -1907,7 +1909,7 @@ namespace ValvoTra
 						if (File.Exists(GlobalFile.glbProject.Path + "/BILD_" + index + postfix)) {
 							try {
 								FileStream fs = new FileStream(GlobalFile.glbProject.Path + "/BILD_" + index + postfix, FileMode.Open, FileAccess.Read);
-								Bitmap preview = (Bitmap)DrawFieldsToPicture(tarProjectFolder + "/BILD_" + index + postfix, tarProjectFolder + "\\FeldB" + index);
+								Bitmap preview = (Bitmap)DrawFieldsToPicture(tarProjectFolder + "/BILD_" + index + postfix, tarProjectFolder + "/FeldB" + index);
 								if (preview != null) {
 									picTarPreview.Image = fitImage(preview);
 								}
@@ -2177,6 +2179,7 @@ namespace ValvoTra
 		
 		private Image DrawFieldsToPicture(string picPath, string fieldPath)
 		{
+			fieldPath = GlobalFile.VorhandeneDatei(fieldPath);
 			// With no picture file the preview is skipped only when field data exists. If both are
 			// missing, the read below fails and is caught.
 			if ( !File.Exists(picPath) && File.Exists(fieldPath) ) {

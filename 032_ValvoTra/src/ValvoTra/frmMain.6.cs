@@ -349,6 +349,8 @@ namespace ValvoTra
 		private void SetPictureMenuItems()
 		{
 			this.PictureDeleteToolStripMenuItem.DropDownItems.Clear();
+			// Unter Mono bleibt das Eingabefenster eines entfernten ToolStripTextBox (mit dem Fokus des Umbenennens) und zeichnet ohne Besitzer: die alten Felder werden freigegeben.
+			foreach (ToolStripItem alt in new System.Collections.ArrayList(this.PictureChangeNameToolStripMenuItem.DropDownItems)) alt.Dispose();
 			this.PictureChangeNameToolStripMenuItem.DropDownItems.Clear();
 			this.PictureRemoveContainerToolStripMenuItem.DropDownItems.Clear();
 			int num = 0;
@@ -546,6 +548,7 @@ namespace ValvoTra
 				this.ContainerInsertInPictureToolStripMenuItem.DropDownItems.Clear();
 				this.ContainerRemovefromPictureToolStripMenuItem.DropDownItems.Clear();
 				this.ContainerDeleteToolStripMenuItem.DropDownItems.Clear();
+				foreach (ToolStripItem alt in new System.Collections.ArrayList(this.ContainerChangeNameToolStripMenuItem.DropDownItems)) alt.Dispose();
 				this.ContainerChangeNameToolStripMenuItem.DropDownItems.Clear();
 				int num = 0;
 				int num2 = 0;
