@@ -53,7 +53,7 @@ namespace ValvoTra
         public static string AppPath = AppDomain.CurrentDomain.BaseDirectory;
         public static string SysPath = AppPath;
         public static string SymbolPath = string.Empty;
-        public static string DefaultProjectDirectory = string.Empty;
+        public static string DefaultProjectDirectory = Path.Combine(AppPath, "Projekte") + Path.DirectorySeparatorChar;
         public static string StyleDirectory = string.Empty;
         public static string SymbolDirectory = string.Empty;
         public static string importToPath = string.Empty;

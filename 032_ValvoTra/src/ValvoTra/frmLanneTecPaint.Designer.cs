@@ -420,6 +420,7 @@ namespace ValvoTra
         internal frmLanneTecPaint()
         {
             InitializeComponent();
+            AddColorHandlers();
             _zoomfactor = 1;
             _UndoStack = new System.Collections.Stack();
             _RedoStack = new System.Collections.Stack();
@@ -562,7 +563,7 @@ namespace ValvoTra
             // pnlTools
             // 
             this.pnlTools.Name = "pnlTools";
-            this.pnlTools.Controls.AddRange(new System.Windows.Forms.Control[] { this._grpColorSelection, this._grpBorderFilling, this._grpPenSize, this._grpColorGradient, this._grpFont, this._chkDropShadow, this._lblPrimaryColor, this._lblSecondaryColor, this._tlsPaintingTools });
+            this.pnlTools.Controls.AddRange(new System.Windows.Forms.Control[] { this._grpColorSelection, this._grpBorderFilling, this._grpPenSize, this._grpColorGradient, this._grpFont, this._chkDropShadow, this._tlsPaintingTools });
             this.pnlTools.AutoScroll = false;
             this.pnlTools.VerticalScroll.Enabled = false;
             this.pnlTools.VerticalScroll.Maximum = 0;
@@ -573,7 +574,7 @@ namespace ValvoTra
             // 
             // _grpColorSelection
             // 
-            this._grpColorSelection.Controls.AddRange(new System.Windows.Forms.Control[] { this._nudG, this._nudB, this._nudA, this._nudR, this._lblColor28, this._lblColor14, this._lblColor27, this._lblColor13, this._lblColor26, this._lblColor12, this._lblColor25, this._lblColor11, this._lblColor24, this._lblColor10, this._lblColor23, this._lblColor9, this._lblColor22, this._lblColor8, this._lblColor21, this._lblColor7, this._lblColor20, this._lblColor6, this._lblColor19, this._lblColor5, this._lblColor18, this._lblColor4, this._lblColor17, this._lblColor3, this._lblColor16, this._lblColor2, this._lblColor15, this._lblColor1 });
+            this._grpColorSelection.Controls.AddRange(new System.Windows.Forms.Control[] { this._lblPrimaryColor, this._lblSecondaryColor, this._nudG, this._nudB, this._nudA, this._nudR, this._lblColor28, this._lblColor14, this._lblColor27, this._lblColor13, this._lblColor26, this._lblColor12, this._lblColor25, this._lblColor11, this._lblColor24, this._lblColor10, this._lblColor23, this._lblColor9, this._lblColor22, this._lblColor8, this._lblColor21, this._lblColor7, this._lblColor20, this._lblColor6, this._lblColor19, this._lblColor5, this._lblColor18, this._lblColor4, this._lblColor17, this._lblColor3, this._lblColor16, this._lblColor2, this._lblColor15, this._lblColor1 });
             this._grpColorSelection.Location = new System.Drawing.Point(2, 2);
             this._grpColorSelection.Name = "_grpColorSelection";
             this._grpColorSelection.Size = new System.Drawing.Size(148, 64);
@@ -615,268 +616,298 @@ namespace ValvoTra
             // 
             // lblColor28
             // 
+            this._lblColor28.BackColor = System.Drawing.Color.FromArgb(255, 128, 64);
             this._lblColor28.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
             this._lblColor28.Location = new System.Drawing.Point(112, 48);
-            this._lblColor28.Name = "_lblColor28";
+            this._lblColor28.Name = "lblColor28";
             this._lblColor28.Size = new System.Drawing.Size(16, 16);
             this._lblColor28.TabIndex = 0;
             this._lblColor28.Tag = "28";
             // 
             // lblPrimaryColor
             // 
+            this._lblPrimaryColor.BackColor = System.Drawing.Color.Black;
             this._lblPrimaryColor.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
             this._lblPrimaryColor.Location = new System.Drawing.Point(696, 20);
-            this._lblPrimaryColor.Name = "_lblPrimaryColor";
+            this._lblPrimaryColor.Name = "lblPrimaryColor";
             this._lblPrimaryColor.Size = new System.Drawing.Size(24, 24);
             this._lblPrimaryColor.TabIndex = 0;
             // 
             // lblSecondaryColor
             // 
+            this._lblSecondaryColor.BackColor = System.Drawing.Color.White;
             this._lblSecondaryColor.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
             this._lblSecondaryColor.Location = new System.Drawing.Point(724, 28);
-            this._lblSecondaryColor.Name = "_lblSecondaryColor";
+            this._lblSecondaryColor.Name = "lblSecondaryColor";
             this._lblSecondaryColor.Size = new System.Drawing.Size(24, 24);
             this._lblSecondaryColor.TabIndex = 0;
             // 
             // lblColor14
             // 
+            this._lblColor14.BackColor = System.Drawing.Color.FromArgb(128, 64, 0);
             this._lblColor14.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
             this._lblColor14.Location = new System.Drawing.Point(95, 16);
-            this._lblColor14.Name = "_lblColor14";
+            this._lblColor14.Name = "lblColor14";
             this._lblColor14.Size = new System.Drawing.Size(16, 16);
             this._lblColor14.TabIndex = 0;
             this._lblColor14.Tag = "14";
             // 
             // lblColor27
             // 
+            this._lblColor27.BackColor = System.Drawing.Color.FromArgb(255, 0, 128);
             this._lblColor27.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
             this._lblColor27.Location = new System.Drawing.Point(96, 48);
-            this._lblColor27.Name = "_lblColor27";
+            this._lblColor27.Name = "lblColor27";
             this._lblColor27.Size = new System.Drawing.Size(16, 16);
             this._lblColor27.TabIndex = 0;
             this._lblColor27.Tag = "27";
             // 
             // lblColor13
             // 
+            this._lblColor13.BackColor = System.Drawing.Color.FromArgb(128, 0, 255);
             this._lblColor13.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
             this._lblColor13.Location = new System.Drawing.Point(96, 0);
-            this._lblColor13.Name = "_lblColor13";
+            this._lblColor13.Name = "lblColor13";
             this._lblColor13.Size = new System.Drawing.Size(16, 16);
             this._lblColor13.TabIndex = 0;
             this._lblColor13.Tag = "13";
             // 
             // lblColor26
             // 
+            this._lblColor26.BackColor = System.Drawing.Color.FromArgb(128, 128, 255);
             this._lblColor26.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
             this._lblColor26.Location = new System.Drawing.Point(80, 48);
-            this._lblColor26.Name = "_lblColor26";
+            this._lblColor26.Name = "lblColor26";
             this._lblColor26.Size = new System.Drawing.Size(16, 16);
             this._lblColor26.TabIndex = 0;
             this._lblColor26.Tag = "26";
             // 
             // lblColor12
             // 
+            this._lblColor12.BackColor = System.Drawing.Color.FromArgb(0, 64, 128);
             this._lblColor12.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
             this._lblColor12.Location = new System.Drawing.Point(80, 0);
-            this._lblColor12.Name = "_lblColor12";
+            this._lblColor12.Name = "lblColor12";
             this._lblColor12.Size = new System.Drawing.Size(16, 16);
             this._lblColor12.TabIndex = 0;
             this._lblColor12.Tag = "12";
             // 
             // lblColor25
             // 
+            this._lblColor25.BackColor = System.Drawing.Color.FromArgb(128, 255, 255);
             this._lblColor25.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
             this._lblColor25.Location = new System.Drawing.Point(64, 48);
-            this._lblColor25.Name = "_lblColor25";
+            this._lblColor25.Name = "lblColor25";
             this._lblColor25.Size = new System.Drawing.Size(16, 16);
             this._lblColor25.TabIndex = 0;
             this._lblColor25.Tag = "25";
             // 
             // lblColor11
             // 
+            this._lblColor11.BackColor = System.Drawing.Color.FromArgb(0, 128, 255);
             this._lblColor11.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
             this._lblColor11.Location = new System.Drawing.Point(64, 0);
-            this._lblColor11.Name = "_lblColor11";
+            this._lblColor11.Name = "lblColor11";
             this._lblColor11.Size = new System.Drawing.Size(16, 16);
             this._lblColor11.TabIndex = 0;
             this._lblColor11.Tag = "11";
             // 
             // lblColor24
             // 
+            this._lblColor24.BackColor = System.Drawing.Color.FromArgb(0, 255, 128);
             this._lblColor24.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
             this._lblColor24.Location = new System.Drawing.Point(48, 48);
-            this._lblColor24.Name = "_lblColor24";
+            this._lblColor24.Name = "lblColor24";
             this._lblColor24.Size = new System.Drawing.Size(16, 16);
             this._lblColor24.TabIndex = 0;
             this._lblColor24.Tag = "24";
             // 
             // lblColor10
             // 
+            this._lblColor10.BackColor = System.Drawing.Color.FromArgb(0, 64, 64);
             this._lblColor10.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
             this._lblColor10.Location = new System.Drawing.Point(48, 0);
-            this._lblColor10.Name = "_lblColor10";
+            this._lblColor10.Name = "lblColor10";
             this._lblColor10.Size = new System.Drawing.Size(16, 16);
             this._lblColor10.TabIndex = 0;
             this._lblColor10.Tag = "10";
             // 
             // lblColor23
             // 
+            this._lblColor23.BackColor = System.Drawing.Color.FromArgb(255, 255, 128);
             this._lblColor23.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
             this._lblColor23.Location = new System.Drawing.Point(32, 48);
-            this._lblColor23.Name = "_lblColor23";
+            this._lblColor23.Name = "lblColor23";
             this._lblColor23.Size = new System.Drawing.Size(16, 16);
             this._lblColor23.TabIndex = 0;
             this._lblColor23.Tag = "23";
             // 
             // lblColor9
             // 
+            this._lblColor9.BackColor = System.Drawing.Color.FromArgb(128, 128, 64);
             this._lblColor9.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
             this._lblColor9.Location = new System.Drawing.Point(32, 0);
-            this._lblColor9.Name = "_lblColor9";
+            this._lblColor9.Name = "lblColor9";
             this._lblColor9.Size = new System.Drawing.Size(16, 16);
             this._lblColor9.TabIndex = 0;
             this._lblColor9.Tag = "9";
             // 
             // lblColor22
             // 
+            this._lblColor22.BackColor = System.Drawing.Color.Fuchsia;
             this._lblColor22.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
             this._lblColor22.Location = new System.Drawing.Point(16, 48);
-            this._lblColor22.Name = "_lblColor22";
+            this._lblColor22.Name = "lblColor22";
             this._lblColor22.Size = new System.Drawing.Size(16, 16);
             this._lblColor22.TabIndex = 0;
             this._lblColor22.Tag = "22";
             // 
             // lblColor8
             // 
+            this._lblColor8.BackColor = System.Drawing.Color.Purple;
             this._lblColor8.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
             this._lblColor8.Location = new System.Drawing.Point(16, 0);
-            this._lblColor8.Name = "_lblColor8";
+            this._lblColor8.Name = "lblColor8";
             this._lblColor8.Size = new System.Drawing.Size(16, 16);
             this._lblColor8.TabIndex = 0;
             this._lblColor8.Tag = "8";
             // 
             // lblColor21
             // 
+            this._lblColor21.BackColor = System.Drawing.Color.Blue;
             this._lblColor21.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
             this._lblColor21.Location = new System.Drawing.Point(0, 48);
-            this._lblColor21.Name = "_lblColor21";
+            this._lblColor21.Name = "lblColor21";
             this._lblColor21.Size = new System.Drawing.Size(16, 16);
             this._lblColor21.TabIndex = 0;
             this._lblColor21.Tag = "21";
             // 
             // lblColor7
             // 
+            this._lblColor7.BackColor = System.Drawing.Color.Navy;
             this._lblColor7.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
             this._lblColor7.Location = new System.Drawing.Point(0, 0);
-            this._lblColor7.Name = "_lblColor7";
+            this._lblColor7.Name = "lblColor7";
             this._lblColor7.Size = new System.Drawing.Size(16, 16);
             this._lblColor7.TabIndex = 0;
             this._lblColor7.Tag = "7";
             // 
             // lblColor20
             // 
+            this._lblColor20.BackColor = System.Drawing.Color.Cyan;
             this._lblColor20.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
             this._lblColor20.Location = new System.Drawing.Point(112, 32);
-            this._lblColor20.Name = "_lblColor20";
+            this._lblColor20.Name = "lblColor20";
             this._lblColor20.Size = new System.Drawing.Size(16, 16);
             this._lblColor20.TabIndex = 0;
             this._lblColor20.Tag = "20";
             // 
             // lblColor6
             // 
+            this._lblColor6.BackColor = System.Drawing.Color.Teal;
             this._lblColor6.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
             this._lblColor6.Location = new System.Drawing.Point(112, 16);
-            this._lblColor6.Name = "_lblColor6";
+            this._lblColor6.Name = "lblColor6";
             this._lblColor6.Size = new System.Drawing.Size(16, 16);
             this._lblColor6.TabIndex = 0;
             this._lblColor6.Tag = "6";
             // 
             // lblColor19
             // 
+            this._lblColor19.BackColor = System.Drawing.Color.Lime;
             this._lblColor19.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
             this._lblColor19.Location = new System.Drawing.Point(96, 32);
-            this._lblColor19.Name = "_lblColor19";
+            this._lblColor19.Name = "lblColor19";
             this._lblColor19.Size = new System.Drawing.Size(16, 16);
             this._lblColor19.TabIndex = 0;
             this._lblColor19.Tag = "19";
             // 
             // lblColor5
             // 
+            this._lblColor5.BackColor = System.Drawing.Color.Green;
             this._lblColor5.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
             this._lblColor5.Location = new System.Drawing.Point(96, 16);
-            this._lblColor5.Name = "_lblColor5";
+            this._lblColor5.Name = "lblColor5";
             this._lblColor5.Size = new System.Drawing.Size(16, 16);
             this._lblColor5.TabIndex = 0;
             this._lblColor5.Tag = "5";
             // 
             // lblColor18
             // 
+            this._lblColor18.BackColor = System.Drawing.Color.Yellow;
             this._lblColor18.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
             this._lblColor18.Location = new System.Drawing.Point(80, 32);
-            this._lblColor18.Name = "_lblColor18";
+            this._lblColor18.Name = "lblColor18";
             this._lblColor18.Size = new System.Drawing.Size(16, 16);
             this._lblColor18.TabIndex = 0;
             this._lblColor18.Tag = "18";
             // 
             // lblColor4
             // 
+            this._lblColor4.BackColor = System.Drawing.Color.Olive;
             this._lblColor4.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
             this._lblColor4.Location = new System.Drawing.Point(80, 16);
-            this._lblColor4.Name = "_lblColor4";
+            this._lblColor4.Name = "lblColor4";
             this._lblColor4.Size = new System.Drawing.Size(16, 16);
             this._lblColor4.TabIndex = 0;
             this._lblColor4.Tag = "4";
             // 
             // lblColor17
             // 
+            this._lblColor17.BackColor = System.Drawing.Color.Red;
             this._lblColor17.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
             this._lblColor17.Location = new System.Drawing.Point(64, 32);
-            this._lblColor17.Name = "_lblColor17";
+            this._lblColor17.Name = "lblColor17";
             this._lblColor17.Size = new System.Drawing.Size(16, 16);
             this._lblColor17.TabIndex = 0;
             this._lblColor17.Tag = "17";
             // 
             // lblColor3
             // 
+            this._lblColor3.BackColor = System.Drawing.Color.Maroon;
             this._lblColor3.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
             this._lblColor3.Location = new System.Drawing.Point(64, 16);
-            this._lblColor3.Name = "_lblColor3";
+            this._lblColor3.Name = "lblColor3";
             this._lblColor3.Size = new System.Drawing.Size(16, 16);
             this._lblColor3.TabIndex = 0;
             this._lblColor3.Tag = "3";
             // 
             // lblColor16
             // 
+            this._lblColor16.BackColor = System.Drawing.Color.Silver;
             this._lblColor16.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
             this._lblColor16.Location = new System.Drawing.Point(48, 32);
-            this._lblColor16.Name = "_lblColor16";
+            this._lblColor16.Name = "lblColor16";
             this._lblColor16.Size = new System.Drawing.Size(16, 16);
             this._lblColor16.TabIndex = 0;
             this._lblColor16.Tag = "16";
             // 
             // lblColor2
             // 
+            this._lblColor2.BackColor = System.Drawing.Color.Gray;
             this._lblColor2.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
             this._lblColor2.Location = new System.Drawing.Point(48, 16);
-            this._lblColor2.Name = "_lblColor2";
+            this._lblColor2.Name = "lblColor2";
             this._lblColor2.Size = new System.Drawing.Size(16, 16);
             this._lblColor2.TabIndex = 0;
             this._lblColor2.Tag = "2";
             // 
             // lblColor15
             // 
+            this._lblColor15.BackColor = System.Drawing.Color.White;
             this._lblColor15.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
             this._lblColor15.Location = new System.Drawing.Point(32, 32);
-            this._lblColor15.Name = "_lblColor15";
+            this._lblColor15.Name = "lblColor15";
             this._lblColor15.Size = new System.Drawing.Size(16, 16);
             this._lblColor15.TabIndex = 0;
             this._lblColor15.Tag = "15";
             // 
             // lblColor1
             // 
+            this._lblColor1.BackColor = System.Drawing.Color.Black;
             this._lblColor1.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
             this._lblColor1.Location = new System.Drawing.Point(32, 16);
-            this._lblColor1.Name = "_lblColor1";
+            this._lblColor1.Name = "lblColor1";
             this._lblColor1.Size = new System.Drawing.Size(16, 16);
             this._lblColor1.TabIndex = 0;
             this._lblColor1.Tag = "1";

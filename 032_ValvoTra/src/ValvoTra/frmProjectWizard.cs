@@ -2381,6 +2381,8 @@ namespace ValvoTra {
 
         private void txtProjectDirectory_KeyPress(object sender, global::System.Windows.Forms.KeyPressEventArgs e)
         {
+            // The system's separator ('/' on Linux) is part of a folder.
+            if (e.KeyChar == global::System.IO.Path.DirectorySeparatorChar) return;
             switch (e.KeyChar)
             {
                 case '[':

@@ -18,6 +18,7 @@ namespace ValvoTra
             HelpRequested += frmSymbolEditor_HelpRequested;
             Resize += frmSymbolEditor_Resize;
             InitializeComponent();
+            AddColorHandlers();
             _zoomfactor = 1;
             _UndoStack = new System.Collections.Stack();
             _RedoStack = new System.Collections.Stack();
