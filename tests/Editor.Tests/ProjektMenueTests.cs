@@ -65,10 +65,28 @@ namespace Editor.Tests
 			return ImFenster(() => (T)Alle(f).First(c => c.Name == name));
 		}
 
+		// Drückt den Knopf; er muss im Fenster liegen (ohne Fenstermanager zieht niemand einen Dialog größer).
 		static void Drücken(Form f, string knopf)
 		{
 			Button b = Teil<Button>(f, knopf);
+			Assert.True(ImFenster(() => f.ClientRectangle.Contains(f.RectangleToClient(b.RectangleToScreen(b.ClientRectangle)))), knopf + " liegt außerhalb des Fensters");
 			ImFenster(() => f.BeginInvoke(new Action(b.PerformClick)));
+		}
+
+		// Tippt text in das Feld: jedes Zeichen geht durch KeyPress, dessen Handler es verwerfen kann.
+		static void Tippen(TextBox feld, string text)
+		{
+			ImFenster(() =>
+			{
+				feld.Clear();
+				foreach (char c in text)
+				{
+					KeyPressEventArgs e = new KeyPressEventArgs(c);
+					typeof(Control).GetMethod("OnKeyPress", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(feld, new object[] { e });
+					if (!e.Handled) feld.AppendText(c.ToString());
+				}
+				return true;
+			});
 		}
 
 		static bool Zu(Form f)
@@ -231,8 +249,8 @@ namespace Editor.Tests
 				Assert.True(Warten(() => Titel().EndsWith("Beispiel"), 60), "Original öffnet nicht aus der Liste: " + Titel());
 			});
 		}
-		// Projekt -> Neu (frmProjectWizard): Name, Ordner, Zielsystem, Feldstil, Kanal; der Editor
-		// öffnet das neue Projekt, die Laufzeit baut sein Startbild.
+		// Projekt -> Neu (frmProjectWizard): Name, Ordner (getippt), Zielsystem, Feldstil, Kanal; der Editor
+		// öffnet das neue Projekt aus dem gewählten Ordner, die Laufzeit baut sein Startbild.
 		[Fact]
 		public void Neu_Assistent_legt_Projekt_an_das_die_Laufzeit_laedt()
 		{
@@ -242,7 +260,7 @@ namespace Editor.Tests
 				Form assistent = Fenster<ValvoTra.frmProjectWizard>();
 				ImFenster(() => Teil<TextBox>(assistent, "txtProjectName").Text = "Neu");
 				Drücken(assistent, "btnNext");
-				ImFenster(() => Teil<TextBox>(assistent, "txtProjectDirectory").Text = Path.Combine(ordner, "Neu"));
+				Tippen(Teil<TextBox>(assistent, "txtProjectDirectory"), Path.Combine(ordner, "Neu"));
 				Drücken(assistent, "btnNext");
 				ImFenster(() => Teil<ComboBox>(assistent, "cmbVTP").SelectedIndex = 1);
 				Drücken(assistent, "btnNext");

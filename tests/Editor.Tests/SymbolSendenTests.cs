@@ -57,7 +57,7 @@ namespace Editor.Tests
 		static MouseEventArgs Maus(int x, int y) => new MouseEventArgs(MouseButtons.Left, 1, x, y, 0);
 
 		// Symbolverwaltung (Feld -> Symbol-Manager): in der Projektgruppe 14 wird Symbol 06 neu angelegt (Kontextmenü
-		// "Neu", Größe 32 x 32), im Symbol-Editor mit einem gefüllten Rechteck bemalt und in der Vorschau gezeigt; eine
+		// "Neu", Größe 32 x 32), im Symbol-Editor mit einem gefüllten Rechteck in der gewählten Farbe bemalt und in der Vorschau gezeigt; eine
 		// neue Symbolanimation auf dem Startbild wählt es in ihrer Darstellung, und das Laufzeitsystem zeigt es.
 		[Fact]
 		public void Symbol_im_Symboleditor_gemalt()
@@ -79,7 +79,10 @@ namespace Editor.Tests
 				{
 					Rufe(se, "tlbRectangle_Click", null, EventArgs.Empty);
 					Wert<RadioButton>(se, "rdbFilling").Checked = true;
-					Wert<Label>(se, "lblPrimaryColor").BackColor = Color.FromArgb(200, 30, 140);
+					// die Farbe: ein Klick ins Palettenfeld (255, 0, 128), dann R und G in ihren Feldern
+					Rufe(Wert<Label>(se, "lblColor27"), "OnMouseClick", Maus(5, 5));
+					Wert<NumericUpDown>(se, "nudR").Value = 200;
+					Wert<NumericUpDown>(se, "nudG").Value = 30;
 					var pnl = Wert<Panel>(se, "pnlSymbol");
 					Rufe(se, "pnlSymbol_MouseDown", pnl, Maus(4, 4));
 					Rufe(se, "pnlSymbol_MouseMove", pnl, Maus(20, 20));
@@ -92,7 +95,7 @@ namespace Editor.Tests
 				Assert.True(File.Exists(datei), datei);
 				using (Bitmap b = new Bitmap(datei))
 				{
-					Assert.Equal(Color.FromArgb(200, 30, 140).ToArgb(), b.GetPixel(16, 16).ToArgb());
+					Assert.Equal(Color.FromArgb(200, 30, 128).ToArgb(), b.GetPixel(16, 16).ToArgb());
 					Assert.Equal(0, b.GetPixel(1, 1).A);
 				}
 				// "In Originalgröße anzeigen" zeigt das neue Symbol in der Vorschau (frmSymbolPreview).
@@ -107,7 +110,7 @@ namespace Editor.Tests
 					return true;
 				});
 				var vorschau = ImFenster(() => Application.OpenForms.OfType<ValvoTra.frmSymbolPreview>().Single());
-				Assert.Equal(Color.FromArgb(200, 30, 140).ToArgb(), ImFenster(() => ((Bitmap)Wert<PictureBox>(vorschau, "PictureBox1").BackgroundImage).GetPixel(16, 16).ToArgb()));
+				Assert.Equal(Color.FromArgb(200, 30, 128).ToArgb(), ImFenster(() => ((Bitmap)Wert<PictureBox>(vorschau, "PictureBox1").BackgroundImage).GetPixel(16, 16).ToArgb()));
 				ImFenster(() => { vorschau.Close(); sm.Close(); return true; });
 
 				// Eine neue Symbolanimation (Feld -> Neu) auf dem Startbild zeigt für ihren Wert 0 das neue Symbol: Darstellung -> Symbolwahl.
@@ -135,7 +138,7 @@ namespace Editor.Tests
 			});
 		}
 
-		// Malwerkzeug (Bild -> Bearbeiten) auf dem Startbild: ein gefülltes Rechteck malen, einen Teil davon auswählen
+		// Malwerkzeug (Bild -> Bearbeiten) auf dem Startbild: ein gefülltes Rechteck in der gewählten Farbe malen, einen Teil davon auswählen
 		// und in die Zwischenablage kopieren; Schließen legt den Hintergrund ab, Speichern gibt ihn der Laufzeit.
 		[Fact]
 		public void Hintergrund_im_Malwerkzeug_gemalt()
@@ -157,7 +160,10 @@ namespace Editor.Tests
 					Clipboard.Clear();
 					Rufe(malen, "tlbRectangle_Click", null, EventArgs.Empty);
 					Wert<RadioButton>(malen, "rdbFilling").Checked = true;
-					Wert<Label>(malen, "lblPrimaryColor").BackColor = Color.FromArgb(30, 160, 90);
+					// die Farbe: ein Klick ins Palettenfeld (0, 128, 0), dann R und B in ihren Feldern
+					Rufe(Wert<Label>(malen, "lblColor5"), "OnMouseClick", Maus(5, 5));
+					Wert<NumericUpDown>(malen, "nudR").Value = 30;
+					Wert<NumericUpDown>(malen, "nudB").Value = 90;
 					Rufe(malen, "Draw_MouseDown", fläche, Maus(500, 350));
 					Rufe(malen, "Draw_MouseMove", fläche, Maus(530, 380));
 					Rufe(malen, "Draw_MouseUp", fläche, Maus(560, 410));
@@ -172,7 +178,7 @@ namespace Editor.Tests
 				ImFenster(() => { malen.Close(); return true; });
 				Speichern();
 				using (Bitmap b = new Bitmap(Path.Combine(ordner, "Beispiel", "BILD_001.png")))
-					Assert.Equal(Color.FromArgb(30, 160, 90).ToArgb(), b.GetPixel(530, 380).ToArgb());
+					Assert.Equal(Color.FromArgb(30, 128, 90).ToArgb(), b.GetPixel(530, 380).ToArgb());
 				Laufzeitsystem(Path.Combine(ordner, "Beispiel.prj"), typeof(SymbolSendenTests), nameof(Hintergrund_in_der_Laufzeit));
 			});
 		}
@@ -180,7 +186,7 @@ namespace Editor.Tests
 		// Im Laufzeitsystem: das Startbild hat den im Malwerkzeug gemalten Hintergrund.
 		public void Hintergrund_in_der_Laufzeit()
 		{
-			Laufzeit(() => Assert.Equal(Color.FromArgb(30, 160, 90).ToArgb(), LaufzeitFenster(() => CALROZO.ModGlobal.fr.m_Hintergrundbild.GetPixel(530, 380).ToArgb())));
+			Laufzeit(() => Assert.Equal(Color.FromArgb(30, 128, 90).ToArgb(), LaufzeitFenster(() => CALROZO.ModGlobal.fr.m_Hintergrundbild.GetPixel(530, 380).ToArgb())));
 		}
 
 		// Das Gerät: der FTP-Server von .ci/run (Benutzer geraet, Wurzel HardDisk) und sein Telnet-Dienst (stubs/TelnetGeraet).
@@ -319,7 +325,7 @@ namespace Editor.Tests
 			Laufzeit(() =>
 			{
 				var symbol = LaufzeitFenster(() => CALROZO.ModGlobal.fr.Controls.OfType<CALROZO.CSymbolAnimation>().Single().Symbole[0] as Bitmap);
-				Assert.Equal(Color.FromArgb(200, 30, 140).ToArgb(), LaufzeitFenster(() => symbol.GetPixel(16, 16).ToArgb()));
+				Assert.Equal(Color.FromArgb(200, 30, 128).ToArgb(), LaufzeitFenster(() => symbol.GetPixel(16, 16).ToArgb()));
 			});
 		}
 
