@@ -53,7 +53,7 @@ namespace ValvoTra
         public static string AppPath = AppDomain.CurrentDomain.BaseDirectory;
         public static string SysPath = AppPath;
         public static string SymbolPath = string.Empty;
-        public static string DefaultProjectDirectory = string.Empty;
+        public static string DefaultProjectDirectory = Path.Combine(AppPath, "Projekte") + Path.DirectorySeparatorChar;
         // Feldstile (Feld -> Stile): ein Ordner im Systemordner, da frmStyles jede Datei seines Ordners als Stil liest und schreibt
         public static string StyleDirectory = Path.Combine(SysPath, "Styles");
         public static string SymbolDirectory = string.Empty;
