@@ -328,6 +328,8 @@ namespace ValvoTra
 				SchreibTexte(p.Path, TextTypen.MeldeTexte, p.NotificationTextList);
 				SpeichereVDF(p);
 				DBConnection.SaveConnections(Path.Combine(p.Path, "DBConnections.xml"), p.dbConnections);
+				// die Bausteine des FB-Managers und von PV verschieben (SaveProjectDotNet gibt FB.XML der Laufzeit)
+				Save_FB_XML_to_Project();
 
 				// Arbeitskopien der Bilder (tmpImg: Assistent, Malprogramm, Spiegeln) ersetzen die Bilder des Projekts, die jüngste zuletzt
 				string tmpImg = Path.Combine(p.Path, "tmpImg");

@@ -830,7 +830,7 @@ namespace ValvoTra
         }
 
         /// <summary>
-        /// No file is written here. When blocks exist but the project flag is 0, the user is
+        /// No file is written here (Projekt -> Speichern writes FB.XML). When blocks exist but the project flag is 0, the user is
         /// offered to enable them. The change flag is cleared whatever the answer.
         /// </summary>
         private void SAVE_FBs()
