@@ -126,7 +126,7 @@ namespace ValvoTra
 				if (dlg.ShowDialog() == DialogResult.OK) txtFolder.Text = dlg.SelectedPath;
 		}
 
-		// Holt Name.prj und den Ordner Name des Geräts in den Zielordner.
+		// Holt Name.prj (die Endung, wie das Gerät sie schreibt) und den Ordner Name des Geräts in den Zielordner.
 		private void btnGet_Click(object sender, EventArgs e)
 		{
 			if (lstProjects.SelectedItem == null || txtFolder.Text.Trim().Length == 0) return;
@@ -135,7 +135,8 @@ namespace ValvoTra
 			try
 			{
 				Directory.CreateDirectory(txtFolder.Text);
-				Holen(Wurzel() + name + ".prj", Path.Combine(txtFolder.Text, name + ".prj"));
+				string prj = Ordnerliste(Wurzel()).Select(i => i.Name).First(n => string.Equals(n, name + ".prj", StringComparison.OrdinalIgnoreCase));
+				Holen(Wurzel() + prj, Path.Combine(txtFolder.Text, prj));
 				OrdnerHolen(Wurzel() + name, Path.Combine(txtFolder.Text, name));
 				lstOutput.Items.Add(GlobalFile.Language.GetString("*sendToDevice_finished"));
 			}

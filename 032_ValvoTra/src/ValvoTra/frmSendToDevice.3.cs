@@ -450,9 +450,9 @@ namespace ValvoTra
 						strConfiguration = System.Text.Encoding.Default.GetString(byPasswordFile);
 						byPasswordFile = null;
 						if ((strConfiguration != null) && !Operators.CompareString(strConfiguration, string.Empty, false).Equals(0)) {
-							// Lines are split on CR only. The LF that follows each one is removed
-							// by the Trim before the line is written again.
-							strArrConfigurationLines = strConfiguration.Split('\r');
+							// Lines are split on LF, so that a file written here before (LF on Mono)
+							// is read by lines too. A CR before it is removed by the Trim.
+							strArrConfigurationLines = strConfiguration.Split('\n');
 							strConfiguration = null;
 							// # set project path
 							if ((strArrConfigurationLines != null) && (strArrConfigurationLines.Length > 0)) {
@@ -474,8 +474,8 @@ namespace ValvoTra
 								for (int j = 0, loopTo1 = strArrConfigurationLines.Length - 1; j <= loopTo1; j++) {
 									if (strArrConfigurationLines[j] != null) {
 										// Each line is trimmed and written again with AppendLine
-										// (CRLF). Indentation is lost, and the trailing fragment
-										// after the last CR becomes an empty line.
+										// (CRLF, LF on Mono). Indentation is lost, and the trailing
+										// fragment after the last LF becomes an empty line.
 										strNewConfiguration.AppendLine(strArrConfigurationLines[j].Trim());
 									}
 								}
