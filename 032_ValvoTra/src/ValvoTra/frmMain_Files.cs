@@ -319,7 +319,8 @@ namespace ValvoTra
             frmProg.setProgress(10);
             DirectoryInfo tmpDI;
             // The current directory is changed to the temp folder because all "VisTemp" paths
-            // below are relative.
+            // below are relative; it is set back when the archive is written.
+            string altesVerzeichnis = Environment.CurrentDirectory;
             Environment.CurrentDirectory = Path.GetTempPath();
             // tmpDI is taken before the folder is deleted and created again; only its FullName is
             // used afterwards, and that stays valid.
@@ -413,6 +414,7 @@ namespace ValvoTra
             frmProg.setOutput("\r\n");
             frmProg.setOutput(GlobalFile.Language.GetString("*frmProgress_archiveCreated"));
             frmProg.Close();
+            Environment.CurrentDirectory = altesVerzeichnis;
             GlobalFile.frmMain0.Enabled = true;
             try
             {
@@ -488,6 +490,7 @@ namespace ValvoTra
                                 frmProg.setOutput(GlobalFile.Language.GetString("*frmProgress_createTemp"));
                                 frmProg.setProgress(10);
                                 DirectoryInfo tmpDI;
+                                string altesVerzeichnis = Environment.CurrentDirectory;
                                 Environment.CurrentDirectory = Path.GetTempPath();
                                 tmpDI = Directory.CreateDirectory("VisTemp");
                                 // If the old temp folder cannot be deleted, the user is told and
@@ -629,6 +632,7 @@ namespace ValvoTra
                                 frmProg.setOutput("\r\n");
                                 frmProg.setOutput(GlobalFile.Language.GetString("*frmProgress_archiveCreated"));
                                 frmProg.Close();
+                                Environment.CurrentDirectory = altesVerzeichnis;
                                 GlobalFile.frmMain0.Enabled = true;
                                 // Unlike the bulk export, this single export also restores the
                                 // main window after an error in its catch block.
