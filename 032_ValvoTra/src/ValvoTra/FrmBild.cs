@@ -809,8 +809,7 @@ namespace ValvoTra
 			foreach (Feld f in m.Controls.OfType<Feld>().ToList())
 			{
 				m.Controls.Remove(f);
-				addNewField(f);
-				f.Location = new Point(m_Cursor.X + f.Left, m_Cursor.Y + f.Top);
+				addNewField(f, new Point(m_Cursor.X + f.Left, m_Cursor.Y + f.Top), true);
 			}
 		}
 
