@@ -67,6 +67,9 @@ namespace ValvoTra
 			nudCALROZOTakt.Maximum = 999;
 			nudIdleTime.Maximum = 255;
 			txtSysPass.UseSystemPasswordChar = true;
+			// Schnittstelle und Geschwindigkeit des SMS-Modems (LORBEVEX.INI); ohne Angabe wählt loadMessagingSettings die fünfte, 9600 wie die Laufzeit
+			for (int n = 1; n <= 16; n++) cmbCOM.Items.Add("COM" + n);
+			cmbSpeed.Items.AddRange(new object[] { "300", "1200", "2400", "4800", "9600", "19200", "38400", "57600", "115200" });
 			dgvFonts.Columns.AddRange(new DataGridViewColumn[] { clmSchrift, clmActive });
 			dgvFonts.Size = new Size(440, 220);
 			dgvFonts.AllowUserToAddRows = false;

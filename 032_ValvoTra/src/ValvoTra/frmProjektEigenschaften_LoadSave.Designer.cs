@@ -614,7 +614,7 @@ namespace ValvoTra
             var _iniFile = (System.IO.StreamWriter)null;
             try
             {
-                _f = System.IO.Path.Combine(GlobalFile.glbProject.Path, "LORBEVEX.ini");
+                _f = System.IO.Path.Combine(GlobalFile.glbProject.Path, "LORBEVEX.INI");
                 _iniFile = new System.IO.StreamWriter(_f, false, System.Text.Encoding.Default);
                 _iniFile.WriteLine();
                 if (cmbCOM.SelectedIndex >= 0)
@@ -727,7 +727,7 @@ namespace ValvoTra
             System.IO.StreamReader _iniFile = null;
             try
             {
-                _f = System.IO.Path.Combine(GlobalFile.glbProject.Path, "LORBEVEX.ini");
+                _f = System.IO.Path.Combine(GlobalFile.glbProject.Path, "LORBEVEX.INI");
                 if (System.IO.File.Exists(_f))
                 {
                     _iniFile = new System.IO.StreamReader(_f, System.Text.Encoding.Default);
