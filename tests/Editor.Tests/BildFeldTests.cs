@@ -417,7 +417,7 @@ namespace Editor.Tests
 		}
 
 		// Feld -> Makro speichern (den Namen nimmt die Eingabe) mit den Feldern von Bild 2, Makro laden
-		// fügt sie in Bild 1 ein (gespeichert in FELDB001), Makro löschen entfernt seine Dateien.
+		// fügt sie in Bild 1 ein, wo der Mauszeiger steht (gespeichert in FELDB001), Makro löschen entfernt seine Dateien.
 		[Fact]
 		public void Makro_speichern_laden_und_loeschen()
 		{
@@ -438,8 +438,10 @@ namespace Editor.Tests
 				// CreateMakro schreibt die Datei nach dem Anlegen
 				Assert.True(Warten(() => File.Exists(mkr) && new FileInfo(mkr).Length == quelle.Count * 316, 10), "Makro nicht gespeichert");
 
-				int vorher = Sätze(ordner, 1).Count;
-				Bild(1, 0);
+				var vorher = Sätze(ordner, 1).Select(s => s.Nummer).ToList();
+				var bild1 = Bild(1, 0);
+				// der Mauszeiger über Bild 1 (Monos Fenster melden ihn beim Schließen des Dialogs wieder)
+				ImFenster(() => Cursor.Position = bild1.MyPicture.PointToScreen(new System.Drawing.Point(40, 30)));
 				var laden = Dialog<ValvoTra.frmMakroPreview>("FieldMacroLoadToolStripMenuItem_Click");
 				ImFenster(() =>
 				{
@@ -449,7 +451,8 @@ namespace Editor.Tests
 					return true;
 				});
 				Speichern();
-				Assert.Equal(vorher + quelle.Count, Sätze(ordner, 1).Count);
+				var eingefügt = Sätze(ordner, 1).Where(s => !vorher.Contains(s.Nummer)).Select(s => new { s.X, s.Y }).OrderBy(p => p.X).ThenBy(p => p.Y);
+				Assert.Equal(quelle.Select(s => new { X = 40 + s.X - quelle.Min(q => q.X), Y = 30 + s.Y - quelle.Min(q => q.Y) }).OrderBy(p => p.X).ThenBy(p => p.Y), eingefügt);
 
 				var löschen = Dialog<ValvoTra.frmMakroPreview>("FieldMacroDeleteToolStripMenuItem_Click");
 				ImFenster(() =>

@@ -115,7 +115,8 @@ namespace Editor.Tests
 		}
 
 		// FB-Manager (Optionen -> Funktionsbausteine): er listet die Bausteine des FB-Ordners und des
-		// Projekts; ein neuer Baustein mit Parametern, gespeichert, läuft im ModFB der Laufzeit.
+		// Projekts; ein neuer Baustein mit Parametern, mit OK übernommen und mit Projekt -> Speichern
+		// gespeichert, läuft im ModFB der Laufzeit.
 		[Fact]
 		public void Baustein_aus_dem_FB_Manager_laeuft_in_der_Laufzeit()
 		{
@@ -152,8 +153,7 @@ namespace Editor.Tests
 				Schauen();
 				ImFenster(() =>
 				{
-					Klick(fbm, "SpeichernToolStripMenuItem_Click");
-					Klick(fbm, "FBClosewindowToolStripMenuItem_Click");
+					Klick(fbm, "btnOK_Click");
 					Klick(Haupt, "ProjectSaveToolStripMenuItem_Click");
 					return true;
 				});

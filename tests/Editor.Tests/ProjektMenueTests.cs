@@ -278,6 +278,28 @@ namespace Editor.Tests
 			});
 		}
 
+		// Projekt -> Eigenschaften, Seite Meldungen: ein anderer Absender der Mails, OK; der Nachrichtenserver der
+		// Laufzeit (LORBEVEXHandling) liest ihn aus LORBEVEX.INI, und die übrigen Einstellungen des Beispiels bleiben.
+		[Fact]
+		public void Eigenschaften_Mailabsender_nutzt_der_Nachrichtenserver_der_Laufzeit()
+		{
+			Getrennt(ordner =>
+			{
+				Klicken("ProjectPropertiesMenuToolStripMenuItem");
+				Form eigenschaften = Fenster<ValvoTra.frmProjektEigenschaften>();
+				TextBox absender = Teil<TextBox>(eigenschaften, "txtSender");
+				ImFenster(() => absender.Text = "leitstand@example.com");
+				Drücken(eigenschaften, "btnOK");
+				Assert.True(Zu(eigenschaften), "Eigenschaften schließen nicht");
+				Type server = typeof(CALROZO.ModGlobal).Assembly.GetType("CALROZO.SELRETO.LORBEVEXHandling");
+				CALROZO.ModGlobal.m_ProjectFolder = Path.Combine(ordner, "Beispiel") + Path.DirectorySeparatorChar;
+				server.GetMethod("StartLORBEVEXServer").Invoke(null, null);
+				object einstellungen = server.GetField("glbConfig", System.Reflection.BindingFlags.Static | System.Reflection.BindingFlags.NonPublic).GetValue(null);
+				Func<string, object> wert = n => einstellungen.GetType().GetField(n).GetValue(einstellungen);
+				Assert.Equal(new object[] { "leitstand@example.com", "127.0.0.1", "20121" }, new[] { wert("AbsenderEmail"), wert("ServerIpAdresse"), wert("GSM_PORT") });
+			});
+		}
+
 		// Projekt -> Prüfen (frmCheckProject) findet die doppelte Feldnummer auf Bild 1;
 		// frmDoppelteFeldnummern gibt ihr eine freie Nummer, gespeichert sind die Nummern eindeutig.
 		[Fact]
@@ -392,7 +414,8 @@ namespace Editor.Tests
 			}, danach: ordner => Assert.Equal(new Size(320, 240), Bildgröße(Path.Combine(ordner, "Beispiel", "BILD_001.png"))));
 		}
 		// Projekt -> Exportieren (zip.exe) und Importieren (unzip.exe) in einen anderen Ordner: das
-		// eingelesene Projekt ist offen, die Laufzeit zeigt es wie das Original.
+		// eingelesene Projekt ist offen, die Laufzeit zeigt es wie das Original; nach dem Export öffnet
+		// Projektordner öffnen den Ordner.
 		[Fact]
 		public void Export_und_Import_ueber_zip()
 		{
@@ -403,6 +426,9 @@ namespace Editor.Tests
 				ProjektWählen(ordner, "Beispiel");
 				DateiWählen(zip);
 				Assert.True(Warten(() => File.Exists(zip) && ImFenster(() => Haupt.Enabled), 60), "Archiv entsteht nicht");
+				// Projektordner öffnen findet explorer.exe nach dem Export wie zuvor
+				Klicken("Project_PathopenToolStripMenuItem");
+				Process.GetProcessById(Gestartet("explorer.exe").Key).Kill();
 
 				string ziel = Path.Combine(ordner, "Import");
 				Directory.CreateDirectory(ziel);

@@ -211,8 +211,9 @@ namespace Editor.Tests
 		static string[] Dateien(string ordner) => Directory.GetFiles(ordner, "*", SearchOption.AllDirectories).Select(d => d.Substring(ordner.Length + 1)).OrderBy(d => d).ToArray();
 
 		// Projekt -> An Gerät senden (FTP zum Gerät 127.0.0.1 aus den Listen des Projekts): das Projekt liegt danach in
-		// calrozo des Geräts, Telnet beendet die Laufzeit (KillCALROZO) und startet sie; Projekt -> Vom Gerät holen in einen
-		// neuen Ordner bringt dieselben Dateien zurück.
+		// calrozo des Geräts, Telnet beendet die Laufzeit (KillCALROZO) und startet sie; ein zweites Senden lässt
+		// VisAMVOK.ini ganz. Projekt -> Vom Gerät holen in einen neuen Ordner bringt dieselben Dateien zurück, auch wenn die
+		// Projektdatei X.Prj heißt (wie Speichern unter sie vorschlägt).
 		[Fact]
 		public void Senden_und_Holen()
 		{
@@ -221,8 +222,10 @@ namespace Editor.Tests
 				string ziel = Path.Combine(Gerät, "HardDisk", "calrozo");
 				foreach (string alt in Directory.GetFileSystemEntries(ziel, "Beispiel*"))
 					if (Directory.Exists(alt)) Directory.Delete(alt, true); else File.Delete(alt);
+				string[] einstellungen = File.ReadAllLines(Path.Combine(ordner, "Beispiel", "VisAMVOK.ini")).Where(z => z.Length > 0).ToArray();
 				using (TelnetGeraet telnet = new TelnetGeraet(Gerät, "geraet", "geraet"))
 				{
+					Schließen(Senden());
 					var senden = Senden();
 					string[] gesendet = Dateien(Path.Combine(ziel, "Beispiel"));
 					foreach (string d in new[] { "FELDB001", "VDF.bin", "Feldtexte.txt", Path.Combine("VISSYMBO", "14", "00.png") })
@@ -238,6 +241,10 @@ namespace Editor.Tests
 					Schließen(senden);
 				}
 
+				string[] ini = File.ReadAllLines(Path.Combine(ziel, "Beispiel", "VisAMVOK.ini"));
+				Assert.Subset(new System.Collections.Generic.HashSet<string>(ini), new System.Collections.Generic.HashSet<string>(einstellungen));
+				Assert.Contains("StartProjekt=Beispiel", ini);
+				File.Move(Path.Combine(ziel, "Beispiel.prj"), Path.Combine(ziel, "Beispiel.Prj"));
 				string neu = Path.Combine(ordner, "geholt");
 				var holen = Dialog<ValvoTra.frmGetFromDevice>(() => Rufe(Haupt, "ProjectGetFilesToolStripMenuItem_Click", null, EventArgs.Empty));
 				ImFenster(() =>
@@ -252,7 +259,7 @@ namespace Editor.Tests
 				Assert.Equal(Dateien(Path.Combine(ziel, "Beispiel")), Dateien(Path.Combine(neu, "Beispiel")));
 				foreach (string d in Dateien(Path.Combine(neu, "Beispiel")))
 					Assert.True(File.ReadAllBytes(Path.Combine(ziel, "Beispiel", d)).SequenceEqual(File.ReadAllBytes(Path.Combine(neu, "Beispiel", d))), d);
-				Assert.True(File.ReadAllBytes(Path.Combine(ordner, "Beispiel.prj")).SequenceEqual(File.ReadAllBytes(Path.Combine(neu, "Beispiel.prj"))));
+				Assert.True(File.ReadAllBytes(Path.Combine(ordner, "Beispiel.prj")).SequenceEqual(File.ReadAllBytes(Path.Combine(neu, "Beispiel.Prj"))));
 				Schließen(holen);
 			});
 		}
@@ -290,7 +297,7 @@ namespace Editor.Tests
 		}
 
 		// Projekteigenschaften -> Änderungsprotokoll: ein neuer Eintrag wird mit OK im Projektordner gespeichert und beim
-		// nächsten Öffnen wieder gezeigt.
+		// nächsten Öffnen wieder gezeigt, ganz, auch mit einem "#" im Text.
 		[Fact]
 		public void Aenderungsprotokoll_des_Projekts()
 		{
@@ -301,14 +308,14 @@ namespace Editor.Tests
 				ImFenster(() =>
 				{
 					Rufe(protokoll, "btnNew_Click", null, EventArgs.Empty);
-					Wert<TextBox>(protokoll, "txtComment").Text = "Symbol 14/06 und Hintergrund von Bild 1";
+					Wert<TextBox>(protokoll, "txtComment").Text = "Symbol 14/06 und Hintergrund von Bild #1";
 					return true;
 				});
 				ImFenster(() => { protokoll.AcceptButton.PerformClick(); return true; });
 				Assert.True(Warten(() => ImFenster(() => !protokoll.Visible), 10), "Änderungsprotokoll schließt nicht");
-				Assert.Contains("Symbol 14/06 und Hintergrund von Bild 1", File.ReadAllText(Path.Combine(ordner, "Beispiel", "ProjectChangeLog.txt"), System.Text.Encoding.Unicode));
+				Assert.Contains("Symbol 14/06 und Hintergrund von Bild #1", File.ReadAllText(Path.Combine(ordner, "Beispiel", "ProjectChangeLog.txt"), System.Text.Encoding.Unicode));
 				var wieder = Dialog<ValvoTra.frmProjectChangeLog>(() => Rufe(eigenschaften, "txtChangeLog_Click", null, EventArgs.Empty));
-				Assert.Equal("Symbol 14/06 und Hintergrund von Bild 1", ImFenster(() => Wert<TextBox>(wieder, "txtComment").Text));
+				Assert.Equal("Symbol 14/06 und Hintergrund von Bild #1", ImFenster(() => Wert<TextBox>(wieder, "txtComment").Text));
 				ImFenster(() => { wieder.Close(); return true; });
 			});
 		}
