@@ -91,8 +91,11 @@ namespace Editor.Tests
 					if (!p.WaitForExit(sekunden * 1000))
 					{
 						p.Kill();
+						Neugestartete(ordner);
 						Assert.True(false, "Editortest endet nicht: " + ausgabe.Result + fehler.Result);
 					}
+					// vor dem Lesen der Ausgabe, deren Rohr ein neu gestarteter Editor offen hielte
+					Neugestartete(ordner);
 					// 1: der Testkörper ist gescheitert. Nach dem Testkörper stürzen unter Mono bisweilen Finalizer
 					// der Formulare (Graphics, ToolStripTextBox) beim Ende des Prozesses ab; der Test gilt, wenn sein Körper durchlief.
 					if (danach == null || p.ExitCode == 1) Assert.True(p.ExitCode == 0 || ausgabe.Result.Contains(Bestanden), ausgabe.Result + fehler.Result);
@@ -104,16 +107,21 @@ namespace Editor.Tests
 				for (int i = 0; danach != null && i < einstellungen.Length; i++)
 					if (vorher[i] != null) File.WriteAllBytes(Path.Combine(Basis, einstellungen[i]), vorher[i]);
 					else File.Delete(Path.Combine(Basis, einstellungen[i]));
-				// Ein Editor, den der Test neu starten ließ (frmMain_FormClosed bei GlobalRestartFlag), erbt dessen Umgebung: er endet mit ihm.
-				foreach (string pid in Directory.GetDirectories("/proc").Select(Path.GetFileName).Where(n => n.All(char.IsDigit)))
-					try
-					{
-						if (File.ReadAllText("/proc/" + pid + "/environ").Split('\0').Contains("EDITOR_ORDNER=" + ordner))
-							Process.GetProcessById(int.Parse(pid)).Kill();
-					}
-					catch { }
+				Neugestartete(ordner);
 				try { Directory.Delete(ordner, true); } catch { }
 			}
+		}
+
+		// Ein Editor, den der Test neu starten ließ (frmMain_FormClosed bei GlobalRestartFlag), erbt dessen Umgebung: er endet mit ihm.
+		static void Neugestartete(string ordner)
+		{
+			foreach (string pid in Directory.GetDirectories("/proc").Select(Path.GetFileName).Where(n => n.All(char.IsDigit)))
+				try
+				{
+					if (File.ReadAllText("/proc/" + pid + "/environ").Split('\0').Contains("EDITOR_ORDNER=" + ordner))
+						Process.GetProcessById(int.Parse(pid)).Kill();
+				}
+				catch { }
 		}
 
 		// Im Kindprozess: führt den Test aus, dessen Namen EDITOR_TEST trägt.
