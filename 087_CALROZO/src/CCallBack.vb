@@ -560,6 +560,7 @@ Public Class CCallBack
                                     If VDF(VDFGR, vdfPV + ix).SchreibenFlag = False Then
                                         VDF(VDFGR, vdfPV + ix).Wert = s1
                                         VDF(VDFGR, vdfPV + ix).GeändertFlag = True
+                                        VDF(VDFGR, vdfPV + ix).LastChangeDate = Now
                                     End If
                                 End If
                             Next
@@ -596,6 +597,7 @@ Public Class CCallBack
                                     VDF(VDFGR, vdfPV).SchreibenFlag = False
                                     VDF(VDFGR, vdfPV + ix).Wert = _snew
                                     VDF(VDFGR, vdfPV + ix).GeändertFlag = True
+                                    VDF(VDFGR, vdfPV + ix).LastChangeDate = Now
 
                                 End If
 

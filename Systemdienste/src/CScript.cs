@@ -4,7 +4,7 @@ using ScriptingInterfaces.Lannetec;
 /// <summary>
 /// Projektskript des Beispiels (Bild 65): zeigt, was ein Skript vom Laufzeitsystem erfährt, und
 /// ändert, was der Bediener sieht: Zeit, Bild, Benutzer, Meldungen, Texte, Felder und Variablen
-/// über ihren Globalnamen. Es schreibt nur GR 2 PV 150 bis 209 und den Text 2201, und es füllt die
+/// über ihren Globalnamen. Es schreibt nur GR 2 PV 150 bis 191, 214 bis 229 und den Text 2201, und es füllt die
 /// Tabelle auf Bild 12 (Feld 31), die sich erst zeigt, wenn ein Skript sie anlegt.
 /// </summary>
 public class CScript : IScript
@@ -56,9 +56,9 @@ public class CScript : IScript
 
         //================================ Variablen über ihren Globalnamen ===============================
         // Läufe des Skripts (GR 2 PV 155, VDF_Globalnamen.txt); die Zeit, zu der der Wert des
-        // Modbus-Kanals zuletzt kam (GR 0 PV 20)
+        // Modbus-Kanals sich zuletzt änderte (GR 0 PV 20)
         VDF.WriteInt("Dienste_Laeufe", (VDF.ReadInt("Dienste_Laeufe") + 1) % 30000, 0);
-        VDF.WriteASCII(2, 192, VDF.GetLastChangeDateString(0, 20), 0, 32);
+        VDF.WriteASCII(2, 214, VDF.GetLastChangeDateString(0, 20), 0, 32);
 
         //================================ Texte und Felder auf Bild 65 (Schalter auf GR 2 PV 156) =========
         if (CALROZO.GetPictureNumber() == 65)
