@@ -22,6 +22,7 @@ Public Class frmOnlineStatus
 
     Private Sub frmOnlineStatus_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
+            StaTUSleisteEnable(False)   ' das Fenster steht oben links, wo die Statusleiste liegt
             ' The height depends on whether messages are already queued. 230 shows the message
             ' list and 120 hides it, the same values the Debug check box uses.
             If DRANETRAMeldungen.Count > 0 Then
@@ -304,6 +305,7 @@ Public Class frmOnlineStatus
         FehlerStehtAnVeriegelung = False
         Timer1.Enabled = False
         glbOnlineStatusFensterDa = False
+        StaTUSleisteEnable(True)
     End Sub
 
     Private Sub lboxStatus_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lboxStatus.SelectedIndexChanged

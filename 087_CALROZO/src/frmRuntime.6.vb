@@ -299,14 +299,14 @@ Partial Public Class frmRuntime
         KeyStateTimer.Enabled = True
     End Sub
     ''' <summary>
-    ''' Stops blinking in every case; only Grau = True also hides the status bar, False leaves its
-    ''' visibility unchanged.
+    ''' Stops blinking in every case; only Grau = True (no alarm left) also clears MeldungStehtAn,
+    ''' which hides the status bar; False leaves its visibility unchanged.
     ''' </summary>
     Public Sub MSEntwarnung(ByVal Grau As Boolean)
         m_statusleiste.Blinken = False
         m_statusleiste.Grau = Grau
         If Grau Then
-            m_statusleiste.Hide()
+            m_statusleiste.MeldungStehtAn = False
         End If
     End Sub
 

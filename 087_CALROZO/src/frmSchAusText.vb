@@ -39,6 +39,7 @@ Public Class frmSchAusText
 
     Public Sub SetLocation(ByVal x As Integer, ByVal y As Integer)
         Me.Location = New Point(x, y)
+        m_Location = Me.Location
         m_Rectangle.X = x
         m_Rectangle.Y = y
 

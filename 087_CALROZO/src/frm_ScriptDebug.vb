@@ -54,11 +54,13 @@ Public Class frm_ScriptDebug
         ' Stops both timers so no tick runs while the form closes.
         Timer1.Enabled = False
         Timer2.Enabled = False
+        StaTUSleisteEnable(True)
     End Sub
 
     Private Sub frm_ScriptDebug_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.Left = glb_DesktopX + 5
         Me.Top = glb_DesktopY + 5
+        StaTUSleisteEnable(False)   ' das Fenster steht oben links, wo die Statusleiste liegt
     End Sub
 
     Private Sub frm_ScriptDebug_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
