@@ -17,6 +17,7 @@ Public Class FrmTxtReport
 
 
     Public Segment As Integer       ' für Name und Header
+    Private DateiIndex As Integer   ' gezeigte Datei der Liste, Go lädt die erste
 
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
@@ -314,16 +315,16 @@ kleinerNull:
 
         ' In segment 9 the text is kept in the hidden TextBox2 before TextBox1 is cleared.
         If Segment = 9 Then Me.TextBox2.Text = Me.TextBox1.Text
+        ' Die Liste hält die neueste Datei zuerst: Vor (1) zeigt die nächst neuere, Zurück (-1) die ältere.
+        If DateiIndex - Distance < 0 Or DateiIndex - Distance >= ListBox1.Items.Count Then Exit Sub
+        DateiIndex -= Distance
         Me.TextBox1.Text = Nothing
-        LastSegment = Me.Segment
-        ' LastSegment holds the segment that was shown when the report closes.
-        Me.Close()
+        LoadFile(CStr(ListBox1.Items(DateiIndex).Tag))
     End Sub
 
 
     Private Sub ButtonVor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonVor.Click
         Blaettern(1)
-        ' The timer is stopped only after Blaettern has already asked the form to close.
         Me.Timer1.Enabled = False
     End Sub
 

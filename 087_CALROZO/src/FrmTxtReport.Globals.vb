@@ -31,8 +31,6 @@ Partial Public Module ModGlobal
     Public Const ELO_DEVELOPER As Integer = 99
     ' leere Zeile für ausgefilterte Einträge
     Public gNix As String = ""
-    ' Segment des zuletzt geschlossenen Reports
-    Public LastSegment As Integer
     Public ActiveUserInternalPos As Integer
     Public SystemuserId As Integer
 

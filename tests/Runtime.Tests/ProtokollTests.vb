@@ -84,8 +84,8 @@ Public Class ProtokollTests
     ''' Das System-Log (LOG_Kat = Projektordner) hält den Bildwechsel und die Eingabe mit altem und
     ''' neuem Wert. Die Protokollansicht (Bild 41) zeigt beide; ihr Filter blendet das
     ''' Benutzerprotokoll aus, dann bleibt nur das Systemprotokoll. Der Text-Report (Bild 40,
-    ''' Aufruf "l") öffnet mit den Zeilen der Log-Datei und schließt mit Ende. Die Meldeansicht
-    ''' (Bild 42) filtert die Meldungen nach Text.
+    ''' Aufruf "l") öffnet mit den Zeilen der Log-Datei, blättert mit Zurück und Vor durch die
+    ''' Log-Dateien und schließt mit Ende. Die Meldeansicht (Bild 42) filtert die Meldungen nach Text.
     ''' </summary>
     <Fact>
     Public Sub Systemlog_ProtokollansichtMitFilter_TextReport_Meldeansicht()
@@ -124,7 +124,10 @@ Public Class ProtokollTests
                                End Function, 10), "Filter blendet das Benutzerprotokoll nicht aus")
             Assert.All(zeilen, Sub(z) Assert.Equal("11", z.Split("|"c)(1)))
 
-            ' Text-Report der Log-Datei
+            ' Text-Report der Log-Datei; Zurück zeigt die ältere Log-Datei, Vor wieder die des Tages
+            Dim aelter As String = Path.Combine(projekt, "01_01_20.VLO")
+            File.WriteAllText(aelter, "01.01.20|08:00:00|11|SYSTEM|1|0|Aeltere Log-Datei|" & vbCrLf, Text.Encoding.Unicode)
+            File.SetLastWriteTime(aelter, Now.AddDays(-1))
             Bild(40, 3)
             Klicken(Feld(Of CAufruf)(8))
             Dim bericht As FrmTxtReport = Nothing
@@ -132,6 +135,16 @@ Public Class ProtokollTests
                                    bericht = ImFenster(Function() Application.OpenForms.OfType(Of FrmTxtReport).FirstOrDefault)
                                    Return bericht IsNot Nothing AndAlso bericht.Visible
                                End Function, 10), "Text-Report öffnet nicht")
+            Assert.Contains("|5 Wert2|00000|34 DECIMAL INPUT", ImFenster(Function() bericht.TextBox1.Text))
+            ImFenster(Function()
+                          bericht.ButtonZuRueck.PerformClick()
+                          Return True
+                      End Function)
+            Assert.Contains("Aeltere Log-Datei", ImFenster(Function() bericht.TextBox1.Text))
+            ImFenster(Function()
+                          bericht.ButtonVor.PerformClick()
+                          Return True
+                      End Function)
             Assert.Contains("|5 Wert2|00000|34 DECIMAL INPUT", ImFenster(Function() bericht.TextBox1.Text))
             ImFenster(Function()
                           bericht.ButtonExit.PerformClick()
