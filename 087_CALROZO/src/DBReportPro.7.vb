@@ -173,10 +173,8 @@ Partial Public Class DBReportPro
                 _filterEndDate = endDate
                 _dateRangeSelected = True
 
-                'Tabelle löschen
-                If pr_stringTableItems IsNot Nothing Then
-                    pr_stringTableItems.Clear()
-                End If
+                'Tabelle löschen: Zeilen und Spalten, FillTable setzt die Spalten neu
+                ClearTable(Me, EventArgs.Empty)
                 Select Case pr_view
                     Case DBReportView.Diagram
                         'neue Werte laden

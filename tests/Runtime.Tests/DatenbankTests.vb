@@ -288,7 +288,7 @@ Public Class DatenbankTests
     ''' <summary>
     ''' Linienschreiber (Bild 51): ein Klick öffnet sein Menü; der Datumsfilter (frmDBReport_Filter)
     ''' bietet die Zeitspalte an und lädt nur die Zeilen des Zeitbereichs, die Einstellungen
-    ''' (frmDBReportSettings) zeigen die Kurven, die Tabellenansicht listet die Zeilen, ein Zoom-Rechteck
+    ''' (frmDBReportSettings) zeigen die Kurven, die Tabellenansicht listet die Zeilen (ein Filter ersetzt sie), ein Zoom-Rechteck
     ''' zeigt einen Ausschnitt.
     ''' </summary>
     <Fact>
@@ -339,6 +339,12 @@ Public Class DatenbankTests
             menü = Offen(Of DBReportProMenu)()
             Menüknopf(menü, menü.btnTable)
             Assert.True(Warten(Function() ImFenster(Function() lw.View = DBReportView.Table AndAlso lw.Controls.OfType(Of DBReportTable).Any AndAlso lw.Controls.OfType(Of DBReportTable).Single.Items.Count = 2), 10), "Tabellenansicht listet die Zeilen nicht")
+            ' Der Filter in der Tabellenansicht ersetzt ihre Zeilen und Spalten
+            ImFenster(Function()
+                          lw.SetFilter("Zeit", zeiten(2), zeiten(2))
+                          Return True
+                      End Function)
+            Assert.True(Warten(Function() ImFenster(Function() lw.Controls.OfType(Of DBReportTable).Single.Items.Count = 1 AndAlso lw.Controls.OfType(Of DBReportTable).Single.Columns.Count = 6), 10), "Filter der Tabellenansicht häuft Zeilen oder Spalten an")
             ImFenster(Function()
                           lw.SetView(DBReportView.Diagram)
                           Return True
