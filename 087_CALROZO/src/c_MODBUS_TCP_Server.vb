@@ -312,7 +312,7 @@ Public Class c_MODBUS_TCP_Server
                     Next
                     Fehlernummer = 133
                     Dim io_hi As Integer
-                    io_hi = client.LeseBuffer(10)
+                    io_hi = BitConverter.ToInt16(New Byte() {client.LeseBuffer(11), client.LeseBuffer(10)}, 0)
                     If ModGlobal.MODBUS_READONLY = False Then
                         [Global].SchreibePV16(CShort(io_hi), New ModGlobal.PVADR With {.GR = Convert.ToInt16(GrNr), .PV = Convert.ToInt16(PvNr), .BitAnzahl = 16, .Offset = 0}, -1)
                     End If

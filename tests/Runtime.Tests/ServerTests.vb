@@ -174,6 +174,9 @@ Public Class ServerTests
             Treiber.Kanal(2, 41, "127.0.0.1", "502")
             Treiber.Auftrag(2, 2, 7, 212, 6, 7 * 256 + 200, 1, "", 0)
             Assert.Equal(1234, Treiber.Warte(7, 212, 1234))
+            ' Ein Wort in Datenbereich 22 schreibt der Treiber mit Funktion 6: das ganze Wort, beide Bytes
+            Treiber.Auftrag(2, 3, 7, 222, 22, 7 * 256 + 203, 1, "", 0, 300)
+            Assert.True(Warten(Function() ModGlobal.VDF(7, 203).Wert = 300, 5), "Funktion 6 schreibt " & ModGlobal.VDF(7, 203).Wert & " statt 300")
             Treiber.Auftrag(2, 3, 7, 222, 6, 7 * 256 + 203, 1, "", 0, 88)
             Assert.True(Warten(Function() ModGlobal.VDF(7, 203).Wert = 88, 5), "Schreiben über den Modbus-Server kommt nicht an")
 
