@@ -100,7 +100,7 @@ Public Class frmDateiAuswahl
         ' Restores the remote-control setting saved in Load. This runs however the dialog
         ' ends, whether by OK, ESC or a close request.
         RemoteBildSteuerungAus = m_RemoteBildSteuerungAus
-        StaTUSleisteEnable(True)
+        fr.Invoke(New MethodInvoker(Sub() StaTUSleisteEnable(True)))
     End Sub
     Private Sub frmDateiAuswahl_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
         Dim KeyAscii As Integer = Asc(e.KeyChar)
@@ -123,7 +123,9 @@ Public Class frmDateiAuswahl
         ' This is the caller's position. It is replaced by the centred one whenever a sizing
         ' branch below runs.
         Me.Location = m_Location
-        StaTUSleisteEnable(False)   ' ohne Position steht die Auswahl oben links, wo die Statusleiste liegt
+        ' Ohne Position steht die Auswahl oben links, wo die Statusleiste liegt; die SQL-Rezepte
+        ' zeigen sie in ihrem eigenen Thread, die Statusleiste gehört dem Thread des Hauptfensters.
+        fr.Invoke(New MethodInvoker(Sub() StaTUSleisteEnable(False)))
 
 
         If MouseUnsichtbar Then
