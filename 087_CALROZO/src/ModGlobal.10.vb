@@ -767,7 +767,8 @@ Partial Public Module ModGlobal
 
 	''' <summary>
 	''' Disabling saves the blink and message state and clears it; enabling restores it. Two
-	''' disables in a row save the cleared state.
+	''' disables in a row save the cleared state. While disabled, SuppressTopMost keeps the bar
+	''' from being brought forward again, e.g. by a channel error.
 	''' </summary>
 	Public Sub StaTUSleisteEnable(ByVal Wert As Boolean)
 		Static Statusleiste_Blinken As Boolean
@@ -780,10 +781,12 @@ Partial Public Module ModGlobal
 			Statusleiste_MeldungStehtAn = fr.m_statusleiste.MeldungStehtAn
 			fr.m_statusleiste.Blinken = False
 			fr.m_statusleiste.MeldungStehtAn = False
+			fr.m_statusleiste.SuppressTopMost = True
 		Else
 			If Wert = Status Then
 				StatusleisteOnTop = True
 				fr.m_statusleiste.Blinken = Statusleiste_Blinken
+				fr.m_statusleiste.SuppressTopMost = False
 				fr.m_statusleiste.MeldungStehtAn = Statusleiste_MeldungStehtAn
 
 			End If
