@@ -499,6 +499,27 @@ namespace Editor.Tests
 			});
 		}
 
+		// Kommunikation -> DB-Verbindungen, PV verschieben, Whitelist und SNMP-Eigenschaften: jeder Text der
+		// Dialoge (Beschriftungen, Knöpfe, Gruppen, Registerkarten) steht in Sprachen.txt (ein fehlender
+		// Schlüssel zeigt "ERR: '<Schlüssel>'"); ohne SNMP_CFG.CSV ist der Servername mit dem Namen
+		// vorbelegt, den claClientSnmp als Vorgabe hat.
+		[Fact]
+		public void Dialoge_der_Kommunikation_zeigen_ihre_Texte()
+		{
+			Getrennt(ordner =>
+			{
+				Form db = Dialog<frmDBConnections>("CommunicationDBConnections_Click");
+				Form verschieben = Dialog<frmMovePV>("CommunicationPVMoveToolStripMenuItem_Click");
+				ImFenster(() => { Haupt.FrmWhitelistToolStripMenuItem_Click(Haupt, EventArgs.Empty); return true; });
+				frmWhitelistEditor liste = Offen<frmWhitelistEditor>();
+				frmSnmpKonfigurator snmp = Dialog<frmSnmpKonfigurator>(liste, "btn_SNMP_Eigenschaften_Click");
+				string[] texte = ImFenster(() => new Form[] { db, verschieben, liste, snmp }.SelectMany(f => global::Editor.Tests.Editor.Alle(f)
+					.Where(c => c is Label || c is ButtonBase || c is GroupBox || c is TabPage).Select(c => c.Text).Append(f.Text)).ToArray());
+				Assert.DoesNotContain(texte, t => t.StartsWith("ERR:") || t.StartsWith("*"));
+				Assert.Equal("CALLARO", ImFenster(() => snmp.txtName4.Text));
+			});
+		}
+
 		static string SnmpGet(int port, string oid)
 		{
 			using (var p = System.Diagnostics.Process.Start(new System.Diagnostics.ProcessStartInfo("snmpget", "-v 2c -c public -t 1 -r 0 -Oqv 127.0.0.1:" + port + " " + oid) { UseShellExecute = false, RedirectStandardOutput = true, RedirectStandardError = true }))
