@@ -1033,7 +1033,7 @@ Public Class CProtokollierung
         Dim spalten As IEnumerable(Of String) = Me.m_headers(slot).Where(Function(h, i) Me.m_dataTypes(slot)(i) <> DBDataTypes.DB_AutoIncrement AndAlso Me.m_dataTypes(slot)(i) <> DBDataTypes.DB_AutoIncrement_Primary).ToList
         If Not Me.m_DBProtokollsegmente(slot).InsertRows(rows, spalten) Then Return False
         SyncLock Me.m_lock(slot)
-            Me.m_params(slot).RemoveRange(0, Math.Min(rows.Count, Me.m_params(slot).Count))
+            Me.m_params(slot).RemoveAll(Function(r) rows.Contains(r))
         End SyncLock
         Return True
     End Function

@@ -375,7 +375,8 @@ Public Class DatenbankTests
             For Each wert As Short In New Short() {14, 41}
                 ModGlobal.VDF(7, 150).Wert = wert
                 Klicken(Feld(Of CSchalter)(10))
-                Assert.True(Warten(Function() ModGlobal.VDF(6, 200).Wert = 0 AndAlso File.Exists(csv) AndAlso File.ReadAllText(csv).Contains(";" & wert.ToString("00000") & ";"), 10), "Protokoll läuft nicht")
+                ' bis der Schreib-Thread des Segments fertig ist: eine Zeile, die kommt, während er schreibt, schreibt erst sein nächster Start
+                Assert.True(Warten(Function() ModGlobal.VDF(6, 200).Wert = 0 AndAlso Not CType(Privat(Global.CALROZO.Global.Protokollierung, "m_threadRunning"), Boolean())(8) AndAlso File.Exists(csv) AndAlso File.ReadAllText(csv).Contains(";" & wert.ToString("00000") & ";"), 10), "Protokoll läuft nicht")
             Next
             ProtokollTests.Bild(51, 13)
             Dim lw As DBReportPro = Feld(Of DBReportPro)(2)
