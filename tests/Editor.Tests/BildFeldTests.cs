@@ -587,8 +587,12 @@ namespace Editor.Tests
 
 				var vorher = Sätze(ordner, 1).Select(s => s.Nummer).ToList();
 				var bild1 = Bild(1, 0);
-				// der Mauszeiger über Bild 1 (Monos Fenster melden ihn beim Schließen des Dialogs wieder)
-				ImFenster(() => Cursor.Position = bild1.MyPicture.PointToScreen(new System.Drawing.Point(40, 30)));
+				// der Mauszeiger über Bild 1, sobald es an seinem Platz steht und ihn meldet
+				Assert.True(Warten(() => ImFenster(() =>
+				{
+					Cursor.Position = bild1.MyPicture.PointToScreen(new System.Drawing.Point(40, 30));
+					return bild1.GetPictureCursor == new System.Drawing.Point(40, 30);
+				}), 10), "Mauszeiger nicht über Bild 1");
 				var laden = Dialog<ValvoTra.frmMakroPreview>("FieldMacroLoadToolStripMenuItem_Click");
 				ImFenster(() =>
 				{
