@@ -793,7 +793,8 @@ namespace Editor.Tests
 				frmVDF_Vorgabe vorgabe = Offen<frmVDF_Vorgabe>();
 				Assert.NotEmpty(Meldung()); // das Beispiel sichert die VDF (VDFSichern): der Dialog sagt es
 				ImFenster(() => { vorgabe.txtVorgabe.Text = "1234"; Klick(vorgabe, "btnOK_Click"); return true; });
-				Assert.True(Warten(() => ImFenster(() => vorgabe.IsDisposed || !vorgabe.Visible), 10), "Vorgabe schließt nicht");
+				// ShowDialog kehrt unter Mono erst nach dem nächsten Aufruf auf dem Fenster-Thread zurück: OK erst, wenn die Vorgabe in der Zeile steht
+				Assert.True(Warten(() => ImFenster(() => Convert.ToString(vdf.Gruppe_Einzel[vdf.Gruppe_Einzel.Columns["clmVorgabe"].Index, 3].Value) == "1234"), 10), "Vorgabe steht nicht in der Zeile");
 				ImFenster(() => { Klick(vdf, "btnOK_Click"); return true; });
 				Speichern();
 
