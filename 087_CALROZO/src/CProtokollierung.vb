@@ -972,11 +972,13 @@ Public Class CProtokollierung
                 ' set since then is a new request. The word is read fresh inside the lock, so bits
                 ' changed by other code since the record started are kept.
                 If Me.InsertIntoTable(slot) Then
-                    SyncLock (ModGlobal.VDF)
-                        Dim SW As Short = LesePV16(Me.m_steuerWort)
-                        Dim mySW As Short = SetBits16(Convert.ToInt16(SW), 0, Convert.ToByte(slot), 1)
-                        If ModGlobal.SQLNORESET Then Global.CALROZO.Global.SchreibePV16(mySW, Me.m_steuerWort, -1)
-                    End SyncLock
+                    If ModGlobal.SQLNORESET Then
+                        SyncLock (ModGlobal.VDF)
+                            Dim SW As Short = LesePV16(Me.m_steuerWort)
+                            Dim mySW As Short = SetBits16(Convert.ToInt16(SW), 0, Convert.ToByte(slot), 1)
+                            Global.CALROZO.Global.SchreibePV16(mySW, Me.m_steuerWort, -1)
+                        End SyncLock
+                    End If
 
                     ' Clearing m_SQLActive lets SteuerwortPrüfen start the next SQL record for
                     ' this slot. Under SQLNORESET this is the only place that clears it after a
