@@ -26,6 +26,9 @@ Partial Public Class DRANETRA_Type
         Dim Fehlercode As Short = 0
 
         For Versuch As Integer = 1 To Fehlertoleranz
+            ' Jeder Versuch beginnt ohne den Fehler des vorigen
+            Fehlertext = ""
+            Fehlercode = 0
             Try
                 If SKS(St).Status = 0 Then Verbinden(St)
 

@@ -2,10 +2,11 @@
 
 Imports Xunit
 
-''' <summary>!V126Z; ?GR/PV/0/Bits§Adr gives §Adr#w;w;Z; !GR/PV/0/Bits#w;w; stores; with Gesperrt a read gets <>13 (no rights). Words by GR * 256 + PV.</summary>
+''' <summary>!V126Z; ?GR/PV/0/Bits§Adr gives §Adr#w;w;Z; !GR/PV/0/Bits#w;w; stores; with Gesperrt a read gets <>13 (no rights); the first Schweigen reads get no answer. Words by GR * 256 + PV.</summary>
 Public Class InternGeraet
     Public Worte As New Dictionary(Of Integer, Short)
     Public Gesperrt As Boolean
+    Public Schweigen As Integer
     Private Shared ReadOnly Latin1 As Text.Encoding = Text.Encoding.GetEncoding(28591)
     Private Shared ReadOnly Muster As New Text.RegularExpressions.Regex("^(!V\d+Z|\?(\d+)/(\d+)/\d+/(\d+)§(\d+/\d+/\d+/\d+)|!(\d+)/(\d+)/\d+/(\d+)#((?:-?\d+;)+))")
 
@@ -15,6 +16,8 @@ Public Class InternGeraet
         p.RemoveRange(0, Latin1.GetByteCount(m.Value))
         If m.Groups(2).Success AndAlso Gesperrt Then
             Return Latin1.GetBytes("<>13")
+        ElseIf m.Groups(2).Success AndAlso Schweigen > 0 Then
+            Schweigen -= 1
         ElseIf m.Groups(2).Success Then
             Dim a As String = "§" & m.Groups(5).Value & "#"
             For i As Integer = 0 To CInt(m.Groups(4).Value) \ 16 - 1
@@ -47,6 +50,18 @@ Public Class DRANETRA_0_Tests
             Laufzeit.Beenden(8)
         End Using
         Assert.Equal(11S, g.Worte(3 * 256 + 5))
+    End Sub
+
+    <Fact>
+    Public Sub LiestImZweitenVersuchNachEinerUnbeantwortetenAnfrage()
+        Dim g As New InternGeraet With {.Schweigen = 1}
+        g.Worte(3 * 256 + 6) = 42
+        Using d As New TcpGeraet(AddressOf g.Antwort)
+            Laufzeit.Kanal(8, 0, "127.0.0.1", d.Port.ToString)
+            Laufzeit.Auftrag(8, 2, 5, 26, 3, 6, 1, "", 1)
+            Laufzeit.Beenden(8)
+        End Using
+        Assert.Equal(42S, VDF(5, 26).Wert)
     End Sub
 
     <Fact>
