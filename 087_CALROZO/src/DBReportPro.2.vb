@@ -455,6 +455,8 @@ Partial Public Class DBReportPro
             ' carry over.
             _errorParsingValues = False
             BeginLoading()
+            'Tabelle der vorigen Tabelle löschen: die Ansicht kommt aus den Einstellungen der neuen
+            DeleteTable()
             Select Case pr_view
                 Case DBReportView.Diagram
                     loadThread = New Thread(AddressOf LoadValues)
@@ -462,6 +464,8 @@ Partial Public Class DBReportPro
                     loadThread.IsBackground = True
                     loadThread.Start()
                 Case DBReportView.Table
+                    'Table initialisieren
+                    InitTable()
                     fillThread = New Thread(AddressOf FillTable)
                     fillThread.IsBackground = True
                     fillThread.Start()

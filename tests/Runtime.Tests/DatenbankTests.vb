@@ -363,6 +363,72 @@ Public Class DatenbankTests
     End Sub
 
     ''' <summary>
+    ''' Linienschreiber, Tabellenliste (Menüknopf Dateien, frmProtokollFiles): in der Tabellenansicht, die das Schließen
+    ''' des Menüs für die Tabelle speichert, zeigt die noch einmal geladene Tabelle ihre Zeilen und Spalten einmal; eine
+    ''' andere Tabelle (ohne eigene Einstellungen: Diagramm) danach in der Tabellenansicht nur ihre eigenen, ein
+    ''' Datumsfilter darauf nur die Zeilen des Zeitbereichs.
+    ''' </summary>
+    <Fact>
+    Public Sub Linienschreiber_TabellenlisteLaedtTabelle()
+        Abfrage("DROP TABLE IF EXISTS calrozo_messwerte")
+        Abfrage("DROP TABLE IF EXISTS calrozo_zweite")
+        Abfrage("CREATE TABLE calrozo_zweite (Zeit DATETIME, Wert INT)")
+        Abfrage("INSERT INTO calrozo_zweite VALUES ('2026-01-01 10:00:00', 1), ('2026-01-02 10:00:00', 2)")
+        Getrennt(Befehlszeile, Sub(ordner)
+            ProtokollTests.Bild(50, 19)
+            For Each wert As Short In New Short() {11, 22}
+                ModGlobal.VDF(7, 150).Wert = wert
+                Klicken(Feld(Of CSchalter)(10))
+                Assert.True(Warten(Function() ModGlobal.VDF(6, 200).Wert = 0 AndAlso Zeilen("calrozo_messwerte", "Messwert1 = " & wert) = 1, 10), "Protokoll schreibt keine Zeile " & wert)
+            Next
+            ProtokollTests.Bild(51, 13)
+            Dim lw As DBReportPro = Feld(Of DBReportPro)(2)
+            Assert.True(Warten(Function() Werte(lw, 1).Length = 2, 10), "Linienschreiber lädt die Werte nicht")
+            ' Ein Klick öffnet das Menü oder schließt es
+            Dim klick As Action = Sub() ModGlobal.fr.BeginInvoke(New MethodInvoker(Sub() GetType(DBReportPro).GetMethod("DBReportPro_MouseUp", Alle).Invoke(lw, New Object() {lw, New MouseEventArgs(MouseButtons.Left, 1, 100, 100, 0)})))
+            ' Zeilen/Spalten der Tabellenansicht, sobald sie fertig geladen hat
+            Dim tabelle As Func(Of String) = Function()
+                                                 Assert.True(Warten(Function() ImFenster(Function() lw.View = DBReportView.Table AndAlso Not lw.IsLoading), 10), "Tabellenansicht lädt nicht")
+                                                 Return ImFenster(Function() lw.Controls.OfType(Of DBReportTable).Single.Items.Count & "/" & lw.Controls.OfType(Of DBReportTable).Single.Columns.Count)
+                                             End Function
+            klick()
+            Dim menü As DBReportProMenu = Offen(Of DBReportProMenu)()
+            Menüknopf(menü, menü.btnTable)
+            Assert.Equal("2/6", tabelle())
+            klick()
+            Assert.True(Warten(Function() ImFenster(Function() Not Application.OpenForms.OfType(Of DBReportProMenu).Any), 10), "Menü schließt nicht")
+            ' Menü, Dateien, die Tabelle gewählt, Laden
+            Dim laden As Action(Of String) = Sub(name)
+                                                 klick()
+                                                 menü = Offen(Of DBReportProMenu)()
+                                                 Menüknopf(menü, menü.btnFiles)
+                                                 Dim liste As frmProtokollFiles = Offen(Of frmProtokollFiles)()
+                                                 Assert.True(Warten(Function() ImFenster(Function() liste.lstFiles.Items.Contains(name)), 10), name & " fehlt in der Tabellenliste")
+                                                 ImFenster(Function()
+                                                               liste.lstFiles.SelectedItem = name
+                                                               liste.btnLoad.PerformClick()
+                                                               liste.Close()
+                                                               Return True
+                                                           End Function)
+                                             End Sub
+            laden("calrozo_messwerte")
+            Assert.Equal("2/6", tabelle())
+            laden("calrozo_zweite")
+            Assert.Equal(DBReportView.Diagram, ImFenster(Function() lw.View))
+            Assert.Equal(0, ImFenster(Function() lw.Controls.OfType(Of DBReportTable).Count))
+            klick()
+            menü = Offen(Of DBReportProMenu)()
+            Menüknopf(menü, menü.btnTable)
+            Assert.Equal("2/2", tabelle())
+            ImFenster(Function()
+                          lw.SetFilter("Zeit", #1/2/2026 10:00:00 AM#, #1/2/2026 10:00:00 AM#)
+                          Return True
+                      End Function)
+            Assert.Equal("1/2", tabelle())
+        End Sub)
+    End Sub
+
+    ''' <summary>
     ''' Firebird (DBMS 0, FirebirdSql.Data.FirebirdClient) eingebettet über Debians Firebird-3-Engine
     ''' (ServerType=1, libfbclient): die Verbindung Messwerte auf eine Datenbankdatei im Projektordner;
     ''' das Protokoll legt seine Tabelle samt Autowert an und schreibt, der Linienschreiber liest.
