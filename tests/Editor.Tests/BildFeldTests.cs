@@ -98,7 +98,9 @@ namespace Editor.Tests
 
 		// Trägt im Eigenschaftsfenster (frmProperties) in die Zeile der Eigenschaft name den Text ein,
 		// wie der Benutzer ihn tippt (der Konverter der Eigenschaft liest ihn); false, wenn das
-		// gewählte Feld die Eigenschaft nicht hat oder den Wert nicht nimmt.
+		// gewählte Feld die Eigenschaft nicht hat oder den Wert nicht nimmt. Monos SetValue meldet
+		// auch einen Wert, der schon steht, mit false (ein neues Feld liegt, wo der Mauszeiger zuletzt
+		// über dem Bild stand, nach dem Makrotest bei 40/30).
 		static bool Eintragen(string name, string text)
 		{
 			var grid = Feld<PropertyGrid>(Global<ValvoTra.frmProperties>("frmProperties0"), "PropertyGrid");
@@ -107,7 +109,7 @@ namespace Editor.Tests
 			while (g.Parent != null) g = g.Parent;
 			GridItem zeile = Zeilen(g).FirstOrDefault(z => z.PropertyDescriptor != null && z.PropertyDescriptor.Name == name);
 			if (zeile == null) return false;
-			return (bool)zeile.GetType().GetMethod("SetValue", Alles).Invoke(zeile, new object[] { text, null });
+			return (bool)zeile.GetType().GetMethod("SetValue", Alles).Invoke(zeile, new object[] { text, null }) || zeile.PropertyDescriptor.Converter.ConvertToString(zeile.Value) == text;
 		}
 
 		// Bild -> Neu: der Bildassistent legt Bild nr (800 x 600, eine Farbe) an; es öffnet sich.
@@ -471,6 +473,26 @@ namespace Editor.Tests
 			});
 		}
 
+		// Eine vergebene Nummer (2; unter ihr ist auch 1 vergeben) im Feld des neuen Bildes von Bild -> Kopieren (frmCopy) und
+		// von Bild -> Neu (Bildassistent): das Feld kehrt zur freien Nummer 3 zurück, so dass kein Bild überschrieben wird.
+		[Fact]
+		public void Vergebene_Bildnummer_wird_nicht_genommen()
+		{
+			Getrennt(ordner =>
+			{
+				Func<Form, string, int> vergeben = (dlg, feld) => ImFenster(() =>
+				{
+					var nud = Feld<NumericUpDown>(dlg, feld);
+					nud.Value = 2;
+					return (int)nud.Value;
+				});
+				var kopieren = Dialog<ValvoTra.frmCopy>("PictureCopyToolStripMenuItem_Click");
+				Assert.Equal(3, vergeben(kopieren, "nudNew"));
+				ImFenster(() => { kopieren.Close(); return true; });
+				Assert.Equal(3, vergeben(Dialog<ValvoTra.frmPictureWizard>("PictureNewToolStripMenuItem_Click"), "nudNumber"));
+			});
+		}
+
 		// Antwortet auf die Meldung (MsgBox) des Editors mit dem Knopf antwort.
 		static void Antworten(DialogResult antwort)
 		{
@@ -779,6 +801,8 @@ namespace Editor.Tests
 					Feld<Button>(größe, "btnCreatePicture").PerformClick();
 					return true;
 				});
+				// ResizeContainer ändert die Größe erst, wenn ShowDialog zurückkehrt
+				Assert.True(Warten(() => ImFenster(() => Haupt.currentPicture.MyPicture.Image.Width == 300), 10));
 				Speichern();
 
 				Assert.Equal("Kessel neu", File.ReadAllLines(Path.Combine(b, "Container.txt"))[nr]);
@@ -838,7 +862,8 @@ namespace Editor.Tests
 				ImFenster(() => Haupt.BeginInvoke(new Action(() => Klick(Haupt, "FieldNumberingVertikalToolStripMenuItem_Click"))));
 				Antworten(DialogResult.Yes);
 				var spalten = vorher.OrderBy(s => s.X).ThenBy(s => s.Y).ToList();
-				Assert.True(Warten(() => ImFenster(() => bild.MyPicture.Controls.OfType<ValvoTra.Feld>().Single(f => f.Left == spalten[0].X && f.Top == spalten[0].Y).FeldNummer == 1), 10), "nicht nummeriert");
+				// bis jedes Feld seine Nummer hat (die Aufrufe des Tests laufen auch in der Schleife der Meldung, vor der Nummerierung)
+				Assert.True(Warten(() => ImFenster(() => spalten.Select(v => bild.MyPicture.Controls.OfType<ValvoTra.Feld>().Single(f => f.Left == v.X && f.Top == v.Y).FeldNummer).SequenceEqual(Enumerable.Range(1, spalten.Count))), 10), "nicht nummeriert");
 				ImFenster(() =>
 				{
 					var explorer = Global<ValvoTra.frmFeldExplorer>("frmFeldExplorer0");

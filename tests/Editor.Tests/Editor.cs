@@ -22,11 +22,12 @@ namespace Editor.Tests
 
 		public static ValvoTra.frmMain Haupt => Application.OpenForms.OfType<ValvoTra.frmMain>().FirstOrDefault();
 
-		// Test(ordner): ordner hält Beispiel.prj und Beispiel/; mitProjekt = false startet ohne Projekt.
+		// Test(ordner): ordner hält Beispiel.prj und Beispiel/; mitProjekt = false startet ohne Projekt, befehlszeile = true
+		// mit Beispiel.prj auf der Befehlszeile (wie ein Aufrufer von außen den Editor startet).
 		// Mit danach beendet der Test den Editor selbst (frmMain_FormClosed beendet den Prozess):
 		// danach(ordner) prüft im Testprozess, und die Einstellungen, die der Editor beim Beenden
 		// neben sich schreibt, werden wiederhergestellt.
-		public static void Getrennt(Action<string> test, bool mitProjekt = true, int sekunden = 240, Action<string> danach = null)
+		public static void Getrennt(Action<string> test, bool mitProjekt = true, int sekunden = 240, Action<string> danach = null, bool befehlszeile = false)
 		{
 			string ordner = Environment.GetEnvironmentVariable("EDITOR_ORDNER");
 			if (Environment.GetEnvironmentVariable("EDITOR_TEST") != null)
@@ -36,7 +37,7 @@ namespace Editor.Tests
 					try
 					{
 						Assert.True(Warten(() => ImFenster(() => Haupt != null && Haupt.dockPanel.Contents.OfType<ValvoTra.frmProperties>().Any()), 60), "Editor startet nicht");
-						if (mitProjekt)
+						if (mitProjekt && !befehlszeile)
 						{
 							ImFenster(() => { Haupt.openProjectFile(Path.Combine(ordner, "Beispiel.prj")); return true; });
 							Assert.True(Warten(() => ImFenster(() => Haupt.dockPanel.Documents.OfType<ValvoTra.FrmBild>().Any()), 60), "Projekt öffnet nicht");
@@ -71,7 +72,7 @@ namespace Editor.Tests
 				Directory.CreateDirectory(Path.GetDirectoryName(ziel));
 				File.Copy(datei, ziel);
 			}
-			ProcessStartInfo psi = new ProcessStartInfo("mono", "--debug \"" + new Uri(typeof(Editor).Assembly.CodeBase).LocalPath + "\"")
+			ProcessStartInfo psi = new ProcessStartInfo("mono", "--debug \"" + new Uri(typeof(Editor).Assembly.CodeBase).LocalPath + "\"" + (befehlszeile ? " \"" + Path.Combine(ordner, "Beispiel.prj") + "\"" : ""))
 			{
 				UseShellExecute = false,
 				RedirectStandardOutput = true,
@@ -80,7 +81,7 @@ namespace Editor.Tests
 			};
 			psi.EnvironmentVariables["EDITOR_TEST"] = aufrufer.DeclaringType.FullName + "." + aufrufer.Name;
 			psi.EnvironmentVariables["EDITOR_ORDNER"] = ordner;
-			string[] einstellungen = { "VSettings.xml", "dockWindows.xml", "\\dockWindows.xml", "FontReplace" };
+			string[] einstellungen = { "VSettings.xml", "dockWindows.xml", "FontReplace" };
 			byte[][] vorher = einstellungen.Select(n => File.Exists(Path.Combine(Basis, n)) ? File.ReadAllBytes(Path.Combine(Basis, n)) : null).ToArray();
 			try
 			{

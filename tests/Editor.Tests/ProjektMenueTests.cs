@@ -249,13 +249,16 @@ namespace Editor.Tests
 				Assert.True(Warten(() => Titel().EndsWith("Beispiel"), 60), "Original öffnet nicht aus der Liste: " + Titel());
 			});
 		}
-		// Projekt -> Neu (frmProjectWizard): Name, Ordner (getippt), Zielsystem, Feldstil, Kanal; der Editor
+		// Projekt -> Neu (frmProjectWizard) nach einem Start mit dem Projekt auf der Befehlszeile (ohne Eintrag in den
+		// zuletzt geöffneten Projekten) und mit offenem Bild: Name, Ordner (getippt), Zielsystem, Feldstil, Kanal; der Editor
 		// öffnet das neue Projekt aus dem gewählten Ordner, die Laufzeit baut sein Startbild.
 		[Fact]
 		public void Neu_Assistent_legt_Projekt_an_das_die_Laufzeit_laedt()
 		{
 			Getrennt(ordner =>
 			{
+				ImFenster(() => Haupt.Load_Existing_Picture(Path.Combine(ordner, "Beispiel.prj"), 1));
+				WartenAufBild("Start[0001]");
 				Klicken("ProjectNewToolStripMenuItem");
 				Form assistent = Fenster<ValvoTra.frmProjectWizard>();
 				ImFenster(() => Teil<TextBox>(assistent, "txtProjectName").Text = "Neu");
@@ -270,7 +273,7 @@ namespace Editor.Tests
 				Assert.True(Warten(() => Titel().EndsWith("Neu"), 60), "Neues Projekt ist nicht offen: " + Titel());
 				Assert.True(Warten(() => ImFenster(() => Haupt.dockPanel.Documents.OfType<ValvoTra.FrmBild>().Any(b => b.Nr == 1)), 60), "Startbild öffnet nicht");
 				Assert.StartsWith("BILD Start 1\nBILD 1: ", LaufzeitZeigt(Directory.GetFiles(ordner, "Neu.*").Single()));
-			});
+			}, befehlszeile: true);
 		}
 
 		// Projekt -> Eigenschaften (frmProjektEigenschaften): ein anderes Startbild, Speichern; die
@@ -430,6 +433,30 @@ namespace Editor.Tests
 				Drücken(Fenster<ValvoTra.frmSaveDialog>(), "btnYes");
 				Thread.Sleep(-1);
 			}, danach: ordner => Assert.Equal(new Size(320, 240), Bildgröße(Path.Combine(ordner, "Beispiel", "BILD_001.png"))));
+		}
+		// Die zuletzt geöffneten Projekte (RecentProjectList.SaveAsXML, wie das Ende des Editors sie schreibt) liest der nächste
+		// Start (loadFromXML) aus derselben Datei: das geöffnete Beispiel steht zuerst. Das Ende (frmMain_FormClosing) schreibt
+		// das Fensterlayout nach dockWindows.xml, das der Start lädt. (Monos XmlReader liest einen Pfad mit '\' wie mit '/':
+		// eine Datei namens \VSettings.xml ließe auch einen Start, der diesen Namen prüft, die Liste lesen.)
+		[Fact]
+		public void Ende_merkt_zuletzt_geoeffnete_Projekte_und_Fensterlayout()
+		{
+			Getrennt(ordner =>
+			{
+				string basis = AppDomain.CurrentDomain.BaseDirectory;
+				File.Delete(Path.Combine(basis, "\\VSettings.xml"));
+				File.Delete(Path.Combine(basis, "dockWindows.xml"));
+				var liste = new ValvoTra.RecentProjectList();
+				ImFenster(() =>
+				{
+					((ValvoTra.RecentProjectList)typeof(ValvoTra.frmMain).Assembly.GetType("ValvoTra.GlobalFile").GetField("recentProjects").GetValue(null)).SaveAsXML();
+					liste.loadFromXML();
+					typeof(ValvoTra.frmMain).GetMethod("frmMain_FormClosing", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(Haupt, new object[] { Haupt, new FormClosingEventArgs(CloseReason.UserClosing, false) });
+					return true;
+				});
+				Assert.Equal(Path.Combine(ordner, "Beispiel.prj"), liste[0]?.fileName);
+				Assert.Contains("ValvoTra.frmProperties", File.ReadAllText(Path.Combine(basis, "dockWindows.xml")));
+			}, danach: ordner => { });
 		}
 		// Projekt -> Exportieren (zip.exe) und Importieren (unzip.exe) in einen anderen Ordner: das
 		// eingelesene Projekt ist offen, die Laufzeit zeigt es wie das Original; nach dem Export öffnet

@@ -175,18 +175,18 @@ namespace ValvoTra
 			return nr >= 1 && (nr > namen.Length || namen[nr - 1] == null);
 		}
 
-		// Erste freie Bildnummer ab start (aufwärts, oder abwärts mit abwärts = true); 0, wenn keine frei ist.
+		// Erste freie Bildnummer ab start (aufwärts, oder abwärts mit abwärts = true); -1, wenn keine frei ist.
 		public static int getFirstFreePicture(int start, bool abwärts = false)
 		{
 			int max = Math.Max(GlobalFile.glbProject.BildNamen.Length, 1);
 			for (int nr = start; nr >= 1 && nr <= max; nr += abwärts ? -1 : 1)
 				if (PictureIsFree(nr)) return nr;
-			return 0;
+			return -1;
 		}
 
 		public static bool freePicturesAvailable()
 		{
-			return getFirstFreePicture(1) > 0;
+			return getFirstFreePicture(1) > -1;
 		}
 
 		#endregion

@@ -326,7 +326,7 @@ namespace ValvoTra
             string strFile;
             // The path is built by hand here, while SaveAsXML uses Path.Combine; both give the
             // same file.
-            if (GlobalFile.SysPath.EndsWith("\\") == true)
+            if (GlobalFile.SysPath.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString()) == true)
             {
                 strFile = GlobalFile.SysPath + "VSettings.xml";
             }

@@ -170,8 +170,8 @@ namespace ValvoTra
 		{
 			string filename;
 			// Both branches produce the same path; the check only keeps a separator from being
-			// doubled when SysPath ends with a backslash.
-			if ((GlobalFile.SysPath.EndsWith("\\")))
+			// doubled when SysPath ends with the separator.
+			if ((GlobalFile.SysPath.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString())))
 			{
 				filename = GlobalFile.SysPath + "VSettings.xml";
 			}
@@ -243,7 +243,7 @@ namespace ValvoTra
 
 			try
 			{
-				if ((GlobalFile.SysPath.EndsWith("\\")))
+				if ((GlobalFile.SysPath.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString())))
 				{
 					filename = GlobalFile.SysPath + "VSettings.xml";
 				}

@@ -459,9 +459,9 @@ namespace ValvoTra
         {
             //Sicherungsdatei festlegen
             string sSettingsfile;
-            // Both branches build the same file path, with or without a trailing backslash on
+            // Both branches build the same file path, with or without a trailing separator on
             // SysPath; loadCellSettings must use the same file name.
-            if (GlobalFile.SysPath.EndsWith(@"\") == true) 
+            if (GlobalFile.SysPath.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString()) == true) 
             {
                 sSettingsfile = GlobalFile.SysPath + "VSettings.xml";
             }
@@ -551,7 +551,7 @@ namespace ValvoTra
         {
             //Sicherungsdatei festlegen
             string sSettingsfile;
-            if (GlobalFile.SysPath.EndsWith(@"\") == true)
+            if (GlobalFile.SysPath.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString()) == true)
             {
                 sSettingsfile = GlobalFile.SysPath + "VSettings.xml";
             }

@@ -505,7 +505,7 @@ namespace ValvoTra
 				}
 
 				//save last layout
-				dockPanel.SaveAsXml(GlobalFile.SysPath + "\\dockWindows.xml");
+				dockPanel.SaveAsXml(System.IO.Path.Combine(GlobalFile.SysPath, "dockWindows.xml"));
 
 				GlobalFile.frmFeldExplorer0.saveCellSettings();
 				GlobalFile.frmPictureListe0.saveCellSettings();
@@ -521,12 +521,12 @@ namespace ValvoTra
 
 		private void UpdateOpenPictureList()
 		{
-			// When the list is empty nothing is cleared, but addPicture and ActivePicture below
-			// still index item 0 and throw if any picture is open.
-			if (GlobalFile.recentProjects.Count > 0)
+			// Without a recent project (a project given on the command line) there is no list to update.
+			if (GlobalFile.recentProjects.Count == 0)
 			{
-				GlobalFile.recentProjects[0].ClearPictures();
+				return;
 			}
+			GlobalFile.recentProjects[0].ClearPictures();
 			List<FrmBild> list = new List<FrmBild>();
 			IDockContent dockContent = null;
 			int num = 0;

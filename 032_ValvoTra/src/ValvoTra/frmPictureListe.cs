@@ -626,7 +626,7 @@ namespace ValvoTra
         public void saveCellSettings()
         {
             string xmlPath;
-            if (GlobalFile.SysPath.EndsWith(@"\"))
+            if (GlobalFile.SysPath.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString()))
             {
                 xmlPath = GlobalFile.SysPath + @"VSettings.xml";
             }
@@ -711,7 +711,7 @@ namespace ValvoTra
         public void loadCellSettings()
         {
             string xmlPath;
-            if (GlobalFile.SysPath.EndsWith(@"\"))
+            if (GlobalFile.SysPath.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString()))
             {
                 xmlPath = GlobalFile.SysPath + @"VSettings.xml";
             }
