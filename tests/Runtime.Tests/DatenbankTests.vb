@@ -280,6 +280,11 @@ Public Class DatenbankTests
         End Sub)
     End Sub
 
+    ''' <summary>Ein Klick auf den Linienschreiber: öffnet sein Menü oder schließt es.</summary>
+    Private Shared Sub Linienschreiberklick(ByVal lw As DBReportPro)
+        ModGlobal.fr.BeginInvoke(New MethodInvoker(Sub() GetType(DBReportPro).GetMethod("DBReportPro_MouseUp", Alle).Invoke(lw, New Object() {lw, New MouseEventArgs(MouseButtons.Left, 1, 100, 100, 0)})))
+    End Sub
+
     ''' <summary>Ein Knopf des Linienschreiber-Menüs, wie sein Klick ihn auslöst.</summary>
     Private Shared Sub Menüknopf(ByVal Menü As DBReportProMenu, ByVal Knopf As PictureBox)
         ModGlobal.fr.BeginInvoke(New MethodInvoker(Sub() Menü.GetType.GetMethod("btnClicked", Alle).Invoke(Menü, New Object() {Knopf, EventArgs.Empty})))
@@ -309,7 +314,7 @@ Public Class DatenbankTests
             Assert.True(Warten(Function() Werte(lw, 1).Length = 3, 10), "Linienschreiber lädt die Werte nicht")
 
             ' Klick: das Menü, daraus der Datumsfilter über die zweite und dritte Zeile
-            ModGlobal.fr.BeginInvoke(New MethodInvoker(Sub() GetType(DBReportPro).GetMethod("DBReportPro_MouseUp", Alle).Invoke(lw, New Object() {lw, New MouseEventArgs(MouseButtons.Left, 1, 100, 100, 0)})))
+            Linienschreiberklick(lw)
             Dim menü As DBReportProMenu = Offen(Of DBReportProMenu)()
             Menüknopf(menü, menü.btnFilter)
             Dim filter As frmDBReport_Filter = Offen(Of frmDBReport_Filter)()
@@ -384,22 +389,20 @@ Public Class DatenbankTests
             ProtokollTests.Bild(51, 13)
             Dim lw As DBReportPro = Feld(Of DBReportPro)(2)
             Assert.True(Warten(Function() Werte(lw, 1).Length = 2, 10), "Linienschreiber lädt die Werte nicht")
-            ' Ein Klick öffnet das Menü oder schließt es
-            Dim klick As Action = Sub() ModGlobal.fr.BeginInvoke(New MethodInvoker(Sub() GetType(DBReportPro).GetMethod("DBReportPro_MouseUp", Alle).Invoke(lw, New Object() {lw, New MouseEventArgs(MouseButtons.Left, 1, 100, 100, 0)})))
             ' Zeilen/Spalten der Tabellenansicht, sobald sie fertig geladen hat
             Dim tabelle As Func(Of String) = Function()
                                                  Assert.True(Warten(Function() ImFenster(Function() lw.View = DBReportView.Table AndAlso Not lw.IsLoading), 10), "Tabellenansicht lädt nicht")
                                                  Return ImFenster(Function() lw.Controls.OfType(Of DBReportTable).Single.Items.Count & "/" & lw.Controls.OfType(Of DBReportTable).Single.Columns.Count)
                                              End Function
-            klick()
+            Linienschreiberklick(lw)
             Dim menü As DBReportProMenu = Offen(Of DBReportProMenu)()
             Menüknopf(menü, menü.btnTable)
             Assert.Equal("2/6", tabelle())
-            klick()
+            Linienschreiberklick(lw)
             Assert.True(Warten(Function() ImFenster(Function() Not Application.OpenForms.OfType(Of DBReportProMenu).Any), 10), "Menü schließt nicht")
             ' Menü, Dateien, die Tabelle gewählt, Laden
             Dim laden As Action(Of String) = Sub(name)
-                                                 klick()
+                                                 Linienschreiberklick(lw)
                                                  menü = Offen(Of DBReportProMenu)()
                                                  Menüknopf(menü, menü.btnFiles)
                                                  Dim liste As frmProtokollFiles = Offen(Of frmProtokollFiles)()
@@ -416,7 +419,7 @@ Public Class DatenbankTests
             laden("calrozo_zweite")
             Assert.Equal(DBReportView.Diagram, ImFenster(Function() lw.View))
             Assert.Equal(0, ImFenster(Function() lw.Controls.OfType(Of DBReportTable).Count))
-            klick()
+            Linienschreiberklick(lw)
             menü = Offen(Of DBReportProMenu)()
             Menüknopf(menü, menü.btnTable)
             Assert.Equal("2/2", tabelle())
