@@ -208,6 +208,27 @@ namespace Editor.Tests
 			}, mitProjekt: false);
 		}
 
+		// Projekt -> Öffnen, der Knopf des Standardordners (Button4, der Ordner aus den Einstellungen), Doppelklick auf die
+		// erste Zeile: das Projekt dieser Zeile öffnet.
+		[Fact]
+		public void Oeffnen_Standardordner_Doppelklick_oeffnet_erste_Zeile()
+		{
+			Getrennt(ordner =>
+			{
+				// der Dialog öffnet im Ordner des zuletzt geöffneten Projekts, mit seiner Zeile gewählt
+				Type globalFile = typeof(ValvoTra.frmMain).Assembly.GetType("ValvoTra.GlobalFile");
+				globalFile.GetField("openProjectPath").SetValue(null, ordner);
+				globalFile.GetField("DefaultProjectDirectory").SetValue(null, ordner + Path.DirectorySeparatorChar);
+				Klicken("ProjectOpenToolStripMenuItem");
+				Form dlg = Fenster<ValvoTra.frmProjektDialog>();
+				Drücken(dlg, "Button4");
+				DataGridView liste = Teil<DataGridView>(dlg, "dgvProjects");
+				ImFenster(() => typeof(DataGridView).GetMethod("OnCellMouseDoubleClick", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(liste, new object[] { new DataGridViewCellMouseEventArgs(0, 0, 5, 5, new MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0)) }));
+				Assert.True(Zu(dlg), "Projektdialog schließt nicht");
+				Assert.True(Warten(() => Titel().EndsWith("Beispiel"), 60), "Beispiel öffnet nicht: " + Titel());
+			}, mitProjekt: false);
+		}
+
 		// Projekt -> Löschen (frmProjektDialog, frmDeleteDialog) löscht das offene Projekt; die Menüs
 		// sind danach wieder grau.
 		[Fact]

@@ -847,6 +847,13 @@ namespace ValvoTra
                     break;
             }
 
+            // As after the folder browser, the file name follows the current row; Save As keeps
+            // the typed name.
+            if (m_mode != DialogMode.SaveProjectAs && dgvProjects.RowCount > 0)
+            {
+                FileName = dgvProjects[0, dgvProjects.CurrentCell.RowIndex].Value.ToString();
+            }
+
             // After changing folder the old selection is no longer valid, so OK is turned off
             // except where it depends on the name box or folder, not on a row.
             if (m_mode != DialogMode.SaveProjectAs & m_mode != DialogMode.ImportProject)
