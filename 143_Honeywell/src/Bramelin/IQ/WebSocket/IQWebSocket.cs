@@ -100,11 +100,10 @@ namespace Honeywell.Bramelin.IQ.WebSocket
             {
                 if ((m_WorkStream != null) && (m_Socket != null) && (m_Socket.Connected))
                 {
-                    bool blocked = m_Socket.Blocking;
                     try
                     {
+                        // The socket stays blocking: a read of the receive thread that starts while it is non-blocking fails (would block) and ends the connection.
                         byte[] tmp = new byte[1];
-                        m_Socket.Blocking = false;
                         m_Socket.Send(tmp, 0, 0);
                         isok = true;
                     }
@@ -119,10 +118,6 @@ namespace Honeywell.Bramelin.IQ.WebSocket
                                 isok = true;
                             }
                         }
-                    }
-                    finally
-                    {
-                        m_Socket.Blocking = blocked;
                     }
                 }
 
