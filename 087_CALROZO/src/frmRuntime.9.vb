@@ -385,13 +385,15 @@ Partial Public Class frmRuntime
 
                 ' Walking backward keeps the indexes of controls not yet visited valid if the
                 ' collection shrinks. The region and background image are released before the
-                ' control itself is disposed.
+                ' control itself is disposed; a field that holds the screen's own background
+                ' (transparent fields) leaves it to the screen, which paints with it until the
+                ' next picture replaces it.
                 For cx = cx - 1 To 0 Step -1
                     If Controls(cx) IsNot Nothing Then
                         If TypeOf Controls(cx) Is CSteuerelement Then
                             xf = CType(Controls(cx), CSteuerelement)
                             xf.RemoveRegion()
-                            If xf.Hintergrundbild IsNot Nothing Then
+                            If xf.Hintergrundbild IsNot Nothing AndAlso xf.Hintergrundbild IsNot m_Hintergrundbild Then
                                 xf.Hintergrundbild.Dispose()
                                 xf.Hintergrundbild = Nothing
                             End If

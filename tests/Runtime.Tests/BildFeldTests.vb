@@ -22,13 +22,17 @@ Public Class BildFeldTests
         {29, "CTabelle"}, {31, "CMenüSchalter"}, {33, "CMediaFeld"}, {34, "DBReportPro"}, {35, "Skala"},
         {36, "DBDataProvider"}, {37, "Systemfeld"}, {38, "LogView"}, {39, "CChart"}, {40, "CTimeLine"}}
 
+    ''' <summary>Menüknopf 25 auf Bild 1 (Aufruf "24") baut Bild 25.</summary>
+    Private Shared Sub Bild25()
+        Dim knopf As CMenü = ImFenster(Function() ModGlobal.fr.Controls.OfType(Of CMenü).First(Function(c) c.Feldnummer = 25))
+        ModGlobal.fr.BeginInvoke(New MethodInvoker(Sub() GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(knopf, New Object() {EventArgs.Empty})))
+        Assert.True(Warten(Function() ModGlobal.fr.BildIndex = 25, 20), "Bild 25 wurde nicht gebaut")
+    End Sub
+
     <Fact>
     Public Sub Bild25_vom_Editor_zeigt_jedes_Feld_mit_Typ_Lage_und_PV()
         Getrennt(Befehlszeile, Sub(ordner)
-            ' Menüknopf 25 auf Bild 1 (Aufruf "24")
-            Dim knopf As CMenü = ImFenster(Function() ModGlobal.fr.Controls.OfType(Of CMenü).First(Function(c) c.Feldnummer = 25))
-            ModGlobal.fr.BeginInvoke(New MethodInvoker(Sub() GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(knopf, New Object() {EventArgs.Empty})))
-            Assert.True(Warten(Function() ModGlobal.fr.BildIndex = 25, 20), "Bild 25 wurde nicht gebaut")
+            Bild25()
 
             Dim b As Byte() = File.ReadAllBytes(Path.Combine(ordner, "Beispiel", "FELDB025"))
             Dim felder As Dictionary(Of Integer, CSteuerelement) = ImFenster(Function() ModGlobal.fr.Controls.OfType(Of CSteuerelement).ToDictionary(Function(c) c.Feldnummer))
@@ -47,6 +51,26 @@ Public Class BildFeldTests
             Next
             Assert.Equal(38, typen.Count)
             Assert.Equal(35, typen.Where(Function(t) Klassen.ContainsKey(t)).Count)
+        End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Abbau von Bild 25 (ClearMem vor dem nächsten Bild): Skala und Linienschreiber halten den
+    ''' Hintergrund des Bildes; das Fenster zeichnet danach weiter mit ihm (der Linienschreiber lässt
+    ''' beim Abbau, solange er lädt, die Nachrichten und damit das Zeichnen laufen).
+    ''' </summary>
+    <Fact>
+    Public Sub Bild25_Abbau_laesst_dem_Fenster_seinen_Hintergrund()
+        Getrennt(Befehlszeile, Sub(ordner)
+            Bild25()
+            ImFenster(Function()
+                          Dim fr As frmRuntime = ModGlobal.fr
+                          fr.ClearMem()
+                          Using b As New Drawing.Bitmap(fr.Width, fr.Height)
+                              fr.DrawToBitmap(b, New Drawing.Rectangle(0, 0, fr.Width, fr.Height))
+                          End Using
+                          Return True
+                      End Function)
         End Sub)
     End Sub
 
