@@ -65,7 +65,8 @@ rt.SetWithDeviceScan(true); rt.SetWithProperties(true); rt.StartClient(""127.0.0
 for (int n = 0; n < 500 && rt.GetDevicesObjectNames().Select(""DeviceID = 1236"").Length == 0; n++) Thread.Sleep(10);
 rt.StopClient();
 Thread.Sleep(1500);
-print(rt.GetDevicesObjectNames().Select(""DeviceID = 1236"").Length);");
+print(rt.GetDevicesObjectNames().Select(""DeviceID = 1236"").Length);
+geraet.Dispose();");
             try
             {
                 var p = Process.Start(new ProcessStartInfo("csharp", "-r:\"" + Path.Combine(dir, "BACnet.dll") + "\" -r:\"" + Path.Combine(dir, "BACnetRuntime.dll") + "\" -r:System.Data \"" + skript + "\"")
