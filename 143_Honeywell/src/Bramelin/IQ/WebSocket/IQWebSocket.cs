@@ -107,17 +107,9 @@ namespace Honeywell.Bramelin.IQ.WebSocket
                         m_Socket.Send(tmp, 0, 0);
                         isok = true;
                     }
-                    catch (Exception e)
+                    catch (Exception)
                     {
-
-                        if (e is SocketException SE)
-                        {
-                            // Error 10035 == WSAEWOULDBLOCK
-                            if (SE.ErrorCode.Equals(10035))
-                            {
-                                isok = true;
-                            }
-                        }
+                        // A failed send (reset or closed connection) leaves isok false.
                     }
                 }
 
