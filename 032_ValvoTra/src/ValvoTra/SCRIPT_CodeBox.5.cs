@@ -63,12 +63,14 @@ namespace ValvoTra
 			LineNumber += iPic;
 
 			g.Clear(m_Sidebar_BackGroundColor);
-            // qy caches the last zoom, so the font and width are rebuilt only when the zoom
-            // changes.
+            // qy caches the last zoom, so the font is rebuilt only when the zoom changes. The
+            // width is recomputed on every draw.
             if (qy != RTF.ZoomFactor)
             {
                 qy = RTF.ZoomFactor;
                 Panel_LineNumbers.Font = new System.Drawing.Font(RTF.Font.Name, RTF.Font.Size * RTF.ZoomFactor, System.Drawing.FontStyle.Bold | System.Drawing.FontStyle.Italic);
+            }
+            {
                 var displayRect =  Panel_LineNumbers.DisplayRectangle;
                 // The sidebar is sized for the largest number that can be visible. For example,
                 // 400 px of height with a 16 px font gives 25 rows; starting at line 100, the
