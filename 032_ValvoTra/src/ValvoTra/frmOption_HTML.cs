@@ -194,11 +194,12 @@ namespace ValvoTra
 
                 // Startbild
                 getPictureList(); // Liste der möglichen Startbilder füllen
-                // An unset start screen takes the project start screen, and this is written back
-                // into the project settings even if the dialog is cancelled.
-                if (GlobalFile.glbProject.webRemoteSettings.initialPicture == 0)
+                // An unset start screen takes the project start screen (1-based, as the entries) for
+                // the preselection only; the settings change on OK.
+                int initialPicture = GlobalFile.glbProject.webRemoteSettings.initialPicture;
+                if (initialPicture == 0)
                 {
-                    GlobalFile.glbProject.webRemoteSettings.initialPicture = GlobalFile.glbProject.Startbild;
+                    initialPicture = GlobalFile.glbProject.Startbild;
                 }
 
                 // Bild auswählen bzw. 1. Eintrag selektieren
@@ -207,7 +208,7 @@ namespace ValvoTra
                     // The combo entries also start with a 1-based four-digit number, so
                     // initialPicture is matched as a 1-based number here; FindString matches the
                     // start of an entry, and without a match the first entry is selected.
-                    string seek = Strings.Format(GlobalFile.glbProject.webRemoteSettings.initialPicture, "0000").ToString();
+                    string seek = Strings.Format(initialPicture, "0000").ToString();
                     int fnd = cmbStartBild.FindString(seek);
                     if (fnd > -1)
                     {
