@@ -94,8 +94,9 @@ namespace Editor.Tests
 			return Warten(() => ImFenster(() => f.IsDisposed || !f.Visible), 60);
 		}
 
-		// Der Projektdialog (frmProjektDialog) im Ordner, mit dem Projekt name gewählt; OK.
-		static void ProjektWählen(string ordner, string name)
+		// Der Projektdialog (frmProjektDialog) im Ordner, mit dem Projekt name gewählt; OK (mit ordnerZeigen
+		// zuvor der Knopf, der den Ordner im Dateimanager zeigt).
+		static void ProjektWählen(string ordner, string name, bool ordnerZeigen = false)
 		{
 			Form dlg = Fenster<ValvoTra.frmProjektDialog>();
 			ImFenster(() =>
@@ -108,6 +109,11 @@ namespace Editor.Tests
 				liste.CurrentCell = zeile.Cells[0];
 				return true;
 			});
+			if (ordnerZeigen)
+			{
+				Drücken(dlg, "btnShowDirectory");
+				Process.GetProcessById(Gestartet("explorer.exe").Key).Kill();
+			}
 			Drücken(dlg, "btnOK");
 			Assert.True(Zu(dlg), "Projektdialog schließt nicht");
 		}
@@ -208,8 +214,9 @@ namespace Editor.Tests
 			}, mitProjekt: false);
 		}
 
-		// Projekt -> Öffnen, der Knopf des Standardordners (Button4, der Ordner aus den Einstellungen), Doppelklick auf die
-		// erste Zeile: das Projekt dieser Zeile öffnet.
+		// Projekt -> Öffnen: ein leerer Ordner zeigt keine Zeilen (keine des vorigen Ordners); der Knopf des
+		// Standardordners (Button4, der Ordner aus den Einstellungen), Doppelklick auf die erste Zeile: das
+		// Projekt dieser Zeile öffnet.
 		[Fact]
 		public void Oeffnen_Standardordner_Doppelklick_oeffnet_erste_Zeile()
 		{
@@ -221,29 +228,39 @@ namespace Editor.Tests
 				globalFile.GetField("DefaultProjectDirectory").SetValue(null, ordner + Path.DirectorySeparatorChar);
 				Klicken("ProjectOpenToolStripMenuItem");
 				Form dlg = Fenster<ValvoTra.frmProjektDialog>();
-				Drücken(dlg, "Button4");
 				DataGridView liste = Teil<DataGridView>(dlg, "dgvProjects");
+				ImFenster(() => ((ValvoTra.frmProjektDialog)dlg).FilePath = Directory.CreateDirectory(Path.Combine(ordner, "leer")).FullName);
+				Assert.Equal(0, ImFenster(() => liste.RowCount));
+				Drücken(dlg, "Button4");
 				ImFenster(() => typeof(DataGridView).GetMethod("OnCellMouseDoubleClick", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(liste, new object[] { new DataGridViewCellMouseEventArgs(0, 0, 5, 5, new MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0)) }));
 				Assert.True(Zu(dlg), "Projektdialog schließt nicht");
 				Assert.True(Warten(() => Titel().EndsWith("Beispiel"), 60), "Beispiel öffnet nicht: " + Titel());
 			}, mitProjekt: false);
 		}
 
-		// Projekt -> Löschen (frmProjektDialog, frmDeleteDialog) löscht das offene Projekt; die Menüs
-		// sind danach wieder grau.
+		// Projekt -> Löschen (frmProjektDialog, frmDeleteDialog) löscht das offene Projekt, auch nachdem
+		// der Dialog seinen Ordner gezeigt hat; die Menüs sind danach wieder grau.
 		[Fact]
 		public void Loeschen_entfernt_Projekt_und_sperrt_Menues()
 		{
-			Getrennt(ordner =>
-			{
-				Klicken("ProjectDeleteToolStripMenuItem");
-				ProjektWählen(ordner, "Beispiel");
-				Form frage = Fenster<ValvoTra.frmDeleteDialog>();
-				Drücken(frage, "btnSave");
-				Assert.True(Warten(() => !File.Exists(Path.Combine(ordner, "Beispiel.prj")) && !Directory.Exists(Path.Combine(ordner, "Beispiel")), 30), "Projekt wurde nicht gelöscht");
-				Assert.True(Warten(() => ImFenster(() => !Haupt.dockPanel.Documents.OfType<ValvoTra.FrmBild>().Any()), 10));
-				Assert.All(Freigaben(ProjektEinträge.Concat(Hauptmenüs).Concat(Knöpfe)), frei => Assert.False(frei));
-			});
+			Getrennt(ordner => Löschen(ordner, false));
+		}
+
+		[Fact]
+		public void Loeschen_nach_Ordner_zeigen_entfernt_Projekt_und_sperrt_Menues()
+		{
+			Getrennt(ordner => Löschen(ordner, true));
+		}
+
+		static void Löschen(string ordner, bool ordnerZeigen)
+		{
+			Klicken("ProjectDeleteToolStripMenuItem");
+			ProjektWählen(ordner, "Beispiel", ordnerZeigen);
+			Form frage = Fenster<ValvoTra.frmDeleteDialog>();
+			Drücken(frage, "btnSave");
+			Assert.True(Warten(() => !File.Exists(Path.Combine(ordner, "Beispiel.prj")) && !Directory.Exists(Path.Combine(ordner, "Beispiel")), 30), "Projekt wurde nicht gelöscht");
+			Assert.True(Warten(() => ImFenster(() => !Haupt.dockPanel.Documents.OfType<ValvoTra.FrmBild>().Any()), 10));
+			Assert.All(Freigaben(ProjektEinträge.Concat(Hauptmenüs).Concat(Knöpfe)), frei => Assert.False(frei));
 		}
 
 		// Projekt -> Speichern unter: die Kopie ist offen, die Laufzeit zeigt ihre Bilder wie die des

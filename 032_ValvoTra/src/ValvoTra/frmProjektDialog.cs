@@ -705,8 +705,8 @@ namespace ValvoTra
                         var dir = new DirectoryInfo(Path);
                         System.IO.FileInfo[] Files = Array.FindAll(dir.GetFiles(), f => string.Compare(f.Extension, ".prj", true) == 0);
 
-                        // An empty or missing folder leaves the grid rows as they were; rows from
-                        // a previous folder are not cleared.
+                        // A missing folder leaves the grid rows as they were; an empty folder
+                        // clears them.
                         if (Files != null && Files.Length > 0)
                         {
                             dgvProjects.SuspendLayout();
@@ -722,6 +722,10 @@ namespace ValvoTra
                                 dgvProjects[1, i].Value = Files[i].LastWriteTime;
                             }
                             dgvProjects.ResumeLayout();
+                        }
+                        else
+                        {
+                            dgvProjects.RowCount = 0;
                         }
                     }
                 }
@@ -747,7 +751,7 @@ namespace ValvoTra
 
             // After a folder change the file name follows the current row; CurrentCell may be null
             // if no row is current.
-            if (dgvProjects.RowCount > 0)
+            if (dgvProjects.RowCount > 0 && dgvProjects.CurrentCell != null)
             {
                 FileName = dgvProjects[0, dgvProjects.CurrentCell.RowIndex].Value.ToString();
             }
@@ -849,7 +853,7 @@ namespace ValvoTra
 
             // As after the folder browser, the file name follows the current row; Save As keeps
             // the typed name.
-            if (m_mode != DialogMode.SaveProjectAs && dgvProjects.RowCount > 0)
+            if (m_mode != DialogMode.SaveProjectAs && dgvProjects.RowCount > 0 && dgvProjects.CurrentCell != null)
             {
                 FileName = dgvProjects[0, dgvProjects.CurrentCell.RowIndex].Value.ToString();
             }
@@ -951,6 +955,11 @@ namespace ValvoTra
                 {
                     if (dgvProjects.CurrentCell.RowIndex >= 0)
                     {
+                        if (m_mode == DialogMode.ExportProjectsAndDelete)
+                        {
+                            btnOK.PerformClick();
+                            return;
+                        }
                         DialogResult = System.Windows.Forms.DialogResult.OK;
                         Close();
                     }
@@ -1219,8 +1228,8 @@ namespace ValvoTra
             // the name carries no extension here.
             if (FileName.Length > 0)
             {
-                m_FullName = Path.Combine(m_Path, m_Filename);
-                Microsoft.VisualBasic.Interaction.Shell("explorer.exe \"" + m_FullName + "\"", Microsoft.VisualBasic.AppWinStyle.NormalFocus);
+                string showPath = Path.Combine(m_Path, m_Filename);
+                Microsoft.VisualBasic.Interaction.Shell("explorer.exe \"" + showPath + "\"", Microsoft.VisualBasic.AppWinStyle.NormalFocus);
             }
         }
         private void dgvProjects_KeyPress(object sender, KeyPressEventArgs e)
