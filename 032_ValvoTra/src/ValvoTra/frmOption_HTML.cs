@@ -96,18 +96,15 @@ namespace ValvoTra
                 }
             }
 
+            // Sprachen in die Combobox übertragen
+            int i = 1;
+            // Fills 256 numbered language entries; the index plus one is the language number.
+            do
             {
-                var withBlock = cmbLanguage;
-                // Sprachen in die Combobox übertragen
-                int i = 1;
-                // Fills 256 numbered language entries; the index plus one is the language number.
-                do
-                {
-                    withBlock.Items.Add(GlobalFile.Language.GetString("*Language") + " " + i.ToString());
-                    i = checked(i + 1);
-                }
-                while (i <= 256);
+                cmbLanguage.Items.Add(GlobalFile.Language.GetString("*Language") + " " + i.ToString());
+                i = checked(i + 1);
             }
+            while (i <= 256);
 
             // WebServer-Einstellungen laden
             loadSettings();
@@ -139,8 +136,6 @@ namespace ValvoTra
         {
             try
             {
-                // Index für Bildnummer
-                int iBildNr = GlobalFile.frmPictureListe0.dgvPictures.Columns["clmNr"].Index;
                 string bildText;
 
                 // Ermitteln welche Bilder aktiv sind
@@ -325,11 +320,10 @@ namespace ValvoTra
                 // Startbild
                 if (cmbStartBild.SelectedItem is object && cmbStartBild.SelectedItem.ToString().Length >= 3)
                 {
-                    var withBlock = cmbStartBild;
                     // Val of the first four characters gives the 1-based number from the entry,
                     // e.g. "0012 Hall" gives 12; entries shorter than four characters are not
                     // expected because every entry is built from a four-digit number.
-                    GlobalFile.glbProject.webRemoteSettings.initialPicture = checked((int)Math.Round(Conversion.Val(withBlock.SelectedItem.ToString().Substring(0, 4))));
+                    GlobalFile.glbProject.webRemoteSettings.initialPicture = checked((int)Math.Round(Conversion.Val(cmbStartBild.SelectedItem.ToString().Substring(0, 4))));
                 }
                 else
                 {
@@ -573,40 +567,34 @@ namespace ValvoTra
 
         private void btnSelectAll_Click(object sender, EventArgs e)
         {
+            int index = 0;
+            try
             {
-                var withBlock = lstPictures;
-                int index = 0;
-                try
+                if (lstPictures.Items is object)
                 {
-                    if (withBlock.Items is object)
+                    if (lstPictures.Items.Count > 0)
                     {
-                        if (withBlock.Items.Count > 0)
-                        {
-                            int end = checked(withBlock.Items.Count - 1);
-                            for (index = 0; index <= end; index++)
-                                withBlock.SetItemChecked(index, true);
-                        }
+                        int end = checked(lstPictures.Items.Count - 1);
+                        for (index = 0; index <= end; index++)
+                            lstPictures.SetItemChecked(index, true);
                     }
                 }
-                catch (Exception)
-                {
-                }
+            }
+            catch (Exception)
+            {
             }
         }
 
         private void btnInvertSelection_Click(object sender, EventArgs e)
         {
+            if (lstPictures.Items is object)
             {
-                var withBlock = lstPictures;
-                if (withBlock.Items is object)
+                if (lstPictures.Items.Count > 0)
                 {
-                    if (withBlock.Items.Count > 0)
-                    {
-                        int index = 0;
-                        int loopTo = withBlock.Items.Count - 1;
-                        for (index = 0; index <= loopTo; index++)
-                            withBlock.SetItemChecked(index, !withBlock.GetItemChecked(index));
-                    }
+                    int index = 0;
+                    int loopTo = lstPictures.Items.Count - 1;
+                    for (index = 0; index <= loopTo; index++)
+                        lstPictures.SetItemChecked(index, !lstPictures.GetItemChecked(index));
                 }
             }
         }
@@ -617,12 +605,9 @@ namespace ValvoTra
         /// </summary>
         private void chkHTTPEnabled_CheckedChanged(object sender, EventArgs e)
         {
-            {
-                var withBlock = chkHTTPEnabled;
-                lblHTTPServer.Enabled = withBlock.Checked;
-                lblHTTPPort.Enabled = withBlock.Checked;
-                txtHTTPPort.Enabled = withBlock.Checked;
-            }
+            lblHTTPServer.Enabled = chkHTTPEnabled.Checked;
+            lblHTTPPort.Enabled = chkHTTPEnabled.Checked;
+            txtHTTPPort.Enabled = chkHTTPEnabled.Checked;
         }
     }
 }
