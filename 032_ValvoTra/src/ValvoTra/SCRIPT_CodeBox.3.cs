@@ -13,9 +13,9 @@ namespace ValvoTra
 {
     public partial class SCRIPT_CodeBox : UserControl
     {
-        // Statische lokale Variablen: bisher getippter Befehl (qz), letzter Zoom des Textfelds (qy).
-        private string qz = "";
-        private float qy;
+        // Statische lokale Variablen: bisher getippter Befehl, letzter Zoom des Textfelds.
+        private string getippterBefehl = "";
+        private float letzterZoom;
         private void RTF_KeyPress(object sender, KeyPressEventArgs e)
         {
             int cc = 0;
@@ -28,8 +28,8 @@ namespace ValvoTra
                         // empty buffer stays empty.
                         if (LetzerBefehl.Length > 0)
                             LetzerBefehl = Strings.Left(LetzerBefehl, LetzerBefehl.Length - 1);
-                        if (qz.Length > 0)
-                            qz = Strings.Left(qz, qz.Length - 1);
+                        if (getippterBefehl.Length > 0)
+                            getippterBefehl = Strings.Left(getippterBefehl, getippterBefehl.Length - 1);
                         // The caret is saved and restored around the recolouring of the current
                         // line. The box is disabled meanwhile and refocused after.
                         RTF.Enabled = false;
@@ -60,7 +60,7 @@ namespace ValvoTra
                         if (newline > 0)
                             oldline = Conversions.ToString(RTF.Lines.GetValue(newline - 1));
 
-                        qz = "";
+                        getippterBefehl = "";
                         var intializeFlag = true;
                         if (oldline.Length > 0)
                         {
@@ -81,7 +81,7 @@ namespace ValvoTra
                                 // = 1 to 9", p is 1, q is 7 and r is 10.
                                 if (p > 0 & q > p & r > q)
                                 {
-                                    qz = "";
+                                    getippterBefehl = "";
                                     e.Handled = false;
                                     string add = "";
                                     // The indent is whatever text stands before the keyword. Tabs
@@ -91,7 +91,7 @@ namespace ValvoTra
                                         add = Strings.Replace(Strings.Left(oldline, p - 1), "\t", "{TAB}", 1, -1, CompareMethod.Binary);
                                     // Auto_Flag stays set while the queued keys arrive. This keeps
                                     // the space and default cases from adding the synthetic keys
-                                    // to qz and LetzerBefehl.
+                                    // to getippterBefehl and LetzerBefehl.
                                     Auto_Flag = true;
                                     intializeFlag = false;
                                     // The real Enter still goes through because Handled is false.
@@ -109,7 +109,7 @@ namespace ValvoTra
                                 p = Strings.InStr(1, oldline, "while ", CompareMethod.Binary);
                                 if (p > 0)
                                 {
-                                    qz = "";
+                                    getippterBefehl = "";
                                     e.Handled = false;
                                     string add = "";
                                     if (p > 1)
@@ -139,7 +139,7 @@ namespace ValvoTra
 
                                 if (p > 0 & q > p & r == 0)
                                 {
-                                    qz = "";
+                                    getippterBefehl = "";
                                     e.Handled = false;
                                     string add = "";
                                     if (p > 1)
@@ -156,7 +156,7 @@ namespace ValvoTra
                                 p = Strings.InStr(1, oldline, "select case ", CompareMethod.Binary);
                                 if (p > 0)
                                 {
-                                    qz = "";
+                                    getippterBefehl = "";
                                     e.Handled = false;
                                     string add = "";
                                     if (p > 1)
@@ -229,12 +229,12 @@ namespace ValvoTra
                             ListBox2.Visible = false;
                         }
 
-                        qz = "";
+                        getippterBefehl = "";
                         LetzerBefehl = "";
                         break;
                     }
 
-                // Space ends the current word but stays in qz.
+                // Space ends the current word but stays in getippterBefehl.
                 case 32:
                     {
                         LetzerBefehl = "";
@@ -250,7 +250,7 @@ namespace ValvoTra
 
                         if (!Auto_Flag)
                         {
-                            qz += aa.ToLower();
+                            getippterBefehl += aa.ToLower();
                         }
 
                         break;
@@ -275,12 +275,12 @@ namespace ValvoTra
                         break;
                     }
 
-                // Characters 38 and 40 ("&" and "(") also clear qz and recolour the line.
+                // Characters 38 and 40 ("&" and "(") also clear getippterBefehl and recolour the line.
                 case 38:
                 case 40:
                     {
                         LetzerBefehl = "";
-                        qz = "";
+                        getippterBefehl = "";
                         if (ListBox1.Visible)
                         {
                             ListBox1.Visible = false;
@@ -381,13 +381,13 @@ namespace ValvoTra
                     {
                         if (!Auto_Flag)
                         {
-                            // Codes above 30 cover printable characters. Tab goes only into qz,
+                            // Codes above 30 cover printable characters. Tab goes only into getippterBefehl,
                             // which keeps the whole typed line, while LetzerBefehl keeps the
                             // current word.
                             if (e.KeyChar > 30)
                                 LetzerBefehl += aa.ToLower();
                             if (e.KeyChar > 30 | e.KeyChar == '\t')
-                                qz += aa.ToLower();
+                                getippterBefehl += aa.ToLower();
                         }
 
                         // This filters the open list by the text after the prefix. "vdf.ab" gives

@@ -63,11 +63,11 @@ namespace ValvoTra
 			LineNumber += iPic;
 
 			g.Clear(m_Sidebar_BackGroundColor);
-            // qy caches the last zoom, so the font is rebuilt only when the zoom changes. The
+            // letzterZoom caches the last zoom, so the font is rebuilt only when the zoom changes. The
             // width is recomputed on every draw.
-            if (qy != RTF.ZoomFactor)
+            if (letzterZoom != RTF.ZoomFactor)
             {
-                qy = RTF.ZoomFactor;
+                letzterZoom = RTF.ZoomFactor;
                 Panel_LineNumbers.Font = new System.Drawing.Font(RTF.Font.Name, RTF.Font.Size * RTF.ZoomFactor, System.Drawing.FontStyle.Bold | System.Drawing.FontStyle.Italic);
             }
             {
