@@ -371,10 +371,10 @@ namespace ValvoTra
 
                         // The number is appended straight after the name with no separator, so
                         // "Plan" with "Plan1.Prj" present is offered as "Plan2".
-                        double sweetNumber = GetFirstFreeNumber();
-                        if (sweetNumber > -1)
+                        double freeNumber = GetFirstFreeNumber();
+                        if (freeNumber > -1)
                         {
-                            m_Filename += sweetNumber;
+                            m_Filename += freeNumber;
                         }
 
                         txtName.Text = m_Filename;
