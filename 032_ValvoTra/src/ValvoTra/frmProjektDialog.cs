@@ -306,9 +306,8 @@ namespace ValvoTra
         public frmProjektDialog(DialogMode mode)
         {
             FormClosing += frmProjektDialog_FormClosing;
-            // KeyDown is wired to the KeyUp-named handler; with KeyPreview on, the form sees keys
-            // before its controls.
-            KeyDown += frmProjektDialog_KeyUp;
+            // With KeyPreview on, the form sees keys before its controls.
+            KeyDown += frmProjektDialog_KeyDown;
             Load += frmProjektDialog_Load;
 
             m_Path = string.Empty;
@@ -601,7 +600,7 @@ namespace ValvoTra
             GlobalFile.SaveFormState(this, "");
         }
 
-        private void frmProjektDialog_KeyUp(object sender, KeyEventArgs e)
+        private void frmProjektDialog_KeyDown(object sender, KeyEventArgs e)
         {
             if (e.KeyCode == Keys.Escape)
             {
