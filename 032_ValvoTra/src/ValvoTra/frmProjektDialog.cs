@@ -706,7 +706,7 @@ namespace ValvoTra
 
                         // A missing folder leaves the grid rows as they were; an empty folder
                         // clears them.
-                        if (Files != null && Files.Length > 0)
+                        if (Files != null)
                         {
                             dgvProjects.SuspendLayout();
 
@@ -721,10 +721,6 @@ namespace ValvoTra
                                 dgvProjects[1, i].Value = Files[i].LastWriteTime;
                             }
                             dgvProjects.ResumeLayout();
-                        }
-                        else
-                        {
-                            dgvProjects.RowCount = 0;
                         }
                     }
                 }
