@@ -64,52 +64,55 @@ namespace Editor.Tests
 			}
 
 			MethodBase aufrufer = new StackFrame(1).GetMethod();
-			ordner = Path.Combine(Path.GetTempPath(), "editor_" + Guid.NewGuid().ToString("N"));
-			string projekt = Path.GetFullPath(Path.Combine(Basis, "../../../../087_CALROZO/Projekt"));
-			foreach (string datei in Directory.GetFiles(projekt, "*", SearchOption.AllDirectories))
+			// Ein zweiter Lauf auf einer neuen Kopie nur, wenn Mono im ersten in seinem nativen Code abstürzte (libgdiplus), bevor der Testkörper durchlief.
+			for (int lauf = 1; ; lauf++)
 			{
-				string ziel = Path.Combine(ordner, datei.Substring(projekt.Length + 1));
-				Directory.CreateDirectory(Path.GetDirectoryName(ziel));
-				File.Copy(datei, ziel);
-			}
-			ProcessStartInfo psi = new ProcessStartInfo("mono", "--debug \"" + new Uri(typeof(Editor).Assembly.CodeBase).LocalPath + "\"" + (befehlszeile ? " \"" + Path.Combine(ordner, "Beispiel.prj") + "\"" : ""))
-			{
-				UseShellExecute = false,
-				RedirectStandardOutput = true,
-				RedirectStandardError = true,
-				WorkingDirectory = Basis
-			};
-			psi.EnvironmentVariables["EDITOR_TEST"] = aufrufer.DeclaringType.FullName + "." + aufrufer.Name;
-			psi.EnvironmentVariables["EDITOR_ORDNER"] = ordner;
-			string[] einstellungen = { "VSettings.xml", "dockWindows.xml", "FontReplace" };
-			byte[][] vorher = einstellungen.Select(n => File.Exists(Path.Combine(Basis, n)) ? File.ReadAllBytes(Path.Combine(Basis, n)) : null).ToArray();
-			try
-			{
-				using (Process p = Process.Start(psi))
+				ordner = Path.Combine(Path.GetTempPath(), "editor_" + Guid.NewGuid().ToString("N"));
+				string projekt = Path.GetFullPath(Path.Combine(Basis, "../../../../087_CALROZO/Projekt"));
+				foreach (string datei in Directory.GetFiles(projekt, "*", SearchOption.AllDirectories))
 				{
-					var fehler = p.StandardError.ReadToEndAsync();
-					var ausgabe = p.StandardOutput.ReadToEndAsync();
-					if (!p.WaitForExit(sekunden * 1000))
-					{
-						p.Kill();
-						Neugestartete(ordner);
-						Assert.True(false, "Editortest endet nicht: " + ausgabe.Result + fehler.Result);
-					}
-					// vor dem Lesen der Ausgabe, deren Rohr ein neu gestarteter Editor offen hielte
-					Neugestartete(ordner);
-					// 1: der Testkörper ist gescheitert. Nach dem Testkörper stürzen unter Mono bisweilen Finalizer
-					// der Formulare (Graphics, ToolStripTextBox) beim Ende des Prozesses ab; der Test gilt, wenn sein Körper durchlief.
-					if (danach == null || p.ExitCode == 1) Assert.True(p.ExitCode == 0 || ausgabe.Result.Contains(Bestanden), ausgabe.Result + fehler.Result);
-					danach?.Invoke(ordner);
+					string ziel = Path.Combine(ordner, datei.Substring(projekt.Length + 1));
+					Directory.CreateDirectory(Path.GetDirectoryName(ziel));
+					File.Copy(datei, ziel);
 				}
-			}
-			finally
-			{
-				for (int i = 0; danach != null && i < einstellungen.Length; i++)
-					if (vorher[i] != null) File.WriteAllBytes(Path.Combine(Basis, einstellungen[i]), vorher[i]);
-					else File.Delete(Path.Combine(Basis, einstellungen[i]));
-				Neugestartete(ordner);
-				try { Directory.Delete(ordner, true); } catch { }
+				ProcessStartInfo psi = new ProcessStartInfo("mono", "--debug \"" + new Uri(typeof(Editor).Assembly.CodeBase).LocalPath + "\"" + (befehlszeile ? " \"" + Path.Combine(ordner, "Beispiel.prj") + "\"" : ""))
+				{
+					UseShellExecute = false,
+					RedirectStandardOutput = true,
+					RedirectStandardError = true,
+					WorkingDirectory = Basis
+				};
+				psi.EnvironmentVariables["EDITOR_TEST"] = aufrufer.DeclaringType.FullName + "." + aufrufer.Name;
+				psi.EnvironmentVariables["EDITOR_ORDNER"] = ordner;
+				string[] einstellungen = { "VSettings.xml", "dockWindows.xml", "FontReplace" };
+				byte[][] vorher = einstellungen.Select(n => File.Exists(Path.Combine(Basis, n)) ? File.ReadAllBytes(Path.Combine(Basis, n)) : null).ToArray();
+				try
+				{
+					using (Process p = Process.Start(psi))
+					{
+						var fehler = p.StandardError.ReadToEndAsync();
+						var ausgabe = p.StandardOutput.ReadToEndAsync();
+						bool beendet = p.WaitForExit(sekunden * 1000);
+						if (!beendet) p.Kill();
+						// vor dem Lesen der Ausgabe, deren Rohr ein neu gestarteter Editor offen hielte
+						Neugestartete(ordner);
+						if (lauf == 1 && !ausgabe.Result.Contains(Bestanden) && (ausgabe.Result + fehler.Result).Contains("Native Crash Reporting")) continue;
+						Assert.True(beendet, "Editortest endet nicht: " + ausgabe.Result + fehler.Result);
+						// 1: der Testkörper ist gescheitert. Nach dem Testkörper stürzen unter Mono bisweilen Finalizer
+						// der Formulare (Graphics, ToolStripTextBox) beim Ende des Prozesses ab; der Test gilt, wenn sein Körper durchlief.
+						if (danach == null || p.ExitCode == 1) Assert.True(p.ExitCode == 0 || ausgabe.Result.Contains(Bestanden), ausgabe.Result + fehler.Result);
+						danach?.Invoke(ordner);
+						return;
+					}
+				}
+				finally
+				{
+					for (int i = 0; danach != null && i < einstellungen.Length; i++)
+						if (vorher[i] != null) File.WriteAllBytes(Path.Combine(Basis, einstellungen[i]), vorher[i]);
+						else File.Delete(Path.Combine(Basis, einstellungen[i]));
+					Neugestartete(ordner);
+					try { Directory.Delete(ordner, true); } catch { }
+				}
 			}
 		}
 

@@ -48,36 +48,42 @@ Public Module Laufzeit
         End If
 
         Dim aufrufer As MethodBase = New StackFrame(1).GetMethod()
-        ordner = Path.Combine(Path.GetTempPath(), "calrozo_" & Guid.NewGuid.ToString("N"))
-        Dim projekt As String = Path.Combine(Basis, "Projekt")
-        For Each datei As String In Directory.GetFiles(projekt, "*", SearchOption.AllDirectories)
-            Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(ordner, datei.Substring(projekt.Length + 1))))
-            File.Copy(datei, Path.Combine(ordner, datei.Substring(projekt.Length + 1)))
-        Next
-        If Vorbereiten IsNot Nothing Then Vorbereiten(ordner)
-        Dim psi As New ProcessStartInfo("mono", "--debug """ & GetType(Laufzeit).Assembly.Location & """ " & String.Format(Befehlszeile, ordner)) With {
-            .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True, .WorkingDirectory = Basis}
-        psi.EnvironmentVariables("LAUFZEIT_TEST") = aufrufer.DeclaringType.FullName & "." & aufrufer.Name
-        psi.EnvironmentVariables("LAUFZEIT_ORDNER") = ordner
-        Try
-            For durchgang As Integer = 1 To If(Neustart Is Nothing, 1, 2)
-                If durchgang = 2 Then psi.EnvironmentVariables("LAUFZEIT_NEUSTART") = "1"
-                Using p As Process = Process.Start(psi)
-                    Dim fehler As Task(Of String) = p.StandardError.ReadToEndAsync()
-                    Dim ausgabe As Task(Of String) = p.StandardOutput.ReadToEndAsync()
-                    If Not p.WaitForExit(Sekunden * 1000) Then
-                        p.Kill()
-                        Assert.True(False, "Laufzeittest endet nicht: " & ausgabe.Result & fehler.Result)
-                    End If
-                    Assert.True(p.ExitCode = 0, ausgabe.Result & fehler.Result)
-                End Using
+        ' Ein zweiter Lauf auf einer neuen Kopie nur, wenn Mono im ersten in seinem nativen Code abstürzte, bevor der Test durchlief.
+        For lauf As Integer = 1 To 2
+            Dim abgestürzt As Boolean = False
+            ordner = Path.Combine(Path.GetTempPath(), "calrozo_" & Guid.NewGuid.ToString("N"))
+            Dim projekt As String = Path.Combine(Basis, "Projekt")
+            For Each datei As String In Directory.GetFiles(projekt, "*", SearchOption.AllDirectories)
+                Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(ordner, datei.Substring(projekt.Length + 1))))
+                File.Copy(datei, Path.Combine(ordner, datei.Substring(projekt.Length + 1)))
             Next
-        Finally
+            If Vorbereiten IsNot Nothing Then Vorbereiten(ordner)
+            Dim psi As New ProcessStartInfo("mono", "--debug """ & GetType(Laufzeit).Assembly.Location & """ " & String.Format(Befehlszeile, ordner)) With {
+                .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True, .WorkingDirectory = Basis}
+            psi.EnvironmentVariables("LAUFZEIT_TEST") = aufrufer.DeclaringType.FullName & "." & aufrufer.Name
+            psi.EnvironmentVariables("LAUFZEIT_ORDNER") = ordner
             Try
-                Directory.Delete(ordner, True)
-            Catch
+                For durchgang As Integer = 1 To If(Neustart Is Nothing, 1, 2)
+                    If durchgang = 2 Then psi.EnvironmentVariables("LAUFZEIT_NEUSTART") = "1"
+                    Using p As Process = Process.Start(psi)
+                        Dim fehler As Task(Of String) = p.StandardError.ReadToEndAsync()
+                        Dim ausgabe As Task(Of String) = p.StandardOutput.ReadToEndAsync()
+                        Dim beendet As Boolean = p.WaitForExit(Sekunden * 1000)
+                        If Not beendet Then p.Kill()
+                        abgestürzt = lauf = 1 AndAlso (Not beendet OrElse p.ExitCode <> 0) AndAlso (ausgabe.Result & fehler.Result).Contains("Native Crash Reporting")
+                        If abgestürzt Then Exit For
+                        Assert.True(beendet, "Laufzeittest endet nicht: " & ausgabe.Result & fehler.Result)
+                        Assert.True(p.ExitCode = 0, ausgabe.Result & fehler.Result)
+                    End Using
+                Next
+            Finally
+                Try
+                    Directory.Delete(ordner, True)
+                Catch
+                End Try
             End Try
-        End Try
+            If Not abgestürzt Then Return
+        Next
     End Sub
 
     Public Function Warten(ByVal Bedingung As Func(Of Boolean), ByVal Sekunden As Integer) As Boolean
