@@ -507,7 +507,7 @@ namespace DRANETRA_86
             ApplicationToken = CurrentDigReturn.result.applicationToken;
             CurrentDigReturn = null;
 
-            uriString = "https://" + adress + "/json/system/login?user=" + User + "&password=" + Pass;
+            uriString = "https://" + adress + "/json/system/login?user=" + Uri.EscapeDataString(User) + "&password=" + Uri.EscapeDataString(Pass);
 
             Request = (HttpWebRequest) WebRequest.Create(uriString);
 
@@ -901,6 +901,10 @@ namespace DRANETRA_86
                         } catch (Exception ex)
                         {
                             var r = ex;
+                            m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "conversion error at " +
+                                                                gAuftrag.GR.ToString() + "/" +
+                                                                gAuftrag.PV.ToString() + " = " + Antwort, 10000, ref MyArray);
+                            return;
                         }
 
 
@@ -926,6 +930,12 @@ namespace DRANETRA_86
             }  catch (Exception e)
             {
                 var r = e;
+                MyArray[13] = gAuftrag.GR;
+                MyArray[14] = gAuftrag.PV;
+                m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "error digitalstrom at " +
+                                                    gAuftrag.GR.ToString() + "/" +
+                                                    gAuftrag.PV.ToString() + " = " + r.Message, 10000, ref MyArray);
+                MyArray[25] = 0;
                 if (DebugMode)
                 {
                     m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Exception Go :" + r.ToString(), 0, ref MyArray);
