@@ -223,8 +223,17 @@ namespace Converter
 					ri.hrRapiInit = 0;
 									
 					retval = Rapi.CeRapiInitEx(ref ri);
+					if (retval == 0)
+					{
+						using (ManualResetEvent initDone = new ManualResetEvent(false))
+						{
+							initDone.SafeWaitHandle = new Microsoft.Win32.SafeHandles.SafeWaitHandle(ri.heRapiInit, false);
+							retval = initDone.WaitOne(10000) ? ri.hrRapiInit : -1;
+						}
+					}
 	
-					// A return of 0 from CeRapiInitEx is needed before the version query; here
+					// A return of 0 from CeRapiInitEx, and then 0 in hrRapiInit once its event is
+					// signalled within 10 s, is needed before the version query; here
 					// m_initSuccess becomes true only when CeGetVersionEx then returns nonzero.
 					// Exceptions are swallowed and leave m_initSuccess unchanged.
 					if (retval == 0)
