@@ -155,7 +155,7 @@ public class HoverBalloon:System.IDisposable
 		GetClientRect(parent.Handle, ref ti.rect);
 
 		IntPtr ptrStruct = Marshal.AllocHGlobal(Marshal.SizeOf(ti));
-		Marshal.StructureToPtr(ti, ptrStruct, true);
+		Marshal.StructureToPtr(ti, ptrStruct, false);
 		// SendMessage returns only after the tooltip has handled the message, so the buffer can be
 		// freed right after.
 		SendMessage(m_tool.Handle, 
