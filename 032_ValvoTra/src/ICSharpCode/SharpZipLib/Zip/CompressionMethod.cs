@@ -9,6 +9,6 @@ public enum CompressionMethod
 	Stored = 0,
 	Deflated = 8,
 	Deflate64 = 9,
-	BZip2 = 11,
+	BZip2 = 12,
 	WinZipAES = 99
 }
