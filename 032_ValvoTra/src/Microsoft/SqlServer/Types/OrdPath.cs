@@ -441,9 +441,12 @@ namespace Microsoft.SqlServer.Types
 			ushort usBitLength = mark.m_usBitLength;
 			if (usBitLength < this.m_bitLength)
 			{
-				int num = (usBitLength + 7) / 8 - 1;
-				byte[] bytes = this.m_bytes;
-				bytes[num] = (byte)(bytes[num] & ~((1u << (7 - (usBitLength - 1) % 8)) - 1u));
+				if (usBitLength != 0)
+				{
+					int num = (usBitLength + 7) / 8 - 1;
+					byte[] bytes = this.m_bytes;
+					bytes[num] = (byte)(bytes[num] & ~((1u << (7 - (usBitLength - 1) % 8)) - 1u));
+				}
 				this.m_bitLength = usBitLength;
 				this.m_level = uint.MaxValue;
 				this.m_parsedLevels = 0u;
