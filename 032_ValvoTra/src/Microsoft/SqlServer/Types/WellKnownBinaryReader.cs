@@ -407,6 +407,7 @@ namespace Microsoft.SqlServer.Types
             {
                 _sink.BeginFigure(0, 0, null, null);
                 _sink.EndFigure();
+                return;
             }
             ReadLineStringPoints(byteOrder, numPoints, readZ, readM);
         }
@@ -437,6 +438,7 @@ namespace Microsoft.SqlServer.Types
             {
                 _sink.BeginFigure(0, 0, null, null);
                 _sink.EndFigure();
+                return;
             }
 
             ReadCircularStringPoints(byteOrder, numPoints, readZ, readM);
@@ -470,6 +472,7 @@ namespace Microsoft.SqlServer.Types
             {
                 _sink.BeginFigure(0, 0, null, null);
                 _sink.EndFigure();
+                return;
             }
 
             ReadCompoundCurve(byteOrder, numPoints, readZ, readM);
