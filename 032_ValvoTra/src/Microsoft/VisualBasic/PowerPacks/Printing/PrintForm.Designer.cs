@@ -217,7 +217,9 @@ public class PrintForm : Component {
 						ObjPrintDialog.PrintToFile = true;
 						ObjPrintDialog.AllowPrintToFile = true;
 						ObjPrintDialog.Document = PrintDoc;
-						ObjPrintDialog.ShowDialog();
+						if (ObjPrintDialog.ShowDialog() != DialogResult.OK) {
+							return;
+						}
 					}
 
 					if ((PrintFileName != null)) {
@@ -489,14 +491,14 @@ public class PrintForm : Component {
 			if (Intersection.Top > a.Top)
 				a.Height = Intersection.Top - a.Top;
 			if (Intersection.Bottom < a.Bottom) {
-				a.Y = Intersection.Bottom;
 				a.Height = a.Bottom - Intersection.Bottom;
+				a.Y = Intersection.Bottom;
 			}
 			if (Intersection.Left > a.Left)
 				a.Width = Intersection.Left - a.Left;
 			if (Intersection.Right < a.Right) {
-				a.X = Intersection.Right;
 				a.Width = a.Right - Intersection.Right;
+				a.X = Intersection.Right;
 			}
 		}
 		return a;
