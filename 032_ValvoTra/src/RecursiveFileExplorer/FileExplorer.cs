@@ -156,6 +156,7 @@ namespace RecursiveFileExplorer
 
 			// list all the child folders.
 			DirectoryInfo[] dirs = dir.GetDirectories();
+			string rootPath = Path;
 
 			foreach(DirectoryInfo d in dirs)
 			{
@@ -166,6 +167,7 @@ namespace RecursiveFileExplorer
 				ArrayList returnedList = new ArrayList();
 				// and retrieve the next folder's files
 				returnedList = getFiles();
+				Path = rootPath;
 			
 				// and add them to the return list
 				for(int i=0;i<returnedList.Count;i++)
