@@ -97,14 +97,20 @@ namespace TwinCAT.Ads.Internal
                 return;
             }
             inTimer = true;
-            // The local copy keeps the null check and the call on the same delegate even if a
-            // subscriber is removed in between.
-            EventHandler handler = tickHandler;
-            if (handler != null)
+            try
             {
-                handler(this, new EventArgs());
+                // The local copy keeps the null check and the call on the same delegate even if a
+                // subscriber is removed in between.
+                EventHandler handler = tickHandler;
+                if (handler != null)
+                {
+                    handler(this, new EventArgs());
+                }
             }
-            inTimer = false;
+            finally
+            {
+                inTimer = false;
+            }
         }
     }
 
