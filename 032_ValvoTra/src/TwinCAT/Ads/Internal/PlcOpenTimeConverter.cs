@@ -73,7 +73,7 @@ namespace TwinCAT.Ads.Internal
 
 		internal static long ToTicks(string s)
 		{
-			Regex r = new Regex(@"((?<day>\d+(\.\d*)?)d_?)?((?<hour>\d+(\.\d*)?)h_?)?((?<min>\d+(\.\d*)?)m_?)?((?<sec>\d+(\.\d*)?)s_?)?((?<msec>\d+(\.\d*)?)ms_?)?");
+			Regex r = new Regex(@"((?<day>\d+(\.\d*)?)d_?)?((?<hour>\d+(\.\d*)?)h_?)?((?<min>\d+(\.\d*)?)m(?!s)_?)?((?<sec>\d+(\.\d*)?)s_?)?((?<msec>\d+(\.\d*)?)ms_?)?");
 			Match m = r.Match(s);
 			// Every part is optional, so the match always succeeds at index 0, and equal length
 			// means the whole string matched. An empty string yields 0.
