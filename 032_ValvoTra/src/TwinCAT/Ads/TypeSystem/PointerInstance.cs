@@ -97,9 +97,10 @@ namespace TwinCAT.Ads.TypeSystem
 		{
 			get
 			{
-				// There is no count check here, unlike ReferenceInstance.Reference, so an empty
-				// collection is not mapped to null.
-				return SubSymbols[0];
+				// As in ReferenceInstance.Reference, an empty collection is mapped to null.
+				if (SubSymbols.Count > 0)
+					return SubSymbols[0];
+				return null;
 			}
 		}
 		#endregion
