@@ -49,6 +49,10 @@ namespace TwinCAT.Ads.TypeSystem
             {
                 yield return symbol;
 
+                if ((symbol.Category == DataTypeCategory.Array && !_iterateArrayElements)
+                    || (symbol.Category == DataTypeCategory.Struct && !_iterateStructMembers))
+                    continue;
+
                 // Only one level: sub-symbols of these sub-symbols are not returned.
                 foreach (ISymbol subSymbol in symbol.SubSymbols)
                 {
