@@ -22,7 +22,7 @@ namespace TwinCAT.Ads.TypeSystem
             this.baseTypeName = baseType;
             // Size stays -1 until BaseType resolves and copies the base type's bit size.
             this.bitSize = -1;
-            name = string.Format("POINTER TO {0}", this.baseTypeName);
+            name = string.Format("{0} ({1}..{2})", this.baseTypeName, lowerBound, upperBound);
             _lowerBound = lowerBound;
             // Bounds are inclusive: 0..9 gives 10 elements.
             _elements = upperBound - lowerBound + 1;
