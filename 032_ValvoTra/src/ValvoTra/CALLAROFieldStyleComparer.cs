@@ -16,7 +16,7 @@ namespace ValvoTra
                 if (Operators.CompareString(x.Name, y.Name, false) < 0)
                     return -1;
                 else
-                    return 0;
+                    return Operators.CompareString(x.Name, y.Name, false);
             }
             else
                 return -1;
