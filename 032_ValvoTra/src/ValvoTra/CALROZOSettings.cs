@@ -338,7 +338,9 @@ namespace ValvoTra
                         continue;
                     }
                     // Prüfe ob ein Kommentar hinten angehängt ist
-                    String[] lineArr = tmp.Split('=', '/');    // Ermitteln des Namens und des Wert 
+                    String[] lineArr = tmp.Split(new char[] { '=' }, 2);    // Ermitteln des Namens und des Wert 
+                    if (lineArr.Length == 2 && lineArr[1].Contains("//"))
+                        lineArr[1] = lineArr[1].Substring(0, lineArr[1].IndexOf("//"));
                     if (lineArr.Length < 2)                 // Kommentar hinten dran
                         continue;
 
@@ -429,7 +431,7 @@ namespace ValvoTra
         // Schreiben der Schlüsselwerte in die INI-Datei:
         public void StoreSettings()
         {
-            // All write errors are swallowed. A failure after the FileStream opens can leave the
+            // Write errors are passed on to the caller. A failure after the FileStream opens can leave the
             // INI truncated, because FileMode.Create has already emptied it.
             try
             {
@@ -469,7 +471,7 @@ namespace ValvoTra
                 }
             }
             catch (Exception exp)
-            {}
+            { throw; }
         }
 
         private String GetInfo()
