@@ -3379,7 +3379,7 @@ namespace ValvoTra
             {
                 ch_type.RemotePort[channelNr] = ReadWritePort;
             }
-            else if (Operators.CompareString(propertyName, GlobalFile.Language.GetString("*frmChannels_transmitProt"), false) == 0)
+            else if (Operators.CompareString(propertyName, GlobalFile.Language.GetString("*frmChannels_transmitProt"), false) == 0 || Operators.CompareString(propertyName, GlobalFile.Language.GetString("*frmChannels_KNXAdressierung"), false) == 0)
             {
                 if (ÜbertragungsProtokoll == 0)
                 {
@@ -3504,7 +3504,7 @@ namespace ValvoTra
             {
                 ch_type.Kanal[channelNr, 8] = checked((short)Kanal2Rate);
             }
-            else if (Operators.CompareString(propertyName, GlobalFile.Language.GetString("*frmChannels_ToolTip_Wiederanlauf"), false) == 0)
+            else if (Operators.CompareString(propertyName, GlobalFile.Language.GetString("*frmChannels_Wiederanlauf"), false) == 0)
             {
                 ch_type.Kanal[channelNr, 7] = checked((short)Wiederanlauf);
             }

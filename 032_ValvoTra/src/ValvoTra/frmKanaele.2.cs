@@ -1406,7 +1406,7 @@ namespace ValvoTra
             {
                 ch_type.Kanal[currentChannel, 8] = (short)c.Kanal2Rate;
             }
-            else if (Operators.CompareString(prp, GlobalFile.Language.GetString("*frmChannels_ToolTip_Wiederanlauf"), false) == 0)
+            else if (Operators.CompareString(prp, GlobalFile.Language.GetString("*frmChannels_Wiederanlauf"), false) == 0)
             {
                 ch_type.Kanal[currentChannel, 7] = (short)c.Wiederanlauf;
             }
