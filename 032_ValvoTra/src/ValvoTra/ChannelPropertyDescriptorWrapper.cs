@@ -505,7 +505,7 @@ namespace ValvoTra
                     {
                         string str33 = descriptor32.Name;
                         if ((str33 == "Channel_Alias_Name") || (str33 == "Fehlertoleranz") ||
-                            (str33 == "Remotename") || (str33 == "Port"))
+                            (str33 == "RemoteName") || (str33 == "Port"))
                         {
                             collection.Add(new ChannelPropertyDescriptor(descriptor32));
                         }
