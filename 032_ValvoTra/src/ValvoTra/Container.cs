@@ -322,8 +322,9 @@ namespace ValvoTra
 				if (_transparent)
 				{
 					this.BackColor = Color.Transparent;
-					Bitmap dummy = new Bitmap(Width, Height);
-					Graphics gr = Graphics.FromImage(dummy);
+					using (Bitmap dummy = new Bitmap(Width, Height))
+					using (Graphics gr = Graphics.FromImage(dummy))
+					{
 					gr.FillRectangle(Brushes.Transparent, 0, 0, dummy.Width, dummy.Height);
 					foreach (Feld tmp in getData().FieldList)
 					{
@@ -376,6 +377,7 @@ namespace ValvoTra
 					}
 					gr.Dispose();
 					pe.Graphics.DrawImage(dummy, 0, 0, Width, Height);
+					}
 				}
 				else
 				{
