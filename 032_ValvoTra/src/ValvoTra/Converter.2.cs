@@ -67,9 +67,8 @@ namespace ValvoTra
                                     switch (GlobalFile.glbProject.VDF[li_Variable, li_Signal].VariablenTyp)
                                     {
                                         case GlobalDefinitions.Variable_Type.ANALOG_BYTE:
-                                            // A byte variable is given width 1 here, the same
-                                            // value a single bit gets below, not 8.
-                                            li_Bittype = 1;
+                                            // A byte variable is given width 8 here.
+                                            li_Bittype = 8;
                                             break;
 
                                         case GlobalDefinitions.Variable_Type.ANALOG_INT:
