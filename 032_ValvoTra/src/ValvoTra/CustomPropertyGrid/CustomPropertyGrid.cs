@@ -748,9 +748,10 @@ namespace ValvoTra.CustomPropertyGrid
 
                                             // Each object gets a new PVADR instance, so the
                                             // selected objects do not share one address object.
-                                            // BildOffset_Verwenden is not carried over and ends up
-                                            // with whatever the PVADR constructor gives it.
-                                            CurrentProperty.SetValue(f, new PVADR((int)tempADR_2.GR, (int)tempADR_2.PV, (int)tempADR_2.Offset, (int)tempADR_2.BitAnzahl, 0), null);
+                                            // Each object keeps its own BildOffset_Verwenden.
+                                            PVADR newADR = new PVADR((int)tempADR_2.GR, (int)tempADR_2.PV, (int)tempADR_2.Offset, (int)tempADR_2.BitAnzahl, 0);
+                                            newADR.BildOffset_Verwenden = ((PVADR)CurrentProperty.GetValue(f, null)).BildOffset_Verwenden;
+                                            CurrentProperty.SetValue(f, newADR, null);
 
                                         }
                                         break;
@@ -777,7 +778,9 @@ namespace ValvoTra.CustomPropertyGrid
                                     if (CurrentProperty.GetValue(tempFeld,null) is PVADR)
                                     {
 
-                                        CurrentProperty.SetValue(tempFeld, new PVADR((int)tempADR_2.GR, (int)tempADR_2.PV, (int)tempADR_2.Offset, (int)tempADR_2.BitAnzahl, 0), null);
+                                        PVADR newADR = new PVADR((int)tempADR_2.GR, (int)tempADR_2.PV, (int)tempADR_2.Offset, (int)tempADR_2.BitAnzahl, 0);
+                                        newADR.BildOffset_Verwenden = ((PVADR)CurrentProperty.GetValue(tempFeld, null)).BildOffset_Verwenden;
+                                        CurrentProperty.SetValue(tempFeld, newADR, null);
 
                                     }
                                     break;
