@@ -43,7 +43,7 @@ namespace ValvoTra.CustomPropertyGrid {
                     // Text that does not parse as a number becomes segment 1; fewer than six parts
                     // keeps segment 0 and an empty display.
                     if (!int.TryParse(segments[2], out segmentNr)) segmentNr = 1;
-                    darstellung = segments[5];
+                    darstellung = segments.Length >= 7 ? segments[6] : String.Empty;
                 }
                 segments = null;
             }
