@@ -58,7 +58,7 @@ namespace ValvoTra.CustomPropertyGrid
                     p.Width = 3.0f;
                     break;
             }
-            e.Graphics.DrawLine(p, e.Bounds.Left, (int)Math.Round(e.Bounds.Height / 2d), e.Bounds.Right - 1, (int)Math.Round(e.Bounds.Height / 2d));
+            e.Graphics.DrawLine(p, e.Bounds.Left, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d), e.Bounds.Right - 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d));
         }
 
         public override Object EditValue(ITypeDescriptorContext context, IServiceProvider provider, Object value)
@@ -71,10 +71,10 @@ namespace ValvoTra.CustomPropertyGrid
             chkList.SelectedIndexChanged += selectionChanged;
 
             editorService = (IWindowsFormsEditorService)provider.GetService(typeof(IWindowsFormsEditorService));
+            this.tmp = -1;
             editorService.DropDownControl(chkList);
-            // If the drop-down closes without a pick, the previous index is kept, or 0 on first
-            // use.
-            return this.tmp;
+            // If the drop-down closes without a pick, the current value is kept.
+            return this.tmp < 0 ? value : this.tmp;
         }
 
         private void selectionChanged(System.Object sender, System.EventArgs e)

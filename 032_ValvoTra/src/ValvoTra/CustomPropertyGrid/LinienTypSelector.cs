@@ -54,25 +54,25 @@ namespace ValvoTra.CustomPropertyGrid
             switch (Microsoft.VisualBasic.CompilerServices.Conversions.ToInteger(e.Value))
             {
                 case 0: //durchgezogen
-                    e.Graphics.DrawLine(Pens.Black, e.Bounds.Left, (int)Math.Round(e.Bounds.Height / 2d), e.Bounds.Right - 1, (int)Math.Round(e.Bounds.Height / 2d));
+                    e.Graphics.DrawLine(Pens.Black, e.Bounds.Left, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d), e.Bounds.Right - 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d));
                     break;
                 // Long dashes: two halves with a three-pixel gap around the middle.
                 case 1: //große Linie
-                    e.Graphics.DrawLine(Pens.Black, e.Bounds.Left, (int)Math.Round(e.Bounds.Height / 2d), (int)Math.Round(e.Bounds.Width / 2d) - 1, (int)Math.Round(e.Bounds.Height / 2d));
-                    e.Graphics.DrawLine(Pens.Black, (int)Math.Round(e.Bounds.Width / 2d) + 2, (int)Math.Round(e.Bounds.Height / 2d), e.Bounds.Right - 1, (int)Math.Round(e.Bounds.Height / 2d));
+                    e.Graphics.DrawLine(Pens.Black, e.Bounds.Left, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d), (int)Math.Round(e.Bounds.Width / 2d) - 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d));
+                    e.Graphics.DrawLine(Pens.Black, (int)Math.Round(e.Bounds.Width / 2d) + 2, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d), e.Bounds.Right - 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d));
                     break;
                 // Short dashes: four quarter-length pieces with two-pixel gaps.
                 case 2: //kleine Linie
-                    e.Graphics.DrawLine(Pens.Black, e.Bounds.Left, (int)Math.Round(e.Bounds.Height / 2d), (int)Math.Round(e.Bounds.Width / 4d) - 1, (int)Math.Round(e.Bounds.Height / 2d));
-                    e.Graphics.DrawLine(Pens.Black, (int)Math.Round(e.Bounds.Width / 4d) + 1, (int)Math.Round(e.Bounds.Height / 2d), (int)Math.Round(e.Bounds.Width / 2d) - 1, (int)Math.Round(e.Bounds.Height / 2d));
-                    e.Graphics.DrawLine(Pens.Black, (int)Math.Round(e.Bounds.Width / 2d) + 1, (int)Math.Round(e.Bounds.Height / 2d), e.Bounds.Width - (int)Math.Round(e.Bounds.Width / 4d) - 1, (int)Math.Round(e.Bounds.Height / 2d));
-                    e.Graphics.DrawLine(Pens.Black, e.Bounds.Width - (int)Math.Round(e.Bounds.Width / 4d) + 1, (int)Math.Round(e.Bounds.Height / 2d), e.Bounds.Right - 1, (int)Math.Round(e.Bounds.Height / 2d));
+                    e.Graphics.DrawLine(Pens.Black, e.Bounds.Left, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d), (int)Math.Round(e.Bounds.Width / 4d) - 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d));
+                    e.Graphics.DrawLine(Pens.Black, (int)Math.Round(e.Bounds.Width / 4d) + 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d), (int)Math.Round(e.Bounds.Width / 2d) - 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d));
+                    e.Graphics.DrawLine(Pens.Black, (int)Math.Round(e.Bounds.Width / 2d) + 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d), e.Bounds.Width - (int)Math.Round(e.Bounds.Width / 4d) - 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d));
+                    e.Graphics.DrawLine(Pens.Black, e.Bounds.Width - (int)Math.Round(e.Bounds.Width / 4d) + 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d), e.Bounds.Right - 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d));
                     break;
                 // Every value from 3 up is drawn as three pieces: quarter, half, quarter.
                 default: //gemischte Linie
-                    e.Graphics.DrawLine(Pens.Black, e.Bounds.Left, (int)Math.Round(e.Bounds.Height / 2d), (int)Math.Round(e.Bounds.Width / 4d) - 1, (int)Math.Round(e.Bounds.Height / 2d));
-                    e.Graphics.DrawLine(Pens.Black, (int)Math.Round(e.Bounds.Width / 4d) + 1, (int)Math.Round(e.Bounds.Height / 2d), e.Bounds.Width - (int)Math.Round(e.Bounds.Width / 4d) - 1, (int)Math.Round(e.Bounds.Height / 2d));
-                    e.Graphics.DrawLine(Pens.Black, e.Bounds.Width - (int)Math.Round(e.Bounds.Width / 4d) + 1, (int)Math.Round(e.Bounds.Height / 2d), e.Bounds.Right - 1, (int)Math.Round(e.Bounds.Height / 2d));
+                    e.Graphics.DrawLine(Pens.Black, e.Bounds.Left, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d), (int)Math.Round(e.Bounds.Width / 4d) - 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d));
+                    e.Graphics.DrawLine(Pens.Black, (int)Math.Round(e.Bounds.Width / 4d) + 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d), e.Bounds.Width - (int)Math.Round(e.Bounds.Width / 4d) - 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d));
+                    e.Graphics.DrawLine(Pens.Black, e.Bounds.Width - (int)Math.Round(e.Bounds.Width / 4d) + 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d), e.Bounds.Right - 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d));
                     break;
             }
         }
@@ -89,10 +89,10 @@ namespace ValvoTra.CustomPropertyGrid
 
             editorService = (IWindowsFormsEditorService)provider.GetService(typeof(IWindowsFormsEditorService));
             // This blocks until the drop-down closes; the handler's index is then returned.
+            newValue = -1;
             editorService.DropDownControl(chkList);
-            // If the drop-down closes without a pick, the value from the last use of this editor
-            // instance is returned, or 0 on first use.
-            return newValue;
+            // If the drop-down closes without a pick, the current value is kept.
+            return newValue < 0 ? value : newValue;
         }
 
         private void selectionChanged(System.Object sender, System.EventArgs e)
