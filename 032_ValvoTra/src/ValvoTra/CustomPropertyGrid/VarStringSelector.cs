@@ -44,8 +44,9 @@ namespace ValvoTra.CustomPropertyGrid
             chkList.SelectedIndexChanged += selectionChanged;
 
             editorService = (IWindowsFormsEditorService)provider.GetService(typeof(IWindowsFormsEditorService));
+            newValue = null;
             editorService.DropDownControl(chkList);
-            return newValue;
+            return newValue ?? value;
         }
 
         private void selectionChanged(System.Object sender, System.EventArgs e)
