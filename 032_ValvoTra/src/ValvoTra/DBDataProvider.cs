@@ -775,8 +775,9 @@ namespace ValvoTra
                         pr_Farbwahl.Add(p.Farbwahl[i]);
                     this.BackColor = Farbwahl[0];
 
-                    // Fonts are appended to the current list, not replacing it, then topped up
+                    // The current fonts are replaced by the copied ones, then topped up
                     // with defaults up to the project's language count.
+                    this.pr_Sprache.Clear();
                     for (int i = 0, loopTo1 = p.Sprache.Count - 1; i <= loopTo1; i++)
                     {
                         this.pr_Sprache.Add(p.Sprache[i]);
