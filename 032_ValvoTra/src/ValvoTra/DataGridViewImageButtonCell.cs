@@ -56,6 +56,13 @@ namespace ValvoTra
             g.Dispose();
         }
 
+        public override object Clone()
+        {
+            DataGridViewImageButtonCell c = (DataGridViewImageButtonCell)base.Clone();
+            c._btn = _btn;
+            return c;
+        }
+
         protected override void Paint(Graphics graphics, Rectangle clipBounds, Rectangle cellBounds, int rowIndex, DataGridViewElementStates elementState, object value, object formattedValue, string errorText, DataGridViewCellStyle cellStyle, DataGridViewAdvancedBorderStyle advancedBorderStyle, DataGridViewPaintParts paintParts)
         {
             base.Paint(graphics, clipBounds, cellBounds, rowIndex, elementState, RuntimeHelpers.GetObjectValue(value), RuntimeHelpers.GetObjectValue(formattedValue), errorText, cellStyle, advancedBorderStyle, paintParts);
