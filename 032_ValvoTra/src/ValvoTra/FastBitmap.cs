@@ -60,19 +60,18 @@ namespace ValvoTra
 
             }
 
-            // Only the 1- and 4-byte formats lock the caller's bitmap directly. Every other
-            // format, including 3-byte 24bpp, is first redrawn onto a new 32bpp copy, so edits to
-            // those do not reach the caller's bitmap.
-            if (_BytesPerPixel != 1 && _BytesPerPixel != 4)
+            // Only the 4-byte formats lock the caller's bitmap directly. Every other format,
+            // indexed and 3-byte 24bpp included, is first redrawn onto a new 32bpp copy, so edits
+            // to those do not reach the caller's bitmap.
+            if (_BytesPerPixel != 4)
                 b_IsIndexed = true;
 
             if (b_IsIndexed)
             {
-                // The Graphics object is not disposed here. Indexed formats never reach this copy
-                // because they set 1 byte per pixel.
+                // The Graphics object is not disposed here.
                 _bmp = new Bitmap(bmp.Width, bmp.Height, PixelFormat.Format32bppRgb);
                 Graphics g = Graphics.FromImage(_bmp);
-                g.DrawImage(bmp, new Point(0, 0));
+                g.DrawImage(bmp, new Rectangle(0, 0, bmp.Width, bmp.Height));
             }
             else
                 _bmp = bmp;
@@ -156,8 +155,8 @@ namespace ValvoTra
         /// <summary>
         /// The offset is x times the bytes per pixel plus y times the stride. For example, with 4
         /// bytes per pixel and a stride of 400, point (2,3) lands at 8 + 1200 = 1208. An offset
-        /// past the buffer returns Black. Bytes are read in B, G, R, A memory order and passed to
-        /// FromArgb in that order.
+        /// past the buffer returns Black. Bytes in B, G, R, A memory order are passed to FromArgb
+        /// as alpha, red, green and blue.
         /// </summary>
         public Color GetPixel(int x, int y)
         {
@@ -167,7 +166,7 @@ namespace ValvoTra
             if (nOffest <= checked(_rgbValues.Length - _BytesPerPixel))
             { 
                 if (_BytesPerPixel == 4)
-                    return checked(Color.FromArgb(_rgbValues[nOffest + 3], _rgbValues[nOffest], _rgbValues[nOffest + 1], _rgbValues[nOffest + 2]));
+                    return checked(Color.FromArgb(_rgbValues[nOffest + 3], _rgbValues[nOffest + 2], _rgbValues[nOffest + 1], _rgbValues[nOffest]));
                 else
                     return checked(Color.FromArgb(_rgbValues[nOffest], _rgbValues[nOffest + 1], _rgbValues[nOffest + 2]));
             }
@@ -180,15 +179,15 @@ namespace ValvoTra
         {
             // Byte stide ... y
             int nOffest = checked(_BytesPerPixel * x + (y * _bmpData.Stride));
-            // In 4-byte mode R goes to the lowest byte and A to the highest. The 3-byte branch
+            // In 4-byte mode B goes to the lowest byte and A to the highest. The 3-byte branch
             // uses a strict less-than check, so the last pixel of the buffer is never written.
             if (_BytesPerPixel == 4)
             {
                 if (nOffest <= checked(_rgbValues.Length - _BytesPerPixel))
                 {
-                    _rgbValues[nOffest] = c.R;
+                    _rgbValues[nOffest] = c.B;
                     _rgbValues[checked(nOffest + 1)] = c.G;
-                    _rgbValues[checked(nOffest + 2)] = c.B;
+                    _rgbValues[checked(nOffest + 2)] = c.R;
                     _rgbValues[checked(nOffest + 3)] = c.A;
                 }
             }

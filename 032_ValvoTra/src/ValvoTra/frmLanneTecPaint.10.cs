@@ -40,11 +40,11 @@ namespace ValvoTra
                     var seedGreen = bmpImage.GetPixel(fillPt.X, fillPt.Y).G;
                     var seedBlue = bmpImage.GetPixel(fillPt.X, fillPt.Y).B;
                     byte blueTarget, greenTarget, redTarget;
-                    // Pick a marker colour based on whether the seed is pure red (255, 0, 0). Each
+                    // Pick a marker colour based on whether the seed is pure blue (0, 0, 255). Each
                     // neighbour is repainted with the marker when it is pushed, so the marker must
                     // fail the match test below. Otherwise a pixel could be pushed again and the
                     // loop would not end.
-                    if (seedRed == 255 & seedGreen == 0 & seedBlue == 0)
+                    if (seedRed == 0 & seedGreen == 0 & seedBlue == 255)
                     {
                         blueTarget = 0;
                         greenTarget = 0;
@@ -91,10 +91,7 @@ namespace ValvoTra
                         if (pt.X > 0)
                         {
                             var ptc = fastPixel.GetPixel(pt.X - 1, pt.Y);
-                            // Blue is tested against the seed's red, and red against the seed's
-                            // blue. ExchangeColor crosses the same two channels when writing
-                            // through FastBitmap, so change these tests and that call together.
-                            if (ptc.B == seedRed && ptc.G == seedGreen && ptc.R == seedBlue)
+                            if (ptc.R == seedRed && ptc.G == seedGreen && ptc.B == seedBlue)
                             {
                                 pixel.Push(new Point(pt.X - 1, pt.Y));
                                 fastPixel.SetPixel(pt.X - 1, pt.Y, Color.FromArgb(redTarget, greenTarget, blueTarget));
@@ -104,7 +101,7 @@ namespace ValvoTra
                         if (pt.Y > 0)
                         {
                             var ptc = fastPixel.GetPixel(pt.X, pt.Y - 1);
-                            if (ptc.B == seedRed && ptc.G == seedGreen && ptc.R == seedBlue)
+                            if (ptc.R == seedRed && ptc.G == seedGreen && ptc.B == seedBlue)
                             {
                                 pixel.Push(new Point(pt.X, pt.Y - 1));
                                 fastPixel.SetPixel(pt.X, pt.Y - 1, Color.FromArgb(redTarget, greenTarget, blueTarget));
@@ -114,7 +111,7 @@ namespace ValvoTra
                         if (pt.X < bmpImage.Width - 1)
                         {
                             var ptc = fastPixel.GetPixel(pt.X + 1, pt.Y);
-                            if (ptc.B == seedRed && ptc.G == seedGreen && ptc.R == seedBlue)
+                            if (ptc.R == seedRed && ptc.G == seedGreen && ptc.B == seedBlue)
                             {
                                 pixel.Push(new Point(pt.X + 1, pt.Y));
                                 fastPixel.SetPixel(pt.X + 1, pt.Y, Color.FromArgb(redTarget, greenTarget, blueTarget));
@@ -124,7 +121,7 @@ namespace ValvoTra
                         if (pt.Y < bmpImage.Height - 1)
                         {
                             var ptc = fastPixel.GetPixel(pt.X, pt.Y + 1);
-                            if (ptc.B == seedRed && ptc.G == seedGreen && ptc.R == seedBlue)
+                            if (ptc.R == seedRed && ptc.G == seedGreen && ptc.B == seedBlue)
                             {
                                 pixel.Push(new Point(pt.X, pt.Y + 1));
                                 fastPixel.SetPixel(pt.X, pt.Y + 1, Color.FromArgb(redTarget, greenTarget, blueTarget));
@@ -201,7 +198,7 @@ namespace ValvoTra
                     var seedGreen = bmpImage.GetPixel(fillPt.X, fillPt.Y).G;
                     var seedBlue = bmpImage.GetPixel(fillPt.X, fillPt.Y).B;
                     byte blueTarget, greenTarget, redTarget;
-                    if (seedRed == 255 & seedGreen == 0 & seedBlue == 0)
+                    if (seedRed == 0 & seedGreen == 0 & seedBlue == 255)
                     {
                         blueTarget = 0;
                         greenTarget = 0;
@@ -237,7 +234,7 @@ namespace ValvoTra
                         if (pt.X > 0)
                         {
                             var ptc = fastPixel.GetPixel(pt.X - 1, pt.Y);
-                            if (ptc.B == seedRed && ptc.G == seedGreen && ptc.R == seedBlue)
+                            if (ptc.R == seedRed && ptc.G == seedGreen && ptc.B == seedBlue)
                             {
                                 pixel.Push(new Point(pt.X - 1, pt.Y));
                                 fastPixel.SetPixel(pt.X - 1, pt.Y, Color.FromArgb(redTarget, greenTarget, blueTarget));
@@ -247,7 +244,7 @@ namespace ValvoTra
                         if (pt.Y > 0)
                         {
                             var ptc = fastPixel.GetPixel(pt.X, pt.Y - 1);
-                            if (ptc.B == seedRed && ptc.G == seedGreen && ptc.R == seedBlue)
+                            if (ptc.R == seedRed && ptc.G == seedGreen && ptc.B == seedBlue)
                             {
                                 pixel.Push(new Point(pt.X, pt.Y - 1));
                                 fastPixel.SetPixel(pt.X, pt.Y - 1, Color.FromArgb(redTarget, greenTarget, blueTarget));
@@ -257,7 +254,7 @@ namespace ValvoTra
                         if (pt.X < bmpImage.Width - 1)
                         {
                             var ptc = fastPixel.GetPixel(pt.X + 1, pt.Y);
-                            if (ptc.B == seedRed && ptc.G == seedGreen && ptc.R == seedBlue)
+                            if (ptc.R == seedRed && ptc.G == seedGreen && ptc.B == seedBlue)
                             {
                                 pixel.Push(new Point(pt.X + 1, pt.Y));
                                 fastPixel.SetPixel(pt.X + 1, pt.Y, Color.FromArgb(redTarget, greenTarget, blueTarget));
@@ -267,7 +264,7 @@ namespace ValvoTra
                         if (pt.Y < bmpImage.Height - 1)
                         {
                             var ptc = fastPixel.GetPixel(pt.X, pt.Y + 1);
-                            if (ptc.B == seedRed && ptc.G == seedGreen && ptc.R == seedBlue)
+                            if (ptc.R == seedRed && ptc.G == seedGreen && ptc.B == seedBlue)
                             {
                                 pixel.Push(new Point(pt.X, pt.Y + 1));
                                 fastPixel.SetPixel(pt.X, pt.Y + 1, Color.FromArgb(redTarget, greenTarget, blueTarget));
@@ -335,7 +332,7 @@ namespace ValvoTra
                                 var seedGreen = bmpImage.GetPixel(fillPt.X, fillPt.Y).G;
                                 var seedBlue = bmpImage.GetPixel(fillPt.X, fillPt.Y).B;
                                 byte blueTarget, greenTarget, redTarget;
-                                if (seedRed == 255 & seedGreen == 0 & seedBlue == 0)
+                                if (seedRed == 0 & seedGreen == 0 & seedBlue == 255)
                                 {
                                     blueTarget = 0;
                                     greenTarget = 0;
@@ -371,7 +368,7 @@ namespace ValvoTra
                                     if (pt.X > 0)
                                     {
                                         var ptc = fastPixel.GetPixel(pt.X - 1, pt.Y);
-                                        if (ptc.B == seedRed && ptc.G == seedGreen && ptc.R == seedBlue)
+                                        if (ptc.R == seedRed && ptc.G == seedGreen && ptc.B == seedBlue)
                                         {
                                             pixel.Push(new Point(pt.X - 1, pt.Y));
                                             fastPixel.SetPixel(pt.X - 1, pt.Y, Color.FromArgb(redTarget, greenTarget, blueTarget));
@@ -381,7 +378,7 @@ namespace ValvoTra
                                     if (pt.Y > 0)
                                     {
                                         var ptc = fastPixel.GetPixel(pt.X, pt.Y - 1);
-                                        if (ptc.B == seedRed && ptc.G == seedGreen && ptc.R == seedBlue)
+                                        if (ptc.R == seedRed && ptc.G == seedGreen && ptc.B == seedBlue)
                                         {
                                             pixel.Push(new Point(pt.X, pt.Y - 1));
                                             fastPixel.SetPixel(pt.X, pt.Y - 1, Color.FromArgb(redTarget, greenTarget, blueTarget));
@@ -391,7 +388,7 @@ namespace ValvoTra
                                     if (pt.X < bmpImage.Width - 1)
                                     {
                                         var ptc = fastPixel.GetPixel(pt.X + 1, pt.Y);
-                                        if (ptc.B == seedRed && ptc.G == seedGreen && ptc.R == seedBlue)
+                                        if (ptc.R == seedRed && ptc.G == seedGreen && ptc.B == seedBlue)
                                         {
                                             pixel.Push(new Point(pt.X + 1, pt.Y));
                                             fastPixel.SetPixel(pt.X + 1, pt.Y, Color.FromArgb(redTarget, greenTarget, blueTarget));
@@ -401,7 +398,7 @@ namespace ValvoTra
                                     if (pt.Y < bmpImage.Height - 1)
                                     {
                                         var ptc = fastPixel.GetPixel(pt.X, pt.Y + 1);
-                                        if (ptc.B == seedRed && ptc.G == seedGreen && ptc.R == seedBlue)
+                                        if (ptc.R == seedRed && ptc.G == seedGreen && ptc.B == seedBlue)
                                         {
                                             pixel.Push(new Point(pt.X, pt.Y + 1));
                                             fastPixel.SetPixel(pt.X, pt.Y + 1, Color.FromArgb(redTarget, greenTarget, blueTarget));
@@ -489,11 +486,9 @@ namespace ValvoTra
                             {
                                 if (withBlock.GetPixel(x, b) == oldColor)
                                 {
-                                    // Red and blue are passed crossed, the same pairing the flood
-                                    // fills use when comparing FastBitmap pixels with a seed read
-                                    // through Bitmap. The three-argument FromArgb gives alpha 255,
-                                    // so newColor's alpha is not carried over.
-                                    var c = Color.FromArgb(newColor.B, newColor.G, newColor.R);
+                                    // The three-argument FromArgb gives alpha 255, so newColor's
+                                    // alpha is not carried over.
+                                    var c = Color.FromArgb(newColor.R, newColor.G, newColor.B);
                                     withBlock.SetPixel(x, b, c);
                                 }
                             }
