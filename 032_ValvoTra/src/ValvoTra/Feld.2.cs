@@ -1390,7 +1390,7 @@ namespace ValvoTra
                             neu.Adresse2 = (byte)f.Symbol.PV;
                             neu.Adresse3 = (byte)f.Symbol.Offset;
                             neu.Adresse4 = f.Symbol.BitAnzahl;
-                            neu.ArrayItem = f.Adresse.ArrayIndex;
+                            neu.ArrayItem = f.Symbol.ArrayIndex;
                         }
                         if (f.XPosition != null)
                         {
