@@ -370,11 +370,11 @@ namespace ValvoTra
 								if (!File.Exists(targetPath))
 								{
 									sourcePath = Path.Combine(GlobalFile.AppPath, "VisSymbo\\" + Strings.Format(group, "00") + "\\" + Strings.Format(symbol, "00"));
-									if (!Directory.Exists(Path.Combine(GlobalFile.AppPath, "VisSymbo\\" + Strings.Format(group, "00"))))
+									if (!Directory.Exists(Path.Combine(GlobalFile.SymbolPath, Strings.Format(group, "00"))))
 									{
 										try
 										{
-											Directory.CreateDirectory(Path.Combine(GlobalFile.AppPath, "VisSymbo\\" + Strings.Format(group, "00")));
+											Directory.CreateDirectory(Path.Combine(GlobalFile.SymbolPath, Strings.Format(group, "00")));
 										}
 										catch (Exception projectError)
 										{
@@ -593,7 +593,7 @@ namespace ValvoTra
 			// Passing a zero region gives the window back its full rectangle. A redraw flag of 0
 			// means no repaint is forced.
 			this.SetWindowRgn(intPtr, IntPtr.Zero, 0);
-			ModApi.DeleteObject(RGN1);
+			RGN1 = IntPtr.Zero;
 		}
 
 		private IntPtr pGetHwnd(Control control)
