@@ -101,12 +101,12 @@ namespace ValvoTra {
             header += "\"";
             // A tooltip is added only when info texts are enabled for the project and the text for
             // this field's info text number exists in the web remote language. Text is inserted
-            // without escaping.
+            // HTML-encoded.
             if (GlobalFile.glbProject.useInfoText != 0) {
                 TextKey key = new TextKey(InfoText, GlobalFile.glbProject.webRemoteSettings.language);
                 string tooltip = Convert.ToString(GlobalFile.glbProject.InfoTextList[key]);
                 if (tooltip != null && tooltip.Length > 0) {
-                    header += " title=\"" + tooltip + "\"";
+                    header += " title=\"" + System.Net.WebUtility.HtmlEncode(tooltip) + "\"";
                 }
             }
             header += "></div>";
