@@ -137,7 +137,7 @@ namespace ValvoTra
             {
                 this[0] = value;
                 GlobalFile.SetChangeFlag(true);
-                this.pr_Adresse.BildOffset_Verwenden = value;
+                if (this.pr_Adresse != null) this.pr_Adresse.BildOffset_Verwenden = value;
             }
         }
         [DisplayName("*ArrayItem"),
@@ -332,6 +332,7 @@ namespace ValvoTra
             FieldgroupableBlocked = true;
 
             // Hauptadresse
+            pr_Adresse = new PVADR(0, 0, 0, 0, 0);
             Adresse = new PVADR((int)f.Adresse1, (int)f.Adresse2, (int)f.Adresse3, f.Adresse4, 0);
             // Assigning ArrayIndex directly overrides the index the setter carries over from the
             // previous address.
@@ -761,7 +762,7 @@ namespace ValvoTra
                 tmpHTML.AppendLine("                   this.pvAdr.wert = pvString.substring(p+1); ");
                 tmpHTML.AppendLine("               if ((this.statusAdr != null) && ( pvString.substring(0,p)== this.statusAdr.toString()))");
                 tmpHTML.AppendLine("                   this.statusAdr.wert = parseFloat(pvString.substring(p+1));");
-                tmpHTML.AppendLine("                   this.draw;");
+                tmpHTML.AppendLine("                   this.draw();");
                 tmpHTML.AppendLine("           }");
                 tmpHTML.AppendLine("       }");
                 tmpHTML.AppendLine("   }");
@@ -971,8 +972,8 @@ namespace ValvoTra
         /// Copies display settings from a template field, and only from a Feld_ASCII. For an
         /// existing field (existingField true), size, display mode, input flag and rotation stay as
         /// they are. Alignment, frame, colours, transparency, rounding, effect and font are always
-        /// taken over. The font is appended to pr_Sprache, not replaced, so the first call on a new
-        /// field supplies the entry at index 0 that Sprache reads. Errors are logged and the
+        /// taken over. The font replaces the entry at index 0 that Sprache reads, or is added when
+        /// pr_Sprache is still empty, as on a new field. Errors are logged and the
         /// remaining settings stay unchanged.
         /// </summary>
         public override void setViewSettings(Feld tmp, bool existingField = false)
@@ -997,7 +998,10 @@ namespace ValvoTra
                     this.pr_transparent = tmp2.Transparent;
                     this.RoundCorners = tmp2.RoundCorners;
                     this.Effect = tmp2.Effect;
-                    this.pr_Sprache.Add(tmp2.Sprache);
+                    if (this.pr_Sprache.Count > 0)
+                        this.pr_Sprache[0] = tmp2.Sprache;
+                    else
+                        this.pr_Sprache.Add(tmp2.Sprache);
                     tmp2 = null;
                 }
             }
