@@ -506,6 +506,7 @@ namespace ValvoTra
             this.RoundCorners = f.RoundCorners;
             this.Effect = f.Effect;
             this.FieldgroupableBlocked = true;
+            this.pr_Adresse = new PVADR(0, 0, 0, 0, 0);
             this.Adresse = new PVADR(f.Adresse1, f.Adresse2, f.Adresse3, f.Adresse4, 0);
             this.Adresse.ArrayIndex = f.ArrayItem;
             this.Passwort = f.PassWort;
@@ -1130,9 +1131,9 @@ namespace ValvoTra
                     int i = 0;
                     do
                     {
-                        // The text is inserted between single quotes as it stands, so the text
-                        // table entry becomes part of the generated script literal.
-                        sb.AppendLine("           fieldList[" + fieldIndex.ToString() + "].anzeige[" + i.ToString() + "] = '" + (GlobalFile.glbProject.FieldTextList[new TextKey(pr_TextNR[i], GlobalFile.glbProject.webRemoteSettings.language)]) + "';");
+                        // The text is escaped and inserted between single quotes, so the text
+                        // table entry becomes the content of the generated script literal.
+                        sb.AppendLine("           fieldList[" + fieldIndex.ToString() + "].anzeige[" + i.ToString() + "] = '" + System.Web.HttpUtility.JavaScriptStringEncode(Convert.ToString(GlobalFile.glbProject.FieldTextList[new TextKey(pr_TextNR[i], GlobalFile.glbProject.webRemoteSettings.language)])) + "';");
 
                         i += 1;
                     } while (i <= 1);
@@ -1215,16 +1216,18 @@ namespace ValvoTra
                             i2++;
                         } while (i2 <= 3);
                         base.BackColor = Farbwahl[(int)ColorPropriety.BackColor];
-                        // Fonts are appended to pr_Sprache, not replacing its current entries.
+                        // Fonts replace the current entries of pr_Sprache.
                         // Languages beyond the source's font count get the remote font setting if
                         // one is given, otherwise a 10 pt sans-serif font.
-                        for (int i = 0; i <= (pic.Sprache.Count - 1); i++)
+                        List<Font> srcFonts = pic.Sprache;
+                        pr_Sprache = new List<Font>();
+                        for (int i = 0; i <= (srcFonts.Count - 1); i++)
                         {
-                            pr_Sprache.Add(pic.Sprache[i]);
+                            pr_Sprache.Add(srcFonts[i]);
                         }
-                        if (GlobalFile.glbProject.LanguageCount > pic.Sprache.Count)
+                        if (GlobalFile.glbProject.LanguageCount > srcFonts.Count)
                         {
-                            for (int i = pic.Sprache.Count; i <= (GlobalFile.glbProject.LanguageCount - 1); i++)
+                            for (int i = srcFonts.Count; i <= (GlobalFile.glbProject.LanguageCount - 1); i++)
                             {
                                 if ((GlobalFile.glbProject.RemoteZusatz[i] != null) && (GlobalFile.glbProject.RemoteZusatz[i] != string.Empty))
                                 {
