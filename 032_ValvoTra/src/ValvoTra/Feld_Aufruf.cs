@@ -571,7 +571,8 @@ namespace ValvoTra
             Adresse = new PVADR(f.Adresse1, f.Adresse2, f.Adresse3, f.Adresse4, 0);
             // This is set after the Adresse setter, which copies the previous address's
             // ArrayIndex. Doing it here makes the old-format array item win.
-            Adresse.ArrayIndex = f.ArrayItem;
+            if (Adresse != null)
+                Adresse.ArrayIndex = f.ArrayItem;
 
             Passwort = f.PassWort;
             Mode3D = (f.D3Darst != 0);
@@ -1236,7 +1237,8 @@ namespace ValvoTra
 
                     this.BackColor = Farbwahl[0];
 
-                    // Template fonts are appended to pr_Sprache, not replacing it.
+                    // Template fonts replace the contents of pr_Sprache.
+                    pr_Sprache = new List<Font>();
                     int loopTo = Feld.Sprache.Count - 1;
                     for (i2 = 0; i2 <= loopTo; ++i2)
                     {
