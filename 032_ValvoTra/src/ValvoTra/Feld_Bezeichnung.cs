@@ -581,9 +581,9 @@ public class Feld_Bezeichnung : Feld
             string text2 = "           fieldList[" + fieldIndex + "].anzeige = '";
             Hashtable fieldTextList = GlobalFile.glbProject.FieldTextList;
             TextKey key = new TextKey(pr_TextNR, GlobalFile.glbProject.webRemoteSettings.language);
-            // The text is placed between single quotes as is, and a missing key concatenates as an
-            // empty string.
-            stringBuilder3.AppendLine(Conversions.ToString(Operators.ConcatenateObject(Operators.ConcatenateObject(text2, fieldTextList[key]), "';")));
+            // The text is escaped and placed between single quotes, and a missing key concatenates
+            // as an empty string.
+            stringBuilder3.AppendLine(text2 + System.Web.HttpUtility.JavaScriptStringEncode(Conversions.ToString(fieldTextList[key])) + "';");
             if (StatusAdresse != null && StatusAdresse.BitAnzahl > 0)
             {
                 if (StatusAdresse.BildOffset_Verwenden)
@@ -635,11 +635,12 @@ public class Feld_Bezeichnung : Feld
             pr_Ausrichtung = feld_Bezeichnung.Ausrichtung;
             Fore_Color = feld_Bezeichnung.Fore_Color;
             BackColor = Color.Transparent;
+            pr_Sprache.Clear();
             int num = 0;
             int num2 = checked(feld_Bezeichnung.Sprache.Count - 1);
             for (int i = num; i <= num2; i = checked(i + 1))
             {
-                // Fonts are added, not replaced, so the list grows if it already has entries. The
+                // Existing fonts are replaced by the source fonts. The
                 // Font objects are shared with the source field, not cloned.
                 pr_Sprache.Add(feld_Bezeichnung.Sprache[i]);
             }
