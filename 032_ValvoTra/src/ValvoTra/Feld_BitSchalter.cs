@@ -639,6 +639,7 @@ namespace ValvoTra
 			base.RoundCorners = f.RoundCorners;
 			base.Effect = f.Effect;
 			base.FieldgroupableBlocked = f.FieldGroupableBlocked;
+			this.pr_Adresse = new SpecialPVADR(0, 0, 0, 0);
 			this.Adresse = new SpecialPVADR((int)f.Adresse1, (int)f.Adresse2, (int)f.Adresse3, f.Adresse4);
 			this.Offset = f.Offset;
 			this.Faktor = (float)Conversion.Val(f.Formel);
@@ -1442,7 +1443,7 @@ namespace ValvoTra
 							"].anzeige[",
 							i.ToString(),
 							"] = '"
-						}), GlobalFile.glbProject.FieldTextList[new TextKey(this.pr_TextNR[i], GlobalFile.glbProject.webRemoteSettings.language)]), "';")));
+						}), System.Web.HttpUtility.JavaScriptStringEncode(Conversions.ToString(GlobalFile.glbProject.FieldTextList[new TextKey(this.pr_TextNR[i], GlobalFile.glbProject.webRemoteSettings.language)]))), "';")));
 					}
 				}
 				else
@@ -1538,8 +1539,9 @@ namespace ValvoTra
 						this.pr_Farbwahl.Add(tmpField.Farbwahl[i]);
 					}
 					this.BackColor = this.Farbwahl[0];
-					// Fonts are added to the existing list, never replacing it. Missing languages
+					// The font list is replaced by the template's fonts. Missing languages
 					// get their configured font, or 10pt sans-serif when none is configured.
+					this.pr_Sprache = new List<Font>();
 					int endIndex = tmpField.Sprache.Count - 1;
 					for (int i = 0; i <= endIndex; i++)
 					{
