@@ -692,7 +692,10 @@ namespace ValvoTra
             FieldgroupableBlocked = f.FieldGroupableBlocked;
 
             // Going through the property setters means the stored addresses are validated; an
-            // invalid one leaves the field without an address.
+            // invalid one leaves the field with a zero address.
+            pr_Adresse = new PVADR(0, 0, 0, 0, 0);
+            pr_MinWertAdresse = new PVADR(0, 0, 0, 0, 0);
+            pr_MaxWertAdresse = new PVADR(0, 0, 0, 0, 0);
             Adresse = new PVADR(Convert.ToInt32(f.Adresse1), Convert.ToInt32(f.Adresse2), Convert.ToInt32(f.Adresse3), f.Adresse4, 0);
             MinWertAdresse = new PVADR(Convert.ToInt32(f.MinAdr1), Convert.ToInt32(f.MinAdr2), Convert.ToInt32(f.MinAdr3), f.MinAdr4, 0);
             MaxWertAdresse = new PVADR(Convert.ToInt32(f.MaxAdr1), Convert.ToInt32(f.MaxAdr2), Convert.ToInt32(f.MaxAdr3), f.MaxAdr4, 0);
@@ -1213,9 +1216,11 @@ namespace ValvoTra
                         RoundCorners = setting.RoundCorners;
                         Effect = setting.Effect;
 
-                        // The template font is appended, not replacing index 0, so the font list
-                        // grows with each call.
-                        pr_Sprache.Add(setting.Sprache);
+                        // The template font replaces index 0, or is added when the list is empty.
+                        if (pr_Sprache.Count > 0)
+                            pr_Sprache[0] = setting.Sprache;
+                        else
+                            pr_Sprache.Add(setting.Sprache);
 
                         setting = null;
                     }
