@@ -1714,7 +1714,11 @@ namespace ValvoTra {
 					this.BackColor = this.Farbwahl[0];
 
 					//User defined Fonts [Op_Sprache]
-					this.pr_Sprache.Add(tmpField.Sprache);
+					if (this.pr_Sprache.Count > 0) {
+						this.pr_Sprache[0] = tmpField.Sprache;
+					} else {
+						this.pr_Sprache.Add(tmpField.Sprache);
+					}
 					tmpField = null;
 				}
 			} catch (Exception exc) {
