@@ -786,6 +786,9 @@ namespace ValvoTra
 
             isFixed = f.Fixed;
             FieldgroupableBlocked = true;
+            pr_Adresse = new PVADR(0, 0, 0, 0, 0);
+            pr_MinWertAdresse = new PVADR(0, 0, 0, 0, 0);
+            pr_MaxWertAdresse = new PVADR(0, 0, 0, 0, 0);
             Adresse = new PVADR(Conversions.ToInteger(f.Adresse1), Conversions.ToInteger(f.Adresse2), Conversions.ToInteger(f.Adresse3), f.Adresse4, 0);
             Offset = f.Offset;
             // Val reads the leading number of the legacy formula text and yields 0 when there is
