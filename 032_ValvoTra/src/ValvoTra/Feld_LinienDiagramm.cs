@@ -639,6 +639,7 @@ namespace ValvoTra
             this.RoundCorners = f.RoundCorners;
             this.Effect = f.Effect;
             this.FieldgroupableBlocked = true;
+            this.pr_Adresse = new PVADR(0, 0, 0, 0, 0);
             this.Adresse = new PVADR((int)f.Adresse1, (int)f.Adresse2, (int)f.Adresse3, f.Adresse4, 0);
             this.Offset = f.Offset;
             // The legacy factor is stored as text and read with VB Val, so an unreadable text
@@ -944,32 +945,31 @@ namespace ValvoTra
                 sb0.AppendLine("           if ( valueCount >0 ) {");
                 // With exactly one value the divisor is zero and valueDistance becomes Infinity;
                 // the loop then only uses i = 0, where 0 * Infinity gives NaN for x (or y in
-                // orientation 2).
+                // orientations 2 and 3).
                 sb0.AppendLine("             valueDistance = (canv.width - (2 * border)) / (valueCount - 1);");
                 sb0.AppendLine("           }");
                 sb0.AppendLine();
                 sb0.AppendLine("           switch (this.orientation){");
                 sb0.AppendLine("               case 0:");
                 sb0.AppendLine("                  x = canv.width - border;");
-                sb0.AppendLine("                  y = Math.abs((currentValue - minValue) / (maxValue - minValue)) * (canv.height - (2 * border));");
+                sb0.AppendLine("                  y = canv.height - border - Math.abs((currentValue - minValue) / (maxValue - minValue)) * (canv.height - (2 * border));");
                 // Each orientation sets its own start point and spacing; cases 2 and 3 space the
-                // samples along the height, while the per-sample switch below only steps along the
-                // height for case 2.
+                // samples along the height, matching the per-sample switch below.
                 sb0.AppendLine("                  valueDistance = (canv.width - (2 * border)) / (valueCount - 1);");
                 sb0.AppendLine("                  break;");
                 sb0.AppendLine("               case 1:");
                 sb0.AppendLine("                  x =  border;");
-                sb0.AppendLine("                  y = Math.abs((currentValue - minValue) / (maxValue - minValue)) * (canv.height - (2 * border));");
+                sb0.AppendLine("                  y = canv.height - border - Math.abs((currentValue - minValue) / (maxValue - minValue)) * (canv.height - (2 * border));");
                 sb0.AppendLine("                  valueDistance = (canv.width - (2 * border)) / (valueCount - 1);");
                 sb0.AppendLine("                  break;");
                 sb0.AppendLine("               case 2:");
-                sb0.AppendLine("                  x = canv.width - border;");
-                sb0.AppendLine("                  y = Math.abs((currentValue - minValue) / (maxValue - minValue)) * (canv.height - (2 * border));");
+                sb0.AppendLine("                  x = canv.width - border - Math.abs((currentValue - minValue) / (maxValue - minValue)) * (canv.width - (2 * border));");
+                sb0.AppendLine("                  y = canv.height - border;");
                 sb0.AppendLine("                  valueDistance = (canv.height - (2 * border)) / (valueCount - 1);");
                 sb0.AppendLine("                  break;");
                 sb0.AppendLine("               case 3:");
-                sb0.AppendLine("                  x = canv.width - border;");
-                sb0.AppendLine("                  y = Math.abs((currentValue - minValue) / (maxValue - minValue)) * (canv.height - (2 * border));");
+                sb0.AppendLine("                  x = canv.width - border - Math.abs((currentValue - minValue) / (maxValue - minValue)) * (canv.width - (2 * border));");
+                sb0.AppendLine("                  y = border;");
                 sb0.AppendLine("                  valueDistance = (canv.height - (2 * border)) / (valueCount - 1);");
                 sb0.AppendLine("                  break;");
                 sb0.AppendLine("           }");
@@ -995,14 +995,14 @@ namespace ValvoTra
                 sb0.AppendLine("                   y = canv.height - border - Math.abs((currentValue - minValue) / (maxValue - minValue)) * (canv.height - (2 * border));");
                 sb0.AppendLine("                   break;");
                 sb0.AppendLine("               case 2:");
-                // Orientation 2 walks the samples along the height and maps the value onto the
-                // width, so valueDistance for this case is taken from the canvas height above.
+                // Orientations 2 and 3 walk the samples along the height (bottom up, top down) and
+                // map the value onto the width, so valueDistance is taken from the canvas height above.
                 sb0.AppendLine("                   y = (canv.height- border) - (i * valueDistance);");
                 sb0.AppendLine("                   x = canv.width - border - Math.abs((currentValue - minValue) / (maxValue - minValue)) * (canv.width - (2 * border));");
                 sb0.AppendLine("                   break;");
                 sb0.AppendLine("               case 3:");
-                sb0.AppendLine("                   x = (canv.width - border) - (i * valueDistance);");
-                sb0.AppendLine("                   y = canv.height - border - Math.abs((currentValue - minValue) / (maxValue - minValue)) * (canv.height - (2 * border));");
+                sb0.AppendLine("                   y = border + (i * valueDistance);");
+                sb0.AppendLine("                   x = canv.width - border - Math.abs((currentValue - minValue) / (maxValue - minValue)) * (canv.width - (2 * border));");
                 sb0.AppendLine("                   break;");
                 sb0.AppendLine("              }");
                 sb0.AppendLine("              context.lineTo(x, y);");
