@@ -3,6 +3,7 @@ using System.ComponentModel;
 using System.Drawing;
 using System.Drawing.Design;
 using System.IO;
+using System.Net;
 using System.Text;
 using System.Windows.Forms;
 using Microsoft.VisualBasic.CompilerServices;
@@ -86,9 +87,10 @@ public class Feld_Media : Feld
         {
             this[0] = value;
             GlobalFile.SetChangeFlag(true);
-            // Assumes an address is present; the parameterless and legacy constructors both set
-            // one, but the int constructor does not.
-            pr_Adresse.BildOffset_Verwenden = value;
+            // The parameterless and legacy constructors both set an address, but the int
+            // constructor does not.
+            if (pr_Adresse != null)
+                pr_Adresse.BildOffset_Verwenden = value;
         }
     }
     [CustomPropertyGrid.customDescription("*ArrayItem_desc")]
@@ -229,6 +231,7 @@ public class Feld_Media : Feld
 
         isFixed = f.Fixed;
         FieldgroupableBlocked = true;
+        pr_Adresse = new PVADR(0, 0, 0, 0, 0);
         // Goes through the Adresse setter, so an address failing validation is not taken and the
         // ArrayIndex set on the next line goes to whatever address the field holds instead.
         Adresse = new PVADR((int)f.Adresse1, (int)f.Adresse2, (int)f.Adresse3, f.Adresse4, 0);
@@ -293,12 +296,13 @@ public class Feld_Media : Feld
 
         if (File.Exists(FilenameImage))
         {
-            // The stream is closed right after loading so the bitmap file is not held open between
+            // The stream is closed right after drawing so the bitmap file is not held open between
             // repaints.
             FileStream f = new FileStream(FilenameImage, FileMode.Open, FileAccess.Read);
             Image image = Image.FromStream(f);
-            f.Close();
             pe.Graphics.DrawImage(image, checked((int)Math.Round(ClientRectangle.Width / 2d - (double)image.Width / 2d)), checked((int)Math.Round((double)ClientRectangle.Height / 2d - (double)image.Height / 2d)), image.Width, image.Height);
+            image.Dispose();
+            f.Close();
         }
         else
         {
@@ -435,7 +439,7 @@ public class Feld_Media : Feld
 
                 if (infoTxt != null && infoTxt.Length > 0)
                 {
-                    html += " title=\"" + infoTxt + "\"";
+                    html += " title=\"" + WebUtility.HtmlEncode(infoTxt) + "\"";
                     infoTxt = null;
                 }
             }
@@ -444,9 +448,9 @@ public class Feld_Media : Feld
 
             sb.AppendLine(html);
 
-            // NameAdresse goes into the src attribute as written, so whatever the designer entered
+            // NameAdresse goes into the src attribute HTML-encoded, so whatever the designer entered
             // (URL or media path) is what the web view loads; an empty value yields an empty src.
-            sb.AppendLine("       <iframe frameBorder=\"0\" src=\"" + pr_NameAdresse + "\" width=\"100%\" height=\"100%\"></iframe>");
+            sb.AppendLine("       <iframe frameBorder=\"0\" src=\"" + WebUtility.HtmlEncode(pr_NameAdresse) + "\" width=\"100%\" height=\"100%\"></iframe>");
             sb.AppendLine("</div>");
 
             sb.AppendLine("<script>");
