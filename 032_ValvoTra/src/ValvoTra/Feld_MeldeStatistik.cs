@@ -432,6 +432,7 @@ namespace ValvoTra
             // Setting through the property runs the address validation; if the legacy address is
             // invalid, pr_Adresse stays unchanged and the next line writes the array index into
             // that earlier address instead.
+            pr_Adresse = new PVADR(0, 0, 0, 0, 0);
             Adresse = new PVADR((int)f.Adresse1, (int)f.Adresse2, (int)f.Adresse3, f.Adresse4, 0);
             Adresse.ArrayIndex = f.ArrayItem;
             Passwort = f.PassWort;
@@ -662,8 +663,8 @@ namespace ValvoTra
                     for (int i = 0, loopTo1 = (int)3; i <= loopTo1; i++)
                         pr_Farbwahl.Add(source.Farbwahl[i]);
                     BackColor = Farbwahl[0];
-                    // Fonts are appended, not replaced, so calling this on a field that already
-                    // has fonts lengthens the list instead of overwriting it.
+                    // The source's fonts replace the field's font list.
+                    pr_Sprache = new List<Font>();
                     for (int i = 0, loopTo3 = source.Sprache.Count - 1; i <= loopTo3; i++)
                         pr_Sprache.Add(source.Sprache[i]);
                     // Languages the source has no font for get the font named in RemoteZusatz for
