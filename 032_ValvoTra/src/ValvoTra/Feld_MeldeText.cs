@@ -754,8 +754,13 @@ namespace ValvoTra
             RoundCorners = f.RoundCorners;
             Effect = f.Effect;
             FieldgroupableBlocked = true;
+            pr_Adresse = new PVADR(0, 0, 0, 0, 0);
+            pr_MinWertAdresse = new PVADR(0, 0, 0, 0, 0);
+            pr_MaxWertAdresse = new PVADR(0, 0, 0, 0, 0);
+            pr_MinGWAdresse = new PVADR(0, 0, 0, 0, 0);
+            pr_MaxGWAdresse = new PVADR(0, 0, 0, 0, 0);
             // Assigned through the property setters, so each address is validated. An address that
-            // fails validation stays unset.
+            // fails validation keeps the zero address set above.
             Adresse = new PVADR((int)f.Adresse1, (int)f.Adresse2, (int)f.Adresse3, f.Adresse4, 0);
 
             Offset = f.Offset;
@@ -1226,12 +1231,12 @@ namespace ValvoTra
                 sb.AppendLine("                       context.fillText(this.txt , w / 2, h / 2);");
                 sb.AppendLine("                       break;");
                 sb.AppendLine("               case 2:");
-                sb.AppendLine("                       context.textAlign = 'left';");
-                sb.AppendLine("                       context.fillText(this.txt , 2, h / 2);");
-                sb.AppendLine("                       break;");
-                sb.AppendLine("               default:");
                 sb.AppendLine("                       context.textAlign = 'right';");
                 sb.AppendLine("                       context.fillText(this.txt , w - 2, h / 2);");
+                sb.AppendLine("                       break;");
+                sb.AppendLine("               default:");
+                sb.AppendLine("                       context.textAlign = 'left';");
+                sb.AppendLine("                       context.fillText(this.txt , 2, h / 2);");
                 sb.AppendLine("                       break;");
                 sb.AppendLine("       }");
                 sb.AppendLine();
@@ -1625,6 +1630,7 @@ namespace ValvoTra
                     BackColor = Farbwahl[0];
 
                     //Sprache
+                    pr_Sprache = new List<Font>();
                     for (int i = 0; i <= tmp2.Sprache.Count - 1; i++)
                     {
                         pr_Sprache.Add(tmp2.Sprache[i]);
