@@ -79,7 +79,7 @@ namespace ValvoTra
         }
 
         [CustomPropertyGrid.DisplayName("*Bild_Offset_verwenden"), customDescription("*Bild_Offset_verwenden_desc"), TypeConverter(typeof(BooleanConverter)), customCategory("*AdressInfo"), PropertyOrder(9)]
-        public bool Hauptadresse_Bild_Offset_verwenden {get {return Conversions.ToBoolean(this[0]); } set {this[0] = Conversions.ToInteger(value); GlobalFile.SetChangeFlag(true); pr_Adresse.BildOffset_Verwenden = value; } }
+        public bool Hauptadresse_Bild_Offset_verwenden {get {return base[0]; } set {base[0] = value; GlobalFile.SetChangeFlag(true); pr_Adresse.BildOffset_Verwenden = value; } }
         [customDescription("*ArrayItem_desc"), PropertyOrder(10), CustomPropertyGrid.DisplayName("*ArrayItem"), customCategory("*AdressInfo")]
         public int Hauptadresse_ArrayIndex
         {
@@ -447,9 +447,9 @@ namespace ValvoTra
             Effect = f.Effect;
 
             FieldgroupableBlocked = true;
-            // The setter only stores the address if it passes validation; the ArrayIndex
-            // assignment on the next line relies on it having been accepted, because it writes
-            // through the getter.
+            // The setter only stores the address if it passes validation; otherwise the zero
+            // address set here stays and the ArrayIndex on the next line is written to it.
+            pr_Adresse = new PVADR(0, 0, 0, 0, 0);
             Adresse = new PVADR((int)f.Adresse1, (int)f.Adresse2, (int)f.Adresse3, f.Adresse4, 0);
             Adresse.ArrayIndex = f.ArrayItem;
             Passwort = f.PassWort;
@@ -1089,7 +1089,7 @@ namespace ValvoTra
                     int i = 0;
                     do
                     {
-                        sbr.AppendLine($"           fieldList[{fieldIndex}].anzeige[{i}]" + " = '" + Conversions.ToString(GlobalFile.glbProject.FieldTextList[new TextKey(pr_TextNr[i], GlobalFile.glbProject.webRemoteSettings.language)]) + "';");
+                        sbr.AppendLine($"           fieldList[{fieldIndex}].anzeige[{i}]" + " = '" + System.Web.HttpUtility.JavaScriptStringEncode(Conversions.ToString(GlobalFile.glbProject.FieldTextList[new TextKey(pr_TextNr[i], GlobalFile.glbProject.webRemoteSettings.language)])) + "';");
                         i++;
                     } while (i <= 1);
 	            }
@@ -1240,7 +1240,8 @@ namespace ValvoTra
 
                     int k = 0;
                     int loopTo1 = checked(ftmp.Sprache.Count - 1);
-                    // Fonts are appended to the existing list rather than replacing it.
+                    // The font list is rebuilt from the template's fonts.
+                    pr_Sprache = new List<Font>();
                     for (int k1 = k; k1 <= loopTo1; k1++)
                         pr_Sprache.Add(ftmp.Sprache[k1]);
                     // Languages beyond the template's fonts use the project's extra font setting
