@@ -107,8 +107,8 @@ namespace ValvoTra
 			}
 			isFixed = f.Fixed;
 			// The Adresse setter is used so the loaded value goes through isValid; an invalid
-			// address is silently dropped and the default null address stays, so the next line can
-			// then fail on null.
+			// address is silently dropped and the default zero address set here stays.
+			pr_Adresse = new PVADR(0, 0, 0, 0, 0);
 			Adresse = new PVADR((int)f.Adresse1, (int)f.Adresse2, (int)f.Adresse3, f.Adresse4, 0);
 			Adresse.ArrayIndex = f.ArrayItem;
 		}
