@@ -826,7 +826,7 @@ namespace ValvoTra
                     }
                     // Builds a CSS font string such as "Bold 10pt Arial". The size is given in
                     // points, as held by the Font.
-                    text5 = (text5 + font.Size.ToString() + "pt ");
+                    text5 = (text5 + font.Size.ToString(System.Globalization.CultureInfo.InvariantCulture) + "pt ");
                     text5 = text5 + font.Name;
                     font = null;
                     // Winkel 1..3 select pre-rotated symbol files; 0 and any other value use the
@@ -896,7 +896,7 @@ namespace ValvoTra
                         do
                         {
                             TextKey key = new TextKey(this.pr_TextNR[num5], GlobalFile.glbProject.webRemoteSettings.language);
-                            builder2.AppendLine(Conversions.ToString(Operators.ConcatenateObject(Operators.ConcatenateObject("           fieldList[" + Conversions.ToString(fieldIndex) + "].anzeige[" + Conversions.ToString(num5) + "] = '", GlobalFile.glbProject.FieldTextList[key]), "';")));
+                            builder2.AppendLine(Conversions.ToString(Operators.ConcatenateObject(Operators.ConcatenateObject("           fieldList[" + Conversions.ToString(fieldIndex) + "].anzeige[" + Conversions.ToString(num5) + "] = '", System.Web.HttpUtility.JavaScriptStringEncode(Conversions.ToString(GlobalFile.glbProject.FieldTextList[key]))), "';")));
                             num5 = (num5 + 1);
                         }
                         while (num5 <= 1);
@@ -1000,10 +1000,11 @@ namespace ValvoTra
                             }
                             while (num10 <= 3);
                             this.BackColor = this.Farbwahl[0];
+                            this.pr_Sprache = new System.Collections.Generic.List<Font>();
                             int num5 = löschen.Sprache.Count - 1;
                             for (int num4 = 0; num4 <= num5; num4++)
                             {
-                                // Fonts are appended to the existing list, not put in place of it.
+                                // Fonts are copied into a new list that takes the place of the old one.
                                 this.pr_Sprache.Add(löschen.Sprache[num4]);
                             }
                             // Each language beyond the template's font count gets the font named
