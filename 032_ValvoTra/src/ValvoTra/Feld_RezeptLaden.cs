@@ -817,7 +817,7 @@ namespace ValvoTra
 				string fontPrefix = fontText;
 				float size = font.Size;
 				// The font is written as a CSS shorthand, for example "Bold 12pt Arial".
-				fontText = fontPrefix + size.ToString() + "pt ";
+				fontText = fontPrefix + size.ToString(System.Globalization.CultureInfo.InvariantCulture) + "pt ";
 				fontText = fontText + font.Name;
 				font = null;
 				// Rotated symbols are read from pre-rotated image files. Winkel 1..3 picks the
@@ -880,7 +880,7 @@ namespace ValvoTra
 						// The text keys for the web use webRemoteSettings.language as is, without
 						// the +1 used in OnPaint.
 						TextKey key = new TextKey(this.pr_TextNR[textIndex], GlobalFile.glbProject.webRemoteSettings.language);
-						builder.AppendLine(Conversions.ToString(Operators.ConcatenateObject(Operators.ConcatenateObject(textPrefix, fieldTextList[key]), "';")));
+						builder.AppendLine(textPrefix + System.Web.HttpUtility.JavaScriptStringEncode(Conversions.ToString(fieldTextList[key])) + "';");
 						textIndex = checked(textIndex + 1);
 					}
 					while (textIndex <= 1);
@@ -972,8 +972,9 @@ namespace ValvoTra
 					}
 					while (colorIndex <= 3);
 					this.BackColor = this.Farbwahl[0];
+					this.pr_Sprache = new List<Font>();
 					int lastFont = checked(feldVor.Sprache.Count - 1);
-					// Fonts are appended to pr_Sprache, not replacing what is already there.
+					// The template's fonts replace whatever pr_Sprache held before.
 					for (int i = 0; i <= lastFont; i = checked(i + 1))
 					{
 						this.pr_Sprache.Add(feldVor.Sprache[i]);
