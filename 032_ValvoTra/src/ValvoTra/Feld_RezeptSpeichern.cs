@@ -833,7 +833,7 @@ namespace ValvoTra
                 }
                 // Size is written in points together with the style and name, forming a canvas
                 // font string such as "Bold 10pt Arial".
-                tmp += f.Size.ToString() + "pt ";
+                tmp += f.Size.ToString(System.Globalization.CultureInfo.InvariantCulture) + "pt ";
                 tmp += f.Name;
                 f = null;
 
@@ -887,9 +887,8 @@ namespace ValvoTra
                 {
                     for (int i = 0; i <= 1; i++)
                     {
-                        // Texts are put between single quotes as they are, so a quote in the text
-                        // ends the script string.
-                        s.AppendLine("           fieldList[" + fieldIndex.ToString() + "].anzeige[" + i.ToString() + "] = '" + GlobalFile.glbProject.FieldTextList[new TextKey(this.pr_TextNR[i], GlobalFile.glbProject.webRemoteSettings.language)] + "';");
+                        // Texts are encoded for a script string and put between single quotes.
+                        s.AppendLine("           fieldList[" + fieldIndex.ToString() + "].anzeige[" + i.ToString() + "] = '" + HttpUtility.JavaScriptStringEncode(Convert.ToString(GlobalFile.glbProject.FieldTextList[new TextKey(this.pr_TextNR[i], GlobalFile.glbProject.webRemoteSettings.language)])) + "';");
                     }
                 }
                 else
@@ -932,7 +931,7 @@ namespace ValvoTra
         /// <summary>
         /// Copies appearance from a template field of this type. With existingField set, size,
         /// display mode, angle, symbols and texts stay as they are and only the look is taken over.
-        /// Fonts are appended, not replaced.
+        /// The template's fonts replace the field's fonts.
         /// </summary>
         public override void setViewSettings(Feld tmp, bool existingField = false)
         {
@@ -972,6 +971,7 @@ namespace ValvoTra
                     }
                     this.BackColor = Farbwahl[0];
 
+                    this.pr_Sprache = new List<Font>();
                     for (int i = 0; i <= ((Feld_RezeptSpeichern)tmp).Sprache.Count - 1; i++)
                     {
                         this.pr_Sprache.Add(((Feld_RezeptSpeichern)tmp).Sprache[i]);
