@@ -126,16 +126,12 @@ namespace ValvoTra
 		{
 			get
 			{
-				// The indexer used here is SymbolNr, so the flag shares slot 0 of pr_SymbolNR with
-				// the first symbol number. Setting it overwrites that symbol number with 0 or 1,
-				// and reading it returns true for any symbol number other than 0.
-				return Conversions.ToBoolean(this[0]);
+				// The flag is slot 0 of the base-class indexer; this[0] would be the SymbolNr indexer.
+				return base[0];
 			}
 			set
 			{
-				// The slot is written before the address is touched. If pr_Adresse is null, the
-				// symbol slot and change flag are already updated when the dereference throws.
-				this[0] = Conversions.ToInteger(value);
+				base[0] = value;
 				GlobalFile.SetChangeFlag(true);
 				pr_Adresse.BildOffset_Verwenden = value;
 			}
@@ -218,13 +214,12 @@ namespace ValvoTra
 		{
 			get
 			{
-				// Shares SymbolNr slot 1 with the second symbol number, in the same way as the
-				// main address flag uses slot 0.
-				return Conversions.ToBoolean(this[1]);
+				// Slot 1 of the base-class indexer, as the main address flag uses slot 0.
+				return base[1];
 			}
 			set
 			{
-				this[1] = Conversions.ToInteger(value);
+				base[1] = value;
 				GlobalFile.SetChangeFlag(true);
 				pr_MinWertAdresse.BildOffset_Verwenden = value;
 			}
@@ -307,12 +302,11 @@ namespace ValvoTra
 		{
 			get
 			{
-				// Shares SymbolNr slot 2 with the third symbol number.
-				return Conversions.ToBoolean(this[2]);
+				return base[2];
 			}
 			set
 			{
-				this[2] = Conversions.ToInteger(value);
+				base[2] = value;
 				GlobalFile.SetChangeFlag(true);
 				pr_MaxWertAdresse.BildOffset_Verwenden = value;
 			}
@@ -393,12 +387,11 @@ namespace ValvoTra
 		{
 			get
 			{
-				// Shares SymbolNr slot 3 with the fourth symbol number.
-				return Conversions.ToBoolean(this[3]);
+				return base[3];
 			}
 			set
 			{
-				this[3] = Conversions.ToInteger(value);
+				base[3] = value;
 				GlobalFile.SetChangeFlag(true);
 				pr_DarstellungAdresse.BildOffset_Verwenden = value;
 			}
@@ -812,8 +805,12 @@ namespace ValvoTra
 			RoundCorners = f.RoundCorners;
 			Effect = f.Effect;
 			FieldgroupableBlocked = f.FieldGroupableBlocked;
-			// The setter keeps the new address only if isValid accepts it as a main address.
-			// Otherwise the previous value stays.
+			// The setters keep a new address only if isValid accepts it. Otherwise the zero
+			// address set here stays.
+			pr_Adresse = new PVADR(0, 0, 0, 0, 0);
+			pr_MinWertAdresse = new PVADR(0, 0, 0, 0, 0);
+			pr_MaxWertAdresse = new PVADR(0, 0, 0, 0, 0);
+			pr_DarstellungAdresse = new PVADR(0, 0, 0, 0, 0);
 			Adresse = new PVADR((int)f.Adresse1, (int)f.Adresse2, (int)f.Adresse3, f.Adresse4, 0);
 			Offset = f.Offset;
 			// Conversion.Val parses the leading number of the old formula text and returns 0 for
@@ -827,9 +824,8 @@ namespace ValvoTra
 			MinWertAdresse = new PVADR((int)f.MinAdr1, (int)f.MinAdr2, (int)f.MinAdr3, f.MinAdr4, 0);
 			MaxWertAdresse = new PVADR((int)f.MaxAdr1, (int)f.MaxAdr2, (int)f.MaxAdr3, f.MaxAdr4, 0);
 			DarstellungAdresse = new PVADR((int)f.MinGrenz1, (int)f.MinGrenz2, (int)f.MinGrenz3, f.MinGrenz4, 0);
-			// These write through the getters onto the stored PVADR objects. That only has an
-			// effect if each setter above accepted its address. A rejected address leaves the
-			// default instance, or null, in place, and that is what gets modified or dereferenced.
+			// These write through the getters onto the stored PVADR objects. A rejected address
+			// leaves the zero address in place, and that is what gets modified.
 			Adresse.ArrayIndex = f.ArrayItem;
 			MinWertAdresse.ArrayIndex = f.MinAdr_ArrayIndex;
 			MaxWertAdresse.ArrayIndex = f.MaxAdr_ArrayIndex;
@@ -1744,7 +1740,7 @@ namespace ValvoTra
 						{
 							// Text keys here use webRemoteSettings.language directly, which is
 							// already 1-based.
-							stringBuilder2.AppendLine("           fieldList[" + fieldIndex + "].anzeige[" + i + "] = '" + Conversions.ToString(GlobalFile.glbProject.FieldTextList[new TextKey(pr_TextNR[i], GlobalFile.glbProject.webRemoteSettings.language)]) + "';");
+							stringBuilder2.AppendLine("           fieldList[" + fieldIndex + "].anzeige[" + i + "] = '" + System.Web.HttpUtility.JavaScriptStringEncode(Conversions.ToString(GlobalFile.glbProject.FieldTextList[new TextKey(pr_TextNR[i], GlobalFile.glbProject.webRemoteSettings.language)])) + "';");
 							i++;
 						}
 						while (i <= 7);
@@ -1854,7 +1850,8 @@ namespace ValvoTra
 						}
 						while (j <= 15);
 						BackColor = Farbwahl[0];
-						// Template fonts are appended to the current list, not replacing it.
+						// Template fonts replace the current list.
+						pr_Sprache = new List<Font>();
 						int lastFont = feld_Schalter.Sprache.Count - 1;
 						for (int k = 0; k <= lastFont; k++)
 						{
