@@ -291,7 +291,8 @@ namespace ValvoTra
                 pr_keepCurrentRow = false;
             }
             // Assigning through the Adresse property runs the validity check, so an invalid legacy
-            // address leaves Adresse null and the next line would then fail.
+            // address leaves the zero address set here.
+            this.pr_Adresse = new PVADR(0, 0, 0, 0, 0);
             this.Adresse = new PVADR((int)f.Adresse1, (int)f.Adresse2, (int)f.Adresse3, f.Adresse4, 0);
             this.Adresse.ArrayIndex = f.ArrayItem;
             this.Mode3D = (f.D3Darst != 0);
