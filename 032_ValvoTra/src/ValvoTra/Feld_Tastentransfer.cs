@@ -434,7 +434,8 @@ namespace ValvoTra
             Effect = f.Effect;
             FieldgroupableBlocked = true;
             // Assigning through the property runs the validity check; an address that fails it
-            // leaves pr_Adresse null, and the next line then has nothing to set ArrayIndex on.
+            // leaves the zero address set here, and the next line sets its array index.
+            pr_Adresse = new PVADR(0, 0, 0, 0, 0);
             Adresse = new PVADR((int)f.Adresse1, (int)f.Adresse2, (int)f.Adresse3, f.Adresse4, 0);
             Adresse.ArrayIndex = f.ArrayItem;
             Mode3D = f.D3Darst != 0;
@@ -681,11 +682,11 @@ namespace ValvoTra
                     this.BackColor = Farbwahl[0];
 
                     index = 0;
+                    pr_Sprache = new System.Collections.Generic.List<System.Drawing.Font>();
                     var loopTo1 = wert.Sprache.Count - 1;
                     for (index = 0; index <= loopTo1; index++)
                     {
-                        // Template fonts are appended to whatever list is already there rather
-                        // than replacing it.
+                        // Template fonts replace whatever list was there before.
                         pr_Sprache.Add(wert.Sprache[index]);
                     }
 
