@@ -133,14 +133,13 @@ namespace ValvoTra
         {
             get
             {
-                // Index 0 of the SymbolNr array doubles as the main address's picture-offset flag:
-                // -1 means on and 0 means off. It shares storage with the symbol slot that
+                // Slot 0 of the base-class indexer; this[0] would be the SymbolNr slot that
                 // CheckSize and OnPaint read.
-                return this[0] != 0;
+                return base[0];
             }
             set
             {
-                this[0] = value ? -1 : 0;
+                base[0] = value;
                 GlobalFile.SetChangeFlag(true);
                 // pr_Adresse is used without a null check here, so this setter assumes an address
                 // has already been assigned.
@@ -271,13 +270,12 @@ namespace ValvoTra
         {
             get
             {
-                // Index 3 of the SymbolNr array holds the display address's picture-offset flag,
-                // stored as -1 or 0.
-                return this[3] != 0;
+                // Slot 3 of the base-class indexer holds the display address's picture-offset flag.
+                return base[3];
             }
             set
             {
-                this[3] = value ? -1 : 0;
+                base[3] = value;
                 GlobalFile.SetChangeFlag(true);
                 pr_DarstellungAdresse.BildOffset_Verwenden = value;
             }
@@ -733,6 +731,8 @@ namespace ValvoTra
             Effect = f.Effect;
             FieldgroupableBlocked = f.FieldGroupableBlocked;
 
+            pr_Adresse = new PVADR(0, 0, 0, 0, 0);
+            pr_DarstellungAdresse = new PVADR(0, 0, 0, 0, 0);
             Adresse = new PVADR((int)f.Adresse1, (int)f.Adresse2, (int)f.Adresse3, f.Adresse4, 0);
             DarstellungAdresse = new PVADR((int)f.MinGrenz1, (int)f.MinGrenz2, (int)f.MinGrenz3, f.MinGrenz4, 0);
             Adresse.ArrayIndex = f.ArrayItem;
@@ -1523,7 +1523,7 @@ namespace ValvoTra
                             // The web language is passed directly as the text-key language number.
                             // If the key is missing, the indexer's behaviour decides what happens,
                             // and any exception makes the whole method return an empty string.
-                            sb.AppendLine("           fieldList[" + fieldIndex.ToString() + "].anzeige[" + i.ToString() + "] = '" + (GlobalFile.glbProject.FieldTextList[new TextKey(get_TextNr(i), GlobalFile.glbProject.webRemoteSettings.language)]) + "';");
+                            sb.AppendLine("           fieldList[" + fieldIndex.ToString() + "].anzeige[" + i.ToString() + "] = '" + System.Web.HttpUtility.JavaScriptStringEncode(Convert.ToString(GlobalFile.glbProject.FieldTextList[new TextKey(get_TextNr(i), GlobalFile.glbProject.webRemoteSettings.language)])) + "';");
                             i += 1;
                         } while (!(i > 7));
                     }
@@ -1627,8 +1627,8 @@ namespace ValvoTra
                     int fontStart = 0;
                     int fontEnd = fld.Sprache.Count - 1;
                     int fontIndex;
-                    // The fonts are appended to whatever pr_Sprache already contains, rather than
-                    // replacing it.
+                    // The fonts replace whatever pr_Sprache contained before.
+                    pr_Sprache = new List<Font>();
                     for (fontIndex = fontStart; fontIndex <= fontEnd; fontIndex++)
                     {
                         pr_Sprache.Add(fld.Sprache[fontIndex]);
