@@ -107,11 +107,10 @@ namespace ValvoTra {
         [TypeConverter(typeof(BooleanConverter))]
         [CustomPropertyGrid.customDescription("*Bild_Offset_verwenden_desc")]
         public bool Hauptadresse_Bild_Offset_verwenden {
-            // Element 0 of the symbol-number array doubles as the picture-offset flag: any value
-            // other than 0 reads as true, and true is stored as -1.
-            get => this[0] != 0;
+            // Slot 0 of the base-class indexer; this[0] would be the SymbolNr indexer.
+            get => base[0];
             set {
-                this[0] = value ? -1 : 0;
+                base[0] = value;
                 GlobalFile.SetChangeFlag(true);
                 // pr_Adresse must not be null here, or this line throws after the flag was already
                 // written.
@@ -429,8 +428,8 @@ namespace ValvoTra {
             this.Effect = f.Effect;
             FieldgroupableBlocked = true;
             // Set through the property, so the address is only taken when it passes the
-            // main-address restrictions. The next line assumes it was taken; if it was rejected,
-            // Adresse is still null here and that line throws.
+            // main-address restrictions; otherwise the zero address set here takes the array index.
+            pr_Adresse = new PVADR(0, 0, 0, 0, 0);
             Adresse = new PVADR(f.Adresse1, f.Adresse2, f.Adresse3, f.Adresse4, 0);
             Adresse.ArrayIndex = f.ArrayItem;
             AufrufParameter = f.Aufruf.TrimEnd();
@@ -660,8 +659,9 @@ namespace ValvoTra {
 
                         BackColor = Farbwahl[0];
 
-                        // Fonts are appended to the existing list, one per language in the
+                        // Fonts replace the existing list, one per language in the
                         // template.
+                        pr_Sprache = new List<Font>();
                         for (int intCounter = 0; intCounter <= CastedTmp.Sprache.Count - 1; intCounter++) {
                             pr_Sprache.Add(CastedTmp.Sprache[intCounter]);
                         }
