@@ -137,6 +137,9 @@ namespace ValvoTra
 
 			// Wichtig
 
+			pr_Adresse = new PVADR(0, 0, 0, 0, 0);
+			pr_MinWertAdresse = new PVADR(0, 0, 0, 0, 0);
+			pr_MaxWertAdresse = new PVADR(0, 0, 0, 0, 0);
 			Adresse = new PVADR((int)f.Adresse1, (int)f.Adresse2, (int)f.Adresse3, f.Adresse4, 0);
 			MinWertAdresse = new PVADR((int)f.MinAdr1, (int)f.MinAdr2, (int)f.MinAdr3, f.MinAdr4, 0);
 			MaxWertAdresse = new PVADR((int)f.MaxAdr1, (int)f.MaxAdr2, (int)f.MaxAdr3, f.MaxAdr4, 0);
@@ -1383,6 +1386,8 @@ namespace ValvoTra
 				sb.AppendLine("           fieldList[" + fieldIndex + "].font = '" + sFont + "';");
 				sb.AppendLine("           fieldList[" + fieldIndex + "].winkel = " + pr_Winkel + ";");
 				sb.AppendLine("           fieldList[" + fieldIndex + "].fieldIndex = " + fieldIndex + ";");
+				if (GlobalFile.glbProject.PasswortVerwaltung != 0)
+					sb.AppendLine("           fieldList[" + fieldIndex + "].berechtigung = " + pr_Passwort + ";");
 
 				// Addresses use the picture offsets only when their own flag asks for it.
 				if (Adresse is object && Adresse.BitAnzahl > 0)
@@ -2466,8 +2471,8 @@ namespace ValvoTra
 							pr_Farbwahl[index] = tmpField.Farbwahl[index];
 					}
 
-					// The template fonts are appended, not replacing the existing ones. A
-					// constructor that has already filled pr_Sprache ends up with both sets.
+					// The template fonts replace the existing ones.
+					pr_Sprache = new List<Font>();
 					for (int lp = 0, loopTo = checked(tmpField.Schrift.Count - 1); lp <= loopTo; lp = checked(lp + 1))
 						pr_Sprache.Add(tmpField.Schrift[lp]);
 					if (GlobalFile.glbProject.LanguageCount > tmpField.Schrift.Count)
