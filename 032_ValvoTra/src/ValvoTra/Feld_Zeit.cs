@@ -487,6 +487,9 @@ namespace ValvoTra
             : base()
         {
             BildNr = pic;
+            pr_Adresse = new PVADR(0, 0, 0, 0, 0);
+            pr_MinWertAdresse = new PVADR(0, 0, 0, 0, 0);
+            pr_MaxWertAdresse = new PVADR(0, 0, 0, 0, 0);
         }
 
         // weiterer allgemeiner Konstruktor
@@ -529,6 +532,9 @@ namespace ValvoTra
             RoundCorners = f.RoundCorners;
             Effect = f.Effect;
             FieldgroupableBlocked = f.FieldGroupableBlocked;
+            pr_Adresse = new PVADR(0, 0, 0, 0, 0);
+            pr_MinWertAdresse = new PVADR(0, 0, 0, 0, 0);
+            pr_MaxWertAdresse = new PVADR(0, 0, 0, 0, 0);
             Adresse = new PVADR((int)f.Adresse1, (int)f.Adresse2, (int)f.Adresse3, f.Adresse4, 0);
             var tmp = f.get_TextPara(0);
             // Bit 128 of text parameter 0 selects the hundred-based division (Teilung 1);
@@ -825,7 +831,7 @@ namespace ValvoTra
                 // a bit count, then split into hours and minutes. With teilung 0 the divisor is
                 // 60, so 125 shows as "02:05"; any other teilung uses 100, so 125 shows as
                 // "01:25".
-                srcB.AppendLine("           var h = '' + parseInt(value / div, 10);");
+                srcB.AppendLine("           var h = (value < 0 ? '-' : '') + Math.abs(parseInt(value / div, 10));");
                 // The remainder keeps the sign of the value in JavaScript, so it is made positive
                 // here. -75 with divisor 60 gives h "-1" and m 15, shown as "-1:15". A
                 // two-character hour such as "-1" is not padded.
@@ -1006,7 +1012,7 @@ namespace ValvoTra
                 srcB.AppendLine();
                 srcB.AppendLine("                       if (that.minAdr != null && that.minAdr.bitanzahl > 0){");
                 srcB.AppendLine("                           minVal= that.minAdr.wert;");
-                srcB.AppendLine("                           h = '' + parseInt(minVal / div, 10);");
+                srcB.AppendLine("                           h = (minVal < 0 ? '-' : '') + Math.abs(parseInt(minVal / div, 10));");
                 srcB.AppendLine("                           m = minVal % div;");
 
                 srcB.AppendLine();
@@ -1029,7 +1035,7 @@ namespace ValvoTra
                 srcB.AppendLine();
                 srcB.AppendLine("                       if (that.maxAdr != null && that.maxAdr.bitanzahl > 0){");
                 srcB.AppendLine("                           maxVal = that.maxAdr.wert;");
-                srcB.AppendLine("                           h = '' + parseInt(maxVal / div, 10);");
+                srcB.AppendLine("                           h = (maxVal < 0 ? '-' : '') + Math.abs(parseInt(maxVal / div, 10));");
                 srcB.AppendLine("                           m = maxVal % div;");
 
                 srcB.AppendLine();
@@ -1053,7 +1059,7 @@ namespace ValvoTra
                 // pvAdr is used without a null check here; mouseEvent only calls this after
                 // checking that pvAdr has a bit count.
                 srcB.AppendLine("                       val = that.pvAdr.wert;");
-                srcB.AppendLine("                       h = '' + parseInt(val / div, 10);");
+                srcB.AppendLine("                       h = (val < 0 ? '-' : '') + Math.abs(parseInt(val / div, 10));");
                 srcB.AppendLine("                       m = val % div;");
 
                 srcB.AppendLine();
@@ -1314,9 +1320,11 @@ namespace ValvoTra
                     pr_transparent = t.Transparent;
                     RoundCorners = t.RoundCorners;
                     Effect = t.Effect;
-                    // The template font is appended rather than replacing index 0. If the list
-                    // already holds an entry, Sprache still returns the earlier font.
-                    pr_Sprache.Add(t.Sprache);
+                    // The template font replaces index 0, or is added when the list is empty.
+                    if (pr_Sprache.Count > 0)
+                        pr_Sprache[0] = t.Sprache;
+                    else
+                        pr_Sprache.Add(t.Sprache);
                     t = null;
                 }
             }
