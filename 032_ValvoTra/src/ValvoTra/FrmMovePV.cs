@@ -490,17 +490,18 @@ namespace ValvoTra
                     GlobalFile.glbProject.VDF[srcGroup, srcPV].Kopplung = 0;
                     GlobalFile.glbProject.VDF[srcGroup, srcPV].Offset = 0;
                     GlobalFile.glbProject.VDF[srcGroup, srcPV].VariablenTyp = 0;
-                    GlobalFile.glbProject.VDF[tarGroup, tarPV].sVorgabe = "";
-                    GlobalFile.glbProject.VDF[tarGroup, tarPV].Vorgabe = 0;
+                    GlobalFile.glbProject.VDF[srcGroup, srcPV].sVorgabe = "";
+                    GlobalFile.glbProject.VDF[srcGroup, srcPV].Vorgabe = 0;
                     GlobalFile.glbProject.VDF[srcGroup, srcPV].GlobalName = "";
+                    GlobalFile.glbProject.VDF[srcGroup, srcPV].BitNamen = new string[16];
                     for (int j = 0; j <= 15; j++)
                         GlobalFile.glbProject.VDF[srcGroup, srcPV].BitNamen[j] = "";
-                    GlobalFile.glbProject.VDF[tarGroup, tarPV].Intervall = 0;
-                    GlobalFile.glbProject.VDF[tarGroup, tarPV].Modus = 0;
-                    GlobalFile.glbProject.VDF[tarGroup, tarPV].MPI_NR = 0;
-                    GlobalFile.glbProject.VDF[tarGroup, tarPV].Reserve = 0;
-                    GlobalFile.glbProject.VDF[tarGroup, tarPV].SchreibenFlag = false;
-                    GlobalFile.glbProject.VDF[tarGroup, tarPV].Wert = 0;
+                    GlobalFile.glbProject.VDF[srcGroup, srcPV].Intervall = 0;
+                    GlobalFile.glbProject.VDF[srcGroup, srcPV].Modus = 0;
+                    GlobalFile.glbProject.VDF[srcGroup, srcPV].MPI_NR = 0;
+                    GlobalFile.glbProject.VDF[srcGroup, srcPV].Reserve = 0;
+                    GlobalFile.glbProject.VDF[srcGroup, srcPV].SchreibenFlag = false;
+                    GlobalFile.glbProject.VDF[srcGroup, srcPV].Wert = 0;
                     GlobalFile.glbProject.VDF[srcGroup, srcPV].GR = 0;
                     GlobalFile.glbProject.VDF[srcGroup, srcPV].PV = 0;
                     // Marks the source definition as changed, so that the reset is picked up like
@@ -724,10 +725,12 @@ namespace ValvoTra
                                                 int numReplaced = 0;
                                                 // Inclusive loop, so diff + 1 addresses are moved
                                                 // pairwise. Example: source 10..12 and target 20..22
-                                                // give three calls: 10→20, 11→21, 12→22.
+                                                // give three calls: 10→20, 11→21, 12→22. Within one
+                                                // group an upward shift runs from the top address down.
                                                 for (int i = 0, loopTo1 = diff; i <= loopTo1; i++)
                                                 {
-                                                    numReplaced += MovePVBlock(sourceGroup, sourcePVMin + i, targetGroup, targetPVMin + i);
+                                                    int k = sourceGroup == targetGroup && targetPVMin > sourcePVMin ? diff - i : i;
+                                                    numReplaced += MovePVBlock(sourceGroup, sourcePVMin + k, targetGroup, targetPVMin + k);
                                                 }
 
                                                 // A row counts as successful if at least one
@@ -828,7 +831,7 @@ namespace ValvoTra
                     }
                 }
 
-                if (Chk_VDF.Checked)
+                if (Chk_VDF.Checked && (oldPV.GR != newPV.GR || oldPV.PV != newPV.PV))
                 {
                     // Copies or moves the whole definition of group/PV. Offset and bit count play
                     // no part in this.
