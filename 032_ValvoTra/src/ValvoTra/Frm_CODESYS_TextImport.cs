@@ -1032,8 +1032,8 @@ namespace ValvoTra
                                             // A byte address is turned into a word address by
                                             // integer halving. For example, %IB6 becomes word 3
                                             // and %IB7 also becomes word 3. The bit offset is zero
-                                            // in both branches, so odd and even byte addresses
-                                            // differ only in the division check.
+                                            // for an even byte and 8 for an odd byte, so the two
+                                            // bytes of one word stay apart.
                                             if (Wortoffset / 2 == Wortoffset / (double)2)
                                             {
                                                 Wortoffset = Wortoffset / 2;
@@ -1042,6 +1042,7 @@ namespace ValvoTra
                                             else
                                             {
                                                 Wortoffset = Wortoffset / 2;
+                                                BitOffset = 8;
                                             }
 
                                             // The B is rewritten to W so the address text shown in
@@ -1192,6 +1193,7 @@ namespace ValvoTra
 
                 // Rows are added in SortedList key order, so the grid is sorted by address and not
                 // by file order.
+                dgvResults.Rows.Clear();
                 if (Symbolliste.Count > 0)
                 {
                     dgvResults.Visible = true;
@@ -1310,11 +1312,11 @@ namespace ValvoTra
                                 Bitoffset = Strings.InStr(Wos, "X", CompareMethod.Binary);
                                 if (Bitoffset > 0)
                                 {
-                                    newVar.Adresse = Wos + Wortoffset + "." + BitOffset;
+                                    newVar.Adresse = Wos.Replace(".", "") + Wortoffset + "." + BitOffset;
                                 }
                                 else
                                 {
-                                    newVar.Adresse = Wos + Wortoffset + "." + BitOffset;
+                                    newVar.Adresse = Wos + Wortoffset;
                                 }
 
                                 // Members whose key already exists are skipped, but the offsets
