@@ -502,6 +502,15 @@ namespace ValvoTra.LanneTecPaint {
 			base.OnSelectionChanged(e);
 			this.Invalidate();
 		}
+
+		protected override void Dispose(bool disposing) {
+			if (disposing && __timer != null) {
+				__timer.Stop();
+				__timer.Dispose();
+				_timer = null;
+			}
+			base.Dispose(disposing);
+		}
 		#endregion // Private Methods
 
         public void DrawTextToImage() {
@@ -569,7 +578,7 @@ namespace ValvoTra.LanneTecPaint {
                         break;
                     case 2:
                         //Horizontal Gradient
-                        Rectangle horizontalRect = new Rectangle(this.Left + scrollX, this.Top + scrollY, this.Width, this.GetFontHeight());
+                        Rectangle horizontalRect = new Rectangle(0, 0, this.Width, this.GetFontHeight());
                         LinearGradientBrush horizontalBrush = new LinearGradientBrush(horizontalRect, this.PrimaryColor, this.SecondaryColor, LinearGradientMode.Horizontal);
                         alphaGraph.DrawString(this.Text, this.Font, horizontalBrush, 0, 0, StringFormat.GenericTypographic);
                         horizontalBrush.Dispose();
@@ -577,7 +586,7 @@ namespace ValvoTra.LanneTecPaint {
                         break;
                     case 3:
                         //Vertical Gradient
-                        Rectangle verticalRect = new Rectangle(this.Left + scrollX, this.Top + scrollY, this.Width, this.GetFontHeight());
+                        Rectangle verticalRect = new Rectangle(0, 0, this.Width, this.GetFontHeight());
                         LinearGradientBrush verticalBrush = new LinearGradientBrush(verticalRect, this.PrimaryColor, this.SecondaryColor, LinearGradientMode.Vertical);
                         alphaGraph.DrawString(this.Text, this.Font, verticalBrush, 0, 0, StringFormat.GenericTypographic);
                         verticalBrush.Dispose();
@@ -585,7 +594,7 @@ namespace ValvoTra.LanneTecPaint {
                         break;
                     case 4:
                         //Forward Diagonal Gradient
-                        Rectangle FdiagRect = new Rectangle(this.Left + scrollX, this.Top + scrollY, this.Width, this.GetFontHeight());
+                        Rectangle FdiagRect = new Rectangle(0, 0, this.Width, this.GetFontHeight());
                         LinearGradientBrush FDiagBrush = new LinearGradientBrush(FdiagRect, this.PrimaryColor, this.SecondaryColor, LinearGradientMode.ForwardDiagonal);
                         alphaGraph.DrawString(this.Text, this.Font, FDiagBrush, 0, 0, StringFormat.GenericTypographic);
                         FDiagBrush.Dispose();
@@ -593,7 +602,7 @@ namespace ValvoTra.LanneTecPaint {
                         break;
                     case 5:
                         //Reverse Diagonal Gradient
-                        Rectangle BdiagRect = new Rectangle(this.Left + scrollX, this.Top + scrollY, this.Width, this.GetFontHeight());
+                        Rectangle BdiagRect = new Rectangle(0, 0, this.Width, this.GetFontHeight());
                         LinearGradientBrush BDiagBrush = new LinearGradientBrush(BdiagRect, this.PrimaryColor, this.SecondaryColor, LinearGradientMode.BackwardDiagonal);
                         alphaGraph.DrawString(this.Text, this.Font, BDiagBrush, 0, 0, StringFormat.GenericTypographic);
                         BDiagBrush.Dispose();
