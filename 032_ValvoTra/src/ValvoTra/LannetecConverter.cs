@@ -900,9 +900,9 @@ namespace ValvoTra
 			}
 			
 			// Reached when the type letter is neither "D" nor "T", when the value is not a string
-			// or the target is not string, and after any exception; a null value throws here,
-			// outside the try.
-			return value.ToString();
+			// or the target is not string, and after any exception; a null value shows as empty
+			// text.
+			return value == null ? string.Empty : value.ToString();
 		}
 		
 	}
