@@ -569,11 +569,11 @@ namespace ValvoTra
 
 					int i = 0;
 					int len2 = f.Sprache.Count - 1;
+					pr_Sprache.Clear();
 					for (int x = i; x <= len2; x++)
 					{
-						// Template fonts are appended to the current list rather than replacing
-						// it. Languages the template lacks are then filled from RemoteZusatz or
-						// with the default font.
+						// Template fonts replace the current list. Languages the template lacks
+						// are then filled from RemoteZusatz or with the default font.
 						pr_Sprache.Add(f.Sprache[x]);
 					}
 
@@ -744,7 +744,7 @@ namespace ValvoTra
 					infoString = Conversions.ToString(GlobalFile.glbProject.InfoTextList[textkey]);
 					if (infoString != null && infoString.Length > 0)
 					{
-						divString += $" title=\"{infoString}\"";
+						divString += $" title=\"{System.Net.WebUtility.HtmlEncode(infoString)}\"";
 						infoString = null;
 					}
 				}
