@@ -33,9 +33,12 @@ namespace ValvoTra
                 if (File.Exists(InpPath + "/" + name + ".bmp") == true)
                 {
                     var _fs = File.OpenRead(InpPath + "/" + name + ".bmp");
-                    // The stream is closed right after loading, while the image is still in use.
-                    // GDI+ may need that stream open for as long as the image lives.
-                    Image = Image.FromStream(_fs);
+                    // GDI+ needs the stream open for as long as the image lives, so the image is
+                    // read from a memory copy and the file stream is closed.
+                    var _ms = new MemoryStream();
+                    _fs.CopyTo(_ms);
+                    _ms.Position = 0;
+                    Image = Image.FromStream(_ms);
                     _fs.Close();
                 }
                 if (Image != null)
@@ -226,7 +229,10 @@ namespace ValvoTra
                     if (File.Exists(Pfad + ".bmp"))
                     {
                         var _fs = new FileStream(Pfad + ".bmp", FileMode.Open, FileAccess.Read);
-                        var oldImage = (Bitmap)Image.FromStream(_fs);
+                        var _ms = new MemoryStream();
+                        _fs.CopyTo(_ms);
+                        _ms.Position = 0;
+                        var oldImage = (Bitmap)Image.FromStream(_ms);
                         _fs.Close();
                         // GDI+ cannot open a Graphics object on an indexed bitmap. 4bpp and 8bpp
                         // images are therefore redrawn into a 24bpp copy first, with matching
