@@ -673,6 +673,7 @@ namespace ValvoTra
             this.RoundCorners = data.RoundCorners;
             this.Effect = data.Effect;
             this.FieldgroupableBlocked = true;
+            this.pr_Adresse = new PVADR(0, 0, 0, 0, 0);
             this.Adresse = new PVADR(data.Adresse1, data.Adresse2, data.Adresse3, data.Adresse4, 0);
             this.Adresse.ArrayIndex = data.ArrayItem;
             this.Passwort = data.PassWort;
@@ -1294,7 +1295,7 @@ namespace ValvoTra
         {
             // The base overload always exports with aufrufOK false, so the button gets 'invalid'
             // and goes nowhere when pressed.
-            return GetHTML(fieldIndex, false, xOffset, yOffset, 0, 0, 0);
+            return GetHTML(fieldIndex, false, xOffset, yOffset, Offset_GR, Offset_PV, Offset_ArrayIndex);
         }
 
         public string GetHTML(int fieldIndex, bool aufrufOK, int xOffset = 0, int yOffset = 0, int Offset_GR = 0, int Offset_PV = 0, int Offset_ArrayIndex = 0)
@@ -1322,7 +1323,7 @@ namespace ValvoTra
                     tempFont += "Italic ";
                 }
 
-                tempFont = tempFont + tempFont2.Size + "pt ";
+                tempFont = tempFont + tempFont2.Size.ToString(System.Globalization.CultureInfo.InvariantCulture) + "pt ";
                 tempFont += tempFont2.Name;
                 tempFont2 = null;
                 // Winkel 1, 2 and 3 select the _90, _180 and _270 symbol files. Any other value
@@ -1407,7 +1408,7 @@ namespace ValvoTra
                     // the script.
                     if (Adresse.BildOffset_Verwenden)
                     {
-                        stringBuilder2.AppendLine("           fieldList[" + fieldIndex + "].pvAdr = new PVAdr(" + this.Adresse.ToWebRemoteString(Offset_GR, this.Offset_PV, Offset_ArrayIndex) + ");");
+                        stringBuilder2.AppendLine("           fieldList[" + fieldIndex + "].pvAdr = new PVAdr(" + this.Adresse.ToWebRemoteString(Offset_GR, Offset_PV, Offset_ArrayIndex) + ");");
                     }
 
                     else
@@ -1421,7 +1422,7 @@ namespace ValvoTra
                 {
                     if (StatusAdresse.BildOffset_Verwenden)
                     {
-                        stringBuilder2.AppendLine("           fieldList[" + fieldIndex + "].statusAdr = new PVAdr(" + this.StatusAdresse.ToWebRemoteString(Offset_GR, this.Offset_PV, Offset_ArrayIndex) + ");");
+                        stringBuilder2.AppendLine("           fieldList[" + fieldIndex + "].statusAdr = new PVAdr(" + this.StatusAdresse.ToWebRemoteString(Offset_GR, Offset_PV, Offset_ArrayIndex) + ");");
                     }
 
                     else
@@ -1442,8 +1443,9 @@ namespace ValvoTra
                         // The text key uses the web language as it stands, which counts from 1.
                         // OnPaint builds the same kind of key from AktuelleSprache + 1.
                         key = new TextKey(this.pr_TextNr[num], GlobalFile.glbProject.webRemoteSettings.language);
-                        // The text is placed between single quotes in the script as it is.
-                        stringBuilder2.AppendLine(Conversions.ToString(Operators.ConcatenateObject(Operators.ConcatenateObject("           fieldList[" + fieldIndex + "].anzeige[" + num + "] = '", textList[key]), "';")));
+                        // The text is placed between single quotes in the script, with backslashes,
+                        // quotes and line breaks escaped.
+                        stringBuilder2.AppendLine("           fieldList[" + fieldIndex + "].anzeige[" + num + "] = '" + Convert.ToString(textList[key]).Replace("\\", "\\\\").Replace("'", "\\'").Replace("\r", "\\r").Replace("\n", "\\n") + "';");
                         num = checked(num + 1);
                     }
                     while (num <= 7);
@@ -1606,6 +1608,7 @@ namespace ValvoTra
                     while (j <= 15);
                     this.BackColor = Farbwahl[0];
 
+                    this.pr_Sprache = new System.Collections.Generic.List<System.Drawing.Font>();
                     int w = 0;
                     int y = checked(f.Sprache.Count - 1);
                     int z = w;
