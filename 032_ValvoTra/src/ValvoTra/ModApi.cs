@@ -43,11 +43,16 @@ namespace ValvoTra{
 
 		#region "Stretch Blt Related Parts"
 		/// <summary>
-		/// Every argument is declared as a 64-bit long while the native parameters are 32-bit, so
-		/// calls through this signature do not match the native layout.
+		/// Every argument is taken as a 64-bit long and converted to the native parameter sizes
+		/// before the native call.
 		/// </summary>
-		[DllImport("msimg32.dll", SetLastError = true, CharSet = System.Runtime.InteropServices.CharSet.Ansi, ExactSpelling = true)]
-		public static extern long TransparentBlt(long hdcDest, long nXOriginDest, long nYOriginDest, long nWidthDest, long hHeightDest, long hdcSrc, long nXOriginSrc, long nYOriginSrc, long nWidthSrc, long nHeightSrc, long crTransparent);
+		public static long TransparentBlt(long hdcDest, long nXOriginDest, long nYOriginDest, long nWidthDest, long hHeightDest, long hdcSrc, long nXOriginSrc, long nYOriginSrc, long nWidthSrc, long nHeightSrc, long crTransparent)
+		{
+			return Win32_TransparentBlt(new IntPtr(hdcDest), (int)nXOriginDest, (int)nYOriginDest, (int)nWidthDest, (int)hHeightDest, new IntPtr(hdcSrc), (int)nXOriginSrc, (int)nYOriginSrc, (int)nWidthSrc, (int)nHeightSrc, (int)crTransparent) ? 1 : 0;
+		}
+
+		[DllImport("msimg32.dll", EntryPoint = "TransparentBlt", SetLastError = true, CharSet = System.Runtime.InteropServices.CharSet.Ansi, ExactSpelling = true)]
+		private static extern bool Win32_TransparentBlt(IntPtr hdcDest, int nXOriginDest, int nYOriginDest, int nWidthDest, int hHeightDest, IntPtr hdcSrc, int nXOriginSrc, int nYOriginSrc, int nWidthSrc, int nHeightSrc, int crTransparent);
 		#endregion
 
 		#region "GetCursorPos Stuff"
@@ -90,11 +95,21 @@ namespace ValvoTra{
 		public static extern int Win32_GetSysColor(int nIndex);
 		
 		
-		[DllImport("user32.dll")]
-		public static extern long HideCaret(long hwnd);
+		public static long HideCaret(long hwnd)
+		{
+			return Win32_HideCaret(new IntPtr(hwnd));
+		}
+
+		[DllImport("user32.dll", EntryPoint = "HideCaret")]
+		private static extern int Win32_HideCaret(IntPtr hwnd);
 		
-		[DllImport("user32.dll")]
-		public static extern long SendMessage(int hwnd, int wMsg, int wParm, ref string lParm);
+		public static long SendMessage(int hwnd, int wMsg, int wParm, ref string lParm)
+		{
+			return Win32_SendMessageText(new IntPtr(hwnd), wMsg, new IntPtr(wParm), ref lParm).ToInt64();
+		}
+
+		[DllImport("user32.dll", EntryPoint = "SendMessage", CharSet = System.Runtime.InteropServices.CharSet.Ansi)]
+		private static extern IntPtr Win32_SendMessageText(IntPtr hWnd, int wMsg, IntPtr wParam, [MarshalAs(UnmanagedType.VBByRefStr)] ref string lParam);
 		
 		#region "GetTextFromActiveWindow Stuff"
 		[DllImport("user32", SetLastError = true, CharSet = System.Runtime.InteropServices.CharSet.Ansi, ExactSpelling = true)]
