@@ -323,11 +323,11 @@ namespace ValvoTra
                                                                     Feld_FormFarbSchalter hFFS = new Feld_FormFarbSchalter();
                                                                     // Fields inside a container carry negative BildNr
                                                                     // values, so this gives 20000 plus ten times the
-                                                                    // magnitude. For example, BildNr -3 gives FeldNummer
-                                                                    // 20030. Any value of 20000 or more makes
+                                                                    // magnitude plus the child index. For example, BildNr -3
+                                                                    // gives FeldNummer 20030 for the first child. Any value of 20000 or more makes
                                                                     // DrawFFSImages use the file name without the
                                                                     // picture number.
-                                                                    hFFS.FeldNummer = (20000 + (hFeldListe[k].BildNr * -1 * 10)); //negative pictures are used for objects inside containers (*10 for index)
+                                                                    hFFS.FeldNummer = (20000 + (hFeldListe[k].BildNr * -1 * 10) + k); //negative pictures are used for objects inside containers (*10 for index)
                                                                     hFFS.Left = hFeldListe[k].Left;
                                                                     hFFS.Top = hFeldListe[k].Top;
                                                                     hFFS.Width = hFeldListe[k].Width;
