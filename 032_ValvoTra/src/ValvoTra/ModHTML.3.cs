@@ -627,7 +627,7 @@ namespace ValvoTra
                     // Months outside 1-12 fall into this default 31-day case, so a month such as
                     // 13 is not rejected here.
                     sw.WriteLine("                        default:");
-                    sw.WriteLine("                            if (day <= 0 || day > 31)");
+                    sw.WriteLine("                            if (day <= 0 || day > 31 || isNaN(month))");
                     sw.WriteLine("                                return -3;");
                     sw.WriteLine("                            break;");
                     sw.WriteLine("                    }");
@@ -666,20 +666,20 @@ namespace ValvoTra
                     sw.WriteLine();
                     // The sign is taken off the hours before the range check, so the checks below
                     // always see a non-negative hour.
-                    sw.WriteLine("                    if (hour < 0){");
+                    sw.WriteLine("                    if (txt[0] == '-'){");
                     sw.WriteLine("                        hour *= -1;");
                     sw.WriteLine("                        negative = 'true';");
                     sw.WriteLine("                    }");
                     sw.WriteLine();
                     // hhmm packing: the hours must be a valid time of day (0-23).
                     sw.WriteLine("                    if (divisor == 100){");
-                    sw.WriteLine("                        if (hour < 0 || hour > 23 || minute < 0 || minute > 59)");
+                    sw.WriteLine("                        if (isNaN(minute) || hour < 0 || hour > 23 || minute < 0 || minute > 59)");
                     sw.WriteLine("                            return -3;");
                     sw.WriteLine("                        absValue = hour * 100 + minute;");
                     sw.WriteLine("                    }else{");
                     // Minutes packing: the hour bound is 99. The minutes stay below 60 in both
                     // packings.
-                    sw.WriteLine("                        if (hour < - 99 || hour > 99 || minute < 0 || minute > 59)");
+                    sw.WriteLine("                        if (isNaN(minute) || hour < - 99 || hour > 99 || minute < 0 || minute > 59)");
                     sw.WriteLine("                            return -3;");
                     sw.WriteLine("                        absValue = hour * 60 + minute;");
                     sw.WriteLine("                    }");
