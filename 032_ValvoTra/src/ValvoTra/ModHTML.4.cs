@@ -494,7 +494,7 @@ namespace ValvoTra
 					with_1.WriteLine("                    asciiButtons[i].resize(newWidth, newHeight, 12 * factor + 'pt sans-serif');");
 					with_1.WriteLine("            }");
 					with_1.WriteLine();
-					with_1.WriteLine("            btnText.resize(11 * btnWidth * factor, btnHeight * factor, 'bold ' + 14 * factor + 'pt sans-serif');");
+					with_1.WriteLine("            if (btnText != null) btnText.resize(11 * btnWidth * factor, btnHeight * factor, 'bold ' + 14 * factor + 'pt sans-serif');");
 					with_1.WriteLine("        }");
 					with_1.WriteLine("    }");
 					with_1.WriteLine();
