@@ -138,10 +138,10 @@ namespace ValvoTra
 								case 101: {
 										try {
 											OPCPropertyData[] propValues;
+											propValue = null;
 											OPCServer.GetItemProperties(Conversions.ToString(ItemID),propertyIDs,out propValues);
-											// propValue is not reset per property or item, so when
-											// a read fails or returns no data, the value from the
-											// previous property is used below.
+											// propValue is reset per property, so when a read fails
+											// or returns no data, the field below is skipped.
 											if (propValues is not null && (propValues[0].Error == 0) && propValues[0].Data is not null)
 												propValue = propValues[0].Data.ToString();
 										} catch (Exception ex) {
@@ -150,6 +150,10 @@ namespace ValvoTra
 										break;
 									}
 							}
+
+							// A property that was not read leaves the item's field empty.
+							if (propValue is null)
+								continue;
 
 							try {
 								// Each conversion failure writes its exception text into
