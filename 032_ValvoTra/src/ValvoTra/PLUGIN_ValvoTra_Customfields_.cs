@@ -241,6 +241,7 @@ namespace ValvoTra
             // index of any address it replaces. Setting the index first would get it overwritten.
             // If isValid rejects the new address, the next line works on the previous pr_Adresse
             // instead.
+            this.pr_Adresse = new PVADR(0, 0, 0, 0, 0);
             this.Adresse = new PVADR((int)f.Adresse1, (int)f.Adresse2, (int)f.Adresse3, f.Adresse4, 0);
             this.Adresse.ArrayIndex = (int)f.ArrayItem;
             this.Mode3D = (f.D3Darst != 0);
@@ -879,6 +880,7 @@ namespace ValvoTra
 
             // Adresse is assigned before ArrayIndex is set, because the setter would otherwise
             // overwrite the index with that of the previous address.
+            this.pr_Adresse = new PVADR(0, 0, 0, 0, 0);
             this.Adresse = new PVADR((int)f.Adresse1, (int)f.Adresse2, (int)f.Adresse3, f.Adresse4, 0);
             this.Adresse.ArrayIndex = (int)f.ArrayItem;
 
