@@ -83,7 +83,8 @@ namespace ValvoTra
                     // While a completion list is visible, these keys drive the list and return
                     // early. That also skips the undo snapshot, the line-number repaint and
                     // OnKeyDown. ListBox1 takes the key when both lists are visible. Without a
-                    // visible list, only the snapshot below applies to these keys.
+                    // visible list, only the snapshot below applies to these keys, and Return
+                    // also marks the script as changed.
                     case Keys.Down:
                     case Keys.Up:
                     case Keys.Return:
@@ -102,6 +103,9 @@ namespace ValvoTra
                                 e.Handled = true;
                                 return;
                             }
+
+                            if (e.KeyCode == Keys.Return)
+                                HasChanged = true;
 
                             break;
                         }
@@ -132,16 +136,6 @@ namespace ValvoTra
                                 case Keys.Control:
                                 case Keys.ControlKey:
                                 case Keys.Crsel:
-                                case Keys.D0:
-                                case Keys.D1:
-                                case Keys.D2:
-                                case Keys.D3:
-                                case Keys.D4:
-                                case Keys.D5:
-                                case Keys.D6:
-                                case Keys.D7:
-                                case Keys.D8:
-                                case Keys.D9:
                                 case Keys.Enter:
                                 case Keys.End:
                                 case Keys.EraseEof:
@@ -247,6 +241,8 @@ namespace ValvoTra
                                         // F11 opens the address dialog for the call under the
                                         // caret, prefilled from its current arguments.
                                         LineNo = RTF.GetLineFromCharIndex(RTF.SelectionStart);
+                                        if (RTF.Lines.Length == 0)
+                                            break;
                                         Zeile = RTF.Lines.GetValue(LineNo).ToString().ToLower().Trim(); // Eingegebene Zeile
                                         WordStart = RTF.SelectionStart; // Cursorposition
                                         LineStart = modRTF_Net.get_LineStartPosition(RTF, LineNo); // Position des Zeilenbeginns
@@ -556,6 +552,16 @@ namespace ValvoTra
                                         break;
                                     }
 
+                                case Keys.D0:
+                                case Keys.D1:
+                                case Keys.D2:
+                                case Keys.D3:
+                                case Keys.D4:
+                                case Keys.D5:
+                                case Keys.D6:
+                                case Keys.D7:
+                                case Keys.D8:
+                                case Keys.D9:
                                 default:
                                     {
                                         HasChanged = true;
@@ -644,10 +650,10 @@ namespace ValvoTra
 
                         // ------------------------------
                         // CALROZO-Funktionen auf
-                        else if (Operators.CompareString(Strings.Left(wordString, 4), "calrozo.", false) == 0)
+                        else if (Operators.CompareString(Strings.Left(wordString, 8), "calrozo.", false) == 0)
                         {
                             // hinteren Teil des Wortes von calrozo. isoliert
-                            wordString = Strings.Right(wordString, wordString.Length - 4);
+                            wordString = Strings.Right(wordString, wordString.Length - 8);
 
                             // nachsehen, ob das Wort in Kyewords ist
                             int s1 = CALROZO_KeyWords.Length;
