@@ -415,7 +415,8 @@ namespace ValvoTra
             {
                 if (LetzerBefehl.Length == 0)
                 {
-                    string currline = RTF.Lines.GetValue(RTF.GetLineFromCharIndex(RTF.SelectionStart)).ToString();
+                    int currIdx = RTF.GetLineFromCharIndex(RTF.SelectionStart);
+                    string currline = currIdx < RTF.Lines.Length ? RTF.Lines.GetValue(currIdx).ToString() : "";
                     if (currline.Length > 1)
                     {
                         // The marker is compared two characters at a time. cc toggles on every
