@@ -10,6 +10,7 @@ namespace ValvoTra
     {
         private string m_LastWordLine = "";
         private string m_LastWord = "";
+        private int m_LastWordPos = -1;
         private int m_BlockIndent;
         private int m_BlockIndentNext;
 
@@ -293,13 +294,14 @@ namespace ValvoTra
                 if (Pos > 0)
                 {
                     string sLine = RTF.Lines.GetValue(RTF.GetLineFromCharIndex(Pos)).ToString();
-                    if (m_LastWordLine == sLine)
+                    if (m_LastWordLine == sLine && m_LastWordPos == Pos)
                     {
                         return m_LastWord;
                     }
                     else
                     {
                         m_LastWordLine = sLine;
+                        m_LastWordPos = Pos;
                         int iLen = sLine.Length;
                         int iStart = modRTF_Net.get_LineStartPosition(RTF, RTF.GetLineFromCharIndex(Pos));
                         Pos -= iStart;
