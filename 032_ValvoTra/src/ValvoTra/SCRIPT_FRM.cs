@@ -416,10 +416,11 @@ namespace ValvoTra
 		{
 			SCRIPT_FRM_LOAD frm = new SCRIPT_FRM_LOAD();
 			frm.FillListBox(GlobalFile.glbProject.Path);
-			// With no scripts in the project the form is closed, but the selection dialog is still
-			// shown afterwards.
+			// With no scripts in the project the form is closed and the selection dialog is not
+			// shown.
 			if (frm.ListBox1.Items.Count == 0) {
 				this.Close();
+				return;
 			}
 			System.Windows.Forms.DialogResult ret = frm.ShowDialog();
 			if (ret == System.Windows.Forms.DialogResult.OK) {
@@ -968,6 +969,9 @@ namespace ValvoTra
 				// A rename only happens when the full path changes. The current text is saved
 				// first, then copied to the new name, and then the old file is deleted.
 				if (Operators.CompareString(AltPF, Neu, false) != 0) {
+					if (File.Exists(Neu) && Interaction.MsgBox(GlobalFile.Language.GetString("*OverwriteNotificationFile").Replace("XXX", ScriptFilenameBox.Text + ".sci"), MsgBoxStyle.YesNo | MsgBoxStyle.Exclamation) != MsgBoxResult.Yes) {
+						return;
+					}
 					if (File.Exists(AltPF)) {
 						// If the old file does not exist yet, which is the case for a new unsaved
 						// script, only the name in the tab changes and nothing is written.
