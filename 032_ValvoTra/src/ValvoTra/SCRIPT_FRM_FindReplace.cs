@@ -515,6 +515,7 @@ namespace ValvoTra
             // 
             // Panel_Find
             // 
+            this.Panel_Find.Controls.Add(this.GroupBox_FindDirection);
             this.Panel_Find.Controls.Add(this.chkFindMatchCase);
             this.Panel_Find.Controls.Add(this.txtFind);
             this.Panel_Find.Controls.Add(this.lblFind);
@@ -598,7 +599,6 @@ namespace ValvoTra
             // 
             // Panel_Replace
             // 
-            this.Panel_Replace.Controls.Add(this.GroupBox_FindDirection);
             this.Panel_Replace.Controls.Add(this.GroupBox_ReplaceDirection);
             this.Panel_Replace.Controls.Add(this.chkReplaceMatchCase);
             this.Panel_Replace.Controls.Add(this.txtReplace);
@@ -842,10 +842,10 @@ namespace ValvoTra
         /// </summary>
         private void FindTextUpward()
         {
-            // SelectionStart - 1 is the 1-based position just before the current selection, so the
-            // backward search ends before the match that is already selected. With SelectionStart
-            // 10 the search begins at 1-based position 9.
-            FindStartPosition = this.m_CodeBox.RTF.SelectionStart - 1;
+            // SelectionStart is the 1-based position of the last character before the current
+            // selection, so the backward search ends before the match that is already selected.
+            // With SelectionStart 10 the search begins at 1-based position 10.
+            FindStartPosition = this.m_CodeBox.RTF.SelectionStart;
             // InStrRev treats a start of -1 as "from the end of the string" and rejects 0.
             // Stopping here at 0 or below keeps a search from the top of the text from wrapping
             // round to the end.
@@ -927,12 +927,19 @@ namespace ValvoTra
             // This overwrites whatever is selected in the editor, whether or not it was produced
             // by a find.
             this.m_CodeBox.RTF.SelectedText = this.txtReplace.Text;
+            int caretPos = this.m_CodeBox.RTF.SelectionStart;
             // The editor stays hidden while RecolorCode runs and is made visible again afterwards.
             // After the recolour, cmdReplaceFind_Click moves on to the next match in the direction
             // chosen on the Replace panel.
             this.m_CodeBox.RTF.Visible = false;
             this.m_CodeBox.RecolorCode();
             this.m_CodeBox.RTF.Visible = true;
+            // The downward search begins one character past the selection start, so the caret is
+            // placed one character back to let a match right after the replaced text be found.
+            if (this.optReplaceDown.Checked && caretPos > 0)
+            {
+                this.m_CodeBox.RTF.Select(caretPos - 1, 0);
+            }
             this.cmdReplaceFind_Click(null, null);
         }
         private void cmdReplaceAll_Click(object sender, System.EventArgs e)
