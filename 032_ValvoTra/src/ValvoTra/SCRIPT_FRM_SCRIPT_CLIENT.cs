@@ -1282,8 +1282,8 @@ namespace ValvoTra
             try
             {
                 // A missing file leaves the editor text and all header fields untouched; any
-                // exception while reading is swallowed, so a bad header number aborts the load
-                // silently.
+                // exception while reading is shown in a message box, so a bad header number aborts
+                // the load with a visible error.
                 if (System.IO.File.Exists(Filename))
                 {
                     // Externe Datei eröffnen
@@ -1499,8 +1499,10 @@ namespace ValvoTra
                     }
                 }
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                // Dateilesefehler ausgeben
+                Interaction.MsgBox(Filename + "\r\n\r\n" + ex.ToString(), MsgBoxStyle.Critical);
             }
         }
 
