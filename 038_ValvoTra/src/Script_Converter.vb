@@ -468,6 +468,10 @@ Public Class Script_Converter
                                 End If
                             End If
                         Next
+                        If doppelpunkt_gefunden Then
+                            doppelpunkt_gefunden = False
+                            Exit For
+                        End If
 
                         ' For example, else if x then becomes "else " and " if x then".
                         J = InStr(LCase(strZeile), "else if")
@@ -493,22 +497,20 @@ Public Class Script_Converter
                                     J = InStr(J + 1, LCase(strZeile), "else")
                                     If J > 0 Then
                                         If InStr(J + 1, LCase(strZeile), "end if") = 0 Then
-                                            found = True
-
                                             Dim strLeft As String = Left(strZeile, J - 1)
                                             Dim strTempThen As Integer = 0
 
                                             strTempThen = InStr(LCase(strLeft), "then", CompareMethod.Binary)
 
                                             If strTempThen <> 0 Then
+                                                found = True
                                                 SkriptBodyList.Insert(xx - 1, Right(strZeile, Len(strZeile) - J - 4))
                                                 SkriptBodyList.Insert(xx - 1, "else")
                                                 SkriptBodyList.Insert(xx - 1, Right(strLeft, strLeft.Length - strTempThen - 4).Trim)
                                                 SkriptBodyList.Insert(xx - 1, Left(strLeft, strTempThen + 4).Trim)
+                                                SkriptBodyList(xx + 3) = " End IF"
+                                                Exit For
                                             End If
-
-                                            SkriptBodyList(xx + 3) = " End IF"
-                                            Exit For
                                         End If
                                     End If
                                 End If
@@ -1236,9 +1238,9 @@ Public Class Script_Converter
                         Dim cas As String = strZeile.ToLower
                         Dim rem_gefunden As Boolean = False
 
-                        ' Any line whose first three letters are rem is passed through unchanged
-                        ' as a comment, along with lines starting with an apostrophe.
-                        If Left(cas, 1) = "'" Or Left(cas, 3) = "rem" Then
+                        ' A line starting with the word rem is passed through unchanged as a
+                        ' comment, along with lines starting with an apostrophe.
+                        If Left(cas, 1) = "'" Or Left(cas, 4) = "rem " Or cas = "rem" Then
 
                             Code_As_String = Code_As_String & strZeile & " " & vbCrLf
 
@@ -1317,7 +1319,7 @@ Public Class Script_Converter
                                                     Exit For
                                                 End If
                                             Next
-                                            If LCase(Left(part1, 3)) = "for" Then
+                                            If LCase(Left(part1, 4)) = "for " Then
                                                 part1 = LTrim(Right(part1, Len(part1) - 3))
                                             End If
 
@@ -1356,6 +1358,13 @@ Public Class Script_Converter
                                                     part1 = Trim(Left(part1, e - 1))
                                                 End If
 
+                                            End If
+
+                                            If Left(part1, 5) = "loop " Or Left(part1, 3) = "do " Then
+                                                part1 = Trim(Mid(part1, InStr(part1, " ") + 1))
+                                            End If
+                                            If Left(part1, 6) = "until " Or Left(part1, 6) = "while " Then
+                                                part1 = Trim(Mid(part1, 7))
                                             End If
 
 
@@ -1951,7 +1960,7 @@ Public Class Script_Converter
                                 ' The imports line is removed from the body and moved into the
                                 ' header, lower-cased.
                                 J = InStr(stci, "imports ")
-                                If J > 0 Then
+                                If J > 0 AndAlso Not IsInString(stci, J) Then
                                     strZeile = ""
                                     HeaderList.Add(stci)
                                 End If
@@ -1960,7 +1969,7 @@ Public Class Script_Converter
                                 ' The file name after include is collected here. Its content is
                                 ' inserted later at the [@INCLUDE] marker.
                                 J = InStr(stci, "include ")
-                                If J > 0 Then
+                                If J > 0 AndAlso Not IsInString(stci, J) Then
                                     strZeile = ""
                                     stci = Trim(Right(stci, Len(stci) - J - Len("include")))
                                     Import2List.Add(stci)
@@ -1970,7 +1979,7 @@ Public Class Script_Converter
                                 ' Assembly names are passed to SkriptKompilieren as extra
                                 ' references.
                                 J = InStr(stci, "assembly ")
-                                If J > 0 Then
+                                If J > 0 AndAlso Not IsInString(stci, J) Then
                                     strZeile = ""
                                     stci = Trim(Right(stci, Len(stci) - J - Len("assembly")))
                                     DLL_List.Add(stci)
@@ -2354,6 +2363,8 @@ Public Class Script_Converter
                         Try
                             System.IO.File.Move(SCC_File, DotNetFolder)
                         Catch ex As System.Exception
+                            Ergebnis = ex.Message
+                            Return False
                         End Try
 
                         Try
@@ -2384,8 +2395,8 @@ Public Class Script_Converter
                     End If
                 End If
             Catch ex As System.Exception
-                ' Failures while moving or renaming the output only show a message. The compile
-                ' still counts as successful.
+                ' Other failures while moving or renaming the output only show a message. The
+                ' compile still counts as successful.
                 MsgBox("Error vb compile " & vbCrLf & ex.ToString)
             End Try
 

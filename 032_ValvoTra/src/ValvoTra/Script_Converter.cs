@@ -362,6 +362,12 @@ namespace ValvoTra
 
                             }
 
+                            if (bNewLine)
+                            {
+                                bNewLine = false;
+                                break;
+                            }
+
                             // An "else if" line is split after "else" (iPos+4 keeps the five
                             // characters of "else "), so the rest continues as a separate If
                             // statement on the next line.
@@ -392,19 +398,19 @@ namespace ValvoTra
                                     //'schau mir den Else an 
                                     if (iPos > 0 && Strings.InStr(checked(iPos + 1), Strings.LCase(InLine), "end if", Microsoft.VisualBasic.CompareMethod.Binary) == 0)
                                     {
-                                        bWorkAround = true;
                                         string sLine = Strings.Left(InLine, checked(iPos - 1));
                                         int ThenPos = 0;
                                         ThenPos = Strings.InStr(Strings.LCase(sLine), "then", Microsoft.VisualBasic.CompareMethod.Binary);
                                         if (ThenPos != 0)
                                         {
+                                            bWorkAround = true;
                                             a_Lines.Insert(checked(iCounter - 1), Strings.Right(InLine, checked(Strings.Len(InLine) - iPos - 4)));
                                             a_Lines.Insert(checked(iCounter - 1), "else");
                                             a_Lines.Insert(checked(iCounter - 1), Strings.Right(sLine, checked(sLine.Length - ThenPos - 4)).Trim());
                                             a_Lines.Insert(checked(iCounter - 1), Strings.Left(sLine, checked(ThenPos + 4)).Trim());
+                                            a_Lines[checked(iCounter + 3)] = " End IF";
+                                            break;
                                         }
-                                        a_Lines[checked(iCounter + 3)] = " End IF";
-                                        break;
                                     }
                                 }
                             }
@@ -1296,7 +1302,7 @@ namespace ValvoTra
 
                             // A line starting with an apostrophe or "rem" is copied through
                             // unchanged. Debug switches in such a comment are applied here.
-                            if ((Operators.CompareString(Strings.Left(InLineLow, 1), "'", false) == 0 | Operators.CompareString(Strings.Left(InLineLow, 3), "rem", false) == 0))
+                            if ((Operators.CompareString(Strings.Left(InLineLow, 1), "'", false) == 0 | Operators.CompareString(Strings.Left(InLineLow, 4), "rem ", false) == 0 | Operators.CompareString(InLineLow, "rem", false) == 0))
                             {
                                 Skript = Skript + InLine + " \r\n";
 
@@ -1396,7 +1402,7 @@ namespace ValvoTra
                                                 }
                                             }
 
-                                            if ((Operators.CompareString(Strings.LCase(Strings.Left(sParameter, 3)), "for", false) == 0))
+                                            if ((Operators.CompareString(Strings.LCase(Strings.Left(sParameter, 4)), "for ", false) == 0))
                                             {
                                                 sParameter = Strings.LTrim(Strings.Right(sParameter, checked((Strings.Len(sParameter) - 3))));
                                             }
@@ -1422,6 +1428,16 @@ namespace ValvoTra
                                                     sParameter = Strings.Trim(Strings.Left(sParameter, checked(iVar - 1)));
                                                 }
 
+                                            }
+
+                                            if ((Operators.CompareString(Strings.Left(sParameter, 5), "loop ", false) == 0) | (Operators.CompareString(Strings.Left(sParameter, 3), "do ", false) == 0))
+                                            {
+                                                sParameter = Strings.Trim(Strings.Mid(sParameter, Strings.InStr(sParameter, " ", CompareMethod.Binary) + 1));
+                                            }
+
+                                            if ((Operators.CompareString(Strings.Left(sParameter, 6), "until ", false) == 0) | (Operators.CompareString(Strings.Left(sParameter, 6), "while ", false) == 0))
+                                            {
+                                                sParameter = Strings.Trim(Strings.Mid(sParameter, 7));
                                             }
 
                                             // Names containing a dot are member accesses and are
@@ -2263,7 +2279,7 @@ namespace ValvoTra
                                     // body. Imports are placed above the template, include files
                                     // replace [@INCLUDE], and assemblies are added as references
                                     // when compiling.
-                                    if ((iVar > 0))
+                                    if ((iVar > 0) && !IsInString(sLCaseInLine, iVar))
                                     {
                                         InLine = "";
 
@@ -2271,7 +2287,7 @@ namespace ValvoTra
                                     }
 
                                     iVar = Strings.InStr(sLCaseInLine, "include ", Microsoft.VisualBasic.CompareMethod.Binary);
-                                    if ((iVar > 0))
+                                    if ((iVar > 0) && !IsInString(sLCaseInLine, iVar))
                                     {
                                         InLine = "";
                                         sLCaseInLine = Strings.Trim(Strings.Right(sLCaseInLine, checked(Strings.Len(sLCaseInLine) - iVar - Strings.Len("include"))));
@@ -2280,7 +2296,7 @@ namespace ValvoTra
                                     }
 
                                     iVar = Strings.InStr(sLCaseInLine, "assembly ", Microsoft.VisualBasic.CompareMethod.Binary);
-                                    if ((iVar > 0))
+                                    if ((iVar > 0) && !IsInString(sLCaseInLine, iVar))
                                     {
                                         InLine = "";
                                         sLCaseInLine = Strings.Trim(Strings.Right(sLCaseInLine, checked(Strings.Len(sLCaseInLine) - iVar - Strings.Len("assembly"))));
@@ -2706,8 +2722,10 @@ namespace ValvoTra
                             {
                                 File.Move(originalFilename, newFilename);
                             }
-                            catch (Exception)
+                            catch (Exception moveExc)
                             {
+                                Ergebnis = moveExc.Message;
+                                return false;
                             }
 
                             try
