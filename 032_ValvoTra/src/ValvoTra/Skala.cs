@@ -2878,7 +2878,7 @@ namespace ValvoTra
                     font += "Italic ";
                 // Builds a CSS font string such as 'Bold 10pt Arial'. The font size stays in
                 // points, not pixels.
-                font += currentFont.Size.ToString() + "pt ";
+                font += currentFont.Size.ToString(System.Globalization.CultureInfo.InvariantCulture) + "pt ";
                 font += currentFont.Name;
 
                 currentFont = null;
@@ -2925,7 +2925,7 @@ namespace ValvoTra
                 // The text is escaped for a single-quoted JavaScript string: backslashes first,
                 // then quotes. Swapping the two would double the escaping backslash. A missing
                 // text key converts to an empty string.
-                tmp.AppendLine("           fieldList[" + fieldIndex.ToString() + "].text = '" + Convert.ToString(GlobalFile.glbProject.FieldTextList[new TextKey(this.pr_textNr, GlobalFile.glbProject.webRemoteSettings.language)]).Replace("\\", "\\\\").Replace("'", "\\'") + "';");
+                tmp.AppendLine("           fieldList[" + fieldIndex.ToString() + "].text = '" + Convert.ToString(GlobalFile.glbProject.FieldTextList[new TextKey(this.pr_textNr, GlobalFile.glbProject.webRemoteSettings.language)]).Replace("\\", "\\\\").Replace("'", "\\'").Replace("\r", "\\r").Replace("\n", "\\n") + "';");
                 tmp.AppendLine("           fieldList[" + fieldIndex.ToString() + "].font = '" + font + "';");
                 tmp.AppendLine("           fieldList[" + fieldIndex.ToString() + "].bg_color = '" + ColorTranslator.ToHtml(pr_backcolor.ToColor(true)) + "';");
                 tmp.AppendLine("           fieldList[" + fieldIndex.ToString() + "].fg_color = '" + ColorTranslator.ToHtml(pr_forecolor.ToColor(true)) + "';");
@@ -3062,8 +3062,9 @@ namespace ValvoTra
                     pr_textAlign = f.TextAlignment;
                     pr_currentValueDisplay = f.CurrentValueDisplay;
                     pr_gradientFill = f.GradientFill;
-                    // The source fonts are appended to this field's existing list, not replacing
-                    // it. The same Font instances are shared with the source field.
+                    // The source fonts replace this field's existing list. The same Font instances
+                    // are shared with the source field.
+                    pr_Sprache.Clear();
                     for (int i = 0; i <= f.Sprache.Count - 1; ++i)
                     {
                         pr_Sprache.Add(f.Sprache[i]);
