@@ -49,7 +49,7 @@ namespace ValvoTra
         }
 
         /// <summary>
-        /// Returns LineWriterBehaviour members when the text matches, and a plain value otherwise.
+        /// Returns LineWriterBehaviour members when the text matches, and LineWriterBehaviour.None otherwise.
         /// </summary>
         public override object ConvertFrom(System.ComponentModel.ITypeDescriptorContext context, System.Globalization.CultureInfo culture, object value)
         {
@@ -66,9 +66,9 @@ namespace ValvoTra
                 if ( newVal == GlobalFile.Language.GetString("*SkalaShowCurrent_SymbolNumeric") )
                     return LineWriterBehaviour.SymbolAndNumericValue;
 
-                // This returns a boxed int 0, not a LineWriterBehaviour, so the caller receives a
-                // different type for unmatched text than for matched text.
-                return 0;
+                // Unmatched text falls back to LineWriterBehaviour.None, so the caller always
+                // receives the same type.
+                return LineWriterBehaviour.None;
             }
 
             return base.ConvertFrom(context, culture, value);
