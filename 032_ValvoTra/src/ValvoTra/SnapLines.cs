@@ -57,8 +57,8 @@ namespace ValvoTra
                                 // against the left edge of the host draw no guide.
                                 if (myControls[i].Left == myControls[j].Left && myControls[i].Left > 0)
                                 {
-                                    Pen myPen = new Pen(Color.Blue, 2);
-                                    Graphics myGraphics = myControl.CreateGraphics();
+                                    using (Pen myPen = new Pen(Color.Blue, 2))
+                                    using (Graphics myGraphics = myControl.CreateGraphics())
                                     if (myGraphics != null)
                                     {
                                         // The line is offset 3 pixels to the left of the shared
@@ -76,8 +76,8 @@ namespace ValvoTra
                                 }
                                 if (myControls[i].Right == myControls[j].Right && myControls[i].Right > 0)
                                 {
-                                    Pen myPen = new Pen(Color.YellowGreen, 2);
-                                    Graphics myGraphics = myControl.CreateGraphics();
+                                    using (Pen myPen = new Pen(Color.YellowGreen, 2))
+                                    using (Graphics myGraphics = myControl.CreateGraphics())
                                     if (myGraphics != null)
                                     {
                                         myGraphics.DrawLine(myPen, new Point(myControls[i].Right + 3, myControls[i].Top),
@@ -87,8 +87,8 @@ namespace ValvoTra
                                 }
                                 if (myControls[i].Top == myControls[j].Top && myControls[i].Top > 0)
                                 {
-                                    Pen myPen = new Pen(Color.Red, 2);
-                                    Graphics myGraphics = myControl.CreateGraphics();
+                                    using (Pen myPen = new Pen(Color.Red, 2))
+                                    using (Graphics myGraphics = myControl.CreateGraphics())
                                     if (myGraphics != null)
                                     {
                                         // Horizontal guide 3 pixels above the shared top, running
@@ -100,8 +100,8 @@ namespace ValvoTra
                                 }
                                 if (myControls[i].Bottom == myControls[j].Bottom && myControls[i].Bottom > 0)
                                 {
-                                    Pen myPen = new Pen(Color.Yellow, 2);
-                                    Graphics myGraphics = myControl.CreateGraphics();
+                                    using (Pen myPen = new Pen(Color.Yellow, 2))
+                                    using (Graphics myGraphics = myControl.CreateGraphics())
                                     if (myGraphics != null)
                                     {
                                         myGraphics.DrawLine(myPen, new Point(myControls[i].Left, myControls[i].Bottom + 3),
