@@ -84,11 +84,10 @@ namespace ValvoTra
         {
             get
             {
-                return this[0] != 0;
+                return pr_Adresse != null && pr_Adresse.BildOffset_Verwenden;
             }
             set
             {
-                this[0] = value ? -1 : 0;
                 GlobalFile.SetChangeFlag(true);
                 pr_Adresse.BildOffset_Verwenden = value;
             }
@@ -605,6 +604,7 @@ namespace ValvoTra
             SetStyle(ControlStyles.UserPaint, true);
             UpdateStyles();
 
+            this.pr_Adresse = new PVADR(0, 0, 0, 0, 0);
             this.Adresse = new PVADR((int)f.Adresse1, (int)f.Adresse2, (int)f.Adresse3, f.Adresse4, 0);
             this.Adresse.ArrayIndex = f.ArrayItem;
             this.pr_Feldnummer = f.FeldNum;
@@ -1370,7 +1370,7 @@ namespace ValvoTra
                 }
 
                 // This gives a CSS font string such as "Bold 10pt Arial".
-                fontDescr += font.Size + "pt ";
+                fontDescr += font.Size.ToString(System.Globalization.CultureInfo.InvariantCulture) + "pt ";
                 fontDescr += font.Name;
                 fontSize = (int)Math.Round(font.Size);
 
@@ -1473,7 +1473,7 @@ namespace ValvoTra
                             tooltip = Conversions.ToString(GlobalFile.glbProject.InfoTextList[key]);
                             if (tooltip != null && tooltip.Length > 0)
                             {
-                                header += " title=\"" + tooltip + "\"";
+                                header += " title=\"" + System.Net.WebUtility.HtmlEncode(tooltip) + "\"";
                                 tooltip = null;
                             }
                         }
@@ -1561,6 +1561,7 @@ namespace ValvoTra
                     }
                     this.BackColor = Farbwahl[0];
 
+                    pr_Sprache = new List<Font>();
                     for (int j = 0; j <= src.Sprache.Count - 1; j++)
                     {
                         pr_Sprache.Add(src.Sprache[j]);
