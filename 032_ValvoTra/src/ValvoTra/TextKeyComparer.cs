@@ -19,6 +19,8 @@ namespace ValvoTra
             {
                 if (x.LangNr < y.LangNr)
                     return -1;
+                else if (x.LangNr == y.LangNr)
+                    return 0;
                 else
                     return 1;
             }

@@ -35,7 +35,7 @@ namespace ValvoTra
 
     /// <summary>
     /// Orders rows by cell 0, then by cell 1, using Visual Basic object comparison. Ties on both
-    /// cells return 1, never 0.
+    /// cells return 0.
     /// </summary>
     public class cDataGridViewRowComparer : IComparer
     {
@@ -52,6 +52,8 @@ namespace ValvoTra
             {
                 if (Conversions.ToBoolean(Operators.ConditionalCompareObjectLess(row1.Cells[1].Value, row2.Cells[1].Value, false)))
                     return -1;
+                else if (Conversions.ToBoolean(Operators.ConditionalCompareObjectEqual(row1.Cells[1].Value, row2.Cells[1].Value, false)))
+                    return 0;
                 else
                     return 1;
             }
