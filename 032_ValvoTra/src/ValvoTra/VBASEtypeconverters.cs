@@ -551,9 +551,9 @@ namespace ValvoTra
 							if (L[iLoop] != null)
 							{
 								object str = L[iLoop].ToString();
-								// Matching is by prefix. Field 1 therefore also matches "12 - X"
-								// if that entry comes first, so the first hit in list order wins.
-								if (str.ToString().StartsWith(sFeldNr))
+								// An entry matches when it is the number alone or the number
+								// followed by " - "; the first hit in list order wins.
+								if (str.ToString() == sFeldNr || str.ToString().StartsWith(sFeldNr + " - "))
 								{
 									sBlindmoduss = str.ToString();
 									break;
