@@ -382,8 +382,8 @@ namespace ValvoTra
 		//Updates picture on normal editor (unzoomed) with current field size and position
 		public void AcceptChanges()
 		{
-			// Only fields recorded in _updateFields are written back. AlignFieldToGrid is the only
-			// method that adds to this list.
+			// Only fields recorded in _updateFields are written back. AlignFieldToGrid and
+			// Marker_MouseUp add to this list.
 			if (_updateFields != null)
 			{
 				foreach (Feld fu in _updateFields)
@@ -535,20 +535,20 @@ namespace ValvoTra
 				GlobalFile.frmMain0.PictureMirrorVerticalToolStripMenuItem.Enabled = true;
 				// Check marks are set from the restored dock states, and only for windows that are
 				// not hidden.
-				if (GlobalFile.frmProperties0.DockState != DockState.Hidden)
+				if (GlobalFile.frmProperties0 != null && GlobalFile.frmProperties0.DockState != DockState.Hidden)
 				{
 					GlobalFile.frmMain0.FieldPropertiesToolStripMenuItem.Checked = true;
 				}
-				if (GlobalFile.frmProperties0.DockState != DockState.Hidden)
+				if (GlobalFile.frmProperties0 != null && GlobalFile.frmProperties0.DockState != DockState.Hidden)
 				{
 					GlobalFile.frmMain0.AppearanceFieldPropertiesToolStripMenuItem.Checked = true;
 					GlobalFile.frmProperties0.Activate();
 				}
-				if (GlobalFile.frmFeldExplorer0.DockState != DockState.Hidden)
+				if (GlobalFile.frmFeldExplorer0 != null && GlobalFile.frmFeldExplorer0.DockState != DockState.Hidden)
 				{
 					GlobalFile.frmMain0.AppearanceFieldBarToolStripMenuItem.Checked = true;
 				}
-				if (GlobalFile.frmToolbox0.DockState != DockState.Hidden)
+				if (GlobalFile.frmToolbox0 != null && GlobalFile.frmToolbox0.DockState != DockState.Hidden)
 				{
 					GlobalFile.frmMain0.AppearanceToolboxToolStripMenuItem.Checked = true;
 				}
@@ -1050,6 +1050,13 @@ namespace ValvoTra
 				// The handles are redrawn around the final size after any snap.
 				if (_currentField != null)
 				{
+					if (_currentField.Width != _currentField.BackupSize.Width || _currentField.Height != _currentField.BackupSize.Height)
+					{
+						if (!_updateFields.Contains(_currentField))
+						{
+							_updateFields.Add(_currentField);
+						}
+					}
 					_currentField.Refresh();
 					SetMarker(_currentField);
 					SetMarkerVisibility(true);
