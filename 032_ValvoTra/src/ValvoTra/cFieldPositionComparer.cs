@@ -4,8 +4,7 @@ using System.Collections.Generic;
 namespace ValvoTra
 {
     /// <summary>
-    /// Orders fields top to bottom, then left to right. Fields at the same position return 1, never
-    /// 0.
+    /// Orders fields top to bottom, then left to right. Fields at the same position return 0.
     /// </summary>
     public class cFieldPositionComparerHorizontal : System.Collections.Generic.IComparer<Feld>
     {
@@ -20,6 +19,8 @@ namespace ValvoTra
             {
                 if (feld1.Left < feld2.Left)
                     return -1;
+                else if (feld1.Left == feld2.Left)
+                    return 0;
                 else
                     return 1;
             }
@@ -31,8 +32,7 @@ namespace ValvoTra
     }
 
     /// <summary>
-    /// Orders fields left to right, then top to bottom. Fields at the same position return 1, never
-    /// 0.
+    /// Orders fields left to right, then top to bottom. Fields at the same position return 0.
     /// </summary>
     public class cFieldPositionComparerVertikal : System.Collections.Generic.IComparer<Feld>
     {
@@ -47,6 +47,8 @@ namespace ValvoTra
             {
                 if (feld1.Top < feld2.Top)
                     return -1;
+                else if (feld1.Top == feld2.Top)
+                    return 0;
                 else
                     return 1;
             }
