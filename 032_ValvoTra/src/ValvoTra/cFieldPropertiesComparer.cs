@@ -19,6 +19,8 @@ namespace ValvoTra
             {
                 if (feld1.FeldNummer < feld2.FeldNummer)
                     return -1;
+                else if (feld1.FeldNummer == feld2.FeldNummer)
+                    return 0;
                 else
                     return 1;
             }
