@@ -752,11 +752,11 @@ namespace ValvoTra
                 {
                     bool foundFont = false;
 
-                    // The StartsWith match only works if InstalledFonts holds lower-case names. A
-                    // padded name such as "arial" followed by trailing spaces will not match.
+                    // The StartsWith match only works if InstalledFonts holds lower-case names.
+                    // Trailing padding spaces are ignored when matching; a blank name matches none.
                     foreach (string fontname in GlobalFile.InstalledFonts)
                     {
-                        if (fontname.StartsWith(mySchrift[i].ToLower()))
+                        if (mySchrift[i].Trim().Length > 0 && fontname.StartsWith(mySchrift[i].TrimEnd().ToLower()))
                         {
                             foundFont = true;
                             mySchrift[i] = fontname;
