@@ -283,13 +283,15 @@ namespace ValvoTra
                                             }
                                             else
                                             {
-                                                // Otherwise _oldValue is a single value. On each
-                                                // pass it is replaced by the value the field had
-                                                // before, so with one field the old and current
-                                                // values simply trade places.
+                                                // Otherwise _oldValue is a single value that every
+                                                // field receives. The values the fields had before
+                                                // are kept as one value per field, so the next call
+                                                // takes the per-field path above.
                                                 int lastIndex = this._fields.Count - 1;
+                                                object[] previousValues = new object[this._fields.Count];
                                                 for (int i = 0; i <= lastIndex; i++)
                                                 {
+                                                    previousValues[i] = RuntimeHelpers.GetObjectValue(this._oldValue);
                                                     if (this._fields[i] != null)
                                                     {
                                                         propertyInfo = this._fields[i].GetTypeProperty(this._propertyName);
@@ -297,11 +299,12 @@ namespace ValvoTra
                                                         {
                                                             objectValue = RuntimeHelpers.GetObjectValue(propertyInfo.GetValue(this._fields[i], null));
                                                             propertyInfo.SetValue(this._fields[i], RuntimeHelpers.GetObjectValue(this._oldValue), null);
-                                                            this._oldValue = RuntimeHelpers.GetObjectValue(objectValue);
+                                                            previousValues[i] = RuntimeHelpers.GetObjectValue(objectValue);
                                                             this._fields[i].Invalidate();
                                                         }
                                                     }
                                                 }
+                                                this._oldValue = previousValues;
                                             }
                                             targetBild.HideFieldMarkings();
                                             targetBild.Show();
