@@ -1,6 +1,6 @@
 // Stand-in for the TwinCAT ADS client: the members that the editor's Beckhoff symbol browser calls.
-// There is no ADS router on this machine: Connect keeps the target, and loading the symbol table
-// reports that the target is not reachable, as an AdsErrorException.
+// There is no ADS router on this machine: Connect keeps the target, Dispose lets it go, and loading
+// the symbol table reports that the target is not reachable, as an AdsErrorException.
 using System;
 
 namespace TwinCAT.Ads
@@ -11,7 +11,7 @@ namespace TwinCAT.Ads
 		TargetNotReachable = 1
 	}
 
-	public class TcAdsClient
+	public class TcAdsClient : IDisposable
 	{
 		private string m_Ziel = "local";
 		private int m_Port;
@@ -30,6 +30,12 @@ namespace TwinCAT.Ads
 		public TcAdsSymbolInfoLoader CreateSymbolInfoLoader()
 		{
 			return new TcAdsSymbolInfoLoader(m_Ziel + ":" + m_Port);
+		}
+
+		public void Dispose()
+		{
+			m_Ziel = "local";
+			m_Port = 0;
 		}
 	}
 

@@ -170,7 +170,7 @@ namespace ValvoTra
 				}
 
 
-				TcAdsClient oTcAdsClient;
+				TcAdsClient oTcAdsClient = null;
 				try{
 					oTcAdsClient = new TcAdsClient();
 					if (ServerName != ""){
@@ -185,6 +185,7 @@ namespace ValvoTra
 				}
 				catch(Exception ex){
 					Interaction.MsgBox("error connecting..\r\n" + ex.ToString(),MsgBoxStyle.OkOnly);
+					if (oTcAdsClient != null) { oTcAdsClient.Dispose(); }
 					UseWaitCursor = false;
 					return;
 				 };
@@ -373,11 +374,20 @@ namespace ValvoTra
 											        
 										}
 
+										oTcAdsClient.Dispose();
 										oTcAdsClient = null;
 											}
 										catch (TwinCAT.Ads.AdsErrorException ex){
 
 											Interaction.MsgBox("ADS Error TwinCAT Code:\r\n\r\n0x" + Conversion.Hex((int)ex.ErrorCode) + " " + ex.ErrorCode.ToString(), MsgBoxStyle.OkOnly);
+											try
+											{
+												if (oTcAdsClient != null) { oTcAdsClient.Dispose(); }
+											}
+											catch (System.Exception)
+											{
+											}
+											oTcAdsClient = null;
 											this.UseWaitCursor = false;
 											return;
 										}
@@ -391,6 +401,7 @@ namespace ValvoTra
 
 												try
 												{
+													if (oTcAdsClient != null) { oTcAdsClient.Dispose(); }
 													oTcAdsClient = null;
 												}
 												catch (System.Exception)
