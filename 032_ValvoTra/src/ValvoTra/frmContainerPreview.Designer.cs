@@ -475,10 +475,16 @@ namespace ValvoTra
 			try
 			{
 				string path = Path.Combine(GlobalFile.glbProject.Path, "CntrV" + Strings.Format(nr, "000") + ".bmp");
+				if (!File.Exists(path))
+				{
+					path = Path.Combine(Path.Combine(GlobalFile.glbProject.Path, "tmpImg"), "CntrV" + Strings.Format(nr, "000") + ".bmp");
+				}
 				if (File.Exists(path))
 				{
 					FileStream stream = File.OpenRead(path);
-					this.picPreview.BackgroundImage = Image.FromStream(stream);
+					Image image = Image.FromStream(stream);
+					this.picPreview.BackgroundImage = new Bitmap(image);
+					image.Dispose();
 					stream.Close();
 					stream.Dispose();
 				}
