@@ -565,7 +565,7 @@ namespace ValvoTra
 													// Only texts that exist in the source are
 													// transferred. An empty source text leaves the
 													// record's number as it is.
-													if (srcText.Length > 0) {
+													if (srcText != null && srcText.Length > 0) {
 														// The target has no text under this number. Reuse a
 														// target number whose current-language text is
 														// identical, otherwise copy every language of the
@@ -961,9 +961,10 @@ namespace ValvoTra
 		private void importContainers(int srcPicNr, int tarPicNr)
 		{
 			if (File.Exists(Path.Combine(srcProjectFolder, "FeldB" + Strings.Format(srcPicNr, "000")))) {
+				FileStream fsField = null;
 				try {
 					List<int> tmpList = new List<int>();
-					FileStream fsField = new FileStream(Path.Combine(srcProjectFolder, "FeldB" + Strings.Format(srcPicNr, "000")), FileMode.Open, FileAccess.Read);
+					fsField = new FileStream(Path.Combine(srcProjectFolder, "FeldB" + Strings.Format(srcPicNr, "000")), FileMode.Open, FileAccess.Read);
 					byte[] feldB = new byte[(int)(fsField.Length - 1) + 1];
 					fsField.Read(feldB, 0, feldB.Length);
 					fsField.Close();
@@ -993,6 +994,7 @@ namespace ValvoTra
 										break;
 									case DialogResult.Abort:
 									case DialogResult.Ignore:
+										fsField.Write(feldB, curField * 316, 316);
 										break;
 									case DialogResult.Retry:
 										//// Container unter neuer Nummer übernehmen
@@ -1076,6 +1078,9 @@ namespace ValvoTra
 				} catch (Exception ex) {
 					ProjectData.SetProjectError(ex);
 					Exception e = ex;
+					if (fsField != null) {
+						fsField.Close();
+					}
 					Interaction.MsgBox(e.ToString());
 					ProjectData.ClearProjectError();
 				}
@@ -1352,7 +1357,7 @@ namespace ValvoTra
 														srcDialog = "";
 														ProjectData.ClearProjectError();
 													}
-													if (srcDialog.Length > 0) {
+													if (srcDialog != null && srcDialog.Length > 0) {
 														if (dialog == null || dialog.Length == 0) {
 															//// Text im Zielprojekt vorhanden: dessen Nummer eintragen
 															if (GlobalFile.glbProject.FieldTextList.ContainsValue((object)srcDialog)) {
@@ -1570,7 +1575,7 @@ namespace ValvoTra
 						fsField.Close();
 					}
 					//// geladenen Container neu laden
-					foreach (var tmpContainer in GlobalFile.glbProject.loadedContainers) {
+					foreach (var tmpContainer in GlobalFile.glbProject.loadedContainers ?? new List<ContainerData>()) {
 						if (tmpContainer.ContainerNr == Conversion.Val(index_tar)) {
 							tmpContainer.LoadData((int)Math.Round(Conversion.Val(index_tar)));
 							//Refresh container fields too
@@ -1772,7 +1777,7 @@ namespace ValvoTra
 		{
 			// Copy is enabled only with a source selected and a target defined: either a new
 			// number or a selected existing entry.
-			if (rdbNew.Checked || (rdbExisting.Checked && lstTarContainer.SelectedItems.Count > 0)) {
+			if (lstSrcContainer.SelectedIndex != -1 && (rdbNew.Checked || (rdbExisting.Checked && lstTarContainer.SelectedItems.Count > 0))) {
 				btnCopy.Enabled = true;
 			}
 			if (lstSrcContainer.SelectedIndex != -1) {
@@ -2042,8 +2047,12 @@ namespace ValvoTra
 						nudNew.Value = m_lastValue;
 					}
 				} else {
-					// Moving up steps past every used number. Each step re-enters this handler,
-					// and the Maximum of 99 ends the walk with an exception if it is exceeded.
+					// Moving up steps past every used number. Each step re-enters this handler.
+					// If no free number remains up to the Maximum, the last value is restored.
+					if (!Enumerable.Range(Convert.ToInt32(nudNew.Value), Convert.ToInt32(nudNew.Maximum) - Convert.ToInt32(nudNew.Value) + 1).Any(i => !m_usedContainers.Contains(i))) {
+						nudNew.Value = m_lastValue;
+						return;
+					}
 					while (m_usedContainers.Contains(Convert.ToInt32(nudNew.Value))) {
 						nudNew.Value += 1;
 					}
@@ -2132,11 +2141,13 @@ namespace ValvoTra
 					string[] tmpStringArray = Encoding.Unicode.GetString(tmpContNames).Split(new char[] {'\r'});
 					foreach (string tmpString in tmpStringArray) {
 						string[] tmpStringArrayNested = tmpString.Split(new char[] {':'}, 2);
-						// Entries are appended in file order, so the array index equals the
-						// container number only when the file lists every number from 0 without
-						// gaps.
+						// Entries are stored at the index of their container number. Numbers
+						// missing from the file stay empty.
 						if (tmpStringArrayNested.Length == 2 && int.TryParse(tmpStringArrayNested[0], out int result) && result >= 0) {
-							tmpList.Add(tmpStringArrayNested[1]);
+							while (tmpList.Count <= result) {
+								tmpList.Add(null);
+							}
+							tmpList[result] = tmpStringArrayNested[1];
 						}
 					}
 				} else if (File.Exists(prjPath + "/CntrName1")) {
