@@ -280,7 +280,8 @@ namespace ValvoTra
 				try
 				{
 					fs = new FileStream(_srcImgPath, FileMode.Open, FileAccess.Read);
-					_srcImg = Image.FromStream(fs);
+					using (var tmp = Image.FromStream(fs))
+						_srcImg = new Bitmap(tmp);
 					if (_srcImg is object)
 					{
 						// Images larger than the 145x154 panel are zoomed to fit. Smaller ones are
@@ -319,7 +320,8 @@ namespace ValvoTra
 				try
 				{
 					fs = new FileStream(_tarImgPath, FileMode.Open, FileAccess.Read);
-					_tarImg = Image.FromStream(fs);
+					using (var tmp = Image.FromStream(fs))
+						_tarImg = new Bitmap(tmp);
 					if (_tarImg is object)
 					{
 						if (_tarImg.Width > pnlOldImage.Width || _tarImg.Height > pnlOldImage.Height)
