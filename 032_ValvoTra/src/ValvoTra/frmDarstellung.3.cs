@@ -437,14 +437,14 @@ namespace ValvoTra
                                         // LanguageCount is larger than the number of text rows
                                         // shown, the extra languages are skipped instead of
                                         // indexing past the last row.
-                                        if (j + 3 < dgvDarstellung.RowCount)
+                                        if (j + 2 < dgvDarstellung.RowCount)
                                         {
                                             checked
                                             {
-                                                dgvDarstellung[i, j + 3].Value = dgvDarstellung[setAllCell.ColumnIndex, j + 3].Value;
+                                                dgvDarstellung[i, j + 2].Value = dgvDarstellung[setAllCell.ColumnIndex, j + 2].Value;
                                             }
-                                            if (!ChangedCells.Contains(dgvDarstellung[i, checked(j + 3)]))
-                                                ChangedCells.Add(dgvDarstellung[i, checked(j + 3)]);
+                                            if (!ChangedCells.Contains(dgvDarstellung[i, checked(j + 2)]))
+                                                ChangedCells.Add(dgvDarstellung[i, checked(j + 2)]);
                                         }
                                     }
                                 }
