@@ -505,7 +505,7 @@ namespace ValvoTra
                             // The loop covers every column except the last, which holds the font
                             // name and size.
                             for (int _I = 0, _LastCol = _DataGridView.ColumnCount - 2; _I <= _LastCol; _I++)
-                                _DataGridView[_I, e.RowIndex].Style.Font = _DemoFont;
+                                _DataGridView[_I, e.RowIndex].Style.Font = (Font)_DemoFont.Clone();
                             _DemoFont.Dispose();
                             _DemoFont = null;
                             // The whole row is marked as changed, not only the cell that was
@@ -549,15 +549,15 @@ namespace ValvoTra
                 // set, the same value the Delete buttons write.
                 cell.Tag = new Point(gr, nr);
                 // The path is built from the group and number, each formatted to two digits, e.g.
-                // gr 3, nr 7 gives VISSYMBO\03\07. The extension is chosen by probing
-                // GlobalFile.SymbolPath, not this path; when none of the three files exists the
+                // gr 3, nr 7 gives 03\07 under SymbolPath. The extension is chosen by probing
+                // this path; when none of the three files exists the
                 // path becomes empty and the text-only preview below is drawn.
-                string _TestPath = Path.Combine(GlobalFile.AppPath, "VISSYMBO\\" + Strings.Format(gr, "00") + "\\" + Strings.Format(nr, "00"));
-                if (File.Exists(GlobalFile.SymbolPath + ".wmf"))
+                string _TestPath = GlobalFile.SymbolPath + Strings.Format(gr, "00") + Path.DirectorySeparatorChar + Strings.Format(nr, "00");
+                if (File.Exists(_TestPath + ".wmf"))
                     _TestPath += ".wmf";
-                else if (File.Exists(GlobalFile.SymbolPath + ".bmp"))
+                else if (File.Exists(_TestPath + ".bmp"))
                     _TestPath += ".bmp";
-                else if (File.Exists(GlobalFile.SymbolPath + ".png"))
+                else if (File.Exists(_TestPath + ".png"))
                     _TestPath += ".png";
                 else
                     _TestPath = string.Empty;
