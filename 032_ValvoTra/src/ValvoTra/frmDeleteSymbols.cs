@@ -398,10 +398,10 @@ namespace ValvoTra
 				try
 				{
 					// The file is read through a stream that is closed in the finally block.
-					// Image.FromStream may need the stream for the life of the Image, so changing
-					// the order of these steps should be tested against the formats that are used.
+					// Image.FromStream needs the stream for the life of its Image, so a copy is kept.
 					oldStream = new FileStream(_oldImgPath, FileMode.Open, FileAccess.Read);
-					_oldImg = Image.FromStream(oldStream);
+					using (Image oldTmp = Image.FromStream(oldStream))
+						_oldImg = new Bitmap(oldTmp);
 					if (_oldImg != null)
 					{
 						// Both images are measured against pnlNewImage. This works only because
@@ -434,7 +434,8 @@ namespace ValvoTra
 				try
 				{
 					newStream = new FileStream(_newImgPath, FileMode.Open, FileAccess.Read);
-					_newImg = Image.FromStream(newStream);
+					using (Image newTmp = Image.FromStream(newStream))
+						_newImg = new Bitmap(newTmp);
 					if (_newImg != null)
 					{
 						if (_newImg.Width > pnlNewImage.Width || _newImg.Height > pnlNewImage.Height)
