@@ -631,8 +631,9 @@ public class frmDoppelteFeldnummern : Form
                     streamWriter.WriteLine(dgvFields[0, j].Value + ";" + dgvFields[1, j].Value + ";" + dgvFields[2, j].Value + ";" + dgvFields[3, j].Value);
             }
         }
-        catch
+        catch (Exception ex)
         {
+            MessageBox.Show(this, ex.Message, Text, MessageBoxButtons.OK, MessageBoxIcon.Error);
         }
         finally
         {
