@@ -141,9 +141,11 @@ namespace ValvoTra
 			}
 			catch (Exception EX)
 			{
-				// Any read failure is swallowed and the dialog opens with empty text, as if the
-				// file did not exist.
+				// A read failure is reported and saving is disabled, so the existing file is
+				// not overwritten.
 				ProjectData.SetProjectError(EX);
+				Interaction.MsgBox(EX.Message, MsgBoxStyle.Critical, GlobalFile.Language.GetString("*frmChannels_INIFile"));
+				btnOK.Enabled = false;
 				ProjectData.ClearProjectError();
 			}
 
@@ -290,7 +292,9 @@ namespace ValvoTra
 			catch (Exception EX)
 			{
 				ProjectData.SetProjectError(EX);
+				Interaction.MsgBox(EX.Message, MsgBoxStyle.Critical, GlobalFile.Language.GetString("*frmChannels_INIFile"));
 				ProjectData.ClearProjectError();
+				return;
 			}
 
 			// Zusätzlich immer im DotNet-Ordner speichern
@@ -309,7 +313,9 @@ namespace ValvoTra
 			catch (Exception EX)
 			{
 				ProjectData.SetProjectError(EX);
+				Interaction.MsgBox(EX.Message, MsgBoxStyle.Critical, GlobalFile.Language.GetString("*frmChannels_INIFile"));
 				ProjectData.ClearProjectError();
+				return;
 			}
 
 			// Marks the project changed after every save, whether or not the text was edited.
