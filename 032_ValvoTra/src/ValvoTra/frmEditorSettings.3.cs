@@ -103,7 +103,7 @@ namespace ValvoTra {
                     Microsoft.VisualBasic.Interaction.MsgBox(GlobalFile.Language.GetString("*PasswordsDiff"), Microsoft.VisualBasic.MsgBoxStyle.OkOnly, null);
                     this.chkEnablePass.Checked = false;
                 }
-            } else {
+            } else if (GlobalFile.EditorPwdHash.ToString().Trim().Length == 0) {
                 this.chkEnablePass.Checked = false;
             }
 
