@@ -440,12 +440,21 @@ namespace ValvoTra
 			}
 			int cnt;
 			cnt = 0;
+			int langIdx = -1;
+			for (int n = 0, seen = -1; n <= Information.UBound(langArr); n++)
+			{
+				if (langArr[n] != null && ++seen == CheckedListBox1.SelectedIndex)
+				{
+					langIdx = n;
+					break;
+				}
+			}
 			do
 			{
 				// This reads list slots 0 to 4095 of the language at the selected position. The
-				// list position is used directly as the array index, so the two match only while
-				// no earlier array slot is null.
-				DataGridView1.Rows[cnt].Cells[0].Value = langArr[CheckedListBox1.SelectedIndex][cnt];
+				// list position is mapped to the array index by skipping null array slots, since
+				// null languages have no list entry.
+				DataGridView1.Rows[cnt].Cells[0].Value = langArr[langIdx][cnt];
 				cnt = cnt + 1;
 			}
 			while (cnt <= 4095);
@@ -471,10 +480,13 @@ namespace ValvoTra
 			try
 			{
 				var exportSelection = new List<int>();
-				// The checked indices are copied into a list that the export call receives.
+				// The checked list positions are mapped to array indices, skipping null array
+				// slots as the list does, into a list that the export call receives.
 				foreach (int i in CheckedListBox1.CheckedIndices)
 				{
 					int x = i;
+					for (int n = 0, seen = -1; n <= Information.UBound(langArr); n++)
+						if (langArr[n] != null && ++seen == i) { x = n; break; }
 					exportSelection.Add(x);
 				}
 
