@@ -386,12 +386,12 @@ namespace ValvoTra
 				string newFieldName = Conversions.ToString(dgvFields.CurrentRow.Cells["clmName"].Value);
 				if (myBild != null)
 				{
-					// Every control on the picture is cast to Feld here, unlike
-					// CreateListFromPicture, which filters with "is Feld"; any other control type
-					// on the picture throws an InvalidCastException.
-					foreach (Feld F in myBild.MyPicture.Controls)
+					// Controls on the picture that are not a Feld are skipped, as in
+					// CreateListFromPicture, which filters with "is Feld".
+					foreach (System.Windows.Forms.Control c in myBild.MyPicture.Controls)
 					{
-						if (F.FeldNummer == nr)
+						Feld F = c as Feld;
+						if (F != null && F.FeldNummer == nr)
 						{
 							F.FeldName = newFieldName;
 							break;
