@@ -174,9 +174,16 @@ namespace ValvoTra
 
 		private void btnOK_Click(object sender, System.EventArgs e)
 		{
-			// Throws on non-numeric text before any field is assigned, so a failure leaves all
+			// Non-numeric text is rejected before any field is assigned, so a failure leaves all
 			// three fields at their previous values.
-			NewIndex = Microsoft.VisualBasic.CompilerServices.Conversions.ToInteger(TextBox3.Text);
+			try {
+				NewIndex = Microsoft.VisualBasic.CompilerServices.Conversions.ToInteger(TextBox3.Text);
+			} catch (System.Exception ex) when (ex is System.InvalidCastException || ex is System.OverflowException) {
+				DialogResult = System.Windows.Forms.DialogResult.None;
+				System.Windows.Forms.MessageBox.Show(this, Label1.Text, Text, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning);
+				TextBox3.Focus();
+				return;
+			}
 			SearchName = TextBox1.Text;
 			NewName = TextBox2.Text;
 			Close();
