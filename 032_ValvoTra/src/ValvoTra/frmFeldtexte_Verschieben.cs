@@ -209,9 +209,9 @@ namespace ValvoTra
 					var key = (TextKey)skey;
 					int klang = key.LangNr - 1;
 					int ktext = key.TextNr - 1;
-					// In notification mode the last three columns are left out of the language
+					// In notification mode every language column is within the language
 					// range.
-					if (klang >= 0 && klang < dgvFeldTexte_Source.ColumnCount - 3 && ktext >= 0 && ktext < dgvFeldTexte_Source.RowCount)
+					if (klang >= 0 && klang < dgvFeldTexte_Source.ColumnCount && ktext >= 0 && ktext < dgvFeldTexte_Source.RowCount)
 					{
 						dgvFeldTexte_Source[klang, ktext].Value = RuntimeHelpers.GetObjectValue(GlobalFile.glbProject.NotificationTextList[key]);
 						dgvFeldTexte_Destination[klang, ktext].Value = RuntimeHelpers.GetObjectValue(GlobalFile.glbProject.NotificationTextList[key]);
