@@ -89,6 +89,7 @@ namespace ValvoTra
                     if (field is Feld_Bezeichnung)
                     {
                         var feld = (Feld_Bezeichnung)field;
+                        if (i >= feld.Sprache.Count) continue;
 
                         // _fonts[i] holds the font shared by every field seen so far for language
                         // i; null means none seen yet or a conflict.
@@ -110,6 +111,7 @@ namespace ValvoTra
                     else if (field is Skala)
                     {
                         var feld = (Skala)field;
+                        if (i >= feld.Sprache.Count) continue;
 
                         if (_fonts[i] is null)
                         {
@@ -126,6 +128,7 @@ namespace ValvoTra
                     else if (field is DBReportPro)
                     {
                         var feld = (DBReportPro)field;
+                        if (i >= feld.Sprache.Count) continue;
 
                         if (_fonts[i] is null)
                         {
@@ -142,6 +145,7 @@ namespace ValvoTra
                     else if (field is LogView)
                     {
                         var feld = (LogView)field;
+                        if (i >= feld.Sprache.Count) continue;
 
                         if (_fonts[i] is null)
                         {
@@ -158,6 +162,7 @@ namespace ValvoTra
                     else if (field is Feld_Chart)
                     {
                         var feld = (Feld_Chart)field;
+                        if (i >= feld.Schrift.Count) continue;
 
                         if (_fonts[i] is null)
                         {
