@@ -147,6 +147,8 @@ namespace ValvoTra
             int i = (int)System.Math.Round(size.Width);
             size = g.MeasureString("I", f);
             int p = (int)System.Math.Round(size.Width);
+            g.Dispose();
+            bitmap.Dispose();
             if (i == p)
                 return this.m_imgProportional;
             else
