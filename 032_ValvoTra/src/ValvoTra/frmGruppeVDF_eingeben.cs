@@ -234,11 +234,15 @@ namespace ValvoTra
 		
 		private void btnOK_Click(System.Object sender, System.EventArgs e)
 		{
-			// Convert.ToInt16 throws FormatException on empty or non-numeric text and
-			// OverflowException outside -32768..32767, so the clamp below only sees values that
-			// parse; for example "300" becomes 255 and "-4" becomes 0.
-			GR = Convert.ToInt16(txtValueGruppe.Text);
-			PV = Convert.ToInt16(txtValuePV.Text);
+			// Empty or non-numeric text keeps the dialog open; values that parse are clamped
+			// below, for example "300" becomes 255 and "-4" becomes 0.
+			long g, p;
+			if (!long.TryParse(txtValueGruppe.Text, out g) || !long.TryParse(txtValuePV.Text, out p)) {
+				this.DialogResult = System.Windows.Forms.DialogResult.None;
+				return;
+			}
+			GR = (int)Math.Max(0, Math.Min(255, g));
+			PV = (int)Math.Max(0, Math.Min(255, p));
 			if (GR < 0)
 				GR = 0;
 			if (GR > 255)
@@ -279,10 +283,13 @@ namespace ValvoTra
 		
 		private void Button1_Click(System.Object sender, System.EventArgs e)
 		{
-			// Same parsing and clamping as OK, so the chooser always opens on a valid 0..255
-			// address.
-			GR = Convert.ToInt16(txtValueGruppe.Text);
-			PV = Convert.ToInt16(txtValuePV.Text);
+			// Same parsing and clamping as OK; text that does not parse keeps the previous value,
+			// so the chooser always opens on a valid 0..255 address.
+			long g, p;
+			if (long.TryParse(txtValueGruppe.Text, out g))
+				GR = (int)Math.Max(0, Math.Min(255, g));
+			if (long.TryParse(txtValuePV.Text, out p))
+				PV = (int)Math.Max(0, Math.Min(255, p));
 			if (GR < 0)
 				GR = 0;
 			if (GR > 255)
