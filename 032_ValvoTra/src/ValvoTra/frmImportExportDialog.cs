@@ -235,11 +235,14 @@ namespace ValvoTra
 
             System.ComponentModel.BackgroundWorker bw = new System.ComponentModel.BackgroundWorker();
 
-            btnOK.Enabled = false;
-            btnCancel.Enabled = false;
-            TextBox1.Enabled = false;
-            GroupBox1.Enabled = false;
-            GroupBox2.Enabled = false;
+            if (mode == ImExDialogMode.ExportVDFExcel || mode == ImExDialogMode.ImportVDFExcel)
+            {
+                btnOK.Enabled = false;
+                btnCancel.Enabled = false;
+                TextBox1.Enabled = false;
+                GroupBox1.Enabled = false;
+                GroupBox2.Enabled = false;
+            }
 
             // The values are read from the controls even in all-groups mode, where they only
             // affect the file name and the busy indicator count.
@@ -272,10 +275,11 @@ namespace ValvoTra
                 bw.RunWorkerCompleted += new RunWorkerCompletedEventHandler(bw_RunWorkerCompleted);
 
                 // The timestamp comes from the current culture's date format. Spaces become "_"
-                // and colons become "-" because a colon cannot appear in a file name.
+                // and colons and slashes become "-" because they cannot appear in a file name.
                 string test = DateTime.Now.ToString();
                 test = test.Replace(" ", "_");
                 test = test.Replace(":", "-");
+                test = test.Replace("/", "-");
                 // StartGruppe and EndGruppe return the swapped values, so the name always shows
                 // low-high, e.g. "..._3-10".
                 test = test + "_" + GlobalFile.Language.GetString("*frmImportExportDialog_Gruppe") + "_" + Convert.ToString(StartGruppe) + "-" + Convert.ToString(EndGruppe);
