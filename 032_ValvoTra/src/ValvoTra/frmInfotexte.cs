@@ -1284,8 +1284,8 @@ namespace ValvoTra
         {
             m_textChanged = true;
             // The handler detaches itself after the first edit, since one change is enough to set
-            // the flag; SaveChanges clears the flag but does not reattach the handler, so later
-            // edits in the same session are not tracked again.
+            // the flag; SaveChanges clears the flag and reattaches the handler, so later edits in
+            // the same session are tracked again.
             dgvInfoTexte.CellValueChanged -= CellValueChanged;
         }
 
@@ -1315,7 +1315,7 @@ namespace ValvoTra
                 setLanguageButtons();
                 if (!init)
                 {
-                    lang = lang + 1;
+                    lang = count;
                 }
 
                 foreach (DataGridViewColumn column in dgvInfoTexte.Columns)
@@ -1388,6 +1388,8 @@ namespace ValvoTra
         {
             GlobalFile.SetChangeFlag(true);
             m_textChanged = false;
+            dgvInfoTexte.CellValueChanged -= CellValueChanged;
+            dgvInfoTexte.CellValueChanged += CellValueChanged;
             // Fields are adjusted before LanguageCount is overwritten, because the loops below use
             // the old count as the start index.
             if (lang > GlobalFile.glbProject.LanguageCount)
