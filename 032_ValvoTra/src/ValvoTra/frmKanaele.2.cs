@@ -1038,10 +1038,13 @@ namespace ValvoTra
                 int loopTo = Information.UBound(GlobalFile.ChannelNames, 1) - 1;
                 for (int i = 0; i <= loopTo; i++)
                 {
-                    if (Operators.CompareString(GlobalFile.ChannelNames[i].Name, vkName, false) == 0)
+                    if (Operators.CompareString(GlobalFile.ChannelNames[i].Name.Trim(), vkName, false) == 0)
                     {
-                        ChannelIsNew = true;
-                        ch_type.Kanal[currentChannel, 0] = (short)i;
+                        if (ch_type.Kanal[currentChannel, 0] != i)
+                        {
+                            ChannelIsNew = true;
+                            ch_type.Kanal[currentChannel, 0] = (short)i;
+                        }
                         tmp = GlobalFile.ChannelNames[i].HelpTopic;
                         break;
                     }
@@ -1063,7 +1066,7 @@ namespace ValvoTra
             int loopTo = Information.UBound(GlobalFile.ChannelNames, 1) - 1;
             for (int i = 0; i <= loopTo; i++)
             {
-                if (Operators.CompareString(GlobalFile.ChannelNames[i].Name, vkName, false) == 0)
+                if (Operators.CompareString(GlobalFile.ChannelNames[i].Name.Trim(), vkName, false) == 0)
                 {
                     if (ch_type.Kanal[currentChannel, 0] != i)
                     {
