@@ -717,6 +717,8 @@ namespace ValvoTra
                                 g = null;
                                 tb = null;
                             }
+                            texturImage.Dispose();
+                            texturImage = null;
 
                             var bufferBmp = new Bitmap(img);
                             var bmp = new FastBitmap(ref textureBmp);
