@@ -104,19 +104,19 @@ namespace ValvoTra
 
             // Check marks follow the dock states just restored above, so the restore must come
             // first.
-            if (GlobalFile.frmProperties0.DockState != WeifenLuo.WinFormsUI.Docking.DockState.Hidden)
+            if (GlobalFile.frmProperties0 != null && GlobalFile.frmProperties0.DockState != WeifenLuo.WinFormsUI.Docking.DockState.Hidden)
             {
                 GlobalFile.frmMain0.FieldPropertiesToolStripMenuItem.Checked = true;
             }
-            if (GlobalFile.frmProperties0.DockState != WeifenLuo.WinFormsUI.Docking.DockState.Hidden)
+            if (GlobalFile.frmProperties0 != null && GlobalFile.frmProperties0.DockState != WeifenLuo.WinFormsUI.Docking.DockState.Hidden)
             {
                 GlobalFile.frmMain0.AppearanceFieldPropertiesToolStripMenuItem.Checked = true;
             }
-            if (GlobalFile.frmFeldExplorer0.DockState != WeifenLuo.WinFormsUI.Docking.DockState.Hidden)
+            if (GlobalFile.frmFeldExplorer0 != null && GlobalFile.frmFeldExplorer0.DockState != WeifenLuo.WinFormsUI.Docking.DockState.Hidden)
             {
                 GlobalFile.frmMain0.AppearanceFieldBarToolStripMenuItem.Checked = true;
             }
-            if (GlobalFile.frmToolbox0.DockState != WeifenLuo.WinFormsUI.Docking.DockState.Hidden)
+            if (GlobalFile.frmToolbox0 != null && GlobalFile.frmToolbox0.DockState != WeifenLuo.WinFormsUI.Docking.DockState.Hidden)
             {
                 GlobalFile.frmMain0.AppearanceToolboxToolStripMenuItem.Checked = true;
             }
