@@ -160,14 +160,29 @@ namespace ValvoTra
             }
         }
 
+        private System.Windows.Forms.Cursor _selectionHandCursor;
+
+        private System.Windows.Forms.Cursor GetSelectionHandCursor()
+        {
+            if (_selectionHandCursor == null)
+            {
+                System.IntPtr iconPtr = ValvoTra.My.Resources.Resources.Hand.GetHicon();
+                if (iconPtr != System.IntPtr.Zero)
+                {
+                    _selectionHandCursor = new System.Windows.Forms.Cursor(iconPtr);
+                }
+            }
+            return _selectionHandCursor;
+        }
+
         private void SelectionMouseEnter(object sender, System.EventArgs e)
         {
             // Uses the Hand resource as the cursor. If GetHicon yields a zero handle, it falls
             // back to the SizeAll system cursor.
-            System.IntPtr iconPtr = ValvoTra.My.Resources.Resources.Hand.GetHicon();
-            if (iconPtr != System.IntPtr.Zero)
+            System.Windows.Forms.Cursor handCursor = GetSelectionHandCursor();
+            if (handCursor != null)
             {
-                _pic.Cursor = new System.Windows.Forms.Cursor(iconPtr);
+                _pic.Cursor = handCursor;
             }
             else
             {
@@ -181,10 +196,10 @@ namespace ValvoTra
         /// </summary>
         private void SelectionMouseUp(object sender, System.Windows.Forms.MouseEventArgs e)
         {
-            IntPtr iconPtr = ValvoTra.My.Resources.Resources.Hand.GetHicon();
-            if (iconPtr != IntPtr.Zero)
+            System.Windows.Forms.Cursor handCursor = GetSelectionHandCursor();
+            if (handCursor != null)
             {
-                _pic.Cursor = new Cursor(iconPtr);
+                _pic.Cursor = handCursor;
             }
             else
             {
