@@ -738,10 +738,11 @@ namespace ValvoTra
                     mbmp = (Bitmap)Image.FromHbitmap(DibSec);
 
                     // Clean Up
+                    SelectObject(MemDC2, Ptr3);
+                    SelectObject(MemDC2, Ptr2);
+                    SelectObject(MemDC1, Ptr1);
                     DeleteObject(brush);
-                    DeleteObject(SelectObject(MemDC2, brush));
-                    DeleteObject(SelectObject(MemDC2, DibSec));
-                    DeleteObject(SelectObject(MemDC1, Hbmp));
+                    DeleteObject(Hbmp);
                     DeleteObject(Ptr3);
                     DeleteObject(pixptr);
                     DeleteObject(Ptr2);
