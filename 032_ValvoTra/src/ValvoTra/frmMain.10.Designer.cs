@@ -333,7 +333,8 @@ namespace ValvoTra
                         cmdal = cmdal_loopVariable;
                         if (cmdal > 0)
                         {
-                            cmda = cmda + Environment.GetCommandLineArgs()[cmdal];
+                            string arg = Environment.GetCommandLineArgs()[cmdal];
+                            cmda = cmda + (arg.Contains(" ") || arg.Contains("\t") ? "\"" + arg + "\"" : arg);
                         }
                         if (cmdal < (Environment.GetCommandLineArgs().Length - 1))
                         {
