@@ -18,6 +18,8 @@ namespace ValvoTra
 {
 	public partial class frmMain : Form
 	{
+		private bool _closeCancelled;
+
 		private void openProject()
 		{
 			string text = string.Empty;
@@ -26,6 +28,7 @@ namespace ValvoTra
 			if (frmProjektDialog_.ShowDialog() == DialogResult.OK)
 			{
 				ClearUndoStack();
+				var previousProjectPath = GlobalFile.openProjectPath;
 				GlobalFile.openProjectPath = frmProjektDialog_.FilePath;
 				GlobalFile.updatePaths();
 				// Keeps the tree view from refilling while projects switch; it is reset after the
@@ -35,8 +38,16 @@ namespace ValvoTra
 				// closes, so the save prompt inside closeCurrentProject sees the old
 				// glbProject.Path but the new global paths.
 				closeCurrentProject(false);
-				text = System.IO.Path.Combine(frmProjektDialog_.FilePath, frmProjektDialog_.FileName + ".Prj");
-				openProjectFile(text);
+				if (_closeCancelled)
+				{
+					GlobalFile.openProjectPath = previousProjectPath;
+					GlobalFile.updatePaths();
+				}
+				else
+				{
+					text = System.IO.Path.Combine(frmProjektDialog_.FilePath, frmProjektDialog_.FileName + ".Prj");
+					openProjectFile(text);
+				}
 			}
 			frmProjektDialog_ = null;
 
@@ -73,6 +84,7 @@ namespace ValvoTra
 
 		public void closeCurrentProject(bool ForceClose = false)
 		{
+			_closeCancelled = false;
 			try
 			{
 				Form form = null;
@@ -138,6 +150,8 @@ namespace ValvoTra
 						}
 						else if (dialogResult == DialogResult.Cancel)
 						{
+							_closeCancelled = true;
+							return;
 						}
 					}
 				}

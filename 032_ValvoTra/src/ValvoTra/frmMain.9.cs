@@ -335,6 +335,11 @@ namespace ValvoTra
 
                     closeOpenPictures_except_one();
                     this.closeCurrentProject(false);
+                    if (_closeCancelled)
+                    {
+                        Timer_Handle_überwachung.Enabled = true;
+                        return;
+                    }
 
                     System.Diagnostics.Process proc = new System.Diagnostics.Process();
 
