@@ -804,6 +804,8 @@ namespace ValvoTra {
 
                                         case DialogResult.Cancel:
                                             {
+                                                GlobalFile.frmMain0.Enabled = true;
+                                                GlobalFile.frmMain0.BringToFront();
                                                 return;
                                             }
                                     }
