@@ -243,12 +243,12 @@ namespace ValvoTra
             ModApi.ReduceMemory();
             splashForm.Close();
             GlobalFile.StartUp = false;
-            GlobalFile.SetChangeFlag(_forceChangeFlagOnStartup || GlobalFile.fieldsRenumbered);
-            GlobalFile.fieldsRenumbered = false;
 
             tmrMemory.Start();
             SetShortcutDisplayStrings();
             GlobalFile.SetChangeFlag(false);
+            GlobalFile.SetChangeFlag(_forceChangeFlagOnStartup || GlobalFile.fieldsRenumbered);
+            GlobalFile.fieldsRenumbered = false;
         }
 
         private void DeletePrjTempFolders()
@@ -550,8 +550,17 @@ namespace ValvoTra
                     Interaction.MsgBox(GlobalFile.Language.GetString("*ErrorLoadingProjectFile") + ":" + "\r\n" + "\r\n" + GlobalFile.glbProject.Filename, MsgBoxStyle.OkOnly);
                 }
             }
-            catch (System.Exception)
+            catch (System.Exception ex)
             {
+                // error handling !
+                this.LockAndLoadPictures(false, 0);
+                GlobalFile.IgnoreTreeviewFresh = false;
+                if (GlobalFile.frm_ProjectTreeview0 != null)
+                {
+                    GlobalFile.frm_ProjectTreeview0.TreeView2.Visible = true;
+                }
+                GlobalFile.WriteToErrorLog(ex.ToString());
+                Interaction.MsgBox(ex.ToString(), MsgBoxStyle.OkOnly);
             }
         }
 
