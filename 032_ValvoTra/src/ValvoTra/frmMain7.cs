@@ -578,7 +578,7 @@ namespace ValvoTra
 				{
 					// Fläche des Bilds ändern
 					
-					int nr = currentPicture.Nr;
+					int nr = checked(currentPicture.Nr * -1);
 					int picWidth = 0;
 					int picHeight = 0;
 					
