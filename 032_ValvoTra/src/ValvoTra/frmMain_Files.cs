@@ -255,6 +255,7 @@ namespace ValvoTra
                                         catch (Exception ex4)
                                         {
                                             Exception ex5 = ex4;
+                                            GlobalFile.frmMain0.Enabled = true;
                                         }
                                     }
                                 }
@@ -634,7 +635,7 @@ namespace ValvoTra
                                 frmProg.Close();
                                 Environment.CurrentDirectory = altesVerzeichnis;
                                 GlobalFile.frmMain0.Enabled = true;
-                                // Unlike the bulk export, this single export also restores the
+                                // Like the bulk export, this single export also restores the
                                 // main window after an error in its catch block.
                                 GlobalFile.frmMain0.BringToFront();
                             }
@@ -706,7 +707,7 @@ namespace ValvoTra
                         for (int tmpSDC = tmpSD; tmpSDC <= tmpSD2; tmpSDC = checked(tmpSDC + 1))
                         {
                             // A conflict is found when one system data file exists on both sides
-                            // or when a DBReport_ or LOGVIEW_ file has the same full path in both
+                            // or when a DBReport_ or LOGVIEW_ file has the same file name in both
                             // lists, compared without regard to case.
                             if (File.Exists(systemdata[tmpSDC]) && File.Exists(systemdata2[tmpSDC]))
                             {
@@ -726,7 +727,7 @@ namespace ValvoTra
                             int tmpSiHi4 = checked(madata2.Length - 1);
                             for (int tmpSiHiC2 = tmpSiHi3; tmpSiHiC2 <= tmpSiHi4; tmpSiHiC2 = checked(tmpSiHiC2 + 1))
                             {
-                                if (string.Compare(madata[tmpSiHiC], madata2[tmpSiHiC2], true) == 0)
+                                if (string.Compare(Path.GetFileName(madata[tmpSiHiC]), Path.GetFileName(madata2[tmpSiHiC2]), true) == 0)
                                 {
                                     dodelmadata = true;
                                     break;
@@ -750,7 +751,7 @@ namespace ValvoTra
                             int tmpGU4 = checked(logview2.Length - 1);
                             for (int tmpGUC2 = tmpGU3; tmpGUC2 <= tmpGU4; tmpGUC2 = checked(tmpGUC2 + 1))
                             {
-                                if (string.Compare(logview[tmpGUC], logview2[tmpGUC2], true) == 0)
+                                if (string.Compare(Path.GetFileName(logview[tmpGUC]), Path.GetFileName(logview2[tmpGUC2]), true) == 0)
                                 {
                                     dodelmadata = true;
                                     break;
