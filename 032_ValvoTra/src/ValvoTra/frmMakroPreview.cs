@@ -463,7 +463,9 @@ namespace ValvoTra {
                 // onto it.
                 if (File.Exists(Path.Combine(MakroPath, MakroName + ".bmp"))) {
                     var fs = File.OpenRead(Path.Combine(MakroPath, MakroName + ".bmp"));
-                    picPreview.BackgroundImage = Image.FromStream(fs);
+                    using (var img = Image.FromStream(fs)) {
+                        picPreview.BackgroundImage = new Bitmap(img);
+                    }
                     fs.Close(); fs.Dispose();
                 }
 
@@ -611,7 +613,7 @@ namespace ValvoTra {
         public frmMakroPreview(FrmBild pic, MakroDialogMode mode) {
             Resize += frmMakroPreview_Resize;
             FormClosing += frmMakroPreview_FormClosing;
-            KeyUp += frmMakroPreview_KeyUp;
+            KeyDown += frmMakroPreview_KeyUp;
             Load += frmMakroPreview_Load;
 
             // Dieser Aufruf ist für den Windows Form-Designer erforderlich.
