@@ -954,6 +954,8 @@ namespace ValvoTra
         {          // alle Felder der entsprechen Sprache hinzufügen
             GlobalFile.SetChangeFlag(true);
             m_textChanged = false;
+            dgvMeldeTexte.CellValueChanged -= new DataGridViewCellEventHandler(this.CellValueChanged);
+            dgvMeldeTexte.CellValueChanged += new DataGridViewCellEventHandler(this.CellValueChanged);
             if (lang > GlobalFile.glbProject.LanguageCount) // es wurden Sprachen hinzugefügt
             {
                 foreach (Feld currentFeld in GlobalFile.glbProject.fieldProperties)
@@ -1422,7 +1424,7 @@ namespace ValvoTra
                 int originalCellColumnIndex = dgvMeldeTexte.CurrentCell.ColumnIndex;
                 int originalCellRowIndex = dgvMeldeTexte.CurrentCell.RowIndex;
                 string clipboardText = Clipboard.GetText();
-                string[] lines = clipboardText.Split('\r');
+                string[] lines = (clipboardText.EndsWith("\r\n") ? clipboardText.Substring(0, clipboardText.Length - 2) : clipboardText).Split('\r');
                 int i;
                 for (i = 0; i <= lines.Length - 1; i++)
                 {
@@ -1509,7 +1511,7 @@ namespace ValvoTra
                                         text = arr[2];
                                     }
                                 }
-                                dgvMeldeTexte.Rows[(int)dgvMeldeTexte.HitTest(pt.X, pt.Y).RowIndex + i].Cells[dgvMeldeTexte.HitTest(pt.X, pt.Y).ColumnIndex].Value = text;
+                                dgvMeldeTexte.Rows[(int)dgvMeldeTexte.HitTest(pt.X, pt.Y).RowIndex + i].Cells[dgvMeldeTexte.HitTest(pt.X, pt.Y).ColumnIndex + j].Value = text;
                             }
                         }
                     }
@@ -2087,7 +2089,7 @@ namespace ValvoTra
 
             var languageimport = new frmImportTexte(langArr);
             languageimport.Show();
-            lang = dgvMeldeTexte.Columns.Count - 2;
+            lang = dgvMeldeTexte.Columns.Count - 3;
             dgvMeldeTexte.AllowDrop = true;
             setRowColors();
         }
