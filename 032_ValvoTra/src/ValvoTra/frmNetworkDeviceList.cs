@@ -178,7 +178,7 @@ namespace ValvoTra
 
 					// An empty name gets the "Name#" tag, which marks the node for a host name
 					// lookup when it is clicked.
-					if (IPRange[i].Name.Trim().Length == 0)
+					if ((IPRange[i].Name ?? "").Trim().Length == 0)
 					{
 						nodSub = new TreeNode("Name =" + IPRange[i].Name);
 						nodSub.Tag = "Name#" + Server + IPRange[i].NR.ToString();
@@ -202,7 +202,16 @@ namespace ValvoTra
 		private void Worker(object IP)
 		{
 			string Adresse = Server + IP.ToString();
-			if (My.MyProject.Computer.Network.Ping(Adresse, 250))
+			bool erreichbar = false;
+			try
+			{
+				erreichbar = My.MyProject.Computer.Network.Ping(Adresse, 250);
+			}
+			catch (Exception)
+			{
+			}
+
+			if (erreichbar)
 			{
 				var tcpc = new System.Net.Sockets.TcpClient();
 				try
@@ -346,6 +355,11 @@ namespace ValvoTra
 			if (addresslist.Length == 1)
 			{
 				IPA = Convert.ToString(addresslist[0]);
+				byte[] saddr = addresslist[0].GetAddressBytes();
+				txtIP1.Text = Conversions.ToString(saddr[0]);
+				txtIP2.Text = Conversions.ToString(saddr[1]);
+				txtIP3.Text = Conversions.ToString(saddr[2]);
+				Scan();
 			}
 			else
 			{
