@@ -982,10 +982,8 @@ namespace ValvoTra {
                     }
                     string s = "";
 
-                    // The clipboard text has rows split by CRLF and cells split by tabs; after
-                    // splitting on CR, rows after the first begin with LF, which stays at the
-                    // start of the item ID.
-                    string[] ss = Strings.Split(px, Microsoft.VisualBasic.Constants.vbCr, -1, CompareMethod.Binary);
+                    // The clipboard text has rows split by CRLF and cells split by tabs.
+                    string[] ss = Strings.Split(px, Microsoft.VisualBasic.Constants.vbCrLf, -1, CompareMethod.Binary);
                     if (ss.Length > 0)
                     {
                         int Cnt = 0;
@@ -1164,7 +1162,7 @@ namespace ValvoTra {
         /// Connects to the server named by ServerProgID, fills the tree with its branches and, for
         /// a flat namespace, fills the grid with its items. Returns a boxed bool: false after any
         /// connect or browse error (already shown to the user), true otherwise, including when a
-        /// flat server reports no branches.
+        /// flat server reports no items.
         /// </summary>
         public object DoBrowse(ref TreeView treeOpcItems, string ServerProgID)
         {
@@ -1241,7 +1239,7 @@ namespace ValvoTra {
                     this.Text = "browsing server...." + ServerProgID;
                     this.Update();
                     ArrayList mynevents = new ArrayList();
-                    TheSrv.Browse(OPCBROWSETYPE.OPC_BRANCH, out mynevents);
+                    TheSrv.Browse(OPCBROWSETYPE.OPC_FLAT, out mynevents);
                     // Returning here skips adding the root node, so the tree stays empty and the
                     // title keeps the wait text.
                     if ((mynevents == null))
