@@ -181,6 +181,7 @@ namespace ValvoTra
 				// Both views are cleared before each scan, so a refresh replaces the items rather
 				// than appending to them.
 				ListView1.Items.Clear();
+				TreeView1.Nodes.Clear();
 				dgvResults.Rows.Clear();
 
 				try {
@@ -779,13 +780,13 @@ namespace ValvoTra
                     // Grid clipboard text has rows split by CR and cells by tab. Cell 0 is the
                     // item name and cell 1 is the translated type, which map to the same payload
                     // format as the list drag.
-                    string[] arrRows = Strings.Split(clippy, "\r", -1, CompareMethod.Binary);
+                    string[] arrRows = Strings.Split(clippy.Replace("\r\n", "\r"), "\r", -1, CompareMethod.Binary);
                     if (arrRows.Length > 0)
                     {
                         for (int i = 0, loopTo = arrRows.Length - 1; i <= loopTo; i++)
                         {
                             string[] arrRow = Strings.Split(arrRows[i], "\t", -1, CompareMethod.Binary);
-                            if (arrRow.Length > 0)
+                            if (arrRow.Length > 1)
                             {
                                 {
                                     myItem_I = myItem_I + "VDF_INSERT;";
