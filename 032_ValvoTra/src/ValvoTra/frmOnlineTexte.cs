@@ -449,9 +449,9 @@ namespace ValvoTra
                 {
                     var withBlock = proc.StartInfo;
                     withBlock.FileName = fileName;
-                    // The project path is passed unquoted, so a path with spaces reaches the tool
-                    // split into several arguments.
-                    withBlock.Arguments = @"\a=" + GlobalFile.glbProject.Path;
+                    // The project path is passed in quotes, so a path with spaces reaches the tool
+                    // as one argument.
+                    withBlock.Arguments = @"\a=""" + GlobalFile.glbProject.Path + @"""";
                     withBlock.UseShellExecute = true;
                     withBlock.RedirectStandardOutput = false;
                 }
