@@ -472,10 +472,10 @@ namespace ValvoTra
 			List<string> bilder = new List<string>();
 			if (Operators.CompareString(GlobalFile.glbProject.Projectname, null, false) != 0) {
 				for (int i = 0; i <= 9998; i++) {
-					// Only the first 257 pictures (index 0..256) that have a background picture
+					// Only the first 256 pictures (index 0..255) that have a background picture
 					// are offered, matching the byte range stored in Protok1. The label format
 					// "0000 name" is parsed back in dgvProtokoll_CurrentCellDirtyStateChanged.
-					if (Operators.CompareString(GlobalFile.glbProject.BildBackgroundPicture[i], null, false) != 0 && i <= 256) {
+					if (Operators.CompareString(GlobalFile.glbProject.BildBackgroundPicture[i], null, false) != 0 && i <= 255) {
 						string temp = Strings.Format(i + 1, "0000") + " " + GlobalFile.glbProject.BildNamen[i];
 						if (Operators.CompareString(temp, string.Empty, false) != 0)
 							bilder.Add(temp);
