@@ -286,7 +286,7 @@ namespace ValvoTra {
                 // delete leaves the segment unchanged.
                 try {
                     dgvSegments[e.ColumnIndex, e.RowIndex].Selected = true;
-                    dgvSegments.CurrentCell.Value = "0/0/0/0";
+                    dgvSegments[e.ColumnIndex, e.RowIndex].Value = "0/0/0/0";
                 } catch (Exception) {
                 }
             }
