@@ -1237,7 +1237,11 @@ namespace ValvoTra
                 var ps = new PrinterSettings();
                 var objPrintDialog = new PrintDialog();
                 // Printer settings are taken from the dialog after it closes.
-                objPrintDialog.ShowDialog();
+                if (objPrintDialog.ShowDialog() != DialogResult.OK)
+                {
+                    objPrintDialog.Dispose();
+                    return;
+                }
                 ps = objPrintDialog.PrinterSettings;
                 objPrintDialog.Dispose();
                 objPrintDialog = null;
