@@ -331,8 +331,8 @@ namespace ValvoTra
 
         /// <summary>
         /// Moves the dragged fields to the selected screen. Copies are added to the project and the
-        /// originals are then removed from the source window. BildNr is not reassigned here, unlike
-        /// the copy handler.
+        /// originals are then removed from the source window. BildNr is set to the target screen, as
+        /// in the copy handler.
         /// </summary>
         private void MoveHereToolStripMenuItem_Click(object sender, EventArgs e)
         {
@@ -356,6 +356,7 @@ namespace ValvoTra
                             var tmpFeld2 = Feld.ofType(ref tmpFeld);
                             tmpFeld.Copy(ref tmpFeld2);
                             tmpFeld2.isMarkiert = false;
+                            tmpFeld2.BildNr = pictureNr;
                             GlobalFile.glbProject.fieldProperties.Add(tmpFeld2);
                             if (targetPicture != null)
                                 targetPicture.addExistingField(tmpFeld2);
@@ -1053,6 +1054,7 @@ namespace ValvoTra
 
                         // da die Größe aller Form-Elemente auf dem Bild geändert wurde,
                         // muss das Bild aktualisiert werden.
+                        FrmBild picToActivate = null;
                         foreach (var form in GlobalFile.frmMain0.dockPanel.Contents)
                         {
                             if (form is FrmBild)
@@ -1085,16 +1087,20 @@ namespace ValvoTra
                                     }
                                 }
 
-                                // Reactivates the screen that was active before the last switch to
-                                // container mode, then stops scanning.
-                                if (((FrmBild)form).Nr == _activePicNr)
+                                // Remembers the screen that was active before the last switch to
+                                // container mode; it is reactivated after the scan.
+                                if (picToActivate == null && ((FrmBild)form).Nr == _activePicNr)
                                 {
-                                    // Bild wieder markieren
-                                    ((FrmBild)form).Activate();
-                                    ((FrmBild)form).SetActive();
-                                    break;
+                                    picToActivate = (FrmBild)form;
                                 }
                             }
+                        }
+
+                        if (picToActivate != null)
+                        {
+                            // Bild wieder markieren
+                            picToActivate.Activate();
+                            picToActivate.SetActive();
                         }
 
                         break;
@@ -1206,14 +1212,16 @@ namespace ValvoTra
         }
 
         /// <summary>
-        /// Enter opens the selected entry like a click, F2 starts a rename. Enter reads CurrentRow
-        /// without a null check.
+        /// Enter opens the selected entry like a click, F2 starts a rename. Enter does nothing
+        /// when there is no current row.
         /// </summary>
         private void dgvPictures_KeyDown(object sender, KeyEventArgs e)
         {
             if (e.KeyCode == Keys.Return)
             {
                 e.Handled = true;
+                if (dgvPictures.CurrentRow == null)
+                    return;
                 int iColNr = dgvPictures.Columns["clmNr"].Index;
                 int pictureNr = checked((int)Math.Round(Conversion.Val(RuntimeHelpers.GetObjectValue(dgvPictures[iColNr, dgvPictures.CurrentRow.Index].Value))));
                 if (m_mode == EditingMode.Picture)
