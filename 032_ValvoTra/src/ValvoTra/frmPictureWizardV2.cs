@@ -1345,7 +1345,9 @@ namespace ValvoTra
                         FileStream fs = new FileStream(txtBackground.Text, FileMode.Open, FileAccess.Read);
                         // Without keep size the whole image is shown, and the preview's zoom
                         // layout fits it.
-                        picPreview.BackgroundImage = Image.FromStream(fs);
+                        Image loaded = Image.FromStream(fs);
+                        picPreview.BackgroundImage = new Bitmap(loaded);
+                        loaded.Dispose();
                         fs.Close();
                     }
                 }
