@@ -1086,7 +1086,6 @@ namespace ValvoTra
                                                 }
                                             }
                                         }
-                                        field.Dispose();
                                         field = null;
                                     }
                                     done = true;
