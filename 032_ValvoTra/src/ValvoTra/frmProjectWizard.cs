@@ -1887,7 +1887,7 @@ namespace ValvoTra {
                         // Keeps the project name equal to the last folder segment. For example,
                         // C:\Data\Projekte\Line2 sets the name to Line2. That assignment fires
                         // txtProjectName_TextChanged, which rebuilds txtProjectDirectory under the
-                        // default project folder.
+                        // default project folder, so the folder from step 2 is put back afterwards.
                         try
                         {
                             var projectinfo = new global::System.IO.DirectoryInfo(txtProjectDirectory.Text);
@@ -1895,7 +1895,9 @@ namespace ValvoTra {
                             // shown and logged, and the step still opens.
                             if (object.Equals(projectinfo.Name, txtProjectName.Text) == false)
                             {
+                                string chosenDirectory = txtProjectDirectory.Text;
                                 txtProjectName.Text = projectinfo.Name;
+                                txtProjectDirectory.Text = chosenDirectory;
                             }
                         }
                         catch (global::System.Exception ex)
@@ -2625,17 +2627,17 @@ namespace ValvoTra {
         /// <summary>
         /// Reads one target system per line, with fields separated by ';'. Lines with fewer than 9
         /// fields are skipped. Field 8 plus the language index holds the localized text; if it is
-        /// missing, an empty string is used. The user-defined entry is added first, and only when
-        /// the file exists.
+        /// missing, an empty string is used. The user-defined entry is always added first, even
+        /// when the file does not exist.
         /// </summary>
         private void loadVTP()
         {
+            cmbVTP.Items.Add(GlobalFile.Language.GetString("*frmProjectWizard_userdefined"));
             if (global::System.IO.File.Exists(global::System.IO.Path.Combine(GlobalFile.SysPath, "VZielsysteme.ini")))
             {
                 global::System.IO.StreamReader sr = null;
                 checked
                 {
-                    cmbVTP.Items.Add(GlobalFile.Language.GetString("*frmProjectWizard_userdefined"));
                     try
                     {
                         sr = new global::System.IO.StreamReader(global::System.IO.Path.Combine(GlobalFile.SysPath, "VZielsysteme.ini"));
@@ -2824,7 +2826,7 @@ namespace ValvoTra {
                     int loopTo = Information.UBound(GlobalFile.ChannelNames, 1) - 1;
                     for (int j = i; j <= loopTo; j++)
                     {
-                        if (Conversions.ToDouble(Operators.CompareString(GlobalFile.ChannelNames[j].Name, cmbChannel.SelectedItem.ToString(), false)) == 0)
+                        if (Conversions.ToDouble(Operators.CompareString(GlobalFile.ChannelNames[j].Name.Trim(), cmbChannel.SelectedItem.ToString(), false)) == 0)
                         {
                             index = j;
                             break;
