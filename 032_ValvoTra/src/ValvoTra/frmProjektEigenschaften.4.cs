@@ -31,13 +31,14 @@ namespace ValvoTra
 		private void SetCALROZOSettings()
 		{
 			// The constant makes this branch hold exactly when Compact Plus is checked. That
-			// branch forces SSL off and leaves chkFB unchanged.
+			// branch forces SSL off and enables chkFB.
 			const bool DUNS_MODE = true;
 
 			//Diese Funktion bestimmt, welche Checkboxen aktiv sind. Default-Wert ist: Alle sollen aktiv sein. Je nach ausgewählter
 			//CALROZO-Version sind manche Checkboxen allerdings nicht verfügbar
 			if (DUNS_MODE == rdbCALROZODotNetCompactPlus.Checked)
 			{
+				chkFB.Enabled = true;
 				chkAdminTool.Enabled = true;
 				chkRezeptur.Enabled = true;
 				chkProtokollierung.Enabled = true;
