@@ -578,7 +578,7 @@ namespace ValvoTra
             if (GlobalFile.glbProject.BildNr_PV.BitAnzahl > 0)
             {
                 string S1 = GlobalFile.glbProject.VDF[GlobalFile.glbProject.BildNr_PV.GR, GlobalFile.glbProject.BildNr_PV.PV].GlobalName;
-                if (S1.Length < 1 | GlobalFile.VarWiz_OverwriteGlobalnames | S1 is null)
+                if (S1 is null || S1.Length < 1 | GlobalFile.VarWiz_OverwriteGlobalnames)
                 {
                     GlobalFile.glbProject.VDF[GlobalFile.glbProject.BildNr_PV.GR, GlobalFile.glbProject.BildNr_PV.PV].GlobalName = "PICTURE NUMBER";
                 }
@@ -587,7 +587,7 @@ namespace ValvoTra
             if (GlobalFile.glbProject.RemoteBildNr_PV.BitAnzahl > 0) // Remote-Bild
             {
                 string S1 = GlobalFile.glbProject.VDF[GlobalFile.glbProject.RemoteBildNr_PV.GR, GlobalFile.glbProject.RemoteBildNr_PV.PV].GlobalName;
-                if (S1.Length < 1 | GlobalFile.VarWiz_OverwriteGlobalnames | S1 is null)
+                if (S1 is null || S1.Length < 1 | GlobalFile.VarWiz_OverwriteGlobalnames)
                 {
                     GlobalFile.glbProject.VDF[GlobalFile.glbProject.RemoteBildNr_PV.GR, GlobalFile.glbProject.RemoteBildNr_PV.PV].GlobalName = "REMOTE PICTURE NUMBER";
                 }
@@ -596,7 +596,7 @@ namespace ValvoTra
             if (GlobalFile.glbProject.FeldNR_PV.BitAnzahl > 0)
             {
                 string S1 = GlobalFile.glbProject.VDF[GlobalFile.glbProject.FeldNR_PV.GR, GlobalFile.glbProject.FeldNR_PV.PV].GlobalName;
-                if (S1.Length < 1 | GlobalFile.VarWiz_OverwriteGlobalnames | S1 is null)
+                if (S1 is null || S1.Length < 1 | GlobalFile.VarWiz_OverwriteGlobalnames)
                 {
                     GlobalFile.glbProject.VDF[GlobalFile.glbProject.FeldNR_PV.GR, GlobalFile.glbProject.FeldNR_PV.PV].GlobalName = "FIELD NUMBER";
                 }
@@ -605,7 +605,7 @@ namespace ValvoTra
             if (GlobalFile.glbProject.SystemTimer_PV.BitAnzahl > 0)
             {
                 string S1 = GlobalFile.glbProject.VDF[GlobalFile.glbProject.SystemTimer_PV.GR, GlobalFile.glbProject.SystemTimer_PV.PV].GlobalName;
-                if (S1.Length < 1 | GlobalFile.VarWiz_OverwriteGlobalnames | S1 is null)
+                if (S1 is null || S1.Length < 1 | GlobalFile.VarWiz_OverwriteGlobalnames)
                 {
                     GlobalFile.glbProject.VDF[GlobalFile.glbProject.SystemTimer_PV.GR, GlobalFile.glbProject.SystemTimer_PV.PV].GlobalName = "SYSTEMTIMER";
                 }
@@ -616,7 +616,7 @@ namespace ValvoTra
                 do
                 {
                     S1 = GlobalFile.glbProject.VDF[GlobalFile.glbProject.SystemTimer_PV.GR, GlobalFile.glbProject.SystemTimer_PV.PV].BitNamen[Cnt];
-                    if (S1.Length < 1 | GlobalFile.VarWiz_OverwriteGlobalnames | S1 is null)
+                    if (S1 is null || S1.Length < 1 | GlobalFile.VarWiz_OverwriteGlobalnames)
                     {
                         switch (Cnt)
                         {
@@ -722,7 +722,7 @@ namespace ValvoTra
             if (GlobalFile.glbProject.VDF_Auffrischen_PV.BitAnzahl > 0)
             {
                 string S1 = GlobalFile.glbProject.VDF[GlobalFile.glbProject.VDF_Auffrischen_PV.GR, GlobalFile.glbProject.VDF_Auffrischen_PV.PV].GlobalName;
-                if (S1.Length < 1 | GlobalFile.VarWiz_OverwriteGlobalnames | S1 is null)
+                if (S1 is null || S1.Length < 1 | GlobalFile.VarWiz_OverwriteGlobalnames)
                 {
                     GlobalFile.glbProject.VDF[GlobalFile.glbProject.VDF_Auffrischen_PV.GR, GlobalFile.glbProject.VDF_Auffrischen_PV.PV].GlobalName = GlobalFile.Language.GetString("*Project_Properties_Steuerwort_VDFRefresh");
                 }
@@ -731,7 +731,7 @@ namespace ValvoTra
             if (GlobalFile.glbProject.Systemereignisse_PV.BitAnzahl > 0)
             {
                 string S1 = GlobalFile.glbProject.VDF[GlobalFile.glbProject.Systemereignisse_PV.GR, GlobalFile.glbProject.Systemereignisse_PV.PV].GlobalName;
-                if (S1.Length < 1 | GlobalFile.VarWiz_OverwriteGlobalnames | S1 is null)
+                if (S1 is null || S1.Length < 1 | GlobalFile.VarWiz_OverwriteGlobalnames)
                 {
                     GlobalFile.glbProject.VDF[GlobalFile.glbProject.Systemereignisse_PV.GR, GlobalFile.glbProject.Systemereignisse_PV.PV].GlobalName = "SYSTEM EVENTS";
                 }
@@ -742,7 +742,7 @@ namespace ValvoTra
                 do
                 {
                     S1 = GlobalFile.glbProject.VDF[GlobalFile.glbProject.Systemereignisse_PV.GR, GlobalFile.glbProject.Systemereignisse_PV.PV].BitNamen[Cnt];
-                    if (S1.Length < 1 | GlobalFile.VarWiz_OverwriteGlobalnames | S1 is null)
+                    if (S1 is null || S1.Length < 1 | GlobalFile.VarWiz_OverwriteGlobalnames)
                     {
                         switch (Cnt)
                         {
@@ -812,7 +812,7 @@ namespace ValvoTra
             if (GlobalFile.glbProject.Layer_PV.BitAnzahl > 0)
             {
                 string S1 = GlobalFile.glbProject.VDF[GlobalFile.glbProject.Layer_PV.GR, GlobalFile.glbProject.Layer_PV.PV].GlobalName;
-                if (S1.Length < 1 | GlobalFile.VarWiz_OverwriteGlobalnames | S1 is null)
+                if (S1 is null || S1.Length < 1 | GlobalFile.VarWiz_OverwriteGlobalnames)
                 {
                     GlobalFile.glbProject.VDF[GlobalFile.glbProject.Layer_PV.GR, GlobalFile.glbProject.Layer_PV.PV].GlobalName = "LAYER PV";
                 }
@@ -821,7 +821,7 @@ namespace ValvoTra
                 do
                 {
                     S1 = GlobalFile.glbProject.VDF[GlobalFile.glbProject.Layer_PV.GR, GlobalFile.glbProject.Layer_PV.PV].BitNamen[Cnt];
-                    if (S1.Length < 1 | GlobalFile.VarWiz_OverwriteGlobalnames | S1 is null)
+                    if (S1 is null || S1.Length < 1 | GlobalFile.VarWiz_OverwriteGlobalnames)
                     {
                         // GlobalFile.Layers must hold at least 16 entries, one per bit of the
                         // layer PV.
@@ -836,7 +836,7 @@ namespace ValvoTra
             if (GlobalFile.glbProject.Sprache_PV.BitAnzahl > 0)
             {
                 string S1 = GlobalFile.glbProject.VDF[GlobalFile.glbProject.Sprache_PV.GR, GlobalFile.glbProject.Sprache_PV.PV].GlobalName;
-                if (S1.Length < 1 | GlobalFile.VarWiz_OverwriteGlobalnames | S1 is null)
+                if (S1 is null || S1.Length < 1 | GlobalFile.VarWiz_OverwriteGlobalnames)
                 {
                     GlobalFile.glbProject.VDF[GlobalFile.glbProject.Sprache_PV.GR, GlobalFile.glbProject.Sprache_PV.PV].GlobalName = "LANGUAGE PV";
                 }
@@ -845,7 +845,7 @@ namespace ValvoTra
             if (GlobalFile.glbProject.TagMon.BitAnzahl > 0)
             {
                 string S1 = GlobalFile.glbProject.VDF[GlobalFile.glbProject.TagMon.GR, GlobalFile.glbProject.TagMon.PV].GlobalName;
-                if (S1.Length < 1 | GlobalFile.VarWiz_OverwriteGlobalnames | S1 is null)
+                if (S1 is null || S1.Length < 1 | GlobalFile.VarWiz_OverwriteGlobalnames)
                 {
                     // Uses the Zeit_VDF_REMOTE value stored above in this method, so the time
                     // direction has to be saved before this point.
@@ -863,7 +863,7 @@ namespace ValvoTra
             if (GlobalFile.glbProject.StdMin.BitAnzahl > 0)
             {
                 string S1 = GlobalFile.glbProject.VDF[GlobalFile.glbProject.StdMin.GR, GlobalFile.glbProject.StdMin.PV].GlobalName;
-                if (S1.Length < 1 | GlobalFile.VarWiz_OverwriteGlobalnames | S1 is null)
+                if (S1 is null || S1.Length < 1 | GlobalFile.VarWiz_OverwriteGlobalnames)
                 {
                     if (GlobalFile.glbProject.Zeit_VDF_REMOTE == 1)
                     {
