@@ -785,7 +785,7 @@ namespace ValvoTra
             if (PropertyGrid.SelectedGridItem != null)
             {
                 //Prüfen ob derselbe Grid-Item ausgewählt ist, wie im letzen Durchgang
-                if (Operators.CompareString(PropertyGrid.SelectedGridItem.Label, _currentGridItem[0], false) == 0)
+                if (Operators.CompareString(PropertyGrid.SelectedGridItem.Label, _currentGridItem[1], false) == 0)
                 {
                     // TickCount is in milliseconds and _lastClick holds the last tick as a double.
                     // With a DoubleClickTime of 500, clicks 300 ms apart count as a double-click
@@ -794,10 +794,10 @@ namespace ValvoTra
                     {
                         //Ein zweiter Mausklick auf einen bereits markierten Menüpunkt im Eigenschaftenfenster wird als Doppelklick erfasst
                         editPropertyOnClick();
-                        // After an action the older slot is cleared, so a third fast click starts
+                        // After an action the current slot is cleared, so a third fast click starts
                         // a new pair instead of firing again.
-                        _currentGridItem[0] = null;
-                        _currentGridItem[1] = PropertyGrid.SelectedGridItem.Label;
+                        _currentGridItem[0] = PropertyGrid.SelectedGridItem.Label;
+                        _currentGridItem[1] = null;
                     }
                     else
                     {
@@ -809,7 +809,7 @@ namespace ValvoTra
                     //Grid-Item merken für folgende Schleifendurchläufe
                     _currentGridItem[0] = _currentGridItem[1];
                     // The two slots hold the previous and current row labels. A click on a new row
-                    // shifts them, so the next click on the same row can match slot 0.
+                    // shifts them, so the next click on the same row can match slot 1.
                     _currentGridItem[1] = PropertyGrid.SelectedGridItem.Label;
                 }
                 // The time is saved on every click with a row selected, even when nothing was run.
@@ -2269,8 +2269,11 @@ namespace ValvoTra
                                             break;
                                         PVADR nPV2 = vFrm.ActualPV;
                                         // Each field gets its own new PVADR instance, built from
-                                        // the dialog's result with the last argument set to 0.
-                                        prop.SetValue(field, new PVADR(nPV2.GR, nPV2.PV, nPV2.Offset, nPV2.BitAnzahl, 0), null);
+                                        // the dialog's result with the last argument set to 0,
+                                        // and keeps its own BildOffset_Verwenden.
+                                        PVADR newADR = new PVADR(nPV2.GR, nPV2.PV, nPV2.Offset, nPV2.BitAnzahl, 0);
+                                        newADR.BildOffset_Verwenden = ((PVADR)prop.GetValue(field, null)).BildOffset_Verwenden;
+                                        prop.SetValue(field, newADR, null);
                                         break;
                                     }
                                 }
@@ -2290,7 +2293,9 @@ namespace ValvoTra
                                 if (!(prop.GetValue(f, null) is PVADR))
                                     break;
                                 PVADR nPV2 = vFrm.ActualPV;
-                                prop.SetValue(f, new PVADR(nPV2.GR, nPV2.PV, nPV2.Offset, nPV2.BitAnzahl, 0), null);
+                                PVADR newADR = new PVADR(nPV2.GR, nPV2.PV, nPV2.Offset, nPV2.BitAnzahl, 0);
+                                newADR.BildOffset_Verwenden = ((PVADR)prop.GetValue(f, null)).BildOffset_Verwenden;
+                                prop.SetValue(f, newADR, null);
                                 break;
                             }
                         }
