@@ -410,8 +410,8 @@ namespace ValvoTra
         {
             try
             {
-                // searchText is only taken from the box when it is empty. btnSearch_Click and
-                // btnReplaceAll_Click overwrite it on each click.
+                // searchText is only taken from the box when it is empty. txtSearch_TextChanged,
+                // btnSearch_Click and btnReplaceAll_Click overwrite it.
                 if (searchText == null || searchText == string.Empty)
                     searchText = txtSearch.Text;
 
@@ -626,6 +626,7 @@ namespace ValvoTra
 
             // search string has changed - start the search over.
             noMatch = true;
+            searchText = txtSearch.Text;
             // -1 lets the next button click seed the cursor from the grid's current cell.
             rowIndex = -1;
             colIndex = -1;
