@@ -160,6 +160,7 @@ namespace ValvoTra
 					}
 				} else {
 					node = tvMain.Nodes[0];
+					startFound = true;
 				}
 				if ((currentnode == null)) {
 					currentnode = tvMain.Nodes[0];
