@@ -327,6 +327,7 @@ namespace ValvoTra
         // The column read runs on a background thread so a slow or unreachable server does not
         // freeze the dialog. GetConfiguration reads _dbConn and fills _list from that thread, so
         // both are set before Start; nothing from the worker touches controls directly.
+        this.lstConnections.Enabled = false;
         new Thread(new ThreadStart(this.GetConfiguration))
         {
           IsBackground = true
@@ -336,6 +337,7 @@ namespace ValvoTra
       {
         ProjectData.SetProjectError(ex);
         Exception ex2 = ex;
+        this.lstConnections.Enabled = true;
         this.Cursor = Cursors.Default;
         GlobalFile.WriteToErrorLog(ex2.ToString());
         int num = (int) VB.Interaction.MsgBox((object) ex2.Message, MsgBoxStyle.Exclamation, (object) null);
@@ -386,6 +388,7 @@ namespace ValvoTra
     {
       try
       {
+        this.lstConnections.Enabled = true;
         this._lstFields.Items.Clear();
         // The items are cleared before this check, so a connection whose read found no usable
         // columns shows an empty list.
@@ -687,7 +690,7 @@ namespace ValvoTra
           }
       }
       // str is only non-empty when one of the catch blocks ran, so a failed read shows the error
-      // with the table and query for context and the field list is left unbound. The message box
+      // with the table and query for context and the field list is emptied. The message box
       // is raised from the worker thread.
       if (str != null && VB.CompilerServices.Operators.CompareString(str, string.Empty, false) != 0)
       {
@@ -696,6 +699,8 @@ namespace ValvoTra
         if (this._dbConn.SelectString != null && this._dbConn.SelectString.Length > 0)
           str = str + "\r\n\r\n" + this._dbConn.SelectString;
         int num = (int) VB.Interaction.MsgBox((object) str, MsgBoxStyle.OkOnly, (object) null);
+        this._list.Clear();
+        this.OnBindData();
       }
       else
         this.OnBindData();
