@@ -728,7 +728,7 @@ namespace ValvoTra
                                                 bool NeedToCopy;
                                                 NeedToCopy = true;
                                                 remotePathFB = System.IO.Path.Combine("FB", f.Name);
-                                                if (CheckFile(xmlremoteInfo, remotePathPart, remotePathFB, crc32Table) == false)
+                                                if (ChkOverwrite.Checked == false && CheckFile(xmlremoteInfo, remotePathPart, remotePathFB, crc32Table) == false)
                                                 {
                                                     NeedToCopy = false;
                                                 }
@@ -921,7 +921,7 @@ namespace ValvoTra
                     {
                         try
                         {
-                            var ParentNode = xmlremoteInfo.ChildNodes[0];
+                            var ParentNode = xmlremoteInfo.DocumentElement;
                             System.Xml.XmlNode node = null;
                             foreach (System.Xml.XmlNode n in ParentNode.ChildNodes)
                             {

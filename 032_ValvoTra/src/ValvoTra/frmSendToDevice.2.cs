@@ -550,11 +550,10 @@ namespace ValvoTra
 										string filePath = System.IO.Path.Combine(rootPath, relativeFilePath.Replace('\\', System.IO.Path.DirectorySeparatorChar));
 										if (System.IO.File.Exists(filePath) && xmlDoc != null)
 											{
-												// FirstChild is taken as the root holding the File_n
-												// entries, so an inventory saved with an XML
-												// declaration or comment before the root element
-												// would find no entries here.
-												var xEl = xmlDoc.FirstChild;
+												// The document element is the root holding the File_n
+												// entries, so an XML declaration or comment before it
+												// is skipped.
+												var xEl = xmlDoc.DocumentElement;
 												if (xEl != null)
 													{
 														foreach (System.Xml.XmlNode xmlFileNode in xEl.ChildNodes)

@@ -331,10 +331,10 @@ namespace ValvoTra
                     }
                     if (xdoc1.HasChildNodes)
                     {
-                        nodes1 = xdoc1.ChildNodes[0];
+                        nodes1 = xdoc1.DocumentElement;
                         if (xdoc2.HasChildNodes)
                         {
-                            nodes2 = xdoc2.ChildNodes[0];
+                            nodes2 = xdoc2.DocumentElement;
                         }
                         else
                         {
