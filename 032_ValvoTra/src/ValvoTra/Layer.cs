@@ -377,9 +377,9 @@ namespace ValvoTra
                     {
                         doc.Load(reader);
                     }
-                    // Takes the first child node as the root. A leading XML declaration would be
-                    // that child, so the Layer elements would then not be found.
-                    XmlNode root = doc.ChildNodes[0];
+                    // Takes the document element as the root, so a leading XML declaration or
+                    // comment is not taken for it.
+                    XmlNode root = doc.DocumentElement;
                     if (root != null)
                     {
 

@@ -27,10 +27,9 @@ namespace ValvoTra
 					xmlDoc = new System.Xml.XmlDocument();
 					xmlDoc.Load(xmlPath);
 					if ((xmlDoc != null) && xmlDoc.HasChildNodes) {
-						// Only the first child of the document is searched. A leading XML
-						// declaration or comment node would be taken as the root instead of the
-						// file entries.
-						xmlRootNode = xmlDoc.ChildNodes[0];
+						// The document element is searched, so a leading XML declaration or
+						// comment node is not taken as the root.
+						xmlRootNode = xmlDoc.DocumentElement;
 						if ((xmlRootNode != null) && xmlRootNode.HasChildNodes) {
 							foreach (string csFileName in fileList) {
 								if ((csFileName != null) && !Operators.CompareString(csFileName, string.Empty, false).Equals(0)) {
@@ -231,14 +230,22 @@ namespace ValvoTra
 						OnThreadSetStatus();
 					}
 					strLanneTecCALROZO = null;
-					// This copy has no try/catch of its own. A failure here jumps to the outer
-					// catch and skips the remaining runtime files and the "finished" message.
+					// A failed module copy shows a Failed status for that file, and the loop
+					// carries on.
 					foreach (string dotnetFilepath in lstFilesToTransfer) {
 						if (System.IO.File.Exists(dotnetFilepath)) {
 							_notification = GlobalFile.Language.GetString("*sendToDevice_sendFile") + " " + System.IO.Path.GetFileName(dotnetFilepath);
 							OnThreadSetOutput();
-							System.IO.File.Copy(dotnetFilepath, System.IO.Path.Combine(txtOtherFolder.Text, System.IO.Path.GetFileName(dotnetFilepath)), true);
-							_notificationStatus = TransmissionStatus.TransmissionStatus_OK;
+							try {
+								System.IO.File.Copy(dotnetFilepath, System.IO.Path.Combine(txtOtherFolder.Text, System.IO.Path.GetFileName(dotnetFilepath)), true);
+								_notificationStatus = TransmissionStatus.TransmissionStatus_OK;
+							} catch (Exception ex) {
+								ProjectData.SetProjectError(ex);
+								Exception exc = ex;
+								_notificationStatus = TransmissionStatus.TransmissionStatus_Failed;
+								GlobalFile.WriteToErrorLog(exc.ToString());
+								ProjectData.ClearProjectError();
+							}
 							OnThreadSetStatus();
 						}
 					}
