@@ -534,7 +534,7 @@ namespace ValvoTra
                     {
                         // The Like pattern "typed*" makes this a prefix match. Wildcard characters
                         // the user types, such as ?, * or #, also act as pattern characters.
-                        if (LikeOperator.LikeString(cbEAddress.Items[i].ToString().ToLower(), cbEAddress.Text.ToLower() + "*", CompareMethod.Binary))
+                        if (LikeOperator.LikeString(cbEAddress.Items[i].ToString().ToLower(), cbEAddress.Text.ToLower().Replace("[", "[[]") + "*", CompareMethod.Binary))
                         {
                             int pos = cbEAddress.SelectionStart;
                             qm = cbEAddress.Text;
@@ -617,7 +617,7 @@ namespace ValvoTra
 
                     for (int i = 0; i <= loopTo; i++)
                     {
-                        if (LikeOperator.LikeString(cbEPort.Items[i].ToString().ToLower(), cbEPort.Text.ToLower() + "*", CompareMethod.Binary))
+                        if (LikeOperator.LikeString(cbEPort.Items[i].ToString().ToLower(), cbEPort.Text.ToLower().Replace("[", "[[]") + "*", CompareMethod.Binary))
                         {
                             int pos = cbEPort.SelectionStart;
                             qn = cbEPort.Text;
@@ -693,7 +693,7 @@ namespace ValvoTra
 
                     for (int i = 0; i <= loopTo; i++)
                     {
-                        if (LikeOperator.LikeString(cbEUser.Items[i].ToString().ToLower(), cbEUser.Text.ToLower() + "*", CompareMethod.Binary))
+                        if (LikeOperator.LikeString(cbEUser.Items[i].ToString().ToLower(), cbEUser.Text.ToLower().Replace("[", "[[]") + "*", CompareMethod.Binary))
                         {
                             int pos = cbEUser.SelectionStart;
                             qo = cbEUser.Text;
