@@ -736,7 +736,9 @@ namespace ValvoTra
                     {
                         receiverBytes = new byte[256];
                         bytequant = stream.Read(receiverBytes, 0, receiverBytes.Length);
-                        promptCode = BitConverter.ToString(receiverBytes, 0, bytequant) + "\r\n";
+                        if (bytequant == 0)
+                            break;
+                        promptCode = promptCode.TrimEnd('\r', '\n') + "-" + BitConverter.ToString(receiverBytes, 0, bytequant) + "\r\n";
                         sb.Append(Encoding.Default.GetString(receiverBytes, 0, bytequant));
                     }
 
