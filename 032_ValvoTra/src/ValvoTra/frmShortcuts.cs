@@ -222,19 +222,19 @@ namespace ValvoTra
 
                             case 1:
                                 {
-                                    myShortCut = GlobalFile.Language.GetString("Umschalt") + " + F " + (x + 1).ToString();
+                                    myShortCut = GlobalFile.Language.GetString("*Umschalt") + " + F " + (x + 1).ToString();
                                     break;
                                 }
 
                             case 2:
                                 {
-                                    myShortCut = GlobalFile.Language.GetString("Strg") + " + F " + (x + 1).ToString();
+                                    myShortCut = GlobalFile.Language.GetString("*Strg") + " + F " + (x + 1).ToString();
                                     break;
                                 }
 
                             case 3:
                                 {
-                                    myShortCut = GlobalFile.Language.GetString("Alt") + " + F " + (x + 1).ToString();
+                                    myShortCut = GlobalFile.Language.GetString("*Alt") + " + F " + (x + 1).ToString();
                                     break;
                                 }
                         }
