@@ -1619,7 +1619,15 @@ namespace ValvoTra
         {
             get { return _btnMIBGenerator; }
             [MethodImpl(MethodImplOptions.Synchronized)]
-            set { _btnMIBGenerator = value; }
+            set
+            {
+                EventHandler eventHandler = btnMIBGenerator_Click;
+                if (_btnMIBGenerator != null)
+                    _btnMIBGenerator.Click -= eventHandler;
+                _btnMIBGenerator = value;
+                if (_btnMIBGenerator != null)
+                    _btnMIBGenerator.Click += eventHandler;
+            }
         }
 
         internal virtual MaskedTextBox txtVarLevel
@@ -1668,7 +1676,22 @@ namespace ValvoTra
         {
             get { return _txtVarPV; }
             [MethodImpl(MethodImplOptions.Synchronized)]
-            set { _txtVarPV = value; }
+            set
+            {
+                EventHandler eventHandler = txtVarPV_Click;
+                KeyPressEventHandler keyPressEventHandler = txtVarPV_KeyPress;
+                if (_txtVarPV != null)
+                {
+                    _txtVarPV.Click -= eventHandler;
+                    _txtVarPV.KeyPress -= keyPressEventHandler;
+                }
+                _txtVarPV = value;
+                if (_txtVarPV != null)
+                {
+                    _txtVarPV.Click += eventHandler;
+                    _txtVarPV.KeyPress += keyPressEventHandler;
+                }
+            }
         }
 
         internal virtual TextBox txtVarOid
@@ -2236,7 +2259,8 @@ namespace ValvoTra
             bool flag = false;
             checked
             {
-                if (int.Parse(txtPort400.Text) < 0 | int.Parse(txtPort400.Text) > 65535)
+                int port;
+                if (!int.TryParse(txtPort400.Text, out port) || port < 0 || port > 65535)
                 {
                     flag = true;
                     Interaction.MsgBox(GlobalFile.Language.GetString("*txtSnmpServerPortError"));
@@ -2253,7 +2277,8 @@ namespace ValvoTra
             bool flag = false;
             checked
             {
-                if (int.Parse(txtPort66.Text) < 0 | int.Parse(txtPort66.Text) > 65535)
+                int port;
+                if (!int.TryParse(txtPort66.Text, out port) || port < 0 || port > 65535)
                 {
                     flag = true;
                     Interaction.MsgBox(GlobalFile.Language.GetString("*txtSnmpServerPortError"));
@@ -2345,7 +2370,7 @@ namespace ValvoTra
                     if (dgvVariablen.RowCount > 0)
                     {
                         dgvVariablen.Rows[0].Selected = true;
-                        ShowVari(1);
+                        ShowVari(Convert.ToInt32(RuntimeHelpers.GetObjectValue(dgvVariablen.Rows[0].Cells[0].Value)));
                     }
                 }
                 CheckListVariablen();
