@@ -114,8 +114,10 @@ namespace ValvoTra
                 GlobalFile.Main();
                 this.Close();
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                MessageBox.Show(ex.Message);
+                this.Close();
             }
         }
     }
