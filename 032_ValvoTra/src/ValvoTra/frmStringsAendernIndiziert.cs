@@ -14,9 +14,26 @@ namespace ValvoTra
 
 		private void btnOK_Click(object sender, EventArgs e)
 		{
-			// Conversions.ToInteger throws on non-numeric index text, before SearchName and
-			// NewName are set.
-			NewIndex = Conversions.ToInteger(TextBox3.Text);
+			// Non-numeric index text keeps the dialog open with the index box selected, before
+			// SearchName and NewName are set.
+			try
+			{
+				NewIndex = Conversions.ToInteger(TextBox3.Text);
+			}
+			catch (InvalidCastException)
+			{
+				DialogResult = DialogResult.None;
+				TextBox3.Focus();
+				TextBox3.SelectAll();
+				return;
+			}
+			catch (OverflowException)
+			{
+				DialogResult = DialogResult.None;
+				TextBox3.Focus();
+				TextBox3.SelectAll();
+				return;
+			}
 			SearchName = TextBox1.Text;
 			NewName = TextBox2.Text;
 			Close();
