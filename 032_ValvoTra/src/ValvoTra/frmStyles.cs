@@ -312,9 +312,11 @@ public class frmStyles : Form
             }
 
             dgvStyles.DataSource = _lstStyles;
-            // Because the row is set after rebinding, CurrentCellChanged redraws the preview for
-            // the new style.
+            // Resetting _lastSelectedIndex makes the preview redraw for the new style, even when
+            // it takes the row index that was shown before.
+            _lastSelectedIndex = -1;
             dgvStyles.CurrentCell = dgvStyles[0, num];
+            ShowStylePreview();
             btnDeleteStyle.Enabled = true;
         }
         catch (Exception ex)
