@@ -35,10 +35,10 @@ namespace ValvoTra
                         {
                             if (srcFBitmap1.GetPixel(i, j) == c)
                             {
-                                // The red and blue arguments are passed in swapped order (A, B, G,
-                                // R), so newColor (255, 10, 20, 30) is written as (255, 30, 20,
-                                // 10).
-                                System.Drawing.Color col = System.Drawing.Color.FromArgb(newColor.A, newColor.B, newColor.G, newColor.R);
+                                // The arguments are passed in order (A, R, G, B), so newColor
+                                // (255, 10, 20, 30) is written as (255, 10, 20,
+                                // 30).
+                                System.Drawing.Color col = System.Drawing.Color.FromArgb(newColor.A, newColor.R, newColor.G, newColor.B);
                                 srcFBitmap1.SetPixel(i, j, col);
                             }
                         }
@@ -262,16 +262,29 @@ namespace ValvoTra
 
         #region "Selection handling"
 
+        private Cursor _selectionHandCursor;
+
+        // The hand cursor is made once from the icon handle and then reused.
+        private Cursor GetSelectionHandCursor()
+        {
+            if (_selectionHandCursor == null)
+            {
+                IntPtr ptr = ValvoTra.My.Resources.Resources.Hand.GetHicon();
+                if (ptr != IntPtr.Zero)
+                    _selectionHandCursor = new Cursor(ptr);
+            }
+            return _selectionHandCursor;
+        }
+
         /// <summary>
         /// Falls back to the SizeAll cursor when no icon handle is obtained.
         /// </summary>
         private void SelectionMouseEnter(Object sender, EventArgs e)
         {
-            IntPtr ptr = ValvoTra.My.Resources.Resources.Hand.GetHicon();
-            if (ptr != IntPtr.Zero)
+            if (GetSelectionHandCursor() != null)
             {
                 //set cursor to icon handle
-                pnlSymbol.Cursor = new Cursor(ptr);
+                pnlSymbol.Cursor = GetSelectionHandCursor();
             }
             else
             {
@@ -280,11 +293,10 @@ namespace ValvoTra
         }
         private void SelectionMouseUp(Object sender, MouseEventArgs e)
         {
-            IntPtr ptr = ValvoTra.My.Resources.Resources.Hand.GetHicon();
-            if (ptr != IntPtr.Zero)
+            if (GetSelectionHandCursor() != null)
             {
                 //set cursor to icon handle
-                pnlSymbol.Cursor = new Cursor(ptr);
+                pnlSymbol.Cursor = GetSelectionHandCursor();
             }
             else
             {
