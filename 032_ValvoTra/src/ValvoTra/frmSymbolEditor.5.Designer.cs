@@ -230,15 +230,13 @@ namespace ValvoTra
 					int tolerence = 1;
 					ExtFloodFill(DC2, Pt.X, Pt.Y, GetPixel(DC2, Pt.X, Pt.Y), tolerence);
 					mbmp = System.Drawing.Image.FromHbitmap(m_mDC);
-					DeleteObject(NewBrush);
-					DeleteObject(SelectObject(DC2, NewBrush));
-					DeleteObject(SelectObject(DC2, m_mDC));
-					DeleteObject(SelectObject(DC1, HBM));
+					DeleteObject(SelectObject(DC2, OldBrush));
+					DeleteObject(SelectObject(DC2, oldBits));
+					DeleteObject(SelectObject(DC1, OldBM));
 					DeleteObject(OldBrush);
 					DeleteObject(Bits);
 					DeleteObject(oldBits);
 					DeleteObject(OldBM);
-					DeleteObject(m_mDC);
 					DeleteDC(DC2);
 					DeleteDC(DC1);
 					_changeFlag = true;
