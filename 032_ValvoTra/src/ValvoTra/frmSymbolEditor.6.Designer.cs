@@ -169,7 +169,10 @@ namespace ValvoTra
                         _path = path;
                         _fileExt = ext;
                         fs = new System.IO.FileStream(path, System.IO.FileMode.Open, System.IO.FileAccess.Read);
-                        _symbol = Image.FromStream(fs);
+                        var ms = new System.IO.MemoryStream();
+                        fs.CopyTo(ms);
+                        ms.Position = 0;
+                        _symbol = Image.FromStream(ms);
                         CheckPictureFormat();
                         _imgGraphics = Graphics.FromImage(_symbol);
                         pnlSymbol.Width = _symbol.Width;

@@ -477,7 +477,10 @@ namespace ValvoTra
 						_symbol.Dispose();
 						_imgGraphics.Dispose();
 						var fs = new FileStream(imgPath, FileMode.Open, FileAccess.Read);
-						_symbol = Image.FromStream(fs);
+						var ms = new MemoryStream();
+						fs.CopyTo(ms);
+						ms.Position = 0;
+						_symbol = Image.FromStream(ms);
 						fs.Close();
 						fs.Dispose();
 						fs = null;
@@ -532,7 +535,10 @@ namespace ValvoTra
 						_symbol.Dispose();
 						_imgGraphics.Dispose();
 						var fs = new FileStream(imgPath, FileMode.Open, FileAccess.Read);
-						_symbol = Image.FromStream(fs);
+						var ms = new MemoryStream();
+						fs.CopyTo(ms);
+						ms.Position = 0;
+						_symbol = Image.FromStream(ms);
 						fs.Close();
 						fs.Dispose();
 						fs = null;
