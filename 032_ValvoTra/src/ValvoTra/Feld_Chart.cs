@@ -683,8 +683,8 @@ namespace ValvoTra
 			FieldgroupableBlocked = true;
 
 			// Assigning through the Adresse setter runs the isValid check. If the address is
-			// rejected, pr_Adresse stays null, and the ArrayIndex write on the next line then
-			// throws.
+			// rejected, the zero address set here stays and takes the ArrayIndex.
+			pr_Adresse = new PVADR(0, 0, 0, 0, 0);
 			Adresse = new PVADR(Convert.ToInt32(f.Adresse1), Convert.ToInt32(f.Adresse2), Convert.ToInt32(f.Adresse3), f.Adresse4, 0);
 			Adresse.ArrayIndex = f.ArrayItem;
 			DatenTypAnzeige = Convert.ToInt32(f.Offset);
@@ -2036,8 +2036,8 @@ namespace ValvoTra
 
         /// <summary>
         /// Copies the look of a template chart into this one. With existingField = true, chart type
-        /// and size are kept so an existing field does not move or reshape. Fonts are appended to
-        /// pr_Sprache, not replacing it. The private fields are written directly, so CalcValues is
+        /// and size are kept so an existing field does not move or reshape. The template's fonts
+        /// replace pr_Sprache. The private fields are written directly, so CalcValues is
         /// not triggered for each one.
         /// </summary>
         public override void setViewSettings(Feld tmp, bool existingField = false)
@@ -2080,6 +2080,7 @@ namespace ValvoTra
                     }
 
                     //Schriften
+                    pr_Sprache = new System.Collections.Generic.List<Font>();
                     for (int i = 0; i <= feld.Schrift.Count - 1; i++)
                     {
                         pr_Sprache.Add(feld.Schrift[i]);

@@ -106,6 +106,7 @@ namespace ValvoTra
             Effect = f.Effect;
 
             FieldgroupableBlocked = true;
+            pr_Adresse = new PVADR(0, 0, 0, 0, 0);
             Adresse = new PVADR((int)f.Adresse1, (int)f.Adresse2, (int)f.Adresse3, f.Adresse4, 0);
             Adresse.ArrayIndex = f.ArrayItem;
 
@@ -833,7 +834,8 @@ namespace ValvoTra
 
                     BackColor = Farbwahl[0]; // Hintergrundfarbe des Buttons setzen
 
-                    // The template's fonts are appended to the existing font list.
+                    // The template's fonts replace the existing font list.
+                    pr_Sprache = new List<Font>();
                     for (int i2 = 0; i2 <= n.Sprache.Count - 1; i2++)
                     {
                         pr_Sprache.Add(n.Sprache[i2]);

@@ -724,8 +724,13 @@ namespace ValvoTra
             FieldgroupableBlocked = true;
             
 
-            // These go through the validating setters, so an address that fails isValid leaves its
-            // field null. The ArrayIndex assignments that follow would then fail.
+            // These go through the validating setters, so an address that fails isValid keeps the
+            // zero address set here.
+            pr_Symbol = new PVADR(0, 0, 0, 0, 0);
+            pr_XPosition = new PVADR(0, 0, 0, 0, 0);
+            pr_YPosition = new PVADR(0, 0, 0, 0, 0);
+            pr_Breite = new PVADR(0, 0, 0, 0, 0);
+            pr_Höhe = new PVADR(0, 0, 0, 0, 0);
             Symbol = new PVADR(f.Adresse1, f.Adresse2, f.Adresse3, f.Adresse4, 0);
             XPosition = new PVADR(f.MinAdr1, f.MinAdr2, f.MinAdr3, f.MinAdr4, 0);
             YPosition = new PVADR(f.MaxAdr1, f.MaxAdr2, f.MaxAdr3, f.MaxAdr4, 0);
