@@ -1,5 +1,6 @@
 // 014_DRANETRA86 (digitalSTROM): a digitalSTROM server stand-in on a loopback HTTPS port. It hands out
-// the application and session tokens of the login sequence and answers getOutputValue/setValue on its
+// the application and session tokens of the login sequence, the login only for its user and password as
+// the decoded query gives them, and answers getOutputValue/setValue on its
 // devices' outputs, only for the session token it issued. The certificate is made with openssl.
 using System;
 using System.Collections.Generic;
@@ -22,10 +23,12 @@ namespace Drivers.CSharp.Tests
         public readonly Dictionary<string, int> Ausgaenge = new Dictionary<string, int>();
         readonly TcpListener listener = new TcpListener(IPAddress.Loopback, 0);
         readonly X509Certificate2 zertifikat;
+        readonly string passwort;
         const string Sitzung = "S4711";
 
-        public DigitalStromServer(string ordner)
+        public DigitalStromServer(string ordner, string passwort)
         {
+            this.passwort = passwort;
             string pem = Path.Combine(ordner, "ds.pem"), key = Path.Combine(ordner, "ds.key"), pfx = Path.Combine(ordner, "ds.pfx");
             Openssl("req -x509 -newkey rsa:2048 -nodes -keyout " + key + " -out " + pem + " -days 1 -subj /CN=localhost");
             Openssl("pkcs12 -export -in " + pem + " -inkey " + key + " -out " + pfx + " -passout pass:ds -certpbe PBE-SHA1-3DES -keypbe PBE-SHA1-3DES -macalg sha1");
@@ -70,10 +73,10 @@ namespace Drivers.CSharp.Tests
 
         string Antwort(string anfrage)
         {
-            string Wert(string name) { Match m = Regex.Match(anfrage, "[?&]" + name + "=([^&]*)"); return m.Success ? m.Groups[1].Value : ""; }
+            string Wert(string name) { Match m = Regex.Match(anfrage, "[?&]" + name + "=([^&]*)"); return m.Success ? Uri.UnescapeDataString(m.Groups[1].Value) : ""; }
             string pfad = anfrage.Split('?')[0];
             if (pfad == "/json/system/requestApplicationToken") return "{\"result\":{\"applicationToken\":\"A1\"},\"ok\":true}";
-            if (pfad == "/json/system/login") return "{\"result\":{\"token\":\"T1\"},\"ok\":true}";
+            if (pfad == "/json/system/login") return Wert("user") == "dssadmin" && Wert("password") == passwort ? "{\"result\":{\"token\":\"T1\"},\"ok\":true}" : "{\"ok\":false,\"message\":\"wrong user or password\"}";
             if (pfad == "/json/system/enableToken") return "{\"ok\":" + (Wert("applicationToken") == "A1" && Wert("token") == "T1" ? "true" : "false") + "}";
             if (pfad == "/json/system/loginApplication") return "{\"result\":{\"token\":\"" + Sitzung + "\"},\"ok\":true}";
             if (Wert("token") != Sitzung) return "{\"ok\":false,\"message\":\"not logged in\"}";
@@ -98,21 +101,27 @@ namespace Drivers.CSharp.Tests
     public class DRANETRA_86_Tests
     {
         [Fact]
-        public void LiestUndSetztAusgangswertNachAnmeldung()
+        public void LiestUndSetztAusgangswertNachAnmeldung() { Anmelden("geheim", 42); }
+
+        // A password with a character that the query reserves ('&') still logs in.
+        [Fact]
+        public void MeldetSichMitSonderzeichenImPasswortAn() { Anmelden("ge&heim", 43); }
+
+        static void Anmelden(string passwort, short wert)
         {
             string ordner = Path.Combine(Path.GetTempPath(), "ds" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(ordner);
             string ini = Laufzeit.Ordner + "Dranetra_digitalSTROM.INI";
-            using (var ds = new DigitalStromServer(ordner))
+            using (var ds = new DigitalStromServer(ordner, passwort))
             {
-                ds.Ausgaenge["D1/0"] = 42;
+                ds.Ausgaenge["D1/0"] = wert;
                 // Station 1: the server on this machine, with the user and password of the login.
-                File.WriteAllText(ini, "1=##USER=dssadmin####PASS=geheim##127.0.0.1:" + ds.Port + "\r\n");
+                File.WriteAllText(ini, "1=##USER=dssadmin####PASS=" + passwort + "##127.0.0.1:" + ds.Port + "\r\n");
                 try
                 {
                     Laufzeit.Kanal(0, 86);
                     Laufzeit.Auftrag(0, 2, 6, 24, 0, 0, 1, "device/getOutputValue?dsid=D1", 1);
-                    Assert.Equal(42, Laufzeit.Warte(6, 24, 42));
+                    Assert.Equal(wert, Laufzeit.Warte(6, 24, wert));
                     Laufzeit.Auftrag(0, 3, 6, 25, 0, 0, 1, "device/getOutputValue?dsid=D1", 1, 77);
                     Assert.True(TreiberC.Bis(() => ds.Ausgaenge["D1/0"] == 77));
                     Laufzeit.Beenden(0);

@@ -762,6 +762,25 @@ namespace Editor.Tests
 			});
 		}
 
+		// Kommunikation -> VDF: GR 7 PV 150, auf der das Diagramm von Bild 52 vier Worte liest, wird ARRAY OF INTEGER
+		// (ein Element); gespeichert und wieder geöffnet weist die Adressprüfung die Adresse ab: das Projekt öffnet
+		// doch, und Bild 52 zeigt das Diagramm auf der Nulladresse.
+		[Fact]
+		public void Abgewiesene_Adresse_laesst_das_Feld_auf_der_Nulladresse()
+		{
+			Getrennt(ordner =>
+			{
+				var diagramm = Sätze(ordner, 52).Single(s => s.Typ == 39);
+				Projekt.VDF[diagramm.GR, diagramm.PV].VariablenTyp = 8;
+				Speichern();
+				ImFenster(() => Haupt.BeginInvoke(new Action(() => Haupt.openProjectFile(Path.Combine(ordner, "Beispiel.prj")))));
+				// ohne Fehlermeldung (*ErrorLoadingProject) geöffnet
+				var feld = ImFenster(() => Application.OpenForms.Cast<Form>().Any(f => f.Visible && f.GetType().Name == "MessageBoxForm") ? null : Bild(52, diagramm.Nummer).MyPicture.Controls.OfType<ValvoTra.Feld_Chart>().SingleOrDefault());
+				Assert.True(feld != null, "Projekt öffnet nicht");
+				Assert.Equal(new[] { 0, 0, 0 }, new[] { (int)feld.Adresse.GR, (int)feld.Adresse.PV, (int)feld.Adresse.BitAnzahl });
+			});
+		}
+
 		// Bild -> Liste und Container -> Liste zeigen frmPictureListe mit den Bildern und dem neuen Container;
 		// Container -> Name ändern, Spiegeln (horizontal), Größe ändern und Hintergrund bearbeiten (frmLanneTecPaint)
 		// auf dem offenen Container, gespeichert in Container.txt, FeldCnnn und CntrVnnn.bmp; Container -> Löschen

@@ -257,6 +257,8 @@ namespace Editor.Tests
 				// HTML im Projekt noch aus: einschalten
 				if (htmlAus) Antworten(DialogResult.Yes);
 				Assert.True(Warten(() => ImFenster(() => f.IsDisposed), 10));
+				// Text 4 der Menütaste "Weiter" von Bild 1 mit Apostrophen
+				ImFenster(() => { Feld<System.Collections.Hashtable>(Modul<object>("glbProject"), "FieldTextList")[new ValvoTra.TextKey(4, 1)] = "Kessel 'Nord'"; return true; });
 				ImFenster(() => { Klick(Haupt, "ProjectSaveToolStripMenuItem_Click"); return true; });
 
 				string html = Path.Combine(ordner, "Beispiel", "DotNet", "HTML");
@@ -266,6 +268,10 @@ namespace Editor.Tests
 				Assert.Contains("login.js", File.ReadAllText(Path.Combine(html, "index.html")));
 				Assert.Contains("jQuery", File.ReadAllText(Path.Combine(html, "jquery.min.js")));
 				Assert.Contains("<Pictures>1</Pictures>", File.ReadAllText(Path.Combine(ordner, "Beispiel", "WebRemote.xml")));
+				// im Skript der Seite ein gültiger String: kein Apostroph ohne Backslash darin
+				string zeile = File.ReadAllLines(Path.Combine(html, "bild_001.html")).First(z => z.Contains("Kessel"));
+				Assert.Matches(@"\.anzeige\[0\]\s*=\s*'([^'\\]|\\.)*';", zeile);
+				Assert.Contains("Kessel 'Nord'", System.Text.RegularExpressions.Regex.Unescape(zeile));
 			});
 		}
 
