@@ -92,7 +92,10 @@ Public Class ProtokollTests
         Getrennt(Befehlszeile, Sub(ordner)
             Dim projekt As String = Path.Combine(ordner, "Beispiel")
             Bild(40, 17)
+            Dim vorher As DateTime = ModLOGGING.GetLastUserLogTime()
             StartTests.Eingeben(Feld(Of CDezimal)(5), "3", "4", "OK")
+            ' Protokolliert wird erst nach dem Schließen der Zahleneingabe: ein Bildwechsel davor ließe die Ansicht ohne die Eingabe laden
+            Assert.True(Warten(Function() ModLOGGING.GetLastUserLogTime() > vorher, 10), "Eingabe wird nicht protokolliert")
 
             Bild(41, 10)
             Dim ansicht As LogView = Feld(Of LogView)(2)
@@ -162,6 +165,10 @@ Public Class ProtokollTests
                                                                      Return If(dt Is Nothing, -1, dt.Rows.Count)
                                                                  End Function)
             Assert.True(Warten(Function() anzahl() = 2, 10), "Meldeansicht zeigt die Meldungen nicht")
+            ' Auch hier erst, wenn sie nicht lädt und kein Nachladen mehr ansteht (Aktualisieren lädt neu, sobald sich das
+            ' Meldesystem seit ihrem letzten Stand geändert hat): sonst merkt sie sich den Filter nur für einen späteren Auftrag
+            Dim stand As FieldInfo = GetType(LogView).GetField("_lastChange", Alle)
+            Assert.True(Warten(Function() Not CBool(laedt.GetValue(meldungen)) AndAlso CDate(stand.GetValue(meldungen)) >= [Global].MeldeSystem.lastChange, 10), "Meldeansicht lädt weiter")
             ModGlobal.fr.BeginInvoke(New MethodInvoker(Sub() GetType(LogView).GetMethod("FilterChanged", Alle).Invoke(meldungen, New Object() {"pumpe"})))
             Assert.True(Warten(Function() anzahl() = 1, 10), "Filter der Meldeansicht wirkt nicht")
         End Sub)
