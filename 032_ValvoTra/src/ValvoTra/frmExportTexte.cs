@@ -440,15 +440,7 @@ namespace ValvoTra
 			}
 			int cnt;
 			cnt = 0;
-			int langIdx = -1;
-			for (int n = 0, seen = -1; n <= Information.UBound(langArr); n++)
-			{
-				if (langArr[n] != null && ++seen == CheckedListBox1.SelectedIndex)
-				{
-					langIdx = n;
-					break;
-				}
-			}
+			int langIdx = SprachIndex(CheckedListBox1.SelectedIndex);
 			do
 			{
 				// This reads list slots 0 to 4095 of the language at the selected position. The
@@ -473,6 +465,16 @@ namespace ValvoTra
 			Close();
 		}
 
+		// The list leaves out null languages, so its position n is the n-th language of langArr
+		// that is not null.
+		private int SprachIndex(int position)
+		{
+			for (int n = 0, seen = -1; n <= Information.UBound(langArr); n++)
+				if (langArr[n] != null && ++seen == position)
+					return n;
+			return position;
+		}
+
 		private void bw_DoWork(object sender, DoWorkEventArgs e)
 		{
 			var vie = new JalneLia.JalneLia(GlobalFile.Language.Sprache);
@@ -484,10 +486,7 @@ namespace ValvoTra
 				// slots as the list does, into a list that the export call receives.
 				foreach (int i in CheckedListBox1.CheckedIndices)
 				{
-					int x = i;
-					for (int n = 0, seen = -1; n <= Information.UBound(langArr); n++)
-						if (langArr[n] != null && ++seen == i) { x = n; break; }
-					exportSelection.Add(x);
+					exportSelection.Add(SprachIndex(i));
 				}
 
 				// check if file exists, if yes show warning dialog

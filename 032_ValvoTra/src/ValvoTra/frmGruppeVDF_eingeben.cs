@@ -243,14 +243,6 @@ namespace ValvoTra
 			}
 			GR = (int)Math.Max(0, Math.Min(255, g));
 			PV = (int)Math.Max(0, Math.Min(255, p));
-			if (GR < 0)
-				GR = 0;
-			if (GR > 255)
-				GR = 255;
-			if (PV < 0)
-				PV = 0;
-			if (PV > 255)
-				PV = 255;
 			// DialogResult is already OK through btnOK.DialogResult; closing here only makes sure
 			// GR and PV are set before the caller reads them.
 			this.Close();

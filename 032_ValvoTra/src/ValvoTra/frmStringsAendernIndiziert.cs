@@ -20,14 +20,7 @@ namespace ValvoTra
 			{
 				NewIndex = Conversions.ToInteger(TextBox3.Text);
 			}
-			catch (InvalidCastException)
-			{
-				DialogResult = DialogResult.None;
-				TextBox3.Focus();
-				TextBox3.SelectAll();
-				return;
-			}
-			catch (OverflowException)
+			catch (Exception ex) when (ex is InvalidCastException || ex is OverflowException)
 			{
 				DialogResult = DialogResult.None;
 				TextBox3.Focus();

@@ -281,10 +281,11 @@ namespace ValvoTra
         /// </summary>
         private void SelectionMouseEnter(Object sender, EventArgs e)
         {
-            if (GetSelectionHandCursor() != null)
+            Cursor handCursor = GetSelectionHandCursor();
+            if (handCursor != null)
             {
                 //set cursor to icon handle
-                pnlSymbol.Cursor = GetSelectionHandCursor();
+                pnlSymbol.Cursor = handCursor;
             }
             else
             {
@@ -293,10 +294,11 @@ namespace ValvoTra
         }
         private void SelectionMouseUp(Object sender, MouseEventArgs e)
         {
-            if (GetSelectionHandCursor() != null)
+            Cursor handCursor = GetSelectionHandCursor();
+            if (handCursor != null)
             {
                 //set cursor to icon handle
-                pnlSymbol.Cursor = GetSelectionHandCursor();
+                pnlSymbol.Cursor = handCursor;
             }
             else
             {
