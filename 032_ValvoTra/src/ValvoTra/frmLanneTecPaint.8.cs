@@ -240,9 +240,9 @@ namespace ValvoTra
                                 _ImageTextures.Add(img);
                                 itemIdx = itemIdx + 1;
                                 // The file is read through its own stream, which is closed right
-                                // after the image is created.
+                                // after a copy of the image is made.
                                 fStream = new FileStream(img, FileMode.Open, FileAccess.Read);
-                                imgArray.Add(Image.FromStream(fStream));
+                                using (Image texturImage = Image.FromStream(fStream)) imgArray.Add(new Bitmap(texturImage));
                                 fStream.Close();
                                 fStream.Dispose();
                                 fStream = null;

@@ -281,7 +281,9 @@ namespace ValvoTra
                                 this._ImageTextures.Add(tex);
                                 nr += 1;
                                 fs = new FileStream(tex, FileMode.Open, FileAccess.Read);
-                                imagetextures.Add(Image.FromStream(fs));
+                                using (Image img = Image.FromStream(fs)) {
+                                    imagetextures.Add(new Bitmap(img));
+                                }
                                 fs.Close();
                                 fs.Dispose();
                                 fs = null;
