@@ -485,13 +485,16 @@ namespace ValvoTra
                     // dragGroup starts at -1 so that an unknown grid leaves baseSymbolPath null
                     // and the existence check skips the delete.
                     dragGroup = -1;
-                    // Capture the selection first. dragDropCells and DragDropGroup are read from
-                    // this capture.
-                    dgv.GetCellsToDragOrCopy();
+                    // Read the selection directly so that a pending copy or cut capture of this
+                    // grid is kept.
+                    cells = new List<Point>();
+                    foreach (DataGridViewCell cell in dgv.SelectedCells)
+                    {
+                        cells.Add(new Point(cell.ColumnIndex, cell.RowIndex));
+                    }
                     if ((dgv == dgvCALLAROSymbols))
                     {
-                        cells = dgvCALLAROSymbols.dragDropCells;
-                        dragGroup = dgvCALLAROSymbols.DragDropGroup;
+                        dragGroup = dgvCALLAROSymbols.CurrentGroup;
                         currentGroup = dgvCALLAROSymbols.CurrentGroup;
                         dt = _dtCALLAROSymbols;
                         if (dragGroup >= 0 && dragGroup <= 99)
@@ -501,8 +504,7 @@ namespace ValvoTra
                     }
                     else if ((dgv == dgvProjectSymbols))
                     {
-                        cells = dgvProjectSymbols.dragDropCells;
-                        dragGroup = dgvProjectSymbols.DragDropGroup;
+                        dragGroup = dgvProjectSymbols.CurrentGroup;
                         currentGroup = dgvProjectSymbols.CurrentGroup;
                         dt = _dtProjectSymbols;
                         if (dragGroup >= 0 && dragGroup <= 99)
@@ -847,6 +849,7 @@ namespace ValvoTra
                             newBmp = new Bitmap(frm.symbolWidth, frm.symbolHeight, PixelFormat.Format32bppArgb);
                             g = Graphics.FromImage(newBmp);
                             g.Clear(Color.Transparent);
+                            Directory.CreateDirectory(Path.GetDirectoryName(currentPath));
                             newBmp.Save(currentPath, ImageFormat.Png);
                         }
                     }

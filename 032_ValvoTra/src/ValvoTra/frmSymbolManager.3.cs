@@ -1053,7 +1053,7 @@ namespace ValvoTra
                                     try
                                     {
                                         int sourceGroup = srcDGV.DragDropGroup;
-                                        sourceFileName = System.IO.Path.Combine(sourceDir, Strings.Format(sourceGroup, "00") + "\\" + Strings.Format(sourceSymbolIndex, "00"));
+                                        sourceFileName = System.IO.Path.Combine(sourceDir, Strings.Format(sourceGroup, "00") + System.IO.Path.DirectorySeparatorChar + Strings.Format(sourceSymbolIndex, "00"));
                                         // The source format is chosen in the same order
                                         // loadSymbols uses, so the copy takes the image that was
                                         // shown in the grid.
