@@ -855,6 +855,12 @@ namespace ValvoTra
                     brush.Dispose();
                     brush = null;
                 }
+
+                if (f != null)
+                {
+                    f.Dispose();
+                    f = null;
+                }
             }
         }
 
