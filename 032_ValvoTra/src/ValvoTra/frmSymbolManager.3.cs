@@ -852,7 +852,10 @@ namespace ValvoTra
                 try
                 {
                     fs = new System.IO.FileStream(filename, System.IO.FileMode.Open, System.IO.FileAccess.Read);
-                    img = Image.FromStream(fs);
+                    var ms = new System.IO.MemoryStream();
+                    fs.CopyTo(ms);
+                    ms.Position = 0;
+                    img = Image.FromStream(ms);
                     img.Tag = filename;
                     string extension = System.IO.Path.GetExtension(filename);
                     if (string.Compare(extension, ".gif", true) == 0)
@@ -860,6 +863,10 @@ namespace ValvoTra
                         // GIF symbols are marked by drawing "G.I.F." over the loaded image, so
                         // they stand out in the grid. The marker is drawn only on the in-memory
                         // image, not in the file.
+                        var bmp = new Bitmap(img);
+                        bmp.Tag = filename;
+                        img.Dispose();
+                        img = bmp;
                         var g = Graphics.FromImage(img);
                         int w = img.Width;
                         int h = img.Height;
