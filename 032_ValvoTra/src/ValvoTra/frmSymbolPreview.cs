@@ -258,7 +258,7 @@ namespace ValvoTra
                             {
                                 Size clientSize = ClientSize;
                                 clientSize.Width = PictureBox1.BackgroundImage.Width;
-                                clientSize.Height = checked((int)Math.Round(clientSize.Height * ratio));
+                                clientSize.Height = checked((int)Math.Round(clientSize.Width / ratio));
                                 clientSize.Height = checked(clientSize.Height + Label1.Height);
                                 ClientSize = clientSize;
                             }
@@ -268,7 +268,7 @@ namespace ValvoTra
                                 Size clientSize = ClientSize;
                                 clientSize.Height = PictureBox1.BackgroundImage.Height;
                                 clientSize.Height = checked(clientSize.Height + Label1.Height);
-                                clientSize.Width = checked((int)Math.Round(clientSize.Width * ratio));
+                                clientSize.Width = checked((int)Math.Round(PictureBox1.BackgroundImage.Height * ratio));
                                 ClientSize = clientSize;
                             }
 
@@ -307,7 +307,7 @@ namespace ValvoTra
                                 else
                                 {
                                     PictureBox1.Height = 800;
-                                    PictureBox1.Width = (int)Math.Round(800d / ratio);
+                                    PictureBox1.Width = (int)Math.Round(800d * ratio);
                                 }
 
                                 PictureBox1.Visible = true;
