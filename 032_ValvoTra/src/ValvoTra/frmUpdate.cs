@@ -687,6 +687,7 @@ namespace ValvoTra
             {
                 wc = new WebClient();
                 int i = 1;
+                bool languageUpdate = false;
 
                 //setup proxy
                 if (GlobalFile.UseProxy)
@@ -726,6 +727,8 @@ namespace ValvoTra
                             _editorUpdated = true;
                         if (string.Compare(fileName, "FB_Interfaces.dll", true) == 0)
                             _editorUpdated = true;
+                        if (string.Compare(fileName, "LanneTec_DNE.exe", true) == 0)
+                            languageUpdate = true;
 
                         _notification = "\r\n" + GlobalFile.Language.GetString("*Downloading") + " " + fileName + "...";
                         OnThreadSetOutput();
@@ -736,7 +739,7 @@ namespace ValvoTra
                     }
                 }
 
-                if (_editorUpdated)
+                if (_editorUpdated || languageUpdate)
                 {
                     wc.DownloadFile(url + "VLanguage.ini", GlobalFile.AppPath + "temp\\VLanguage.ini");
                 }
@@ -784,6 +787,7 @@ namespace ValvoTra
             try
             {
                 isLannetec_DNE = false;
+                corruptFileCount = 0;
 
                 // Write new bat
                 var sw = new StreamWriter(GlobalFile.AppPath + "update.bat");
@@ -810,9 +814,9 @@ namespace ValvoTra
                     }
                 }
 
-                //VisAMDNE have been updated, include language files
+                //VisAMDNE or editor files have been updated, include language files
                 //move language files from temp to application path
-                if (isLannetec_DNE)
+                if (isLannetec_DNE || _editorUpdated)
                 {
                     sw.WriteLine("echo Updating VLanguage.ini");
                     sw.WriteLine("move /Y \"" + GlobalFile.AppPath + "temp\\" + "VLanguage.ini\" \"" + GlobalFile.SysPath + "VLanguage.ini\"");
@@ -996,6 +1000,7 @@ namespace ValvoTra
                 }
 
                 dgvVersionInfo.Rows.Clear();
+                filePaths.Clear();
                 rtbOutput.Text = string.Empty;
                 fileCount = 0;
                 rtbOutput.AppendText(GlobalFile.Language.GetString("*frmUpdate_ReadingPackageInfo") + "\r\n");
