@@ -264,8 +264,26 @@ namespace ValvoTra
                                 }
 
                             case "ARRAY OF INTEGER":
+                            case "ARRAY OF WORD":
+                            case "ARRAY OF DINT":
+                            case "ARRAY OF REAL":
+                            case "ARRAY OF STRING":
+                            case "ARRAY OF QUAD":
+                            case "ARRAY OF DOUBLE":
                                 {
                                     i_type = 8;
+                                    break;
+                                }
+
+                            case "QUAD":
+                                {
+                                    i_type = 10;
+                                    break;
+                                }
+
+                            case "DOUBLE":
+                                {
+                                    i_type = 11;
                                     break;
                                 }
                         }
@@ -513,6 +531,10 @@ namespace ValvoTra
                     DialogResult = DialogResult.OK;
                     this.Close();
                 }
+                else
+                {
+                    DialogResult = DialogResult.None;
+                }
             }
             else if (m_Mode == 2) // Address Mode
             {
@@ -628,7 +650,7 @@ namespace ValvoTra
                     {
                         // Real
                         float _temp;
-                        if (!float.TryParse(finVorgabe, global::System.Globalization.NumberStyles.Any, global::System.Globalization.NumberFormatInfo.InvariantInfo, out _temp))
+                        if (!float.TryParse(finVorgabe, global::System.Globalization.NumberStyles.Float, global::System.Globalization.CultureInfo.CurrentCulture, out _temp) && !float.TryParse(finVorgabe, global::System.Globalization.NumberStyles.Any, global::System.Globalization.NumberFormatInfo.InvariantInfo, out _temp))
                         {
                             Interaction.MsgBox(GlobalFile.Language.GetString("*PresetParseError"), MsgBoxStyle.Exclamation);
                             return;
