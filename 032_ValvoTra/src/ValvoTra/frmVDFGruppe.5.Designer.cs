@@ -554,7 +554,16 @@ namespace ValvoTra
 			case 16:
 			case 17:
 			case 18:
-				int value = Conversions.ToInteger(strWert);
+				int value;
+				try
+				{
+					value = Conversions.ToInteger(strWert);
+				}
+				catch (InvalidCastException)
+				{
+					Gruppe_Einzel[6, pv].Value = VDF_Backup[gr, pv].Anzahl + 1;
+					return;
+				}
 				if (value > 0)
 				{
 					value = value - 1;
@@ -803,7 +812,14 @@ namespace ValvoTra
 			if (int.TryParse(Conversions.ToString(Gruppe_Einzel[9, pv].Value), out iTemp))
 			{
 				
-					VDF_Backup[gr, pv].Vorgabe = Conversions.ToShort(iTemp);
+					if (iTemp >= short.MinValue && iTemp <= short.MaxValue)
+					{
+						VDF_Backup[gr, pv].Vorgabe = Conversions.ToShort(iTemp);
+					}
+					else
+					{
+						Gruppe_Einzel[9, pv].Value = VDF_Backup[gr, pv].Vorgabe;
+					}
 					
 
 			}
