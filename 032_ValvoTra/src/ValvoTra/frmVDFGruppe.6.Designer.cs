@@ -507,7 +507,7 @@ namespace ValvoTra
 					return;
 				}
 				this.TabControl1.SelectedTab = this.TabControl1.TabPages[0];
-				if (Gruppe_Einzel.CurrentRow.Index == Conversions.ToInteger(this.Name_List[1, e.RowIndex].Value))
+				if (this.dgvGroups.CurrentRow.Index == Conversions.ToInteger(this.Name_List[1, e.RowIndex].Value))
 				{
 					this.FillGruppe(Conversions.ToInteger(this.Name_List[1, e.RowIndex].Value));
 				}
