@@ -249,7 +249,7 @@ namespace ValvoTra
                 {
                     VDF_Backup[gr, pv].VariablenTyp = 12;
                 }
-                else if ((withBlock ?? "") == "ARRAY OF BBYTE")
+                else if ((withBlock ?? "") == "ARRAY OF BYTE")
                 {
                     VDF_Backup[gr, pv].VariablenTyp = 13;
                 }
