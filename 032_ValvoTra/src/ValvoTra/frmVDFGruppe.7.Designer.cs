@@ -513,6 +513,8 @@ namespace ValvoTra
                                                         if (Information.IsNumeric(zuordnung))
                                                         {
                                                             int tempInt = Conversions.ToInteger(pasteData[i][j].Trim());
+                                                            VDF_Backup[dgvGroups.CurrentCell.RowIndex, first_selected_row + i - 1].DatenBereich = Conversions.ToShort(tempInt);
+                                                            Gruppe_Einzel[first_selected_column + j - 1, first_selected_row + i - 1].Value = pasteData[i][j].Trim();
                                                         }
                                                         else
                                                         {
@@ -586,7 +588,7 @@ namespace ValvoTra
                             {
                                 if (line[i].Trim().Length > 0)
                                 {
-                                    string[] names = Strings.Split(line[i], "\t", -1, Microsoft.VisualBasic.CompareMethod.Binary);
+                                    string[] names = Strings.Split(line[i].TrimStart('\n'), "\t", -1, Microsoft.VisualBasic.CompareMethod.Binary);
 
                                     // to prevent out of index exceptions at backup
                                     int current_PV_index = checked(first_row + i);
