@@ -74,7 +74,7 @@ namespace ValvoTra
                                     selectedRowIndices = new List<int>();
                                     // Bulk Change Feature
                                     var selectedCells1 = withBlock1.SelectedCells;
-                                    if (selectedCells1.Count > 1)
+                                    if (selectedCells1.Count > 0)
                                     {
                                         int id;
                                         int loopTo = selectedCells1.Count - 1;
@@ -86,11 +86,11 @@ namespace ValvoTra
                                     {
                                         selectedRowIndices.Sort();
                                         var loopTo1 = selectedRowIndices.Count - 1;
-                                        for (int i = 0, loopTo2 = loopTo1; i <= loopTo2; i += 2)
+                                        for (int i = 0, loopTo2 = loopTo1; i <= loopTo2; i += multiplier)
                                         {
                                             withBlock1[varTypeIndex, selectedRowIndices[i]].Value = e.ClickedItem.Text;
                                             withBlock1[anzahlIndex, selectedRowIndices[i]].Value = multiplier;
-                                            setMultiPV(selectedRowIndices[i], 2);
+                                            setMultiPV(selectedRowIndices[i], multiplier);
                                         }
                                     }
                                 }
