@@ -499,6 +499,7 @@ namespace ValvoTra {
                 {
                     if (((DataGridView)Sender).CurrentRow != null)
                     {
+                        ClipboardGruppeSelected.Clear();
                         int GruppeNR = ((DataGridView)Sender).CurrentRow.Index;
                         ClipboardGruppe = GruppeNR;
                     }
@@ -518,19 +519,26 @@ namespace ValvoTra {
                         int GroupStart = ((DataGridView)Sender).CurrentRow.Index;
                         bool FirstLoop = false;
                         int TakeStartInt = 0;
-                        // Groups are pasted in the list's stored order. The first entry is the
-                        // anchor that lands on the current row.
-                        for (int iNr = 0; iNr <= ClipboardGruppeSelected.Count - 1; iNr++)
+                        // Groups are pasted in the list's stored order, or in reverse order when the
+                        // target lies after the source. The first entry is the anchor that lands on
+                        // the current row.
+                        bool Rueckwaerts = GroupStart > ClipboardGruppeSelected.Values[0];
+                        for (int iLauf = 0; iLauf <= ClipboardGruppeSelected.Count - 1; iLauf++)
                         {
+                            int iNr = Rueckwaerts ? ClipboardGruppeSelected.Count - 1 - iLauf : iLauf;
                             int CopyFrom = ClipboardGruppeSelected.Values[iNr];
                             if (FirstLoop == false)
                             {
-                                TakeStartInt = CopyFrom;
+                                TakeStartInt = ClipboardGruppeSelected.Values[0];
                                 FirstLoop = true;
                             }
                             // The gaps between copied groups are kept. Copying 3, 4 and 6 with row
                             // 10 current writes to 10, 11 and 13.
                             int CopyTo = CopyFrom - TakeStartInt + GroupStart;
+                            if (CopyTo > ((DataGridView)Sender).RowCount - 1)
+                            {
+                                continue;
+                            }
 
                             CopyGruppe(ref VDF_Backup, CopyFrom, CopyTo);
 
@@ -838,10 +846,14 @@ namespace ValvoTra {
                     if (TeilStr.Length > 1)
                     {
                         int iZeile = sender.CurrentRow.Index;
-                        for (int iNr = 0; iNr <= TeilStr.Length - 1; iNr++)
+                        for (int iNr = 0; iNr <= TeilStr.Length - 1 && iZeile + iNr <= sender.RowCount - 1; iNr++)
                         {
                             GlobalString = TeilStr[iNr];
-                            // The grid must have enough rows below the current one for every line.
+                            if (iNr == TeilStr.Length - 1 && GlobalString.Length == 0)
+                            {
+                                break;
+                            }
+                            // Lines beyond the last grid row are dropped.
                             // Each name also goes to GroupNames_Backup.
                             sender[0, iZeile + iNr].Value = GlobalString;
                             GroupNames_Backup[iZeile + iNr] = GlobalString;

@@ -215,7 +215,7 @@ namespace ValvoTra
         /// Keys stay in ascending order whatever the insertion order, so walking the selection
         /// visits entries by key. Adding a key that is already present throws.
         /// </summary>
-        private SortedList<int, int> ClipboardGruppeSelected;
+        private SortedList<int, int> ClipboardGruppeSelected = new SortedList<int, int>();
         /// <summary>
         /// Keeps the debugger from stepping into disposal during Just My Code debugging.
         /// </summary>
