@@ -89,6 +89,7 @@ namespace ValvoTra
 						// filled. It starts at -1 ("none yet") so that the first address never
 						// counts as a change.
 						PVOffset = -1;
+						int BitRow = -1;
 
 						int loopTo = TempSpl.Length - 1;
 						for (i = 0; i <= loopTo; i++)
@@ -290,11 +291,10 @@ namespace ValvoTra
                                             // Anzahl
                                             try
                                             {
-                                                // The first row stores the full row count and the
-                                                // following row stores one less. For x = 2 the rows
-                                                // get 2 and then 1. This count is stored as-is,
-                                                // without the minus one used by the other branches.
-                                                VDF_Backup[VDFRowIndex, Line].Anzahl = (short)(x - tmpVarTyp + 1);
+                                                // The grid shows the remaining row count, 2 and then
+                                                // 1 for x = 2. The backup stores one less, as in the
+                                                // other branches.
+                                                VDF_Backup[VDFRowIndex, Line].Anzahl = (short)(x - tmpVarTyp);
                                                 Gruppe_Einzel[6, Line].Value = (x - tmpVarTyp + 1).ToString();
 
                                             }
@@ -1109,6 +1109,7 @@ namespace ValvoTra
                                                     if (Operators.CompareString(tAnzahl, "BOOL", false) == 0 || Operators.CompareString(tAnzahl, "BOOLEAN", false) == 0)
                                                     {
                                                         Index2 = 0;
+                                                        BitRow = Line;
                                                         // Only bits 0–15 are stored. Other bit numbers are
                                                         // dropped without a message.
                                                         if (tempIntervall > -1 && tempIntervall < 16)
@@ -1203,7 +1204,10 @@ namespace ValvoTra
                                                                 adr = 0;
                                                                 Line = Line + 1;
                                                                 if (Line > 255)
+                                                                {
+                                                                    GlobalFile.VarWiz_CreateGlobalnames = OldVarWiz;
                                                                     return;
+                                                                }
                                                             }
                                                         }
 
@@ -1309,6 +1313,7 @@ namespace ValvoTra
                                                     VDF_Backup[VDFRowIndex, Line + i3].StationsNR = VDF_Backup[VDFRowIndex, Line].StationsNR;
                                                 }
 
+                                                Line = Line + tAnzahl;
                                                 break;
                                             }
 
@@ -1635,6 +1640,16 @@ namespace ValvoTra
                             }
                         }
 
+                        if (BitRow > -1)
+                        {
+                            string BitPrefix = CommonBitPrefix(VDFRowIndex, BitRow);
+                            if (BitPrefix.Trim().Length > 0)
+                            {
+                                Gruppe_Einzel[0, BitRow].Value = BitPrefix.Replace("\"", "");
+                                setGlobalName(VDFRowIndex, BitRow);
+                            }
+                        }
+
                         // Einzelgruppen ini-Werte wg. MultiPV direkt setzen
                         GruppenChange(VDFRowIndex);
                         
@@ -1905,6 +1920,29 @@ namespace ValvoTra
                     ProjectData.ClearProjectError();
                 }
             }
+            GlobalFile.VarWiz_CreateGlobalnames = OldVarWiz;
+        }
+
+        private string CommonBitPrefix(int VDFRowIndex, int Line)
+        {
+            string tempAnt = "";
+            for (int k = 0; k <= 15; k++)
+            {
+                string tt = VDF_Backup[VDFRowIndex, Line].BitNamen[k];
+                if (tt == null || tt.Trim().Length == 0)
+                    continue;
+                if (tempAnt.Length == 0)
+                {
+                    tempAnt = tt;
+                    continue;
+                }
+                int n = 0;
+                while (n < tt.Length && n < tempAnt.Length && tt[n] == tempAnt[n])
+                    n = n + 1;
+                if (n < tt.Length && n < tempAnt.Length)
+                    tempAnt = tempAnt.Substring(0, n);
+            }
+            return tempAnt;
         }
 	}
 }
