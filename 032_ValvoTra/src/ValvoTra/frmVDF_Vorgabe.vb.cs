@@ -273,6 +273,8 @@ namespace ValvoTra
         private void rdbByte_CheckedChanged(object sender, EventArgs e)
         {
             grpBase.Enabled = true;
+            rdbBin.Enabled = true;
+            rdbHex.Enabled = true;
             grpByteOrder.Enabled = false;
             lblCharCount.Text = string.Empty;
         }
@@ -280,6 +282,8 @@ namespace ValvoTra
         private void rdbInt_CheckedChanged(object sender, EventArgs e)
         {
             grpBase.Enabled = true;
+            rdbBin.Enabled = true;
+            rdbHex.Enabled = true;
             grpByteOrder.Enabled = false;
             lblCharCount.Text = string.Empty;
         }
@@ -287,6 +291,8 @@ namespace ValvoTra
         private void rdbWord_CheckedChanged(object sender, EventArgs e)
         {
             grpBase.Enabled = true;
+            rdbBin.Enabled = true;
+            rdbHex.Enabled = true;
             grpByteOrder.Enabled = false;
             lblCharCount.Text = string.Empty;
         }
@@ -294,6 +300,8 @@ namespace ValvoTra
         private void rdbString_CheckedChanged(object sender, EventArgs e)
         {
             grpBase.Enabled = false;
+            // A string is no number in a base: Dez is forced, so no hex filter or conversion applies.
+            rdbDez.Checked = true;
             grpByteOrder.Enabled = false;
             // The counter shows the current length against m_maxChars. With no limit given, the
             // right side reads -1.
@@ -516,7 +524,7 @@ namespace ValvoTra
                             // neighbouring pair then puts every 16-bit word in high-low order. For
                             // example, 16706 (0x4142) gives 42 41 00 00, which becomes 41 42 00
                             // 00, then "AB" followed by two zero characters.
-                            byte[] byteArray = BitConverter.GetBytes(i4);
+                            byte[] byteArray = (_lastVarType == VorgabeTyp.VorgabeTyp_Int || _lastVarType == VorgabeTyp.VorgabeTyp_Word) ? BitConverter.GetBytes((short)i4) : BitConverter.GetBytes(i4);
                             startIndex = 0;
                             lastIndex = byteArray.Length - 2;
                             index = startIndex;
@@ -530,8 +538,8 @@ namespace ValvoTra
 
                             if (byteArray is object && byteArray.Length > 0)
                             {
-                                // Always four bytes, so the string always has four characters,
-                                // including trailing zero characters.
+                                // Two bytes for Int and Word, four otherwise, so the string has
+                                // that many characters, including trailing zero characters.
                                 txtVorgabe.Text = Encoding.ASCII.GetString(byteArray);
                             }
                             else
