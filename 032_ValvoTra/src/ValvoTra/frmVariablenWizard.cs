@@ -779,7 +779,7 @@ namespace ValvoTra
 				Close();
 			}
 			CheckKanalNR();
-			if (m_pv.Kopplung == 9 | m_KanalNR == 998)
+			if (m_KanalNR == 9 | m_KanalNR == 998)
 			{
 				LblOffset.Text = "PV";
 				ComboBox1.SelectedIndex = 0;
@@ -1055,7 +1055,7 @@ namespace ValvoTra
 				return;
 			}
 			// For channel 9/998 the offset is a PV number, so offset plus count may not pass 255.
-			if ((m_pv.Kopplung == 9 | m_KanalNR == 998) && checked((short)(m_pv.Offset + m_pv.Anzahl)) > 255)
+			if ((m_KanalNR == 9 | m_KanalNR == 998) && checked((short)(m_pv.Offset + m_pv.Anzahl)) > 255)
 			{
 				Interaction.MsgBox(GlobalFile.Language.GetString("*frmVariablenWizard_OffsetTooHigh"));
 				return;
