@@ -233,6 +233,10 @@ namespace ValvoTra
 
                 // The dictionary is keyed by the trimmed alias name, and both the loader and this
                 // method trim before storing.
+                // A new name that another client already holds is not taken; the old name is kept.
+                if (this.txtName.Text.Trim() != strOldName.Trim() && this.ldicClients.ContainsKey(this.txtName.Text.Trim()))
+                { this.txtName.Text = strOldName.Trim(); }
+
                 if (this.ldicClients.ContainsKey(strOldName.Trim()))
                 {
                     clsLocal = ldicClients[strOldName.Trim()];
@@ -520,9 +524,8 @@ namespace ValvoTra
                         }
                     }
                 }
-                // Dictionary.Add throws ArgumentException if another client already uses the
-                // edited name. At this point the entry under the old name has already been
-                // removed, so a rename moves the client to its new key.
+                // The entry under the old name has already been removed, so a rename moves the
+                // client to its new key.
                 ldicClients.Add(clsLocal.AliasName, clsLocal);
             }
         }
@@ -791,7 +794,7 @@ namespace ValvoTra
                         {
                             // An absent element is padded with 'N' up to 256 characters, the
                             // length ShowClient and SaveActData index into.
-                            lstrBacnet = lstrBacnet.PadRight(256, 'N');
+                            lstrBacnet = "".PadRight(256, 'N');
                         }
                         if (clientNode["CALLAROServer"] != null)
                         {
@@ -799,7 +802,7 @@ namespace ValvoTra
                         }
                         else
                         {
-                            lstrCALLARO = lstrCALLARO.PadRight(256, 'N');
+                            lstrCALLARO = "".PadRight(256, 'N');
                         }
                         claClient lclsClient = new claClient();
                         lclsClient.AliasName = name;
