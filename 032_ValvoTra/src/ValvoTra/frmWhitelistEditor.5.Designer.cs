@@ -52,7 +52,7 @@ namespace ValvoTra
 			if (dgvClients.RowCount > 0) {
 				sfdExport.Filter = "CSV|*.csv";
 				sfdExport.Title = GlobalFile.Language.GetString("*btnWhiteListExport");
-				sfdExport.ShowDialog();
+				if (sfdExport.ShowDialog() != DialogResult.OK) return;
 				if (Operators.CompareString(sfdExport.FileName, "", false) != 0) {
 					lobjWriter = new System.IO.StreamWriter(sfdExport.FileName);
 					string lstrLine = "\"" + GlobalFile.Language.GetString("*btnWhiteNameAlias") + "\"" + lstrTrennzeichen + " \"" + GlobalFile.Language.GetString("*btnWhiteAddress") + "\"" + lstrTrennzeichen + " \"" + GlobalFile.Language.GetString("*WhiteClientAktiv") + "\"" + lstrTrennzeichen + " \"" + GlobalFile.Language.GetString("*Project_Properties_HTML_Aktiv") + "\"" + lstrTrennzeichen + " \"" + GlobalFile.Language.GetString("*Project_Properties_TCPIPServer_Aktiv") + "\"" + lstrTrennzeichen + " \"" + GlobalFile.Language.GetString("*Project_Properties_Iso over TCP SERVER") + "\"" + lstrTrennzeichen + " \"" + GlobalFile.Language.GetString("*Project_Properties_MODBUS_SERVER") + "\"" + lstrTrennzeichen + " \"" + GlobalFile.Language.GetString("*Project_Properties_SNMP_SERVER") + "\"" + lstrTrennzeichen + " \"" + GlobalFile.Language.GetString("*Project_Properties_BACNET_SERVER") + "\"" + lstrTrennzeichen + " \"" + GlobalFile.Language.GetString("*Project_Properties_CALLARO_SERVER") + "\"";
@@ -78,7 +78,7 @@ namespace ValvoTra
 			try {
 				ofdImport.Filter = "CSV|*.csv";
 				ofdImport.Title = GlobalFile.Language.GetString("*btnWhiteListImport");
-				ofdImport.ShowDialog();
+				if (ofdImport.ShowDialog() != DialogResult.OK) return;
 				if (Operators.CompareString(ofdImport.FileName, "", false) != 0) {
 					lobjReader = new System.IO.StreamReader(ofdImport.FileName);
 					lstrLine = lobjReader.ReadLine();
