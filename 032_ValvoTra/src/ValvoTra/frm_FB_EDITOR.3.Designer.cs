@@ -50,6 +50,11 @@ namespace ValvoTra
                     {
                     }
 
+                    for (int i = SplitContainer1.Panel2.Controls.Count - 1; i >= 0; i--)
+                    {
+                        SplitContainer1.Panel2.Controls[i].Dispose();
+                    }
+
                     SplitContainer1.Panel2.Controls.Clear();
                 }
             }
