@@ -144,7 +144,7 @@ namespace ValvoTra
         }
 
         /// <summary>
-        /// Copies the editor controls back into glbFB. Any exception ends the save silently.
+        /// Copies the editor controls back into glbFB. Any exception ends the save and shows its message.
         /// Whatever follows the failing step, including trigger, condition and private description,
         /// keeps its previous value.
         /// </summary>
@@ -249,8 +249,11 @@ namespace ValvoTra
                 glbFB.Trigger_Bedingung = ToolStripTextBox_VDF.Text;
                 glbFB.Description_Private = FB_PrivateDescription.Text;
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                // Without a block (NR 0) there is nothing to save, and so nothing to tell.
+                if (glbFB.NR > 0)
+                    Interaction.MsgBox(ex.Message, MsgBoxStyle.Exclamation);
             }
         }
 
