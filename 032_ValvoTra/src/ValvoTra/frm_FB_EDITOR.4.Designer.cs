@@ -174,6 +174,9 @@ namespace ValvoTra
 							PV = PV + 255;
 							GR -= 1;
 						}
+						if (GR < 0 || GR > 255 || PV < 0 || PV > 255) {
+							continue;
+						}
 						glbFB.In_Parameter[i].GR = System.Convert.ToByte(GR);
 						glbFB.In_Parameter[i].PV = System.Convert.ToByte(PV);
 					}
@@ -198,6 +201,9 @@ namespace ValvoTra
 						if (PV < 0) {
 							PV = PV + 255;
 							GR -= 1;
+						}
+						if (GR < 0 || GR > 255 || PV < 0 || PV > 255) {
+							continue;
 						}
 						glbFB.Out_Parameter[i].GR = System.Convert.ToByte(GR);
 						glbFB.Out_Parameter[i].PV = System.Convert.ToByte(PV);
