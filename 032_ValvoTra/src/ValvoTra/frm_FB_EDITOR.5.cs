@@ -596,7 +596,7 @@ namespace ValvoTra
 								// A byte needs 8 bits. If it would run past bit 15 of the current
 								// 16-bit word, it moves to bit 0 of the next word. Two bytes fit
 								// in one word at offsets 0 and 8.
-								if (offs + 8 > 15)
+								if (offs + 8 > 16)
 								{
 									offs = 0;
 									pv += 1;
@@ -685,7 +685,7 @@ namespace ValvoTra
 						}
 						else if (Operators.CompareString(Txt, "BYTE", false) == 0)
 						{
-							if (offs + 8 > 15)
+							if (offs + 8 > 16)
 							{
 								offs = 0;
 								pv += 1;
