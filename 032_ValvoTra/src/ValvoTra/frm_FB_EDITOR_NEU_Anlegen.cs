@@ -1183,6 +1183,8 @@ namespace ValvoTra
         {
             // A double click goes through the OK path, so it has the same checks and the same
             // silent failure.
+            if (e.RowIndex < 0)
+                return;
             btnYes_Click(null, null);
         }
 
