@@ -1238,6 +1238,8 @@ namespace ValvoTra
 
                                 return;
                             }
+
+                            return;
                         }
                     }
 
@@ -2250,7 +2252,7 @@ namespace ValvoTra
 
                 DGV.Rows.Add();
                 DGV[0, DGV.Rows.Count - 1].Value = "sys.create";
-                DGV[1, DGV.Rows.Count - 1].Value = Conversions.ToBoolean(Operators.CompareString(Name, "INT", false) == 0);
+                DGV[1, DGV.Rows.Count - 1].Value = "INT";
                 DGV.Rows.Add();
                 DGV[0, DGV.Rows.Count - 1].Value = "sys.status";
                 DGV[1, DGV.Rows.Count - 1].Value = "INT";
@@ -2453,10 +2455,9 @@ namespace ValvoTra
                     }
 
                     strData = "";
-                    // Clipboard text has one row per line and tab-separated cells. Because the
-                    // split is on '\r' only, rows after the first keep a leading '\n' in their
-                    // name.
-                    string[] tmp = Strings.Split(om, "\r");
+                    // Clipboard text has one row per line, separated by "\r\n" (Mono: "\n"),
+                    // and tab-separated cells.
+                    string[] tmp = Strings.Split(om.Replace("\r\n", "\n"), "\n");
                     if (tmp.Length > 0)
                     {
                         int n = 0;
@@ -2553,10 +2554,9 @@ namespace ValvoTra
                                     strData = strData + l + ";";
                                     string tmpString = ary[0].Trim().ToLower();
                                     // The sys.* names get the pair "0;1" and all others get "4;0".
-                                    // The test compares against a lower-cased name, so the
-                                    // "sys.exportType" entry can never match, while
-                                    // "sys.exporttype" rows get "4;0".
-                                    if (Operators.CompareString(tmpString, "sys.createdreport", false) == 0 || Operators.CompareString(tmpString, "sys.exportpath", false) == 0 || Operators.CompareString(tmpString, "sys.exportfile", false) == 0 || Operators.CompareString(tmpString, "sys.importfile", false) == 0 || Operators.CompareString(tmpString, "sys.exportprinter", false) == 0 || Operators.CompareString(tmpString, "sys.exportType", false) == 0 || Operators.CompareString(tmpString, "sys.create", false) == 0 || Operators.CompareString(tmpString, "sys.status", false) == 0)
+                                    // The test compares against a lower-cased name, so every
+                                    // constant is written in lower case.
+                                    if (Operators.CompareString(tmpString, "sys.createdreport", false) == 0 || Operators.CompareString(tmpString, "sys.exportpath", false) == 0 || Operators.CompareString(tmpString, "sys.exportfile", false) == 0 || Operators.CompareString(tmpString, "sys.importfile", false) == 0 || Operators.CompareString(tmpString, "sys.exportprinter", false) == 0 || Operators.CompareString(tmpString, "sys.exporttype", false) == 0 || Operators.CompareString(tmpString, "sys.create", false) == 0 || Operators.CompareString(tmpString, "sys.status", false) == 0)
                                     {
                                         strData = strData + "0;";
                                         strData = strData + "1;";
