@@ -21,6 +21,8 @@ namespace ValvoTra
 			// later edits stop being processed.
 			Gruppe_Einzel.CellValueChanged -= CellValueChanged;
 
+			try
+			{
 			//column validation
 			
 			if (e.RowIndex > 0 & e.ColumnIndex != 0)
@@ -342,9 +344,12 @@ namespace ValvoTra
 				}
 			}
 
-			// Re-attaches the handler detached at the start; an exception anywhere above skips
-			// this line and leaves the grid without change handling.
+			}
+			finally
+			{
+			// Re-attaches the handler detached at the start, also when an exception occurs above.
 			Gruppe_Einzel.CellValueChanged += CellValueChanged;
+			}
 		}
 
 		public void GruppenChange(int Gruppe)
