@@ -88,7 +88,7 @@ namespace ValvoTra
 			{
 
 				// An index outside Lines throws and is caught below, giving an empty string.
-				result = Conversions.ToString(rtf.Lines.GetValue(get_LineNumber(rtf)));
+				result = Conversions.ToString(rtf.Lines.GetValue(rtf.Text.Substring(0, rtf.SelectionStart).Split('\n').Length - 1));
 
 			}
 			catch (Exception exc)
