@@ -213,14 +213,14 @@ public  class CScript: IScript
 
             else if (VDF.ReadInt(0, 18) == 0 && VDF.ReadBitB(0, 19, 0,1) == 1)
             {
-                VDF.WriteBitB(0, 13, 0, 1, 1, 0); // Interne Reservetankanzeige nicht
+                VDF.WriteBitB(0, 13, 1, 1, 0, 0); // Interne Reservetankanzeige nicht
 
             }
 
             else if (VDF.ReadInt(0, 18) == 0 && VDF.ReadBitB(0, 19, 0, 1) == 0)//WTA aktiv
             {
 
-                VDF.WriteBitB(0, 6, 0, 1, 1, 0); // Externe Reservetankanzeige nicht aktiv
+                VDF.WriteBitB(0, 6, 1, 1, 0, 0); // Externe Reservetankanzeige nicht aktiv
 
             }
         }
