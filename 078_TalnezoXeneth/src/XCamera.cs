@@ -801,9 +801,11 @@ namespace Talnezo.Xeneth
         {
             if (XCHANDLE == 0)
                 throw new InvalidHandleXenethException();
-            // The name is passed as a string together with maximumLength, and the native result
+            // The name is read into a buffer of maximumLength characters, and the native result
             // code goes through HandleErrorValue.
-            HandleErrorValue(DllImports.XC_GetPropertyName(XCHANDLE, index, propertyName, maximumLength));
+            StringBuilder buffer = new StringBuilder(maximumLength);
+            HandleErrorValue(DllImports.XC_GetPropertyName(XCHANDLE, index, buffer, maximumLength));
+            propertyName = buffer.ToString();
         }
 
         /// <summary>
@@ -812,11 +814,13 @@ namespace Talnezo.Xeneth
         /// <param name="propertyName"></param>
         /// <param name="propertyRange"></param>
         /// <param name="maximumLength"></param>
-        public void GetPropertyRange(string propertyName, string propertyRange, int maximumLength)
+        public void GetPropertyRange(string propertyName, ref string propertyRange, int maximumLength)
         {
             if (XCHANDLE == 0)
                 throw new InvalidHandleXenethException();
-            HandleErrorValue(DllImports.XC_GetPropertyRange(XCHANDLE, propertyName, propertyRange, maximumLength));
+            StringBuilder buffer = new StringBuilder(maximumLength);
+            HandleErrorValue(DllImports.XC_GetPropertyRange(XCHANDLE, propertyName, buffer, maximumLength));
+            propertyRange = buffer.ToString();
         }
 
         /// <summary>
@@ -865,11 +869,13 @@ namespace Talnezo.Xeneth
         /// <param name="propertyName"></param>
         /// <param name="category"></param>
         /// <param name="maximumLength"></param>
-        public void GetPropertyCategory(string propertyName, string category, int maximumLength)
+        public void GetPropertyCategory(string propertyName, ref string category, int maximumLength)
         {
             if (XCHANDLE == 0)
                 throw new InvalidHandleXenethException();
-            HandleErrorValue(DllImports.XC_GetPropertyCategory(XCHANDLE, propertyName, category, maximumLength));
+            StringBuilder buffer = new StringBuilder(maximumLength);
+            HandleErrorValue(DllImports.XC_GetPropertyCategory(XCHANDLE, propertyName, buffer, maximumLength));
+            category = buffer.ToString();
         }
 
         /// <summary>
@@ -878,11 +884,13 @@ namespace Talnezo.Xeneth
         /// <param name="propertyName"></param>
         /// <param name="propertyUnit"></param>
         /// <param name="maximumLength"></param>
-        public void GetPropertyUnit(string propertyName, string propertyUnit, int maximumLength)
+        public void GetPropertyUnit(string propertyName, ref string propertyUnit, int maximumLength)
         {
             if (XCHANDLE == 0)
                 throw new InvalidHandleXenethException();
-            HandleErrorValue(DllImports.XC_GetPropertyUnit(XCHANDLE, propertyName, propertyUnit, maximumLength));
+            StringBuilder buffer = new StringBuilder(maximumLength);
+            HandleErrorValue(DllImports.XC_GetPropertyUnit(XCHANDLE, propertyName, buffer, maximumLength));
+            propertyUnit = buffer.ToString();
         }
 
         /// <summary>
@@ -945,11 +953,13 @@ namespace Talnezo.Xeneth
         /// <param name="propertyName"></param>
         /// <param name="propertyValue"></param>
         /// <param name="maximumLength"></param>
-        public void GetPropertyValue(string propertyName, string propertyValue, int maximumLength)
+        public void GetPropertyValue(string propertyName, ref string propertyValue, int maximumLength)
         {
             if (XCHANDLE == 0)
                 throw new InvalidHandleXenethException();
-            HandleErrorValue(DllImports.XC_GetPropertyValue(XCHANDLE, propertyName, propertyValue, maximumLength));
+            StringBuilder buffer = new StringBuilder(maximumLength);
+            HandleErrorValue(DllImports.XC_GetPropertyValue(XCHANDLE, propertyName, buffer, maximumLength));
+            propertyValue = buffer.ToString();
         }
 
         /// <summary>
@@ -982,11 +992,13 @@ namespace Talnezo.Xeneth
         /// <param name="propertyName"></param>
         /// <param name="propertyValue"></param>
         /// <param name="maximumLength"></param>
-        public void GetPropertyBlob(string propertyName, string propertyValue, uint maximumLength)
+        public void GetPropertyBlob(string propertyName, ref string propertyValue, uint maximumLength)
         {
             if (XCHANDLE == 0)
                 throw new InvalidHandleXenethException();
-            HandleErrorValue(DllImports.XC_GetPropertyBlob(XCHANDLE, propertyName, propertyValue, maximumLength));
+            StringBuilder buffer = new StringBuilder((int)maximumLength);
+            HandleErrorValue(DllImports.XC_GetPropertyBlob(XCHANDLE, propertyName, buffer, maximumLength));
+            propertyValue = buffer.ToString();
         }
 
         /// <summary>

@@ -164,18 +164,18 @@ namespace Talnezo.Xeneth
 		public static extern Int32 XC_GetPropertyCount(uint cameraHandle);
 
 		/// <summary>
-		/// propertyName is an output buffer here but is declared as string, so the native text is
-		/// written into marshalled memory and does not reach the caller's string.
+		/// propertyName is an output buffer and must have a capacity of at least maximumLength
+		/// characters.
 		/// </summary>
 		[DllImport(DLLNAME)]
-		public static extern XErrorCodes XC_GetPropertyName(uint cameraHandle, Int32 index, string propertyName, Int32 maximumLength);
+		public static extern XErrorCodes XC_GetPropertyName(uint cameraHandle, Int32 index, StringBuilder propertyName, Int32 maximumLength);
 
 		/// <summary>
-		/// As with XC_GetPropertyName, propertyRange is passed as string, so any text written by
-		/// the native side does not come back to managed code.
+		/// As with XC_GetPropertyName, propertyRange must have a capacity of at least maximumLength
+		/// characters.
 		/// </summary>
 		[DllImport(DLLNAME)]
-		public static extern XErrorCodes XC_GetPropertyRange(uint cameraHandle, string propertyName, string propertyRange, Int32 maximumLength);
+		public static extern XErrorCodes XC_GetPropertyRange(uint cameraHandle, string propertyName, StringBuilder propertyRange, Int32 maximumLength);
 
 		[DllImport(DLLNAME)]
 		public static extern XErrorCodes XC_GetPropertyRangeL(uint cameraHandle, string propertyName, ref Int64 low, ref Int64 high);
@@ -187,17 +187,17 @@ namespace Talnezo.Xeneth
 		public static extern XErrorCodes XC_GetPropertyType(uint cameraHandle, string propertyName, ref XPropType propertyType);
 
 		/// <summary>
-		/// category is written by the native side, but because it is passed as string the result is
-		/// not copied back.
+		/// category is written by the native side and must have a capacity of at least maximumLength
+		/// characters.
 		/// </summary>
 		[DllImport(DLLNAME)]
-		public static extern XErrorCodes XC_GetPropertyCategory(uint cameraHandle, string propertyName, string category, Int32 maximumLength);
+		public static extern XErrorCodes XC_GetPropertyCategory(uint cameraHandle, string propertyName, StringBuilder category, Int32 maximumLength);
 
 		/// <summary>
-		/// propertyUnit is an output here, passed as string like the other text outputs above.
+		/// propertyUnit is an output here, passed as StringBuilder like the other text outputs above.
 		/// </summary>
 		[DllImport(DLLNAME)]
-		public static extern XErrorCodes XC_GetPropertyUnit(uint cameraHandle, string propertyName, string propertyUnit, Int32 maximumLength);
+		public static extern XErrorCodes XC_GetPropertyUnit(uint cameraHandle, string propertyName, StringBuilder propertyUnit, Int32 maximumLength);
 
 		[DllImport(DLLNAME)]
 		public static extern XErrorCodes XC_SetPropertyValue(uint cameraHandle, string propertyName, string propertyValue, string propertyUnit);
@@ -212,11 +212,11 @@ namespace Talnezo.Xeneth
 		public static extern XErrorCodes XC_SetPropertyBlob(uint cameraHandle, string propertyName, string propertyValue, uint maximumLength);
 
 		/// <summary>
-		/// propertyValue is the output buffer, declared as string, so the value read is not
-		/// returned to managed code; the L and F variants return numbers through ref.
+		/// propertyValue is the output buffer and must have a capacity of at least maximumLength
+		/// characters; the L and F variants return numbers through ref.
 		/// </summary>
 		[DllImport(DLLNAME)]
-		public static extern XErrorCodes XC_GetPropertyValue(uint cameraHandle, string propertyName, string propertyValue, Int32 maximumLength);
+		public static extern XErrorCodes XC_GetPropertyValue(uint cameraHandle, string propertyName, StringBuilder propertyValue, Int32 maximumLength);
 
 		[DllImport(DLLNAME)]
 		public static extern XErrorCodes XC_GetPropertyValueL(uint cameraHandle, string propertyName, ref Int64 propertyValue);
@@ -225,10 +225,11 @@ namespace Talnezo.Xeneth
 		public static extern XErrorCodes XC_GetPropertyValueF(uint cameraHandle, string propertyName, ref double propertyValue);
 
 		/// <summary>
-		/// Blob output is passed as string like the text getters, so nothing written comes back.
+		/// Blob output is passed as StringBuilder like the text getters and must have a capacity of
+		/// at least maximumLength characters.
 		/// </summary>
 		[DllImport(DLLNAME)]
-		public static extern XErrorCodes XC_GetPropertyBlob(uint cameraHandle, string propertyName, string propertyValue, uint maximumLength);
+		public static extern XErrorCodes XC_GetPropertyBlob(uint cameraHandle, string propertyName, StringBuilder propertyValue, uint maximumLength);
 
 		/// <summary>
 		/// The flag goes to native code as one byte, matching the one-byte bools returned
@@ -409,7 +410,7 @@ namespace Talnezo.Xeneth
 	/// removed with XC_RemImageFilter or the camera is closed.
 	/// </summary>
 	[UnmanagedFunctionPointer(CallingConvention.Cdecl)]
-	public delegate XErrorCodes XImageFilter(IntPtr cameraPtr, IntPtr userParameter, XFilterMessage progress,UInt32 total);
+	public delegate XErrorCodes XImageFilter(IntPtr cameraPtr, IntPtr userParameter, XFilterMessage progress,IntPtr total);
 
   	public enum BlitType
 	{
