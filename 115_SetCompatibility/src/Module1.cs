@@ -106,7 +106,7 @@ namespace SetCompatibility {
                     Sk = Registry.LocalMachine.OpenSubKey(@"Software\Microsoft\Windows NT\CurrentVersion\AppCompatFlags", true);
                     Sk.CreateSubKey("Layers");
                     RegistryKey Skk = Registry.LocalMachine.OpenSubKey(@"Software\Microsoft\Windows NT\CurrentVersion\AppCompatFlags\Layers", true);
-                    Skk.SetValue(FileName, "WINXPSP3");
+                    Skk.SetValue(FileName, "WINXPSP3 RUNASADMIN");
                 }
                 Console.WriteLine("Set Compatibility for " + FileName);
             } catch (Exception ex) {

@@ -29,8 +29,8 @@ namespace Tools.CSharp.Tests
 
 			Assert.Equal(5, Regex.Matches(r.Aus, "Set Compatibility for").Count);
 			string Werte = File.ReadAllText(Path.Combine(Ordner, "reg", Layers, "layers", "values.xml"));
-			// The first file finds no Layers key and creates it with "WINXPSP3"; the others find it.
-			Assert.Matches("CALLARO/VOKSERVER.EXE\"[^>]*>WINXPSP3<", Werte);
+			// The first file finds no Layers key and creates it; it gets the same layers as the others.
+			Assert.Matches("CALLARO/VOKSERVER.EXE\"[^>]*>WINXPSP3 RUNASADMIN<", Werte);
 			Assert.Matches("CALLARO/VOKLIGHTD.EXE\"[^>]*>WINXPSP3 RUNASADMIN<", Werte);
 		}
 
