@@ -407,10 +407,11 @@ namespace Honeywell.Bramelin.IQ.WebSocket
                 catch (NotSupportedException)
                 {
                     outStream = new MemoryStream(UncompressedData.Count);
+                    break;
                 }
             }
 
-            return System.Text.Encoding.ASCII.GetString(outStream.GetBuffer());
+            return System.Text.Encoding.ASCII.GetString(outStream.ToArray());
         }
 
         #endregion
