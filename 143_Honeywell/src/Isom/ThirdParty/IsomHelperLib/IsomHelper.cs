@@ -506,9 +506,16 @@ namespace Honeywell.Isom.ThirdParty.IsomHelperLib
                     if ((ContentType == "text/html") && (iRetCode == 401))
                     {
                         XmlDocument doc = new XmlDocument();
-                        doc.LoadXml(sResult);
-                        XmlNode node = doc.SelectSingleNode("html/body");
-                        if (node != null)
+                        try
+                        {
+                            doc.LoadXml(sResult);
+                        }
+                        catch (XmlException)
+                        {
+                            doc = null;
+                        }
+                        XmlNode node = (doc != null) ? doc.SelectSingleNode("html/body") : null;
+                        if ((node != null) && (node.FirstChild != null) && (node.FirstChild.NextSibling != null))
                         {
                             string sText = node.FirstChild.NextSibling.Value;
                             Log(sText);
