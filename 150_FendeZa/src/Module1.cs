@@ -49,7 +49,7 @@ namespace FendeZa
 		private static bool CurrentUserHasAdminPrivileges()
 		{
 			// A null principal counts as non-admin, so the variable falls back to user scope.
-			return My.MyProject.User.CurrentPrincipal != null && My.MyProject.User.CurrentPrincipal.IsInRole(Conversions.ToString(544));
+			return My.MyProject.User.CurrentPrincipal is System.Security.Principal.WindowsPrincipal && ((System.Security.Principal.WindowsPrincipal)My.MyProject.User.CurrentPrincipal).IsInRole(System.Security.Principal.WindowsBuiltInRole.Administrator);
 		}
 	}
 }
