@@ -24,12 +24,14 @@ Public Class CSprachen
     ''' </summary>
     Public Function ReLoad_Sprache(Filename As String) As Boolean
         Dim txt As String = ""
+        Dim s As StreamReader = Nothing
         Try
             If Not File.Exists(Filename) Then
                 Return False
             End If
 
-            Dim s As StreamReader = New StreamReader(Filename, Encoding.Default)
+            pr_Sprache_Hash.Clear()
+            s = New StreamReader(Filename, Encoding.Default)
 
             While s.EndOfStream = False
                 txt = s.ReadLine.Trim
@@ -85,6 +87,8 @@ Public Class CSprachen
         Catch ex As Exception
             MsgBox("Error Loading Languages...." & vbCrLf & txt & vbCrLf & ex.ToString)
             Return False
+        Finally
+            If s IsNot Nothing Then s.Close()
         End Try
     End Function
 

@@ -38,13 +38,14 @@ namespace ValvoTra
 		public bool ReLoad_Sprache(string Filename)
 		{
 			string tmpRow = "";
+			System.IO.StreamReader FileStream = null;
 
 			try
 			{
 				if(System.IO.File.Exists(Filename) == false)
 					return false;
 
-				System.IO.StreamReader FileStream = new System.IO.StreamReader(Filename, System.Text.Encoding.Unicode);
+				FileStream = new System.IO.StreamReader(Filename, System.Text.Encoding.Unicode);
 				while(FileStream.EndOfStream == false)
 				{
 					tmpRow = FileStream.ReadLine().Trim();
@@ -114,6 +115,11 @@ namespace ValvoTra
 				Interaction.MsgBox("Error Loading Languages....\r\n" + tmpRow + "\r\n" + myException2.ToString(), MsgBoxStyle.OkOnly, null);
 				ProjectData.ClearProjectError();
 				return false;
+			}
+			finally
+			{
+				if(FileStream != null)
+					FileStream.Close();
 			}
 		}
 
