@@ -240,14 +240,16 @@ Public Class ErrorViewer
     End Sub
 
     ''' <summary>
-    ''' Returns True when x lies in some screen's horizontal working range and y in some vertical
-    ''' range. The right and bottom edges are excluded: with X=0 and Width=1920, x from 0 to 1919 is
+    ''' Returns True when x and y both lie in the working area of the same screen. The right and
+    ''' bottom edges are excluded: with X=0 and Width=1920, x from 0 to 1919 is
     ''' accepted.
     ''' </summary>
     Public Function IsWindowOnAnyDesktop(ByVal x As Integer, ByVal y As Integer) As Boolean
         Dim sreenX_ok As Boolean = False
         Dim sreenY_ok As Boolean = False
         For Each Screen As System.Windows.Forms.Screen In System.Windows.Forms.Screen.AllScreens
+            sreenX_ok = False
+            sreenY_ok = False
             If x >= Screen.WorkingArea.X.ToString Then
                 If x < Screen.WorkingArea.X + Screen.WorkingArea.Width Then
                     sreenX_ok = True
