@@ -97,6 +97,7 @@ Partial Public Class JalneLia
             spreadSheet = SpreadsheetDocument.Create(filepath, DocumentFormat.OpenXml.SpreadsheetDocumentType.Workbook)
         End If
 
+        Try
         InsertTextWorksheet(filepath, Language.GetString("*frmExportTexteSprachen"))
 
         Application.DoEvents()
@@ -123,6 +124,8 @@ Partial Public Class JalneLia
         tpb.Text = "XLSX-Export"
         tpb.TopMost = True
         tpb.Show()
+
+        workSheet = spreadSheet.WorkbookPart.GetPartsOfType(Of WorksheetPart)().ElementAt(1)
 
         'Schleife über List
         For i = 0 To langArr(0).Count - 1
@@ -159,10 +162,12 @@ Partial Public Class JalneLia
         Next
 
         workSheet.Worksheet.Save()
-        spreadSheet.Close()
+        Finally
+            spreadSheet.Close()
+            If tpb IsNot Nothing Then tpb.Close()
+        End Try
 
         'Backup löschen
-        tpb.Close()
         File.Delete(filepath & ".bak")
     End Sub
 
@@ -343,7 +348,7 @@ Partial Public Class JalneLia
             Try
                 ' The package is opened with read access only, so the import never changes the
                 ' file.
-                Dim pkg As Packaging.Package = System.IO.Packaging.Package.Open(filepath, System.IO.FileMode.Open, System.IO.FileAccess.Read)
+                Using pkg As Packaging.Package = System.IO.Packaging.Package.Open(filepath, System.IO.FileMode.Open, System.IO.FileAccess.Read)
 
                 ' Open the document as read-only.
                 Using spreadsheetDoc As SpreadsheetDocument = SpreadsheetDocument.Open(pkg)
@@ -426,7 +431,7 @@ Partial Public Class JalneLia
                                     Next
                                     ' 4097 empty rows are made up front so the rows can be filled
                                     ' by index. With more data rows than that, Rows.Item throws
-                                    ' and the outer Catch reports an invalid file.
+                                    ' and the cell is logged below.
                                     For z = 0 To 4096
                                         dt.Rows.Add(dt.NewRow())
                                     Next
@@ -453,7 +458,7 @@ Partial Public Class JalneLia
                                                 dt.Rows.Item(i - 1).Item(k - 1) = CStr(" ")
                                             End If
                                         Catch ex As System.IndexOutOfRangeException
-
+                                            WriteErrorLog(errorLogPath, "Row " & i.ToString & ", column " & k.ToString & ": " & ex.Message)
                                         End Try
                                     Next
                                 End If
@@ -466,11 +471,14 @@ Partial Public Class JalneLia
                     Next
 
                 End Using
+                End Using
 
             Catch
                 MessageBox.Show(Language.GetString("*InvalidFileLoadedString"), Language.GetString("*InvalidFileLoadedCaption"), MessageBoxButtons.OK, MessageBoxIcon.Error)
-                tpb.Cursor = Cursors.Default
-                tpb.Close()
+                If tpb IsNot Nothing Then
+                    tpb.Cursor = Cursors.Default
+                    tpb.Close()
+                End If
                 Return Nothing
             End Try
         End If
@@ -531,7 +539,7 @@ Partial Public Class JalneLia
         'Insert Languages
         If File.Exists(filepath) Then
             Try
-                Dim pkg As Packaging.Package = System.IO.Packaging.Package.Open(filepath, System.IO.FileMode.Open, System.IO.FileAccess.Read)
+                Using pkg As Packaging.Package = System.IO.Packaging.Package.Open(filepath, System.IO.FileMode.Open, System.IO.FileAccess.Read)
 
                 ' Open the document as read-only.
                 Using spreadsheetDoc As SpreadsheetDocument = SpreadsheetDocument.Open(pkg)
@@ -610,12 +618,14 @@ Partial Public Class JalneLia
                     Next
 
                 End Using
+                End Using
 
 
 
             Catch ex As System.IO.IOException
                 MessageBox.Show(Language.GetString("*IOException"), Language.GetString("*CaptionIOException"), MessageBoxButtons.OK, MessageBoxIcon.Error)
-                tpb.Close()
+                If tpb IsNot Nothing Then tpb.Close()
+                Return Nothing
             End Try
         End If
 
