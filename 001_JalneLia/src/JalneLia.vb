@@ -216,6 +216,11 @@ Partial Public Class JalneLia
                                     End If
                                     Dim workSheetPart_obj As WorksheetPart = DirectCast(wbPart.GetPartById(theSheet.Id), WorksheetPart)
                                     Dim sheetDataElement As SheetData = workSheetPart_obj.Worksheet.Descendants(Of SheetData)().ElementAt(0)
+                                    If sheetDataElement.Elements().Count < 2 Then
+                                        errorOccurred = True
+                                        WriteErrorLog(errorLogPath, Language.GetString("*ErrorLogGruppe") & " " & index_copy & " " & Language.GetString("*errorLogNotInserted"))
+                                        Continue For
+                                    End If
                                     ' Row 0 holds the group name and row 1 the reserved value,
                                     ' both in the second cell.
                                     Dim GroupRow As Row = DirectCast(sheetDataElement.ElementAt(0), Row)
@@ -323,16 +328,12 @@ Partial Public Class JalneLia
                                                 VDFCopy = FillMissingCells(cRow, index_copy, wbPart, VDFCopy)
                                                 Continue For
                                             Else
-                                                ' errorOccurred covers the whole import, not just
-                                                ' this row. After any earlier error, a row with more
-                                                ' than 28 cells is not logged here; it falls through
-                                                ' and only its first 28 cells are read.
-                                                If errorOccurred = False Then
-                                                    If cRow.Elements().Count > 28 Then
-                                                        WriteErrorLog(errorLogPath, Language.GetString("*errorLogGruppe") & index_copy & " PV " & PV_NUM & " hat zu viele (" & cRow.Elements().Count & ") Einträge")
-                                                        errorOccurred = True
-                                                        Continue For
-                                                    End If
+                                                ' A row with more than 28 cells is logged and
+                                                ' skipped.
+                                                If cRow.Elements().Count > 28 Then
+                                                    WriteErrorLog(errorLogPath, Language.GetString("*errorLogGruppe") & index_copy & " PV " & PV_NUM & " hat zu viele (" & cRow.Elements().Count & ") Einträge")
+                                                    errorOccurred = True
+                                                    Continue For
                                                 End If
 
                                             End If
@@ -581,13 +582,19 @@ Partial Public Class JalneLia
 
             Catch ex As IOException
                 MessageBox.Show(Language.GetString("*IOException"), Language.GetString("*CaptionIOException"), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                RestoreGroupBackups(GroupNames_Bu, ReservedGroups_Bu)
                 pb.Close()
-
+                Return Nothing
+            Catch ex As Exception When TypeOf ex Is FileFormatException OrElse TypeOf ex Is InvalidDataException OrElse TypeOf ex Is OpenXmlPackageException
+                MessageBox.Show(Language.GetString("*frmImportExportDialog_FileNotValid"), Language.GetString("*frmImportExportDialog_Error"))
+                RestoreGroupBackups(GroupNames_Bu, ReservedGroups_Bu)
+                pb.Close()
+                Return Nothing
             End Try
         End If
 
         ' Groups still listed here had no usable sheet. That includes the case where the file
-        ' did not exist or could not be read.
+        ' did not exist.
         For Each item In notInserted
             WriteErrorLog(errorLogPath, Language.GetString("*ErrorLogGruppe") & " " & item & " " & Language.GetString("*errorLogNotInserted"))
             errorOccurred = True
@@ -614,6 +621,15 @@ Partial Public Class JalneLia
         pb.Close()
         Return VDFCopy
     End Function
+
+    Private Sub RestoreGroupBackups(ByVal GroupNames_Bu() As String, ByVal ReservedGroups_Bu() As Byte)
+        For i As Integer = 0 To groupNames_BackUp.Count - 1
+            GroupNames_Bu(i) = groupNames_BackUp(i)
+        Next
+        For i As Integer = 0 To reservedGroups_BackUp.Count - 1
+            ReservedGroups_Bu(i) = reservedGroups_BackUp(i)
+        Next
+    End Sub
 
 
 End Class
