@@ -226,9 +226,9 @@ Module Mod_DRANETRA
             CloseMemory(MemoryMap_DRANETRA_CB)
             bMemoryMap_DRANETRA_CB = False
         End If
-        If bMemoryMap_DRANETRA_Status = True Then
-            CloseMemory(MemoryMap_DRANETRA_Status)
-            bMemoryMap_DRANETRA_Status = False
+        If bMemoryMap_DRANETRA_Init = True Then
+            CloseMemory(MemoryMap_DRANETRA_Init)
+            bMemoryMap_DRANETRA_Init = False
         End If
     End Sub
 
@@ -383,6 +383,7 @@ Module Mod_DRANETRA
                     Dim Buffer As String = " "
                     Do While Not objReader.EndOfStream
                         Buffer = objReader.ReadLine()
+                        Try
                         If Trim(Buffer) <> "" Then
                             ' Line format is GR:PV:LGR:text#name. Only lines with LGR = -1 and GR
                             ' below 255 set a global name. Example: "3:17:-1:#Fan_01" names GR 3,
@@ -450,6 +451,9 @@ Module Mod_DRANETRA
                                 MsgBox("Unknown Format Text (" & Filename_GN & ")" & vbNewLine & Buffer)
                             End If
                         End If
+                        Catch ex As Exception
+                            resString = "EX98.1: " & ex.ToString & vbCrLf & resString
+                        End Try
                     Loop
                     objReader.Close()
                 End If
@@ -476,6 +480,7 @@ Module Mod_DRANETRA
                 gdt.Close()
                 If bytearraypgbase(1) = 0 Then Return True
             End If
+            gdt.Close()
 
         End If
         Return False
@@ -614,8 +619,8 @@ Module Mod_DRANETRA
             End If
             SyncLock Aufträge_CallBack
                 ' A new batch is written only after the host has reset the CallBack word to 0, so
-                ' the previous batch is never overwritten before it is collected. All queued
-                ' entries must fit into the 4096 words of the callback area.
+                ' the previous batch is never overwritten before it is collected. Entries that do
+                ' not fit into the 4096 words of the callback area wait for the next batch.
                 If Aufträge_CallBack.Count > 0 AndAlso MyStatusInt16(SM_DRANETRA_Status.CallBack) = 0 Then
                     Dim Fifo_Answer_Int(MemoryMap_DRANETRA_CB.MemoryLength \ 2 - 1) As Int16
                     Dim Zeiger As Integer = 0    'Zeiger auf ersten freien Platz
@@ -624,6 +629,12 @@ Module Mod_DRANETRA
                     ' Entry layout: GR, PV, Anzahl, then Offset for the array types whose offset the
                     ' host reads (8, 9, 12, 13), then Anzahl values. Word 0 holds the total length.
                     For Each t As VDF_VAR In Aufträge_CallBack
+                        Dim Länge As Integer = 3 + t.Anzahl
+                        Select Case VDF(t.GR, t.PV).VariablenTyp
+                            Case VDF_VarTypen.VDF_ARRAY_OF_INTEGER, VDF_VarTypen.VDF_ARRAY_OF_WORD, VDF_VarTypen.VDF_ARRAY_OF_BIT, VDF_VarTypen.VDF_ARRAY_OF_BYTE
+                                Länge += 1
+                        End Select
+                        If Zeiger + Länge > Fifo_Answer_Int.Length - 1 Then Exit For
                         Zeiger += 1
                         Fifo_Answer_Int(Zeiger) = t.GR
                         Zeiger += 1
@@ -652,8 +663,8 @@ Module Mod_DRANETRA
 
                     ' The host learns the number of entries here and clears this word when done
                     ' (see ClearCB).
-                    MyStatusInt16(SM_DRANETRA_Status.CallBack) = Aufträge_CallBack.Count
-                    Aufträge_CallBack.Clear()
+                    MyStatusInt16(SM_DRANETRA_Status.CallBack) = AnzahlEinträge
+                    Aufträge_CallBack.RemoveRange(0, Math.Max(AnzahlEinträge, 1))
                     bStatusInt16Changed = True
                     CopyToMemory(MemoryMap_DRANETRA_CB, Fifo_Answer_Int, 0, Fifo_Answer_Int.Length)
 
@@ -905,6 +916,7 @@ Module Mod_DRANETRA
                                 writeDebug("add Job read: (" & n.GR & "/" & n.PV & ") " & n.InterfaceID & "%3A" & n.ID)
                                 SyncLock AuftragsQLock
                                     AuftragsQ.Enqueue(n)
+                                    HTTPQ_Count = AuftragsQ.Count
                                 End SyncLock
                             End If
                             ' The reply carries no data. The values arrive later through the
@@ -945,6 +957,7 @@ Module Mod_DRANETRA
                                 writeDebug("add Job write: (" & n.GR & "/" & n.PV & ") " & n.InterfaceID & "%3A" & n.ID)
                                 SyncLock AuftragsQLock
                                     AuftragsQ.Enqueue(n)
+                                    HTTPQ_Count = AuftragsQ.Count
                                 End SyncLock
                             End If
                             iVKKDat(25) = 0 ' Größe in Anzahl schreiben
@@ -962,8 +975,12 @@ Module Mod_DRANETRA
             iVKKDat(7) = 0
             iVKKDat(8) = 10000 + 1
             CopyToMemory(MemoryMap_DRANETRA_Job_Write, iVKKDat, 0, iVKKDat.Length)
+            Exit Sub
         End Try
         resString = "kein copy to memory: " & gAuftrag.AuftragNR & " " & gAuftrag.Auftragstyp & " " & gAuftrag.GlobalName
+        iVKKDat(7) = 0
+        iVKKDat(8) = 10000 + 1
+        CopyToMemory(MemoryMap_DRANETRA_Job_Write, iVKKDat, 0, iVKKDat.Length)
     End Sub
     ''' <summary>
     ''' A length of 0 or less means "to the end of the buffer".
@@ -1151,6 +1168,7 @@ Module Mod_DRANETRA
                                                 ' this one is taken, the whole backlog is dropped.
                                                 If AuftragsQ.Count > 1000 Then
                                                     AuftragsQ.Clear()
+                                                    HTTPQ_Count = 0
                                                 End If
                                             End SyncLock
                                             LastStep = 1

@@ -279,9 +279,9 @@ Module Mod_DRANETRA
             bMemoryMap_DRANETRA_CB = False
         End If
 
-        If bMemoryMap_DRANETRA_Status Then
-            CloseMemory(MemoryMap_DRANETRA_Status)
-            bMemoryMap_DRANETRA_Status = False
+        If bMemoryMap_DRANETRA_Init Then
+            CloseMemory(MemoryMap_DRANETRA_Init)
+            bMemoryMap_DRANETRA_Init = False
         End If
 
     End Sub
@@ -550,6 +550,7 @@ Module Mod_DRANETRA
                     Return True
                 End If
             End If
+            fs.Close()
             Return False
         Else
             Return False
@@ -739,6 +740,9 @@ Module Mod_DRANETRA
                         Dim CB_Pointer As Integer = 0
                         Dim AuftragsPointer As Integer = 0
                         For Each cb In Aufträge_CallBack
+                            Dim Länge As Integer = 3 + cb.Anzahl
+                            If VDF(cb.GR, cb.PV).VarTyp = VDF_VarTypen.VDF_ARRAY_OF_INTEGER Then Länge += 1
+                            If CB_Pointer + Länge > Cb_Telegramm.Length - 1 Then Exit For
                             CB_Pointer += 1
                             Cb_Telegramm(CB_Pointer) = cb.GR
                             CB_Pointer += 1
@@ -761,9 +765,9 @@ Module Mod_DRANETRA
                         Next
                         Cb_Telegramm(0) = CB_Pointer + 1
                         ' Word 3 gets the entry count. Entries queued while it is nonzero stay in
-                        ' the list until CALROZO sets it back to 0 (see ClearCB).
-                        p(SM_DRANETRA_Status.CallBack) = Aufträge_CallBack.Count 'Zwischenspeicher enthält neue Informationen
-                        Aufträge_CallBack.Clear()
+                        ' the list until CALROZO sets it back to 0 (see ClearCB), as do entries that do not fit.
+                        p(SM_DRANETRA_Status.CallBack) = AuftragsPointer 'Zwischenspeicher enthält neue Informationen
+                        Aufträge_CallBack.RemoveRange(0, Math.Max(AuftragsPointer, 1))
                         DB_GeändertFlag = True
                         CopyToMemory(MemoryMap_DRANETRA_CB, Cb_Telegramm, 0, Cb_Telegramm.Length)
                     End If

@@ -266,9 +266,9 @@ Module Mod_DRANETRA
             ModSharedMemory.CloseMemory(MemoryMap_DRANETRA_CB)
             bMemoryMap_DRANETRA_CB = False
         End If
-        If bMemoryMap_DRANETRA_Status = True Then
-            ModSharedMemory.CloseMemory(MemoryMap_DRANETRA_Status)
-            bMemoryMap_DRANETRA_Status = False
+        If bMemoryMap_DRANETRA_Init = True Then
+            ModSharedMemory.CloseMemory(MemoryMap_DRANETRA_Init)
+            bMemoryMap_DRANETRA_Init = False
         End If
     End Sub
 
@@ -768,6 +768,7 @@ Module Mod_DRANETRA
                     Return True
                 End If
             End If
+            rdr.Close()
         End If
         Return False
     End Function

@@ -163,9 +163,9 @@ Partial Module Mod_DRANETRA
             bMemoryMap_DRANETRA_CB = False
         End If
 
-        If bMemoryMap_DRANETRA_Status Then
-            CloseMemory(MemoryMap_DRANETRA_Status)
-            bMemoryMap_DRANETRA_Status = False
+        If bMemoryMap_DRANETRA_Init Then
+            CloseMemory(MemoryMap_DRANETRA_Init)
+            bMemoryMap_DRANETRA_Init = False
         End If
 
     End Sub
@@ -547,6 +547,7 @@ Partial Module Mod_DRANETRA
                     Return True
                 End If
             End If
+            fs.Close()
             Return False
         Else
             Return False

@@ -421,9 +421,9 @@ Module Mod_DRANETRA
             bMemoryMap_DRANETRA_CB = False
         End If
 
-        If bMemoryMap_DRANETRA_Status = True Then
-            ModSharedMemory.CloseMemory(MemoryMap_DRANETRA_Status)
-            bMemoryMap_DRANETRA_Status = False
+        If bMemoryMap_DRANETRA_Init = True Then
+            ModSharedMemory.CloseMemory(MemoryMap_DRANETRA_Init)
+            bMemoryMap_DRANETRA_Init = False
         End If
 
 
@@ -963,14 +963,15 @@ Module Mod_DRANETRA
                     If DRANETRA_Status(SM_DRANETRA_Status.CallBack) = 0 Then 'schaue nach ob der Shared Memory Bereich leer ist
                         ' 8192 bytes give 4096 words. Word 0 is the length, so all entries
                         ' together may use at most 4095 words. Each entry takes 4 + Anzahl words.
-                        ' Six WMTORD entries of 624 words (3744) fit; a seventh runs past the end
-                        ' of the array.
+                        ' Six WMTORD entries of 624 words (3744) fit; a seventh waits for the next
+                        ' batch.
                         Dim CB_MasterTelegramm(MemoryMap_DRANETRA_CB.MemoryLength \ 2 - 1) As Short
                         Dim CB_TeleIndex As Integer = 0
                         Dim CB_Telegramm As Integer = 0
                         Dim Auftrag As Mod_DRANETRA.VDF_VAR
                         Dim Index As Integer
                         For Each Auftrag In Aufträge_CallBack
+                            If CB_TeleIndex + 4 + Auftrag.Anzahl > CB_MasterTelegramm.Length - 1 Then Exit For
                             CB_TeleIndex = CB_TeleIndex + 1
                             CB_MasterTelegramm(CB_TeleIndex) = Auftrag.GR
                             CB_TeleIndex = CB_TeleIndex + 1
@@ -996,8 +997,8 @@ Module Mod_DRANETRA
                             CB_Telegramm = CB_Telegramm + 1
                         Next
                         CB_MasterTelegramm(0) = CB_TeleIndex + 1 ' Länge bestimmen
-                        DRANETRA_Status(SM_DRANETRA_Status.CallBack) = Aufträge_CallBack.Count 'Anzahl der Antwort Telegramme nach unten Schreiben
-                        Aufträge_CallBack.Clear() 'lösche die Aufträge Liste
+                        DRANETRA_Status(SM_DRANETRA_Status.CallBack) = CB_Telegramm 'Anzahl der Antwort Telegramme nach unten Schreiben
+                        Aufträge_CallBack.RemoveRange(0, Math.Max(CB_Telegramm, 1)) 'lösche die Aufträge Liste
                         Antwort = True
                         ' The telegram is copied to the CB area before the status write below
                         ' makes the CallBack count visible, so the control system never sees a new

@@ -175,9 +175,9 @@ Public Module Mod_DRANETRA
             bMemoryMap_DRANETRA_CB = False
         End If
 
-        If bMemoryMap_DRANETRA_Status = True Then
-            ModSharedMemory.CloseMemory(MemoryMap_DRANETRA_Status)
-            bMemoryMap_DRANETRA_Status = False
+        If bMemoryMap_DRANETRA_Init = True Then
+            ModSharedMemory.CloseMemory(MemoryMap_DRANETRA_Init)
+            bMemoryMap_DRANETRA_Init = False
         End If
 
     End Sub
@@ -557,12 +557,15 @@ Public Module Mod_DRANETRA
                     ' The callback block layout is: word 0 holds the number of words used
                     ' including itself, then for each entry GR, PV, Anzahl, then Offset (only for
                     ' array-of-integer variables), then Anzahl values. Example: one scalar entry
-                    ' GR 1, PV 5, value 3 gives 5, 1, 5, 1, 3. The whole batch must fit into the
-                    ' 4096 words of the 8192-byte map.
+                    ' GR 1, PV 5, value 3 gives 5, 1, 5, 1, 3. Entries that do not fit into the
+                    ' 4096 words of the 8192-byte map wait for the next batch.
                     Dim sm_Inhalt_CB((MemoryMap_DRANETRA_CB.MemoryLength \ 2) - 1) As Int16
                     Dim CallBackAdress As Integer = 0
                     Dim AuftragErledigt As Integer = 0
                     For Each Parameter As VDF_VAR In Aufträge_CallBack
+                        Dim Länge As Integer = 3 + Parameter.Anzahl
+                        If VDF(Parameter.GR, Parameter.PV).VariablenTyp = 8 Then Länge += 1
+                        If CallBackAdress + Länge > sm_Inhalt_CB.Length - 1 Then Exit For
                         CallBackAdress += 1
                         sm_Inhalt_CB(CallBackAdress) = CInt(Parameter.GR)
                         CallBackAdress += 1
@@ -591,8 +594,8 @@ Public Module Mod_DRANETRA
                     sm_Inhalt_CB(0) = CallBackAdress + 1
                     ' The CallBack word carries the number of entries in the batch, not the number
                     ' of words.
-                    sm_Inhalt(SM_DRANETRA_Status.CallBack) = CInt(Aufträge_CallBack.Count)
-                    Aufträge_CallBack.Clear()
+                    sm_Inhalt(SM_DRANETRA_Status.CallBack) = CInt(AuftragErledigt)
+                    Aufträge_CallBack.RemoveRange(0, Math.Max(AuftragErledigt, 1))
                     StatusChanged = True
 
                     ModSharedMemory.CopyToMemory(MemoryMap_DRANETRA_CB, sm_Inhalt_CB, 0, sm_Inhalt_CB.Length)
