@@ -112,6 +112,7 @@ Public Class DRANETRA_Type
                 Exit Sub
             End If
 
+            If SerialPort.IsOpen Then SerialPort.Close()
             SerialPort.PortName = "COM" + iVKKInit(1).ToString + ":"   ' weiverewendet im manchen Readline bei WINCE
             If SerialPort.IsOpen Then SerialPort.Close()
 
@@ -246,6 +247,7 @@ Public Class DRANETRA_Type
 
 
         Catch ex As Exception
+            iVKKInit(9) = 1007
             m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Error DRANETRA_INIT " + ex.ToString, 0, MyArray)
         End Try
 
@@ -509,12 +511,12 @@ Public Class DRANETRA_Type
                                 Dim s As String = ""
                                 m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "sending...", 0, MyArray)
                                 If SerialPort.IsOpen Then
-                                    ' A ReDim with upper bound Anzahl*2 makes Anzahl*2 + 1 bytes,
-                                    ' the last one 0. A Sendlength above 0 resizes the array to
+                                    ' A ReDim with upper bound Anzahl*2 - 1 makes Anzahl*2 bytes.
+                                    ' A Sendlength above 0 resizes the array to
                                     ' exactly that many bytes, padding with 0 if it is longer.
-                                    ' Example: Anzahl 3 gives 7 bytes, and Sendlength 5 sends the
+                                    ' Example: Anzahl 3 gives 6 bytes, and Sendlength 5 sends the
                                     ' first 5.
-                                    ReDim DasSollteSein(gAuftrag.Anzahl * 2)
+                                    ReDim DasSollteSein(gAuftrag.Anzahl * 2 - 1)
                                     For b = 0 To gAuftrag.Anzahl - 1
                                         ' BitConverter gives the low byte first on this platform.
                                         ' The swap sends the high byte first, matching how B2I
@@ -549,7 +551,7 @@ Public Class DRANETRA_Type
                                         iWert1(1) = EventStatus.GR
                                         iWert1(2) = EventStatus.PV
                                         iWert1(3) = EventStatus.Anzahl
-                                        iWert1(4) = EventStatus.Wert
+                                        iWert1(4) = m_Status
                                         EventStatus.Wert = m_Status
                                         m_DRANETRA_Status.DRANETRA_Ereignis(m_KanalNR, iWert1)
                                     End If
@@ -570,7 +572,7 @@ Public Class DRANETRA_Type
                                         iWert1(1) = EventStatus.GR
                                         iWert1(2) = EventStatus.PV
                                         iWert1(3) = EventStatus.Anzahl
-                                        iWert1(4) = EventStatus.Wert
+                                        iWert1(4) = m_Status
                                         EventStatus.Wert = m_Status
                                         m_DRANETRA_Status.DRANETRA_Ereignis(m_KanalNR, iWert1)
                                     End If
@@ -669,6 +671,7 @@ Public Class DRANETRA_Type
     Private Buffer As String = String.Empty
     Private ByteBuffer() As Byte = New Byte((2048)) {}
     Private ByteBufferlength As Integer
+    Private ReadOnly BufferLock As New Object
     Public WithEvents SerialPort As New IO.Ports.SerialPort
     Private SK_Status() As Short = New Short(255) {}   ' Session-Data-Kopie
 
@@ -681,12 +684,14 @@ Public Class DRANETRA_Type
 
     Private Sub LeereBuffer()
         Buffer = ""
-        ByteBufferlength = 0
-        EventReceiveLength.Wert = 0
-        ' Only the first 1024 bytes are cleared, which is the part HoleDaten ever fills.
-        For i As Integer = 0 To 1023
-            ByteBuffer(i) = Nothing
-        Next
+        SyncLock BufferLock
+            ByteBufferlength = 0
+            EventReceiveLength.Wert = 0
+            ' Only the first 1024 bytes are cleared, which is the part HoleDaten ever fills.
+            For i As Integer = 0 To 1023
+                ByteBuffer(i) = Nothing
+            Next
+        End SyncLock
         If EventReceive.Aktiv = 1 Then
 
 
@@ -763,13 +768,14 @@ Public Class DRANETRA_Type
             SK_Status(1) = z1
             Dim z2 As Integer = SerialPort.Read(b3, 0, z1)
             If b3.Length > 0 And z2 > 0 Then
-                If DebugMode Then Buffer += System.Text.Encoding.ASCII.GetString(b3, 0, b3.Length)
+                If DebugMode Then Buffer += System.Text.Encoding.ASCII.GetString(b3, 0, z2)
                 ' A chunk that would bring the total to 1024 or more is dropped whole, though it
                 ' has already been taken from the port. Example: with 1000 bytes buffered, 30 new
                 ' bytes fail 1000 < 994 and are lost.
-                If ByteBufferlength < 1024 - z1 Then
-                    Array.Copy(b3, 0, ByteBuffer, ByteBufferlength, z1)
-                    ByteBufferlength = ByteBufferlength + z1
+                SyncLock BufferLock
+                If ByteBufferlength < 1024 - z2 Then
+                    Array.Copy(b3, 0, ByteBuffer, ByteBufferlength, z2)
+                    ByteBufferlength = ByteBufferlength + z2
                     If DebugMode Then
                         m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "bytebufferlength=" + ByteBufferlength.ToString, 0, MyArray)
                         Dim s As String
@@ -780,6 +786,7 @@ Public Class DRANETRA_Type
 
                     End If
                 End If
+                End SyncLock
             End If
 
             ' Each push resends the whole buffer from index 0, not only the new bytes. Bytes go
@@ -804,7 +811,7 @@ Public Class DRANETRA_Type
 
                     ' Counts arriving bytes only while a receive variable is registered.
                     ' LeereBuffer sets it back to 0.
-                    EventReceiveLength.Wert = EventReceiveLength.Wert + z1
+                    EventReceiveLength.Wert = EventReceiveLength.Wert + z2
                     For i As Integer = 0 To zz - 1
                         Dim x1, x2 As Byte
                         Dim y As Short
