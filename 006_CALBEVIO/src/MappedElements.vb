@@ -199,7 +199,7 @@ Public Class InputList
             For i = 0 To TextInputs.Length - 1
                 Dim TempInputElement As New InputElement
                 Dim TextInputElements() As String = TextInputs(i).Split(";")
-                If TextInputElements.Length > 6 Then
+                If TextInputElements.Length > 7 Then
                     TempInputElement.ID = CInt(TextInputElements(0))
                     TempInputElement.Name = CStr(TextInputElements(1))
                     TempInputElement.InputIDNr = CStr(TextInputElements(2))
@@ -218,7 +218,7 @@ Public Class InputList
         Else
             Dim TempInputElement As New InputElement
             Dim TextInputElements() As String = Text.Split(";")
-            If TextInputElements.Length > 6 Then
+            If TextInputElements.Length > 7 Then
                 TempInputElement.ID = CInt(TextInputElements(0))
                 TempInputElement.Name = CStr(TextInputElements(1))
                 TempInputElement.InputIDNr = CStr(TextInputElements(2))
