@@ -92,6 +92,7 @@ Public Class frm_Debug
             resString = ""
             glb_Info = ""
             Command_Debug = ""
+            DebugString = ""
         End If
 
         ' End terminates the whole process, not just this form.
