@@ -314,10 +314,10 @@ Public Class cFB
             Loop While nFirstSecondRead = nFirstSecond
 
             ' Environment.TickCount turns negative after its signed 32-bit wrap, and Mod then
-            ' yields a negative remainder. Taking the absolute value keeps the offset in 0 to 999.
+            ' yields a negative remainder. Adding 1000 keeps the offset in 0 to 999.
             MilliSeconds_offset = Environment.TickCount Mod 1000
             If MilliSeconds_offset < 0 Then
-                MilliSeconds_offset = MilliSeconds_offset * -1
+                MilliSeconds_offset = MilliSeconds_offset + 1000
             End If
         End If
     End Sub
@@ -327,10 +327,10 @@ Public Class cFB
         ' 1000 + 250 - 300 = 950 ms. Tick 1700 gives 700 - 300 = 400 ms.
         Dim nTickCount As Integer = Environment.TickCount Mod 1000
         If nTickCount < 0 Then
-            nTickCount = nTickCount * -1
+            nTickCount = nTickCount + 1000
         End If
         Dim nMilliSeconds As Integer
-        If nTickCount > MilliSeconds_offset Then
+        If nTickCount >= MilliSeconds_offset Then
             nMilliSeconds = nTickCount - MilliSeconds_offset
         Else
             nMilliSeconds = 1000 + nTickCount - MilliSeconds_offset
