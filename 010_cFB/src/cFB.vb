@@ -250,7 +250,7 @@ Public Class cFB
             'Get the offset mod 1000 to set up the function.  
             MilliSeconds_offset = Environment.TickCount Mod 1000
             If (MilliSeconds_offset < 0) Then
-                MilliSeconds_offset *= -1
+                MilliSeconds_offset += 1000
             End If
         End If
     End Sub
@@ -261,10 +261,10 @@ Public Class cFB
         Dim iReturn As Int32
 
         If (iTick < 0) Then
-            iTick *= -1
+            iTick += 1000
         End If
 
-        If (iTick > MilliSeconds_offset) Then
+        If (iTick >= MilliSeconds_offset) Then
             iReturn = iTick - MilliSeconds_offset
         Else
             iReturn = 1000 + iTick - MilliSeconds_offset
