@@ -186,6 +186,10 @@ Public Class cFB
                 ' into Seku_Status_Zaehler and m_Out.
                 AktStatus = VDF.ReadBitB(m_IN(1).GR, m_IN(1).PV, m_IN(1).Offset, m_IN(1).Anzahl)
                 AktSeku = Second(Now())
+                If (AktStatus > 15) Then
+                    Seku_Speicher = AktSeku
+                    Exit Function
+                End If
                 ' The counter is reloaded from its output on every execution. A value written to
                 ' that output elsewhere is continued from, not replaced by a cached count.
                 Seku_Status_Zaehler(AktStatus) = VDF.ReadDint(m_Out(AktStatus + 1).GR, m_Out(AktStatus + 1).PV)
@@ -218,7 +222,7 @@ Public Class cFB
                         VDF.WriteDint(m_Out(AktStatus + 1).GR, m_Out(AktStatus + 1).PV, Seku_Status_Zaehler(AktStatus), 0)
                     End If
                 End If
-                Seku_Speicher = Second(Now())
+                Seku_Speicher = AktSeku
             End If
         Catch ex As Exception
             ' Exceptions are not rethrown. The text is exposed through FB_ErrorText, and the
@@ -250,7 +254,7 @@ Public Class cFB
             MilliSeconds_offset = System.Environment.TickCount Mod 1000
             ' TickCount turns negative after about 24.9 days of uptime, and Mod keeps the sign, so
             ' the remainder is made positive.
-            If (MilliSeconds_offset < 0) Then MilliSeconds_offset *= -1
+            If (MilliSeconds_offset < 0) Then MilliSeconds_offset += 1000
         End If
 
     End Sub
@@ -259,13 +263,13 @@ Public Class cFB
     ''' <summary>
     ''' Milliseconds since the last second edge, derived from TickCount. With offset 300: tc 450
     ''' gives 150, and tc 100 gives 1000 + 100 - 300 = 800. When tc equals the offset the result is
-    ''' 1000, which is clamped to 999.
+    ''' 0.
     ''' </summary>
     Private Function Milliseconds() As Integer
         Dim ms As Integer
         Dim tc As Integer = System.Environment.TickCount Mod 1000
-        If (tc < 0) Then tc *= -1
-        If (tc > MilliSeconds_offset) Then
+        If (tc < 0) Then tc += 1000
+        If (tc >= MilliSeconds_offset) Then
             ms = tc - MilliSeconds_offset
         Else
             ms = 1000 + tc - MilliSeconds_offset
