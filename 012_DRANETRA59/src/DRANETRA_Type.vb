@@ -110,11 +110,12 @@ Public Class DRANETRA_Type
                 S5_ISO_Mode = True
             End If
             Dim i As Integer
-            ' Stations that already have a socket are sent back to state 1, so their next job
-            ' connects again.
-            For i = 0 To 255
+            ' Stations that already have a socket are closed and sent back to state 0, so their
+            ' next job connects again with a new client.
+            For i = 0 To 256
                 If SK(i).Status <> 0 Then
-                    SK(i).Status = 1
+                    SK(i).SK.Close()
+                    SK(i).Status = 0
                 End If
             Next
         Catch ex As Exception
@@ -171,9 +172,10 @@ Public Class DRANETRA_Type
     Public Sub DRANETRA_Beenden(ByRef iVKKInit() As Short) Implements Schnittstellen.iDRANETRA_Type.DRANETRA_Beenden
         Try
             Dim i As Short
-            For i = 1 To 255
+            For i = 0 To 256
                 If SK(i).Status <> 0 Then
                     SK(i).SK.Close()
+                    SK(i).Status = 0
                 End If
             Next
             DebugMode = False
@@ -309,6 +311,7 @@ Public Class DRANETRA_Type
                 ' The limit is 230 bytes, i.e. at most 115 words per job.
                 If (gAuftrag.Anzahl * 2) > maxlen Then
                     m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "block is >230 bytes , change VDF !!", 0, MyArray)
+                    IsRunning = False
                     m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, RetCode2, 10000 + iii, MyArray)
                     Exit Sub
                 End If
@@ -335,6 +338,10 @@ Public Class DRANETRA_Type
                         ' The send length is the 16 header bytes, plus 7 in ISO mode, plus two per
                         ' written word.
                         RetCode1 = RetCode1 + (2 * gAuftrag.Anzahl)
+                        If S5_ISO_Mode Then
+                            Puffer(2) = GetHighByte(RetCode1)
+                            Puffer(3) = GetLowByte(RetCode1)
+                        End If
                         GlbAnzahl = 22
                 End Select
                 Dim RetCode4 As String
@@ -378,7 +385,7 @@ Public Class DRANETRA_Type
                 iii = 2
                 S = Nothing
                 If EmpfLaenge > 0 Then
-                    If EmpfLaenge >= 9 Then
+                    If EmpfLaenge >= 10 AndAlso (Not S5_ISO_Mode OrElse EmpfLaenge >= 17) Then
                         Dim iTen As Integer
                         Dim iBit As Short
                         iTen = 0
@@ -418,6 +425,8 @@ Public Class DRANETRA_Type
                             ' Any code other than 255 goes to the host as error 10000 plus that
                             ' code.
                             If iBit <> 255 Then
+                                IsRunning = False
+                                Ergebnis = ""
                                 m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, ("SPS-ERROR " & " "), 10000 + iBit, MyArray)
                                 Exit Sub
                             End If
@@ -487,7 +496,8 @@ Public Class DRANETRA_Type
                         If gAuftrag.Auftragstyp = 3 Then
                             IsRunning = False
                             Ergebnis = ""
-                            m_DRANETRA_Status.DRANETRA_AuftragFertig(m_KanalNR, m_AuftragNR, MyArray)
+                            iii = 5
+                            m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, RetCode2, 10000 + iii, MyArray)
                             Exit Sub
                         End If
                     End If
@@ -499,13 +509,23 @@ Public Class DRANETRA_Type
             Ergebnis = ""
             iii = 9
             m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, z1.ToString & " " & ex.ToString, 10000 + iii, MyArray)
+            Try
+                If SK(gAuftrag.Station).Status <> 0 Then
+                    SK(gAuftrag.Station).SK.Close()
+                    SK(gAuftrag.Station).Status = 0
+                End If
+            Catch
+            End Try
             Exit Sub
         End Try
 
-        ' Reached only when no reply branch reported; state 1 makes the next job connect again.
+        ' Reached only when no reply branch reported; the client is closed and state 0 makes the
+        ' next job connect again with a new one.
         IsRunning = False
         Ergebnis = ""
-        SK(gAuftrag.Station).Status = 1
+        SK(gAuftrag.Station).SK.Close()
+        SK(gAuftrag.Station).Status = 0
+        m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "no reply from " & SK(gAuftrag.Station).Adresse, 10000 + iii, MyArray)
         Exit Sub
     End Sub
     ''' <summary>
