@@ -190,9 +190,6 @@ Public Class cFB
                 If m_IN(iIndex).Anzahl = 32 Then EndWert = VDF.ReadDint(m_IN(iIndex).GR, m_IN(iIndex).PV)
             End If
 
-            ' Anfangswert gleich Endwert, Berechnungen nicht ausführen
-            If IstWert = EndWert Then Exit Function
-
             ' Datenbank-Werte holen, 3. dym. Parameter (Schrittwert)
             iIndex = 6
             If m_IN(iIndex).Konstante IsNot Nothing AndAlso m_IN(iIndex).Konstante.Length > 0 Then
@@ -239,12 +236,18 @@ Public Class cFB
                     If m_Out(2).Anzahl = 1 Then
                         VDF.WriteBitB(m_Out(2).GR, m_Out(2).PV, CInt(m_Out(2).Offset), 1, 0, 0)
                     End If
+                    If m_Out(3).Anzahl = 1 Then
+                        VDF.WriteBitB(m_Out(3).GR, m_Out(3).PV, CInt(m_Out(3).Offset), 1, 0, 0)
+                    End If
 
                     'Selbsthaltung entfernen
                     Timer_Gestartet = False
                     Exit Function
                 End If
             End If
+
+            ' Anfangswert gleich Endwert, Berechnungen nicht ausführen
+            If IstWert = EndWert Then Exit Function
 
 
             ' ===============================================================================
@@ -297,6 +300,9 @@ Public Class cFB
                 Timer_Gestartet = True
                 WertAlt = IstWert
                 HilfsBit = False
+                If m_Out(3).Anzahl = 1 Then
+                    VDF.WriteBitB(m_Out(3).GR, m_Out(3).PV, CInt(m_Out(3).Offset), 1, 0, 0)
+                End If
             End If
 
 
@@ -401,6 +407,9 @@ Public Class cFB
                 Catch ex As Exception
 
                 End Try
+                If m_Out(3).Anzahl = 1 Then
+                    VDF.WriteBitB(m_Out(3).GR, m_Out(3).PV, CInt(m_Out(3).Offset), 1, 0, 0)
+                End If
                 'Ausgangswert setzen
 
                 iIndex = 1
@@ -445,7 +454,7 @@ Public Class cFB
             End While
             MilliSeconds_offset = Environment.TickCount Mod 1000
             If MilliSeconds_offset < 0 Then
-                MilliSeconds_offset *= -1
+                MilliSeconds_offset += 1000
             End If
         End If
     End Sub
@@ -459,11 +468,11 @@ Public Class cFB
         Dim result As Integer
         Dim CurrentNumber As Integer = Environment.TickCount Mod 1000
 
-        ' TickCount turns negative after it wraps, and Mod keeps the sign, so the remainder is
-        ' flipped into the range 0 to 999.
-        If CurrentNumber < 0 Then CurrentNumber *= -1
+        ' TickCount turns negative after it wraps, and Mod keeps the sign, so 1000 is added to
+        ' bring the remainder into the range 0 to 999.
+        If CurrentNumber < 0 Then CurrentNumber += 1000
 
-        If CurrentNumber > MilliSeconds_offset Then
+        If CurrentNumber >= MilliSeconds_offset Then
 
             result = CurrentNumber - MilliSeconds_offset
         Else
