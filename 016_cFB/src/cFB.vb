@@ -268,7 +268,7 @@ Public Class cFB
                 ' counting. The call that sees it done also returns, so counting starts with the
                 ' next call.
                 Dim Hwert As Object = VDF.ReadInt(999, 988)
-                If Hwert And 1 = 1 Then CALROZOHochlaufFertig = True
+                If (Hwert And 1) = 1 Then CALROZOHochlaufFertig = True
                 Exit Function
             End If
 
@@ -478,7 +478,7 @@ Public Class cFB
                     For widx = 0 To anzWorte
                         VDF.WriteInt(m_IN(Eingang).GR, m_IN(Eingang).PV + widx, 0, 0)           'Stillstandsgrund für 1 Minute aufnehmen
                     Next
-                    iStillstBit(letzStillstGrund - 1) = False
+                    If letzStillstGrund > 0 Then iStillstBit(letzStillstGrund - 1) = False
                     letzStillstGrund = 0
                     StillStGrundSpeicher = 0
                     Stillstandsgrund = 0
@@ -530,9 +530,9 @@ Public Class cFB
 
             ' Start Schichtwechsel
             If Schichtspeicher <> Schicht Then
+                If Schicht >= 0 Then Schichtwechsel = True
                 If Schicht < 0 Then Schicht = 0
                 If Schicht > 3 Then Schicht = 3
-                Schichtwechsel = True
                 ' The old shift's top ten and OEE must be written before its counters are copied
                 ' to row 4 and the new shift's row is cleared. They must also come before
                 ' SchichtBegSek is reset, because they use the old shift start.
@@ -566,10 +566,9 @@ Public Class cFB
                 SchiBegMonat(4) = SchiBegMonat(Schichtspeicher)
                 SchiBegStunde(4) = SchiBegStunde(Schichtspeicher)
                 SchiBegMinute(4) = SchiBegMinute(Schichtspeicher)
-                ' Row 4 stores production and total downtime in minutes, while its reason columns
-                ' stay in seconds.
-                iProdZaehler(4) = CShort(iProdZaehler(Schichtspeicher) / 60)
-                iStillStGesSum(4) = CShort(iStillStGesSum(Schichtspeicher) / 60)
+                ' Row 4 keeps seconds like the shift rows; Top10_Update gives them as minutes.
+                iProdZaehler(4) = iProdZaehler(Schichtspeicher)
+                iStillStGesSum(4) = iStillStGesSum(Schichtspeicher)
                 Top10_Update(4)
 
                 If ToOpTime(Schichtspeicher) > 0 Then
@@ -618,6 +617,7 @@ Public Class cFB
                 If VDF.Array_Length(m_Out(Ausgang).GR, m_Out(Ausgang).PV) > 148 Then
                     ' Seconds since shift start, written to slots 146/147.
                     Wert = Microsoft.VisualBasic.DateAndTime.Timer - SchichtBegSek
+                    If Wert < 0 Then Wert += 86400
                     Int32ToInt16(Wert, hWort, lWort)
                     VDF.WriteArrayItem(m_Out(Ausgang).GR, m_Out(Ausgang).PV, 146, hWort)
                     VDF.WriteArrayItem(m_Out(Ausgang).GR, m_Out(Ausgang).PV, 147, lWort)
@@ -668,8 +668,8 @@ Public Class cFB
                     End If
                 End If
 
-                ' Taken from the clock again rather than from AktSeku.
-                Seku_Speicher = Second(Now)
+                ' Taken from AktSeku, the second this tick counted up to.
+                Seku_Speicher = AktSeku
                 If ChangeInStatus = True Then
                     Ausgang = 6
                     If m_Out(Ausgang).Anzahl = 1 Then VDF.WriteBitB(m_Out(Ausgang).GR, m_Out(Ausgang).PV, m_Out(Ausgang).Offset, 1, 1, 0)     'Statusänderung
@@ -684,6 +684,7 @@ Public Class cFB
                 ' Minutes since shift start, rounded into Int16. OEE is only computed once at
                 ' least one minute has passed.
                 BLoadingTime = (Microsoft.VisualBasic.DateAndTime.Timer - SchichtBegSek) / 60
+                If BLoadingTime < 0 Then BLoadingTime += 1440
                 If BLoadingTime > 0 Then
                     OEE_Eing_lesen()
                     Dim BActualOut As Integer
@@ -746,8 +747,10 @@ Public Class cFB
             Hwerte = CShort((Microsoft.VisualBasic.DateAndTime.Timer - SchichtBegSek) / 60)     'Minuten berechnen
             ' Unaccounted minutes are written only when elapsed time exceeds counted production
             ' plus downtime by more than 31 seconds.
-            If (Microsoft.VisualBasic.DateAndTime.Timer - SchichtBegSek) > (iProdZaehler(TSchicht) + iStillStGesSum(TSchicht) + 31) Then
-                Rest = CShort((Microsoft.VisualBasic.DateAndTime.Timer - SchichtBegSek - (iProdZaehler(TSchicht) + iStillStGesSum(TSchicht))) / 60)
+            Dim Sek As Integer = Microsoft.VisualBasic.DateAndTime.Timer - SchichtBegSek
+            If Sek < 0 Then Sek += 86400
+            If Sek > (iProdZaehler(TSchicht) + iStillStGesSum(TSchicht) + 31) Then
+                Rest = CShort((Sek - (iProdZaehler(TSchicht) + iStillStGesSum(TSchicht))) / 60)
                 VDF.WriteArrayItem(m_Out(Ausgang).GR, m_Out(Ausgang).PV, 34, Rest)
             Else
                 VDF.WriteArrayItem(m_Out(Ausgang).GR, m_Out(Ausgang).PV, 34, 0)
