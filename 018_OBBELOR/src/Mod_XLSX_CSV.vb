@@ -43,7 +43,7 @@ Module Mod_XLSX_CSV
                 ' separator used when writing CSV.
                 Dim t(,) As String = ReadCSV(sourcefile, ";")
                 If t IsNot Nothing Then
-                    WriteXLSX(destinationfile, t, tablename)
+                    If WriteXLSX(destinationfile, t, tablename) = 0 Then MsgBox("error writing xlsx " & destinationfile)
                 Else
                     MsgBox("error reading csv " & sourcefile)
                 End If
@@ -54,7 +54,7 @@ Module Mod_XLSX_CSV
             If sourcefile.ToLower.EndsWith(".xls") OrElse sourcefile.ToLower.EndsWith(".xlsx") Then
                 Dim t(,) As String = ReadXLSX(sourcefile, tablename)
                 If t IsNot Nothing Then
-                    WriteCSV(destinationfile, t, Trenner)
+                    If WriteCSV(destinationfile, t, Trenner) = 0 Then MsgBox("error writing csv " & destinationfile)
                 Else
                     MsgBox("error reading xlsx " & sourcefile)
                 End If
@@ -130,8 +130,9 @@ Module Mod_XLSX_CSV
 
 
             ' The package is opened read-only and shares only reading. A file held open for
-            ' writing elsewhere raises IOException, which the outer catch turns into Nothing.
-            ' Other exceptions, such as a sheet with no rows at ElementAt(0), are not caught here.
+            ' writing elsewhere raises IOException, and a file that is no zip package raises
+            ' FileFormatException; the outer catches turn both into Nothing. A sheet with no rows
+            ' also returns Nothing. Other exceptions are not caught here.
             package = System.IO.Packaging.Package.Open(Filename, FileMode.Open, FileAccess.Read, FileShare.Read)
 
             workbook = SpreadsheetDocument.Open(package)
@@ -180,6 +181,7 @@ Module Mod_XLSX_CSV
 
                 sheetData = w_Worksheet.Descendants(Of SheetData).ElementAt(0)
                 ws_count = sheetData.Elements.Count                ' rows in sheet
+                If ws_count = 0 Then Return Nothing
                 Row = sheetData.Elements.ElementAt(0)
                 ColumnCount = Row.Elements.Count                   ' cells in first row
                 Dim myReference As StringValue
@@ -249,11 +251,11 @@ Module Mod_XLSX_CSV
                         Dim c_anzahl As Integer = ROW.Elements.Count
                         Console.WriteLine(c_anzahl.ToString)
                         For Each Cell In ROW.Elements
-                            Console.WriteLine(zeile.ToString & "/" & spalte.ToString & " " & Cell.CellValue.Text)
+                            Console.WriteLine(zeile.ToString & "/" & spalte.ToString & " " & If(Cell.CellValue Is Nothing, "", Cell.CellValue.Text))
                             If zeile <= Feld.GetUpperBound(0) Then
                                 If spalte <= Feld.GetUpperBound(1) Then
                                     Dim teststring As String = ""
-                                    If Cell.CellValue.Text IsNot Nothing Then
+                                    If Cell.CellValue IsNot Nothing AndAlso Cell.CellValue.Text IsNot Nothing Then
                                         Feld(zeile, spalte) = Cell.CellValue.Text
                                     Else
                                         Feld(zeile, spalte) = ""
@@ -340,7 +342,7 @@ Module Mod_XLSX_CSV
                             End Try
 
                             myReference = CType(Cellelement, DocumentFormat.OpenXml.Spreadsheet.CellType).CellReference
-                            If GetCellXY(myReference.Value, posX, posY) = True Then
+                            If myReference IsNot Nothing AndAlso GetCellXY(myReference.Value, posX, posY) = True Then
                                 ' Empty results are not written, so those cells stay Nothing, and
                                 ' WriteCSV writes them as empty fields.
                                 If tstring.Equals("") = False Then
@@ -368,6 +370,10 @@ Module Mod_XLSX_CSV
                 End If
             End Try
 
+
+        Catch ex As System.IO.FileFormatException
+
+            Return Nothing
 
         Catch ex As System.IO.IOException
 
@@ -580,7 +586,7 @@ Module Mod_XLSX_CSV
                     If st_zeile.Length = 1 Then
                         y = (Asc(st_zeile) - 65)
                     ElseIf st_zeile.Length = 2 Then
-                        y = Asc(Mid(Celltext, 1, 1)) - 65
+                        y = Asc(Mid(Celltext, 1, 1)) - 64
                         y *= 26
                         y += (Asc(Mid(Celltext, 2, 1)) - 65)
                     End If
@@ -686,6 +692,7 @@ Module Mod_XLSX_CSV
                 ' detection still reads it as UTF-16.
                 If bytes(1) = 0 Then Return True
             End If
+            Fs.Close()
             Return False
         End If
     End Function
