@@ -318,7 +318,7 @@ Public Class DRANETRA_Type
                     TCBuffer = TCList.Item(newAddress)
                     ' An entry is reused only until VarZeit seconds have passed on the GetSeconds
                     ' scale.
-                    If GetSeconds() > TCBuffer.Timestamp + gAuftrag.VarZeit Then
+                    If GetSeconds() > TCBuffer.Timestamp + gAuftrag.VarZeit Or TCBuffer.Anzahl < gAuftrag.Anzahl Then
                         TCList.Remove(newAddress)
 
                         NewReadneeded = True
@@ -336,6 +336,12 @@ Public Class DRANETRA_Type
                     ' Each timer or counter element comes back as three words. The loop below
                     ' unpacks them in the order Stat, PRE, ACC.
                     BufferStatus = DF1Comm1.ReadAny(newAddress, gAuftrag.Anzahl * 3)
+                    If BufferStatus Is Nothing Then
+                        m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "PV " + gAuftrag.GR.ToString + "/" + gAuftrag.PV.ToString + " Error reading", 10081 _
+                                                  , MyArray)
+                        BinNochDran = False
+                        Exit Sub
+                    End If
 
                     ReDim TCBuffer.Stat(gAuftrag.Anzahl - 1)
                     ReDim TCBuffer.PRE(gAuftrag.Anzahl - 1)
@@ -407,6 +413,12 @@ Public Class DRANETRA_Type
                         ' the selected one is replaced, and all three are written back. This
                         ' leaves the other two words as the controller holds them.
                         BufferStatus = DF1Comm1.ReadAny(newAddress, 3)
+                        If BufferStatus Is Nothing Then
+                            m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Error writing", 10181 _
+                                                      , MyArray)
+                            BinNochDran = False
+                            Exit Sub
+                        End If
                         BufferString = ""
                         For i = 0 To BufferStatus.Length - 1
                             BufferString = BufferString & BufferStatus(i) & " ; "
@@ -440,7 +452,12 @@ Public Class DRANETRA_Type
 
                         m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "W Buffer 3" & BufferString, 0 _
                                                      , MyArray)
-                        DF1Comm1.WriteData(newAddress, 3, SendBuffer)
+                        If DF1Comm1.WriteData(newAddress, 3, SendBuffer) <> 0 Then
+                            m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Error writing", 10181 _
+                                                      , MyArray)
+                            BinNochDran = False
+                            Exit Sub
+                        End If
 
                     Next N
 
