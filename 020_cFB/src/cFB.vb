@@ -359,6 +359,12 @@ Public Class cFB
                         ' timestamps are then stamped with the current time, so the next pass
                         ' compares against the moment of the reset.
                         Array.Clear(ARY, 0, ARY.Length)
+                        Array.Clear(ArraySekundenAktuellerWert, 0, ArraySekundenAktuellerWert.Length)
+                        Array.Clear(ArraySekundenAktuellerWertEintrag, 0, ArraySekundenAktuellerWertEintrag.Length)
+                        Array.Clear(ArrayMinutenAktuellerWert, 0, ArrayMinutenAktuellerWert.Length)
+                        Array.Clear(ArrayMinutenAktuellerWertEintrag, 0, ArrayMinutenAktuellerWertEintrag.Length)
+                        Array.Clear(ArrayStundenAktuellerWert, 0, ArrayStundenAktuellerWert.Length)
+                        Array.Clear(ArrayStundenAktuellerWertEintrag, 0, ArrayStundenAktuellerWertEintrag.Length)
                         ARY(ArDef.Timestamp_Jahr) = aktJahr
                         ARY(ArDef.Timestamp_Monat) = aktMonat
                         ARY(ArDef.Timestamp_Quartal) = aktQuartal
@@ -368,14 +374,14 @@ Public Class cFB
                         ARY(ArDef.Timestamp_Minute) = aktMin
 
                         VDF.WriteArray(m_Out(1).GR, m_Out(1).PV, ARY, 0)
-                        ' Also zeroes the whole arrays of m_Out(10) to m_Out(13) where they
+                        ' Also zeroes the whole arrays of m_Out(9) to m_Out(12) where they
                         ' are wired and hold more than one word.
                         For i As Integer = 0 To 3
-                            If m_Out(10 + i).Anzahl > 0 Then
-                                Dim Anz As Integer = VDF.Array_Length(m_Out(10 + i).GR, m_Out(10 + i).PV)
+                            If m_Out(9 + i).Anzahl > 0 Then
+                                Dim Anz As Integer = VDF.Array_Length(m_Out(9 + i).GR, m_Out(9 + i).PV)
                                 If Anz > 1 Then
                                     Dim TempArray(0 To Anz - 1) As Integer
-                                    VDF.WriteArray(m_Out(10 + i).GR, m_Out(10 + i).PV, TempArray, 0)
+                                    VDF.WriteArray(m_Out(9 + i).GR, m_Out(9 + i).PV, TempArray, 0)
                                     TempArray = Nothing
                                 End If
                             End If
@@ -813,12 +819,13 @@ Public Class cFB
                         Dim tempsumm As Int64
 
                         ' Unlike the other levels there is no counter guard here. The quarter
-                        ' always averages the first three slots of the month history and
+                        ' averages the three month slots of the quarter that just ended and
                         ' divides by 3. Example: 30, 60, 90 gives 60.
+                        Dim q As Integer = ArDef.Monat_01 + (lebQuartal - 1) * 6
                         tempsumm = 0
-                        tempsumm += Int16ToInt32(0, ARY(ArDef.Monat_01), ARY(ArDef.Monat_01 + 1))
-                        tempsumm += Int16ToInt32(0, ARY(ArDef.Monat_02), ARY(ArDef.Monat_02 + 1))
-                        tempsumm += Int16ToInt32(0, ARY(ArDef.Monat_03), ARY(ArDef.Monat_03 + 1))
+                        tempsumm += Int16ToInt32(0, ARY(q), ARY(q + 1))
+                        tempsumm += Int16ToInt32(0, ARY(q + 2), ARY(q + 3))
+                        tempsumm += Int16ToInt32(0, ARY(q + 4), ARY(q + 5))
 
                         ArrTemp = tempsumm \ 3
 
@@ -915,9 +922,9 @@ Public Class cFB
             End While
             MilliSeconds_offset = Environment.TickCount Mod 1000
             ' TickCount turns negative after about 24.9 days of uptime, so Mod can be
-            ' negative; the sign is dropped.
+            ' negative; 1000 is added.
             If MilliSeconds_offset < 0 Then
-                MilliSeconds_offset = MilliSeconds_offset * (-1)
+                MilliSeconds_offset = MilliSeconds_offset + 1000
             End If
         End If
     End Sub
@@ -926,11 +933,11 @@ Public Class cFB
         Dim Ticks As Integer
         Ticks = Environment.TickCount Mod 1000
         If Ticks < 0 Then
-            Ticks = Ticks * (-1)
+            Ticks = Ticks + 1000
         End If
         ' Example: offset 300 and ticks 250 give 1000 + 250 - 300 = 950. Ticks equal to the
-        ' offset give 1000, which is clamped to 999.
-        If Ticks > MilliSeconds_offset Then
+        ' offset give 0.
+        If Ticks >= MilliSeconds_offset Then
             MilliSeconds = Ticks - MilliSeconds_offset
         Else
             MilliSeconds = 1000 + Ticks - MilliSeconds_offset
