@@ -370,9 +370,9 @@ Public Class cFB
 
             MilliSeconds_offset = Environment.TickCount Mod 1000
             ' TickCount turns negative after about 24.9 days of uptime, which makes Mod negative,
-            ' so the sign is dropped.
+            ' so 1000 is added.
             If (MilliSeconds_offset < 0) Then
-                MilliSeconds_offset = MilliSeconds_offset * (-1)
+                MilliSeconds_offset = MilliSeconds_offset + 1000
             End If
         End If
     End Sub
@@ -383,12 +383,11 @@ Public Class cFB
         ms = Environment.TickCount Mod 1000
 
         If (ms < 0) Then
-            ms = ms * (-1)
+            ms = ms + 1000
         End If
         ' Milliseconds since the recorded second boundary, wrapping at 1000. Example: offset 300
-        ' with ms 450 gives 150, and ms 100 gives 800. Ms equal to the offset gives 1000, which is
-        ' clamped to 999.
-        If (ms > MilliSeconds_offset) Then
+        ' with ms 450 gives 150, and ms 100 gives 800. Ms equal to the offset gives 0.
+        If (ms >= MilliSeconds_offset) Then
             result = ms - MilliSeconds_offset
         Else
             result = 1000 + ms - MilliSeconds_offset
