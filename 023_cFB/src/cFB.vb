@@ -357,11 +357,11 @@ Public Class cFB
             'the difference to the actual seconds. So only a vey small drift for
             'miliseconds accumulates with time. 
             MilliSeconds_offset = System.Environment.TickCount() Mod 1000
-            ' After TickCount wraps it is negative, and Mod keeps the sign. The magnitude is taken
+            ' After TickCount wraps it is negative, and Mod keeps the sign. 1000 is added
             ' so the offset stays in 0 to 999.
             If MilliSeconds_offset < 0 Then
 
-                MilliSeconds_offset = -MilliSeconds_offset
+                MilliSeconds_offset += 1000
 
             End If
 
@@ -373,14 +373,14 @@ Public Class cFB
         Dim t As Integer = System.Environment.TickCount() Mod 1000
         If t < 0 Then
 
-            t = -t
+            t += 1000
 
         End If
         ' This gives the milliseconds since the recorded second boundary. Example with offset 300:
         ' t = 450 gives 150, and t = 100 gives 1000 + 100 - 300 = 800. When t equals the offset
-        ' the result is 1000, which is clamped to 999 so the added part never reaches the next
+        ' the result is 0, and the clamp to 999 keeps the added part below the next
         ' second.
-        If t > MilliSeconds_offset Then
+        If t >= MilliSeconds_offset Then
             Offset = t - MilliSeconds_offset
         Else
             Offset = 1000 + t - MilliSeconds_offset
