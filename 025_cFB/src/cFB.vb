@@ -238,10 +238,10 @@ Public Class cFB
             Dim ArrLen As Int32 = 0
             If m_Out(i).Anzahl > 23 Then
                 ArrLen = VDF.Array_Length(m_Out(i).GR, m_Out(i).PV)
-                ' The slot is written only when the array length is at least the index. A
+                ' The slot is written only when the array length is greater than the index. A
                 ' shorter array is left untouched. A 900 s period needs 24 * 3600 / 900 = 96
                 ' entries.
-                If ArrLen >= ausgang6 Then
+                If ArrLen > ausgang6 Then
                     Call VDF.WriteArrayItem(m_Out(i).GR, m_Out(i).PV, ausgang6, ausgang3)
                 End If
             End If
@@ -302,10 +302,9 @@ Public Class cFB
         Dim heute As DateTime = DateTime.Now
 
         vergangeneZeit = heute.Minute() * 60 + DateTime.Now.Second() - rücksetzZeit.Minute() * 60 - rücksetzZeit.Second()
-        ' Outside 0..Messintervall-1 the factor stays 1, so the forecast equals the current
-        ' amount. For example, 20 after 300 of 900 s gives 20 / 0.333 = 60. At exactly 0 s the
-        ' divisor is 0, and the conversion to Int16 throws.
-        If vergangeneZeit > -1 And vergangeneZeit < Messintervall Then
+        ' Below 0 and at a whole multiple of the period the factor stays 1, so the forecast
+        ' equals the current amount. For example, 20 after 300 of 900 s gives 20 / 0.333 = 60.
+        If vergangeneZeit Mod Messintervall > 0 Then
             berechtigungsFaktor = vergangeneZeit Mod Messintervall
             berechtigungsFaktor /= Messintervall
 
