@@ -234,6 +234,8 @@ Public Class cFB
             Dim Error1 As Integer = 1
             VDF.WriteInt(m_Out(7).GR, m_Out(7).PV, Error1)
         Catch ex As Exception
+            p_ErrorString = ex.Message
+            If Not VDF Is Nothing Then VDF.WriteInt(m_Out(7).GR, m_Out(7).PV, 1)
         End Try
 
     End Function
