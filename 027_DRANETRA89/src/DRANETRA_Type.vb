@@ -275,6 +275,7 @@ Public Class DRANETRA_Type
 
             Dim sr As New System.IO.StreamReader(strLogFile & "DRANETRA_89.INI")
             Dim inhalt As String = sr.ReadToEnd()
+            sr.Close()
 
             Dim keywordStartPos As Int32 = 0
             Dim keywordEndPos As Int32 = 0
@@ -283,12 +284,12 @@ Public Class DRANETRA_Type
             'willtopic holen
             Try
                 keyword = "willTopic:"
-                keywordStartPos = inhalt.IndexOf(keyword) + keyword.Length + 1
+                keywordStartPos = inhalt.IndexOf(keyword) + keyword.Length
 
-                If keywordStartPos > -1 Then
+                If inhalt.IndexOf(keyword) > -1 Then
                     keywordEndPos = inhalt.IndexOf(vbCrLf, keywordStartPos)
                     keywordLength = keywordEndPos - keywordStartPos
-                    sWillTopic = inhalt.Substring(keywordStartPos, keywordLength)
+                    sWillTopic = inhalt.Substring(keywordStartPos, keywordLength).Trim
 
                 End If
             Catch
@@ -297,12 +298,12 @@ Public Class DRANETRA_Type
             'Willmessage holen
             Try
                 keyword = "willMsg:"
-                keywordStartPos = inhalt.IndexOf(keyword) + keyword.Length + 1
+                keywordStartPos = inhalt.IndexOf(keyword) + keyword.Length
 
-                If keywordStartPos > -1 Then
+                If inhalt.IndexOf(keyword) > -1 Then
                     keywordEndPos = inhalt.IndexOf(vbCrLf, keywordStartPos)
                     keywordLength = keywordEndPos - keywordStartPos
-                    sWillMsg = inhalt.Substring(keywordStartPos, keywordLength)
+                    sWillMsg = inhalt.Substring(keywordStartPos, keywordLength).Trim
                 End If
             Catch
             End Try
@@ -310,9 +311,9 @@ Public Class DRANETRA_Type
             'willQoS holen
             Try
                 keyword = "willQoS:"
-                keywordStartPos = inhalt.IndexOf(keyword) + keyword.Length + 1
+                keywordStartPos = inhalt.IndexOf(keyword) + keyword.Length
 
-                If keywordStartPos > -1 Then
+                If inhalt.IndexOf(keyword) > -1 Then
                     keywordEndPos = inhalt.IndexOf(vbCrLf, keywordStartPos)
                     keywordLength = keywordEndPos - keywordStartPos
                     iWillQoS = inhalt.Substring(keywordStartPos, keywordLength)
@@ -322,9 +323,9 @@ Public Class DRANETRA_Type
 
             Try
                 keyword = "PunktToKomma:"
-                keywordStartPos = inhalt.IndexOf(keyword) + keyword.Length + 1
+                keywordStartPos = inhalt.IndexOf(keyword) + keyword.Length
 
-                If keywordStartPos > -1 Then
+                If inhalt.IndexOf(keyword) > -1 Then
                     keywordEndPos = inhalt.IndexOf(vbCrLf, keywordStartPos)
                     keywordLength = keywordEndPos - keywordStartPos
                     Select Case CInt(inhalt.Substring(keywordStartPos, keywordLength).Trim)
@@ -341,9 +342,9 @@ Public Class DRANETRA_Type
 
             Try
                 keyword = "ReSendMsgTime:"
-                keywordStartPos = inhalt.IndexOf(keyword) + keyword.Length + 1
+                keywordStartPos = inhalt.IndexOf(keyword) + keyword.Length
 
-                If keywordStartPos > -1 Then
+                If inhalt.IndexOf(keyword) > -1 Then
                     keywordEndPos = inhalt.IndexOf(vbCrLf, keywordStartPos)
                     keywordLength = keywordEndPos - keywordStartPos
                     ResendQoSMessageAfter = CInt(inhalt.Substring(keywordStartPos, keywordLength).Trim)
@@ -416,9 +417,11 @@ Public Class DRANETRA_Type
                     End If
                 End If
             Catch
+                ClientMQTT.Close()
                 If (i < Fehlertoleranz) Then
                     i += 1
                     If DebugMode Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, m_AuftragNR.ToString & " (" & gAuftrag.GR.ToString & "/" & gAuftrag.PV.ToString & ")" & " retry: " & i.ToString, 0, MyArray)
+                    Sleep(100)
                     Continue Do
                 Else
                     i = 0
@@ -572,8 +575,12 @@ Public Class DRANETRA_Type
             selectedListitem = ""
             MessagesSend = 1
             TopicList.Clear()
+            messageStorageList.Clear()
+            TopicList.Add("<----!---->")
+            messageStorageList.Add("<----!---->")
 
             initDone = False
+            connackError = False
 
             useSSLStream = False
             mqttStream.Close()
@@ -1076,6 +1083,16 @@ reconnectBroker:
 
                         Next
 
+                        For i = 0 To TopicList.Count - 1
+                            For t = 0 To TopicList.Count - 1
+                                If t <> i And topicOccurence(i) > -1 And topicOccurence(t) > -1 Then
+                                    If TopicList(t).Length > TopicList(i).Length And topicOccurence(t) <= topicOccurence(i) And topicOccurence(i) + TopicList(i).Length <= topicOccurence(t) + TopicList(t).Length Then
+                                        topicOccurence(i) = -1
+                                    End If
+                                End If
+                            Next
+                        Next
+
                         Zeile = 203
                         For i = 0 To TopicList.Count - 1
 
@@ -1500,7 +1517,7 @@ reconnectBroker:
         message.Add(&H2)
 
         If messageID > 255 Then
-            msg = messageID / 256
+            msg = messageID \ 256
             messageID = messageID Mod 256
         End If
         message.Add(msg)
@@ -1521,7 +1538,7 @@ reconnectBroker:
         message.Add(&H2)
 
         If messageID > 255 Then
-            msg = messageID / 256
+            msg = messageID \ 256
             messageID = messageID Mod 256
         End If
         message.Add(msg)
@@ -1541,7 +1558,7 @@ reconnectBroker:
         message.Add(&H2)
 
         If messageID > 255 Then
-            msg = messageID / 256
+            msg = messageID \ 256
             messageID = messageID Mod 256
         End If
         message.Add(msg)
@@ -1561,7 +1578,7 @@ reconnectBroker:
         message.Add(&H2)
 
         If messageID > 255 Then
-            msg = messageID / 256
+            msg = messageID \ 256
             messageID = messageID Mod 256
         End If
         message.Add(msg)
@@ -1840,7 +1857,7 @@ reconnectBroker:
         Try
             Dim msg As New QoSMessage
             msg.setQoSMsg(MessagesSend.ToString, message, topic, QoS, retain, "none")
-            QoSContainer.Add(msg)
+            If QoS > 0 Then QoSContainer.Add(msg)
 
             If ClientMQTT.Client.Connected Then
                 Dim returnByte() As Byte = CPublish(topic, message, QoS, retain)
@@ -1937,20 +1954,20 @@ reconnectBroker:
                 removed = 0
                 If QoSContainer.Count > 0 Then
                     Zeile = 2
-                    For index = 0 To QoSContainer.Count - 1
+                    For index = QoSContainer.Count - 1 To 0 Step -1
                         Dim lastresponse As String
                         Zeile = 3
-                        lastresponse = QoSContainer(index - removed).lastCommandFromServer
+                        lastresponse = QoSContainer(index).lastCommandFromServer
                         Zeile = 31
                         If (lastresponse.ToLower = "puback" Or lastresponse.ToLower = "pubcomp") Then
                             Zeile = 32
-                            QoSContainer.RemoveAt(index - removed)
+                            QoSContainer.RemoveAt(index)
                             removed = removed + 1
                             Zeile = 4
                         Else
                             Dim timeDifference As DateTime = DateTime.Now
 
-                            Dim difference As Integer = (timeDifference - QoSContainer(index).timeStamp).Milliseconds
+                            Dim difference As Integer = CInt((timeDifference - QoSContainer(index).timeStamp).TotalMilliseconds)
 
                             Zeile = 5
                             If difference > ResendQoSMessageAfter Then
@@ -1997,8 +2014,9 @@ reconnectBroker:
                 numberOfBytesRead += ByteBufferNextRead.Length
                 Dim combineReadBuffer(numberOfBytesRead) As Byte
                 ByteBufferNextRead.CopyTo(combineReadBuffer, 0)
-                readBuffer.CopyTo(combineReadBuffer, ByteBufferNextRead.Length - 1)
+                Array.Copy(readBuffer, 0, combineReadBuffer, ByteBufferNextRead.Length, numberOfBytesRead - ByteBufferNextRead.Length)
                 readBuffer = combineReadBuffer
+                ByteBufferNextRead = New Byte(1) {}
             End If
 
             Dim packetCounter, newMessageCounter As Integer
@@ -2030,10 +2048,11 @@ reconnectBroker:
                     topicOffset = topicOffset + 1
                 End If
 
-                If secondByte > numberOfBytesRead - offset Then
+                If topicOffset + secondByte > numberOfBytesRead Then
                     'resend the message
-                    ReDim ByteBufferNextRead(numberOfBytesRead - offset)
-                    readBuffer.CopyTo(ByteBufferNextRead, offset)
+                    ReDim ByteBufferNextRead(numberOfBytesRead - offset - 1)
+                    Array.Copy(readBuffer, offset, ByteBufferNextRead, 0, numberOfBytesRead - offset)
+                    Exit Do
                 Else
                     ByteBufferNextRead = New Byte(1) {}
                 End If
@@ -2225,9 +2244,9 @@ reconnectBroker:
                 If dataAvailableMQTT Then
                     Zeile = 52
                     Do
-                        count = stream.Read(readBuffer, 0, readBuffer.Length)
+                        count += stream.Read(readBuffer, count, readBuffer.Length - count)
                         Zeile = 53
-                    Loop While stream.DataAvailable
+                    Loop While stream.DataAvailable And count < readBuffer.Length
                 End If
                 If count > 0 Then
                     Zeile = 54

@@ -259,6 +259,9 @@ Public Class DRANETRA_Type
                 Exit Sub
             End If
 
+        ElseIf ServerRefusedConnection Then
+            ' a refused connect is tried again on the job after the next
+            ServerRefusedConnection = False
         End If
 
         checkStreamForData()
@@ -560,6 +563,7 @@ Public Class DRANETRA_Type
 
             Dim reader As New StreamReader(path & "DRANETRA_89.INI")
             Dim mliText As String = reader.ReadToEnd.Trim()
+            reader.Close()
 
             If mliText.Length > 0 Then
                 Dim iniLines As String()
