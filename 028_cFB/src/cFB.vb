@@ -283,14 +283,14 @@ Public Class cFB
                 '**********Totaler Abschluss*****************
                 '****************************************
 
-                If m_IN(4).Anzahl > 0 Then
+                If m_IN(5).Anzahl > 0 Then
                     ' Complete Reset is also a one-shot bit, written back to 0 on sight. The
                     ' whole Stats array is zeroed and restamped, so the baseline becomes 0.
                     ' The first counted increase afterwards is the full reading, for example
                     ' 5000 on a meter showing 5000.
-                    If VDF.ReadBitB(Me.m_IN(4).GR, Me.m_IN(4).PV, Me.m_IN(4).Offset, 1) = 1 Then
+                    If VDF.ReadBitB(Me.m_IN(5).GR, Me.m_IN(5).PV, Me.m_IN(5).Offset, 1) = 1 Then
                         ResetEing = True
-                        VDF.WriteBitB(Me.m_IN(4).GR, Me.m_IN(4).PV, Me.m_IN(4).Offset, 1, 0, 0)
+                        VDF.WriteBitB(Me.m_IN(5).GR, Me.m_IN(5).PV, Me.m_IN(5).Offset, 1, 0, 0)
                         ARY = VDF.ReadArray(Me.m_Out(1).GR, Me.m_Out(1).PV, 0, -1)
                         Array.Clear(ARY, 0, ARY.Length)
                         ARY(ArDef.Timestamp_Jahr) = aktJahr
@@ -302,18 +302,18 @@ Public Class cFB
                         ARY(ArDef.Timestamp_Minute) = aktMin
 
                         VDF.WriteArray(Me.m_Out(1).GR, Me.m_Out(1).PV, ARY, 0)
-                        ' The history arrays wired at m_Out(10) to m_Out(13) are overwritten
+                        ' The history arrays wired at m_Out(9) to m_Out(12) are overwritten
                         ' with zeros, each at its own length. Arrays with one element or fewer
                         ' are left as they are.
                         For i As Integer = 0 To 3
 
-                            If Me.m_Out(10 + i).Anzahl > 0 Then
+                            If Me.m_Out(9 + i).Anzahl > 0 Then
                                 Dim Arraylength As Integer
                                 Dim workarray() As Integer
-                                Arraylength = VDF.Array_Length(Me.m_Out(10 + i).GR, Me.m_Out(10 + i).PV)
+                                Arraylength = VDF.Array_Length(Me.m_Out(9 + i).GR, Me.m_Out(9 + i).PV)
                                 If Arraylength > 1 Then
                                     ReDim workarray(Arraylength - 1)
-                                    VDF.WriteArray(Me.m_Out(10 + i).GR, Me.m_Out(10 + i).PV, workarray, 0)
+                                    VDF.WriteArray(Me.m_Out(9 + i).GR, Me.m_Out(9 + i).PV, workarray, 0)
                                     workarray = Nothing
                                 End If
                             End If
@@ -858,7 +858,7 @@ Exit_FB:
             Loop
             MilliSeconds_offset = Environment.TickCount Mod 1000
             If MilliSeconds_offset < 0 Then
-                MilliSeconds_offset = MilliSeconds_offset * -1
+                MilliSeconds_offset = MilliSeconds_offset + 1000
             End If
 
         End If
@@ -870,11 +870,11 @@ Exit_FB:
         Dim Ticks As Integer
 
         Ticks = Environment.TickCount Mod 1000
-        If Ticks < 0 Then Ticks = Ticks * -1
+        If Ticks < 0 Then Ticks = Ticks + 1000
 
         ' The difference is wrapped into 0 to 999. Example: offset 300 and ticks 250 give 1000
-        ' + 250 - 300 = 950. Equal values give 1000, which is clamped to 999.
-        If Ticks > MilliSeconds_offset Then
+        ' + 250 - 300 = 950. Equal values give 0.
+        If Ticks >= MilliSeconds_offset Then
             i = Ticks - MilliSeconds_offset
         Else
             i = 1000 + Ticks - MilliSeconds_offset
