@@ -87,7 +87,7 @@ Friend Class ApiHelper
     Friend Declare Function AllocateAndInitializeSid Lib "Advapi32.DLL" (ByRef pIdentifierAuthority As SID_IDENTIFIER_AUTHORITY, ByVal nSubAuthorityCount As Byte, ByVal nSubAuthority0 As Integer, ByVal nSubAuthority1 As Integer, ByVal nSubAuthority2 As Integer, _
 ByVal nSubAuthority3 As Integer, ByVal nSubAuthority4 As Integer, ByVal nSubAuthority5 As Integer, ByVal nSubAuthority6 As Integer, ByVal nSubAuthority7 As Integer, ByRef lpPSid As IntPtr) As Integer
 
-    Friend Declare Function GetLengthSid Lib "Advapi32.DLL" (ByRef pSid As IntPtr) As Integer
+    Friend Declare Function GetLengthSid Lib "Advapi32.DLL" (ByVal pSid As IntPtr) As Integer
 
     Friend Declare Function IsValidSid Lib "Advapi32.DLL" (ByVal pSid As IntPtr) As Integer
 
@@ -108,7 +108,7 @@ ByVal pSid As IntPtr) As Integer
     ''' </summary>
     Friend Declare Function CreateMutex Lib "kernel32" Alias "CreateMutexA" (ByRef lpMutexAttributes As SECURITY_ATTRIBUTES, ByVal bInitialOwner As Integer, ByVal lpName As String) As Integer
 
-    Friend Declare Sub FreeSid Lib "Advapi32.DLL" (ByRef pSid As IntPtr)
+    Friend Declare Sub FreeSid Lib "Advapi32.DLL" (ByVal pSid As IntPtr)
 
     Friend Declare Function GetSidIdentifierAuthority Lib "Advapi32.DLL" (ByRef pSid As IntPtr) As IntPtr
 

@@ -89,7 +89,7 @@ Friend Shared Function AllocateAndInitializeSid(ByRef pIdentifierAuthority As SI
     End Function
 
     <System.Runtime.InteropServices.DllImport("advapi32.dll", EntryPoint:="GetLengthSid", SetLastError:=True, CharSet:=Runtime.InteropServices.CharSet.Ansi, ExactSpelling:=True, CallingConvention:=Runtime.InteropServices.CallingConvention.StdCall)> _
-Friend Shared Function GetLengthSid(ByRef pSid As IntPtr) As Integer
+Friend Shared Function GetLengthSid(ByVal pSid As IntPtr) As Integer
     End Function
 
     <System.Runtime.InteropServices.DllImport("advapi32.dll", EntryPoint:="IsValidSid", SetLastError:=True, CharSet:=Runtime.InteropServices.CharSet.Ansi, ExactSpelling:=True, CallingConvention:=Runtime.InteropServices.CallingConvention.StdCall)> _
@@ -113,7 +113,7 @@ Friend Shared Function AddAccessAllowedAce(ByRef pAcl As Byte, ByVal dwAceRevisi
     End Function
 
     <System.Runtime.InteropServices.DllImport("advapi32.dll", EntryPoint:="FreeSid", SetLastError:=True, CharSet:=Runtime.InteropServices.CharSet.Ansi, ExactSpelling:=True, CallingConvention:=Runtime.InteropServices.CallingConvention.StdCall)> _
-        Friend Shared Sub FreeSid(ByRef pSid As IntPtr)
+        Friend Shared Sub FreeSid(ByVal pSid As IntPtr)
     End Sub
 
     <System.Runtime.InteropServices.DllImport("advapi32.dll", EntryPoint:="GetSidIdentifierAuthority", SetLastError:=True, CharSet:=System.Runtime.InteropServices.CharSet.Ansi, ExactSpelling:=True, CallingConvention:=System.Runtime.InteropServices.CallingConvention.StdCall)> _
