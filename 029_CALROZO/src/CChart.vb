@@ -110,7 +110,11 @@ Public Class CChart
     End Sub
 
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
-
+        If disposing AndAlso m_bmpOff IsNot Nothing Then
+            m_bmpOff.Dispose()
+            m_bmpOff = Nothing
+        End If
+        MyBase.Dispose(disposing)
     End Sub
 
     Public Overrides Sub Aktualisieren()
