@@ -107,6 +107,9 @@ Partial Public Class CMeldeSystem
                             stM.Eintrag = meldung.Text
                         End If
                         TempMeldungen.Enqueue(stM)
+                        While TempMeldungen.Count > MaxTempMeldungen
+                            TempMeldungen.Dequeue()
+                        End While
                         m_TemPMeldungenChangedFlag = True
                         Return
                     Else
@@ -120,8 +123,8 @@ Partial Public Class CMeldeSystem
                 Else
                     ' Erster Eintrag überspringen
                     stM.NR = meldung.Bit * 1000 + KommtGehtQuittiert
-                    ' This path returns without trimming or the duplicate check, so the queue can
-                    ' grow past MaxTempMeldungen until a later call reaches the trim loop.
+                    ' This path returns without the duplicate check and trims the queue to
+                    ' MaxTempMeldungen before returning.
                     stM.Status = KommtGehtQuittiert
                     stM.Zeitpunkt = meldung.Zeitpunkt
 
@@ -131,6 +134,9 @@ Partial Public Class CMeldeSystem
                         stM.Eintrag = meldung.Text
                     End If
                     TempMeldungen.Enqueue(stM)
+                    While TempMeldungen.Count > MaxTempMeldungen
+                        TempMeldungen.Dequeue()
+                    End While
                     m_TemPMeldungenChangedFlag = True
                     Return
 
@@ -187,8 +193,8 @@ Partial Public Class CMeldeSystem
             Dim tempArr() As TempMeldungStructure = CType(New ArrayList(TempMeldungen).ToArray(GetType(TempMeldungStructure)), TempMeldungStructure())
             '' Desc sortieren
             Array.Reverse(tempArr)
-            ' The queue is cleared and refilled from the reversed array, so its stored order flips
-            ' on every call. The view's order comes only from Sort.
+            ' The queue is cleared and refilled in its original order, oldest entry first. The
+            ' view's order comes only from Sort.
             CType(TempMeldungen, Queue).Clear()
             ' Reading the list consumes the change flag. TempMeldungenChanged stays False until
             ' AddTempMeldung changes the queue again.
@@ -202,7 +208,8 @@ Partial Public Class CMeldeSystem
                 Dr1("Status") = Meldung.Status
                 Dr1("Eintrag") = Meldung.Eintrag
                 dTable.Rows.Add(Dr1)
-                TempMeldungen.Enqueue(Meldung)
+                TempMeldungen.Enqueue(tempArr(tempArr.Length - 1 - I))
+                I += 1
             Next
             Liste = New DataView()
             Liste.Table = dTable
@@ -277,11 +284,15 @@ Partial Public Class CMeldeSystem
             Return m_pvSammel
         End Get
         Set(ByVal Value As ModGlobal.PVADR)
+            If Not m_pvSammel Is Nothing Then
+                RemoveHandler m_pvSammel.ValueChanged, AddressOf Me.PrüfeSammel
+                RemoveHandler m_pvSammel.ForceValueChanged, AddressOf Me.PrüfeSammel
+            End If
             m_pvSammel = Value
             Try
                 ' AddHandler on a Nothing value throws, and the exception is swallowed so the
-                ' property is still stored. Handlers added to an earlier PVADR are not removed
-                ' here.
+                ' property is still stored. Handlers added to an earlier PVADR are removed
+                ' above.
                 AddHandler m_pvSammel.ValueChanged, AddressOf Me.PrüfeSammel
                 AddHandler m_pvSammel.ForceValueChanged, AddressOf Me.PrüfeSammel
             Catch ex As Exception
@@ -352,6 +363,10 @@ Partial Public Class CMeldeSystem
             Return Me.m_pvMeldebits_Akustik
         End Get
         Set(ByVal Value As ModGlobal.PVADR)
+            If Not m_pvMeldebits_Akustik Is Nothing Then
+                RemoveHandler m_pvMeldebits_Akustik.ValueChanged, AddressOf Me.PrüfeMeldebits_Akustik
+                RemoveHandler m_pvMeldebits_Akustik.ForceValueChanged, AddressOf Me.PrüfeMeldebits_Akustik
+            End If
             Me.m_pvMeldebits_Akustik = Value
             Try
                 ' As with PV_Sammelmeldung, a Nothing value is stored and the handler failure is
@@ -368,6 +383,10 @@ Partial Public Class CMeldeSystem
             Return m_pvQuitBits
         End Get
         Set(ByVal Value As ModGlobal.PVADR)
+            If Not m_pvQuitBits Is Nothing Then
+                RemoveHandler m_pvQuitBits.ValueChanged, AddressOf Me.PrüfeQuittungsbits
+                RemoveHandler m_pvQuitBits.ForceValueChanged, AddressOf Me.PrüfeQuittungsbits
+            End If
             m_pvQuitBits = Value
             Try
                 ' As with PV_Sammelmeldung, a Nothing value is stored and the handler failure is
@@ -500,7 +519,7 @@ Partial Public Class CMeldeSystem
         ' acknowledgement is its last state. Logging afterwards passes Geht = Not StehtAn and runs
         ' only when MeldePufferAktiv and log are both True.
         If Meldung.StehtAn Then
-            SyncLock Me.htMeldungenEx.SyncRoot
+            SyncLock Me.m_htMeldungen.SyncRoot
                 Meldung.Quittiert = True
                 Me.m_htMeldungen(Bit) = Meldung
             End SyncLock
@@ -601,10 +620,10 @@ Partial Public Class CMeldeSystem
             Dim I As Integer
 
             If Not (m_htMeldungen Is Nothing) Then
-                ' The loop index is used as the key, so only alarm numbers 1 to Count are looked
-                ' up. A missing key yields Nothing and is skipped. Removing by key inside the loop
-                ' works because the table is not being enumerated.
-                For I = 1 To Me.m_htMeldungen.Count
+                ' The loop runs over a copy of the keys, so every alarm number is looked up. A
+                ' missing key yields Nothing and is skipped. Removing by key inside the loop
+                ' works because only the copy is being enumerated.
+                For Each I In New ArrayList(Me.m_htMeldungen.Keys)
                     If Not (m_htMeldungen(I) Is Nothing) Then
                         Meldung = CType(Me.m_htMeldungen(I), stcMeldung)
                         If Meldung.StehtAn = False Then
