@@ -55,8 +55,8 @@ Public Class CMenüSchalter
 		End Get
 		Set(ByVal Value As String)
 			' A stored "1" while BildImBild is False, or a stored "0" while it is True, makes the
-			' setter drop the new value. Both sides of And/Or are evaluated.
-			If Not ((Aufruf = "1" And Not BildImBild) Or (Aufruf = "0" And BildImBild)) Then
+			' setter drop a new value other than "0". Both sides of And/Or are evaluated.
+			If Value = "0" OrElse Not ((Aufruf = "1" And Not BildImBild) Or (Aufruf = "0" And BildImBild)) Then
 				' Assigning the string converts it to Integer; a non-numeric value throws
 				' InvalidCastException and the stored value stays unchanged.
 				m_Aufruf = Value
