@@ -109,6 +109,7 @@ Public Class CPbAlphaZeichen
         MyBase.New()
         Me.Size = Größe
         Me.Zeichen = Zeichen
+        Me.Feldtext = Text
         Me.Refresh()
         SetStyle(ControlStyles.DoubleBuffer Or ControlStyles.UserPaint Or ControlStyles.AllPaintingInWmPaint, True)
     End Sub
