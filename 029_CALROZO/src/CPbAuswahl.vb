@@ -106,8 +106,8 @@ Public Class CPbAuswahl
         Dim bt As Bitmap
         rc = e.ClipRectangle
         e.Graphics.PageUnit = GraphicsUnit.Pixel
-        ' Clearing to white replaces whatever the base PictureBox painted, including its Image.
-        e.Graphics.Clear(Color.White)
+        ' Clearing to the background colour (white when unset) replaces whatever the base PictureBox painted, including its Image.
+        e.Graphics.Clear(If(m_Hintergrundfarbe.IsEmpty, Color.White, m_Hintergrundfarbe))
         If Me.m_AlsSymbol Then
             ' Symbol must hold a Bitmap whenever AlsSymbol is True. Any other type fails the cast,
             ' and Nothing fails on Clone.
@@ -120,6 +120,7 @@ Public Class CPbAuswahl
             ' image fills 47x37 at (1,1).
             e.Graphics.DrawImage(bt, New Rectangle(1, 1, Width - 3, Height - 3), _
                                  New Rectangle(0, 0, bt.Width, bt.Height), GraphicsUnit.Pixel)
+            bt.Dispose()
         Else
             ' The text box starts 3 pixels in. For example, a 100x40 control gives a 97x37 box at
             ' (3,3).
