@@ -123,6 +123,13 @@ Public Class CTimeLine
     ''' case may touch other managed objects such as m_bmpOff.
     ''' </summary>
     Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If m_bmpOff IsNot Nothing Then
+                m_bmpOff.Dispose()
+                m_bmpOff = Nothing
+            End If
+        End If
+        MyBase.Dispose(disposing)
     End Sub
 
     Public Overloads Overrides Sub Aktualisieren()
