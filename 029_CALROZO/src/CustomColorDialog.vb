@@ -255,7 +255,9 @@ Public Class CustomColorDialog
         Me.nudS.Value = _S
         Me.nudV.Value = _V
 
+        Dim oldBMP As Bitmap = Me._ColorWheelBMP
         Me._ColorWheelBMP = New Bitmap(_ColorWheelBMP.Width, _ColorWheelBMP.Height)
+        oldBMP.Dispose()
         Dim grFX As Graphics = Graphics.FromImage(_ColorWheelBMP)
         grFX.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
         Dim sgbFX As Drawing2D.PathGradientBrush = New Drawing2D.PathGradientBrush(GetPoints(_circleRadius, _circleCenter))
@@ -267,6 +269,8 @@ Public Class CustomColorDialog
         ' gradient is built around _circleCenter. The two line up only when the center sits at
         ' (radius, radius).
         grFX.FillEllipse(sgbFX, 0, 0, _circleRadius * 2, _circleRadius * 2)
+        sgbFX.Dispose()
+        grFX.Dispose()
         Me.pnlColorCircle.Invalidate()
         Me.pnlSelectedColor.Invalidate()
     End Sub
@@ -283,7 +287,9 @@ Public Class CustomColorDialog
         Me._Green = _selectedColor.G
         Me._Blue = _selectedColor.B
 
+        Dim oldBMP As Bitmap = Me._ColorWheelBMP
         Me._ColorWheelBMP = New Bitmap(_ColorWheelBMP.Width, _ColorWheelBMP.Height)
+        oldBMP.Dispose()
         Dim grFX As Graphics = Graphics.FromImage(_ColorWheelBMP)
         grFX.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
         Dim sgbFX As Drawing2D.PathGradientBrush = New Drawing2D.PathGradientBrush(GetPoints(_circleRadius, _circleCenter))
@@ -292,6 +298,8 @@ Public Class CustomColorDialog
         sgbFX.SurroundColors = GetColors()
 
         grFX.FillEllipse(sgbFX, 0, 0, _circleRadius * 2, _circleRadius * 2)
+        sgbFX.Dispose()
+        grFX.Dispose()
         Me.pnlColorCircle.Invalidate()
         Me.pnlSelectedColor.Invalidate()
     End Sub
@@ -317,13 +325,15 @@ Public Class CustomColorDialog
 
             ' The number fields are written once here, after the drag, rather than on every mouse
             ' move.
-            Me.nudA.Value = _Alpha
-            Me.nudR.Value = _Red
-            Me.nudG.Value = _Green
-            Me.nudB.Value = _Blue
-            Me.nudH.Value = _H
-            Me.nudS.Value = _S
-            Me.nudV.Value = _V
+            Dim pickedA As Byte = _Alpha, pickedR As Byte = _Red, pickedG As Byte = _Green, pickedB As Byte = _Blue
+            Dim pickedH As Integer = _H, pickedS As Integer = _S, pickedV As Integer = _V
+            Me.nudA.Value = pickedA
+            Me.nudR.Value = pickedR
+            Me.nudG.Value = pickedG
+            Me.nudB.Value = pickedB
+            Me.nudH.Value = pickedH
+            Me.nudS.Value = pickedS
+            Me.nudV.Value = pickedV
         End If
     End Sub
 
@@ -397,10 +407,14 @@ Public Class CustomColorDialog
         ' The text starts 30 pixels in, leaving room for the 20 by 15 swatch drawn 5 pixels from
         ' the left.
         Dim rect As New Rectangle(e.Bounds.X + 30, e.Bounds.Y, e.Bounds.Width, e.Bounds.Height)
-        e.Graphics.DrawString(CStr(cmbSysColors.Items(e.Index)), cmbSysColors.Font, New SolidBrush(cmbSysColors.ForeColor), rect.X, rect.Y)
+        Using textBrush As New SolidBrush(cmbSysColors.ForeColor)
+            e.Graphics.DrawString(CStr(cmbSysColors.Items(e.Index)), cmbSysColors.Font, textBrush, rect.X, rect.Y)
+        End Using
 
         Dim rectColorSample As New Rectangle(e.Bounds.X + 5, e.Bounds.Y + 3, 20, 15)
-        e.Graphics.FillRectangle(New SolidBrush(itemColor), rectColorSample)
+        Using sampleBrush As New SolidBrush(itemColor)
+            e.Graphics.FillRectangle(sampleBrush, rectColorSample)
+        End Using
     End Sub
 
     Private Sub cmbSysColors_SelectedIndexChanged(sender As Object, e As EventArgs)
