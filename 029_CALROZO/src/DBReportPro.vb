@@ -1108,30 +1108,29 @@ Public Class DBReportPro
             ' The parameter is a single character. A non-digit makes CInt throw
             ' InvalidCastException.
             AddFontStyle = CType(CInt(Mid$(pr_Mode, PR_MODE_POS_Schriftarten + 1 + PR_MODE_POS_Schriftarten_Parameter + i * (PR_MODE_POS_Schriftarten_Sprache - PR_MODE_POS_Schriftarten), 1)), FontStyle)
-            MaskFontStyle = CType(&H8421, FontStyle)
+            MaskFontStyle = FontStyle.Bold Or FontStyle.Italic Or FontStyle.Underline Or FontStyle.Strikeout
 
             FontStyleElement = CType((CInt(AddFontStyle)) And (CInt(MaskFontStyle)), FontStyle)
 
-            FontItalic = CType(FontStyleElement And &H8000, FontStyle)
+            FontItalic = CType(FontStyleElement And FontStyle.Italic, FontStyle)
             If CInt(FontItalic) <> 0 Then
-                pr_TextParameter(i) += 1
+                pr_TextParameter(i) += CInt(FontStyle.Italic)
             End If
 
-            FontUnderline = CType(FontStyleElement And &H4000, FontStyle)
+            FontUnderline = CType(FontStyleElement And FontStyle.Underline, FontStyle)
             If CInt(FontUnderline) <> 0 Then
-                pr_TextParameter(i) += 2
+                pr_TextParameter(i) += CInt(FontStyle.Underline)
             End If
 
-            FontStrikeout = CType(FontStyleElement And &H2000, FontStyle)
+            FontStrikeout = CType(FontStyleElement And FontStyle.Strikeout, FontStyle)
             If CInt(FontStrikeout) <> 0 Then
-                pr_TextParameter(i) += 4
+                pr_TextParameter(i) += CInt(FontStyle.Strikeout)
             End If
 
-            ' An element that masks to zero counts as regular and adds FontStyle.Bold (1) to the
-            ' parameter. Example: digit 2 masks to 0 and adds 1, while digit 3 masks to 1 and adds
-            ' nothing.
-            FontStyleElement = CType(FontStyleElement And &H1111, FontStyle)
-            If FontStyleElement = FontStyle.Regular Then
+            ' An element with the bold bit set adds FontStyle.Bold (1) to the parameter. Example:
+            ' digit 3 adds 1, while digit 2 adds nothing for bold.
+            FontStyleElement = CType(FontStyleElement And FontStyle.Bold, FontStyle)
+            If FontStyleElement <> FontStyle.Regular Then
                 pr_TextParameter(i) += CInt(FontStyle.Bold)
             End If
 
@@ -1195,7 +1194,7 @@ Public Class DBReportPro
         If Not _disposed AndAlso disposing Then
             pr_isDisposing = True
             Try
-                MsgBox("Release des Diagramms! Es hat sich also mal nicht gelohnt mit dem sleep Command." & vbCrLf & String.Format("Bezeichung: {0}, ID: {1}", RepositoryName, RepositoryID))
+                Debug.WriteLine("Release des Diagramms! Es hat sich also mal nicht gelohnt mit dem sleep Command." & vbCrLf & String.Format("Bezeichung: {0}, ID: {1}", RepositoryName, RepositoryID))
                 ' Loading is cancelled before the menus and the connection are released, so a
                 ' running load does not use a disposed connection.
                 EndAutoUpdateCancelLoading()
@@ -1289,9 +1288,9 @@ Public Class DBReportPro
             Return
         End If
 
-        ' A zero window handle yields a Graphics for the whole screen, so the rectangles drawn
-        ' with gtext use screen coordinates.
-        Dim gtext As Graphics = Graphics.FromHwnd(IntPtr.Zero)
+        ' gtext draws on this control, so the rectangles drawn with gtext use client
+        ' coordinates.
+        Dim gtext As Graphics = Me.CreateGraphics()
         Dim targetPoint As New RectangleF(New Point(0, 0), pr_canvas.Size)
         'Anpassung an neues Frameformat und neue Rahmenpositionierung 19.1.10
         'Pen für Fadenkreuz ermitteln 11.Feld Hoch-Tief, Unterkante = Schnitt mit Nullpunkt des Diagramms
@@ -1301,6 +1300,8 @@ Public Class DBReportPro
 
         ' A crosshair point outside the canvas, in either direction, draws nothing.
         If pr_crossHair.X < 0 OrElse pr_crossHair.Y < 0 OrElse pr_crossHair.X > pr_canvas.Width OrElse pr_crossHair.Y > pr_canvas.Height Then
+            gtext.Dispose()
+            crosshairPen.Dispose()
             Return
         End If
 
@@ -1347,6 +1348,7 @@ Public Class DBReportPro
         bmtext.Dispose()
         gtext.Dispose()
         gBmText.Dispose()
+        crosshairPen.Dispose()
 
     End Sub
 
@@ -1505,11 +1507,6 @@ Public Class DBReportPro
 #Region "Laden ohne Dialog"
 
     Public Sub LoadFile(ByVal filename As String, ByVal d As Date, Optional ByVal sTrenner As String = ";", Optional ByVal Encoder As Integer = 0)
-        ' Returns without loading unless the mouse pointer is over the canvas, so callers without
-        ' a mouse position over the chart get nothing.
-        If Not pr_canvas.Contains(PointToClient(MousePosition)) Then
-            Exit Sub
-        End If
         ' Any running load is cancelled before the table is cleared.
         EndAutoUpdateCancelLoading()
 
@@ -1677,8 +1674,10 @@ Public Class DBReportPro
 #Region " Menu-Aktionen "
 
     Private Sub ListViewMouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
-        ' pr_emptyCursor is assigned only here, and a new Cursor is created on every move.
-        pr_emptyCursor = New Cursor(New MemoryStream(My.Resources.emptyCursor))
+        ' pr_emptyCursor is assigned only here, on the first move.
+        If pr_emptyCursor Is Nothing Then
+            pr_emptyCursor = New Cursor(New MemoryStream(My.Resources.emptyCursor))
+        End If
         UpdateCursor()
     End Sub
 
@@ -2196,8 +2195,9 @@ Public Class DBReportPro
             Dim graphics1 As Graphics = e.Graphics
             Dim rect1 As Rectangle = New Rectangle(0, 0, MyBase.Width, MyBase.Height)
             If (MyBase.BackgroundImage Is Nothing) Then
-                Dim brush1 As SolidBrush = New SolidBrush(Me.BackColor)
-                graphics1.FillRectangle(brush1, rect1)
+                Using brush1 As SolidBrush = New SolidBrush(Me.BackColor)
+                    graphics1.FillRectangle(brush1, rect1)
+                End Using
             Else
                 graphics1.DrawImage(MyBase.BackgroundImage, rect1)
             End If
@@ -2369,9 +2369,9 @@ Public Class DBReportPro
 
         'Grenzwertausgabe
         If pr_showGrid = True Then
-            ' Limit lines are drawn only while the grid is shown and both limits are non-zero, so
-            ' a limit of exactly 0 never gets a line.
-            If (pr_minGrenz <> 0) AndAlso (pr_maxGrenz <> 0) Then
+            ' Limit lines are drawn only while the grid is shown and both limits are non-zero and
+            ' differ, so a limit of exactly 0 never gets a line.
+            If (pr_minGrenz <> 0) AndAlso (pr_maxGrenz <> 0) AndAlso (pr_minGrenz <> pr_maxGrenz) Then
 
                 Dim minYPos As Integer
                 Dim maxYPos As Integer
@@ -2379,7 +2379,7 @@ Public Class DBReportPro
                 ' Limit lines: with canvas height H, minYPos = H*min/(min-max) and maxYPos =
                 ' H*max/(max-min). The two fractions add up to 1, so maxYPos is H-minYPos apart
                 ' from rounding. Example: H=400, min=-10, max=30 gives 100 and 300. Equal limits
-                ' make the divisor zero, and CInt of the infinite result throws OverflowException.
+                ' are skipped above, since they would make the divisor zero.
                 minYPos = CInt(pr_canvas.Height * pr_minGrenz / (pr_minGrenz - pr_maxGrenz))
                 maxYPos = CInt(pr_canvas.Height * pr_maxGrenz / (pr_maxGrenz - pr_minGrenz))
 
@@ -2449,9 +2449,9 @@ Public Class DBReportPro
                     End If
                 Next
             End While
-            g.Dispose()
 
         End If
+        g.Dispose()
 
 
 
@@ -2726,9 +2726,8 @@ Public Class DBReportPro
             Exit Sub
         End If
 
-        ctrl(0).CreateGraphics()
-
         If Not ctrl(0).IsDisposed Then
+            ctrl(0).CreateGraphics().Dispose()
             ctrl(0).Invalidate()
         End If
 
