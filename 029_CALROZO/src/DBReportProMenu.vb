@@ -21,6 +21,7 @@ Public Class DBReportProMenu
     Private _totalScreenWidth, _totalScreenHeight As Integer
 
     Private _bmpOff As Bitmap
+    Private _designLocations As New System.Collections.Generic.Dictionary(Of PictureBox, Point)
 
     ' Zoom
     Private m_originalSize, m_zoomedSize As System.Drawing.Size
@@ -56,6 +57,7 @@ Public Class DBReportProMenu
         _stretchFactor = 1
         _orientation = DiagramOrientation.horizontal
         _settingsChanged = False
+        m_sizeChanged = True
         SetIcons()
 
         Me.Size = New Drawing.Size(0, 0)
@@ -111,8 +113,9 @@ Public Class DBReportProMenu
         Dim g As Graphics = e.Graphics
 
 
-        ' The base class is not called, so BackColor is not filled here; only _bmpOff is drawn,
+        ' The base class fills BackColor and the background image; _bmpOff is drawn on top,
         ' and only when it is set.
+        MyBase.OnPaintBackground(e)
         If Not (_bmpOff Is Nothing) Then g.DrawImage(_bmpOff, 0, 0)
     End Sub
 
@@ -268,7 +271,10 @@ Public Class DBReportProMenu
                         ' 0.78125 = 18.75 becomes 19.
                         btn.Height = CType((24 * _stretchFactor), Integer)
                         btn.Width = CType((24 * _stretchFactor), Integer)
-                        btn.Location = New Point(CType(((btn.Left) * _stretchFactor), Integer), CType(((btn.Top) * _stretchFactor), Integer))
+                        If Not _designLocations.ContainsKey(btn) Then _designLocations.Add(btn, btn.Location)
+                        Dim basePos As Point = _designLocations(btn)
+                        If btn Is Me.btnScrollBack OrElse btn Is Me.btnScrollForward Then basePos = btn.Location
+                        btn.Location = New Point(CType(((basePos.X) * _stretchFactor), Integer), CType(((basePos.Y) * _stretchFactor), Integer))
                     End If
                 Next
             End If
