@@ -1,5 +1,6 @@
 Partial Class DBReportTable
   Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+    MyBase.Dispose(disposing)
 
   End Sub
 End Class
