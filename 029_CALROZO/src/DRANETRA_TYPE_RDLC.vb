@@ -368,6 +368,7 @@ Public Class DRANETRA_TYPE_RDLC
 
         Dim paraIndex As Integer = 0
         Dim tmpError As Boolean = False
+        ReDim allReportParams(rdlcParaList.Count - 1)
 
         ' Values are matched to report parameters by position, not by name. Entry n of
         ' ParameterList belongs to the n-th parameter of the layout.
@@ -400,8 +401,11 @@ Public Class DRANETRA_TYPE_RDLC
                 tmpPara = ParameterList(paraIndex)
             End If
 
+            allReportParams(paraIndex) = New ReportParameter(thisRDLCpara.Name, tmpPara)
             paraIndex += 1
         Next
+
+        thisReport.SetParameters(allReportParams)
 
         ' The status is only reported when the host has set HostCallBack.
         If m_DRANETRA_Status IsNot Nothing Then
