@@ -150,6 +150,7 @@ Public Class FrmTxtReport
             End Select
         Loop
 
+        Try
         Me.ListBox1.Visible = False
         TextBox1.Visible = True
         ObjBayyTmpCtrl = TextBox1
@@ -167,7 +168,7 @@ Public Class FrmTxtReport
 
             ' A file that is empty or whitespace only gives one empty line and ends the loop, so
             ' ReadLine is never called on it.
-            Select Case FileIO.FileSystem.ReadAllText(Filename).Trim.Length
+            Select Case ReadAllTextShared(Filename).Trim.Length
 
                 Case = 0
 
@@ -186,7 +187,7 @@ Public Class FrmTxtReport
 
                     ' Rausnehmen der Steuer-Zeichen
                     Zeile = Replace(Zeile, vbTab, " ")
-                    ' The stored copy keeps its original tabs and gets one trailing tab. The shown
+                    ' The raw copy keeps its original tabs and gets one trailing tab. The shown
                     ' copy has its tabs turned into spaces.
                     temp = temp & (vbTab)
 
@@ -197,8 +198,8 @@ Public Class FrmTxtReport
 
                     TextAusgabeBox.Text = TextAusgabeBox.Text & Zeile
 
-                    ' Duplicates are dropped only when the whole line, trailing tab included,
-                    ' matches exactly.
+                    ' Duplicates are dropped only when the whole filtered line matches exactly.
+                    temp = Zeile.TrimEnd(ControlChars.Cr, ControlChars.Lf)
                     If allLines.Contains(temp) = False Then allLines.Add(temp)
                     counter += 1
 
@@ -223,8 +224,10 @@ Public Class FrmTxtReport
     ' Für Meldeprotokoll
 kleinerNull:
 
-        reader.Close()
-        sr.Close()
+        Finally
+            reader.Close()
+            sr.Close()
+        End Try
 
     End Sub
 
@@ -253,7 +256,7 @@ kleinerNull:
                         Or InStr(CalrozoMeasureDevice.UserDevice(0), CalrozoUsers.UserName(ActiveUserInternalPos)) < 1 Then Instring = gNix
 
                 Case Else
-                    If Instring <> gNix Then Exit Sub
+                    If Instring = gNix Then Exit Sub
                     If InStr(Instring, CalrozoMeasureDevice.UserId(SystemuserId)) > 0 Then Exit Sub
                     If InStr(Instring, "10") > 0 Then ' LogBer system log
                         Instring = gNix
@@ -264,7 +267,7 @@ kleinerNull:
 
         End If
 
-        ' Only level-1 lines that were not blanked get this far with text to filter.
+        ' Lines of level 1 and above that were not blanked get this far with text to filter.
         If Instring <> gNix Then
             ' Ausfiltern der Trennzeichen
             ' Vergleiche:    10 = Zeilenvorschub
@@ -289,6 +292,14 @@ kleinerNull:
 
     End Sub
 
+
+    Private Function ReadAllTextShared(ByVal Filename As String) As String
+        Using fs As New FileStream(Filename, FileMode.Open, FileAccess.Read, FileShare.ReadWrite Or FileShare.Delete)
+            Using r As New StreamReader(fs)
+                Return r.ReadToEnd()
+            End Using
+        End Using
+    End Function
 
     Private Sub FrmTxtReport_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
     End Sub

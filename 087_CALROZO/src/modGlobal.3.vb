@@ -93,7 +93,7 @@ Partial Public Module ModGlobal
 
         If File.Exists(Filename) Then
             Dim temp(2) As Byte
-            fs = New System.IO.FileStream(Filename, IO.FileMode.Open, IO.FileAccess.Read)
+            fs = New System.IO.FileStream(Filename, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
             If fs.Length >= 2 Then
                 fs.Read(temp, 0, 2)
                 fs.Close()
