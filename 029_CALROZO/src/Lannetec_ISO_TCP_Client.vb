@@ -32,7 +32,7 @@ Public Class Lannetec_ISO_TCP_Client
     End Property
     ReadOnly Property IPAdresseOnly As String
         Get
-            Return oTcpClient.Client.RemoteEndPoint.ToString().Split(CType(":", Char))(0)
+            Return CType(oTcpClient.Client.RemoteEndPoint, System.Net.IPEndPoint).Address.ToString()
         End Get
     End Property
     Private Sub StreamEmpfang(ByVal Ar As IAsyncResult)
