@@ -32,6 +32,7 @@ Public Class Lannetec_TCPIP_Server
     ''' </summary>
     ''' <remarks></remarks>
     Public Shared tw As IO.TextWriter
+    Dim m_tw As IO.TextWriter
     Dim T0, T1, T2, T3, T4, T5, T6 As Integer
     ''' <summary>
     ''' RegularExpressions für die Kommandoerkennung
@@ -98,7 +99,9 @@ Public Class Lannetec_TCPIP_Server
     Public Sub New(ByVal Port As Integer)
         MyBase.New()
         ' tw is shared, so building a second server replaces the trace writer for every instance.
+        If tw IsNot Nothing Then tw.Close()
         tw = New IO.StreamWriter(System.String.Concat(tracepath, tracetoken))
+        m_tw = tw
         TCP_Server_Clients = New Hashtable
         mPort = Port
         'Aufträge-Warteschlange wird initialisiert
@@ -180,6 +183,11 @@ Public Class Lannetec_TCPIP_Server
 
 #Region "overridden base classes Methods"
     Public Sub Dispose() Implements IDisposable.Dispose
+        If m_tw IsNot Nothing AndAlso tw Is m_tw Then
+            tw.Close()
+            tw = Nothing
+        End If
+        m_tw = Nothing
     End Sub
 #End Region
 
