@@ -328,13 +328,13 @@ Module ModAPIWrapper
     End Function
 
 
-    <DllImport("coredll.dll", EntryPoint:="GetWindowTextA")> _
-  Public Function WinCE_GetWindowText(ByVal hwnd As IntPtr, ByVal lpString As String, ByVal Length As Integer) As Integer
+    <DllImport("coredll.dll", EntryPoint:="GetWindowTextW", CharSet:=CharSet.Unicode)> _
+  Public Function WinCE_GetWindowText(ByVal hwnd As IntPtr, <MarshalAs(UnmanagedType.VBByRefStr)> ByRef lpString As String, ByVal Length As Integer) As Integer
     End Function
     <DllImport("user32.dll", EntryPoint:="GetWindowText")> _
-    Public Function Win32_GetWindowText(ByVal hwnd As IntPtr, ByVal lpString As String, ByVal Length As Integer) As Integer
+    Public Function Win32_GetWindowText(ByVal hwnd As IntPtr, <MarshalAs(UnmanagedType.VBByRefStr)> ByRef lpString As String, ByVal Length As Integer) As Integer
     End Function
-    <DllImport("coredll.dll", EntryPoint:="GetWindowTextA")> _
+    <DllImport("coredll.dll", EntryPoint:="GetWindowTextW", CharSet:=CharSet.Unicode)> _
     Public Function WinCE_GetWindowTextSB(ByVal hwnd As IntPtr, ByVal lpString As System.Text.StringBuilder, ByVal Length As Integer) As Integer
     End Function
     <DllImport("user32.dll", EntryPoint:="GetWindowText")> _
@@ -344,7 +344,7 @@ Module ModAPIWrapper
     ''' lpString needs a capacity of at least Length characters. The result is the number of
     ''' characters copied without the terminator, or 0 on failure.
     ''' </summary>
-    <DllImport("coredll.dll", EntryPoint:="GetClassNameA")> _
+    <DllImport("coredll.dll", EntryPoint:="GetClassNameW", CharSet:=CharSet.Unicode)> _
      Public Function WinCE_GetClassNameSB(ByVal hwnd As IntPtr, ByVal lpString As System.Text.StringBuilder, ByVal Length As Integer) As Integer
     End Function
     <DllImport("user32.dll", EntryPoint:="GetClassNameA")> _
@@ -374,10 +374,10 @@ Module ModAPIWrapper
     End Function
 
     <DllImport("coredll.dll", EntryPoint:="GetWindow")> _
-    Public Function WinCE_GetWindow(ByVal hwnd As IntPtr, ByRef lpdwProcessId As Integer) As IntPtr
+    Public Function WinCE_GetWindow(ByVal hwnd As IntPtr, ByVal lpdwProcessId As Integer) As IntPtr
     End Function
     <DllImport("user32.dll", EntryPoint:="GetWindow")> _
-    Public Function Win32_GetWindow(ByVal hwnd As IntPtr, ByRef lpdwProcessId As Integer) As IntPtr
+    Public Function Win32_GetWindow(ByVal hwnd As IntPtr, ByVal lpdwProcessId As Integer) As IntPtr
     End Function
     <DllImport("coredll.dll", EntryPoint:="GetDesktopWindow")> _
    Public Function WinCE_GetDesktopWindow() As IntPtr
@@ -527,10 +527,10 @@ Module ModAPIWrapper
     End Function
 
     <DllImport("coredll.dll", EntryPoint:="ChangeDisplaySettingsEx")> _
-    Public Function WinCE_ChangeDisplaySettings(ByVal lpszDeviceName As String, ByVal lpDevMode As Short(), ByVal hWnd As Long, ByVal dwFlags As Long, ByVal lParam As IntPtr) As Integer
+    Public Function WinCE_ChangeDisplaySettings(ByVal lpszDeviceName As String, ByVal lpDevMode As Short(), ByVal hWnd As IntPtr, ByVal dwFlags As Integer, ByVal lParam As IntPtr) As Integer
     End Function
     <DllImport("user32.dll", EntryPoint:="ChangeDisplaySettingsExA")> _
-        Public Function Win32_ChangeDisplaySettings(ByVal lpszDeviceName As String, ByVal lpDevMode As Short(), ByVal hWnd As Long, ByVal dwFlags As Long, ByVal lParam As IntPtr) As Integer
+        Public Function Win32_ChangeDisplaySettings(ByVal lpszDeviceName As String, ByVal lpDevMode As Short(), ByVal hWnd As IntPtr, ByVal dwFlags As Integer, ByVal lParam As IntPtr) As Integer
     End Function
 
 
@@ -634,7 +634,7 @@ Module ModAPIWrapper
                         ByVal dwCreationFlags As Integer, _
                         ByVal lpEnvironment As IntPtr, _
                         ByVal lpszCurrentDir As IntPtr, _
-                        ByRef lpStartupInfo As IntPtr, _
+                        ByVal lpStartupInfo As IntPtr, _
                         ByRef lpProcessInformation As PROCESS_INFORMATION) As Integer
     End Function
 
@@ -648,7 +648,7 @@ Module ModAPIWrapper
                         ByVal dwCreationFlags As Integer, _
                         ByVal lpEnvironment As IntPtr, _
                         ByVal lpszCurrentDir As IntPtr, _
-                        ByRef lpStartupInfo As IntPtr, _
+                        ByVal lpStartupInfo As IntPtr, _
                         ByRef lpProcessInformation As PROCESS_INFORMATION) As Integer
     End Function
 
