@@ -7,8 +7,8 @@ Module ModGesture
     ' Struct to hold location coordinates
     <StructLayout(LayoutKind.Sequential)> _
     Public Structure POINTS
-        Public x As Integer
-        Public y As Integer
+        Public x As Short
+        Public y As Short
     End Structure
 
     ' Struct to hold Gestureinformation
