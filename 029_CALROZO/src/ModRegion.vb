@@ -172,7 +172,7 @@ Module ModRegion
     End Function
 
     <DllImport("gdi32.dll", EntryPoint:="CreateEllipticRgn")> _
-    Public Function Win32_CreateEllipticRgn(ByVal nLeftRect As Integer, ByVal nTopRect As Integer, ByVal nRightRect As Integer, ByVal nBottomRect As Integer) As Integer
+    Public Function Win32_CreateEllipticRgn(ByVal nLeftRect As Integer, ByVal nTopRect As Integer, ByVal nRightRect As Integer, ByVal nBottomRect As Integer) As IntPtr
     End Function
 
     ''' <summary>
