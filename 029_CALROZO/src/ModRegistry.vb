@@ -81,7 +81,7 @@ Friend Module ModRegistry
     ''' Windows. Only one of them exists on a given system, so calling the other set throws
     ''' DllNotFoundException on first use.
     ''' </summary>
-    <DllImport("Advapi.DLL", EntryPoint:="RegCloseKey")>
+    <DllImport("Advapi32.DLL", EntryPoint:="RegCloseKey")>
     Private Function Win32_RegCloseKey(ByVal hKey As IntPtr) As Int32
     End Function
 
@@ -126,7 +126,7 @@ Friend Module ModRegistry
     Private Function WinCE_RegQueryValueEx(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Res1 As Int32, ByRef lpType As REGTYPE, ByVal strData As System.Text.StringBuilder, ByRef lpcbData As Int32) As Int32
     End Function
 
-    <DllImport("Advapi.DLL", EntryPoint:="RegQueryValueEx")>
+    <DllImport("Advapi32.DLL", EntryPoint:="RegQueryValueEx")>
     Private Function Win32_RegQueryValueEx(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Res1 As Int32, ByRef lpType As REGTYPE, ByVal strData As System.Text.StringBuilder, ByRef lpcbData As Int32) As Int32
     End Function
 
@@ -137,7 +137,7 @@ Friend Module ModRegistry
     Private Function WinCE_RegQueryValueEx(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Res1 As Int32, ByRef lpType As REGTYPE, ByRef piData As Integer, ByRef lpcbData As Integer) As Integer
     End Function
 
-    <DllImport("Advapi.DLL", EntryPoint:="RegQueryValueEx")>
+    <DllImport("Advapi32.DLL", EntryPoint:="RegQueryValueEx")>
     Private Function Win32_RegQueryValueEx(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Res1 As Int32, ByRef lpType As REGTYPE, ByRef piData As Integer, ByRef lpcbData As Integer) As Integer
     End Function
 
@@ -163,11 +163,11 @@ Friend Module ModRegistry
     End Function
 
     <DllImport("coredll.dll", EntryPoint:="RegSetValueEx")>
-    Private Function WinCe_RegSetValueEx(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Res1 As Integer, ByVal dwType As REGTYPE, ByRef lpData As IntPtr, ByVal cbData As Integer) As Integer
+    Private Function WinCe_RegSetValueEx(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Res1 As Integer, ByVal dwType As REGTYPE, ByVal lpData As IntPtr, ByVal cbData As Integer) As Integer
     End Function
 
-    <DllImport("Advapi.DLL", EntryPoint:="RegSetValueEx")>
-    Private Function Win32_RegSetValueEx(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Res1 As Integer, ByVal dwType As REGTYPE, ByRef lpData As IntPtr, ByVal cbData As Integer) As Integer
+    <DllImport("Advapi32.DLL", EntryPoint:="RegSetValueEx")>
+    Private Function Win32_RegSetValueEx(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Res1 As Integer, ByVal dwType As REGTYPE, ByVal lpData As IntPtr, ByVal cbData As Integer) As Integer
     End Function
 
     ''' <summary>
@@ -177,7 +177,7 @@ Friend Module ModRegistry
     Private Function WinCe_RegSetValueEx(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Res1 As Integer, ByVal dwType As REGTYPE, ByRef piData As Integer, ByVal cbData As Integer) As Integer
     End Function
 
-    <DllImport("Advapi.DLL", EntryPoint:="RegSetValueEx")>
+    <DllImport("Advapi32.DLL", EntryPoint:="RegSetValueEx")>
     Private Function Win32_RegSetValueEx(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Res1 As Integer, ByVal dwType As REGTYPE, ByRef piData As Integer, ByVal cbData As Integer) As Integer
     End Function
 
@@ -188,7 +188,7 @@ Friend Module ModRegistry
     Private Function WinCe_RegSetValueEx(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Res1 As Integer, ByVal dwType As REGTYPE, ByVal strData As String, ByVal cbData As Integer) As Integer
     End Function
 
-    <DllImport("Advapi.DLL", EntryPoint:="RegSetValueEx")>
+    <DllImport("Advapi32.DLL", EntryPoint:="RegSetValueEx")>
     Private Function Win32_RegSetValueEx(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Res1 As Integer, ByVal dwType As REGTYPE, ByVal strData As String, ByVal cbData As Integer) As Integer
     End Function
 

@@ -43,7 +43,7 @@ Friend Module ModRegistry
 
     Private Declare Function WinCe_RegCloseKey Lib "CoreDLL.DLL" Alias "RegCloseKey" ( _
         ByVal hKey As IntPtr) As Integer
-    Private Declare Function Win32_RegCloseKey Lib "Advapi.DLL" Alias "RegCloseKey" ( _
+    Private Declare Function Win32_RegCloseKey Lib "Advapi32.DLL" Alias "RegCloseKey" ( _
        ByVal hKey As IntPtr) As Integer
 
     Private Declare Function WinCE_RegCreateKeyEx Lib "CoreDll.dll" Alias "RegCreateKeyEx" ( _
@@ -98,7 +98,7 @@ Friend Module ModRegistry
       ByRef lpType As REGTYPE, _
       ByVal strData As System.Text.StringBuilder, _
       ByRef lpcbData As Integer) As Integer
-    Private Declare Function Win32_RegQueryValueEx Lib "Advapi.DLL" Alias "RegQueryValueEx" ( _
+    Private Declare Function Win32_RegQueryValueEx Lib "Advapi32.DLL" Alias "RegQueryValueEx" ( _
      ByVal hKey As IntPtr, _
      ByVal lpValueName As String, _
      ByVal Res1 As Integer, _
@@ -113,7 +113,7 @@ Friend Module ModRegistry
       ByRef piData As Integer, _
       ByRef lpcbData As Integer) As Integer
 
-    Private Declare Function Win32_RegQueryValueEx Lib "Advapi.DLL" Alias "RegQueryValueEx" ( _
+    Private Declare Function Win32_RegQueryValueEx Lib "Advapi32.DLL" Alias "RegQueryValueEx" ( _
       ByVal hKey As IntPtr, _
       ByVal lpValueName As String, _
       ByVal Res1 As Integer, _
@@ -148,14 +148,14 @@ Friend Module ModRegistry
         ByVal lpValueName As String, _
         ByVal Res1 As Integer, _
         ByVal dwType As REGTYPE, _
-        ByRef lpData As IntPtr, _
+        ByVal lpData As IntPtr, _
         ByVal cbData As Integer) As Integer
-    Private Declare Function Win32_RegSetValueEx Lib "Advapi.DLL" Alias "RegSetValueEx" ( _
+    Private Declare Function Win32_RegSetValueEx Lib "Advapi32.DLL" Alias "RegSetValueEx" ( _
      ByVal hKey As IntPtr, _
      ByVal lpValueName As String, _
      ByVal Res1 As Integer, _
      ByVal dwType As REGTYPE, _
-     ByRef lpData As IntPtr, _
+     ByVal lpData As IntPtr, _
      ByVal cbData As Integer) As Integer
     Private Declare Function WinCe_RegSetValueEx Lib "CoreDll.dll" Alias "RegSetValueEx" ( _
         ByVal hKey As IntPtr, _
@@ -164,7 +164,7 @@ Friend Module ModRegistry
         ByVal dwType As REGTYPE, _
         ByRef piData As Integer, _
         ByVal cbData As Integer) As Integer
-    Private Declare Function Win32_RegSetValueEx Lib "Advapi.DLL" Alias "RegSetValueEx" ( _
+    Private Declare Function Win32_RegSetValueEx Lib "Advapi32.DLL" Alias "RegSetValueEx" ( _
        ByVal hKey As IntPtr, _
        ByVal lpValueName As String, _
        ByVal Res1 As Integer, _
@@ -178,7 +178,7 @@ Friend Module ModRegistry
         ByVal dwType As REGTYPE, _
         ByVal strData As String, _
         ByVal cbData As Integer) As Integer
-    Private Declare Function Win32_RegSetValueEx Lib "advapi.DLL" Alias "RegSetValueEx" ( _
+    Private Declare Function Win32_RegSetValueEx Lib "advapi32.DLL" Alias "RegSetValueEx" ( _
         ByVal hKey As IntPtr, _
         ByVal lpValueName As String, _
         ByVal Res1 As Integer, _
