@@ -298,7 +298,7 @@ Module LORBEVEXHandling
 
     End Function
 
-    Public Sub MyMailServer_OnResponse(ByVal strResponse As String)
+    Public Sub MyMailServer_OnResponse(ByVal strResponse As String) Handles MyMailServer.OnResponse
         ' Only the first three characters, the SMTP reply code, are matched; a response shorter
         ' than three characters makes Substring throw before any case is reached.
         Select Case strResponse.Substring(0, 3)
@@ -310,12 +310,12 @@ Module LORBEVEXHandling
 
         End Select
     End Sub
-    Public Sub MyMailServer_OnError(ByVal strErrorMsg As String, ByVal enumError As SMTP.SMTPErrors)
+    Public Sub MyMailServer_OnError(ByVal enumError As SMTP.SMTPErrors, ByVal strErrorMsg As String) Handles MyMailServer.OnError
 
 
     End Sub
 
-    Public Sub MyMailServer_OnStatusChange(ByVal s As SMTP.SMTPStatus)
+    Public Sub MyMailServer_OnStatusChange(ByVal s As SMTP.SMTPStatus, ByVal strResponse As String) Handles MyMailServer.OnStatusChange
 
 
     End Sub
