@@ -5,6 +5,7 @@ Imports System.Net.Mail
 Imports System.Net
 Imports System.Net.Security
 Imports System.Security.Cryptography.X509Certificates
+Imports System.Globalization
 
 Namespace SELRETO
 Partial Public Class SMTP ' v1.63 d
@@ -247,6 +248,7 @@ Partial Public Class SMTP ' v1.63 d
         Dim ThisStream As NetworkStream
         Dim SSLStream As SslStream
         Try
+        Try
             If myUseSSL = False Then
                 tcpSocket = New TcpClient
                 tcpSocket.Connect(mvarServer, mvarPort)
@@ -283,7 +285,7 @@ Partial Public Class SMTP ' v1.63 d
         If myUseSSL = False Then
             '*** check the mail server on port 25 ***
             ioHelper.gsDebug(0, "", "server port 25 checking")
-            If GetResponse(sResponse, ThisStream) <> SMTPErrors.NoError Then Return Send(False)
+            If GetResponse(sResponse, ThisStream) <> SMTPErrors.NoError Then Return SMTPErrors.ErrorGetResponse
             'Waiting for a status change response. If so then return "ret" 
             '*** Test on ESMTP RESPONSE ***
             ioHelper.gsDebug(0, "", "server port 25 checking, read test ok: " + sResponse)
@@ -316,7 +318,7 @@ Partial Public Class SMTP ' v1.63 d
                     '*** Wait OK for login PASS***
                     ioHelper.gsDebug(0, "", "AUTH LOGIN")
                     Dim sR As String
-                    If GetResponse(sR, ThisStream) <> SMTPErrors.NoError Then Return Send(False)
+                    If GetResponse(sR, ThisStream) <> SMTPErrors.NoError Then Return SMTPErrors.ErrorGetResponse
                     ioHelper.gsDebug(0, "", "AUTH LOGIN sendingn" + sSendData)
 
 
@@ -328,7 +330,7 @@ Partial Public Class SMTP ' v1.63 d
 
                     '*** Wait OK for login PASS***
                     ioHelper.gsDebug(0, "", "UER RESPn " + sSendDataV1)
-                    If GetResponse(sR, ThisStream) <> SMTPErrors.NoError Then Return Send(False)
+                    If GetResponse(sR, ThisStream) <> SMTPErrors.NoError Then Return SMTPErrors.ErrorGetResponse
 
                     '*** SEND PASS***
                     ioHelper.gsDebug(0, "", "PASS" + sSendDataV1)
@@ -337,7 +339,7 @@ Partial Public Class SMTP ' v1.63 d
                     sReturnCodeES = CStr(CInt(sReturnCodeES) + CInt(SendMessage(bytSendV, ThisStream)))
 
                     '*** Wait OK for login PASS***
-                    If GetResponse(sR, ThisStream) <> SMTPErrors.NoError Then Return Send(False)
+                    If GetResponse(sR, ThisStream) <> SMTPErrors.NoError Then Return SMTPErrors.ErrorGetResponse
                 Else
                 End If
             Else
@@ -361,7 +363,7 @@ Partial Public Class SMTP ' v1.63 d
         End If
 
         'Raise Error if no response is returned
-        If sReturnCodeES <> 250 Then
+        If sReturnCodeES <> SMTPErrors.NoError Then
             RaiseEvent OnError(SMTPErrors.ErrorSendMessage, "Error Sending Email")
             Return SMTPErrors.ErrorSendMessage
         End If
@@ -371,40 +373,51 @@ Partial Public Class SMTP ' v1.63 d
         sSendData = "MAIL From: <" & StripLineBreaks(From) & ">" & vbLf
         bytSend = System.Text.Encoding.ASCII.GetBytes(sSendData)
         If myUseSSL = False Then
-            If SendMessage(bytSend, ThisStream) <> SMTPErrors.NoError Then Return Send(False)
+            If SendMessage(bytSend, ThisStream) <> SMTPErrors.NoError Then Return SMTPErrors.ErrorSendMessage
         Else
-            If SendMessageSSL(bytSend, SSLStream) <> SMTPErrors.NoError Then Return Send(False)
+            If SendMessageSSL(bytSend, SSLStream) <> SMTPErrors.NoError Then Return SMTPErrors.ErrorSendMessage
         End If
 
 
         ' Start sending the To: recipients
         RaiseEvent OnStatusChange(SMTPStatus.StatusTORecipients, "*** RECEIPENTS ***")
         If myUseSSL = False Then
-            If SendToRecipients(mvarRecipient, ThisStream) <> SMTPErrors.NoError Then Return Send(False)
+            If SendToRecipients(mvarRecipient, ThisStream) <> SMTPErrors.NoError Then Return SMTPErrors.ErrorInvalidResponse
         Else
-            If SendToRecipientsSSL(mvarRecipient, SSLStream) <> SMTPErrors.NoError Then Return Send(False)
+            If SendToRecipientsSSL(mvarRecipient, SSLStream) <> SMTPErrors.NoError Then Return SMTPErrors.ErrorInvalidResponse
         End If
 
 #Region " CC & BCC "
         '' Start sending the CC: recipients
         RaiseEvent OnStatusChange(SMTPStatus.StatusCCRecipients, "*** CC RECEIPENTS ***")
-        If myUseSSL = False Then
-            If SendToRecipients(mvarCCRecipient, ThisStream) <> SMTPErrors.NoError Then Return Send(False)
+        If String.IsNullOrEmpty(mvarCCRecipient) Then
+        ElseIf myUseSSL = False Then
+            If SendToRecipients(mvarCCRecipient, ThisStream) <> SMTPErrors.NoError Then Return SMTPErrors.ErrorInvalidResponse
         Else
-            If SendToRecipientsSSL(mvarCCRecipient, SSLStream) <> SMTPErrors.NoError Then Return Send(False)
+            If SendToRecipientsSSL(mvarCCRecipient, SSLStream) <> SMTPErrors.NoError Then Return SMTPErrors.ErrorInvalidResponse
         End If
 
         ' Start sending the BCC: recipients
         RaiseEvent OnStatusChange(SMTPStatus.StatusBCCRecipients, "*** BCC RECEIPENTS ***")
-        If myUseSSL = False Then
-            If SendToRecipients(mvarBCCRecipient, ThisStream) <> SMTPErrors.NoError Then Return Send(False)
+        If String.IsNullOrEmpty(mvarBCCRecipient) Then
+        ElseIf myUseSSL = False Then
+            If SendToRecipients(mvarBCCRecipient, ThisStream) <> SMTPErrors.NoError Then Return SMTPErrors.ErrorInvalidResponse
         Else
-            If SendToRecipientsSSL(mvarBCCRecipient, SSLStream) <> SMTPErrors.NoError Then Return Send(False)
+            If SendToRecipientsSSL(mvarBCCRecipient, SSLStream) <> SMTPErrors.NoError Then Return SMTPErrors.ErrorInvalidResponse
         End If
 #End Region
 
         'Get the current date
         Dim sDate As String = GetEmailDateTime()
+
+        ' Start the message data
+        RaiseEvent OnStatusChange(SMTPStatus.StatusStartMessage, "*** DATA ***")
+        bytSend = System.Text.Encoding.ASCII.GetBytes("DATA" & vbLf)
+        If myUseSSL = False Then
+            If SendMessage(bytSend, ThisStream) <> SMTPErrors.NoError Then Return SMTPErrors.ErrorSendMessage
+        Else
+            If SendMessageSSL(bytSend, SSLStream) <> SMTPErrors.NoError Then Return SMTPErrors.ErrorSendMessage
+        End If
 
 
 #Region " Headers "
@@ -414,22 +427,17 @@ Partial Public Class SMTP ' v1.63 d
         If (sFromName.Length <> 0) Then sSendData += If(sFromName.Length > 25, Mid(sFromName, 1, 22) & "...", sFromName)
         sSendData += Chr(34) & " <" & StripLineBreaks(From) & ">" & vbLf
         For Each sTo As String In Split(mvarRecipient, vbLf)
-            sSendData += "TO: " & Chr(34) & " <" & StripLineBreaks(sTo) & ">" & vbLf
+            sSendData += "TO: <" & StripLineBreaks(sTo) & ">" & vbLf
         Next
 
-        ' CC & BCC recipients
-        If (mvarCCRecipient.Length > 0) Then
+        ' CC recipients
+        If Not String.IsNullOrEmpty(mvarCCRecipient) Then
             For Each sCc As String In Split(mvarCCRecipient, vbLf)
-                sSendData += "Cc: " & Chr(34) & " <" & StripLineBreaks(sCc) & ">" & vbLf
+                sSendData += "Cc: <" & StripLineBreaks(sCc) & ">" & vbLf
             Next
         End If
 
-        ' BCC recipients
-        If (mvarBCCRecipient.Length > 0) Then
-            For Each sBcc As String In Split(mvarBCCRecipient, vbLf)
-                sSendData += "Bcc: " & Chr(34) & " <" & StripLineBreaks(sBcc) & ">" & vbLf
-            Next
-        End If
+        ' BCC recipients are only given in the RCPT commands, not in the headers
         ' The SUBJECT: Header
         sSendData += "SUBJECT: " & StripLineBreaks(mvarSubject) & vbLf
         ' The DATE Header
@@ -477,6 +485,7 @@ Partial Public Class SMTP ' v1.63 d
 
         ' If we have HTML text
         If mvarMessageHTML.Length > 0 Then
+            If ConvertRtfToText(mvarMessageText).Length > 0 Then sSendData += "--" & sBoundry & vbLf
             ' then set the HTML heading
             sSendData += "Content-Type: TEXT/HTML;" & vbLf
             sSendData += vbTab & "CHARSET=" & Chr(34) & "us-ascii" + Chr(34) & vbLf
@@ -517,9 +526,9 @@ Partial Public Class SMTP ' v1.63 d
                     sSendData += "Content-Transfer-Encoding: Base64" & vbLf & vbLf
                     ' finally send the encoded file
                     If myUseSSL = False Then
-                        If SendMessage(System.Text.Encoding.ASCII.GetBytes(sSendData), ThisStream) <> SMTPErrors.NoError Then Return Send(False)
+                        If SendMessage(System.Text.Encoding.ASCII.GetBytes(sSendData), ThisStream) <> SMTPErrors.NoError Then Return SMTPErrors.ErrorSendMessage
                     Else
-                        If SendMessageSSL(System.Text.Encoding.ASCII.GetBytes(sSendData), SSLStream) <> SMTPErrors.NoError Then Return Send(False)
+                        If SendMessageSSL(System.Text.Encoding.ASCII.GetBytes(sSendData), SSLStream) <> SMTPErrors.NoError Then Return SMTPErrors.ErrorSendMessage
                     End If
 
                     'Set the send data back to nothing for the next one        
@@ -534,14 +543,15 @@ Partial Public Class SMTP ' v1.63 d
                     ' end the base64 encoding with a blank line
                     sSendData += vbLf & vbLf
 
-                    ' add in the next boundry
-                    sSendData += "--" & sBoundry & vbLf
+                    ' add in the next boundry, or the closing one after the last file
+                    sSendData += "--" & sBoundry & If(i = .Count - 1, "--", "") & vbLf
 
                     RaiseEvent OnStatusChange(SMTPStatus.StatusEndFileEncode, "*** END ENCODING ATTACHMENT " & (i + 1) & " ***")
                 Next
             End With
         End If
 
+        If mvarAttachments.Count = 0 Then sSendData += "--" & sBoundry & "--" & vbLf
         ' We've come to the end of the message, so send a terminating period and a line feed.
         ' remove another line feed becouse of enough linefeeds at other positions
         sSendData += "." + vbLf
@@ -549,15 +559,15 @@ Partial Public Class SMTP ' v1.63 d
         ' Send the complete Email
         RaiseEvent OnStatusChange(SMTPStatus.StatusEndMessage, "*** SEND MAIL COMPLETE ***")
         If myUseSSL = False Then
-            If SendMessage(System.Text.Encoding.ASCII.GetBytes(sSendData), ThisStream) <> SMTPErrors.NoError Then Return Send(False)
+            If SendMessage(System.Text.Encoding.ASCII.GetBytes(sSendData), ThisStream) <> SMTPErrors.NoError Then Return SMTPErrors.ErrorSendMessage
         Else
-            If SendMessageSSL(System.Text.Encoding.ASCII.GetBytes(sSendData), SSLStream) <> SMTPErrors.NoError Then Return Send(False)
+            If SendMessageSSL(System.Text.Encoding.ASCII.GetBytes(sSendData), SSLStream) <> SMTPErrors.NoError Then Return SMTPErrors.ErrorSendMessage
         End If
 
         'And for unknown test, in the past had an issue with sending to some addresses... so better to test for return as this point
         Dim sRcp As String
-        For Brn As Integer = 0 To mvarRecipient.Length - 1
-            sRcp = mvarRecipient(Brn).ToString & vbLf
+        For Each sAddr As String In Split(mvarRecipient, vbLf)
+            sRcp = sAddr
             If myUseSSL = False Then
                 If SendToRecipients(sRcp, ThisStream) <> SMTPErrors.NoError Then
                     RaiseEvent OnError(SMTPErrors.ErrorRecipientNotFound, "Recipient address not found. Email may not have been delivered to " + sRcp)
@@ -582,6 +592,10 @@ Partial Public Class SMTP ' v1.63 d
 
         'defaults
         Return SMTPErrors.NoError
+        Finally
+            If SSLStream IsNot Nothing Then SSLStream.Close()
+            If tcpSocket IsNot Nothing Then tcpSocket.Close()
+        End Try
     End Function
 
     Private Function GetEmailDateTime() As String
@@ -592,8 +606,8 @@ Partial Public Class SMTP ' v1.63 d
         '<mins>:<secs> <GMT or time zone offset - for Cen, you'd get -0600 all year long>
 
         Dim strReply As String
-        strReply = DateTime.Now.DayOfWeek.ToString
-        Return strReply & ", " & Date.Now.Day() & " " & MonthName(Date.Now.Month) & " " & Date.Now.Year() & " " & Date.Now.ToShortTimeString()
+        strReply = DateTime.Now.ToString("ddd, d MMM yyyy HH:mm:ss zzz", CultureInfo.InvariantCulture)
+        Return strReply.Remove(strReply.Length - 3, 1)
     End Function
 
     Private Shared Function StripLineBreaks(ByVal Value As String) As String
@@ -641,12 +655,14 @@ Partial Public Class SMTP ' v1.63 d
         'Set bytes to size of socket
         Dim bytes(255) As Byte
 
+        Dim bytesRead As Integer
+        strResponse = ""
         Do While (ThisStream.DataAvailable = True)
             'Read response from stream and convert to ASCII characters.
-            ThisStream.Read(bytes, 0, 255)
+            bytesRead = ThisStream.Read(bytes, 0, 255)
 
             'Add the response from the server.
-            strResponse = System.Text.ASCIIEncoding.ASCII.GetString(bytes, 0, 255)
+            strResponse += System.Text.ASCIIEncoding.ASCII.GetString(bytes, 0, bytesRead)
         Loop
     End Function
 
