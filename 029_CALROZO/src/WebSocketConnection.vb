@@ -122,7 +122,14 @@ Public Class WebSocketConnection
 
 
     Public Sub Dispose() Implements IDisposable.Dispose
-
+        If _socket IsNot Nothing Then
+            Try
+                _socket.Shutdown(SocketShutdown.Both)
+            Catch ex As SocketException
+            Catch ex As ObjectDisposedException
+            End Try
+            _socket.Close()
+        End If
     End Sub
 
     Public Sub NotifyClientLimitReached()
