@@ -175,6 +175,7 @@ Public Class cStatusleiste
 
     Public Sub SetPosition(ByVal x As Integer, ByVal y As Integer, ByVal w As Integer)
         Me.Location = New Point(x, y)
+        Me.Width = w
     End Sub
 
     Public Sub SetPosition(ByVal x As Integer, ByVal y As Integer)
