@@ -101,6 +101,11 @@ Public Class c_SNMP_Server : Implements IDisposable
             Me.agent1.Dispose()
             Me.agent1 = Nothing
         End If
+        If Not Me.agent6 Is Nothing Then
+            Me.StopServer()
+            Me.agent6.Dispose()
+            Me.agent6 = Nothing
+        End If
     End Sub
 
     Public Sub SNMP_Start()
@@ -113,6 +118,7 @@ Public Class c_SNMP_Server : Implements IDisposable
                 Me.snmp_var_list = New Hashtable
                 Me.snmp_User_list = New Hashtable
                 Me.snmp_White_list = New Hashtable
+                Me.snmp_VDF_list = New Hashtable
 
                 Me.Read_SNMP_Server()
 
@@ -137,10 +143,13 @@ Public Class c_SNMP_Server : Implements IDisposable
                 End If
 
             Catch ex As System.OutOfMemoryException
+                ProjektBearbeitung.loggerStatus.Error(ex.Message & ex.StackTrace)
                 Exit Sub
             Catch ex As System.InvalidOperationException                      ' An SNMP host is already running at this address.
+                ProjektBearbeitung.loggerStatus.Error(ex.Message & ex.StackTrace)
                 Exit Sub
             Catch ex As Exception
+                ProjektBearbeitung.loggerStatus.Error(ex.Message & ex.StackTrace)
                 Exit Sub
             End Try
         End With '(Me) 
@@ -405,7 +414,7 @@ Public Class c_SNMP_Server : Implements IDisposable
         Select Case ProjektBearbeitung.AppIDX
             Case enumAppInterpreterIdx.Sprachausgabe
 
-                Dim user1 As User = Me.agent1.Listener.Users("senderv2")
+                Dim user1 As User = If(ProjektBearbeitung.SNMP_IPV6_IsChecked, Me.agent6, Me.agent1).Listener.Users("senderv2")
                 Dim requestv2 As Request
                 If user1 Is Nothing Then Exit Sub
 
@@ -421,7 +430,8 @@ Public Class c_SNMP_Server : Implements IDisposable
 
                     End Select
                 End With
-                Me.manager1.Send(requestv2.Message, Me, DestinationIP)
+                If requestv2.Message IsNot Nothing Then manager1.Send(requestv2.Message, Me, DestinationIP)
+                manager1.Dispose()
             Case enumAppInterpreterIdx.Prozessvisualisierung
 
         End Select
@@ -595,6 +605,7 @@ Public Class c_SNMP_Server : Implements IDisposable
                 If Me.snmp_var_list.ContainsKey(rm.Name.ToString) Then
                     sVar_User = .CTypeImproved(Me.snmp_var_list.Item(rm.Name.ToString))
                     For Each stringVariable In CType(ResultMessage.GetPdu(), RequestMessage)
+                        If stringVariable.Name.ToString <> rm.Name.ToString Then Continue For
 
                         Ergebnisstruktur = .CTypeImproved(Me.Get_VDF_ListEntry(rm.Name.ToString))
                         If Not (Ergebnisstruktur.RID Is Nothing) Then
@@ -698,6 +709,13 @@ Public Class c_SNMP_Server : Implements IDisposable
 
             Dim name As NodeName = ProcessList("Snmp_Entity").Entity.NodeInfo.Oid.Append(New UInteger() {5, 0})
             Me.addVariable(name, Nothing)
+
+            ' Add user for notification communication.
+            Dim user10 As User = New User("senderv2")
+            Dim viewv2 As View = New View("system_view", 1)
+            viewv2.Add(New ObjectIdentifier(New UInteger() {1, 3, 6, 1, 4, 1, 21084}).Append(New UInteger() {2, 7, 0}), ViewNodeType.Include)
+            user10.View = viewv2
+            Me.agent1.Listener.Users.Add(user10)
         End With
     End Sub
 

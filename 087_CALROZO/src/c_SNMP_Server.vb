@@ -74,6 +74,7 @@ Public Class c_SNMP_Server
                 agent1.Start(AddressOf requestReceived, Nothing)
                 If DebugMode Then DebugMeldung("SNMP Server IPV4 started " & r1.ToString & " users, " & r2.ToString & " vars", 2)
             Catch ex As Exception
+                DebugMeldung("ERR SNMP Server IPV4 start: " & ex.ToString, 1)
             End Try
 
             Try
@@ -82,6 +83,7 @@ Public Class c_SNMP_Server
                     If DebugMode Then DebugMeldung("SNMP Server IPV6 started ", 2)
                 End If
             Catch ex As Exception
+                DebugMeldung("ERR SNMP Server IPV6 start: " & ex.ToString, 1)
             End Try
 
             Dim TTimer As Integer = Second(Now)
