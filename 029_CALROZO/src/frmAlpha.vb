@@ -261,11 +261,10 @@ End Sub
 
                 Dim ii As Integer
 
-                For ii = 0 To Me.Controls.Count - 1
+                For ii = Me.Controls.Count - 1 To 0 Step -1
                     Select Case TypeName(Me.Controls(ii))
                         Case "frmModAlphaAuge", "rcButton"
                             Me.Controls.Remove(Me.Controls(ii))
-                            ii = 0
 
                     End Select
                 Next
