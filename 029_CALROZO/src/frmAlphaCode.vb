@@ -123,7 +123,8 @@ Public Class frmAlphaCode
             Me.buttonsPerRow = 12
             Me.buttonsPerColumn = 8
         End If
-        TasteHeight = Me.TasteHeight * Form1.Myfactor
+        TasteHeight = TasteHeight * Form1.Myfactor
+        Me.TasteHeight = CInt(TasteHeight)
         ' Never below 1. For example, TasteHeight 100 gives 100 * 7.9 / 50 = 15.8, and any
         ' TasteHeight under about 6.33 gives 1.
         Me.myFactor = Math.Max(1, TasteHeight * 7.9 / 50)
@@ -152,6 +153,7 @@ Public Class frmAlphaCode
         ' ProcessDownEvent and frmAlpha_MouseUp build the same array in the same order, so all
         ' three must stay in step.
         For iKeyTable As Integer = 0 To 2
+            g.Dispose()
             g = Graphics.FromImage(tastenBilder(iKeyTable))
             If iKeyTable = 0 Then
                 mynormalfont = Form1.GetVB6Font(fontname, fs, FontStyle.Regular)
@@ -229,9 +231,11 @@ Public Class frmAlphaCode
                                     ' half gets the icon keys in columns 2 and 11.
                                     If j < (Me.buttonsPerColumn) / 2 Then
                                         step1 = 4
-                                        w = g.MeasureString(Table1.Substring(i * step1, 2), mynormalfont).Width
-                                        g.DrawString(Table1.Substring(i * step1, step1), Form1.GetVB6Font(fontname, fs * 0.7, FontStyle.Regular), Brushes.Gray, Form1.Myfactor * (0.1 * TasteWidth + i * TasteWidth + (TasteWidth / 5)), Y + Form1.Myfactor * (0.1 * TasteHeight + 8))
-                                        g.DrawString(Table1.Substring(i * step1 + 3, 1), mynormalfont, Brushes.Black, Form1.Myfactor * (0.1 * TasteWidth + i * TasteWidth), Y + Form1.Myfactor * (0.1 * TasteHeight + 1))
+                                        If i * step1 + step1 <= Table1.Length Then
+                                            w = g.MeasureString(Table1.Substring(i * step1, 2), mynormalfont).Width
+                                            g.DrawString(Table1.Substring(i * step1, step1), Form1.GetVB6Font(fontname, fs * 0.7, FontStyle.Regular), Brushes.Gray, Form1.Myfactor * (0.1 * TasteWidth + i * TasteWidth + (TasteWidth / 5)), Y + Form1.Myfactor * (0.1 * TasteHeight + 8))
+                                            g.DrawString(Table1.Substring(i * step1 + 3, 1), mynormalfont, Brushes.Black, Form1.Myfactor * (0.1 * TasteWidth + i * TasteWidth), Y + Form1.Myfactor * (0.1 * TasteHeight + 1))
+                                        End If
 
                                     ElseIf j >= Me.buttonsPerColumn / 2 Then
                                         If i > 7 Then iVersatz = -1
@@ -253,7 +257,7 @@ Public Class frmAlphaCode
                                         Table1 = "*+.,-" & ChrW(&HF050) & "nD" & ChrW(&H2600) & "xWX" & ChrW(&HA9) & "FC"    '3 tasten off
 
                                     End If
-                                    w = g.MeasureString(Table1.Substring(i * step1, 2), mynormalfont).Width
+                                    w = g.MeasureString(Table1.Substring(i, 1), mynormalfont).Width
                                     g.DrawString(Table1.Substring(i, 1), mynormalfont, Brushes.Black, Form1.Myfactor * (0.1 * TasteWidth + i * TasteWidth), Y + Form1.Myfactor * (0.1 * TasteHeight + 3))
                                 Case Else
                                     step1 = 4
@@ -269,6 +273,7 @@ Public Class frmAlphaCode
                 Next
             Next j
         Next iKeyTable
+        g.Dispose()
         ' This pads the password with underscores up to m_MaxLänge. It needs m_MaxLänge -
         ' m_Passwort.Length between 0 and 4. For example, max 4 and "ab" give "ab__" with the
         ' caret at index 2.
@@ -282,7 +287,9 @@ Public Class frmAlphaCode
         End If
         ' The form title becomes whatever cs holds at this point.
         Me.Text = cs
-        CreateGraphics().FillRectangle(Brushes.Black, 0, 0, 120, 50)
+        Using gForm As Graphics = CreateGraphics()
+            gForm.FillRectangle(Brushes.Black, 0, 0, 120, 50)
+        End Using
     End Sub
 #End Region
 
@@ -350,15 +357,13 @@ Public Class frmAlphaCode
     Private Sub frmAlpha_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles MyBase.KeyPress
 
         ' Every typed character goes to the end of the text, whatever the caret position.
-        Me.TextAnzeige.AppendText(e.KeyChar)
+        If Not Char.IsControl(e.KeyChar) Then Me.TextAnzeige.AppendText(e.KeyChar)
 
     End Sub
     ' >>>>>>>>>>>>>>>>>>>>>>>>>>    Form KeyUP
     Private Sub frmAlpha_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyUp
 
-        ' Keys values for letters equal their uppercase character codes, e.g. Keys.A is 65, so "A"
-        ' is appended whatever the case.
-        Me.TextAnzeige.AppendText(ChrW(e.KeyCode))
+        ' The typed character is taken in KeyPress, which carries its case.
 
     End Sub
 
@@ -419,11 +424,13 @@ Public Class frmAlphaCode
                     ' In table 0 only the top-row keys in columns 0, 1 and 11 are repainted on
                     ' press.
                     If (Y = 0 And (w = 0 Or w = 1 Or w = 11)) Then
-                        If w = 0 Or w = 1 Then
-                            gr.FillRectangle(New SolidBrush(GetColor(1, Y, w)), (0.1 + Y) * TasteWidth, (0.1 + Y) * TasteHeight, 0.85 * TasteWidth, 0.85 * TasteHeight)
-                        Else
-                            gr.FillRectangle(New SolidBrush(GetColor(1, Y, w)), (0.1 + Y) * TasteWidth + 3 * TasteWidth, (0.1 + Y) * TasteHeight, 0.85 * TasteWidth, 0.85 * TasteHeight)
-                        End If
+                        Using keyBrush As New SolidBrush(GetColor(1, Y, w))
+                            If w = 0 Or w = 1 Then
+                                gr.FillRectangle(keyBrush, (0.1 + w) * TasteWidth, (0.1 + Y) * TasteHeight, 0.85 * TasteWidth, 0.85 * TasteHeight)
+                            Else
+                                gr.FillRectangle(keyBrush, (0.1 + w) * TasteWidth, (0.1 + Y) * TasteHeight, 0.85 * TasteWidth, 0.85 * TasteHeight)
+                            End If
+                        End Using
                     End If
                 Case 1
                     gr = Graphics.FromImage(tastenBilder(_iKeyTable))
@@ -433,9 +440,12 @@ Public Class frmAlphaCode
                     DrawButtonRelease(gr, w, Y, Cursor.Current.HotSpot.X, Cursor.Current.HotSpot.Y, Color.FromArgb(255, 192, 255, 192)) 'beim Runterdrücken auf gedrückt anpassen
 
                     ' Rechteck markieren
-                    gr.FillRectangle(New SolidBrush(Color.FromArgb(255, 192, 255, 192)), (0.1 + w) * TasteWidth, (0.1 + Y) * TasteHeight, 0.85 * TasteWidth, 0.85 * TasteHeight)
+                    Using markBrush As New SolidBrush(Color.FromArgb(255, 192, 255, 192))
+                        gr.FillRectangle(markBrush, (0.1 + w) * TasteWidth, (0.1 + Y) * TasteHeight, 0.85 * TasteWidth, 0.85 * TasteHeight)
+                    End Using
 
             End Select
+            gr.Dispose()
 
         End If
 
@@ -529,9 +539,10 @@ Public Class frmAlphaCode
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
         Dim bmp As Bitmap
 
-        bmp = _bmpKeyboard
+        bmp = TryCast(Me.BackgroundImage, Bitmap)
+        If bmp Is Nothing Then bmp = _bmpKeyboard
 
-        ' This always draws the main bitmap, whatever table is active. It must exist before the
+        ' This draws the bitmap of the active table, or the main bitmap when none is set. It must exist before the
         ' first paint, which frmAlphaCode_Load ensures.
         e.Graphics.DrawImage(bmp, 0, 0)
         MyBase.OnPaint(e)
@@ -552,11 +563,10 @@ Public Class frmAlphaCode
             Case &H200
                 'only works with WndProc
             Case &H201
-                ' WM_LBUTTONDOWN carries the client X in the low 16 bits of LParam and Y in the
-                ' high bits, e.g. &H00500020 gives X=32, Y=80.
-                ProcessDownEvent(New MouseEventArgs(MouseButtons.Left, 1, m.LParam.ToInt32 And &HFFFF, m.LParam.ToInt32 >> 16, 0))
+                ' WM_LBUTTONDOWN reaches ProcessDownEvent through the MouseDown event raised by the
+                ' base handler below.
             Case &H202
-                ProcessUpEvent(New MouseEventArgs(MouseButtons.Left, 1, m.LParam.ToInt32 And &HFFFF, m.LParam.ToInt32 >> 16, 0))
+                ' WM_LBUTTONUP reaches ProcessUpEvent through the MouseUp event.
             Case &H203
             Case &H204
             Case &H205
