@@ -129,25 +129,21 @@ Public Class frmBenutzerverwaltung
         Else
             Dim answer As Integer = MsgBox2(" Parameter 'tBenutzerverwaltung' fehlt in TEXTE!", MsgBoxStyle.Exclamation + MsgBoxStyle.RetryCancel, "Konsistenzfehler!")
         End If
-        ' Fields are separated by ';'. The text before the first ';' is never read. Each later
-        ' level keeps its default when its separator is absent or TryParse fails.
+        ' Fields are separated by ';'. Each level keeps its default when its separator is absent
+        ' or TryParse fails.
+        If Integer.TryParse(FirstField(Tempstring), tBenutzerVerwaltungUserLoginTime) = False Then tBenutzerVerwaltungUserLoginTime = 0
         Dim posi As Integer = Tempstring.IndexOf(";")
         If posi >= 0 Then
             Tempstring = Tempstring.Substring(posi + 1)
-            If Integer.TryParse(Tempstring, tBenutzerVerwaltungUserLoginTime) = False Then tBenutzerVerwaltungUserLoginTime = 0
+            If Integer.TryParse(FirstField(Tempstring), tBenutzerVerwaltungMinCodeLen) = False Then tBenutzerVerwaltungMinCodeLen = 4
             posi = Tempstring.IndexOf(";")
             If posi >= 0 Then
                 Tempstring = Tempstring.Substring(posi + 1)
-                If Integer.TryParse(Tempstring, tBenutzerVerwaltungMinCodeLen) = False Then tBenutzerVerwaltungMinCodeLen = 4
+                If Integer.TryParse(FirstField(Tempstring), tBenutzerVerwaltungCodeExpiration) = False Then tBenutzerVerwaltungCodeExpiration = 0
                 posi = Tempstring.IndexOf(";")
                 If posi >= 0 Then
                     Tempstring = Tempstring.Substring(posi + 1)
-                    If Integer.TryParse(Tempstring, tBenutzerVerwaltungCodeExpiration) = False Then tBenutzerVerwaltungCodeExpiration = 0
-                    posi = Tempstring.IndexOf(";")
-                    If posi >= 0 Then
-                        Tempstring = Tempstring.Substring(posi + 1)
-                        If Integer.TryParse(Tempstring, tBenutzerVerwaltungCodeComplexity) = False Then tBenutzerVerwaltungCodeComplexity = 0
-                    End If
+                    If Integer.TryParse(FirstField(Tempstring), tBenutzerVerwaltungCodeComplexity) = False Then tBenutzerVerwaltungCodeComplexity = 0
                 End If
             End If
         End If
@@ -189,28 +185,28 @@ Public Class frmBenutzerverwaltung
         End If
         If G_TouchEnabled = True Then
             TreeView1.Nodes(0).Nodes.Add("Bedienoberfläche")
-            ' Indexes 11, 12, 15 and 18 of the top-level list are fixed positions. Adding or
-            ' removing an entry before them shifts which node they address.
-            TreeView1.Nodes(0).Nodes.Item(11).Nodes.Add("allgemein")
-            TreeView1.Nodes(0).Nodes(11).Nodes.Add("Bildschirmtastatur")
+            ' Child entries go to the entry just added, which is the last one of the top-level
+            ' list.
+            TreeView1.Nodes(0).LastNode.Nodes.Add("allgemein")
+            TreeView1.Nodes(0).LastNode.Nodes.Add("Bildschirmtastatur")
         End If
 
         '#### Protokollverwaltung #############################################
         If MPLogin.G_V03_185 = True Then
             TreeView1.Nodes(0).Nodes.Add("Protokollverwaltung")
 
-            TreeView1.Nodes(0).Nodes.Item(12).Nodes.Add("Alarmlogbuch")     'von links nach rechts 12,13,...
+            TreeView1.Nodes(0).LastNode.Nodes.Add("Alarmlogbuch")     'von links nach rechts 12,13,...
 
-            TreeView1.Nodes(0).Nodes.Item(12).Nodes.Add("Eventlogbuch")     'von links nach rechts 12,13,...
+            TreeView1.Nodes(0).LastNode.Nodes.Add("Eventlogbuch")     'von links nach rechts 12,13,...
 
-            TreeView1.Nodes(0).Nodes.Item(12).Nodes.Add("Verriegelungslogbuch")    'von links nach rechts 12,13,...
+            TreeView1.Nodes(0).LastNode.Nodes.Add("Verriegelungslogbuch")    'von links nach rechts 12,13,...
 
-            TreeView1.Nodes(0).Nodes.Item(12).Nodes.Add("Parameterlogbuch")     'von links nach rechts 12,13,...
+            TreeView1.Nodes(0).LastNode.Nodes.Add("Parameterlogbuch")     'von links nach rechts 12,13,...
 
-            TreeView1.Nodes(0).Nodes.Item(12).Nodes.Add("Messwertaufzeichnung")    'von links nach rechts 12,13,...
+            TreeView1.Nodes(0).LastNode.Nodes.Add("Messwertaufzeichnung")    'von links nach rechts 12,13,...
 
-            TreeView1.Nodes(0).Nodes.Item(12).Nodes.Add("Bedienerlogbuch")
-            TreeView1.Nodes(0).Nodes.Item(12).Nodes.Add("User Integrity Logbook")
+            TreeView1.Nodes(0).LastNode.Nodes.Add("Bedienerlogbuch")
+            TreeView1.Nodes(0).LastNode.Nodes.Add("User Integrity Logbook")
         End If
         '###########################################################################
         TreeView1.Nodes(0).Nodes.Add("Schnittstellen")
@@ -231,12 +227,12 @@ Public Class frmBenutzerverwaltung
         If Project.Options("TrackAndTrace") = "1" Or Project.Options("TrackAndTrace") = "2" Or _
            Project.Options("TrackAndTrace") = "3" Or Project.Options("TrackAndTrace") = "4" Then
             TreeView1.Nodes(0).Nodes.Add("Track and Trace")
-            TreeView1.Nodes(0).Nodes.Item(15).Nodes.Add("allgemein")
+            TreeView1.Nodes(0).LastNode.Nodes.Add("allgemein")
 
-            TreeView1.Nodes(0).Nodes.Item(15).Nodes.Add("SQL server")
-            TreeView1.Nodes(0).Nodes.Item(15).Nodes.Add("Aufzeichnung")
+            TreeView1.Nodes(0).LastNode.Nodes.Add("SQL server")
+            TreeView1.Nodes(0).LastNode.Nodes.Add("Aufzeichnung")
             If Project.Options("TrackAndTrace") = "1" Or Project.Options("TrackAndTrace") = "4" Then   'Variante mit Aggregation
-                TreeView1.Nodes(0).Nodes.Item(15).Nodes.Add("Aggregation")
+                TreeView1.Nodes(0).LastNode.Nodes.Add("Aggregation")
             End If
         End If
 
@@ -348,7 +344,7 @@ Public Class frmBenutzerverwaltung
             ' One child per group, so a value of "3" adds Voralarmgruppe 1 to 3.
             For I = 0 To CInt(Project.Options("Num_Voralarmgruppen")) - 1
                 Dim Eintrag As String = "Voralarmgruppe " + (I + 1).ToString
-                TreeView1.Nodes(0).Nodes(18).Nodes.Add(Eintrag)
+                TreeView1.Nodes(0).LastNode.Nodes.Add(Eintrag)
             Next
         End If
 
@@ -372,10 +368,16 @@ Public Class frmBenutzerverwaltung
     End Sub
 
 
+    Private Function FirstField(ByVal s As String) As String
+        Dim p As Integer = s.IndexOf(";")
+        If p >= 0 Then Return s.Substring(0, p)
+        Return s
+    End Function
+
     ''' <summary>
     ''' Dispatch is by node text. Texts that repeat under different branches, such as "allgemein",
-    ''' are told apart by MITN, the level-1 ancestor. The node is read from TreeView1.SelectedNode,
-    ''' not from e.Node.
+    ''' are told apart by MITN, the level-1 ancestor. The node is read from e.Node, so a forwarded
+    ''' click works on the clicked node.
     ''' </summary>
     Private Sub TreeView1_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles TreeView1.AfterSelect
 
@@ -384,7 +386,7 @@ Public Class frmBenutzerverwaltung
         '###############################################################
         Dim I As Integer, J As Integer, K As Integer
         Dim MITN As TreeNode
-        Dim treeNode As TreeNode = TreeView1.SelectedNode
+        Dim treeNode As TreeNode = e.Node
         Dim OpenRecForm As Boolean = True
         Dim OpenUserForm As Boolean = False
 
@@ -408,10 +410,12 @@ Public Class frmBenutzerverwaltung
                 AuthorationOK = G_UserProfile(BenutzerChangeUserData)
                 LoggedIn = G_UserLoggedIN
                 '########################################################################
-                treeNode.Nodes(4).Tag = "lbl_UserLoginTime;1;" + tBenutzerVerwaltungUserLoginTime.ToString
-                treeNode.Nodes(5).Tag = "lbl_MinCodeLen;1;" + tBenutzerVerwaltungMinCodeLen.ToString
-                treeNode.Nodes(6).Tag = "lbl_CodeExpiration;1;" + tBenutzerVerwaltungCodeExpiration.ToString
-                treeNode.Nodes(7).Tag = "chk_CodeComplexity;4;" + tBenutzerVerwaltungCodeComplexity.ToString
+                If treeNode.Nodes.Count > 7 Then
+                    treeNode.Nodes(4).Tag = "lbl_UserLoginTime;1;" + tBenutzerVerwaltungUserLoginTime.ToString
+                    treeNode.Nodes(5).Tag = "lbl_MinCodeLen;1;" + tBenutzerVerwaltungMinCodeLen.ToString
+                    treeNode.Nodes(6).Tag = "lbl_CodeExpiration;1;" + tBenutzerVerwaltungCodeExpiration.ToString
+                    treeNode.Nodes(7).Tag = "chk_CodeComplexity;4;" + tBenutzerVerwaltungCodeComplexity.ToString
+                End If
 
                 '#### Geänderte Reiter hier aktualisieren, weil changed-Ereignis in treeview nicht ausgelöst wird.
 
@@ -437,7 +441,7 @@ Public Class frmBenutzerverwaltung
 
                     Case "Track and Trace"
 
-                        For K = 0 To treeNode.Nodes(0).Nodes.Count - 1
+                        For K = 0 To treeNode.Nodes.Count - 1
                             treeNode.Nodes(K).Tag = "SWParam_TrackTrace_" + K.ToString()
                         Next
 
@@ -454,20 +458,22 @@ Public Class frmBenutzerverwaltung
                 End Select
             Case "SQL server"
 
-                treeNode.Nodes(0).Tag = "SQL_Parameter_0"
-                treeNode.Nodes(1).Tag = "SQL_Parameter_1"
-                treeNode.Nodes(2).Tag = "SQL_Parameter_2"
-                treeNode.Nodes(3).Tag = "SQL_Parameter_3"
+                If treeNode.Nodes.Count > 3 Then
+                    treeNode.Nodes(0).Tag = "SQL_Parameter_0"
+                    treeNode.Nodes(1).Tag = "SQL_Parameter_1"
+                    treeNode.Nodes(2).Tag = "SQL_Parameter_2"
+                    treeNode.Nodes(3).Tag = "SQL_Parameter_3"
+                End If
 
 
             Case "Aufzeichnung"
 
-                For K = 0 To treeNode.Nodes(0).Nodes.Count - 1
+                For K = 0 To treeNode.Nodes.Count - 1
                     treeNode.Nodes(K).Tag = "Aufzeichnung_" + K.ToString()
                 Next
             Case "Aggregation"
 
-                For K = 0 To treeNode.Nodes(0).Nodes.Count - 1
+                For K = 0 To treeNode.Nodes.Count - 1
                     treeNode.Nodes(K).Tag = "Agg_" + K.ToString()
                 Next
             Case "Recipe Folder"
@@ -668,6 +674,8 @@ Public Class frmBenutzerverwaltung
 
     ' Benutzerverwaltung Formular verhindern zu schließen, wenn als Dialog geöffnet
     Private Sub frmBenutzerverwaltung_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+
+        If e.Cancel Then Exit Sub
 
         ' When the parameter dialog is active and a change is flagged, blink is called with No
         ' before the result is set to OK.
