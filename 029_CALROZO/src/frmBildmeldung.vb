@@ -23,10 +23,18 @@ Public Class frmBildmeldung
     End Sub
 
     Private Sub pbBildmeldung_ParentChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles pbBildmeldung.ParentChanged
-        pbBildmeldung.Image = Image.FromFile(Bilddatei)
+        If String.IsNullOrEmpty(Bilddatei) Then Return
+        Using bild As Image = Image.FromFile(Bilddatei)
+            pbBildmeldung.Image = New Bitmap(bild)
+        End Using
+    End Sub
+
+    Private Sub frmBildmeldung_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If pbBildmeldung.Image IsNot Nothing Then pbBildmeldung.Image.Dispose()
     End Sub
 
     Private Sub frmBildmeldung_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        If pbBildmeldung.Image Is Nothing Then pbBildmeldung_ParentChanged(pbBildmeldung, EventArgs.Empty)
         ' The timer closes the form on its first tick, so the notice stays open for about 250 ms
         ' unless clicked sooner.
         VonAussenSchliessenUeberwachung.Interval = 250

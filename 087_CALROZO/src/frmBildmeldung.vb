@@ -31,7 +31,9 @@ Public Class frmBildmeldung
             nTitelleisteHoehe = Me.Height - Me.ClientRectangle.Height
 
             m_strBilddatei = Value
-            pbBildmeldung.Image = New System.Drawing.Bitmap(Value)
+            Using bild As New System.Drawing.Bitmap(Value)
+                pbBildmeldung.Image = New System.Drawing.Bitmap(bild)
+            End Using
             ' An image taller than the client area or wider than the window is stretched into a
             ' fixed 320x240 window without keeping its aspect ratio. A smaller image gets a window
             ' exactly its own size.
@@ -65,6 +67,10 @@ Public Class frmBildmeldung
         If MouseUnsichtbar Then
             Call ShowCursor(0)
         End If
+    End Sub
+
+    Private Sub frmBildmeldung_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If pbBildmeldung.Image IsNot Nothing Then pbBildmeldung.Image.Dispose()
     End Sub
 
     Private Sub frmBildmeldung_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
