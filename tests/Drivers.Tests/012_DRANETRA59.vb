@@ -39,4 +39,26 @@ Public Class DRANETRA_59_Tests
             Laufzeit.Beenden(0)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub VerbindetNachAbbruchNeu()
+        Dim g As New FetchWriteGeraet
+        g.DB(10, 4) = 4711
+        Dim Trennen As Boolean
+        ' the PLC drops the connection on the second job; the driver waits out the reply and connects anew
+        Using t As New TcpGeraet(Function(p)
+                                     If Trennen Then Trennen = False : Throw New IO.IOException()
+                                     Return g.Antwort(p)
+                                 End Function)
+            TreiberC.KanalMitWort7(0, 59, 1, "127.0.0.1", t.Port.ToString)
+            Laufzeit.Auftrag(0, 2, 6, 17, 10, 4, 1, "", 0)
+            Assert.Equal(4711, Laufzeit.Warte(6, 17, 4711))
+            Trennen = True
+            Laufzeit.Auftrag(0, 2, 6, 17, 10, 4, 1, "", 0)
+            g.DB(10, 4) = 815
+            Laufzeit.Auftrag(0, 2, 6, 17, 10, 4, 1, "", 0)
+            Assert.Equal(815, Laufzeit.Warte(6, 17, 815))
+            Laufzeit.Beenden(0)
+        End Using
+    End Sub
 End Class
