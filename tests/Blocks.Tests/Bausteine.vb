@@ -472,6 +472,14 @@ Public Class Bausteine
     End Sub
 
     <Fact>
+    Public Sub B013_Step_Timer_ResetAuchBeiAnfangGleichEnde()
+        Lade("Step_Timer.FB", {P(0, 1, 0, 0, 1), P(2, 1, 0, 2, 1), P(3, 0, 0, 0, 0, "3"), P(4, 0, 0, 0, 0, "3")}, {P(0, 2, 0), P(1, 2, 1, 0, 1), P(2, 2, 1, 1, 1)})
+        Bit(1, 0, 0, 1) : Bit(1, 0, 2, 1) : Bit(2, 1, 1, 1)
+        Lauf()
+        Assert.Equal({0, 0, 0, 3}, {Bit(1, 0, 0), Bit(1, 0, 2), Bit(2, 1, 1), cScriptVdf.ReadInt(2, 0)})
+    End Sub
+
+    <Fact>
     Public Sub B100_TON_TOFF()
         Lade("TON_TOFF.FB", {P(0, 1, 0, 0, 1), P(1, 0, 0, 0, 0, "50")}, {P(0, 2, 0, 0, 1), P(1, 2, 0, 1, 1)})
         Bit(1, 0, 0, 1) : Lauf()
@@ -816,6 +824,15 @@ Public Class Bausteine
         Lade("Sum_Array_INTEGER.FB", {P(0, 1, 0)}, {P(0, 4, 3, 0, 32)})
         Lauf()
         Assert.StartsWith("FB SUM Statistic - Array < 264 at PV= 4/3", Baustein().FB_ErrorText)
+    End Sub
+
+    <Fact>
+    Public Sub B028_Sum_Array_INTEGER_KomplettResetNichtOhneTagesreset()
+        Feld(4, 3, 264)
+        Lade("Sum_Array_INTEGER.FB", {P(0, 1, 0), P(3, 1, 1, 0, 1), P(4, 1, 1, 1, 1)}, {P(0, 4, 3, 0, 32)})
+        Bit(1, 1, 0, 1) : Bit(1, 1, 1, 1)
+        Lauf()
+        Assert.Equal({1, 0}, {Bit(1, 1, 0), Bit(1, 1, 1)})
     End Sub
 
     <Fact>
