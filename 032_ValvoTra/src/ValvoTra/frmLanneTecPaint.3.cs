@@ -139,9 +139,9 @@ namespace ValvoTra
         }
 
         /// <summary>
-        /// Adds each field's remainder modulo _zoomfactor back onto that field. A rectangle whose
+        /// Subtracts each field's remainder modulo _zoomfactor from that field. A rectangle whose
         /// four remainders sum to zero is returned unchanged. _zoomfactor must not be 0, or %
-        /// throws DivideByZeroException. Example: zoom 4, Left 10, Width 7 gives X 12 and Width 10.
+        /// throws DivideByZeroException. Example: zoom 4, Left 10, Width 7 gives X 8 and Width 4.
         /// </summary>
         private Rectangle FitRectangleToZoomfactor(Rectangle rect)
         {
@@ -151,7 +151,7 @@ namespace ValvoTra
             int diffHeight = rect.Height % _zoomfactor;
             if (diffLeft + diffTop + diffWidth + diffHeight > 0)
             {
-                Rectangle r = new Rectangle(rect.X + diffLeft, rect.Y + diffTop, rect.Width + diffWidth, rect.Height + diffHeight);
+                Rectangle r = new Rectangle(rect.X - diffLeft, rect.Y - diffTop, rect.Width - diffWidth, rect.Height - diffHeight);
                 return r;
             }
             else

@@ -615,9 +615,7 @@ namespace ValvoTra
 					}
 
 					if (File.Exists(undoFile)) {
-						FileStream fs = new FileStream(undoFile, FileMode.Open, FileAccess.Read);
-						Image tmpImage = Image.FromStream(fs);
-						fs.Close();
+						Image tmpImage = Image.FromStream(new MemoryStream(File.ReadAllBytes(undoFile)));
 
 						// The old image and its Graphics are disposed and _imgGraphics is rebuilt,
 						// because later drawing must target the restored image.
@@ -668,9 +666,7 @@ namespace ValvoTra
 						tlbRedo.Enabled = false;
 					}
 					if (File.Exists(redoName)) {
-						FileStream fs = new FileStream(redoName, FileMode.Open, FileAccess.Read);
-						Image tmpImage = Image.FromStream(fs);
-						fs.Close();
+						Image tmpImage = Image.FromStream(new MemoryStream(File.ReadAllBytes(redoName)));
 
 						this._pic.MyPicture.Image.Dispose();
 						this._imgGraphics.Dispose();

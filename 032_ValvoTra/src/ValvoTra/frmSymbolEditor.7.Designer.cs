@@ -543,6 +543,9 @@ namespace ValvoTra
 						fs.Dispose();
 						fs = null;
 						pnlSymbol.SetImage(_symbol);
+						pnlSymbol.Width = checked(_symbol.Width * _zoomfactor);
+						pnlSymbol.Height = checked(_symbol.Height * _zoomfactor);
+						lblSize.Text = Conversions.ToString(_symbol.Width) + "x" + Conversions.ToString(_symbol.Height);
 						_imgGraphics = Graphics.FromImage(pnlSymbol.GetImage);
 						if (_zoomfactor > 1)
 						{
@@ -565,7 +568,7 @@ namespace ValvoTra
 			int diffH = rect.Height % _zoomfactor;
 			if (checked(diffX + diffY + diffW + diffH) > 0)
 			{
-				var newRect = checked(new Rectangle(rect.X + diffX, rect.Y + diffY, rect.Width + diffW, rect.Height + diffH));
+				var newRect = checked(new Rectangle(rect.X - diffX, rect.Y - diffY, rect.Width - diffW, rect.Height - diffH));
 				return newRect;
 			}
 
