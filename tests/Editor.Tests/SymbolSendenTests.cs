@@ -98,6 +98,22 @@ namespace Editor.Tests
 					Assert.Equal(Color.FromArgb(200, 30, 128).ToArgb(), b.GetPixel(16, 16).ToArgb());
 					Assert.Equal(0, b.GetPixel(1, 1).A);
 				}
+				// Ausschneiden (07), dann ein anderes Symbol löschen (08) und einfügen (09): eingefügt und gelöscht wird das ausgeschnittene.
+				File.Copy(datei, datei.Replace("06.png", "07.png"));
+				File.Copy(datei, datei.Replace("06.png", "08.png"));
+				ImFenster(() =>
+				{
+					GlobalFile.GetField("ConfirmDeleteSymbols").SetValue(null, false);
+					symbole.CurrentCell = symbole[7, 0];
+					Rufe(sm, "cutSymbols", symbole);
+					symbole.CurrentCell = symbole[8, 0];
+					Rufe(sm, "deleteSymbols", symbole);
+					symbole.CurrentCell = symbole[9, 0];
+					Rufe(sm, "pasteSymbols", symbole);
+					return true;
+				});
+				Assert.True(File.Exists(datei.Replace("06.png", "09.png")), "Einfügen nimmt nicht das ausgeschnittene Symbol");
+				Assert.False(File.Exists(datei.Replace("06.png", "07.png")));
 				// "In Originalgröße anzeigen" zeigt das neue Symbol in der Vorschau (frmSymbolPreview).
 				ImFenster(() =>
 				{
