@@ -46,6 +46,10 @@ Partial Public Class ScriptConverterTests
 
         Assert.Equal({7S, 7S, 95S}, {ModGlobal.VDF(3, 3).Wert, ModGlobal.VDF(1, 1).Wert, ModGlobal.VDF(3, 80).Wert})
         Assert.Equal({0S, 2S}, {ModGlobal.VDF(0, 17).Wert, ModGlobal.VDF(0, 6).Wert})
+        ' (0,18) = 0 schaltet die externe Reservetankanzeige (0,6 Bit 1) wieder aus
+        ModGlobal.VDF(0, 17).Wert = 1 : ModGlobal.VDF(0, 18).Wert = 0
+        ModGlobal.Scripte_Ausführen()
+        Assert.Equal(0S, ModGlobal.VDF(0, 6).Wert)
     End Sub
 
     <Fact>
