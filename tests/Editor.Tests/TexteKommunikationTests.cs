@@ -511,6 +511,15 @@ namespace Editor.Tests
 				ImFenster(() => { Haupt.FrmWhitelistToolStripMenuItem_Click(Haupt, EventArgs.Empty); return true; });
 				liste = Offen<frmWhitelistEditor>();
 				Assert.Equal(new[] { "Leitstelle" }, ImFenster(() => liste.dgvClients.Rows.Cast<DataGridViewRow>().Select(r => r.Cells[0].Value.ToString()).ToArray()));
+
+				// eine Datei, deren zweiter Client kein BACnet-Element hat: er hat dort keine Rechte (N), nicht die des ersten
+				ImFenster(() => { liste.Close(); return true; });
+				string client = "<Client><Aliasname>{0}</Aliasname><Address>127.0.0.{1}</Address><Active>True</Active>" + string.Concat(new[] { "WebServer", "CalrozoServer", "IsoServer", "ModBusTcpServer", "SnmpServer" }.Select(d => "<" + d + ">" + new string('N', 256) + "</" + d + ">")) + "{2}</Client>";
+				File.WriteAllText(Path.Combine(ordner, "Beispiel", "DotNet", "Whitelist.CFG"), "<WHITELIST>" + string.Format(client, "A", 1, "<BACNETServer>" + new string('W', 256) + "</BACNETServer>") + string.Format(client, "B", 2, "") + "</WHITELIST>\r\n");
+				ImFenster(() => { Haupt.FrmWhitelistToolStripMenuItem_Click(Haupt, EventArgs.Empty); return true; });
+				liste = Offen<frmWhitelistEditor>();
+				var clients = ImFenster(() => (System.Collections.Generic.Dictionary<string, claClient>)typeof(frmWhitelistEditor).GetField("ldicClients", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(liste));
+				Assert.Equal(new string('N', 256), clients["B"].BACNETServer);
 			});
 		}
 	
