@@ -461,11 +461,11 @@ Public Class cFB
             While start = jetzt
                 jetzt = Now.Second
             End While
-            ' TickCount wraps to negative values, and Mod keeps the sign, hence the absolute
-            ' value below.
+            ' TickCount wraps to negative values, and Mod keeps the sign, hence 1000 is added
+            ' below.
             MilliSeconds_offset = (Environment.TickCount Mod 1000)
             If MilliSeconds_offset < 0 Then
-                MilliSeconds_offset *= -1
+                MilliSeconds_offset += 1000
             End If
             'jetzt durchstartet
         End If
@@ -484,13 +484,11 @@ Public Class cFB
         Dim ms As Integer = Environment.TickCount Mod 1000
         Dim Result As Integer
         If ms < 0 Then
-            ms *= -1
+            ms += 1000
         End If
-        If ms > MilliSeconds_offset Then
+        If ms >= MilliSeconds_offset Then
             Result = ms - MilliSeconds_offset
         Else
-            ' When ms equals the offset, this yields 1000, which the clamp below turns into
-            ' 999.
             Result = 1000 + ms - MilliSeconds_offset
         End If
         If Result < 0 Then Result = 0

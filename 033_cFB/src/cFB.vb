@@ -281,22 +281,22 @@ Public Class cFB
             Loop
             ' TickCount Mod 1000 is taken right after the second changes, so it marks where the
             ' millisecond count is zero. TickCount can be negative, and Mod then returns a
-            ' negative value, which is turned positive.
+            ' negative value, to which 1000 is added.
             MilliSeconds_offset = System.Environment.TickCount Mod 1000
-            If MilliSeconds_offset < 0 Then MilliSeconds_offset = MilliSeconds_offset * -1
+            If MilliSeconds_offset < 0 Then MilliSeconds_offset = MilliSeconds_offset + 1000
         End If
     End Sub
 
     Private Function Milliseconds() As Integer
         ' ermitteln der Millisekunden
         Dim Millisecond As Integer = System.Environment.TickCount Mod 1000
-        If Millisecond < 0 Then Millisecond = Millisecond * -1
+        If Millisecond < 0 Then Millisecond = Millisecond + 1000
 
         Dim erg As Integer
         ' The result is the distance since the recorded second boundary, modulo 1000. With an
         ' offset of 300, a reading of 450 gives 150 and a reading of 200 gives 900. Equal values
-        ' give 1000, which is clamped to 999.
-        If Millisecond > MilliSeconds_offset Then
+        ' give 0.
+        If Millisecond >= MilliSeconds_offset Then
             erg = Millisecond - MilliSeconds_offset
         Else
             erg = 1000 + Millisecond - MilliSeconds_offset

@@ -343,10 +343,10 @@ Public Class cFB
             Do While neusek = altsek
                 neusek = Now.Second
             Loop
-            ' TickCount turns negative after it wraps, and Mod keeps the sign, so the value is
-            ' made positive.
+            ' TickCount turns negative after it wraps, and Mod keeps the sign, so 1000 is
+            ' added.
             MilliSeconds_offset = Environment.TickCount Mod 1000
-            If MilliSeconds_offset < 0 Then MilliSeconds_offset *= -1
+            If MilliSeconds_offset < 0 Then MilliSeconds_offset += 1000
         End If
 
     End Sub
@@ -357,12 +357,11 @@ Public Class cFB
 
         Dim _ret As Integer
 
-        If _tick < 0 Then _tick *= -1
+        If _tick < 0 Then _tick += 1000
 
         ' Milliseconds since the last second boundary. With offset 300: tick 450 gives 150, and
-        ' tick 100 gives 1000 + 100 - 300 = 800. A tick equal to the offset gives 1000, which is
-        ' clamped to 999.
-        If _tick > MilliSeconds_offset Then
+        ' tick 100 gives 1000 + 100 - 300 = 800. A tick equal to the offset gives 0.
+        If _tick >= MilliSeconds_offset Then
             _ret = _tick - MilliSeconds_offset
         Else
             _ret = 1000 + _tick - MilliSeconds_offset

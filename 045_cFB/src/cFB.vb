@@ -312,10 +312,10 @@ Public Class cFB
                 Help_Now_Second = DateAndTime.Now.Second
             Loop
 
-            ' TickCount turns negative after wrapping and Mod keeps the sign, so the result is
-            ' negated to stay in 0..999.
+            ' TickCount turns negative after wrapping and Mod keeps the sign, so 1000 is
+            ' added to stay in 0..999.
             MilliSeconds_offset = Environment.TickCount Mod 1000
-            If MilliSeconds_offset < 0 Then MilliSeconds_offset = MilliSeconds_offset * -1
+            If MilliSeconds_offset < 0 Then MilliSeconds_offset = MilliSeconds_offset + 1000
         End If
     End Sub
 
@@ -323,12 +323,12 @@ Public Class cFB
         Dim Retw As Integer
         Dim LocalTick As Integer
         LocalTick = Environment.TickCount Mod 1000
-        If LocalTick < 0 Then LocalTick = LocalTick * -1
+        If LocalTick < 0 Then LocalTick = LocalTick + 1000
 
         ' This gives the milliseconds since the last second edge. For example, with an offset of
         ' 300, a tick of 850 gives 550 and a tick of 100 gives 1000+100-300 = 800. The result is
         ' clamped to 0..999 so that adding it never carries into the next second.
-        If LocalTick > MilliSeconds_offset Then
+        If LocalTick >= MilliSeconds_offset Then
             Retw = LocalTick - MilliSeconds_offset
         Else
             Retw = 1000 + LocalTick - MilliSeconds_offset

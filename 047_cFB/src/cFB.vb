@@ -1185,10 +1185,10 @@ Public Class cFB
 
             ' Taken right after the busy-wait above, so this tick phase marks a second boundary of
             ' the system clock. TickCount goes negative after wrap-around, and Mod then keeps the
-            ' sign, hence the sign flip.
+            ' sign, hence 1000 is added.
             MilliSeconds_offset = System.Environment.TickCount Mod 1000         ' Ergibt den Millisekunden-Offset bis zum Sekundenwechsel der Systemzeit
             If (MilliSeconds_offset < 0) Then                                   ' Sicherstellung, dass das Vorzeichen auch bei Wraparound OK ist
-                MilliSeconds_offset = MilliSeconds_offset * (-1)
+                MilliSeconds_offset = MilliSeconds_offset + 1000
             End If
         End If
 
@@ -1199,13 +1199,12 @@ Public Class cFB
 
         apmill = System.Environment.TickCount Mod 1000
         If (apmill < 0) Then
-            apmill = apmill * (-1)
+            apmill = apmill + 1000
         End If
 
         ' Milliseconds since the captured boundary, mod 1000. Example: offset 300, tick phase 450
-        ' gives 150; tick phase 100 gives 800. Equal phases give 1000, which is clamped to 999
-        ' below.
-        If (apmill > MilliSeconds_offset) Then
+        ' gives 150; tick phase 100 gives 800. Equal phases give 0.
+        If (apmill >= MilliSeconds_offset) Then
             Milliseconds = apmill - MilliSeconds_offset
         Else
             Milliseconds = 1000 + apmill - MilliSeconds_offset

@@ -711,8 +711,8 @@ fertig:
             End While
             MilliSeconds_offset = Environment.TickCount Mod 1000
             ' TickCount is a signed 32-bit millisecond count and goes negative after about 24.9
-            ' days of uptime. The absolute value keeps the remainder in the range 0 to 999.
-            If ((MilliSeconds_offset < 0)) Then MilliSeconds_offset = (MilliSeconds_offset * -1)
+            ' days of uptime. Adding 1000 keeps the remainder in the range 0 to 999.
+            If ((MilliSeconds_offset < 0)) Then MilliSeconds_offset = (MilliSeconds_offset + 1000)
         End If
     End Sub
     Private MilliSeconds_offset As Integer
@@ -720,11 +720,10 @@ fertig:
         Dim my_msec As Integer
 
         my_msec = Environment.TickCount Mod 1000
-        If ((my_msec < 0)) Then my_msec = (my_msec * -1)
+        If ((my_msec < 0)) Then my_msec = (my_msec + 1000)
         ' The offset is subtracted with wrap-around. For an offset of 300, a tick remainder of 750
-        ' gives 450 and a remainder of 100 gives 800. Equal values give 1000, which the clamp
-        ' below turns into 999.
-        If (my_msec > MilliSeconds_offset) Then
+        ' gives 450 and a remainder of 100 gives 800. Equal values give 0.
+        If (my_msec >= MilliSeconds_offset) Then
             Milliseconds = (my_msec - MilliSeconds_offset)
         Else
             Milliseconds = (1000 + my_msec - MilliSeconds_offset)

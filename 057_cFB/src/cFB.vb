@@ -262,8 +262,8 @@ Public Class cFB
                 'Get an offset for Milliseconds
                 MilliSeconds_offset = Environment.TickCount Mod 1000
                 ' TickCount turns negative after about 24.9 days, and VB Mod keeps the sign of the
-                ' dividend, so the sign is dropped.
-                If MilliSeconds_offset < 0 Then MilliSeconds_offset *= -1
+                ' dividend, so 1000 is added.
+                If MilliSeconds_offset < 0 Then MilliSeconds_offset += 1000
 
             End If
         End If
@@ -275,11 +275,11 @@ Public Class cFB
     ''' </summary>
     Private Function Milliseconds() As Integer
         Dim TC As Integer = Environment.TickCount Mod 1000
-        If TC < 0 Then TC *= -1
+        If TC < 0 Then TC += 1000
         Dim Ret As Integer
 
-        ' When TC equals the offset, the Else branch gives 1000, which is clamped to 999.
-        If TC > MilliSeconds_offset Then
+        ' When TC equals the offset, the result is 0.
+        If TC >= MilliSeconds_offset Then
             Ret = TC - MilliSeconds_offset
         Else
             Ret = 1000 + TC - MilliSeconds_offset

@@ -363,7 +363,7 @@ Public Class cFB
 
             ' avoid negative values
             If MilliSeconds_offset < 0 Then
-                MilliSeconds_offset *= -1
+                MilliSeconds_offset += 1000
             End If
         End If
     End Sub
@@ -375,13 +375,12 @@ Public Class cFB
 
         ' avoid negative values
         If ms < 0 Then
-            ms *= -1
+            ms += 1000
         End If
 
         ' Gives milliseconds since the last second boundary. With offset 300, a tick phase of
-        ' 750 gives 450, 100 gives 800, and 300 itself gives 1000, which is capped to 999
-        ' below.
-        If ms > MilliSeconds_offset Then
+        ' 750 gives 450, 100 gives 800, and 300 itself gives 0.
+        If ms >= MilliSeconds_offset Then
             Milliseconds = ms - MilliSeconds_offset
         Else
             Milliseconds = 1000 + ms - MilliSeconds_offset

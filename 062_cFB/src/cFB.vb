@@ -524,10 +524,10 @@ Public Class cFB
 
                 MilliSeconds_offset = System.Environment.TickCount Mod 1000
 
-                ' TickCount turns negative after it wraps, and Mod keeps the sign, hence the
-                ' absolute value.
+                ' TickCount turns negative after it wraps, and Mod keeps the sign, hence 1000
+                ' is added.
                 If MilliSeconds_offset < 0 Then
-                    MilliSeconds_offset = MilliSeconds_offset * -1
+                    MilliSeconds_offset = MilliSeconds_offset + 1000
                 End If
 
             End If
@@ -538,8 +538,8 @@ Public Class cFB
     ''' <summary>
     ''' Estimates the milliseconds within the current second from the ticks elapsed since the
     ''' boundary found in InitMilliSeconds. Example: offset 300 and ms 450 -&gt; 150; ms 100
-    ''' -&gt; 1000 + 100 - 300 = 800. The result is clamped to 0..999, so ms equal to the offset
-    ''' gives 1000, clamped to 999.
+    ''' -&gt; 1000 + 100 - 300 = 800. The result is clamped to 0..999; ms equal to the offset
+    ''' gives 0.
     ''' </summary>
     Private Function Milliseconds() As Integer
 
@@ -547,10 +547,10 @@ Public Class cFB
         ms = System.Environment.TickCount Mod 1000
 
         If ms < 0 Then
-            ms = ms * -1
+            ms = ms + 1000
         End If
 
-        If ms > MilliSeconds_offset Then
+        If ms >= MilliSeconds_offset Then
             Milliseconds = ms - MilliSeconds_offset
         Else
             Milliseconds = 1000 + ms - MilliSeconds_offset

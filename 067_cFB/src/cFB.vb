@@ -462,19 +462,19 @@ Public Class cFB
                 compare = Now.Second
             End While
             MilliSeconds_offset = System.Environment.TickCount Mod 1000
-            If MilliSeconds_offset < 0 Then MilliSeconds_offset = -MilliSeconds_offset
+            If MilliSeconds_offset < 0 Then MilliSeconds_offset = MilliSeconds_offset + 1000
         End If
     End Sub
     Private Function Milliseconds() As Integer
         'This function is necessary to generate exact miliseconds on Windows CE, where the System.DateTime.Now.Miliseconds property returns always cero,,,
         Dim tick As Integer = Environment.TickCount Mod 1000
         Dim ret As Integer
-        ' TickCount turns negative after about 24.9 days of uptime, so the absolute value is used.
-        If tick < 0 Then tick = -tick
+        ' TickCount turns negative after about 24.9 days of uptime, so 1000 is added.
+        If tick < 0 Then tick = tick + 1000
         ' Milliseconds since the last full second, wrapping at 1000. For example, with an offset
         ' of 300, a tick of 450 gives 150 and a tick of 100 gives 800. A tick equal to the offset
-        ' gives 1000, which is clamped to 999.
-        If tick > MilliSeconds_offset Then
+        ' gives 0.
+        If tick >= MilliSeconds_offset Then
             ret = tick - MilliSeconds_offset
         Else
             ret = 1000 + tick - MilliSeconds_offset

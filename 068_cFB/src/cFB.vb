@@ -590,10 +590,10 @@ Public Class cFB
                 c2 = DateAndTime.Now.Second
             Loop
 
-            ' TickCount turns negative after passing Int32.MaxValue and Mod keeps that sign, so it
-            ' is flipped.
+            ' TickCount turns negative after passing Int32.MaxValue and Mod keeps that sign, so
+            ' 1000 is added.
             MilliSeconds_offset = Environment.TickCount Mod 1000
-            If MilliSeconds_offset < 0 Then MilliSeconds_offset *= -1
+            If MilliSeconds_offset < 0 Then MilliSeconds_offset += 1000
 
         End If
     End Sub
@@ -605,9 +605,9 @@ Public Class cFB
     Private Overloads Function Milliseconds() As Integer
         Dim ms As Integer
         ms = Environment.TickCount Mod 1000
-        If ms < 0 Then ms *= -1
+        If ms < 0 Then ms += 1000
 
-        If ms > MilliSeconds_offset Then
+        If ms >= MilliSeconds_offset Then
             Milliseconds = ms - MilliSeconds_offset
         Else
             Milliseconds = 1000 + ms - MilliSeconds_offset

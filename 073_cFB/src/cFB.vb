@@ -340,10 +340,10 @@ Public Class cFB
             End While
 
             ' TickCount mod 1000 at the start of a second is the offset that is later subtracted
-            ' to get milliseconds past the second. The sign is dropped because TickCount turns
+            ' to get milliseconds past the second. 1000 is added because TickCount turns
             ' negative after it wraps.
             MilliSeconds_offset = Environment.TickCount Mod 1000
-            If MilliSeconds_offset < 0 Then MilliSeconds_offset = MilliSeconds_offset * -1
+            If MilliSeconds_offset < 0 Then MilliSeconds_offset = MilliSeconds_offset + 1000
 
         End If
 
@@ -354,13 +354,12 @@ Public Class cFB
 
         iMilliSeconds = Environment.TickCount Mod 1000
         If iMilliSeconds < 0 Then
-            iMilliSeconds = iMilliSeconds * -1
+            iMilliSeconds = iMilliSeconds + 1000
         End If
 
         ' Example with an offset of 300: a remainder of 450 gives 150, and a remainder of 200
-        ' gives 1000 + 200 - 300 = 900. A remainder equal to the offset gives 1000, which is
-        ' clamped to 999.
-        If iMilliSeconds > MilliSeconds_offset Then
+        ' gives 1000 + 200 - 300 = 900. A remainder equal to the offset gives 0.
+        If iMilliSeconds >= MilliSeconds_offset Then
             Milliseconds = iMilliSeconds - MilliSeconds_offset
         Else
             Milliseconds = 1000 + iMilliSeconds - MilliSeconds_offset

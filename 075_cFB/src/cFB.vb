@@ -404,7 +404,7 @@ Public Class cFB
             MilliSeconds_offset = Environment.TickCount Mod 1000
 
             If (MilliSeconds_offset < 0) Then
-                MilliSeconds_offset = MilliSeconds_offset * (-1)
+                MilliSeconds_offset = MilliSeconds_offset + 1000
             End If
         End If
     End Sub
@@ -413,15 +413,15 @@ Public Class cFB
         TICKOFFSET = Environment.TickCount Mod 1000
 
         If (TICKOFFSET < 0) Then
-            TICKOFFSET = TICKOFFSET * (-1)
+            TICKOFFSET = TICKOFFSET + 1000
         End If
 
         Dim ms As Integer
 
         ' Gives the milliseconds since the last second boundary. Example with offset 300: a phase
         ' of 450 gives 150, and a phase of 100 gives 1000 + 100 - 300 = 800. Equal phases give
-        ' 1000, which is clamped to 999.
-        If TICKOFFSET > MilliSeconds_offset Then
+        ' 0.
+        If TICKOFFSET >= MilliSeconds_offset Then
             ms = TICKOFFSET - MilliSeconds_offset
         Else
             ms = 1000 + TICKOFFSET - MilliSeconds_offset

@@ -419,19 +419,19 @@ HOCHLAUFABSCHLUSZ:
 
             MilliSeconds_offset = Environment.TickCount Mod 1000
             ' TickCount turns negative after about 24.9 days of uptime, and Mod then yields a
-            ' negative remainder, hence the sign flip.
-            If MilliSeconds_offset < 0 Then MilliSeconds_offset *= -1
+            ' negative remainder, hence 1000 is added.
+            If MilliSeconds_offset < 0 Then MilliSeconds_offset += 1000
         End If
     End Sub
     Private Function Milliseconds() As Integer
 
         Dim millis As Integer = Environment.TickCount Mod 1000
 
-        If millis < 0 Then millis *= -1
+        If millis < 0 Then millis += 1000
 
         ' For example, offset 300 with tick remainder 750 gives 450, and remainder 100 gives 800.
-        ' Equal remainders give 1000, which the clamp below reduces to 999.
-        If millis > MilliSeconds_offset Then
+        ' Equal remainders give 0.
+        If millis >= MilliSeconds_offset Then
             Milliseconds = millis - MilliSeconds_offset
         Else
             Milliseconds = 1000 + millis - MilliSeconds_offset

@@ -755,9 +755,9 @@ Public Class cFB
                 iSec2 = Now.Second
             Loop
             MilliSeconds_offset = Environment.TickCount() Mod 1000
-            ' TickCount turns negative after about 24.9 days of uptime, so the remainder is made
-            ' positive.
-            If MilliSeconds_offset < 0 Then MilliSeconds_offset = MilliSeconds_offset * -1
+            ' TickCount turns negative after about 24.9 days of uptime, so 1000 is added to the
+            ' remainder.
+            If MilliSeconds_offset < 0 Then MilliSeconds_offset = MilliSeconds_offset + 1000
         End If
     End Sub
     ''' <summary>
@@ -768,8 +768,8 @@ Public Class cFB
         Dim iMS As Integer = 0
         Dim iTC As Integer = 0
         iTC = Environment.TickCount() Mod 1000
-        If iTC < 0 Then iTC = iTC * -1
-        If iTC > MilliSeconds_offset Then
+        If iTC < 0 Then iTC = iTC + 1000
+        If iTC >= MilliSeconds_offset Then
             iMS = iTC - MilliSeconds_offset
         Else
             iMS = 1000 + iTC - MilliSeconds_offset

@@ -760,12 +760,12 @@ Public Class cFB
             now_seconds_new = Now.Second
         End While
         MilliSeconds_offset = Environment.TickCount Mod 1000 ' MilliSeconds counter at the second change
-        If MilliSeconds_offset < 0 Then MilliSeconds_offset *= -1
+        If MilliSeconds_offset < 0 Then MilliSeconds_offset += 1000
     End Sub
     Private Function Milliseconds() As Integer
         Dim milli_sec As Integer = Environment.TickCount Mod 1000
-        If milli_sec < 0 Then milli_sec *= -1
-        If milli_sec > MilliSeconds_offset Then
+        If milli_sec < 0 Then milli_sec += 1000
+        If milli_sec >= MilliSeconds_offset Then
             Milliseconds = milli_sec - MilliSeconds_offset
         Else
             Milliseconds = 1000 + milli_sec - MilliSeconds_offset

@@ -222,11 +222,11 @@ Public Class cFB
             Do While ts2 = tSec
                 ts2 = Now.Second
             Loop
-            ' TickCount goes negative after it wraps, and Mod keeps the sign, so the sign is
-            ' dropped to stay in 0..999.
+            ' TickCount goes negative after it wraps, and Mod keeps the sign, so 1000 is
+            ' added to stay in 0..999.
             MilliSeconds_offset = Environment.TickCount Mod 1000
             If MilliSeconds_offset < 0 Then
-                MilliSeconds_offset *= -1
+                MilliSeconds_offset += 1000
             End If
         End If
     End Sub
@@ -242,9 +242,9 @@ Public Class cFB
         Dim tmp As Integer
         tmp = Environment.TickCount Mod 1000
         If tmp < 0 Then
-            tmp *= -1
+            tmp += 1000
         End If
-        If tmp > MilliSeconds_offset Then
+        If tmp >= MilliSeconds_offset Then
             res = tmp - MilliSeconds_offset
         Else
             res = 1000 + tmp - MilliSeconds_offset
@@ -252,7 +252,7 @@ Public Class cFB
         If res < 0 Then
             res = 0
         End If
-        ' A remainder equal to the offset gives 1000. The clamp keeps the added milliseconds below
+        ' A remainder equal to the offset gives 0. The clamp keeps the added milliseconds below
         ' one second.
         If res > 999 Then
             res = 999

@@ -669,7 +669,7 @@ Public Class cFB
         MilliSeconds_offset = Environment.TickCount Mod 1000
         'Fix the value if it is negative and the remainder operator produces a negative value
         If MilliSeconds_offset < 0 Then
-            MilliSeconds_offset *= -1
+            MilliSeconds_offset += 1000
         End If
 
     End Sub
@@ -688,17 +688,17 @@ Public Class cFB
 
         'Fix the value if it is negative and the remainder operator produces a negative value
         If intItemp < 0 Then
-            intItemp *= -1
+            intItemp += 1000
         End If
 
         ' Example: offset 400 and remainder 150 give 1000 + 150 - 400 = 750.
-        If intItemp > MilliSeconds_offset Then
+        If intItemp >= MilliSeconds_offset Then
             rv = intItemp - MilliSeconds_offset
         Else
             rv = 1000 + intItemp - MilliSeconds_offset
         End If
 
-        ' A remainder equal to the offset gives 1000, which is clamped to 999.
+        ' A remainder equal to the offset gives 0.
         If rv < 0 Then rv = 0
         If rv > 999 Then rv = 999
         Return rv

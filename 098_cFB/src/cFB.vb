@@ -344,11 +344,11 @@ Public Class cFB
                 actual = Now.Second
             Loop
 
-            ' TickCount becomes negative after it wraps, so the remainder is made positive before
+            ' TickCount becomes negative after it wraps, so 1000 is added to the remainder before
             ' it is used as an offset.
             MilliSeconds_offset = (System.Environment.TickCount Mod 1000)
             If (MilliSeconds_offset < 0) Then
-                MilliSeconds_offset *= -1
+                MilliSeconds_offset += 1000
             End If
         End If
     End Sub
@@ -364,10 +364,10 @@ Public Class cFB
 
         nac = (Environment.TickCount Mod 1000)
         If (nac < 0) Then
-            nac *= -1
+            nac += 1000
         End If
 
-        If (nac > MilliSeconds_offset) Then
+        If (nac >= MilliSeconds_offset) Then
             Milliseconds = (nac - MilliSeconds_offset)
         Else
             Milliseconds = (1000 + nac - MilliSeconds_offset)
@@ -377,7 +377,6 @@ Public Class cFB
             Milliseconds = 0
         End If
 
-        ' Equal remainder and offset produce 1000, which is clamped to 999 here.
         If (Milliseconds > 999) Then
             Milliseconds = 999
         End If

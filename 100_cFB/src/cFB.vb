@@ -296,7 +296,7 @@ Public Class cFB
                 Loop
                 MilliSeconds_offset = Environment.TickCount Mod 1000
                 If MilliSeconds_offset < 0 Then
-                    MilliSeconds_offset = MilliSeconds_offset * -1
+                    MilliSeconds_offset = MilliSeconds_offset + 1000
                 End If
             End If
         End If
@@ -310,10 +310,10 @@ Public Class cFB
         milliSecondsNow = Environment.TickCount Mod 1000
         'Tickcount can be negative
         If milliSecondsNow < 0 Then
-            milliSecondsNow = milliSecondsNow * -1
+            milliSecondsNow = milliSecondsNow + 1000
         End If
         'now correct the offset, so it may start with 0
-        If milliSecondsNow > MilliSeconds_offset Then
+        If milliSecondsNow >= MilliSeconds_offset Then
             ' Example with an offset of 300: a tick remainder of 450 gives 150, and one of 100
             ' gives 1000 + 100 - 300 = 800.
             Milliseconds = milliSecondsNow - MilliSeconds_offset

@@ -299,19 +299,19 @@ Public Class cFB
                 sec = Now.Second
             Loop
             ' Environment.TickCount turns negative after it wraps, and Mod then gives a negative
-            ' remainder, hence the sign flip.
+            ' remainder, hence 1000 is added.
             MilliSeconds_offset = Environment.TickCount Mod 1000
-            If MilliSeconds_offset < 0 Then MilliSeconds_offset = -MilliSeconds_offset
+            If MilliSeconds_offset < 0 Then MilliSeconds_offset = MilliSeconds_offset + 1000
         End If
     End Sub
 
     Private Function Milliseconds() As Integer
         Dim tmp As Integer, ms As Integer
         tmp = Environment.TickCount Mod 1000
-        If tmp < 0 Then tmp = -tmp
+        If tmp < 0 Then tmp = tmp + 1000
         ' With offset 300, a remainder of 750 gives 450 ms, and a remainder of 100 gives 1000 +
-        ' 100 - 300 = 800 ms. Equal values give 1000, which is clamped to 999 below.
-        If tmp > MilliSeconds_offset Then
+        ' 100 - 300 = 800 ms. Equal values give 0.
+        If tmp >= MilliSeconds_offset Then
             ms = tmp - MilliSeconds_offset
         Else
             ms = 1000 + tmp - MilliSeconds_offset

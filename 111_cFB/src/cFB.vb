@@ -1366,9 +1366,9 @@ Public Class cFB
             End While
 
             ' TickCount becomes negative after about 24.9 days of uptime. Mod then yields a
-            ' negative remainder, so its absolute value is used here and in Milliseconds.
+            ' negative remainder, so 1000 is added here and in Milliseconds.
             MilliSeconds_offset = Environment.TickCount Mod 1000
-            If MilliSeconds_offset < 0 Then MilliSeconds_offset *= (-1)
+            If MilliSeconds_offset < 0 Then MilliSeconds_offset += 1000
         End If
     End Sub
 
@@ -1380,11 +1380,10 @@ Public Class cFB
     Private Function Milliseconds() As Integer
         Dim akt As Integer = Environment.TickCount Mod 1000
         Dim rc As Integer
-        If akt < 0 Then akt *= (-1)
-        If akt > MilliSeconds_offset Then
+        If akt < 0 Then akt += 1000
+        If akt >= MilliSeconds_offset Then
             rc = akt - MilliSeconds_offset
         Else
-            ' An equal remainder yields 1000, which the clamp below turns into 999.
             rc = (1000 + akt - MilliSeconds_offset)
         End If
         If rc < 0 Then rc = 0

@@ -256,10 +256,10 @@ Public Class cFB
 
             ' The tick count at the moment the second changes is taken as the zero point of the
             ' millisecond count. Environment.TickCount turns negative after about 24.9 days of
-            ' uptime, and then Mod gives a negative remainder. The sign flip keeps the offset
+            ' uptime, and then Mod gives a negative remainder. Adding 1000 keeps the offset
             ' between 0 and 999.
             MilliSeconds_offset = Environment.TickCount Mod 1000
-            If MilliSeconds_offset < 0 Then MilliSeconds_offset *= -1
+            If MilliSeconds_offset < 0 Then MilliSeconds_offset += 1000
         End If
     End Sub
 
@@ -271,10 +271,10 @@ Public Class cFB
         Dim count As Integer
 
         count = Environment.TickCount Mod 1000
-        If count < 0 Then count *= -1
+        If count < 0 Then count += 1000
         ' The result counts forward from the offset and wraps at 1000. Example: offset 300 and
         ' count 750 give 450; offset 300 and count 200 give 1000 + 200 - 300 = 900.
-        If count > MilliSeconds_offset Then
+        If count >= MilliSeconds_offset Then
             Milliseconds = count - MilliSeconds_offset
         Else
             Milliseconds = 1000 + count - MilliSeconds_offset

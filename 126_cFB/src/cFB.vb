@@ -393,10 +393,10 @@ Public Class cFB
             Do While i1 = i0
                 i1 = Now.Second
             Loop
-            ' TickCount can be negative after it wraps, so the remainder is made positive.
+            ' TickCount can be negative after it wraps, so 1000 is added to the remainder.
             MilliSeconds_offset = System.Environment.TickCount Mod 1000
             If MilliSeconds_offset < 0 Then
-                MilliSeconds_offset = MilliSeconds_offset * -1
+                MilliSeconds_offset = MilliSeconds_offset + 1000
             End If
         End If
 
@@ -409,12 +409,12 @@ Public Class cFB
         Dim mytick As Integer
         mytick = System.Environment.TickCount Mod 1000
         If mytick < 0 Then
-            mytick = mytick * -1
+            mytick = mytick + 1000
         End If
 
         ' Example: offset 340 and tick remainder 100 give 1000 + 100 - 340 = 760 ms. Equal
-        ' values give 1000, which is clamped to 999.
-        If mytick > MilliSeconds_offset Then
+        ' values give 0.
+        If mytick >= MilliSeconds_offset Then
             i = mytick - MilliSeconds_offset
         Else
             i = 1000 + mytick - MilliSeconds_offset

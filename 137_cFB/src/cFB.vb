@@ -368,7 +368,7 @@ Public Class cFB
             'Compute the millsecond offset from system tick count modulo 1000
             MilliSeconds_offset = Environment.TickCount Mod 1000
             'Tick Count should never be negative, but ...... interesting computer that would be !
-            If MilliSeconds_offset < 0 Then MilliSeconds_offset = MilliSeconds_offset * -1
+            If MilliSeconds_offset < 0 Then MilliSeconds_offset = MilliSeconds_offset + 1000
         End If
     End Sub
 
@@ -378,9 +378,9 @@ Public Class cFB
         'Handle digression from expected behaviour of GetTickCount
         millisecondsnow = Environment.TickCount Mod 1000
         ' Environment.TickCount turns negative after about 24.9 days of uptime, and Mod keeps the
-        ' sign, so the remainder is mirrored to positive.
-        If millisecondsnow < 0 Then millisecondsnow *= -1
-        If millisecondsnow > MilliSeconds_offset Then
+        ' sign, so 1000 is added to the remainder.
+        If millisecondsnow < 0 Then millisecondsnow += 1000
+        If millisecondsnow >= MilliSeconds_offset Then
             ' The remainder is shifted by the offset and wrapped into one second. Example: offset
             ' 300 with remainder 750 gives 450, and with remainder 100 gives 800.
             millisecondscalculation = millisecondsnow - MilliSeconds_offset

@@ -232,21 +232,20 @@ Public Class cFB
                Loop
                MilliSeconds_offset = Environment.TickCount Mod 1000
                ' TickCount goes negative after about 24.9 days of uptime, and Mod keeps the sign,
-               ' so the value is made positive to stay in 0..999.
-               If MilliSeconds_offset < 0 Then MilliSeconds_offset *= -1
+               ' so 1000 is added to stay in 0..999.
+               If MilliSeconds_offset < 0 Then MilliSeconds_offset += 1000
            End If
        End Sub
        ''' <summary>
        ''' Milliseconds elapsed since the recorded second boundary. Example with offset 300: m 750
-       ''' gives 450, and m 100 gives 1000 + 100 - 300 = 800. m equal to the offset gives 1000,
-       ''' which is clamped to 999.
+       ''' gives 450, and m 100 gives 1000 + 100 - 300 = 800. m equal to the offset gives 0.
        ''' </summary>
        Private Function Milliseconds() As Integer
            Dim result As Integer
            Dim m As Integer
            m = Environment.TickCount Mod 1000
-           If m < 0 Then m *= -1
-           If m > MilliSeconds_offset Then
+           If m < 0 Then m += 1000
+           If m >= MilliSeconds_offset Then
                result = m - MilliSeconds_offset
            Else
                result = 1000 + m - MilliSeconds_offset

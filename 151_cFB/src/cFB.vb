@@ -436,10 +436,10 @@ Public Class cFB
             'Jetzt ist oberhalb der Sekundenwechsel erfolgt
             MilliSeconds_offset = System.Environment.TickCount Mod 1000
 
-            ' TickCount goes negative after it wraps, so the remainder is made positive here and
+            ' TickCount goes negative after it wraps, so 1000 is added to the remainder here and
             ' in Milliseconds.
             If MilliSeconds_offset < 0 Then
-                MilliSeconds_offset = MilliSeconds_offset * -1
+                MilliSeconds_offset = MilliSeconds_offset + 1000
             End If
 
         End If
@@ -454,15 +454,14 @@ Public Class cFB
 
         v = System.Environment.TickCount Mod 1000
         If v < 0 Then
-            v = v * -1
+            v = v + 1000
         End If
-        If v > MilliSeconds_offset Then
+        If v >= MilliSeconds_offset Then
             Milliseconds = v - MilliSeconds_offset
 
         Else
             Milliseconds = 1000 + v - MilliSeconds_offset
         End If
-        ' A remainder equal to the offset gives 1000, which is held to 999.
         If Milliseconds < 0 Then Milliseconds = 0
         If Milliseconds > 999 Then Milliseconds = 999
 

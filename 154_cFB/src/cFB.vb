@@ -210,17 +210,17 @@ Public Class cFB
             End While
             MilliSeconds_offset = Environment.TickCount Mod 1000
             ' TickCount goes negative after wrapping, and Mod then yields a negative remainder.
-            If MilliSeconds_offset < 0 Then MilliSeconds_offset *= -1
+            If MilliSeconds_offset < 0 Then MilliSeconds_offset += 1000
         End If
     End Sub
     Private Function Milliseconds() As Integer
         ' Rückgabe Millisekunden
         Dim temp As Integer = (Environment.TickCount Mod 1000)
-        If temp < 0 Then temp *= -1
+        If temp < 0 Then temp += 1000
         Dim Ret As Integer
         ' Example: offset 400, tick part 650 gives 250; tick part 100 gives 1000 + 100 - 400 =
-        ' 700. Equal values give 1000, which is clamped to 999.
-        If temp > MilliSeconds_offset Then
+        ' 700. Equal values give 0.
+        If temp >= MilliSeconds_offset Then
             Ret = temp - MilliSeconds_offset
         Else
             Ret = 1000 + temp - MilliSeconds_offset

@@ -664,7 +664,7 @@ MyExit:
             Loop While s2 = s
             MilliSeconds_offset = System.Environment.TickCount Mod 1000
             If MilliSeconds_offset < 0 Then
-                MilliSeconds_offset = MilliSeconds_offset * -1
+                MilliSeconds_offset = MilliSeconds_offset + 1000
             End If
         End If
     End Sub
@@ -678,10 +678,10 @@ MyExit:
         miliS = Environment.TickCount Mod 1000
 
         If (miliS < 0) Then
-            miliS = miliS * -1
+            miliS = miliS + 1000
         End If
 
-        If (miliS > MilliSeconds_offset) Then
+        If (miliS >= MilliSeconds_offset) Then
             Milliseconds = miliS - MilliSeconds_offset
         Else
             Milliseconds = 1000 + miliS - MilliSeconds_offset

@@ -248,9 +248,9 @@ Ende:
             End While
 
             ' The tick remainder at that boundary becomes the reference for the millisecond part.
-            ' It is negated when TickCount has wrapped negative.
+            ' 1000 is added when TickCount has wrapped negative.
             MilliSeconds_offset = System.Environment.TickCount Mod 1000
-            If MilliSeconds_offset < 0 Then MilliSeconds_offset = MilliSeconds_offset * -1
+            If MilliSeconds_offset < 0 Then MilliSeconds_offset = MilliSeconds_offset + 1000
         End If
 
     End Sub
@@ -262,14 +262,14 @@ Ende:
     Private Function Milliseconds() As Integer
         Dim tmp As Integer = 0
 
-        ' TickCount can be negative after it wraps, and Mod keeps the sign, so the remainder is
-        ' made positive.
+        ' TickCount can be negative after it wraps, and Mod keeps the sign, so 1000 is added to
+        ' the remainder.
         tmp = System.Environment.TickCount Mod 1000
-        If tmp < 0 Then tmp = tmp * -1
+        If tmp < 0 Then tmp = tmp + 1000
 
         ' Example: an offset of 300 and a remainder of 150 give 1000 + 150 - 300 = 850. An equal
-        ' remainder gives 1000, which is clamped below.
-        If (tmp > MilliSeconds_offset) Then
+        ' remainder gives 0.
+        If (tmp >= MilliSeconds_offset) Then
             Milliseconds = tmp - MilliSeconds_offset
         Else
             Milliseconds = 1000 + tmp - MilliSeconds_offset

@@ -578,7 +578,7 @@ Public Class cFB
         'use Rest of TickCount as Offset
         MilliSeconds_offset = Environment.TickCount Mod 1000
         'Sichere vor überlauf
-        If MilliSeconds_offset < 0 Then MilliSeconds_offset = MilliSeconds_offset * (-1)
+        If MilliSeconds_offset < 0 Then MilliSeconds_offset = MilliSeconds_offset + 1000
 
     End Sub
     ''' <summary>
@@ -591,16 +591,15 @@ Public Class cFB
         Dim rt As Integer = 0
 
         ' TickCount turns negative after about 24.9 days of uptime, and Mod then yields a negative
-        ' remainder, hence the sign flip below.
+        ' remainder, hence 1000 is added below.
         rt = Environment.TickCount Mod 1000
         'Sichere vor überlauf
-        If rt < 0 Then rt = rt * (-1)
+        If rt < 0 Then rt = rt + 1000
 
         'ms is smaller than calculated offset? (maybe next sec starts meanwhile...)
-        If rt > MilliSeconds_offset Then
+        If rt >= MilliSeconds_offset Then
             ' Example: with offset 400, a remainder of 650 gives 250 ms, and a remainder of 100
-            ' gives 1000 + 100 - 400 = 700 ms. Equal values take the else branch, give 1000 and
-            ' are clamped to 999.
+            ' gives 1000 + 100 - 400 = 700 ms. Equal values give 0.
             rt = rt - MilliSeconds_offset
         Else
             rt = 1000 + rt - MilliSeconds_offset
