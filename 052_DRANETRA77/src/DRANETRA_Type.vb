@@ -1717,20 +1717,20 @@ AutoEnde2:
                 sekcompare = Now.Second
             End While
             MilliSeconds_offset = Environment.TickCount Mod 1000
-            If MilliSeconds_offset < 0 Then MilliSeconds_offset *= -1
+            If MilliSeconds_offset < 0 Then MilliSeconds_offset += 1000
 
         End If
     End Sub
 
     ''' <summary>
     ''' Estimates milliseconds within the current second. With offset 300, a tick remainder of 450
-    ''' gives 150 and 200 gives 900. An equal remainder gives 1000, clamped to 999.
+    ''' gives 150 and 200 gives 900. An equal remainder gives 0.
     ''' </summary>
     Private Function Milliseconds() As Integer
         Dim new_offset As Integer
         new_offset = Environment.TickCount Mod 1000
-        If new_offset < 0 Then new_offset *= -1
-        If new_offset > MilliSeconds_offset Then
+        If new_offset < 0 Then new_offset += 1000
+        If new_offset >= MilliSeconds_offset Then
             Milliseconds = new_offset - MilliSeconds_offset
         Else
             Milliseconds = 1000 + new_offset - MilliSeconds_offset

@@ -766,11 +766,11 @@ Partial Public Module ModGlobal
             End While
             ' TickCount modulo 1000, taken just after a second boundary, becomes the phase that
             ' Milliseconds counts from. TickCount goes negative after about 24.9 days, and Mod
-            ' then keeps the sign, so the sign is flipped.
+            ' then keeps the sign, so 1000 is added.
             MilliSeconds_offset = System.Environment.TickCount Mod 1000
             If MilliSeconds_offset < 0 Then
 
-                MilliSeconds_offset = MilliSeconds_offset * -1
+                MilliSeconds_offset = MilliSeconds_offset + 1000
             End If
         Else
             'user PC always right!
@@ -787,11 +787,11 @@ Partial Public Module ModGlobal
         rawDiff = System.Environment.TickCount Mod 1000
         If rawDiff < 0 Then
             'when will it happen ?!
-            rawDiff = rawDiff * -1
+            rawDiff = rawDiff + 1000
         End If
         ' Worked example with offset 300: raw 750 gives 450, and raw 100 gives 1000+100-300 = 800.
-        ' When raw equals the offset the result is 1000, which the clamp turns into 999.
-        If rawDiff > MilliSeconds_offset Then
+        ' When raw equals the offset the result is 0.
+        If rawDiff >= MilliSeconds_offset Then
             ms = rawDiff - MilliSeconds_offset
         Else
             ms = 1000 + rawDiff - MilliSeconds_offset
