@@ -326,6 +326,29 @@ namespace Editor.Tests
 				Assert.EndsWith("DRANETRA_41.dll", CALROZO.ModGlobal.Kanal_Info[1].DLLName);
 			});
 		}
+
+		// Kommunikation -> VDF: die Gruppen 30 und 31 kopieren (Gruppe kopieren) und eine Zeile tiefer einfügen
+		// (Gruppe einfügen): 31 und 32 tragen danach, was 30 und 31 trugen.
+		[Fact]
+		public void Gruppen_eine_Zeile_tiefer_einfuegen()
+		{
+			Getrennt(ordner =>
+			{
+				frmVDFGruppe vdf = Dialog<frmVDFGruppe>("CommunicationVDFToolStripMenuItem_Click");
+				string[] namen = ImFenster(() =>
+				{
+					vdf.dgvGroups[0, 30].Value = "Kessel";
+					vdf.dgvGroups[0, 31].Value = "Pumpe";
+					vdf.dgvGroups.ClearSelection();
+					vdf.dgvGroups.Rows[30].Selected = vdf.dgvGroups.Rows[31].Selected = true;
+					Klick(vdf, "GruppeKopierenToolStripMenuItem_Click");
+					vdf.dgvGroups.CurrentCell = vdf.dgvGroups[0, 31];
+					Klick(vdf, "GruppeEinfügenToolStripMenuItem_Click");
+					return new[] { 31, 32 }.Select(g => Convert.ToString(vdf.dgvGroups[0, g].Value)).ToArray();
+				});
+				Assert.Equal(new[] { "Kessel", "Pumpe" }, namen);
+			});
+		}
 	
 
 		// Kommunikation -> DB-Verbindungen: eine MySQL-Verbindung zur MariaDB von CI und eine aus einem
