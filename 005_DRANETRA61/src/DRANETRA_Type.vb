@@ -114,7 +114,6 @@ Public Class DRANETRA_Type
 
             If SerialPort.IsOpen Then SerialPort.Close()
             SerialPort.PortName = "COM" + iVKKInit(1).ToString + ":"   ' weiverewendet im manchen Readline bei WINCE
-            If SerialPort.IsOpen Then SerialPort.Close()
 
             SerialPort.PortName = "COM" + iVKKInit(1).ToString    ' Zielport
             If SerialPort.IsOpen Then SerialPort.Close()

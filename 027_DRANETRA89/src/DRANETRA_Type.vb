@@ -1944,14 +1944,12 @@ reconnectBroker:
         Try
             Zeile = 0
             Dim index As Integer
-            Dim removed As Integer
 
             If QoSContainer IsNot Nothing Then
 
                 Dim tempmsg As QoSMessage
                 Zeile = 1
 
-                removed = 0
                 If QoSContainer.Count > 0 Then
                     Zeile = 2
                     For index = QoSContainer.Count - 1 To 0 Step -1
@@ -1962,7 +1960,6 @@ reconnectBroker:
                         If (lastresponse.ToLower = "puback" Or lastresponse.ToLower = "pubcomp") Then
                             Zeile = 32
                             QoSContainer.RemoveAt(index)
-                            removed = removed + 1
                             Zeile = 4
                         Else
                             Dim timeDifference As DateTime = DateTime.Now

@@ -187,9 +187,6 @@ Public Class FrmTxtReport
 
                     ' Rausnehmen der Steuer-Zeichen
                     Zeile = Replace(Zeile, vbTab, " ")
-                    ' The raw copy keeps its original tabs and gets one trailing tab. The shown
-                    ' copy has its tabs turned into spaces.
-                    temp = temp & (vbTab)
 
                     Zeile = Zeile & vbCrLf
 

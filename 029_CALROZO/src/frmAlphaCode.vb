@@ -425,11 +425,7 @@ Public Class frmAlphaCode
                     ' press.
                     If (Y = 0 And (w = 0 Or w = 1 Or w = 11)) Then
                         Using keyBrush As New SolidBrush(GetColor(1, Y, w))
-                            If w = 0 Or w = 1 Then
-                                gr.FillRectangle(keyBrush, (0.1 + w) * TasteWidth, (0.1 + Y) * TasteHeight, 0.85 * TasteWidth, 0.85 * TasteHeight)
-                            Else
-                                gr.FillRectangle(keyBrush, (0.1 + w) * TasteWidth, (0.1 + Y) * TasteHeight, 0.85 * TasteWidth, 0.85 * TasteHeight)
-                            End If
+                            gr.FillRectangle(keyBrush, (0.1 + w) * TasteWidth, (0.1 + Y) * TasteHeight, 0.85 * TasteWidth, 0.85 * TasteHeight)
                         End Using
                     End If
                 Case 1

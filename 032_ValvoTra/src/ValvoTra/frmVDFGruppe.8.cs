@@ -517,21 +517,15 @@ namespace ValvoTra {
                     if (((DataGridView)Sender).CurrentRow.Index > -1)
                     {
                         int GroupStart = ((DataGridView)Sender).CurrentRow.Index;
-                        bool FirstLoop = false;
-                        int TakeStartInt = 0;
                         // Groups are pasted in the list's stored order, or in reverse order when the
                         // target lies after the source. The first entry is the anchor that lands on
                         // the current row.
-                        bool Rueckwaerts = GroupStart > ClipboardGruppeSelected.Values[0];
+                        int TakeStartInt = ClipboardGruppeSelected.Values[0];
+                        bool Rueckwaerts = GroupStart > TakeStartInt;
                         for (int iLauf = 0; iLauf <= ClipboardGruppeSelected.Count - 1; iLauf++)
                         {
                             int iNr = Rueckwaerts ? ClipboardGruppeSelected.Count - 1 - iLauf : iLauf;
                             int CopyFrom = ClipboardGruppeSelected.Values[iNr];
-                            if (FirstLoop == false)
-                            {
-                                TakeStartInt = ClipboardGruppeSelected.Values[0];
-                                FirstLoop = true;
-                            }
                             // The gaps between copied groups are kept. Copying 3, 4 and 6 with row
                             // 10 current writes to 10, 11 and 13.
                             int CopyTo = CopyFrom - TakeStartInt + GroupStart;

@@ -993,44 +993,7 @@ namespace ValvoTra
                                                             if (intAdr != PVOffset)
                                                             {
                                                                 // Leading common chars raus Trimmen!
-                                                                string tempAnt = "";
-                                                                int k = 0;
-
-                                                                do
-                                                                {
-                                                                    string tt = VDF_Backup[VDFRowIndex, Line].BitNamen[k];
-                                                                    if (tt != null && tt.Trim().Length > 0)
-                                                                    {
-                                                                        if (Operators.CompareString(tempAnt, "", false) == 0)
-                                                                        {
-                                                                            tempAnt = tt;
-                                                                        }
-                                                                        else
-                                                                        {
-                                                                            int i1 = 1;
-                                                                            int t1 = tt.Length;
-                                                                            for (int i2 = i1; i2 <= t1; i2++)
-                                                                            {
-                                                                                if (i2 <= tempAnt.Length && Operators.CompareString(Strings.Mid(tt, i2, 1), Strings.Mid(tempAnt, i2, 1), false) != 0)
-                                                                                {
-                                                                                    if (i2 > 1)
-                                                                                    {
-                                                                                        tempAnt = Strings.Left(tempAnt, i2 - 1);
-                                                                                        break;
-                                                                                    }
-                                                                                    else
-                                                                                    {
-                                                                                        tempAnt = "";
-                                                                                        break;
-                                                                                    }
-                                                                                }
-                                                                            }
-                                                                        }
-                                                                    }
-
-                                                                    k = k + 1;
-                                                                }
-                                                                while (k <= 15);
+                                                                string tempAnt = CommonBitPrefix(VDFRowIndex, Line);
 
                                                                 if (tempAnt != null && tempAnt.Trim().Length > 0)
                                                                 {
