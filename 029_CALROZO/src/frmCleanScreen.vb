@@ -13,7 +13,7 @@ Public Class frmCleanScreen
         TopLeft
         TopRight
         BottomRight
-        BottomLeft = 4
+        BottomLeft
 
     End Enum
 
@@ -93,7 +93,7 @@ Public Class frmCleanScreen
                 destY = ((Screen.PrimaryScreen.WorkingArea.Height - _imgHeight + _fontHeight) \ 2)
         End Select
 
-        srcRec = New Rectangle(0, 0, _imgWidth, _imgHeight)
+        srcRec = New Rectangle(0, 0, CALROZO_Screen.CleanScreenImage.Width, CALROZO_Screen.CleanScreenImage.Height)
         destRec = New Rectangle(destX, destY, _imgWidth, _imgHeight)
 
         e.Graphics.DrawImage(CALROZO_Screen.CleanScreenImage, destRec, srcRec, GraphicsUnit.Pixel)
@@ -101,13 +101,15 @@ Public Class frmCleanScreen
         If CALROZO_Screen.CleanScreenText <> "" Then
             ' Bild oben
             If _cleanImgPosition Mod 2 Then
-                Dim format As New System.Drawing.StringFormat()
-                format.Alignment = StringAlignment.Far
-                e.Graphics.DrawString(CALROZO_Screen.CleanScreenText, New Font("Arial", _fontHeight), Brushes.Black, Screen.PrimaryScreen.WorkingArea.Width - (_imgWidth \ 2), (Screen.PrimaryScreen.WorkingArea.Height - _imgHeight) \ 2, format)
+                Using format As New System.Drawing.StringFormat(), textFont As New Font("Arial", _fontHeight)
+                    format.Alignment = StringAlignment.Far
+                    e.Graphics.DrawString(CALROZO_Screen.CleanScreenText, textFont, Brushes.Black, Screen.PrimaryScreen.WorkingArea.Width - (_imgWidth \ 2), (Screen.PrimaryScreen.WorkingArea.Height - _imgHeight) \ 2, format)
+                End Using
             Else
-                Dim format As New System.Drawing.StringFormat()
-                format.Alignment = StringAlignment.Near
-                e.Graphics.DrawString(CALROZO_Screen.CleanScreenText, New Font("Arial", _fontHeight), Brushes.Black, _imgWidth \ 2, (Screen.PrimaryScreen.WorkingArea.Height + _imgHeight) \ 2 + (_imgHeight \ 20), format)
+                Using format As New System.Drawing.StringFormat(), textFont As New Font("Arial", _fontHeight)
+                    format.Alignment = StringAlignment.Near
+                    e.Graphics.DrawString(CALROZO_Screen.CleanScreenText, textFont, Brushes.Black, _imgWidth \ 2, (Screen.PrimaryScreen.WorkingArea.Height + _imgHeight) \ 2 + (_imgHeight \ 20), format)
+                End Using
             End If
         End If
     End Sub
@@ -140,12 +142,17 @@ Public Class frmCleanScreen
 
         ' Berechnung der noch passenden Schrifthöhe
         _fontHeight = 3
-        Dim g As Graphics = Me.CreateGraphics()
-        ' Grows the font until one line is taller than a fifth of the picture; the step back below
-        ' keeps the last size that fit.
-        While g.MeasureString(CALROZO_Screen.CleanScreenText, New Font("Arial", _fontHeight)).Height <= _imgHeight \ 5
-            _fontHeight += 1
-        End While
+        Using g As Graphics = Me.CreateGraphics()
+            ' Grows the font until one line is taller than a fifth of the picture; the step back below
+            ' keeps the last size that fit.
+            Dim measureFont As New Font("Arial", _fontHeight)
+            While g.MeasureString(CALROZO_Screen.CleanScreenText, measureFont).Height <= _imgHeight \ 5
+                measureFont.Dispose()
+                _fontHeight += 1
+                measureFont = New Font("Arial", _fontHeight)
+            End While
+            measureFont.Dispose()
+        End Using
         ' Ausgleich eines Modulos
         _fontHeight -= 1
 
