@@ -4,8 +4,8 @@ Public Class frmDBErrorList
 
     Private Shared _instance As frmDBErrorList
     ''' <summary>
-    ''' Shared by all instances, but every constructor call replaces it, so errors logged before a
-    ''' closed window is recreated are lost.
+    ''' Shared by all instances and created only once, so errors logged before a closed window is
+    ''' recreated are kept.
     ''' </summary>
     Private Shared _errorList As BindingList(Of DBError)
 
@@ -33,7 +33,7 @@ Public Class frmDBErrorList
     End Function
 
     Private Sub init()
-        _errorList = New BindingList(Of DBError)
+        If _errorList Is Nothing Then _errorList = New BindingList(Of DBError)
         _disposed = False
         dgErrorList.DataSource = _errorList
 
