@@ -58,6 +58,7 @@ Public Class frmDBReportSettings
       Next
 
       ' GetSettings indexes Rows(i) for every data group, so the rows must exist before it runs.
+      dgvSettings.Rows.Clear()
       dgvSettings.Rows.Add(_DBRep.DataGroupCount)
       Me.GetSettings()
    End Sub
@@ -67,7 +68,7 @@ Public Class frmDBReportSettings
 
 #Region "Setting Eventhandlers"
 
-   Private Sub SelectColor(ByVal sender As System.Object, ByVal e As System.EventArgs)
+   Private Sub SelectColor(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblBackColor.Click, lblAxisColor.Click
       Dim clrDialog As New ColorDialog
 
       If clrDialog.ShowDialog = Windows.Forms.DialogResult.OK Then
@@ -91,7 +92,7 @@ Public Class frmDBReportSettings
    End Sub
 
 
-   Private Sub MaxValuesVisibleChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+   Private Sub MaxValuesVisibleChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnMaxValuesVisible.Click
       Me._DBRep.MaxValuesVisible = Not Me._DBRep.MaxValuesVisible
       Me.btnMaxValuesVisible.Text = IIf(Me._DBRep.MaxValuesVisible, "Ja", "Nein")
    End Sub
@@ -126,10 +127,11 @@ Public Class frmDBReportSettings
             Me._DBRep.LineColors(e.RowIndex) = Actrow.Cells(1).Value
 
          Case 2
-
+            Me._DBRep.Faktor(e.RowIndex) = Actrow.Cells(2).Value
          Case 3
-
+            Me._DBRep.Offset(e.RowIndex) = Actrow.Cells(3).Value
          Case 5
+            Me._DBRep.Invert(e.RowIndex) = Actrow.Cells(5).Value
 
          Case Else
             Debug.Print("Droping damned message")
