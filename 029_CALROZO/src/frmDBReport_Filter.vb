@@ -157,7 +157,7 @@ Public Class frmDBReport_Filter
                 End If
                 i += 1
             Next
-            cmbDateTimeFields.SelectedIndex = i
+            If i < dtFields.Length Then cmbDateTimeFields.SelectedIndex = i
             Me.cmbDateTimeFields.ResumeLayout()
         Catch ex As Exception
 
@@ -178,10 +178,10 @@ Public Class frmDBReport_Filter
                 End If
                 i += 1
             Next
-            cmbDateTimeFields.SelectedIndex = i
+            If i < dtFields.Length Then cmbDateTimeFields.SelectedIndex = i
             Me.cmbDateTimeFields.ResumeLayout()
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, _errorSourceString)
         End Try
     End Sub
     '---- eof func --------------------------------------------------------- 22.Aug.2011
