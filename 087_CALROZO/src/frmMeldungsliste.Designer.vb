@@ -4,6 +4,11 @@ Partial Class frmMeldungsliste
     Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
         Try
             MyBase.Dispose(disposing)
+            ' The timers belong to no container; Timer2 would tick on after the list is closed.
+            If disposing Then
+                Timer1.Dispose()
+                Timer2.Dispose()
+            End If
         Catch ex As System.Exception
         End Try
     End Sub
