@@ -93,6 +93,7 @@ Public Class frmMeldungsliste
 
         Dim objOrder As New DAO.QueryDef
         Dim Feld As String
+        Dim objMeldungen As DAO.Recordset = Nothing
 
         ' p_Filter is only taken from the argument while it is still empty, so once a filter is
         ' set, later Filter arguments are ignored.
@@ -114,8 +115,6 @@ Public Class frmMeldungsliste
             Else
                 Feld = "SELECT TOP 500 Index, Ziel, Entstanden FROM tbl_MeldungssystemMeldungen ORDER BY Entstanden DESC"
             End If
-
-            Dim objMeldungen As DAO.Recordset = Nothing
 
             GetMeldungenBySQL(Feld, objMeldungen)
 
@@ -165,8 +164,6 @@ Public Class frmMeldungsliste
 
             End While
 
-            objMeldungen.Close()
-            objOrder.Close()
 
             ' TempModus changes only after a successful fill. An exception leaves the previous
             ' mode in place.
@@ -176,6 +173,9 @@ Public Class frmMeldungsliste
 
         Catch ex As Exception
             MsgBox("Es ist ein Fehler bei der Datensuche aufgetreten:" & vbNewLine & ex.ToString)
+        Finally
+            If objMeldungen IsNot Nothing Then objMeldungen.Close()
+            objOrder.Close()
         End Try
 
     End Sub
