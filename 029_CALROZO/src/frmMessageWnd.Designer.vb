@@ -7,7 +7,7 @@ Partial Class frmMessageWnd
 
     'Das Formular überschreibt den Löschvorgang, um die Komponentenliste zu bereinigen.
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
-
+        MyBase.Dispose(disposing)
     End Sub
     Friend WithEvents lblMessage As System.Windows.Forms.Label
 
