@@ -267,7 +267,7 @@ Public Class frmNumerisch
             gbInSizeOfScale = True
         End If
         ' pass everything that is not WM_NCHITTEST to the base form.
-        If (m.Msg <> WM_NCHITTEST And m.Msg <> HSHELL_RUDEAPPACTIVATED) Then
+        If (m.Msg <> WM_NCHITTEST) Then
             MyBase.WndProc(m)
             ' but never return rudeAppActivated status -> do a trick!
             If (m.Msg = HSHELL_RUDEAPPACTIVATED) Then
@@ -314,9 +314,10 @@ Public Class frmNumerisch
     End Sub
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
         If gb_Paint_Boarder Then
-            Dim pen As New Pen(Color.Green)
-            ' Drawn inside the window. Example: Width 370 puts the right border line at x = 368.
-            e.Graphics.DrawRectangle(pen, 0, 0, Me.Width - 2, Me.Height - 2)
+            Using pen As New Pen(Color.Green)
+                ' Drawn inside the window. Example: Width 370 puts the right border line at x = 368.
+                e.Graphics.DrawRectangle(pen, 0, 0, Me.Width - 2, Me.Height - 2)
+            End Using
         End If
 
         MyBase.OnPaint(e)
