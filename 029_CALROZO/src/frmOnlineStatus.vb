@@ -286,7 +286,7 @@ Public Class frmOnlineStatus
                         ' damit man später den richtigen indizieren kann
 
 
-                        Dim nodeC As TreeNode = Me.trvVKK.Nodes(CInt(.DRANETRA.ToString) - 1)
+                        Dim nodeC As TreeNode = Me.trvVKK.Nodes(CInt(.DRANETRA.ToString.Substring("DRANETRA ".Length)) - 1)
                         If Not nodeC Is Nothing Then
 
                             ' NodeKey is stored as the node Name, and ContainsKey looks up by
@@ -334,19 +334,22 @@ Public Class frmOnlineStatus
 
     Private Function GetAvailableRAM() As Double
 
-        Dim mySearcher As New System.Management.ManagementObjectSearcher("root\CIMV2", "select FreeVirtualMemory from Win32_OperatingSystem")
+        Using mySearcher As New System.Management.ManagementObjectSearcher("root\CIMV2", "select FreeVirtualMemory from Win32_OperatingSystem")
         Dim queryObj As System.Management.ManagementObject
         Dim result As Double
 
         ' Win32_OperatingSystem returns a single row, so only the first is read. If no row comes
         ' back, the result stays 0.
-        For Each queryObj In mySearcher.Get
+        Using queryResults As System.Management.ManagementObjectCollection = mySearcher.Get
+        For Each queryObj In queryResults
             ' Angabe in KB
             result = Convert.ToDouble(queryObj.Item("FreeVirtualMemory")) * 1024
             Exit For
         Next queryObj
+        End Using
 
         Return result
+        End Using
 
     End Function
 
@@ -368,17 +371,20 @@ Public Class frmOnlineStatus
 
     Private Function GetAvailableMemory() As Double
 
-        Dim mySearcher As New System.Management.ManagementObjectSearcher("root\CIMV2", "select AvailableBytes from Win32_PerfRawData_PerfOS_Memory")
+        Using mySearcher As New System.Management.ManagementObjectSearcher("root\CIMV2", "select AvailableBytes from Win32_PerfRawData_PerfOS_Memory")
         Dim queryObj As System.Management.ManagementObject
         Dim result As Double
 
-        For Each queryObj In mySearcher.Get
+        Using queryResults As System.Management.ManagementObjectCollection = mySearcher.Get
+        For Each queryObj In queryResults
             ' AvailableBytes is already in bytes, so it is not scaled.
             result = Convert.ToDouble(queryObj.Item("AvailableBytes"))
             Exit For
         Next queryObj
+        End Using
 
         Return result
+        End Using
 
     End Function
 
@@ -445,7 +451,7 @@ Public Class frmOnlineStatus
 
                         If Is_DRANETRA Then
 
-                            Dim nodeC As TreeNode = Me.trvVKK.Nodes(CInt(.DRANETRA.ToString) - 1)
+                            Dim nodeC As TreeNode = Me.trvVKK.Nodes(CInt(.DRANETRA.ToString.Substring("DRANETRA ".Length)) - 1)
                             ' Transaktion einmal laden reicht!
                             If Not nodeC Is Nothing Then
 
