@@ -148,8 +148,8 @@ Public Class frmProtokollFiles
             ' block.
             Me._fileNameList.AddRange(cfg.TableNameList)
 
+            _fileNameList.Sort()
             lstFiles.DataSource = _fileNameList
-            lstFiles.Sorted = True
 
 
             FitButton()
@@ -220,7 +220,7 @@ Public Class frmProtokollFiles
     Private Sub FitButton()
         ' x is lstFiles.Right minus half the button width, so 501 and 100 give 451. The / operator
         ' yields Double, which Option Strict Off rounds to Integer.
-        btnLoad.Location = New Point((lstFiles.Right * 2 + btnLoad.Width) / 2 - btnLoad.Width, (lstFiles.Bottom + Me.Bottom) / 2 - (btnLoad.Height / 2) - 20)
+        btnLoad.Location = New Point((lstFiles.Right * 2 + btnLoad.Width) / 2 - btnLoad.Width, (lstFiles.Bottom + Me.Height) / 2 - (btnLoad.Height / 2) - 20)
 
     End Sub
 
