@@ -436,6 +436,14 @@ Partial Public Class frmRuntime
     End Sub
 
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If KeyStateTimer IsNot Nothing Then KeyStateTimer.Dispose()
+            If ActivityTimer IsNot Nothing Then ActivityTimer.Dispose()
+            If m_bmpOff IsNot Nothing Then m_bmpOff.Dispose()
+            If m_Hintergrundbild IsNot Nothing Then m_Hintergrundbild.Dispose()
+            If components IsNot Nothing Then components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
     End Sub
 
     Private Sub InitializeComponent()
