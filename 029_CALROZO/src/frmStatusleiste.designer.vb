@@ -3,6 +3,9 @@ Partial Class frmStatusleiste
     Inherits System.Windows.Forms.Form
 
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso Timer1 IsNot Nothing Then
+            Timer1.Dispose()
+        End If
         MyBase.Dispose(disposing)
     End Sub
 

@@ -4,6 +4,9 @@ Partial Public Class frmStatusleiste
 #Region " Vom Designer generierter Code "
 
     Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso Timer1 IsNot Nothing Then
+            Timer1.Dispose()
+        End If
         MyBase.Dispose(disposing)
     End Sub
 
