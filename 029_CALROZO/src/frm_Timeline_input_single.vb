@@ -312,12 +312,15 @@ Partial Class frm_Timeline_input_single
         ' Everything is drawn into the off-screen bitmap first and then copied in one step, so the
         ' screen never shows a half-drawn frame.
         e.Graphics.DrawImageUnscaled(_bmpOff, 0, 0)
+        gfxBuffer.Dispose()
 
     End Sub
 
 
     Private Sub DrawEffect_(ByRef g As System.Drawing.Graphics, ByVal effects As Integer, ByVal x0 As Integer, ByVal y0 As Integer, ByVal w As Integer, ByVal h As Integer, ByVal fcol As Color, ByVal bcol As Color)
-        g.FillRectangle(New System.Drawing.SolidBrush(System.Drawing.Color.Blue), 0, 0, Me.Width, Me.Height)
+        Using br As New System.Drawing.SolidBrush(System.Drawing.Color.Blue)
+            g.FillRectangle(br, 0, 0, Me.Width, Me.Height)
+        End Using
     End Sub
 
     Private Sub frmAlpha_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseUp

@@ -452,7 +452,9 @@ Partial Class frm_Timeline_input_single
         Dim s As String
         ' Effect 0 is a plain fill with bcol.
         If effects = 0 Then
-            g.FillRectangle(New SolidBrush(bcol), x0, y0, w, h)
+            Using br As New SolidBrush(bcol)
+                g.FillRectangle(br, x0, y0, w, h)
+            End Using
 
         Else
             Dim eff As FieldEffect = CType(effects, FieldEffect)
