@@ -379,7 +379,9 @@ Partial Public Class cFB
                         ' factors cancels out. Example: cooling starts at VR_Ist 260 with
                         ' VW_Minimum 220 (DiffFaktorT -0.04) and flap limits 20..100 (DiffFaktorA
                         ' 0.08). At VR_Ist 240 this gives -20 / -0.04 * 0.08 = 40, so VR_Max = 60.
-                        VW_Berechnet = ((VW_Minimum - VR_Ist) / DiffFaktorT) * DiffFaktorA
+                        If DiffFaktorT <> 0 Then
+                            VW_Berechnet = ((VW_Minimum - VR_Ist) / DiffFaktorT) * DiffFaktorA
+                        End If
                         VR_Max = CInt(VW_Berechnet) + VR_Klappe_Min
                         ' Only the upper limit is enforced; as the room nears VW_Minimum the value
                         ' falls toward VR_Klappe_Min.
