@@ -234,11 +234,12 @@ Public Class cFB
             VDF.WriteArrayItem(m_Out(Ausgang).GR, m_Out(Ausgang).PV, 133, 0)
             VDF.WriteArrayItem(m_Out(Ausgang).GR, m_Out(Ausgang).PV, 134, 0)
             VDF.WriteArrayItem(m_Out(Ausgang).GR, m_Out(Ausgang).PV, 135, 0)
-            SchiBegTag(Schicht) = Day(Now)
-            SchiBegMonat(Schicht) = Month(Now)
-            SchiBegStunde(Schicht) = Hour(Now)
-            SchiBegMinute(Schicht) = Minute(Now)
-            SchiBegSek(Schicht) = Second(Now)
+            Dim jetzt As Date = Now
+            SchiBegTag(Schicht) = Day(jetzt)
+            SchiBegMonat(Schicht) = Month(jetzt)
+            SchiBegStunde(Schicht) = Hour(jetzt)
+            SchiBegMinute(Schicht) = Minute(jetzt)
+            SchiBegSek(Schicht) = Second(jetzt)
             SchichtBegSek = Microsoft.VisualBasic.DateAndTime.Timer
             VDF.WriteArrayItem(m_Out(Ausgang).GR, m_Out(Ausgang).PV, 139, Schicht)
             VDF.WriteArrayItem(m_Out(Ausgang).GR, m_Out(Ausgang).PV, 140, SchiBegTag(Schicht))
@@ -594,11 +595,12 @@ Public Class cFB
                 ' Uses the same seconds-since-midnight scale as Timer and as the value rebuilt in
                 ' FB_Init.
                 SchichtBegSek = Microsoft.VisualBasic.DateAndTime.Timer
-                SchiBegTag(Schicht) = Day(Now)
-                SchiBegMonat(Schicht) = Month(Now)
-                SchiBegStunde(Schicht) = Hour(Now)
-                SchiBegMinute(Schicht) = Minute(Now)
-                SchiBegSek(Schicht) = Second(Now)
+                Dim jetzt As Date = Now
+                SchiBegTag(Schicht) = Day(jetzt)
+                SchiBegMonat(Schicht) = Month(jetzt)
+                SchiBegStunde(Schicht) = Hour(jetzt)
+                SchiBegMinute(Schicht) = Minute(jetzt)
+                SchiBegSek(Schicht) = Second(jetzt)
                 Ausgang = 1
                 If VDF.Array_Length(m_Out(Ausgang).GR, m_Out(Ausgang).PV) > 143 Then
                     VDF.WriteArrayItem(m_Out(Ausgang).GR, m_Out(Ausgang).PV, 139, Schicht)

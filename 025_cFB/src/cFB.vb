@@ -251,7 +251,8 @@ Public Class cFB
                 ' Only the minute and second parts are compared, so this counts seconds from
                 ' the reset's position within the hour. After the hour wraps, the value is
                 ' negative and the output keeps its old value.
-                Dim dreckszeit As Integer = DateTime.Now.Minute() * 60 + DateTime.Now.Second() - rücksetzZeit.Minute() * 60 - rücksetzZeit.Second()
+                Dim jetzt As DateTime = DateTime.Now
+                Dim dreckszeit As Integer = jetzt.Minute() * 60 + jetzt.Second() - rücksetzZeit.Minute() * 60 - rücksetzZeit.Second()
                 If dreckszeit < 32767 And dreckszeit > 0 Then Call VDF.WriteInt(m_Out(i).GR, m_Out(i).PV, dreckszeit, 0)
             End If
 
@@ -301,7 +302,7 @@ Public Class cFB
 
         Dim heute As DateTime = DateTime.Now
 
-        vergangeneZeit = heute.Minute() * 60 + DateTime.Now.Second() - rücksetzZeit.Minute() * 60 - rücksetzZeit.Second()
+        vergangeneZeit = heute.Minute() * 60 + heute.Second() - rücksetzZeit.Minute() * 60 - rücksetzZeit.Second()
         ' Below 0 and at a whole multiple of the period the factor stays 1, so the forecast
         ' equals the current amount. For example, 20 after 300 of 900 s gives 20 / 0.333 = 60.
         If vergangeneZeit Mod Messintervall > 0 Then
@@ -321,9 +322,10 @@ Public Class cFB
     Private Function getArrayIndex(ByVal letzte15Menge As Int32, ByVal messintervall As Int32) As Object
         Dim ausgang As Int32 = 0
 
-        Dim prozessStunde As Int32 = DateTime.Now.Hour()
-        Dim prozessMinute As Int32 = DateTime.Now.Minute()
-        Dim prozessSekunde As Int32 = DateTime.Now.Second()
+        Dim jetzt As DateTime = DateTime.Now
+        Dim prozessStunde As Int32 = jetzt.Hour()
+        Dim prozessMinute As Int32 = jetzt.Minute()
+        Dim prozessSekunde As Int32 = jetzt.Second()
         'berechnung ob immernoch in letzter stunde
         prozessSekunde = prozessSekunde + prozessMinute * 60 + korrekturfaktor
 

@@ -269,7 +269,7 @@ Partial Public Class cFB
                     FB_dA_Status = 1
                     Luftspuelung_aktiv = 1
                     Betriebsstatus = 11
-                    LuSp_StartZeit = (Hour(Now) * 3600) + (Minute(Now) * 60) + Second(Now)
+                    LuSp_StartZeit = Int(Now.TimeOfDay.TotalSeconds)
                     ' End time is in seconds since midnight and may exceed 86400. The clamp to
                     ' 1440 minutes keeps it within one day of the start.
                     LuSp_EndeZeit = LuSp_StartZeit + (VR_Aktuell * 60)
@@ -293,7 +293,7 @@ Partial Public Class cFB
 
             If FB_dA_Status = 1 And Luftspuelung_fertig = 0 And (VR_Maximum = 1 Or VR_Maximum = 3) Then
 
-                Zeit = (Hour(Now) * 3600) + (Minute(Now) * 60) + Second(Now)
+                Zeit = Int(Now.TimeOfDay.TotalSeconds)
                 ' Handles a run that crosses midnight. Example: start 23:50:00 (85800) with 30
                 ' minutes gives an end of 87600. At 00:05:00 Zeit becomes 300 + 86400 = 86700,
                 ' which is not yet past the end.

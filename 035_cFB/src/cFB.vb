@@ -305,8 +305,9 @@ Public Class cFB
                     Dim lineminute As Integer
 
 
-                    linehour = System.DateTime.Now.Hour
-                    lineminute = System.DateTime.Now.Minute
+                    Dim jetzt As DateTime = System.DateTime.Now
+                    linehour = jetzt.Hour
+                    lineminute = jetzt.Minute
 
                     ' Minutes since midnight, the unit of the switching times. Example: 14:30
                     ' gives 870.

@@ -524,7 +524,7 @@ Public Class cFB
             If m_Out(k).Anzahl = 1 Then
                 ' Uses the current clock even when another date was configured. The strict
                 ' comparisons count the exact sunrise and sunset minutes as sun down.
-                ti = Hour(Now) * 60 + Minute(Now) 'Zeit jetzt im Minutenzähler gewandelt
+                ti = Int(Now.TimeOfDay.TotalMinutes) 'Zeit jetzt im Minutenzähler gewandelt
                 If ti > x_Sonnenaufgang And ti < x_Sonnenuntergang Then
                     VDF.WriteBitB(m_Out(k).GR, m_Out(k).PV, m_Out(k).Offset, 1, 1, Modus)
                 Else
@@ -533,7 +533,7 @@ Public Class cFB
             End If
             k = 7
             If m_Out(k).Anzahl = 1 Then
-                ti = Hour(Now) * 60 + Minute(Now) 'Zeit jetzt im Minutenzähler gewandelt
+                ti = Int(Now.TimeOfDay.TotalMinutes) 'Zeit jetzt im Minutenzähler gewandelt
                 If ti > x_Sonnenaufgang And ti < x_Sonnenuntergang Then
                     VDF.WriteBitB(m_Out(k).GR, m_Out(k).PV, m_Out(k).Offset, 1, 0, Modus)
                 Else

@@ -161,7 +161,7 @@ Public Class cFB
         End If
         ' Seconds since midnight, e.g. 01:02:03 gives 3723. This is the reference point for
         ' the auto-init delay.
-        StartZeit = Hour(Now) * 3600 + Minute(Now) * 60 + Second(Now)
+        StartZeit = Int(Now.TimeOfDay.TotalSeconds)
 
     End Sub
     Sub FB_Close() Implements FB_Interfaces.Lannetec.IFB.FB_Close
@@ -224,7 +224,7 @@ Public Class cFB
             If Not AutoInitOK Then
                 ' Time is only computed while auto init is pending; otherwise it stays 0 and
                 ' is not used.
-                Time = Hour(Now) * 3600 + Minute(Now) * 60 + Second(Now)
+                Time = Int(Now.TimeOfDay.TotalSeconds)
                 ' After midnight the clock falls below StartZeit, so the reference moves to
                 ' the new time and the delay starts counting again.
                 If Time < StartZeit Then

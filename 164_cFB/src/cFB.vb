@@ -195,7 +195,8 @@ Public Class cFB
 			Dim startDatum As New Date(2021, 1, 1, 0, 0, 0)
 			' Rebuilding from the components drops the fractional second, so the span is a
 			' whole number of seconds.
-			Dim aktuellZeit As New Date(Now.Year, Now.Month, Now.Day, Now.Hour, Now.Minute, Now.Second)
+			Dim jetzt As Date = Now
+			Dim aktuellZeit As New Date(jetzt.Year, jetzt.Month, jetzt.Day, jetzt.Hour, jetzt.Minute, jetzt.Second)
 			Dim uhrzeit As TimeSpan = aktuellZeit - startDatum
 			' Assigning the Double to an Integer rounds to the nearest whole number, with
 			' halves going to even, so the value can run ahead of full minutes. For example,
