@@ -240,12 +240,13 @@ Public Class DRANETRA_Type
         '*** Eigener Bereich
         Try
             ' Errors on closing are ignored, including when no connection was ever opened.
-            ' initDone is left unchanged.
-            Stream.Close()
-            TCPClient.Close()
+            ' initDone is cleared so that the next request connects again.
+            If Not Stream Is Nothing Then Stream.Close()
+            If Not TCPClient Is Nothing Then TCPClient.Close()
         Catch tE As System.Threading.ThreadAbortException
         Catch e As Exception
         End Try
+        initDone = False
     End Sub
 
 #End Region
@@ -535,6 +536,7 @@ Public Class DRANETRA_Type
                 End Select
             Catch
                 m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "error building request", 512, MyArray)
+                Return Nothing
             End Try
 
             s = "--> READ (" & gAuftrag.GR & "/" & gAuftrag.PV & "):"

@@ -272,14 +272,15 @@ Partial Public Class DRANETRA_Type
     Public Sub DRANETRA_Beenden(ByRef iVKKInit() As Short) Implements Schnittstellen.iDRANETRA_Type.DRANETRA_Beenden
         'Gestartet von Client
         Try
-            ' Only the TCP objects are closed here. If Stream is Nothing, the exception is
-            ' caught and the method returns.
-            Stream.Close()
-            TCPClient.Close()
+            ' Only the TCP objects are closed here; initDone is cleared so that the next
+            ' request connects again.
+            If Stream IsNot Nothing Then Stream.Close()
+            If TCPClient IsNot Nothing Then TCPClient.Close()
 
         Catch threadEx As System.Threading.ThreadAbortException
         Catch ex As Exception
         End Try
+        initDone = False
     End Sub
 #End Region
 
