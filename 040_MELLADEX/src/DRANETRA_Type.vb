@@ -141,6 +141,7 @@ Public Class DRANETRA_Type
     ''' method sets and clears its own flag.
     ''' </summary>
     Private Analysiere_Buffer_Verriegelung As Boolean
+    Private ReadOnly Analysiere_Buffer_Lock As New Object
     Private GetTCPBuffer_Verriegelung As Boolean
     Private GetSeriellBuffer_Verriegelung As Boolean
     Dim Threadconnection_Waittime As Int32
@@ -234,11 +235,12 @@ Public Class DRANETRA_Type
                 SerialPort.ReadBufferSize = 640
                 SerialPort.DiscardNull = False
 
-                iVKKInit(9) = 0
+                iVKKInit(9) = 1007 ' Schnittstelle nicht vorhanden
                 SerialPort.Open()
                 If Not SerialPort.IsOpen Then
                     iVKKInit(9) = 1007 ' Schnittstelle nicht vorhanden
                 Else
+                    iVKKInit(9) = 0
                     SerialPort.RtsEnable = True
                     SerialPort.DtrEnable = True
 
@@ -1179,8 +1181,10 @@ Retry:
         ' Analysiere_Buffer is entered from the polling thread, GetTCPBuffer, GetBuffer and
         ' GoForGold. If a run is already in progress, the nested call returns at once. Every exit
         ' below must clear this flag again, or analysis stops for good.
-        If Analysiere_Buffer_Verriegelung Then Exit Sub
-        Analysiere_Buffer_Verriegelung = True
+        SyncLock Analysiere_Buffer_Lock
+            If Analysiere_Buffer_Verriegelung Then Exit Sub
+            Analysiere_Buffer_Verriegelung = True
+        End SyncLock
 
         Dim Second As Int32
         Second = DateAndTime.Second(DateAndTime.Now)
@@ -1239,6 +1243,7 @@ Retry:
                     If tempstring2 <> FreieAufträge.Inhalt Then
 
                         FreieAufträge.Inhalt = tempstring2
+                        lAuftrag("RECEIVE") = FreieAufträge
 
                         ' alle Aufträge zurückmelden
 
@@ -1381,11 +1386,14 @@ Retry:
                                     Fertig = True
                                     eventfound = True
                                     Dim emsg As String = ""
-                                    ' The single character after "NAK" picks the message. Digits
+                                    ' The one or two digits after "NAK" pick the message. Codes
                                     ' without a Case leave emsg empty. A non-digit makes the
                                     ' conversion throw; the method's Catch reports it and releases
                                     ' the busy flag.
-                                    Select Case CType(Mid(tempS, (InStr(1, tempS, "NAK") + 3), 1), Int32)
+                                    Dim nakPos As Int32 = InStr(1, tempS, "NAK") + 3
+                                    Dim nakLen As Int32 = 1
+                                    If Mid(tempS, nakPos + 1, 1) Like "#" Then nakLen = 2
+                                    Select Case CType(Mid(tempS, nakPos, nakLen), Int32)
                                         Case 1
                                             emsg = ("Unknown Room")
                                         Case 2 ' BMs2 = (Anz+1), RAM8 = 2
@@ -2009,8 +2017,10 @@ gefunden:
             End If
             ' Returns while another call is reading. The flag is cleared again before
             ' Analysiere_Buffer runs.
-            If GetTCPBuffer_Verriegelung = True Then Exit Sub
-            GetTCPBuffer_Verriegelung = True
+            SyncLock Analysiere_Buffer_Lock
+                If GetTCPBuffer_Verriegelung = True Then Exit Sub
+                GetTCPBuffer_Verriegelung = True
+            End SyncLock
             If DebugMode Then
             End If
         Catch ex As Exception
@@ -2082,8 +2092,10 @@ gefunden:
     End Sub
 
     Private Sub GetBuffer()
-        If GetSeriellBuffer_Verriegelung Then Exit Sub
-        GetSeriellBuffer_Verriegelung = True
+        SyncLock Analysiere_Buffer_Lock
+            If GetSeriellBuffer_Verriegelung Then Exit Sub
+            GetSeriellBuffer_Verriegelung = True
+        End SyncLock
         Try
             Dim i As Int32
             If SerialPort.IsOpen = False Then
@@ -2100,7 +2112,7 @@ gefunden:
             Dim SerialBytes(no_to_rec - 1) As Byte
             SerbAnzahl = SerialPort.Read(SerialBytes, 0, no_to_rec)
             If SerbAnzahl > 0 Then
-                For i = 0 To SerialBytes.Length - 1
+                For i = 0 To SerbAnzahl - 1
                     Try
                         ' globalen Empfangsbuffer fuettern
 
@@ -2116,7 +2128,7 @@ gefunden:
                 Next
                 ' Bytes that do not fit are dropped, and the clamp below makes Analysiere_Buffer
                 ' discard the buffer.
-                bAnzahl = bAnzahl + SerialBytes.Length
+                bAnzahl = bAnzahl + SerbAnzahl
                 If bAnzahl > bBuffer.Length Then
                     bAnzahl = bBuffer.Length
                 End If

@@ -920,7 +920,7 @@ Public Class DRANETRA_Type
             If (SerbAnzahl > 0) Then
                 Dim bcounter As Integer
                 Dim b1 As Byte
-                For bcounter = 0 To SERBuffer.Length - 1
+                For bcounter = 0 To SerbAnzahl - 1
                     Try
                         ' Bytes that would land past the end of bBuffer are dropped, and
                         ' bAnzahl is capped at its length.
@@ -932,7 +932,7 @@ Public Class DRANETRA_Type
                         MsgBox(ex.ToString)
                     End Try
                 Next
-                bAnzahl = bAnzahl + SERBuffer.Length
+                bAnzahl = bAnzahl + SerbAnzahl
                 If (bAnzahl > bBuffer.Length) Then bAnzahl = bBuffer.Length
             End If
 

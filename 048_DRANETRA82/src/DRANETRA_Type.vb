@@ -676,7 +676,7 @@ Public Class DRANETRA_Type
             If bytes_read > 0 Then
                 Dim ix As Integer
                 Dim i2 As Byte
-                For ix = 0 To Empfang.Length - 1
+                For ix = 0 To bytes_read - 1
 
                     Try
                         If bAnzahl + ix < bBuffer.Length Then
@@ -691,7 +691,7 @@ Public Class DRANETRA_Type
 
 
                 Next
-                bAnzahl = bAnzahl + Empfang.Length
+                bAnzahl = bAnzahl + bytes_read
                 If bAnzahl > bBuffer.Length Then bAnzahl = bBuffer.Length
             End If
         End SyncLock
