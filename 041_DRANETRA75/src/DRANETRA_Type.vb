@@ -36,6 +36,7 @@ Public Class DRANETRA_Type
 
     Public bBuffer(1024) As Byte
     Public bAnzahl As Integer
+    Private ReadOnly EmpfangLock As New Object
     Dim SK_Status(255) As Short
 
     Private Timer1 As New System.Windows.Forms.Timer
@@ -164,13 +165,13 @@ Public Class DRANETRA_Type
                 iVKKInit(9) = 1007
             End If
 
-            For t As Integer = 0 To 255
+            For t As Integer = 0 To UBound(aVDF)
                 aVDF(t).GR = -1
                 aVDF(t).PV = -1
             Next
 
         Catch
-
+            iVKKInit(9) = 1007
         End Try
     End Sub
 
@@ -354,6 +355,8 @@ Public Class DRANETRA_Type
                                 MyStr = MyStr & "01"
 
                                 MyStr = MyStr & Right(Hex(iTemp), 1) & "0"
+                            Else
+                                Throw New InvalidOperationException("GR/PV block not registered by a read")
                             End If
                         Else
 
@@ -539,7 +542,7 @@ Public Class DRANETRA_Type
             Beschaeftigt = False
             Ergebnis = ""
             TempErr = 9
-            m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, z1.ToString & " " & Ergebnis, 10000 + TempErr, MyArray)
+            m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, z1.ToString & " " & ex.Message, 10000 + TempErr, MyArray)
         End Try
 
 
@@ -631,6 +634,7 @@ Public Class DRANETRA_Type
         Dim inbuf As Byte
         Dim InBufCount As Integer
         Dim BytCount As Integer
+        SyncLock EmpfangLock
         If Not SerialPort.IsOpen Then Exit Sub
 
         InBufCount = SerialPort.InBufferCount
@@ -655,6 +659,7 @@ Public Class DRANETRA_Type
             Next
             bAnzahl = bAnzahl + Platz
         End If
+        End SyncLock
 
     End Sub
 

@@ -927,7 +927,7 @@ DisCon:
 
             ' Code 10009 marks an exception in the job, e.g. a reply field CDbl cannot parse or a
             ' result too large for Int16.
-            m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, z1.ToString & " " & Ergebnis, 10000 + Sekunde, iCalrozoAuftrPuffer)
+            m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, z1.ToString & " " & ex.Message, 10000 + Sekunde, iCalrozoAuftrPuffer)
 
             Exit Sub
         End Try

@@ -574,7 +574,7 @@ Partial Public Class DRANETRA_Type
 
             ErrCode = 9
             ' Exceptions during a job are reported as error 10009.
-            m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, z1.ToString & " " & Ergebnis, 10000 + ErrCode, MyArray)
+            m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, z1.ToString & " " & ex.Message, 10000 + ErrCode, MyArray)
 
         End Try
 
@@ -1168,6 +1168,7 @@ Partial Public Class DRANETRA_Type
     ''' </summary>
     Public Sub DatenEmpfangen()
 
+        SyncLock SERBuffer
         If Not SerialPort.IsOpen Then
             Exit Sub
         End If
@@ -1196,6 +1197,7 @@ Partial Public Class DRANETRA_Type
 
         ReDim x(0)
         x = Nothing
+        End SyncLock
     End Sub
     Private Sub SerialPort_DataReceived() Handles SerialPort.DataReceived
         DatenEmpfangen()

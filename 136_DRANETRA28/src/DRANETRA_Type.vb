@@ -456,7 +456,7 @@ Public Class DRANETRA_Type
 
             Dim Fehlercode As Short = 9
 
-            m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, z1.ToString & " " & Ergebnis, 10000 + Fehlercode, MyArray)
+            m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, z1.ToString & " " & ex.Message, 10000 + Fehlercode, MyArray)
 
             Exit Sub
 

@@ -575,7 +575,7 @@ RepeatSendeAuftrag:
             Ergebnis = ""
             ErrorCode = 9
 
-            m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, z1.ToString & " " & Ergebnis, 10000 + ErrorCode, MyArray)
+            m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, z1.ToString & " " & ex.Message, 10000 + ErrorCode, MyArray)
 
         End Try
 
@@ -792,6 +792,7 @@ RepeatSendeAuftrag:
     Public Sub DatenEmpfangen()
         Dim Buffer() As Byte
         Dim i As Integer
+        SyncLock bBuffer
         If SerialPort.IsOpen = False Then Exit Sub
 
         Dim anzahl As Integer = SerialPort.InBufferCount
@@ -807,6 +808,7 @@ RepeatSendeAuftrag:
             Next
             bAnzahl = bAnzahl + uebernahme
         End If
+        End SyncLock
     End Sub
 
     Private Sub SerialPort_DataReceived() Handles SerialPort.DataReceived

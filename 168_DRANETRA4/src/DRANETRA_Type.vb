@@ -497,6 +497,7 @@ Public Class DRANETRA_Type
     ''' polling loop, and bytes beyond the buffer's 1025 slots are dropped.
     ''' </summary>
     Sub DatenEmpfangen()
+        SyncLock bBuffer
         If SerialPort.IsOpen = False Then Exit Sub
 
         Dim inData As Byte()
@@ -516,6 +517,7 @@ Public Class DRANETRA_Type
             Next
             bAnzahl += Kopieren
         End If
+        End SyncLock
 
     End Sub
 
