@@ -278,7 +278,7 @@ Public Class cFB
 
                     ' Same rule per channel: while locked, each channel input is reset to its
                     ' stored state on every cycle.
-                    If Lock = True Then
+                    If Lock = True AndAlso m_IN(Inx + 3).Anzahl > 0 Then
                         OOI = Inx + 3
                         If VDF.ReadBitB(m_IN(OOI).GR, m_IN(OOI).PV, m_IN(OOI).Offset, 1) = 0 And e_OO_Speicher(Inx) = True Then VDF.WriteBitB(m_IN(OOI).GR, m_IN(OOI).PV, m_IN(OOI).Offset, 1, 1, 0)
                         If VDF.ReadBitB(m_IN(OOI).GR, m_IN(OOI).PV, m_IN(OOI).Offset, 1) = 1 And e_OO_Speicher(Inx) = False Then VDF.WriteBitB(m_IN(OOI).GR, m_IN(OOI).PV, m_IN(OOI).Offset, 1, 0, 0)
