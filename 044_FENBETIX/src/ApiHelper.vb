@@ -15,6 +15,7 @@ Friend Class ApiHelper
 
     ' Get error message from system 
     Private Const FORMAT_MESSAGE_FROM_SYSTEM As Integer = 4096
+    Private Const FORMAT_MESSAGE_IGNORE_INSERTS As Integer = 512
     <DllImport("kernel32", EntryPoint:="FormatMessage")>
     Private Shared Function FormatMessage(ByVal dwFlags As Integer, ByVal lpSource As IntPtr, ByVal dwMessageId As Integer, ByVal dwLanguageId As Integer, ByVal lpBuffer As Text.StringBuilder, ByVal nSize As Integer, ByVal Arguments As IntPtr) As Integer
     End Function
@@ -22,7 +23,7 @@ Friend Class ApiHelper
         Dim sb As New Text.StringBuilder(1024)
         ' Language 0 lets the system choose the message language, and nSize matches the
         ' StringBuilder capacity of 1024 characters.
-        Dim count As Integer = FormatMessage(FORMAT_MESSAGE_FROM_SYSTEM, IntPtr.Zero, lcError, 0, sb, 1024, IntPtr.Zero)
+        Dim count As Integer = FormatMessage(FORMAT_MESSAGE_FROM_SYSTEM Or FORMAT_MESSAGE_IGNORE_INSERTS, IntPtr.Zero, lcError, 0, sb, 1024, IntPtr.Zero)
         ' FormatMessage returns the number of characters written, or 0 on failure, so an unknown
         ' error code yields an empty string instead of an exception.
         Return sb.ToString(0, count)
@@ -107,7 +108,7 @@ Friend Class ApiHelper
     Friend Declare Function InitializeSecurityDescriptor Lib "advapi32.dll" (ByRef pSecurityDescriptor As SECURITY_DESCRIPTOR, ByVal dwRevision As Int32) As Int32
     Friend Declare Function SetSecurityDescriptorDacl Lib "advapi32.dll" (ByRef pSecurityDescriptor As SECURITY_DESCRIPTOR, ByVal bDaclPresent As Int32, ByVal pDacl As IntPtr, ByVal bDaclDefaulted As Int32) As Int32
     Friend Declare Function AllocateAndInitializeSid Lib "advapi32.dll" (ByRef pIdentifierAuthority As SID_IDENTIFIER_AUTHORITY, ByVal nSubAuthorityCount As Byte, ByVal nSubAuthority0 As Int32, ByVal nSubAuthority1 As Int32, ByVal nSubAuthority2 As Int32, ByVal nSubAuthority3 As Int32, ByVal nSubAuthority4 As Int32, ByVal nSubAuthority5 As Int32, ByVal nSubAuthority6 As Int32, ByVal nSubAuthority7 As Int32, ByRef lpPSid As IntPtr) As Int32
-    Friend Declare Function GetLengthSid Lib "advapi32.dll" (ByRef pSid As IntPtr) As Int32
+    Friend Declare Function GetLengthSid Lib "advapi32.dll" (ByVal pSid As IntPtr) As Int32
     Friend Declare Function IsValidSid Lib "advapi32.dll" (ByVal pSid As IntPtr) As Int32
     ''' <summary>
     ''' pAcl is the first byte of the ACL buffer. The buffer must be at least nAclLength bytes, and
@@ -121,8 +122,8 @@ Friend Class ApiHelper
     ''' handle 0 on failure.
     ''' </summary>
     Friend Declare Function CreateMutex Lib "kernel32" Alias "CreateMutexA" (ByRef lpMutexAttributes As SECURITY_ATTRIBUTES, ByVal bInitialOwner As Int32, ByVal lpName As String) As Int32
-    Friend Declare Sub FreeSid Lib "advapi32.dll" (ByRef pSid As IntPtr)
-    Friend Declare Function GetSidIdentifierAuthority Lib "advapi32.dll" (ByRef pSid As IntPtr) As IntPtr
+    Friend Declare Sub FreeSid Lib "advapi32.dll" (ByVal pSid As IntPtr)
+    Friend Declare Function GetSidIdentifierAuthority Lib "advapi32.dll" (ByVal pSid As IntPtr) As IntPtr
     Friend Declare Function ReleaseMutex Lib "kernel32" (ByVal hMutex As Int32) As Int32
     Friend Declare Function OpenMutex Lib "kernel32" Alias "OpenMutexA" (ByVal dwDesiredAccess As Int32, ByVal bInheritHandle As Int32, ByVal lpName As String) As Int32
     Friend Declare Function WaitForSingleObject Lib "kernel32" (ByVal hHandle As Int32, ByVal dwMilliseconds As Int32) As Int32

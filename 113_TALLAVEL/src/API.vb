@@ -75,6 +75,7 @@ Class ApiHelper
     Friend Const WAIT_OBJECT_0 As Integer = &H0
     Friend Const INFINITE As Integer = (-1)
     Private Const FORMAT_MESSAGE_FROM_SYSTEM As Integer = 4096 'formats the system error descriptions to text
+    Private Const FORMAT_MESSAGE_IGNORE_INSERTS As Integer = 512
 
     <System.Runtime.InteropServices.DllImport("advapi32.dll", EntryPoint:="InitializeSecurityDescriptor", SetLastError:=True, CharSet:=Runtime.InteropServices.CharSet.Ansi, ExactSpelling:=True, CallingConvention:=Runtime.InteropServices.CallingConvention.StdCall)> _
 Friend Shared Function InitializeSecurityDescriptor(ByRef pSecurityDescriptor As SECURITY_DESCRIPTOR, ByVal dwRevision As Integer) As Integer
@@ -170,7 +171,7 @@ Friend Shared Function AddAccessAllowedAce(ByRef pAcl As Byte, ByVal dwAceRevisi
         Dim dwBufferLength As Integer
         Dim dwFormatFlags As Integer
 
-        dwFormatFlags = FORMAT_MESSAGE_FROM_SYSTEM
+        dwFormatFlags = FORMAT_MESSAGE_FROM_SYSTEM Or FORMAT_MESSAGE_IGNORE_INSERTS
         dwBufferLength = FormatMessage(dwFormatFlags, IntPtr.Zero, lcError, 0, MessageBuffer,
                                        1024, IntPtr.Zero)
 
