@@ -327,7 +327,7 @@ Public Class DRANETRA_Type
         Try
             EVENT_THREAD_beenden = True            'Die Task für die Überwachung beenden
 
-            For i As Int16 = 1 To 255
+            For i As Int16 = 0 To 256
                 If SK(i).Status <> 0 Then SK(i).SK.Close()
             Next
 

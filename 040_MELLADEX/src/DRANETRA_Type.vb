@@ -445,7 +445,7 @@ Public Class DRANETRA_Type
             ' 120 ms is longer than one 80 ms polling pause, so the loop can see the flag before
             ' sockets and port are closed.
             Sleep(120)
-            For i = 0 To 255
+            For i = 0 To 256
                 If IsNothing(SK(i).SK) = False Then
                     Try
                         SK(i).SK.Close()

@@ -235,7 +235,7 @@ Public Class DRANETRA_Type
             Dim iWert As Int32
             ' TopicName carries the TCP port as text, and 0 selects 10001. Text that is not a
             ' number throws and is handled by the outer Catch as a connection error.
-            port = gAuftrag.TopicName
+            If gAuftrag.TopicName <> "" Then port = gAuftrag.TopicName
             If port = 0 Then port = 10001
 
             Dim SendString(10240) As Byte
@@ -321,6 +321,7 @@ Public Class DRANETRA_Type
                     pStatus = False
                     SK(gAuftrag.Station).Status = 0
                     ConnectionError()
+                    Exit Sub
                 End Try
 
             Else
@@ -373,7 +374,7 @@ Public Class DRANETRA_Type
                         A1 = gAuftrag.Offset
                         If A1 > 1 Then A1 = 1
                         If A1 < 0 Then A1 = 0
-                        leseb = BitConverter.GetBytes(gAuftrag.Offset)
+                        leseb = BitConverter.GetBytes(A1)
                     Case 2, &H8, &H9
                         '16 Bit IO
 
@@ -424,6 +425,7 @@ Public Class DRANETRA_Type
                             m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "R[" & gAuftrag.GR.ToString & "/" & gAuftrag.PV.ToString & "]-> " & h, -2, MyArray)
                         End If
                     Catch ex As Exception
+                        Throw
                     End Try
                 Else
                     SendData_SERIELL(sendh)
@@ -441,7 +443,7 @@ Public Class DRANETRA_Type
                 End If
                 If gAuftrag.Datenbereich = &H4 Then
                     'Einzelschreiben 1 Wort
-                    len2 = 9
+                    len2 = 10
                 End If
                 Dim sendh(len2 - 1) As Byte
                 sendh(0) = &H45
@@ -506,6 +508,7 @@ Public Class DRANETRA_Type
                             m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "W[" & gAuftrag.GR.ToString & "/" & gAuftrag.PV.ToString & "]-> " & h, -2, MyArray)
                         End If
                     Catch ex As Exception
+                        Throw
                     End Try
                 Else
                     SendData_SERIELL(sendh)
@@ -900,8 +903,10 @@ Public Class DRANETRA_Type
     ''' bBuffer at the same time.
     ''' </summary>
     Private Sub GetBuffer()
-        If GetSeriellBuffer_Verriegelung Then Exit Sub
-        GetSeriellBuffer_Verriegelung = True
+        SyncLock Me
+            If GetSeriellBuffer_Verriegelung Then Exit Sub
+            GetSeriellBuffer_Verriegelung = True
+        End SyncLock
         Try
             If SerialPort.IsOpen() = False Then
                 GetSeriellBuffer_Verriegelung = False
@@ -1145,11 +1150,12 @@ Public Class DRANETRA_Type
                     SerialPort.WriteBufferSize = 640
                     SerialPort.ReadBufferSize = 640
                     SerialPort.DiscardNull = False
-                    iVKKInit(9) = 0
+                    iVKKInit(9) = 1007
                     SerialPort.Open()
                     If SerialPort.IsOpen = False Then
                         iVKKInit(9) = 1007
                     Else
+                        iVKKInit(9) = 0
                         m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, SerialPort.PortName & " open", -2, MyArray)
                     End If
                 End If
@@ -1261,8 +1267,8 @@ Public Class DRANETRA_Type
             If m_Modus Then
                 Sleep(120)
 
-                ' Closes socket slots 0 to 255.
-                For i = 0 To 255
+                ' Closes socket slots 0 to 256.
+                For i = 0 To 256
                     If Not IsNothing(SK(i).SK) Then
                         Try
                             SK(i).SK.Close()

@@ -325,7 +325,7 @@ Public Class DRANETRA_Type
     Public Sub DRANETRA_Beenden(ByRef iVKKInit() As Int16) Implements iDRANETRA_Type.DRANETRA_Beenden
         Try
             Dim i As Int16
-            For i = 1 To 255
+            For i = 0 To 256
                 If SK(i).Status Then
                     SK(i).SK.Close()
                 End If
