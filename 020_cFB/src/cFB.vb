@@ -451,15 +451,22 @@ Public Class cFB
                 ' A zero timestamp means the array was never stamped. Year and month default
                 ' to the previous period, with the month wrapping from January to 12, which
                 ' keeps DaysInMonth below within 1 to 12. Quarter, week and day default to the
-                ' current value, so those blocks do not fire on the first pass.
+                ' current value, so those blocks do not fire on the first pass. Quarter and day
+                ' are stamped with it, so they close at their next change.
                 If lebJahr = 0 Then lebJahr = aktJahr - 1
                 If lebMonat = 0 Then
                     lebMonat = aktMonat - 1
                     If lebMonat = 0 Then lebMonat = 12
                 End If
-                If lebQuartal = 0 Then lebQuartal = aktQuartal
+                If lebQuartal = 0 Then
+                    lebQuartal = aktQuartal
+                    ARY(ArDef.Timestamp_Quartal) = aktQuartal
+                End If
                 If lebWoche = 0 Then lebWoche = aktWoche
-                If lebTag = 0 Then lebTag = aktTag
+                If lebTag = 0 Then
+                    lebTag = aktTag
+                    ARY(ArDef.Timestamp_Tag) = aktTag
+                End If
 
                 ' Hour and minute get no default because 0 is a valid hour and minute.
                 lebStd = ARY(ArDef.Timestamp_Stunde)

@@ -809,8 +809,9 @@ Public Class cFB
             ' Fallbacks for timestamps that are zero, for example right after a reset-free first
             ' start. The year becomes last year and the month becomes last month (January gives
             ' 12), so those periods close at once. Quarter, week and day fall back to the current
-            ' value, so they do not close. Hour and minute have no fallback: a zero is taken as
-            ' hour or minute 0.
+            ' value, so they do not close now; quarter and day are stamped with it, so they close
+            ' at their next change. Hour and minute have no fallback: a zero is taken as hour or
+            ' minute 0.
             lebQuartal = ARY(51)
             lebWoche = ARY(57)
             lebTag = ARY(53)
@@ -827,12 +828,14 @@ Public Class cFB
             End If
             If lebQuartal = 0 Then
                 lebQuartal = aktQuartal
+                ARY(51) = aktQuartal
             End If
             If lebWoche = 0 Then
                 lebWoche = aktWoche
             End If
             If lebTag = 0 Then
                 lebTag = aktTag
+                ARY(53) = aktTag
             End If
             lebStd = ARY(54)
             lebMin = ARY(55)
@@ -1098,14 +1101,18 @@ Public Class cFB
 
             ' Quartalswechsel
             If aktQuartal <> lebQuartal Then
-                ' Quarter value = the first three month entries (slots 80 to 85) divided by 3,
-                ' whatever AnzMonate is. Entries that were never written are zero words and count
+                ' Quarter value = the last three logged month entries (ending at AnzMonate) divided
+                ' by 3. Entries that were never written are zero words and count
                 ' as 0.0.
                 Try
                     Summe = 0
-                    Summe += Int16ToReal(Hilfswert, CShort(ARY(80)), CShort(ARY(81)))
-                    Summe += Int16ToReal(Hilfswert, CShort(ARY(82)), CShort(ARY(83)))
-                    Summe += Int16ToReal(Hilfswert, CShort(ARY(84)), CShort(ARY(85)))
+                    i = AnzMonate - 3
+                    If i < 0 Then
+                        i = 0
+                    End If
+                    Summe += Int16ToReal(Hilfswert, CShort(ARY(80 + i * 2)), CShort(ARY(81 + i * 2)))
+                    Summe += Int16ToReal(Hilfswert, CShort(ARY(82 + i * 2)), CShort(ARY(83 + i * 2)))
+                    Summe += Int16ToReal(Hilfswert, CShort(ARY(84 + i * 2)), CShort(ARY(85 + i * 2)))
                     Quartalswert = Summe / 3
                     ARY(34) = ARY(32)
                     ARY(35) = ARY(33)
