@@ -188,6 +188,7 @@ Public Class DRANETRA_Type
             Dim meldung As String = ""
             meldung = ex.ToString()
             meldung &= " "
+            If Not m_Modus AndAlso Not SerialPort.IsOpen Then iVKKInit(9) = 1007
         End Try
     End Sub
 
@@ -272,7 +273,7 @@ Public Class DRANETRA_Type
                     Next
                 Case 3
                     ' Type 3 copies the whole array. MyArray has 301 elements, so a longer iVKKDat
-                    ' throws, and the job ends with no completion report.
+                    ' throws, and the job ends with error 10009.
                     For l = 0 To UBound(iVKKDat)
                         MyArray(l) = iVKKDat(l)
                     Next
@@ -290,6 +291,9 @@ Public Class DRANETRA_Type
             Fertig = False
         Catch ex As Exception
             Fertig = False
+            If m_DRANETRA_Status IsNot Nothing Then
+                m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, ex.Message, 10009, MyArray)
+            End If
         End Try
 
     End Sub
@@ -670,7 +674,7 @@ Public Class DRANETRA_Type
 
         Dim bytes_read As Integer
 
-        SyncLock Empfang
+        SyncLock bBuffer
 
             bytes_read = SerialPort.Read(Empfang, 0, buffer_length)
             If bytes_read > 0 Then
