@@ -3,6 +3,7 @@ Imports System.IO
 Imports System.IO.MemoryMappedFiles
 Imports System.Text
 Imports System.Net.Sockets
+Imports System.Text.RegularExpressions
 
 Public Class RESTSAPRFC
     Dim TCPClient As System.Net.Sockets.TcpClient
@@ -144,8 +145,8 @@ Public Class RESTSAPRFC
                 .Append("Connection: keep-alive" & vbCrLf)
 
                 .Append("Content-Type: text/xml; charset=utf-8" & vbCrLf)
-                .Append("Content-Length: " & System.Text.Encoding.ASCII.GetByteCount(sSOAP) & vbCrLf)
-                .Append("Accept-Encoding: gzip, deflate" & vbCrLf)
+                .Append("Content-Length: " & System.Text.Encoding.UTF8.GetByteCount(sSOAP) & vbCrLf)
+                .Append("Accept-Encoding: identity" & vbCrLf)
                 .Append("SOAPAction: ""http: //www.sap.com/_-LORVOVIO_-080_007_SET_STATUS""" & vbCrLf)
                 'Das Authorization muss beim erten mal in das Header gesetzt werden
                 If firstContact = True Then
@@ -165,6 +166,31 @@ Public Class RESTSAPRFC
 #End Region
 
 #Region "SendRequest - GetRespone"
+    Private Function ReadHttpResponse() As Byte()
+        Dim Buffer(10000) As Byte
+        Dim Data As New MemoryStream()
+        Dim HeaderEnd As Integer = -1
+        Dim BodyLen As Integer = -1
+        Do
+            Dim ReadLen As Integer = Stream.Read(Buffer, 0, Buffer.Length)
+            If ReadLen <= 0 Then Exit Do
+            Data.Write(Buffer, 0, ReadLen)
+            If HeaderEnd = -1 Then
+                Dim Text As String = System.Text.Encoding.ASCII.GetString(Data.ToArray())
+                HeaderEnd = Text.IndexOf(vbCrLf & vbCrLf)
+                If HeaderEnd <> -1 Then
+                    Dim LenMatch As Match = Regex.Match(Text.Substring(0, HeaderEnd), "^Content-Length:\s*(\d+)", RegexOptions.IgnoreCase Or RegexOptions.Multiline)
+                    If LenMatch.Success Then BodyLen = CInt(LenMatch.Groups(1).Value)
+                End If
+            End If
+            If HeaderEnd <> -1 Then
+                If BodyLen = -1 Then Exit Do
+                If Data.Length >= HeaderEnd + 4 + BodyLen Then Exit Do
+            End If
+        Loop
+        Return Data.ToArray()
+    End Function
+
     Private Function SendRequestGetResponse(aktiv As Boolean, maschine As String, werk As String, useRFC As Boolean, Datum As String, Uhrzeit As String, WISE_IP As String) As String
         Dim Request As String = ""
         Request = BuildRequestRFC(User, PW, aktiv, maschine, werk, Datum, Uhrzeit, WISE_IP)
@@ -184,9 +210,9 @@ Public Class RESTSAPRFC
                 End Try
 
                 'Response wird von der Sap zurückgeparsed nach erfoglreichem senden wird das Ergebinis zurückgegeben
-                Dim ResponseBytes(10000) As Byte
                 System.Threading.Thread.Sleep(25)
-                Dim ResponseLen As Integer = Stream.Read(ResponseBytes, 0, ResponseBytes.Length)
+                Dim ResponseBytes() As Byte = ReadHttpResponse()
+                Dim ResponseLen As Integer = ResponseBytes.Length
 
                 'Umwandeln in lesbaren Text
                 Response = System.Text.Encoding.UTF8.GetString(ResponseBytes, 0, ResponseLen)
@@ -241,7 +267,8 @@ Public Class RESTSAPRFC
             untilPos = response.IndexOf(until)
             betweenLength = from.Length
 
-            Dim fehlertxt As String = response.Substring(fromPos, (untilPos) + until.Length - fromPos)
+            Dim fehlertxt As String = ""
+            If fromPos <> -1 And untilPos <> -1 Then fehlertxt = response.Substring(fromPos, (untilPos) + until.Length - fromPos)
 
             fehlertxt = fehlertxt.Replace(from, " ")
             fehlertxt = fehlertxt.Replace(until, " ")
@@ -253,7 +280,8 @@ Public Class RESTSAPRFC
             untilPos = response.IndexOf(until)
             betweenLength = from.Length
 
-            Dim message As String = response.Substring(fromPos, (untilPos) + until.Length - fromPos)
+            Dim message As String = ""
+            If fromPos <> -1 And untilPos <> -1 Then message = response.Substring(fromPos, (untilPos) + until.Length - fromPos)
             message = message.Replace(from, " ")
             message = message.Replace(until, " ")
             'message ist da wo die Worte drin stehen
@@ -281,13 +309,16 @@ Public Class RESTSAPRFC
 #Region "Cookie bauen"
     Private Sub SetCookie(ByVal response As String)
         Dim from As String = "set-cookie:"
-        Dim fromPos As Integer = response.IndexOf(from) + from.Length
+        Dim fromPos As Integer = response.IndexOf(from, StringComparison.OrdinalIgnoreCase) + from.Length
         Dim untilPos As Integer = response.IndexOf(";", fromPos)
 
         SessionID = "Cookie: " & response.Substring(fromPos, untilPos - fromPos)
-        fromPos = response.IndexOf(from, untilPos) + from.Length
-        untilPos = response.IndexOf(";", fromPos)
-        SessionID = SessionID & "; " & response.Substring(fromPos, untilPos - fromPos)
+        fromPos = response.IndexOf(from, untilPos, StringComparison.OrdinalIgnoreCase)
+        If fromPos <> -1 Then
+            fromPos += from.Length
+            untilPos = response.IndexOf(";", fromPos)
+            SessionID = SessionID & "; " & response.Substring(fromPos, untilPos - fromPos)
+        End If
     End Sub
 #End Region
 
@@ -317,13 +348,14 @@ Public Class RESTSAPRFC
                 If Not Connect(Host, Port) Then
                     Return False
                 End If
-
+                Return True
             End If
         Catch ex As Exception
             firstContact = True
             If Not Connect(Host, Port) Then
                 Return False
             End If
+            Return True
         End Try
     End Function
 #End Region
