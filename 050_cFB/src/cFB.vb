@@ -222,9 +222,9 @@ Public Class cFB
         Zgl = BerechneZeitgleichung(t0)                   '// Zeitgleichung
         Pro = Zgl * 60
         ' Half the length of the day in hours: the hour angle from Acos in radians, times 12 / Pi.
-        ' When the sun stays above or below the horizon all day, the Acos argument leaves -1..1
-        ' and Math.Acos returns NaN.
-        Sa = 12 * Math.Acos((Math.Sin(L) - Math.Sin(BG) * Math.Sin(dk)) / (Math.Cos(BG) * Math.Cos(dk))) / Pi
+        ' When the sun stays above or below the horizon all day, the Acos argument leaves -1..1,
+        ' so it is limited to that range, giving a half day of 0 or 12 hours.
+        Sa = 12 * Math.Acos(Math.Max(-1.0, Math.Min(1.0, (Math.Sin(L) - Math.Sin(BG) * Math.Sin(dk)) / (Math.Cos(BG) * Math.Cos(dk))))) / Pi
         Sz = 12 - Sa - Zgl
         S = 12 + Sa - Zgl
         ' 15 degrees of longitude per hour. East longitudes move the times earlier, e.g. 7.4665
@@ -458,7 +458,7 @@ Public Class cFB
             End If
 
             ' Any month or day out of range falls back to today's date from Now.
-            If Tag > 0 And Tag < 32 And Monat > 0 And Monat < 13 Then
+            If Tag > 0 And Tag < 32 And Monat > 0 And Monat < 13 AndAlso Tag <= Date.DaysInMonth(Jahr, Monat) Then
                 Dim DateString As String = Jahr.ToString & "-" & Monat.ToString & "-" & Tag.ToString
                 VB_Datum = Date.Parse(DateString)
             Else
