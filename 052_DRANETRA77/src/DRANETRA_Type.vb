@@ -198,7 +198,7 @@ Public Class DRANETRA_Type : Implements iDRANETRA_Type
             Dim i As Short
             For i = 0 To 255
                 If SK(i).Status <> 0 AndAlso Not IsNothing(SK(i).SK) Then
-                    SendSessionClose()
+                    SendSessionCloseAn(i)
                     SK(i).SK.Close()
                 End If
             Next
@@ -385,8 +385,8 @@ Public Class DRANETRA_Type : Implements iDRANETRA_Type
 
 
                     If lAuto Is Nothing Then GoTo cplus2
-                    pStatus2 = False
                     If pStatus2 Then
+                        pStatus2 = False
 
                         Dim stream As System.Net.Sockets.NetworkStream
 
@@ -747,12 +747,6 @@ AutoEnde:
                                     If MyArray(30) = 0 Then
                                         Dim inde As Integer = 0
 
-                                        ' The padding space lets the Right() calls below work when
-                                        ' the fading call stands at the end of the name. They keep
-                                        ' one character fewer than follows the token, so the space
-                                        ' is the character left out. Without it the length would
-                                        ' be −1.
-                                        gAuftrag.GlobalName = gAuftrag.GlobalName & " "
                                         Dim StopFadingFlag As Boolean = False
 
                                         inde = InStr(1, gAuftrag.GlobalName.ToLower, "lightstartfading(true)")
@@ -760,27 +754,27 @@ AutoEnde:
                                             StopFadingFlag = True
                                             gAuftrag.GlobalName = Left(gAuftrag.GlobalName, inde - 1) _
                                             & "LightStopFading()" _
-                                            & Right(gAuftrag.GlobalName, gAuftrag.GlobalName.Length - inde - Len("lightstartfading(true)"))
+                                            & Right(gAuftrag.GlobalName, gAuftrag.GlobalName.Length - inde - Len("lightstartfading(true)") + 1)
                                         End If
                                         inde = InStr(1, gAuftrag.GlobalName.ToLower, "lightstartfading(false)")
                                         If inde > 0 Then
                                             StopFadingFlag = True
                                             gAuftrag.GlobalName = Left(gAuftrag.GlobalName, inde - 1) _
                                                     & "LightStopFading()" _
-                                                    & Right(gAuftrag.GlobalName, gAuftrag.GlobalName.Length - inde - Len("lightstartfading(false)"))
+                                                    & Right(gAuftrag.GlobalName, gAuftrag.GlobalName.Length - inde - Len("lightstartfading(false)") + 1)
                                         End If
                                         If Not StopFadingFlag Then
                                             inde = InStr(1, gAuftrag.GlobalName.ToLower, "startfading(true)")
                                             If inde > 0 Then
                                                 gAuftrag.GlobalName = Left(gAuftrag.GlobalName, inde - 1) _
                                                 & "StopFading()" _
-                                                & Right(gAuftrag.GlobalName, gAuftrag.GlobalName.Length - inde - Len("startfading(true)"))
+                                                & Right(gAuftrag.GlobalName, gAuftrag.GlobalName.Length - inde - Len("startfading(true)") + 1)
                                             End If
                                             inde = InStr(1, gAuftrag.GlobalName.ToLower, "startfading(false)")
                                             If inde > 0 Then
                                                 gAuftrag.GlobalName = Left(gAuftrag.GlobalName, inde - 1) _
                                                         & "StopFading()" _
-                                                        & Right(gAuftrag.GlobalName, gAuftrag.GlobalName.Length - inde - Len("startfading(false)"))
+                                                        & Right(gAuftrag.GlobalName, gAuftrag.GlobalName.Length - inde - Len("startfading(false)") + 1)
                                             End If
                                         End If
 
@@ -1068,7 +1062,7 @@ AutoEnde2:
         Dim iPos As Integer
         iPos = InStr(1, instring.ToLower, ToReplace.ToLower)
         If iPos > 0 Then
-            instring = Left(instring, iPos - 1) & NewString & Right(instring, instring.Length - iPos - Len(ToReplace))
+            instring = Left(instring, iPos - 1) & NewString & Right(instring, instring.Length - iPos - Len(ToReplace) + 1)
         End If
         sReplace = instring
     End Function
@@ -1188,8 +1182,8 @@ AutoEnde2:
 
     End Sub
     ''' <summary>
-    ''' Also targets the current job's station and swallows all errors, so SendSessionClose never
-    ''' throws from here. An empty string writes zero bytes.
+    ''' Also targets the current job's station. Errors reach the caller; SendSessionClose catches
+    ''' them. An empty string writes zero bytes.
     ''' </summary>
     Public Sub SendBuffer(ByVal sData As String)
         Dim bAnzahl As Integer
@@ -1217,7 +1211,7 @@ AutoEnde2:
 
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
@@ -1231,6 +1225,7 @@ AutoEnde2:
 
     Public WithEvents GetBufferTimer As New System.Windows.Forms.Timer
     Dim MilliSeconds_offset As Integer
+    Dim GetTCPbufferLock As New Object
 
     Public Sub GetTCPBuffer()
         Static GetTCPbufferflag As Boolean
@@ -1241,20 +1236,22 @@ AutoEnde2:
         ' finds the flag set is rejected. Each rejected call that sees a new value of Now.Second
         ' counts one. After five such changes the flag is forced open, so a flag left set blocks
         ' polling for roughly five seconds.
-        If GetTCPbufferflag Then
-            If sekzaehler <> Second(Now) Then
-                sekzaehler = Second(Now)
-                sekold = sekold + 1
-            End If
-            If sekold < 5 Then
-                Exit Sub
+        SyncLock GetTCPbufferLock
+            If GetTCPbufferflag Then
+                If sekzaehler <> Second(Now) Then
+                    sekzaehler = Second(Now)
+                    sekold = sekold + 1
+                End If
+                If sekold < 5 Then
+                    Exit Sub
+                Else
+                    GetTCPbufferflag = False
+                    sekold = 0
+                End If
             Else
-                GetTCPbufferflag = False
-                sekold = 0
+                GetTCPbufferflag = True
             End If
-        Else
-            GetTCPbufferflag = True
-        End If
+        End SyncLock
 
 
         Dim bAnzahl As Integer
@@ -1290,6 +1287,7 @@ AutoEnde2:
                             ' so a message split across reads is joined.
                             bAnzahl = stream.Read(SK(i).TCPBuffer, SK(i).ReceiveLength, SK(i).TCPBuffer.Length - SK(i).ReceiveLength)
                         Catch ex As Exception
+                            bAnzahl = 0
                         End Try
 
                         SK(i).ReceiveLength = SK(i).ReceiveLength + bAnzahl
@@ -1302,14 +1300,14 @@ AutoEnde2:
 
                             Dim ende As Boolean = False
                             While Not ende
-                                ' A message runs from "#" to "END". A header with no END yet drops
-                                ' the text through the first line feed.
+                                ' A message runs from "#" to "END". A header with no END yet is
+                                ' kept for the next read; only a full line before it is dropped.
                                 Dim starterror As Integer = InStr(sresponse, "#")
                                 Dim enderror As Integer = InStr(sresponse, "END")
                                 progress = 1
                                 If starterror > 0 And enderror = 0 Then
                                     enderror = InStr(sresponse, Chr(10))
-                                    If enderror > 0 Then
+                                    If enderror > 0 And enderror < starterror Then
                                         Try
 
                                             If sresponse.Length - enderror > 0 Then
@@ -1317,11 +1315,12 @@ AutoEnde2:
                                             Else
                                                 sresponse = ""
                                             End If
-                                            SK(i).ReceiveLength = sresponse.Length
+                                            SK(i).ReceiveLength = System.Text.Encoding.Default.GetBytes(sresponse, 0, sresponse.Length, SK(i).TCPBuffer, 0)
                                         Catch ex As Exception
                                             SK(i).ReceiveLength = 0
                                         End Try
                                     End If
+                                    enderror = 0
                                 End If
                                 progress = 2
                                 If starterror > 0 And enderror > starterror Then
@@ -1342,7 +1341,7 @@ AutoEnde2:
                                             m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, TimeStamp() & "ERRCode bei " & sresponse, -2, MyArray)
                                             Dim i1 As Integer = CInt(messageerror)
                                             ' A code of 300 or more clears the buffer, closes the
-                                            ' current job's station and returns. Codes 400–499
+                                            ' replying station and returns. Codes 400–499
                                             ' first send a session reset and trace up to 100 reply
                                             ' bytes.
                                             If i1 > 299 Then
@@ -1377,11 +1376,11 @@ AutoEnde2:
                                                 SK(i).ReceiveLength = 0
                                                 sresponse = ""
                                                 GetTCPbufferflag = False
-                                                SK(gAuftrag.Station).Status = 0
+                                                SK(i).Status = 0
                                                 Try
-                                                    If Not IsNothing(SK(gAuftrag.Station).SK) Then
-                                                        SendSessionClose()
-                                                        SK(gAuftrag.Station).SK.Close()
+                                                    If Not IsNothing(SK(i).SK) Then
+                                                        SendSessionCloseAn(i)
+                                                        SK(i).SK.Close()
                                                     End If
                                                 Catch
                                                 End Try
@@ -1495,7 +1494,7 @@ AutoEnde2:
                                                                         ' Fix truncates toward zero: "−3.7" gives −3. Values
                                                                         ' outside the Short range throw into the catch
                                                                         ' below.
-                                                                        MyArray(30) = Convert.ToInt16(Microsoft.VisualBasic.Conversion.Fix(messageerror5))
+                                                                        MyArray(30) = Convert.ToInt16(Microsoft.VisualBasic.Conversion.Fix(Double.Parse(messageerror5, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture)))
 
                                                                     Case 4
                                                                         ' Low half into word 30, high half into word 31:
@@ -1581,7 +1580,7 @@ AutoEnde2:
                                     If sresponse.Length = 0 Then
                                         SK(i).ReceiveLength = 0
                                     Else
-                                        SK(i).ReceiveLength = sresponse.Length
+                                        SK(i).ReceiveLength = System.Text.Encoding.Default.GetBytes(sresponse, 0, sresponse.Length, SK(i).TCPBuffer, 0)
                                     End If
                                 Else
                                     ende = True
@@ -1664,6 +1663,17 @@ AutoEnde2:
     Private Sub SendSessionClose()
         Try
             SendBuffer("#CALL" & vbLf & "System Session.Reset()" & vbLf & "END" & vbLf)
+        Catch ex As Exception
+
+        End Try
+    End Sub
+    ''' <summary>
+    ''' Sends the session reset to the given station. All errors are swallowed.
+    ''' </summary>
+    Private Sub SendSessionCloseAn(ByVal Index As Integer)
+        Try
+            Dim Data() As Byte = System.Text.Encoding.Default.GetBytes("#CALL" & vbLf & "System Session.Reset()" & vbLf & "END" & vbLf)
+            SK(Index).SK.GetStream().Write(Data, 0, Data.Length)
         Catch ex As Exception
 
         End Try
