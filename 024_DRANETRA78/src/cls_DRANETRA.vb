@@ -223,6 +223,7 @@ Public Class DRANETRA_Type
         Catch ex As Exception
             Dim Test As String = ex.ToString
             Test = Test
+            IsRunning = False
             ' Reports the failure with code &H2760 instead of a completion.
             m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "PV " & gAuftrag.GR.ToString & "/" & gAuftrag.PV.ToString & " Error reading:" & ex.ToString, &H2760, MyArray)
         End Try

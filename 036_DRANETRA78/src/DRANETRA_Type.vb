@@ -588,6 +588,7 @@ kack:
 
             Dim strErr As String = ex.ToString
             strErr = strErr
+            IsRunning = False
         End Try
     End Sub
 

@@ -276,7 +276,7 @@ Sub DRANETRA_Auftrag(ByVal AuftragNR As Short, ByRef iVKKDat() As Short, ByVal s
                     Next
 
                     ' Payload words 30 to 285 go to Daten(0) to Daten(255). iVKKDat needs at
-                    ' least 286 words, or Array.Copy throws and the empty catch swallows it.
+                    ' least 286 words, or Array.Copy throws and the catch swallows it.
                     System.Array.Copy(iVKKDat, 30, gAuftrag.Daten, 0, 256)
                 ' Other job types copy nothing. GoForGold still completes them and returns
                 ' MyArray as the previous job left it, apart from words 13, 14 and 25.
@@ -290,7 +290,7 @@ Sub DRANETRA_Auftrag(ByVal AuftragNR As Short, ByRef iVKKDat() As Short, ByVal s
         BinNochDran = False
 
     Catch ex As Exception
-
+        BinNochDran = False
     End Try
 
 End Sub
@@ -327,8 +327,8 @@ Sub GoForGold()
 
         If IsRunning = False Then 'Damit nicht alles x-mal ausgelesen wird!
 
-            ' Blocks a nested run while a job is in progress. It is cleared only on the normal
-            ' path at the end of this block.
+            ' Blocks a nested run while a job is in progress. It is cleared at the end of this
+            ' block and in the catch.
             IsRunning = True
 
 
@@ -657,6 +657,7 @@ Sub GoForGold()
     Catch ex As Exception
         Dim sTmp As String = ex.ToString
         sTmp = sTmp
+        IsRunning = False
         ' Reports the exception text with code 10080 (2530 + 7550). No completion is sent for
         ' this job.
         m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "PV " + gAuftrag.GR.ToString + "/" + gAuftrag.PV.ToString + " Error reading:" + ex.ToString, 2530S + 7550S, MyArray)
