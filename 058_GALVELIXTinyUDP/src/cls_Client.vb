@@ -67,6 +67,7 @@ Public Class TinyClient
     End Sub
 
     Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then [Stop]()
         If disposing AndAlso components IsNot Nothing Then
             components.Dispose()
         End If
@@ -173,7 +174,11 @@ Public Class TinyClient
                 If _UDPClient.Client.Available > 0 Then
                     ' Receive takes the endpoint by reference and overwrites _Server with the
                     ' sender, so the Server property reports the source of the last packet.
-                    _data = _UDPClient.Receive(_Server)
+                    Try
+                        _data = _UDPClient.Receive(_Server)
+                    Catch sockEx As SocketException When sockEx.SocketErrorCode = SocketError.ConnectionReset
+                        Continue While
+                    End Try
 
                     _BytesReceived = _data.Length
                     ' AfterReceive is raised on the receive thread, not the UI thread, so
@@ -232,9 +237,10 @@ Public Class TinyClient
         Try
             ' The flag is cleared before the thread starts so that a previous Stop does not
             ' end the new loop at once.
+            If _ThreadReceive IsNot Nothing AndAlso _ThreadReceive.IsAlive Then [Stop]()
             Beenden = False
             InitializeClient()
-            InitializeThread()
+            If _UDPClient IsNot Nothing Then InitializeThread()
         Catch ex As Exception
         End Try
     End Sub
