@@ -164,8 +164,10 @@ Implements Visam.IFB
 
             ' A paused value of -1 skips all work. FB_Reset clears it back to 0.
             If Me.FB_Paused = -1 Then Exit Function
+            If Me.m_Out(1).Anzahl = 1 Then VDF.WriteBitB(Me.m_Out(1).GR, Me.m_Out(1).PV, Me.m_Out(1).Offset, 1, 0, 0)
+            If Me.m_Out(2).Anzahl = 1 Then VDF.WriteBitB(Me.m_Out(2).GR, Me.m_Out(2).PV, Me.m_Out(2).Offset, 1, 1, 0)
             ' This threshold must match the one in FB_Init. A table that is too short is skipped
-            ' silently, with no output bits written.
+            ' silently, with the outputs left at not done.
             If (VDF.Array_Length(m_IN(1).GR, m_IN(1).PV) < 1938) Then Exit Function
 
             ' The number of words copied per day. It must stay below the 100-word spacing between
@@ -192,8 +194,8 @@ Implements Visam.IFB
                 Exit Function
             End If
 
-            ' Values outside 1..15 end the call without copying or signalling, so the done bits
-            ' keep their previous state.
+            ' Values outside 1..15 end the call without copying, so the outputs stay at not
+            ' done.
             If von < 1 Or von > 15 Then Exit Function
 
             If Not m_IN(3).Konstante Is Nothing AndAlso m_IN(3).Konstante.Length > 0 Then
@@ -206,7 +208,7 @@ Implements Visam.IFB
 
             If bis < 1 Or bis > 15 Then Exit Function
 
-            ' Copying a day onto itself would change nothing, so neither done bit is written.
+            ' Copying a day onto itself would change nothing, so the outputs stay at not done.
             If von = bis Then Exit Function
 
             ' Each day occupies a 100-word block after a base of 337. For example, day 3 starts at
@@ -220,7 +222,7 @@ Implements Visam.IFB
             VDF.Array_Copy(gr, pv, gr, pv, zielTag, quellTag, cLaenge)
 
             ' The output is written only when it is bound to a single bit. Output 1 is set to 1
-            ' and output 2 to 0 after every copy. Nothing here ever resets them.
+            ' and output 2 to 0 after every copy. Both are reset at the start of each execution.
             If Me.m_Out(1).Anzahl = 1 Then
                 VDF.WriteBitB(Me.m_Out(1).GR, Me.m_Out(1).PV, Me.m_Out(1).Offset, 1, 1, 0)
             End If
@@ -231,7 +233,7 @@ Implements Visam.IFB
 
         Catch ex As Exception
             ' Exceptions are not passed on to the host. The full exception text is stored in
-            ' FB_ErrorText instead, and no output bits are written.
+            ' FB_ErrorText instead, and the outputs stay at not done.
             p_ErrorString = ex.ToString
         End Try
 
