@@ -315,6 +315,10 @@ Public Class cFB
                 If e > 30 Then
                     e -= 30
                     f = 5
+                    If e > 31 Then
+                        e -= 31
+                        f = 6
+                    End If
                 End If
             End If
             Projektbeginn = 20 + (f - 1) * 33 + e - 1
