@@ -66,6 +66,7 @@ Public Class DRANETRA_Type
     Private Const SocketTyp As Integer = 0
     Private Verbindungshandle As Integer
     Public Buffer As String
+    Private ReadOnly BufferLock As New Object
     Public Property HostCallBack() As iDRANETRA_Status Implements Schnittstellen.iDRANETRA_Type.HostCallBack
         Get
             Return m_DRANETRA_Status
@@ -139,6 +140,7 @@ Public Class DRANETRA_Type
             WoIsFileregister()
             iVKKInit(9) = 0
         Catch
+            iVKKInit(9) = 1007
         End Try
     End Sub
 
@@ -149,6 +151,7 @@ Public Class DRANETRA_Type
         If BinNochDran Then Exit Sub    ' solang der DOC noch dran ist, erst mal nix machen
 
         BinNochDran = True
+        Try
 
         ' Bit 0 of element 29 switches debug reporting for this request and every later one.
         If (iVKKDat(29) And &H1S) Then
@@ -174,15 +177,17 @@ Public Class DRANETRA_Type
 
         gAuftrag.Auftragstyp = iVKKDat(1)
 
-        ' Every element of iVKKDat is copied, and there is no Try here, so more than 301 elements
-        ' raise to the caller.
+        ' Every element of iVKKDat is copied, and nothing here catches the error, so more than 301
+        ' elements raise to the caller.
         For q As Short = 0 To UBound(iVKKDat)
             MyArray(q) = iVKKDat(q)
         Next
         AuftragBearbeiten()
         TT0 = Environment.TickCount ' erst Mal Initialisieren
 
+        Finally
         BinNochDran = False
+        End Try
     End Sub
 
     Public Sub DRANETRA_Beenden(ByRef iVKKInit() As Short) Implements iDRANETRA_Type.DRANETRA_Beenden
@@ -254,6 +259,11 @@ Public Class DRANETRA_Type
                 End If
         End Select
 
+        If FXTyp > 0 AndAlso gAuftrag.Auftragstyp = 2 AndAlso Offset >= 1000 AndAlso FileregisterAdresse > 0 Then
+            Band = FileregisterAdresse + &H18000
+            Offset = Offset - 1000
+        End If
+
         Dim FehlerNR As Integer
         Dim Ergebnis As String
         Dim Datestring As String
@@ -264,7 +274,7 @@ Public Class DRANETRA_Type
 
             Try
 
-                If gAuftrag.Anzahl > 32 Then
+                If gAuftrag.Anzahl > 32 AndAlso gAuftrag.Auftragstyp = 2 Then
                     Select Case gAuftrag.Auftragstyp
                         Case 2
                             If BlockLesen(Band + Offset * 2, gAuftrag.Anzahl) Then
@@ -274,7 +284,7 @@ Public Class DRANETRA_Type
                                 m_DRANETRA_Status.DRANETRA_AuftragFertig(m_KanalNR, m_AuftragNR, MyArray)
                                 IsRunning = False
                                 TT3 = Environment.TickCount ' erst Mal Initialisieren
-                                Buffer = ""
+                                BufferLoeschen()
                             Else
 
                                 ' Code 10060 means that at least one chunk of a block read got no
@@ -370,7 +380,7 @@ Public Class DRANETRA_Type
                         m_DRANETRA_Status.DRANETRA_AuftragFertig(m_KanalNR, m_AuftragNR, MyArray)
                         IsRunning = False
                         TT3 = Environment.TickCount
-                        Buffer = ""
+                        BufferLoeschen()
                         Exit Sub
                     End If
 
@@ -390,9 +400,9 @@ Public Class DRANETRA_Type
                 ' without a retry.
                 Me.Ergebnis = ex.Message
                 IsRunning = False
-                Me.Ergebnis = ""
                 Dim ErrorCode As Short = 9
                 m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, z1.ToString & " " & Me.Ergebnis, 10000 + ErrorCode, MyArray)
+                Me.Ergebnis = ""
                 Exit Sub
             End Try
 
@@ -447,7 +457,7 @@ Public Class DRANETRA_Type
 
 
     Public Sub LeereBuffer()
-        Buffer = ""
+        BufferLoeschen()
         ' The pending bytes are read and then discarded. Buffer ends empty in every case.
         If SerialPort.IsOpen = False Then Exit Sub
         ' --------------------------- der einfache Weg ohne Überlegung -----'
@@ -457,9 +467,14 @@ Public Class DRANETRA_Type
         Dim readLen As Integer = SerialPort.Read(bByteArray, 0, NumberBytesInBuffer)
 
         If bByteArray.Length > 0 Then Buffer = Buffer + System.Text.Encoding.Default.GetString(bByteArray, 0, bByteArray.Length)
-        Buffer = ""
+        BufferLoeschen()
 
 
+    End Sub
+    Private Sub BufferLoeschen()
+        SyncLock BufferLock
+            Buffer = ""
+        End SyncLock
     End Sub
     ''' <summary>
     ''' This runs from the DataReceived event, which SerialPort raises on a worker thread, and
@@ -479,7 +494,9 @@ Public Class DRANETRA_Type
 
             Dim bByteArray(NumberBytesInBuffer - 1) As Byte
             Dim readLen As Integer = SerialPort.Read(bByteArray, 0, NumberBytesInBuffer)
-            If bByteArray.Length > 0 Then Buffer = Buffer + ByteArray_2_String(bByteArray)
+            SyncLock BufferLock
+                If bByteArray.Length > 0 Then Buffer = Buffer + ByteArray_2_String(bByteArray)
+            End SyncLock
         Catch ex As Exception
             If DebugMode Then
                 m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "error Datenempfangen..." + ex.ToString, -2, MyArray)
@@ -549,7 +566,7 @@ Schleife:
                                     MyArray(DiffOffset + 29 + i) = d
                                 End If
                             Next i
-                            Buffer = ""
+                            BufferLoeschen()
                             Return nZaehler
                         End If    ' 4 Byte bekommen
 
@@ -688,7 +705,7 @@ Schleife:
                     ' ------------- Start Command nur dann wenn die richtige Antwort hereinkommt    ------------
                     ' 02363031303032303630303034354434310D03
                     If Len(Buffer) > 6 Then
-                        DatestringCksum = Mid(Buffer, 2, 4)
+                        DatestringCksum = Mid(Buffer, 6, 4)
                         DatestringCksum = Right(DatestringCksum, 2) & Left(DatestringCksum, 2)
                         FileregisterLength = Val("&H" & DatestringCksum)
                     End If
@@ -760,7 +777,7 @@ WaterFallEnd:
     Function CalculateStringRead(ByVal Adressenr As Long, ByVal Laengenr As Integer) As String
         ' For Ethernet  0 + X34X0 + AdressesPLC + LängeCPL + CheckSum
         ' For RS232/422 X34X0 + AdressesPLC + LängeCPL
-        Buffer = ("")
+        BufferLoeschen()
 
         On Error Resume Next
         Dim Datestring As String = "0"

@@ -144,8 +144,7 @@ Public Class DRANETRA_Type
                 SerialPort.DataBits = 7
                 SerialPort.StopBits = IO.Ports.StopBits.One
                 SerialPort.ReadBufferSize = 0
-                ' Set to 0 before Open. If Open throws, the empty Catch leaves 0 in place, so 1007
-                ' only covers an Open that returns without opening.
+                ' Set to 0 before Open. An Open that throws or returns without opening gives 1007.
                 iVKKInit(9) = 0
                 SerialPort.Open()
                 If Not SerialPort.IsOpen Then
@@ -154,6 +153,7 @@ Public Class DRANETRA_Type
             End If
 
         Catch ex As Exception
+            iVKKInit(9) = 1007
         End Try
 
 
