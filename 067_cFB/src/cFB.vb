@@ -181,10 +181,10 @@ Public Class cFB
         If VersH1 >= 11 And VersH3 >= 4 Then VOKVERS_OK = True
 
         CALROZO.GetPVAdr(21, MeGr, MePV, MeOffset, MeAnzahl, "", "")
-        If MeAnzahl > 15 Then
-            ' Only whole 16-bit words are scanned. For example, 40 alarms give 2 words, which is
-            ' 32 bits. Below 16 alarms MeAnzWorte stays 0 and the scan loop does not run.
-            MeAnzWorte = Fix(MeAnzahl / 16)
+        If MeAnzahl > 0 Then
+            ' A partly used last 16-bit word is scanned as well. For example, 40 alarms give 3
+            ' words, and the scan stops after bit 40.
+            MeAnzWorte = Fix((MeAnzahl + 15) / 16)
         End If
 
         ' Indexes start at 1 for alarm 1. The upper bound MeAnzahl + 1 keeps the scan counter and
@@ -385,6 +385,7 @@ Public Class cFB
             For k = 0 To MeAnzWorte - 1
                 For BitNr = 0 To 15
                     zae += 1
+                    If zae > MeAnzahl Then Exit For
                     MeldStatus = VDF.ReadBitB(GrNr, Pvn, BitNr, 1)
                     ' Per-alarm status: 0 = idle, 1 = waiting to be sent, 2 = handled. A rising
                     ' bit only arms an idle alarm, so an alarm already handled is not sent again
@@ -561,7 +562,7 @@ Public Class cFB
             For r = 0 To CL 'Anzahl Zeilen in einer Tabelle bestimmen
                 Zeichen = 0
                 Zeichen = InStr(1, ZeiSpli(r), vbTab)
-                SendBank = Left(ZeiSpli(r), Zeichen - 1)
+                SendBank = Left(ZeiSpli(r), Math.Max(Zeichen - 1, 0))
                 isVorhanden = Right(ZeiSpli(r), ZeiSpli(r).Length - Zeichen)
                 ' Empty texts, and texts that are just the number followed by " ?", are left out
                 ' of the table. The table can therefore have fewer rows than there are lines.
@@ -627,11 +628,11 @@ Public Class cFB
         ' Row 0 holds the column captions. A result of 0 or less, meaning the caption row or no
         ' selection, is ignored.
         Akt = CALROZO.TabGetRowSelected(ConfigFeld)
-        ' The alarm number comes from column 1 of the row, not from the row index, because rows
-        ' can be skipped when the list is built.
-        MeldeNr = CALROZO.TabReadCel(ConfigFeld, 1, Akt)
 
         If Akt > 0 Then
+            ' The alarm number comes from column 1 of the row, not from the row index, because rows
+            ' can be skipped when the list is built.
+            MeldeNr = CALROZO.TabReadCel(ConfigFeld, 1, Akt)
             Dim ZellenWert As Object
             ZellenWert = CALROZO.TabReadCel(ConfigFeld, 3, Akt)
             ' Texts are compared trimmed, so only the padding of the display texts may differ.
@@ -693,10 +694,10 @@ Public Class cFB
         ElseIf m_IN(EingangNr).Anzahl > 15 Then
             Modus = VDF.ReadInt(m_IN(EingangNr).GR, m_IN(EingangNr).PV)
         End If
-        ' Me.Modus (the field) and Modus (the local from input 1) are different variables. While
-        ' the field is -1, a local value below 1 does not stop the send, and per-alarm selection
+        ' Me.Modus (the field) and Modus (the local from input 1) are different variables. A
+        ' local value below 1 always stops the send. While the field is -1, per-alarm selection
         ' in iMsgConfig is ignored further down.
-        If Me.Modus <> -1 Then
+        If Me.Modus <> -1 Or Modus < 1 Then
             If Modus < 1 Then 'nur bestimmte Meldungen verschicken? wenn nicht: meldetext verschicken
                 Meldung_versenden = 2
                 Exit Function
@@ -731,7 +732,7 @@ Public Class cFB
         End If
 
         ' The local Modus picks the recipient input. For example, 1 reads m_IN(3) and 2 reads
-        ' m_IN(4). When 0 is allowed through, m_IN(2) serves as both subject and recipient.
+        ' m_IN(4). Values below 1 have already stopped the send above.
         EingangNr = 2 + Modus
         If Not m_IN(EingangNr).Konstante Is Nothing AndAlso m_IN(EingangNr).Konstante.Length > 0 Then 'a constant is in use
             SenDadresse = m_IN(EingangNr).Konstante
@@ -918,7 +919,7 @@ Public Class cFB
 
             Dim akt_stream As System.IO.FileStream = Nothing
 
-            leer = " "
+            leer = ""
             If leer <> "" Then 'Steht ein Verzeichnis in einem Feld zur Verfügung?
                 FileName = leer
                 If System.IO.Directory.Exists(FileName) = False Then
@@ -940,7 +941,7 @@ Public Class cFB
             ' One log file per day, named year, month and day followed by the suffix. Month and
             ' day are padded to two digits, so month 3 becomes "03".
             Ordnerlist = DesJahr & DesMonat & DesTag & "_FB_V_Msg_Log.txt"
-            LogPath = (FileName & "\" & Ordnerlist)
+            LogPath = IO.Path.Combine(FileName, Ordnerlist)
 
             akt_stream = Nothing
             Heute = System.DateTime.Now.ToString("dd.MM.yyyy  HH:mm:ss")
@@ -948,10 +949,12 @@ Public Class cFB
             If System.IO.File.Exists(LogPath) = False Then
                 akt_stream = New System.IO.FileStream(LogPath, System.IO.FileMode.CreateNew, System.IO.FileAccess.Write, System.IO.FileShare.ReadWrite)
                 akt_stream.Flush()
+                akt_stream.Close()
                 Exit Sub
             Else
                 akt_stream = System.IO.File.Open(LogPath, System.IO.FileMode.Append, System.IO.FileAccess.Write, System.IO.FileShare.ReadWrite)
                 akt_stream.Flush()
+                akt_stream.Close()
                 Exit Sub
             End If
 
