@@ -199,11 +199,11 @@ Public Class DRANETRA_Type
                 SerialPort.DetailedSettings.AbortOnError = True
 
             Else
-                SerialPortW.PortName = "COM" & iVKKInit(1).ToString
-
                 If SerialPortW.IsOpen Then
-                    SerialPort.Close()
+                    SerialPortW.Close()
                 End If
+
+                SerialPortW.PortName = "COM" & iVKKInit(1).ToString
 
 
                 SerialPortW.BaudRate = 9600
@@ -329,6 +329,7 @@ Public Class DRANETRA_Type
 
             End If
         Catch
+            iVKKInit(9) = 1007
         End Try
 
     End Sub
@@ -463,7 +464,7 @@ Public Class DRANETRA_Type
 
 
         ' OldStation 0 means no connection, and only one station is served. A job for another
-        ' station disconnects and fails with 10110, leaving OldStation unchanged. That error is
+        ' station disconnects and fails with 10110, clearing OldStation and Baudratechanged. That error is
         ' reported only in debug mode.
         If OldStation = 0 Then
             If MPI_Connect(gAuftrag.Station) Then
@@ -480,6 +481,8 @@ Public Class DRANETRA_Type
         ElseIf OldStation <> gAuftrag.Station Then
             'Überprüfen ob gewechselt werden muss
             MPI_DeConnect()
+            OldStation = 0
+            Baudratechanged = False
             tStr = "Cannot connect to station"
             Myxxx = 10110
             If DebugMode Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, tStr, Myxxx, MyArray)
@@ -949,7 +952,7 @@ Public Class DRANETRA_Type
                 If Microsoft.VisualBasic.Left(Instring, 2) = DLE & STX Then
                     If Microsoft.VisualBasic.Mid(Instring, CInt(BL - 1), 1) = ETX Then
 
-                        If Microsoft.VisualBasic.Mid(Instring, CInt(BL - 2), 1) = DLE Then
+                        If ZaehleDLE(Instring, CInt(BL - 2)) Mod 2 = 1 Then
                             BCC1 = Microsoft.VisualBasic.Mid(Instring, CInt(BL), 1)
 
                             ' On a complete frame Buffer is cleared and a single DLE is sent back
@@ -969,6 +972,13 @@ Public Class DRANETRA_Type
 
         End Try
 
+    End Function
+    Private Function ZaehleDLE(ByVal Instring As String, ByVal Pos As Integer) As Integer
+        Dim n As Integer = 0
+        Do While Pos - n >= 1 AndAlso Microsoft.VisualBasic.Mid(Instring, Pos - n, 1) = DLE
+            n += 1
+        Loop
+        Return n
     End Function
     Private Function CheckMessage2(ByVal Instring As String) As String
         'Überprüfen ob DLE und STX gleich am Beginn sind und ebenso 
@@ -1386,7 +1396,7 @@ Ab1:
                         End If
 
                         ' Data is copied only when the reply holds all Anzahl bytes after its
-                        ' 10-character head. A shorter reply still returns -1.
+                        ' 10-character head. A shorter reply returns 0.
                         If Len(AntTel) >= Anzahl + 10S Then
                             For i = 1S To CInt(Anzahl / 2S)
                                 ' Each word is big-endian at reply characters 11+2(i-1) and
@@ -1395,6 +1405,9 @@ Ab1:
                                 & Microsoft.VisualBasic.Right("00" & Hex(Asc(Mid(AntTel, 12S + (i - 1S) * 2S, 1S))), 2S)
                                 DBFeld(29S + i) = CShort(Val("&H" & myHexBin))
                             Next i
+                        Else
+                            MPI_Lesen = 0
+                            Exit Function
                         End If
                         MPI_Lesen = -1
                         Exit Function
