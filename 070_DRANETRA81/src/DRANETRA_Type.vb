@@ -153,7 +153,7 @@ Public Class DRANETRA_Type
                 ' Read the lines from the file until the end 
                 ' of the file is reached
                 line = "1"
-                Do Until line = Nothing
+                Do Until line Is Nothing
                     line = sr.ReadLine()
                     If line IsNot Nothing AndAlso line.Trim.Length > 0 Then
                         error_count = InStr(1, line, "//")
@@ -298,7 +298,7 @@ Public Class DRANETRA_Type
                 If MulticastInit = False Then
                     ' Anmeldung bei Gruppe
                     StartMulticast()
-                    MulticastInit = True
+                    MulticastInit = (receivingUdpClient IsNot Nothing)
                 End If
             End If
 
@@ -316,7 +316,7 @@ Public Class DRANETRA_Type
                         End If
                     End If
                     If port = 0 Then
-                        port = 52000 + Station
+                        port = 52000 + gAuftrag.Station
                     End If
                     SK(gAuftrag.Station).EigeneIP = sTopicName
                     SK(gAuftrag.Station).EigenerPort = port
@@ -620,6 +620,8 @@ Public Class DRANETRA_Type
             Dim erg$
             erg = ex.ToString
             erg = erg
+            IsRunning = False
+            If m_DRANETRA_Status IsNot Nothing Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "-ERROR " & ex.Message, -1, MyArray)
         End Try
     End Sub
 
@@ -754,11 +756,12 @@ Public Class DRANETRA_Type
         Dim ICMP_Echo_request_Packet() As Byte = _
         {&H8, &H0, &HF7, &HFF, &H0, &H0, &H0, &H0, _
          &H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0}
+        Dim icmp_socket As Socket = Nothing
         Try
 
             Dim listSockets As New ArrayList
             Dim IPep As New IPEndPoint(IPAddress.Parse(ipAddr), 7)
-            Dim icmp_socket As New Socket(AddressFamily.InterNetwork, SocketType.Raw, PROTOCOL)
+            icmp_socket = New Socket(AddressFamily.InterNetwork, SocketType.Raw, PROTOCOL)
             listSockets.Add(icmp_socket)
 
             retcode = icmp_socket.SendTo(ICMP_Echo_request_Packet, _
@@ -773,6 +776,7 @@ Public Class DRANETRA_Type
 
             If listSockets.Count > 0 Then
                 Dim recvd As Integer = icmp_socket.Receive(packet, 240, SocketFlags.None)
+                icmp_socket.Close()
                 icmp_socket = Nothing
 
                 If recvd >= 24 Then
@@ -785,6 +789,7 @@ Public Class DRANETRA_Type
                     End If
                 End If
             Else
+                icmp_socket.Close()
                 icmp_socket = Nothing
                 Return False
             End If
@@ -793,6 +798,8 @@ Public Class DRANETRA_Type
             Return True
         Catch e As Exception
             MsgBox("allgemein=" & e.ToString)
+        Finally
+            If icmp_socket IsNot Nothing Then icmp_socket.Close()
         End Try
     End Function
     Private Function GetSTRG1(ByVal strg As Byte) As STRG_type1
@@ -997,16 +1004,16 @@ Public Class DRANETRA_Type
                         Case ServiceType.TunnelingAck
                         Case ServiceType.RoutingLostMessage
                         Case ServiceType.ConnectResponse          '&H206
-                            Dim Antwort As Integer = CInt(SK(gAuftrag.Station).UDPBuffer(7))
+                            Dim Antwort As Integer = CInt(SK(iStation).UDPBuffer(7))
                             If Antwort = 0 Then
-                                SK(gAuftrag.Station).Channel_ID = SK(iStation).UDPBuffer(6)
+                                SK(iStation).Channel_ID = SK(iStation).UDPBuffer(6)
 
                                 m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Conection Okay, ID " & SK(iStation).Channel_ID.ToString, -2, MyArray)
                                 ConnectionStateRequest(iStation)
                                 SequenceCounter = 0
                                 SK(iStation).DisConnectedMessage = False
                                 SK(iStation).ConnectedMessage = True
-                                FehlerStation(gAuftrag.Station).Status = 1
+                                FehlerStation(iStation).Status = 1
 
 
                             Else
@@ -1256,7 +1263,7 @@ Public Class DRANETRA_Type
         bytes(7) = CByte(SK(iStation).Channel_ID)
         bytes(8) = CByte(SequenceCounter)
         bytes(9) = 0
-        SK(iStation).UDPclient.Send(bytes, SK(gAuftrag.Station).Adresse, 3671)
+        SK(iStation).UDPclient.Send(bytes, SK(iStation).Adresse, 3671)
     End Sub
     Public Function GetSequenceCounter() As Byte
         Dim erg As Byte
@@ -1295,8 +1302,8 @@ Public Class DRANETRA_Type
             bytes(9) = &HE0
             Dim ad0, ad1, ad2 As Byte
             To_Adress(Source, ad0, ad1, ad2)
-            bytes(10) = ad1
-            bytes(11) = ad2
+            bytes(10) = ad0
+            bytes(11) = ad1
             To_Adress(Destination, ad0, ad1, ad2)
             bytes(12) = ad0
             bytes(13) = ad1
@@ -1351,8 +1358,9 @@ Public Class DRANETRA_Type
 
 
     Private Sub SendMultiCast(ByVal Adress As String, ByRef b As Byte())
+        Dim sock As UdpClient = Nothing
         Try
-            Dim sock As New UdpClient()
+            sock = New UdpClient()
             Dim group As IPAddress = IPAddress.Parse(Adress)
 
             ' Enter the multicast group. This tells the network interface card driver
@@ -1370,6 +1378,8 @@ Public Class DRANETRA_Type
             Dim erg$
             erg = ex.ToString
             erg = erg
+        Finally
+            If sock IsNot Nothing Then sock.Close()
         End Try
     End Sub
     Private Function dranetra_String2Array(ByVal Instring As String) As Byte()
@@ -1871,7 +1881,9 @@ Public Class DRANETRA_Type
 
 
         Catch ex As Exception
-
+            If receivingUdpClient IsNot Nothing Then receivingUdpClient.Close()
+            receivingUdpClient = Nothing
+            If m_DRANETRA_Status IsNot Nothing Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Multicast " & ex.Message, -1, MyArray)
         End Try
 
 

@@ -1504,6 +1504,7 @@ LoopWiederholung:
             If (readList.Count > 0) Then
                 receivedBytes = pingSocket.Receive(receiveBuffer, 240, SocketFlags.None)
 
+                pingSocket.Close()
                 pingSocket = Nothing
                 If (receivedBytes >= 24) Then
                     validate = receiveBuffer(12).ToString + "." + receiveBuffer(13).ToString & "." & receiveBuffer(14).ToString & "." & receiveBuffer(15).ToString
@@ -1513,6 +1514,7 @@ LoopWiederholung:
                     End If
                 End If
             Else
+                pingSocket.Close()
                 pingSocket = Nothing
                 Return (False)
             End If
