@@ -47,8 +47,8 @@ Public Class DRANETRA_Type
             If Not bAuftragFertig Then
                 Exit Sub
             End If
-            ' Static, so it is kept per instance between calls. Only the first call fills it from
-            ' iVKKDat; after that it holds the last answer received. It has 301 elements, but only
+            ' Static, so it is kept per instance between calls. Every call fills it from
+            ' iVKKDat. It has 301 elements, but only
             ' 300 are copied and sent.
             Static iVKK(300) As Short
             bAuftragFertig = False
@@ -58,14 +58,16 @@ Public Class DRANETRA_Type
             Dim ParaArray() As Object
             Dim ParaModis(0) As ParameterModifier
 
+            Array.Copy(iVKKDat, iVKK, 300)
             If bFirstTime = False Then
-                Array.Copy(iVKKDat, iVKK, 300)
                 bFirstTime = True
                 ' The host's first report sees element 25 as 0. The original value is put back so
                 ' the request sent to the driver still carries it.
                 lngRetVal = iVKK(25)
                 iVKK(25) = 0
-                m_DRANETRA_Status.DRANETRA_AuftragFertig(CShort(m_iKanalNr), AuftragNR, iVKK)
+                If Not m_DRANETRA_Status Is Nothing Then
+                    m_DRANETRA_Status.DRANETRA_AuftragFertig(CShort(m_iKanalNr), AuftragNR, iVKK)
+                End If
                 iVKK(25) = lngRetVal
             End If
             Dim idx As Integer
@@ -76,6 +78,7 @@ Public Class DRANETRA_Type
             ' component that serves several driver numbers tell them apart.
             m_iVKKDat(0, 0) = CShort(m_iDRANETRA_Kennung)
             If oDRANETRA Is Nothing Then
+                bAuftragFertig = True
                 Exit Sub
             End If
             ReDim ParaArray(3)
@@ -97,9 +100,10 @@ Public Class DRANETRA_Type
             m_iVKKDat = ParaArray(0)
             iTicks = System.Environment.TickCount
             ' Busy-polls the driver with no pause until the answer counter changes or 3000 ms
-            ' pass. bAuftragFertig stays False inside, so only these two exits end the loop.
-            While (m_iRemAuftrZähler = m_iVKKDat(1, 9)) And (Not bAuftragFertig)
-                tDRANETRA.InvokeMember("DRANETRA_Auftrag", Reflection.BindingFlags.InvokeMethod, Nothing, oDRANETRA, ParaArray, ParaModis, Nothing, Nothing)
+            ' pass. bAuftragFertig stays False inside, so only these two exits end the loop. An
+            ' answer that the first call already brought is taken without another call.
+            While Not bAuftragFertig
+                If m_iVKKDat(1, 9) = m_iRemAuftrZähler Then tDRANETRA.InvokeMember("DRANETRA_Auftrag", Reflection.BindingFlags.InvokeMethod, Nothing, oDRANETRA, ParaArray, ParaModis, Nothing, Nothing)
                 m_iVKKDat = ParaArray(0)
 
                 ' The caller's array is written only here, when a new answer arrives. On a timeout
@@ -129,6 +133,7 @@ Public Class DRANETRA_Type
             End If
             bAuftragFertig = True
         Catch excMessage As System.Exception
+            bAuftragFertig = True
             ' Exceptions never reach the caller; they are shown in a message box instead.
             MsgBox(excMessage.Message)
         End Try
@@ -156,6 +161,7 @@ Public Class DRANETRA_Type
         End If
         tDRANETRA.InvokeMember("DRANETRA_Beenden", Reflection.BindingFlags.InvokeMethod, Nothing, oDRANETRA, ParaArray)
         Runtime.InteropServices.Marshal.ReleaseComObject(oDRANETRA)
+        oDRANETRA = Nothing
     End Sub
 
     ' Initialisieren des *.dranetra-Kerns
@@ -226,15 +232,18 @@ Public Class DRANETRA_Type
 
 #Region " IDisposable Support "
     Public Sub Dispose() Implements System.IDisposable.Dispose
-        ' The window is destroyed only when a driver object exists, and any failure here is
-        ' ignored.
+        ' The driver object is released if it exists, the window is always destroyed, and any
+        ' failure here is ignored.
         If Not oDRANETRA Is Nothing Then
             Try
                 System.Runtime.InteropServices.Marshal.ReleaseComObject(oDRANETRA)
-                ModCALROZOWnd.DestroyVBWindow()
             Catch
             End Try
         End If
+        Try
+            ModCALROZOWnd.DestroyVBWindow()
+        Catch
+        End Try
     End Sub
 #End Region
 
