@@ -837,7 +837,7 @@ Public Class DRANETRA_Type
                         sa(i) = EventReceiveLength.GR
                         sa(i + 1) = EventReceiveLength.PV
                         sa(i + 2) = EventReceiveLength.Anzahl
-                        sa(i + 3) = EventReceiveLength.Wert
+                        sa(i + 3) = CShort(Math.Min(EventReceiveLength.Wert, CInt(Int16.MaxValue)))
                         sa(0) = i + 4
                     End If
                     If DebugMode Then

@@ -217,6 +217,7 @@ Public Class DRANETRA_Type
                 m_DRANETRA_Status.DRANETRA_Ereignis(m_KanalNR, idata1)
 
                 'Zusätzlich NCM_AuftragFertig senden 
+                ReDim idata1(UBound(MyArray))
                 idata1(25) = 1     'Anzahl 1 Event
                 idata1(13) = SK(gAuftrag.Station).EventStatus.GR
                 idata1(14) = SK(gAuftrag.Station).EventStatus.PV
@@ -311,7 +312,7 @@ Public Class DRANETRA_Type
         End If
 
         If SK(gAuftrag.Station).Status = 2 Or (m_Status And 1) > 0 Then
-            If SK(gAuftrag.Station).SK.Client.Connected = False Then
+            If SK(gAuftrag.Station).SK IsNot Nothing AndAlso SK(gAuftrag.Station).SK.Client.Connected = False Then
                 SK(gAuftrag.Station).Status = 0                'Socket nicht mehr verfügbar
                 m_Status = 0  'Status
                 Try
@@ -456,15 +457,16 @@ Public Class DRANETRA_Type
                                 End If
 
                                 If ByteBufferlength > 0 Then
-                                    'Wieviele Bytes haben wir empfangen?
-                                    Char1 = ByteBufferlength \ 2
-
                                     ' This clamps the stored length itself, so a later
                                     ' "receivelength" job reports the clamped count until
                                     ' LeereBuffer resets it.
                                     If ByteBufferlength > (gAuftrag.Anzahl * 2) Then
                                         ByteBufferlength = gAuftrag.Anzahl * 2
+                                        GerAongerade = True
                                     End If
+
+                                    'Wieviele Bytes haben wir empfangen?
+                                    Char1 = ByteBufferlength \ 2
 
                                     ' An odd byte count adds one word whose low byte is a pad.
                                     ' Here the pad is 0, whereas HoleDaten pads with 32. Example:
@@ -728,6 +730,7 @@ Public Class DRANETRA_Type
             stream.Write(Bytes, 0, Bytes.Length)
         Catch ex As Exception
             SK(gAuftrag.Station).Status = 0 'geht nicht 
+            Throw
         End Try
 
     End Sub
@@ -911,7 +914,7 @@ Public Class DRANETRA_Type
                         data(i) = SK(Station).EventReceiveLength.GR
                         data(i + 1) = SK(Station).EventReceiveLength.PV
                         data(i + 2) = SK(Station).EventReceiveLength.Anzahl
-                        data(i + 3) = SK(Station).EventReceiveLength.Wert
+                        data(i + 3) = CShort(Math.Min(SK(Station).EventReceiveLength.Wert, CInt(Int16.MaxValue)))
 
                         data(0) = i + 4
                     End If
