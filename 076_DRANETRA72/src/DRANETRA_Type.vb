@@ -161,10 +161,11 @@ Public Class DRANETRA_Type
             '####################################################
 
             Fehlertoleranz = iVKKInit(4) + 1
-            iVKKInit(9) = 0
+            If SerialPort.IsOpen Then iVKKInit(9) = 0
 
         Catch ex As Exception
             MsgBox("beim init gabs was " & vbCrLf & ex.ToString)
+            iVKKInit(9) = 1007
 
         End Try
 
@@ -581,7 +582,7 @@ TryAgain:
         SerialPort.Output = RESETSEQUENCE
         ' Timer is seconds since midnight.
         Timer = Microsoft.VisualBasic.DateAndTime.Timer
-        Do While Microsoft.VisualBasic.DateAndTime.Timer < (Timer + 1)
+        Do While (Microsoft.VisualBasic.DateAndTime.Timer - Timer + 86400) Mod 86400 < 1
             DatenEmpfangen()
             If bAnzahl >= 1 Then
                 If bBuffer(0) = &HE5 Then
@@ -595,11 +596,12 @@ TryAgain:
                     RESETSEQUENCE2(4) = bMakeChecksum(RESETSEQUENCE2, 1, 3)
                     RESETSEQUENCE2(5) = &H16 'SYN
                     bAnzahl = 0
+                    bBuffer(0) = 0
                     Sleep(5)
                     SerialPort.Output = RESETSEQUENCE2
                     Timer = Microsoft.VisualBasic.DateAndTime.Timer
 
-                    Do While Microsoft.VisualBasic.DateAndTime.Timer < (Timer + 1.5)
+                    Do While (Microsoft.VisualBasic.DateAndTime.Timer - Timer + 86400) Mod 86400 < 1.5
                         DatenEmpfangen()
                         If bBuffer(0) = &H68 And bBuffer(3) = &H68 Then
                             ResetProtocoll = True
@@ -675,9 +677,9 @@ GetBack:
             Case 30000 ' Ex Input
                 DB_Bereich = &H83
             Case 30001 ' Ausgang
-                DB_Bereich = &H81
-            Case 30002 ' Merker
                 DB_Bereich = &H82
+            Case 30002 ' Merker
+                DB_Bereich = &H81
 
             Case Else
                 DB_Bereich = &H84
@@ -806,12 +808,12 @@ NochmalSenden:
                         Sleep(50)
                         GoTo NochmalSenden
                     Else
-                        If Nachfrage2 > 9 Then
+                        If Nachfrage2 = 10 Then
                             AA += 1
                             If ResetProtocoll(PPI_Adress, AA) = True Then Sleep(100) : GoTo GetBack
                         End If
                     End If
-                    ' Reached when the reset fails. The port is reopened and error 10082 reported.
+                    ' Reached when the reset fails or the rebuilt request again gets only E5. The port is reopened and error 10082 reported.
                     SerialPort.Close()
 
                     m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "(" & gAuftrag.GR.ToString & "/" & gAuftrag.PV.ToString & ") kein zeichen", 10082, MyArray)
@@ -822,7 +824,7 @@ NochmalSenden:
                     Leseauftrag = False
                     Exit Function
                 ElseIf bAnzahl = 27 Then
-                    If bBuffer(22) <> 255 Then
+                    If bBuffer(21) <> 255 Then
                         IsRunning = False
                         Ergebnis = ""
 

@@ -126,8 +126,8 @@ Public Class DRANETRA_Type
     End Property
     ''' <summary>
     ''' iVKKInit(9) reports the result: 0 after the port is opened, 1000 for a port number outside 1
-    ''' to 99, 10012 for an unknown baud code. Exceptions are only reported through DRANETRA_Fehler and
-    ''' leave iVKKInit(9) as it was.
+    ''' to 99, 10012 for an unknown baud code, 1007 when an exception (e.g. a port that cannot be
+    ''' opened) is reported through DRANETRA_Fehler.
     ''' </summary>
     Public Sub DRANETRA_INIT(ByVal KanalNR As Short, ByRef iVKKInit() As Short) Implements Schnittstellen.iDRANETRA_Type.DRANETRA_INIT
         Dim Mystr As String
@@ -233,6 +233,7 @@ Public Class DRANETRA_Type
             End If
         Catch e As Exception
             m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Error DRANETRA_INIT " & e.ToString, 0, MyArray)
+            iVKKInit(9) = 1007
         End Try
     End Sub
     ''' <summary>

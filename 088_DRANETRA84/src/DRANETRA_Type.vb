@@ -137,8 +137,7 @@ Public Class DRANETRA_Type
                 Me.SerialPort.ReadBufferSize = 640
 
                 Me.SerialPort.DiscardNull = False
-                ' Word 9 is set to 0 before Open. If Open throws, the Catch swallows it and word 9
-                ' keeps this 0.
+                ' Word 9 is set to 0 before Open. If Open throws, the Catch sets 1007.
                 iVKKInit(9) = 0 'Alles OK
                 Me.SerialPort.Open()
                 If Not (Me.SerialPort.IsOpen) Then
@@ -152,6 +151,7 @@ Public Class DRANETRA_Type
             Dim strEx As String = ""
             strEx = ex.ToString
             strEx = strEx & " "
+            iVKKInit(9) = 1007
         End Try
     End Sub
     ''' <summary>

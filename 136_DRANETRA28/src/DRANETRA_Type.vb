@@ -198,7 +198,7 @@ Public Class DRANETRA_Type
             Seriell_Output("ACL0;")
             System.Threading.Thread.Sleep(100)
 
-            iVKKInit(9) = 0
+            If Me.SerialPort.IsOpen Then iVKKInit(9) = 0
 
         Catch
 

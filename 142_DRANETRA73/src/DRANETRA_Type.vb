@@ -224,7 +224,7 @@ Implements iDRANETRA_Type
 
             LeereBuffer()
 
-            iVKKInit(9) = 0
+            If SerialPort.IsOpen Then iVKKInit(9) = 0
             If DebugMode Then
                 Dim s As String
                 s = SerialPort.DetailedSettings.BasicSettings.BaudRate.ToString & ","

@@ -260,7 +260,7 @@ Public Class DRANETRA_Type
             Fehlertoleranz = iVKKInit(4) + 1
 
 
-            iVKKInit(9) = 0 'Fehler
+            If SerialPort.IsOpen Then iVKKInit(9) = 0 'Fehler
 
 
 
