@@ -301,9 +301,13 @@ Public Class DRANETRA_Type
                         ' A written value with bit 10 set only reopens the port and leaves the
                         ' stored status unchanged.
                         If iVKKDat(30) And &H10 Then 'Sleep 100, is impossible to put to sleep... si 3 sentencies bellow
-                            If SerialPort.IsOpen Then SerialPort.Close()
-                            Sleep(100)
-                            If SerialPort.IsOpen = False Then SerialPort.Open()
+                            Try
+                                If SerialPort.IsOpen Then SerialPort.Close()
+                                Sleep(100)
+                                If SerialPort.IsOpen = False Then SerialPort.Open()
+                            Catch exReopen As Exception
+                                m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Error reopen " & exReopen.Message, 0, MyArray)
+                            End Try
                         Else
                             'Erst danach überlchrieben wegen Thread Problem-->Datenschutz
                             FehlerStation(Station).Status = MyArray(30)
@@ -599,6 +603,8 @@ AusgangLeereBuffer:
                                 If DebugMode Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "nochmal senden", -2, MyArray)
                                 Control = False
                                 Continue Do
+                            Else
+                                Exit Do
                             End If
                         End If
                     End If
@@ -615,6 +621,7 @@ AusgangLeereBuffer:
                     ' bBuffer(2) is the byte count of a read answer. 0 yields value 0, 1 yields
                     ' the single data byte (bit reads), and anything else is decoded as 16-bit
                     ' words into MyArray(30) onward, one per requested value.
+                    If bBuffer(1) <> 5 And bBuffer(1) <> 6 And bBuffer(1) <> 15 And bBuffer(1) <> 16 Then
                     Select Case bBuffer(2) '2 Byte
                         Case 0 'Nix gefunden oder error
                             MyArray(30) = 0
@@ -642,6 +649,7 @@ AusgangLeereBuffer:
                                 End Select
                             Next
                     End Select
+                    End If
 
                     'Transfer Status + Results into local Memory
                     FehlerStation(gAuftrag.Station).Status = 1
@@ -821,7 +829,7 @@ AusgangLeereBuffer:
                     H = Right("0000" & H, 4)
                     bArray(4) = CByte(Val("&H" & Left(H, 2))) 'high
                     bArray(5) = CByte(Val("&H" & Right(H, 2))) 'low
-                    AnzahlErwarte = 4 + length * 2
+                    AnzahlErwarte = 5 + (I + 7) \ 8
                     ModbusFunction = 6
                 Case 2
                     Select Case gAuftrag.VarTyp
@@ -836,7 +844,7 @@ AusgangLeereBuffer:
                     H = Right("0000" & H, 4)
                     bArray(4) = CByte(Val("&H" & Left(H, 2))) 'high
                     bArray(5) = CByte(Val("&H" & Right(H, 2))) 'low
-                    AnzahlErwarte = 4 + length * 2
+                    AnzahlErwarte = 5 + (I + 7) \ 8
                     ModbusFunction = 6
                 Case 3, 4
                     I = length
@@ -918,8 +926,10 @@ AusgangLeereBuffer:
                     ModbusFunction = X
                 Case 7
                     AnzahlErwarte = 5
+                    ModbusFunction = 2
                 Case 11, 12, 17
                     AnzahlErwarte = 5
+                    ModbusFunction = 2
             End Select
 
             crc = modbus_crc_16(bArray, CShort(ModbusFunction))
@@ -967,7 +977,7 @@ AusgangLeereBuffer:
         LRC = Right(Hex(CHECKSUM), 2)
         CHECKSUM = CLng(Val("&H" & LRC))
         lrc_ = CByte(255 - CHECKSUM)
-        If lrc_ < 255 Then lrc_ = CByte(lrc_ + 1)
+        lrc_ = CByte((CInt(lrc_) + 1) And &HFF)
 
         LRC = ByteToHex(lrc_)
         Return LRC 'Liefert als Return Value die CHECKSUM
