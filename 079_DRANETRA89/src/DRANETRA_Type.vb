@@ -808,7 +808,7 @@ Public Class DRANETRA_Type
     End Function
 
     Private Sub SubscribeToTopic(ByVal topic As String, ByVal Qos As Byte)
-        Dim commandBytes As Byte() = CSubscribe(topic, TopicValues.Count + 1, Qos)
+        Dim commandBytes As Byte() = CSubscribe(topic, (TopicValues.Count Mod 255) + 1, Qos)
         If ExecuteCommand(commandBytes) Then
             If Not TopicValues.ContainsKey(topic) Then
                 TopicValues.Add(topic, "subscribed")
@@ -954,6 +954,8 @@ Public Class DRANETRA_Type
                 End Try
             End If
 
+        Else
+            Return False
         End If
         Return True
     End Function
@@ -995,7 +997,7 @@ Public Class DRANETRA_Type
                 End If
 
             Case ControlPacketType.PUBLISH
-                Dim topicNameLength As Int32 = CInt(buffer(endOfHeader + 1) + buffer(endOfHeader) * 128)
+                Dim topicNameLength As Int32 = CInt(buffer(endOfHeader + 1) + buffer(endOfHeader) * 256)
                 Dim topicName As String = getTextFromBuffer(buffer, endOfHeader + 2, topicNameLength)
                 Dim QoS As Int32 = 0
                 If (flags And &H2) Then QoS = 1
@@ -1004,9 +1006,9 @@ Public Class DRANETRA_Type
                 Dim messageIdentString As Int32 = -1
                 If QoS = 1 Or QoS = 2 Then
                     messageIdentString = CInt(buffer(endOfHeader + 2 + topicNameLength + 1) + buffer(endOfHeader + 2 + topicNameLength) * 256)
-                    value = getTextFromBuffer(buffer, endOfHeader + 4 + topicNameLength, remaininglength - endOfHeader - topicNameLength - 2)
+                    value = getTextFromBuffer(buffer, endOfHeader + 4 + topicNameLength, remaininglength - 2 - topicNameLength - 2)
                 Else
-                    value = getTextFromBuffer(buffer, endOfHeader + 2 + topicNameLength, remaininglength - endOfHeader - topicNameLength)
+                    value = getTextFromBuffer(buffer, endOfHeader + 2 + topicNameLength, remaininglength - 2 - topicNameLength)
                 End If
                 If TopicValues.ContainsKey(topicName) Then
                     TopicValues.Item(topicName) = value.Trim()
@@ -1041,6 +1043,7 @@ Public Class DRANETRA_Type
                 WriteStatusMessage("RECEIVED PUBREC ID: " & messageIdentString, 0)
                 If QoSMessageState.TryGetValue(messageIdentString, retrievedQosMessage) Then
                     retrievedQosMessage.QoSState = 1
+                    QoSMessageState(messageIdentString) = retrievedQosMessage
                 End If
                 If messageIdentString > 0 Then Send_PUBREL(messageIdentString)
 
@@ -1090,7 +1093,8 @@ Public Class DRANETRA_Type
                     Try
                         Dim Buffer(10000) As Byte
                         Dim startindex As Integer = 0
-                        NumberAsyncReadBytes = SSLStream.Read(Buffer, 0, Buffer.Length)
+                        NumberAsyncReadBytes = 0
+                        If TCPClient.Available > 0 Then NumberAsyncReadBytes = SSLStream.Read(Buffer, 0, Buffer.Length)
                         If NumberAsyncReadBytes > 0 Then
                             Dim endOfHeader As Byte
                             Dim remaininglength As Int32
@@ -1107,7 +1111,7 @@ Public Class DRANETRA_Type
                                     endOfHeader = 2
                                     remaininglength = getLength(Buffer, endOfHeader)
                                     timeout = 0
-                                    While NumberAsyncReadBytes < remaininglength + endOfHeader - 1
+                                    While NumberAsyncReadBytes < remaininglength + endOfHeader
                                         NumberAsyncReadBytes += SSLStream.Read(Buffer, NumberAsyncReadBytes, Buffer.Length - NumberAsyncReadBytes)
                                         Threading.Thread.Sleep(5)
                                         timeout += 1
@@ -1128,8 +1132,12 @@ Public Class DRANETRA_Type
                                     WriteStatusMessage("[r] <-- index: " & startindex, 0)
                                     Array.Copy(Buffer, startindex, Buffer, 0, Buffer.Length - startindex)
                                     NumberAsyncReadBytes = NumberAsyncReadBytes - startindex
+                                Else
+                                    Dim readMore As Integer = SSLStream.Read(Buffer, NumberAsyncReadBytes, Buffer.Length - NumberAsyncReadBytes)
+                                    If readMore = 0 Then Exit Do
+                                    NumberAsyncReadBytes += readMore
                                 End If
-                            Loop While NumberAsyncReadBytes > startindex
+                            Loop While NumberAsyncReadBytes > 0
 
                             NumberAsyncReadBytes = 0
                         End If
@@ -1171,7 +1179,7 @@ Public Class DRANETRA_Type
                                 ReDim Preserve bytes(remaininglength + endOfHeader - 1)
 
                                 Dim timeout As Int32 = 0
-                                While receivedBytes < remaininglength + endOfHeader - 1
+                                While receivedBytes < remaininglength + endOfHeader
                                     If Stream.DataAvailable() Then
                                         receivedBytes += Stream.Read(bytes, receivedBytes, bytes.Length - receivedBytes)
                                     End If
@@ -1402,9 +1410,11 @@ Public Class DRANETRA_Type
 
         'Remaining Length------------------------------------------------------------------
         Dim iLength As Int32 = message.Count - 1
-        If iLength < 128 Then
-            'if length is shorter than 128 Bytes(1Byte), the first byte is the length
-            message.Insert(1, CByte(iLength))
+        Dim RemainingLengthBytes(4) As Byte
+        RemainingLengthBytes = getRemainingLength(iLength)
+        message.Insert(1, RemainingLengthBytes(0))
+        If RemainingLengthBytes(1) > 0 Then
+            message.Insert(2, RemainingLengthBytes(1))
         End If
 
         Dim cMessage(message.Count - 1) As Byte
