@@ -276,6 +276,7 @@ Public Class DRANETRA_Type
                             Else
                                 MyArray(31) = MyArray(30)
                                 MyArray(30) = rwr(0)
+                                gAuftrag.Offset = gAuftrag.Offset - 1
                             End If
                             Nummer = 9
                         End If
