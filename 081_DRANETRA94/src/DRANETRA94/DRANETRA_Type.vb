@@ -1431,8 +1431,8 @@ Public Class DRANETRA_Type
                     MyArray(73) = 0
                 End If
                 'Lautstärke
-                If devices.SensorAirPressure <> Nothing Then
-                    S2W(devices.SensorAirPressure, MyArray(74), MyArray(75))
+                If devices.SensorNoise <> Nothing Then
+                    L2B(devices.SensorNoise, MyArray(74), MyArray(75))
                 Else
                     MyArray(74) = 0
                     MyArray(75) = 0
@@ -1744,7 +1744,7 @@ Public Class DRANETRA_Type
                 Dim ips() As Short = B2IArray(bytes)
                 ' Two characters go into each register, the first in the high byte. Packing starts
                 ' at word Offset of the text and writes from register 30.
-                For i As Integer = 0 To ips.Length - 1
+                For i As Integer = 0 To ips.Length - 1 - gAuftrag.Offset
                     valueArray(30 + i) = ips(i + gAuftrag.Offset)
                 Next
 
@@ -1752,7 +1752,7 @@ Public Class DRANETRA_Type
             Case 7
                 If IsNumeric(Data) Then
                     If CInt(Data) > -1 And CInt(Data) < 65536 Then
-                        valueArray(30) = CShort(Data)
+                        valueArray(30) = BitConverter.ToInt16(BitConverter.GetBytes(CInt(Data)), 0)
                     Else
                         valueArray(30) = 0
                         If DebugMode Then
@@ -1776,7 +1776,7 @@ Public Class DRANETRA_Type
                 Dim ips() As Short
                 bytes = System.Text.Encoding.ASCII.GetBytes(Data)
                 ips = B2IArray(bytes)
-                For i As Integer = 0 To ips.Length - 1
+                For i As Integer = 0 To ips.Length - 1 - gAuftrag.Offset
                     valueArray(30 + i) = ips(i + gAuftrag.Offset)
                 Next
 
@@ -1915,6 +1915,7 @@ Public Class DRANETRA_Type
             ' Port must already be set, which the first job does. The server name is used as the
             ' host to connect to. With useSSL no stream is taken, and Stream keeps its previous
             ' value.
+            If tcpConnection IsNot Nothing Then tcpConnection.Close()
             tcpConnection = New TcpClient
             tcpConnection.Connect(IPAdr, Port)
             If Not useSSL Then
@@ -2237,8 +2238,8 @@ Public Class DRANETRA_Type
                     lastcnt = gAuftrag.GlobalName.IndexOf("#%#", cnt + 3)
                     gtype = gAuftrag.GlobalName.Substring(cnt + 3, lastcnt - cnt - 3).Trim
                     cnt = lastcnt + 3
-                    lastcnt = gAuftrag.GlobalName.IndexOf("#%#", cnt + 3)
-                    gaddname = gAuftrag.GlobalName.Substring(cnt, lastcnt - cnt - 1).Trim
+                    lastcnt = gAuftrag.GlobalName.IndexOf("#%#", cnt)
+                    gaddname = gAuftrag.GlobalName.Substring(cnt, lastcnt - cnt).Trim
                     cnt = lastcnt + 3
                     lastcnt = gAuftrag.GlobalName.IndexOf("#%#", cnt + 3)
                     globString = gAuftrag.GlobalName.Substring(cnt, gAuftrag.GlobalName.Length - cnt).Trim
@@ -2258,7 +2259,7 @@ Public Class DRANETRA_Type
             End If
 
             If tcpConnection IsNot Nothing Then
-                If tcpConnection.Client.Connected Then
+                If tcpConnection.Client IsNot Nothing AndAlso tcpConnection.Client.Connected Then
                     ' Auftragstyp 2 reads from the controller into the registers. Auftragstyp 3
                     ' writes registers 30 onward to the controller. Other types do nothing and
                     ' send no report.
@@ -2284,7 +2285,7 @@ Public Class DRANETRA_Type
 
                                 Case "Device"
                                     'Device
-                                    devices = Command("/devices/" & globString, "GET", errorCode)
+                                    devices = TryCast(Command("/devices/" & globString, "GET", errorCode), Device())
                                     If devices IsNot Nothing Then
                                         'SOLLWERTE (REALTIME)
                                         Select Case gAuftrag.Datenbereich
@@ -2405,6 +2406,7 @@ Public Class DRANETRA_Type
                                     Else
                                         'Device konnte nicht gelesen werden Fehler
                                         m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "refreshing device status failed" & " - " & globString, 500, MyArray)
+                                        If errorCode = 200 Then Return
                                     End If
                             End Select
                             'Nachricht ob Auftrag gelesen oder nicht erfolgreich verarbeitet!
