@@ -162,7 +162,7 @@ Partial Module Mod_DRANETRA
                             End If
                             For k As Integer = 0 To Auftrag.Anzahl - 1
                                 Masterpunkt += 1
-                                Dim wert As Short
+                                Dim wert As Short = 0
                                 If (Not (Auftrag.Array) Is Nothing) AndAlso (k < Auftrag.Array.Length) Then
                                     wert = Auftrag.Array(k)
                                 End If
