@@ -130,7 +130,7 @@ Partial Module Mod_DRANETRA
                         Loop
                     End If
 
-                    errState = 8
+                    errState = 10
                     MQTTThread = New Thread(AddressOf MQTTHandler)
                     beendenFlagMQTT = False
                     MQTTThreadActive = True
@@ -1287,10 +1287,11 @@ Partial Module Mod_DRANETRA
             ' Any exception outside the thread setup reports 10001 with word 7 = 0.
             iVKKDat(8) = 10001 ' Schlimmer als wie EX1001 geht nicht :-)
             CopyToMemory(MemoryMap_DRANETRA_Job_Write, iVKKDat, 0, iVKKDat.Length)
+            Exit Sub
         End Try
-        ' Types 2 and 3 and the setup error path leave with Exit Sub before this line. It runs
-        ' only for other job types and after the outer exception handler. In the first case
-        ' nothing is written back to shared memory.
+        ' Types 2 and 3, the setup error path and the outer exception handler leave with Exit
+        ' Sub before this line. It runs only for other job types, and then nothing is written
+        ' back to shared memory.
         resString = "kein copy to memory: " & gAuftrag.AuftragNR & " " & gAuftrag.Auftragstyp & " " & gAuftrag.GlobalName
 
     End Sub
