@@ -57,7 +57,7 @@ Partial Module Mod_DRANETRA
                 Case MQTT.ControlPacketType.PUBLISH
 
                     ' The topic is preceded by a two-byte length, high byte first.
-                    Dim TopicLength As Integer = CInt(buffer(endOfHeader + 1) + buffer(endOfHeader) * &H80)
+                    Dim TopicLength As Integer = CInt(buffer(endOfHeader + 1) + buffer(endOfHeader) * &H100)
                     Dim theTopic As String = getTextFromBuffer(buffer, endOfHeader + 2, TopicLength)
 
                     Dim QoS As Integer = 0
@@ -79,9 +79,9 @@ Partial Module Mod_DRANETRA
                         ' The packet identifier follows the topic as two bytes, high byte first,
                         ' e.g. 0x01 0x2C gives 300.
                         messageID = buffer(endOfHeader + 2 + TopicLength + 1) + buffer(endOfHeader + 2 + TopicLength) * &H100
-                        theMessage = getTextFromBuffer(buffer, endOfHeader + 4 + TopicLength, remaininglength - endOfHeader - TopicLength - 2)
+                        theMessage = getTextFromBuffer(buffer, endOfHeader + 4 + TopicLength, remaininglength - 2 - TopicLength - 2)
                     Else
-                        theMessage = getTextFromBuffer(buffer, endOfHeader + 2 + TopicLength, remaininglength - endOfHeader - TopicLength)
+                        theMessage = getTextFromBuffer(buffer, endOfHeader + 2 + TopicLength, remaininglength - 2 - TopicLength)
                     End If
 
                     ' ParseMQTTMessage catches its own exceptions, so the acknowledgement below is
