@@ -100,7 +100,9 @@ GetRestV1:
                                             If ResponseMessage.StatusCode = 429 Then
                                                 writeDebug(Auftrag.GR & "/" & Auftrag.PV & ": returned Status Code 429 (too many requests) - wait (" & waitTime & " ms) then retry")
                                                 Thread.Sleep(waitTime)
-                                                ResponseMessage = Await client.SendAsync(GetMessage)
+                                                Using RetryMessage = RetryRequest(GetMessage, Nothing)
+                                                    ResponseMessage = Await client.SendAsync(RetryMessage)
+                                                End Using
                                             End If
                                             If ResponseMessage.IsSuccessStatusCode Then
                                                 Message = Await ResponseMessage.Content.ReadAsStringAsync()
@@ -143,7 +145,9 @@ GetRestV1:
                                             If ResponseMessage.StatusCode = 429 Then
                                                 writeDebug(Auftrag.GR & "/" & Auftrag.PV & ": returned Status Code 429 (too many requests) - wait (" & waitTime & " ms) then retry")
                                                 Thread.Sleep(waitTime)
-                                                ResponseMessage = Await client.SendAsync(PutMessage)
+                                                Using RetryMessage = RetryRequest(PutMessage, Json)
+                                                    ResponseMessage = Await client.SendAsync(RetryMessage)
+                                                End Using
                                             End If
                                             If ResponseMessage.IsSuccessStatusCode Then
                                                 writeDebug(Auftrag.GR & "/" & Auftrag.PV & ": success -> " & PutMessage.RequestUri.ToString() & " = " & Auftrag.Arg1)
@@ -166,7 +170,9 @@ GetRestV1:
                                             If ResponseMessage.StatusCode = 429 Then
                                                 writeDebug(Auftrag.GR & "/" & Auftrag.PV & ": returned Status Code 429 (too many requests) - wait (" & waitTime & " ms) then retry")
                                                 Thread.Sleep(waitTime)
-                                                ResponseMessage = Await client.SendAsync(PutMessage)
+                                                Using RetryMessage = RetryRequest(PutMessage, Nothing)
+                                                    ResponseMessage = Await client.SendAsync(RetryMessage)
+                                                End Using
                                             End If
                                             If ResponseMessage.IsSuccessStatusCode Then
                                                 writeDebug(Auftrag.GR & "/" & Auftrag.PV & ": success -> " & PutMessage.RequestUri.ToString() & " = " & Auftrag.Arg1)
@@ -189,7 +195,9 @@ GetSceneSelect:
                                             If ResponseMessage.StatusCode = 429 Then
                                                 writeDebug(Auftrag.GR & "/" & Auftrag.PV & ": returned Status Code 429 (too many requests) - wait (" & waitTime & " ms) then retry")
                                                 Thread.Sleep(waitTime)
-                                                ResponseMessage = Await client.SendAsync(GetMessage)
+                                                Using RetryMessage = RetryRequest(GetMessage, Nothing)
+                                                    ResponseMessage = Await client.SendAsync(RetryMessage)
+                                                End Using
                                             End If
                                             If ResponseMessage.IsSuccessStatusCode Then
                                                 Message = Await ResponseMessage.Content.ReadAsStringAsync()
@@ -319,7 +327,9 @@ GetSceneSelect:
                                             If ResponseMessage.StatusCode = 429 Then
                                                 writeDebug(Auftrag.GR & "/" & Auftrag.PV & ": returned Status Code 429 (too many requests) - wait (" & waitTime & " ms) then retry")
                                                 Thread.Sleep(waitTime)
-                                                ResponseMessage = Await client.SendAsync(PutMessage)
+                                                Using RetryMessage = RetryRequest(PutMessage, Json)
+                                                    ResponseMessage = Await client.SendAsync(RetryMessage)
+                                                End Using
                                             End If
                                             If ResponseMessage.IsSuccessStatusCode Then
                                                 writeDebug(Auftrag.GR & "/" & Auftrag.PV & ": success -> " & PutMessage.RequestUri.ToString() & " = " & Auftrag.Arg1)
@@ -347,7 +357,9 @@ GetSceneSelect:
                                             If ResponseMessage.StatusCode = 429 Then
                                                 writeDebug(Auftrag.GR & "/" & Auftrag.PV & ": returned Status Code 429 (too many requests) - wait (" & waitTime & " ms) then retry")
                                                 Thread.Sleep(waitTime)
-                                                ResponseMessage = Await client.SendAsync(GetMessage)
+                                                Using RetryMessage = RetryRequest(GetMessage, Nothing)
+                                                    ResponseMessage = Await client.SendAsync(RetryMessage)
+                                                End Using
                                             End If
                                             jstate = 4
                                             If ResponseMessage.IsSuccessStatusCode Then
@@ -410,7 +422,9 @@ GetSceneSelect:
                                             If ResponseMessage.StatusCode = 429 Then
                                                 writeDebug(Auftrag.GR & "/" & Auftrag.PV & ": returned Status Code 429 (too many requests) - wait (" & waitTime & " ms) then retry")
                                                 Thread.Sleep(waitTime)
-                                                ResponseMessage = Await client.SendAsync(PutMessage)
+                                                Using RetryMessage = RetryRequest(PutMessage, Json)
+                                                    ResponseMessage = Await client.SendAsync(RetryMessage)
+                                                End Using
                                             End If
                                             If ResponseMessage.IsSuccessStatusCode Then
                                                 writeDebug(Auftrag.GR & "/" & Auftrag.PV & ": success -> " & PutMessage.RequestUri.ToString() & " = " & Auftrag.Arg1)
@@ -433,7 +447,9 @@ GetLightingTemperatur:
                                             If ResponseMessage.StatusCode = 429 Then
                                                 writeDebug(Auftrag.GR & "/" & Auftrag.PV & ": returned Status Code 429 (too many requests) - wait (" & waitTime & " ms) then retry")
                                                 Thread.Sleep(waitTime)
-                                                ResponseMessage = Await client.SendAsync(GetMessage)
+                                                Using RetryMessage = RetryRequest(GetMessage, Nothing)
+                                                    ResponseMessage = Await client.SendAsync(RetryMessage)
+                                                End Using
                                             End If
                                             If ResponseMessage.IsSuccessStatusCode Then
                                                 Message = Await ResponseMessage.Content.ReadAsStringAsync()
@@ -482,7 +498,9 @@ PutRGBColor:
                                             If ResponseMessage.StatusCode = 429 Then
                                                 writeDebug(Auftrag.GR & "/" & Auftrag.PV & ": returned Status Code 429 (too many requests) - wait (" & waitTime & " ms) then retry")
                                                 Thread.Sleep(waitTime)
-                                                ResponseMessage = Await client.SendAsync(PutMessage)
+                                                Using RetryMessage = RetryRequest(PutMessage, Json)
+                                                    ResponseMessage = Await client.SendAsync(RetryMessage)
+                                                End Using
                                             End If
                                             If ResponseMessage.IsSuccessStatusCode Then
                                                 writeDebug(Auftrag.GR & "/" & Auftrag.PV & ": success -> " & PutMessage.RequestUri.ToString() & " = " & Auftrag.Arg1)
@@ -505,7 +523,9 @@ GetRGBColourValue:
                                             If ResponseMessage.StatusCode = 429 Then
                                                 writeDebug(Auftrag.GR & "/" & Auftrag.PV & ": returned Status Code 429 (too many requests) - wait (" & waitTime & " ms) then retry")
                                                 Thread.Sleep(waitTime)
-                                                ResponseMessage = Await client.SendAsync(GetMessage)
+                                                Using RetryMessage = RetryRequest(GetMessage, Nothing)
+                                                    ResponseMessage = Await client.SendAsync(RetryMessage)
+                                                End Using
                                             End If
                                             If ResponseMessage.IsSuccessStatusCode Then
                                                 Message = Await ResponseMessage.Content.ReadAsStringAsync()
@@ -566,7 +586,9 @@ GetRGBColourValue:
                                             If ResponseMessage.StatusCode = 429 Then
                                                 writeDebug(Auftrag.GR & "/" & Auftrag.PV & ": returned Status Code 429 (too many requests) - wait (" & waitTime & " ms) then retry")
                                                 Thread.Sleep(waitTime)
-                                                ResponseMessage = Await client.SendAsync(PutMessage)
+                                                Using RetryMessage = RetryRequest(PutMessage, Json)
+                                                    ResponseMessage = Await client.SendAsync(RetryMessage)
+                                                End Using
                                             End If
 
                                             If ResponseMessage.IsSuccessStatusCode Then
@@ -593,7 +615,9 @@ GetRGBColourValue:
                                             If ResponseMessage.StatusCode = 429 Then
                                                 writeDebug(Auftrag.GR & "/" & Auftrag.PV & ": returned Status Code 429 (too many requests) - wait (" & waitTime & " ms) then retry")
                                                 Thread.Sleep(waitTime)
-                                                ResponseMessage = Await client.SendAsync(PutMessage)
+                                                Using RetryMessage = RetryRequest(PutMessage, Json)
+                                                    ResponseMessage = Await client.SendAsync(RetryMessage)
+                                                End Using
                                             End If
 
                                             If ResponseMessage.IsSuccessStatusCode Then
@@ -618,7 +642,9 @@ GetRGBColourValue:
                                             If ResponseMessage.StatusCode = 429 Then
                                                 writeDebug(Auftrag.GR & "/" & Auftrag.PV & ": returned Status Code 429 (too many requests) - wait (" & waitTime & " ms) then retry")
                                                 Thread.Sleep(waitTime)
-                                                ResponseMessage = Await client.SendAsync(PutMessage)
+                                                Using RetryMessage = RetryRequest(PutMessage, Json)
+                                                    ResponseMessage = Await client.SendAsync(RetryMessage)
+                                                End Using
                                             End If
                                             If ResponseMessage.IsSuccessStatusCode Then
                                                 writeDebug(Auftrag.GR & "/" & Auftrag.PV & ": success -> " & PutMessage.RequestUri.ToString() & " = " & Auftrag.Arg1)
@@ -642,7 +668,9 @@ GetRGBColourValue:
                                             If ResponseMessage.StatusCode = 429 Then
                                                 writeDebug(Auftrag.GR & "/" & Auftrag.PV & ": returned Status Code 429 (too many requests) - wait (" & waitTime & " ms) then retry")
                                                 Thread.Sleep(waitTime)
-                                                ResponseMessage = Await client.SendAsync(PutMessage)
+                                                Using RetryMessage = RetryRequest(PutMessage, Json)
+                                                    ResponseMessage = Await client.SendAsync(RetryMessage)
+                                                End Using
                                             End If
                                             If ResponseMessage.IsSuccessStatusCode Then
                                                 writeDebug(Auftrag.GR & "/" & Auftrag.PV & ": success -> " & PutMessage.RequestUri.ToString() & " = " & Auftrag.Arg1)
@@ -668,7 +696,9 @@ GetRGBColourValue:
                                             If ResponseMessage.StatusCode = 429 Then
                                                 writeDebug(Auftrag.GR & "/" & Auftrag.PV & ": returned Status Code 429 (too many requests) - wait (" & waitTime & " ms) then retry")
                                                 Thread.Sleep(waitTime)
-                                                ResponseMessage = Await client.SendAsync(PutMessage)
+                                                Using RetryMessage = RetryRequest(PutMessage, Json)
+                                                    ResponseMessage = Await client.SendAsync(RetryMessage)
+                                                End Using
                                             End If
                                             If ResponseMessage.IsSuccessStatusCode Then
                                                 writeDebug(Auftrag.GR & "/" & Auftrag.PV & ": success -> " & PutMessage.RequestUri.ToString() & " = " & Auftrag.Arg1)
@@ -695,7 +725,9 @@ GetRGBColourValue:
                                             If ResponseMessage.StatusCode = 429 Then
                                                 writeDebug(Auftrag.GR & "/" & Auftrag.PV & ": returned Status Code 429 (too many requests) - wait (" & waitTime & " ms) then retry")
                                                 Thread.Sleep(waitTime)
-                                                ResponseMessage = Await client.SendAsync(PutMessage)
+                                                Using RetryMessage = RetryRequest(PutMessage, Json)
+                                                    ResponseMessage = Await client.SendAsync(RetryMessage)
+                                                End Using
                                             End If
                                             If ResponseMessage.IsSuccessStatusCode Then
                                                 writeDebug(Auftrag.GR & "/" & Auftrag.PV & ": success -> " & PutMessage.RequestUri.ToString() & " = " & Auftrag.Arg1)
@@ -723,7 +755,9 @@ GetRGBColourValue:
                                             If ResponseMessage.StatusCode = 429 Then
                                                 writeDebug(Auftrag.GR & "/" & Auftrag.PV & ": returned Status Code 429 (too many requests) - wait (" & waitTime & " ms) then retry")
                                                 Thread.Sleep(waitTime)
-                                                ResponseMessage = Await client.SendAsync(PutMessage)
+                                                Using RetryMessage = RetryRequest(PutMessage, Json)
+                                                    ResponseMessage = Await client.SendAsync(RetryMessage)
+                                                End Using
                                             End If
                                             If ResponseMessage.IsSuccessStatusCode Then
                                                 writeDebug(Auftrag.GR & "/" & Auftrag.PV & ": success -> " & PutMessage.RequestUri.ToString() & " = " & Auftrag.Arg1)
@@ -750,7 +784,9 @@ GetRGBColourValue:
                                             If ResponseMessage.StatusCode = 429 Then
                                                 writeDebug(Auftrag.GR & "/" & Auftrag.PV & ": returned Status Code 429 (too many requests) - wait (" & waitTime & " ms) then retry")
                                                 Thread.Sleep(waitTime)
-                                                ResponseMessage = Await client.SendAsync(PutMessage)
+                                                Using RetryMessage = RetryRequest(PutMessage, Json)
+                                                    ResponseMessage = Await client.SendAsync(RetryMessage)
+                                                End Using
                                             End If
                                             If ResponseMessage.IsSuccessStatusCode Then
                                                 writeDebug(Auftrag.GR & "/" & Auftrag.PV & ": success -> " & PutMessage.RequestUri.ToString() & " = " & Auftrag.Arg1)
@@ -773,7 +809,9 @@ GetZone:
                                             If ResponseMessage.StatusCode = 429 Then
                                                 writeDebug(Auftrag.GR & "/" & Auftrag.PV & ": returned Status Code 429 (too many requests) - wait (" & waitTime & " ms) then retry")
                                                 Thread.Sleep(waitTime)
-                                                ResponseMessage = Await client.SendAsync(GetMessage)
+                                                Using RetryMessage = RetryRequest(GetMessage, Nothing)
+                                                    ResponseMessage = Await client.SendAsync(RetryMessage)
+                                                End Using
                                             End If
                                             If ResponseMessage.IsSuccessStatusCode Then
                                                 Message = Await ResponseMessage.Content.ReadAsStringAsync()
@@ -823,7 +861,9 @@ GetZone:
                                             If ResponseMessage.StatusCode = 429 Then
                                                 writeDebug(Auftrag.GR & "/" & Auftrag.PV & ": returned Status Code 429 (too many requests) - wait (" & waitTime & " ms) then retry")
                                                 Thread.Sleep(waitTime)
-                                                ResponseMessage = Await client.SendAsync(GetMessage)
+                                                Using RetryMessage = RetryRequest(GetMessage, Nothing)
+                                                    ResponseMessage = Await client.SendAsync(RetryMessage)
+                                                End Using
                                             End If
                                             If ResponseMessage.IsSuccessStatusCode Then
                                                 Message = Await ResponseMessage.Content.ReadAsStringAsync()
@@ -905,4 +945,14 @@ GetZone:
         HTTP_Activ = False
         HTTPThreadActive = False
     End Sub
+
+    ''' <summary>
+    ''' Builds a new request with the same method and URI as source, and a JSON body when json is
+    ''' not Nothing, since a request message can be sent only once.
+    ''' </summary>
+    Private Function RetryRequest(source As HttpRequestMessage, json As String) As HttpRequestMessage
+        Dim retry As New HttpRequestMessage(source.Method, source.RequestUri)
+        If json IsNot Nothing Then retry.Content = New StringContent(json, Encoding.UTF8, "application/json")
+        Return retry
+    End Function
 End Module
