@@ -673,6 +673,15 @@ Public Class DRANETRA_Type
             Dim tmp As Integer = byteCount \ 128
             bytes(1) = tmp
             bytes(0) = byteCount + 128 - tmp * 128
+        Else
+            Dim i As Integer = 0
+            Do
+                Dim digit As Integer = byteCount Mod 128
+                byteCount \= 128
+                If byteCount > 0 Then digit += 128
+                bytes(i) = digit
+                i += 1
+            Loop While byteCount > 0
         End If
 
         Return bytes
@@ -1126,7 +1135,7 @@ Public Class DRANETRA_Type
                                     Next
                                     WriteStatusMessage("[r] <-- RAW SSL: " & tmpstr, 0)
 
-                                    dataReceived(Buffer, ctrlPacketType, packettype, remaininglength, endOfHeader)
+                                    If NumberAsyncReadBytes >= remaininglength + endOfHeader Then dataReceived(Buffer, ctrlPacketType, packettype, remaininglength, endOfHeader)
                                     startindex = remaininglength + endOfHeader
 
                                     WriteStatusMessage("[r] <-- index: " & startindex, 0)
@@ -1155,6 +1164,7 @@ Public Class DRANETRA_Type
                             loopCounter += 1
                             Dim bytes(1) As Byte
                             Dim receivedBytes As Int32 = Stream.Read(bytes, 0, 2) 'read the first two bytes, to see if there is something to read
+                            If receivedBytes = 1 Then receivedBytes += Stream.Read(bytes, 1, 1)
 
                             If receivedBytes > 1 Then
                                 Dim ctrlPacketType As Byte = BitRangeToInt(bytes(0), 4, 4)
@@ -1190,7 +1200,7 @@ Public Class DRANETRA_Type
                                         Exit While
                                     End If 'prevent endless waiting
                                 End While
-                                dataReceived(bytes, ctrlPacketType, packettype, remaininglength, endOfHeader)
+                                If receivedBytes >= remaininglength + endOfHeader Then dataReceived(bytes, ctrlPacketType, packettype, remaininglength, endOfHeader)
                             End If
 
                         End While
@@ -1377,7 +1387,6 @@ Public Class DRANETRA_Type
         Dim message As New List(Of Byte)
         message.Clear()
         message.Add(&HE0)
-        message.Add(&H0)
         message.Add(&H0)
 
         Dim cMessage(message.Count - 1) As Byte

@@ -102,10 +102,16 @@ Public Class MQTTPing
     End Sub
     Sub Ping()
         If pingStream IsNot Nothing Then
-            If pingStream.IsAuthenticated AndAlso pingStream.IsEncrypted Then
-                pingStream.Write(MQTT.CPingreq)
-                pingStream.Flush()
-            End If
+            SyncLock pingStream
+                Try
+                    If pingStream.IsAuthenticated AndAlso pingStream.IsEncrypted Then
+                        pingStream.Write(MQTT.CPingreq)
+                        pingStream.Flush()
+                    End If
+                Catch ex As Exception
+                    ' connection loss is handled by the read loop
+                End Try
+            End SyncLock
         End If
     End Sub
 End Class
@@ -160,7 +166,7 @@ Partial Module Mod_DRANETRA
                                 myMQTT.SubscriptionIndex += 1
                                 myMQTT.CommandQ.Enqueue(CBToSend)
                             Catch ex As Exception
-
+                                writeStatusMessage("subscribe failed: " & Topicname & " " & ex.ToString, 666)
                             End Try
 
                         Next
@@ -190,8 +196,10 @@ Partial Module Mod_DRANETRA
                                         If myMQTT.Connected And myMQTT.CONNACK_received Then
                                             SyncLock myMQTT.CommandQLock
                                                 If myMQTT.CommandQ.Count > 0 Then
-                                                    tlsStream.Write(myMQTT.CommandQ.Dequeue)
-                                                    tlsStream.Flush()
+                                                    SyncLock tlsStream
+                                                        tlsStream.Write(myMQTT.CommandQ.Dequeue)
+                                                        tlsStream.Flush()
+                                                    End SyncLock
                                                     MQTTQ_Count = myMQTT.CommandQ.Count
                                                 End If
                                             End SyncLock
@@ -206,7 +214,11 @@ Partial Module Mod_DRANETRA
 
                                     AnzBytes = Await taskReadInit
 
-                                    If AnzBytes = 0 Then Continue While ' 0 means timeout
+                                    If AnzBytes = 0 Then ' 0 means connection closed
+                                        myMQTT.Connected = False
+                                        Exit While
+                                    End If
+                                    If AnzBytes = 1 Then AnzBytes += tlsStream.Read(Buffer, 1, 1)
 
                                     If AnzBytes > 1 Then
                                         Dim CPT As Byte = BitRangeToInt(Buffer(0), 4, 4) ' CPT
@@ -235,7 +247,7 @@ Partial Module Mod_DRANETRA
                                         ReDim Preserve Buffer(dataLength + endOfHeader - 1)
 
                                         Dim WaitCounter As Integer = 0
-                                        While AnzBytes < dataLength + endOfHeader - 1 ' wait for responds
+                                        While AnzBytes < dataLength + endOfHeader ' wait for responds
                                             AnzBytes += tlsStream.Read(Buffer, AnzBytes, Buffer.Length - AnzBytes)
                                             Thread.Sleep(25)
 
@@ -247,7 +259,7 @@ Partial Module Mod_DRANETRA
 
                                         End While
 
-                                        MQTTDataReceived(myMQTT, Buffer, CPT, Flags, dataLength, endOfHeader)
+                                        If AnzBytes >= dataLength + endOfHeader Then MQTTDataReceived(myMQTT, Buffer, CPT, Flags, dataLength, endOfHeader)
                                     End If
 
                                 Catch ex As IOException
@@ -268,8 +280,10 @@ Partial Module Mod_DRANETRA
 
                     If myMQTT.Connected Then
                         Dim CBToSend As Byte() = MQTT.CDisconnect
-                        tlsStream.Write(CBToSend)
-                        tlsStream.Flush()
+                        SyncLock tlsStream
+                            tlsStream.Write(CBToSend)
+                            tlsStream.Flush()
+                        End SyncLock
                     End If
 
 
@@ -517,7 +531,6 @@ Public Class MQTT
         cp.Clear()
         cp.Add(ControlPacketType.DISCONNECT * &H10)
         cp.Add(0)
-        cp.Add(0)
 
         Dim terminatedcp(cp.Count - 1) As Byte
         cp.CopyTo(terminatedcp)
@@ -531,8 +544,8 @@ Public Class MQTT
         If QoS > 2 Then QoS = 0
         cp.Add(ControlPacketType.SUBSCRIBE * &H10 + &H2) 'Fixed Header
 
-        cp.Add(0) ' len
-        cp.Add(index)
+        cp.Add(index \ 256) ' packet identifier MSB
+        cp.Add(index Mod 256)
 
         Dim len As Byte()
         len = BitConverter.GetBytes(UTF8Encoding.UTF8.GetByteCount(topic))
@@ -544,7 +557,10 @@ Public Class MQTT
         cp.Add(QoS)
 
         Dim dLen As Integer = cp.Count - 1
-        If dLen < 128 Then cp.Insert(1, CByte(dLen))
+        Dim remLenBytes As Byte() = getRemainingLength(dLen)
+        cp.Insert(1, remLenBytes(0))
+        If remLenBytes(1) > 0 Then cp.Insert(2, remLenBytes(1))
+        If remLenBytes(2) > 0 Then cp.Insert(3, remLenBytes(2))
 
         Dim terminatedcp(cp.Count - 1) As Byte
         cp.CopyTo(terminatedcp)
@@ -691,7 +707,14 @@ Public Class MQTT
             remLenBytes(1) = C
             remLenBytes(0) = CByte(byteCount + &H80 - C * 128)
         Else
-
+            Dim i As Integer = 0
+            Do
+                Dim digit As Integer = byteCount Mod 128
+                byteCount \= 128
+                If byteCount > 0 Then digit += &H80
+                remLenBytes(i) = CByte(digit)
+                i += 1
+            Loop While byteCount > 0
         End If
 
         Return remLenBytes
