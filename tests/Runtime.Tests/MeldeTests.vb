@@ -83,6 +83,7 @@ Public Class MeldeTests
             Assert.Equal("Behaelter 1 Ueberlauf", ImFenster(Function() fenster.lvMeldungen.Items(0).SubItems(2).Text))
             ImFenster(Function() Privat(fenster, "lvMeldungen_ColumnClick", fenster.lvMeldungen, New ColumnClickEventArgs(2)))
             Assert.True(Warten(Function() ImFenster(Function() fenster.IsDisposed), 10), "[X] schließt die Meldungsliste nicht")
+            Assert.False(ImFenster(Function() fenster.Timer2.Enabled), "Timer2 der geschlossenen Meldungsliste läuft weiter")
 
             ' Quittieren in der ersten Spalte der Meldeliste
             Tippen(1, 0)
