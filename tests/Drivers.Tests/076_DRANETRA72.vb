@@ -58,4 +58,16 @@ Public Class DRANETRA_72_Tests
         End Using
         Assert.Equal(-5S, g.Worte(&H84 * 65536 + 42))
     End Sub
+
+    <Fact>
+    Public Sub LiestAusgaengeAusDemBereichDesSchreibens()
+        Dim g As New PpiGeraet
+        g.Worte(&H82 * 65536 + 4) = 130
+        Using New TcpGeraet(AddressOf g.Antwort, 3)
+            Laufzeit.Kanal(0, 72)
+            Laufzeit.Auftrag(0, 2, 5, 20, 30001, 4, 1, "", 2)
+            Assert.Equal(130, Laufzeit.Warte(5, 20, 130))
+            Laufzeit.Beenden(0)
+        End Using
+    End Sub
 End Class
