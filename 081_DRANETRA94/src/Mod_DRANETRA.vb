@@ -329,6 +329,7 @@ Partial Module Mod_DRANETRA
                     End If
                     Dim line As String = " "
 
+                    Try
                     Do While sr.EndOfStream = False
                         line = sr.ReadLine()
                         Dim pos1 As Integer
@@ -437,6 +438,7 @@ Partial Module Mod_DRANETRA
                                                                                     Try
                                                                                         Dim ZoneSuchFilter As String = "zones/"
                                                                                         Dim farbtemp As Integer = line.IndexOf(ZoneSuchFilter)
+                                                                                        If farbtemp < 0 Then Exit Select
                                                                                         ' The zone id is the text after "zones/" up to the
                                                                                         ' next slash. "sites/1/zones/42/lf" gives "42". A
                                                                                         ' later variable naming the same zone replaces the
@@ -519,7 +521,9 @@ Partial Module Mod_DRANETRA
                         End If
 
                     Loop
+                    Finally
                     sr.Close()
+                    End Try
 
                 End If
                 ' True is returned only when VDF.bin exists. A missing table file falls through to
