@@ -43,4 +43,25 @@ Public Class DRANETRA_77_Tests
             Laufzeit.Beenden(0)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub FuegtGeteilteMeldungZusammen()
+        Dim g As New LitenetGeraet
+        g.Werte("Raum3 Licht.Level") = "1"
+        g.Werte("Raum4 Licht.Level") = "2"
+        Using t As New TcpGeraet(AddressOf g.Antwort, Port:=6860)
+            Laufzeit.Kanal(0, 77, "127.0.0.1")
+            Assert.True(TreiberC.Bis(Function()
+                                         Laufzeit.Auftrag(0, 2, 6, 28, 0, 0, 1, "Raum3 Licht.Level", 0)
+                                         Laufzeit.Auftrag(0, 2, 6, 29, 0, 0, 1, "Raum4 Licht.Level", 0)
+                                         Return CALROZO.ModGlobal.VDF(6, 29).Wert = 2
+                                     End Function))
+            ' One read holds a whole event and the head of the next, a later read its rest.
+            t.Senden(Text.Encoding.ASCII.GetBytes("#EVENT" & vbLf & "Raum3 Licht.Level=5" & vbLf & "END" & vbLf & "#EVENT" & vbLf & "Raum4"))
+            Threading.Thread.Sleep(300)
+            t.Senden(Text.Encoding.ASCII.GetBytes(" Licht.Level=7" & vbLf & "END" & vbLf))
+            Assert.Equal(7, Laufzeit.Warte(6, 29, 7))
+            Laufzeit.Beenden(0)
+        End Using
+    End Sub
 End Class
