@@ -386,6 +386,7 @@ Module Mod_DRANETRA
                         Reader = New IO.StreamReader(VDF_Globalnamen_Datei, System.Text.Encoding.Default)
                     End If
                     Dim Zl As String = " "
+                    Try
                     While Not Reader.EndOfStream
                         Zl = Reader.ReadLine
                         If Trim(Zl) = "" Then
@@ -444,7 +445,7 @@ Module Mod_DRANETRA
                                                 ElseIf Zl.ToUpper = "RECEIVELENGTH" Then
                                                     If EventVars.ContainsKey(VDF(GR, PV).GlobalName) Then
                                                         If Debug_Flag Then
-                                                            Debug_Info &= "Duplicate Event Variable changed(" & GR & "/" & PV & ") " & Zl & vbCrLf & Debug_Info
+                                                            Debug_Info &= "Duplicate Event Variable changed(" & GR & "/" & PV & ") " & Zl & vbCrLf
                                                         End If
                                                         EventVars(VDF(GR, PV).GlobalName) = VDF(GR, PV)
                                                     Else
@@ -456,7 +457,7 @@ Module Mod_DRANETRA
                                                 ElseIf Zl.ToUpper = "STATUS" Then
                                                     If EventVars.ContainsKey(VDF(GR, PV).GlobalName) Then
                                                         If Debug_Flag Then
-                                                            Debug_Info &= "Duplicate Event Variable changed(" & GR & "/" & PV & ") " & Zl & vbCrLf & Debug_Info
+                                                            Debug_Info &= "Duplicate Event Variable changed(" & GR & "/" & PV & ") " & Zl & vbCrLf
                                                         End If
                                                         EventVars(VDF(GR, PV).GlobalName) = VDF(GR, PV)
                                                     Else
@@ -468,7 +469,7 @@ Module Mod_DRANETRA
                                                 ElseIf Zl.ToUpper = "LMSTAT" Then
                                                     If EventVars.ContainsKey(VDF(GR, PV).GlobalName) Then
                                                         If Debug_Flag Then
-                                                            Debug_Info &= "Duplicate Event Variable changed(" & GR & "/" & PV & ") " & Zl & vbCrLf & Debug_Info
+                                                            Debug_Info &= "Duplicate Event Variable changed(" & GR & "/" & PV & ") " & Zl & vbCrLf
                                                         End If
                                                         EventVars(VDF(GR, PV).GlobalName) = VDF(GR, PV)
                                                     Else
@@ -520,7 +521,9 @@ Module Mod_DRANETRA
                         End If
 
                     End While
+                    Finally
                     Reader.Close()
+                    End Try
 
                 Else
                     'VDF existiert, keine VDF-Globalnamen Datei vorhanden
@@ -1124,6 +1127,7 @@ Module Mod_DRANETRA
                                 SK(Mvar.Station).Status = 2
                             Catch ex As Exception
                                 If Debug_Flag Then Mod_DRANETRA.Debug_Info &= "ERR TCP Init: " & ex.ToString & vbCrLf
+                                If SK(Mvar.Station).SK IsNot Nothing Then SK(Mvar.Station).SK.Dispose()
                                 SK(Mvar.Station).Status = 0
                             End Try
                         End If
@@ -1142,6 +1146,7 @@ Module Mod_DRANETRA
                         SK(Mvar.Station).Status = 2
                     Catch ex As Exception
                         If Debug_Flag Then Mod_DRANETRA.Debug_Info &= "ERR TCP Init2: " & ex.ToString & vbCrLf
+                        If SK(Mvar.Station).SK IsNot Nothing Then SK(Mvar.Station).SK.Dispose()
                         SK(Mvar.Station).Status = 0
                     End Try
                 End If
@@ -1251,7 +1256,7 @@ Module Mod_DRANETRA
                     ' reported as 1.
                     Strg = "LMSTAT?"
                     Strg = Chr(2) & Strg & Chr(3) 'STX und ETX
-                    WriteString(Strg)
+                    WriteString(Strg, Mvar.Station)
                     iVKKDat(30) = 0 'Ergebnis erstmal auf 0 setzen 
                     Debug_Pointer = 41  ' LMStat
                     Dim ByteCount As Integer
@@ -1361,7 +1366,7 @@ Module Mod_DRANETRA
                 Debug_Pointer = 28
                 If ActiveDIMCommand = False Then
                     Strg = Chr(2) & "VERSION?" & Chr(3) 'STX und ETX
-                    WriteString(Strg)  ' DRANETRA Adresse fürs Status unerheblich
+                    WriteString(Strg, Mvar.Station)  ' an die Station des Auftrags
                     Debug_Pointer = 29
                     Dim bAnzahl29 As Integer
                     Dim bArray29() As Byte = ReadBuffer(bAnzahl29, True, Mvar.Station)
@@ -1410,7 +1415,7 @@ Module Mod_DRANETRA
                         Debug_Pointer = 34
                         If Debug_Flag Then Debug_Info &= "Manuell W -> " & Strg & vbCrLf
                         Strg = Chr(2) & Strg.Trim & Chr(3)
-                        WriteString(Strg)
+                        WriteString(Strg, Mvar.Station)
                         Debug_Pointer = 35
                         For i As Integer = 0 To (Mvar.Anzahl - 1)
                             iVKKDat(30 + i) = 8224 'Leerzeichen
@@ -1442,7 +1447,7 @@ Module Mod_DRANETRA
                             If Debug_Flag Then Debug_Info &= "W(Free) -> " & Strg & vbCrLf
                             Debug_Pointer = 40
                             Strg = Chr(2) & Strg & Chr(3)
-                            WriteString(Strg)
+                            WriteString(Strg, Mvar.Station)
                             iVKKDat(30) = 0 'Ergebnis erstmal auf 0 setzen
                             Debug_Pointer = 41
                             bAnzahl38 = 0
@@ -1585,7 +1590,7 @@ Module Mod_DRANETRA
                         If bAnzahl64 > 0 Then
                             Analysiere_Buffer(bArray64, bAnzahl64, Nothing, Nothing)
                         End If
-                        WriteString(Strg)
+                        WriteString(Strg, Mvar.Station)
                         Debug_Pointer = 65
                         ' Antwort auswerten
                         bAnzahl64 = 0
@@ -1636,7 +1641,7 @@ Module Mod_DRANETRA
 
                             If SK(Station).SK.Available > 0 Then
                                 Dim stream As Net.Sockets.NetworkStream
-                                stream = SK(Station).SK.GetStream()
+                                stream = New Net.Sockets.NetworkStream(SK(Station).SK.Client, False)
                                 ' The buffer holds 20001 bytes, and each Read is limited to the
                                 ' space left.
                                 Dim readByteArray(20000) As Byte
@@ -1675,7 +1680,7 @@ Module Mod_DRANETRA
                                 Threading.Thread.Sleep(25) 'Wenn Daten vorhanden sind, noch warten, bis alle Daten auf dem Buffer empfangen wurden
                                 If SK(Station).SK.Available > 0 Then
                                     Dim stream As Net.Sockets.NetworkStream
-                                    stream = SK(Station).SK.GetStream()
+                                    stream = New Net.Sockets.NetworkStream(SK(Station).SK.Client, False)
                                     Dim readByteArray(20000) As Byte
                                     ByteCount = stream.Read(readByteArray, 0, readByteArray.Length)
                                     Dim StartTime1 As DateTime = Date.Now
@@ -1733,7 +1738,7 @@ Module Mod_DRANETRA
                                 System.Threading.Thread.Sleep(50)
                                 If SK(Station).SK.Available > 0 Then
                                     Dim stream As Net.Sockets.NetworkStream
-                                    stream = SK(Station).SK.GetStream()
+                                    stream = New Net.Sockets.NetworkStream(SK(Station).SK.Client, False)
                                     Dim readByteArray(20000) As Byte
                                     ByteCount = stream.Read(readByteArray, 0, readByteArray.Length)
                                     Dim StartTime1 As DateTime = Date.Now
@@ -1782,7 +1787,7 @@ Module Mod_DRANETRA
                                     System.Threading.Thread.Sleep(15) 'Wenn Daten vorhanden sind, noch warten, bis alle Daten auf dem Buffer empfangen wurden
                                     If SK(Station).SK.Available > 0 Then
                                         Dim stream As Net.Sockets.NetworkStream
-                                        stream = SK(Station).SK.GetStream()
+                                        stream = New Net.Sockets.NetworkStream(SK(Station).SK.Client, False)
                                         Dim readByteArray(20000) As Byte
                                         ByteCount = stream.Read(readByteArray, 0, readByteArray.Length)
                                         Dim StartTime1 As DateTime = Date.Now
@@ -2155,6 +2160,7 @@ Module Mod_DRANETRA
             If Debug_Flag Then Debug_Info &= "Anzahl = 0 " & vbCrLf
             Return False
         End If
+        FehlerzaehlerStatus = 0
         Try
             dbg = 1
             'Rückgabewert initialisieren, Wert wird True, wenn ein Auftrag erfolgreich ausgeführt wurde 
@@ -2193,10 +2199,10 @@ Module Mod_DRANETRA
                         dbg = 9
                         For i As Integer = 0 To iReceive.Length - 1
                             Try
-                                If (2 * i) + 1 >= BOffset Then
+                                If (2 * i) >= BOffset Then
                                     iReceive(i) = B2I(32, 32)
                                 Else
-                                    iReceive(i) = B2I(BBuffer((2 * i) + 1), BBuffer((2 * i)))
+                                    iReceive(i) = B2I(If((2 * i) + 1 < BOffset, BBuffer((2 * i) + 1), CByte(32)), BBuffer((2 * i)))
                                 End If
                                 dbg = 12
                             Catch
