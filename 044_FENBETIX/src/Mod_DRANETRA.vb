@@ -592,6 +592,10 @@ Module Mod_DRANETRA
                 End If
 
             Catch ex As Exception
+                iVKKDat(7) = 0
+                iVKKDat(8) = 401
+                ModSharedMemory.CopyToMemory(MemoryMap_DRANETRA_Job_Write, iVKKDat, 0, iVKKDat.Length)
+                Exit Sub
             End Try
 
             Try
@@ -607,6 +611,8 @@ Module Mod_DRANETRA
             Catch ex As Exception
                 iVKKDat(7) = 0
                 iVKKDat(8) = 401
+                ModSharedMemory.CopyToMemory(MemoryMap_DRANETRA_Job_Write, iVKKDat, 0, iVKKDat.Length)
+                Exit Sub
             End Try
 
             Select Case gAuftrag.Auftragstyp
@@ -651,6 +657,9 @@ Module Mod_DRANETRA
                         ModSharedMemory.CopyToMemory(MemoryMap_DRANETRA_Job_Write, iVKKDat, 0, iVKKDat.Length)
 
                     Catch
+                        iVKKDat(7) = 0
+                        iVKKDat(8) = 400
+                        ModSharedMemory.CopyToMemory(MemoryMap_DRANETRA_Job_Write, iVKKDat, 0, iVKKDat.Length)
                     End Try
                 Case 3 'Schreiben
 
@@ -673,10 +682,12 @@ Module Mod_DRANETRA
                                 iVKKDat(25) = gAuftrag.Anzahl
                                 iVKKDat(7) = AuftragNR
                             Else
+                                ValBol = 0
                                 iVKKDat(7) = 0
                                 iVKKDat(8) = 400
                             End If
                         Else
+                            ValBol = 0
                             iVKKDat(7) = 0
                             iVKKDat(8) = AVASYS.errorNumber
                             If (AVASYS.errorNumber = 999) Then
