@@ -45,4 +45,16 @@ Public Class DRANETRA_85_Tests
             Laufzeit.Beenden(0)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub LiestOhneTopicNameUeberPort10001()
+        Dim g As New EasyGeraet
+        g.Wort(3) = 815
+        Using New TcpGeraet(AddressOf g.Antwort, 0, 10001)
+            TreiberC.KanalMitWort7(0, 85, 1, "127.0.0.1")
+            Laufzeit.Auftrag(0, 2, 6, 22, 10, 3, 1, "", 0)
+            Assert.Equal(815, Laufzeit.Warte(6, 22, 815))
+            Laufzeit.Beenden(0)
+        End Using
+    End Sub
 End Class
