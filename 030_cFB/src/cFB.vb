@@ -405,10 +405,9 @@ Public Class cFB
                         If trig > 0 Then
                             VDF.WriteBitB(m_Out(6).GR, m_Out(6).PV, m_Out(6).Offset, 1, 1, 0)
                         Else
-                            '2008-01-24:
-                            'vorher: Dint... wiso? mittelwert ist integer aber hier
-                            'wurde Dint gelesen... dadurch funktioniert nämlich Change nicht richtig
-                            If m_mittelwert <> VDF.ReadInt(m_Out(5).GR, m_Out(5).PV) Then
+                            'mittelwert wird als Dint geschrieben, daher hier
+                            'ebenfalls Dint lesen, damit Change richtig funktioniert
+                            If m_mittelwert <> VDF.ReadDint(m_Out(5).GR, m_Out(5).PV) Then
                                 ' The comparison reads the stored average before it is
                                 ' overwritten below. Moving the write ahead of this check
                                 ' would stop the flag from ever being set by a change.

@@ -310,7 +310,7 @@ Public Class cFB
                                 ' This comparison runs before the write below, so it sees the
                                 ' average output left by the previous accepted sample. In interval
                                 ' mode the flag is raised on every accepted sample instead.
-                                If m_mittelwert <> VDF.ReadInt(m_Out(5).GR, m_Out(5).PV) Then
+                                If m_mittelwert <> VDF.ReadReal(m_Out(5).GR, m_Out(5).PV) Then
                                     VDF.WriteBitB(m_Out(6).GR, m_Out(6).PV, m_Out(6).Offset, 1, 1, 0)
                                 End If
                             End If
