@@ -152,9 +152,9 @@ Public Class cFB
 
             If TonMerker = True Then
                 If OnBit = 0 And OffBit = 0 Then
-                    OffBit = -1
                     ' A constant takes precedence over a linked variable. With neither, the last
-                    ' delay, 1 at first, is used again. A non-numeric constant makes CInt throw.
+                    ' delay, 1 at first, is used again. A non-numeric constant makes CInt throw, and
+                    ' the block stays idle.
                     If m_IN(2).Konstante IsNot Nothing AndAlso m_IN(2).Konstante.Length > 0 Then
                         Ein_Verzoeg = CInt(m_IN(2).Konstante)
                     ElseIf m_IN(2).Anzahl > 15 Then
@@ -175,6 +175,7 @@ Public Class cFB
                     ' With a delay of 500, the outputs switch on at the first call later than now
                     ' + 500 ms.
                     StartTime = StartTime.AddMilliseconds(Ein_Verzoeg)
+                    OffBit = -1
                 End If
                 ' This runs in the same call as the idle branch. StartTime is at least 1 ms ahead,
                 ' so the outputs seldom switch on in the call that saw the trigger.
