@@ -366,7 +366,7 @@ Public Class cFB
                     End If
                     handle = 3
                     If m_Out(handle).Anzahl > 15 Then
-                        If AktPosition > 1 Then
+                        If AktPosition >= 0 Then
                             AnzPos = AktPosition / 100
                         End If
                         VDF.WriteInt(m_Out(handle).GR, m_Out(handle).PV, AnzPos, 0)
@@ -462,7 +462,7 @@ Public Class cFB
                     End If
                     ' Position in ms moves one for one with elapsed time. Starting at 12000, after
                     ' 2500 ms up it is 9500.
-                    ZeitDiff_Millisek = Date.Now.Subtract(StartZeit).TotalMilliseconds
+                    ZeitDiff_Millisek = GetNow().Subtract(StartZeit).TotalMilliseconds
                     AktPosition = StartPos - ZeitDiff_Millisek
 
 
@@ -481,7 +481,7 @@ Public Class cFB
 
                     handle = 3
                     If m_Out(handle).Anzahl > 15 Then
-                        If AktPosition > 1 Then
+                        If AktPosition >= 0 Then
                             AnzPos = CShort(AktPosition / 100)
                         End If
                         VDF.WriteInt(m_Out(handle).GR, m_Out(handle).PV, AnzPos, 0)
@@ -514,7 +514,7 @@ Public Class cFB
                         AbStart = True
                     End If
 
-                    ZeitDiff_Millisek = Date.Now.Subtract(StartZeit).TotalMilliseconds
+                    ZeitDiff_Millisek = GetNow().Subtract(StartZeit).TotalMilliseconds
                     AktPosition = StartPos + ZeitDiff_Millisek
 
 
