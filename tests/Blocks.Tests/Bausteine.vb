@@ -857,6 +857,15 @@ Public Class Bausteine
     End Sub
 
     <Fact>
+    Public Sub B043_On_Off_Multi_Timer_SperreLaesstUnverbundeneKanaeleInRuhe()
+        Lade("On_Off_Multi_Timer.FB", {P(0, 1, 0, 0, 1)}, {})
+        Bit(0, 0, 0, 1) : Bit(1, 0, 0, 1) : Lauf()
+        Dim fremd As Integer = Bit(0, 0, 0)
+        Bit(0, 0, 0, 0)
+        Assert.Equal(1, fremd)
+    End Sub
+
+    <Fact>
     Public Sub B068_Jalousie_FaehrtAbUndGegentasteHaelt()
         Lade("Jalousie.FB", {P(0, 1, 0, 0, 1), P(1, 1, 0, 1, 1), P(3, 0, 0, 0, 0, "20")}, {P(0, 2, 0, 0, 1), P(1, 2, 0, 1, 1), P(2, 2, 1)})
         Bit(1, 0, 1, 1) : Lauf()
@@ -879,6 +888,16 @@ Public Class Bausteine
         Assert.Equal(60, cScriptVdf.ReadInt(2, 1))
         cScriptVdf.WriteInt(1, 1, 220) : Lauf()
         Assert.Equal({0, 0, 28}, {Bit(2, 0, 0), cScriptVdf.ReadInt(2, 1), cScriptVdf.ReadInt(2, 3)})
+    End Sub
+
+    <Fact>
+    Public Sub B031_AC_AF_Ventilation_SpuelungEndetVorDerKuehlung()
+        Dim K = Function(nr As Integer, w As Integer) P(nr, 0, 0, 0, 0, w.ToString)
+        Lade("AC_AF_Ventilation.FB", {P(0, 1, 0, 0, 1), P(7, 1, 1), K(1, 3), K(2, 100), K(3, 150), K(4, 10), K(5, 220), K(6, 0), K(9, 20), K(10, 100)}, {P(0, 2, 0, 0, 1), P(1, 2, 1), P(3, 2, 3)})
+        Hochlauf()
+        Bit(1, 0, 0, 1) : cScriptVdf.WriteInt(1, 1, 260) : Lauf()
+        cScriptVdf.WriteInt(1, 1, 90) : Lauf()
+        Assert.Equal({0, 0, 16}, {Bit(2, 0, 0), cScriptVdf.ReadInt(2, 1), cScriptVdf.ReadInt(2, 3)})
     End Sub
 
     <Fact>
@@ -1013,6 +1032,19 @@ Public Class Bausteine
         Dim mail As Object = liste(liste.Count - 1)
         Assert.Equal({"EMAIL", "wart@example.org"}, {mail.Typ, mail.Empaenger})
         Assert.StartsWith("# 2" & vbCrLf, CStr(mail.Inhalt))
+    End Sub
+
+    <Fact>
+    Public Sub B067_SendOut_Notific_WenigerAls16Meldungen()
+        Projekt.MeldeBits_PV.GR = 3 : Projekt.MeldeBits_PV.PV = 0 : Projekt.MeldeBits_PV.BitAnzahl = 10
+        Lade("SendOut_Notific.FB", {P(0, 0, 0, 0, 0, "1"), P(2, 0, 0, 0, 0, "zehn@example.org")}, {})
+        Hochlauf()
+        Projekt.MeldeBits_PV = Nothing
+        Bit(3, 0, 1, 1)
+        Lauf() : Threading.Thread.Sleep(1100) : Lauf()
+        Dim liste As ArrayList = CType(GetType(ModGlobal).Assembly.GetType("CALROZO.SELRETO.LORBEVEXHandling").GetField("LORBEVEXResult", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), ArrayList)
+        Dim mail As Object = liste(liste.Count - 1)
+        Assert.Equal({"zehn@example.org", "# 2"}, {mail.Empaenger, Left(CStr(mail.Inhalt), 3)})
     End Sub
     <Fact>
     Public Sub B086_File_Send_SchicktDieDateienDesSendeordners()
