@@ -745,37 +745,14 @@ AutoEnde:
 
 
                                     If MyArray(30) = 0 Then
-                                        Dim inde As Integer = 0
+                                        Dim vorher As String = gAuftrag.GlobalName
 
-                                        Dim StopFadingFlag As Boolean = False
-
-                                        inde = InStr(1, gAuftrag.GlobalName.ToLower, "lightstartfading(true)")
-                                        If inde > 0 Then
-                                            StopFadingFlag = True
-                                            gAuftrag.GlobalName = Left(gAuftrag.GlobalName, inde - 1) _
-                                            & "LightStopFading()" _
-                                            & Right(gAuftrag.GlobalName, gAuftrag.GlobalName.Length - inde - Len("lightstartfading(true)") + 1)
-                                        End If
-                                        inde = InStr(1, gAuftrag.GlobalName.ToLower, "lightstartfading(false)")
-                                        If inde > 0 Then
-                                            StopFadingFlag = True
-                                            gAuftrag.GlobalName = Left(gAuftrag.GlobalName, inde - 1) _
-                                                    & "LightStopFading()" _
-                                                    & Right(gAuftrag.GlobalName, gAuftrag.GlobalName.Length - inde - Len("lightstartfading(false)") + 1)
-                                        End If
+                                        gAuftrag.GlobalName = sReplace(gAuftrag.GlobalName, "lightstartfading(true)", "LightStopFading()")
+                                        gAuftrag.GlobalName = sReplace(gAuftrag.GlobalName, "lightstartfading(false)", "LightStopFading()")
+                                        Dim StopFadingFlag As Boolean = (gAuftrag.GlobalName <> vorher)
                                         If Not StopFadingFlag Then
-                                            inde = InStr(1, gAuftrag.GlobalName.ToLower, "startfading(true)")
-                                            If inde > 0 Then
-                                                gAuftrag.GlobalName = Left(gAuftrag.GlobalName, inde - 1) _
-                                                & "StopFading()" _
-                                                & Right(gAuftrag.GlobalName, gAuftrag.GlobalName.Length - inde - Len("startfading(true)") + 1)
-                                            End If
-                                            inde = InStr(1, gAuftrag.GlobalName.ToLower, "startfading(false)")
-                                            If inde > 0 Then
-                                                gAuftrag.GlobalName = Left(gAuftrag.GlobalName, inde - 1) _
-                                                        & "StopFading()" _
-                                                        & Right(gAuftrag.GlobalName, gAuftrag.GlobalName.Length - inde - Len("startfading(false)") + 1)
-                                            End If
+                                            gAuftrag.GlobalName = sReplace(gAuftrag.GlobalName, "startfading(true)", "StopFading()")
+                                            gAuftrag.GlobalName = sReplace(gAuftrag.GlobalName, "startfading(false)", "StopFading()")
                                         End If
 
 
