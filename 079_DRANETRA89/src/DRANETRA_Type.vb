@@ -667,22 +667,14 @@ Public Class DRANETRA_Type
     Private Function getRemainingLength(ByVal byteCount As Integer) As Byte()
         Dim bytes(4) As Byte
 
-        If byteCount < 128 Then
-            bytes(0) = byteCount
-        ElseIf byteCount < 8191 Then
-            Dim tmp As Integer = byteCount \ 128
-            bytes(1) = tmp
-            bytes(0) = byteCount + 128 - tmp * 128
-        Else
-            Dim i As Integer = 0
-            Do
-                Dim digit As Integer = byteCount Mod 128
-                byteCount \= 128
-                If byteCount > 0 Then digit += 128
-                bytes(i) = digit
-                i += 1
-            Loop While byteCount > 0
-        End If
+        Dim i As Integer = 0
+        Do
+            Dim digit As Integer = byteCount Mod 128
+            byteCount \= 128
+            If byteCount > 0 Then digit += 128
+            bytes(i) = digit
+            i += 1
+        Loop While byteCount > 0
 
         Return bytes
     End Function

@@ -700,22 +700,14 @@ Public Class MQTT
 
     Private Shared Function getRemainingLength(byteCount As Integer) As Byte()
         Dim remLenBytes(4) As Byte
-        If byteCount < 128 Then
-            remLenBytes(0) = CByte(byteCount)
-        ElseIf byteCount < 8191 Then ' 7F7F
-            Dim C As Integer = byteCount \ 128
-            remLenBytes(1) = C
-            remLenBytes(0) = CByte(byteCount + &H80 - C * 128)
-        Else
-            Dim i As Integer = 0
-            Do
-                Dim digit As Integer = byteCount Mod 128
-                byteCount \= 128
-                If byteCount > 0 Then digit += &H80
-                remLenBytes(i) = CByte(digit)
-                i += 1
-            Loop While byteCount > 0
-        End If
+        Dim i As Integer = 0
+        Do
+            Dim digit As Integer = byteCount Mod 128
+            byteCount \= 128
+            If byteCount > 0 Then digit += &H80
+            remLenBytes(i) = CByte(digit)
+            i += 1
+        Loop While byteCount > 0
 
         Return remLenBytes
     End Function
