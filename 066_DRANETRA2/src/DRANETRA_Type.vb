@@ -293,32 +293,6 @@ Public Class DRANETRA_Type
                                 IsRunning = False
                             End If
                             Exit Sub
-                        Case 3
-
-                            Dim StrToINTCache As String = String.Empty
-                            Dim MyStrToINTCache As New System.Text.StringBuilder(StrToINTCache)
-                            Dim MyValue As Int16
-                            Dim Myline As String
-                            For i = 1 To gAuftrag.Anzahl
-                                MyValue = MyArray(29 + i)
-                                Myline = MyValue.ToString("X")
-                                If Myline.Length < 4 Then Myline = Myline.PadLeft(4, CChar("0"))
-                                Myline = Myline.Substring(2, 2) & Myline.Substring(0, 2)
-                                MyStrToINTCache = MyStrToINTCache.Append(Myline)
-                            Next i
-
-                            If FXTyp > 0 Then
-                                If Offset >= 1000 Then
-                                    If FileregisterAdresse > 0 Then
-                                        Band = FileregisterAdresse + &H18000
-                                        Offset = Offset - 1000
-                                    End If
-                                End If
-                            End If
-                            ' Words go out as four hex digits, low byte first: 0x1234 becomes
-                            ' "3412", and -1 becomes "FFFF". The register address is Band plus
-                            ' twice the register offset, because each register is two bytes.
-                            Datestring = CalculateStringWrite(Band + Offset * 2, gAuftrag.Anzahl * 2, MyStrToINTCache.ToString)
                     End Select
                 Else
                     Select Case gAuftrag.Auftragstyp
@@ -352,6 +326,9 @@ Public Class DRANETRA_Type
                                     End If
                                 End If
                             End If
+                            ' Words go out as four hex digits, low byte first: 0x1234 becomes
+                            ' "3412", and -1 becomes "FFFF". The register address is Band plus
+                            ' twice the register offset, because each register is two bytes.
                             Datestring = CalculateStringWrite(Band + Offset * 2, gAuftrag.Anzahl * 2, MyStrToINTCache.ToString)
 
                     End Select
