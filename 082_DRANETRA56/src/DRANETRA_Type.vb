@@ -187,10 +187,11 @@ Public Class DRANETRA_Type
 
 
             For i = 0 To 255
-                ' A slot that already holds a client is set to NOT_CONN so the next job
-                ' reconnects. Unused slots stay 0.
+                ' A slot that already holds a client is closed and set back to 0 so the next job
+                ' creates a new client and reconnects. Unused slots stay 0.
                 If SK(i).Status <> 0 Then
-                    SK(i).Status = NOT_CONN
+                    SK(i).SK.Close()
+                    SK(i).Status = 0
                 End If
                 SK(i).MPI_NR = MPI_NR_Default
                 SK(i).Adresse = LocalIP & i.ToString
@@ -210,6 +211,7 @@ Public Class DRANETRA_Type
             If File.Exists(mypath) Then
                 m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "ini file found :" & mypath, 0, MyArray)
                 Dim sr As StreamReader = New StreamReader(mypath, System.Text.Encoding.Default)
+                Try
                 line = ""
                 Dim tmp As Integer
                 Dim NetLinkNR As Integer
@@ -218,10 +220,9 @@ Public Class DRANETRA_Type
 
                 Do
                     line = sr.ReadLine()
-                    ' An empty line ends the file as well, because VB treats an empty string as
-                    ' equal to Nothing in both this test and the loop condition. A line that
-                    ' becomes empty once its "//" comment is cut off also ends reading.
-                    If Not (line = Nothing) Then
+                    ' Only the end of the file ends reading. An empty line, or a line that
+                    ' becomes empty once its "//" comment is cut off, changes nothing.
+                    If Not (line Is Nothing) Then
                         m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "-> " & line, 0, MyArray)
                         p = InStr(line, "//")
                         If (p > 0) Then
@@ -252,8 +253,10 @@ Public Class DRANETRA_Type
                             SK(StationNR).MPI_NR = CType(NetLinkNR, Byte)
                         End If
                     End If
-                Loop While (line <> Nothing)
+                Loop While (Not (line Is Nothing))
+                Finally
                 sr.Close()
+                End Try
 
             Else
                 m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "ini file missing:" & mypath, 0, MyArray)
@@ -317,6 +320,7 @@ Public Class DRANETRA_Type
             End If
             BinNochDran = False
         Catch ex As Exception
+            BinNochDran = False
         End Try
     End Sub
     ''' <summary>
@@ -430,6 +434,9 @@ Public Class DRANETRA_Type
                     IsRunning = False
                     locFehlerNR = 91
                     m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, z1.ToString & " " & "GETSTREAM:" & Ergebnis, 10000 + locFehlerNR, MyArray)
+                    Ergebnis = ""
+                    SK(gAuftrag.Station).SK.Close()
+                    SK(gAuftrag.Station).Status = 0
                     Exit Sub
                 End Try
 
@@ -610,9 +617,9 @@ Public Class DRANETRA_Type
 
                 ' +++++++++++++++++++++++
                 locFehlerNR = 429
-                If ch.DataAvailable Then
-                    tReadbyte = ch.Read(Daten, 0, Daten.Length)
-                End If
+                Do While ch.DataAvailable
+                    tReadbyte = ch.Read(New Byte(Daten.Length - 1) {}, 0, Daten.Length)
+                Loop
                 If DebugMode Then
                     locFehlerNR = 43
                     tmpStr = "-> "
@@ -797,6 +804,9 @@ Public Class DRANETRA_Type
             Ergebnis = e.Message
             IsRunning = False
             m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, z1.ToString & " " & Ergebnis, 10000 + locFehlerNR, MyArray)
+            Ergebnis = ""
+            If SK(gAuftrag.Station).Status <> 0 Then SK(gAuftrag.Station).SK.Close()
+            SK(gAuftrag.Station).Status = 0
             Exit Sub
         End Try
 
