@@ -336,14 +336,15 @@ Public Class cFB
                     ' uses 73 and 74.
                     For Ix = 1 To 8
                         If Not (m_IN(Ix).Konstante Is Nothing) AndAlso m_IN(Ix).Konstante.Length > 0 Then
-                            ' An input with neither a constant nor a mapping keeps its LeseWert
-                            ' from an earlier call (0 at first), and that value is still written
-                            ' into the array.
+                            ' An input with neither a constant nor a mapping takes the pair that the
+                            ' array already holds, so its counter is written back unchanged.
                             LeseWert(Ix) = CLng(m_IN(Ix).Konstante)
                             EingVorhanden = True
                         ElseIf m_IN(Ix).Anzahl > 31 Then
                             LeseWert(Ix) = VDF.ReadDint(m_IN(Ix).GR, m_IN(Ix).PV)
                             EingVorhanden = True
+                        Else
+                            Int16ToInt32(LeseWert(Ix), VDF.ReadArrayItem(m_Out(1).GR, m_Out(1).PV, 59 + (Ix - 1) * 2), VDF.ReadArrayItem(m_Out(1).GR, m_Out(1).PV, 60 + (Ix - 1) * 2))
                         End If
                         If Not EingVorhanden Then Exit For
                     Next
