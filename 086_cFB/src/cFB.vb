@@ -361,7 +361,11 @@ Public Class cFB
                     End If
                     inhalt = CALROZO.LoadTextFile(m_folder + "\" + iniconf, 0).Trim
                     Dim batchte() As String = Split(inhalt, "-pass")
-                    inhalt = batchte(0) + "-user " + Chr(34) + NoQuotes(sender) + Chr(34) + " -pass" + batchte(1) + " -f " + Chr(34) + NoQuotes(sender) + Chr(34)
+                    If batchte.Length > 1 Then
+                        inhalt = batchte(0) + "-user " + Chr(34) + NoQuotes(sender) + Chr(34) + " -pass" + batchte(1) + " -f " + Chr(34) + NoQuotes(sender) + Chr(34)
+                    Else
+                        inhalt = inhalt + " -f " + Chr(34) + NoQuotes(sender) + Chr(34)
+                    End If
 
                     m_VDF.WriteBitB(m_Out(1).GR, m_Out(1).PV, m_Out(1).Offset, 1, 1, 0)
                     m_VDF.WriteBitB(m_Out(2).GR, m_Out(2).PV, m_Out(2).Offset, 1, 0, 0)
@@ -580,7 +584,11 @@ Public Class cFB
                 Case 3  ' FreeSendConfig mit Wiedervorlage
                     inhalt = CALROZO.LoadTextFile(m_folder + "\" + iniconf, 0).Trim
                     Dim batchte() As String = Split(inhalt, "-pass")
-                    inhalt = batchte(0) + "-user " + Chr(34) + NoQuotes(sender) + Chr(34) + " -pass" + batchte(1) + " -f " + Chr(34) + NoQuotes(sender) + Chr(34)
+                    If batchte.Length > 1 Then
+                        inhalt = batchte(0) + "-user " + Chr(34) + NoQuotes(sender) + Chr(34) + " -pass" + batchte(1) + " -f " + Chr(34) + NoQuotes(sender) + Chr(34)
+                    Else
+                        inhalt = inhalt + " -f " + Chr(34) + NoQuotes(sender) + Chr(34)
+                    End If
                     For Each subdir As String In IO.Directory.GetDirectories(donefolder + "\Error")
                         files = IO.Directory.GetFiles(subdir)
                         di = New IO.DirectoryInfo(subdir)
@@ -860,6 +868,15 @@ Public Class cFB
         Catch ex As Exception
             p_ErrorString = ex.ToString()
 
+            Try
+                Dim fehlertext As String = ex.Message
+                If fehlertext.Length > m_Out(7).Anzahl / 8 Then fehlertext = fehlertext.Substring(0, CInt(m_Out(7).Anzahl / 8))
+                m_VDF.WriteArrayItemASCII(m_Out(7).GR, m_Out(7).PV, 0, fehlertext, m_Out(7).Anzahl / 8)
+                m_VDF.WriteBitB(m_IN(1).GR, m_IN(1).PV, m_IN(1).Offset, 1, 0, 0) ' enable at the end
+                m_VDF.WriteBitB(m_Out(1).GR, m_Out(1).PV, m_Out(1).Offset, 1, 0, 0) ' enable at the end
+                m_VDF.WriteBitB(m_Out(6).GR, m_Out(6).PV, m_Out(6).Offset, 1, 1, 0)
+            Catch
+            End Try
         End Try
 weiterlesen:
     End Function
