@@ -98,8 +98,8 @@ Module AlphaBlending
         Catch
         Finally
             ' Device contexts are released before their Graphics and bitmap are disposed.
-            If (Not grfx Is Nothing) Then grfx.ReleaseHdc(hdc_grfx)
-            If (Not graphics Is Nothing) Then graphics.ReleaseHdc(hdc_img)
+            If (Not grfx Is Nothing) AndAlso (Not hdc_grfx.Equals(System.IntPtr.Zero)) Then grfx.ReleaseHdc(hdc_grfx)
+            If (Not graphics Is Nothing) AndAlso (Not hdc_img.Equals(System.IntPtr.Zero)) Then graphics.ReleaseHdc(hdc_img)
             hdc_grfx = System.IntPtr.Zero
             hdc_img = System.IntPtr.Zero
             If (Not graphics Is Nothing) Then
