@@ -96,6 +96,7 @@ Public Class CBenutzerVerwaltung
     End Property
     Private m_AktBenutzer As String = String.Empty
     Private m_delUserLoginTimeout As New TimerCallback(AddressOf UserLoginTimeout)
+    Private m_objLoginLock As New Object
     Private m_UserLoginTimer As System.Threading.Timer = Nothing
     Private m_UserLoginTimerDate As Date
     Private m_bSaveUserLogin As Boolean = False
@@ -136,6 +137,7 @@ Public Class CBenutzerVerwaltung
     End Sub
     Public Sub SaveUserLogin(ByVal Status As Integer, ByVal Timeout As Integer)
         ' wird vom Script aus aufgerufen
+        SyncLock m_objLoginLock
         Try
             Select Case Status
                 Case 0
@@ -151,8 +153,8 @@ Public Class CBenutzerVerwaltung
                 Case 1
                     ' Aktivieren
                     m_iUserLoginTimeOut = Timeout
-                    TimerZurücksetzen()
                     m_bSaveUserLogin = True
+                    TimerZurücksetzen()
                 Case 2
                     ' Passwort vergessen
                     m_strSavedPassword = String.Empty
@@ -176,6 +178,7 @@ Public Class CBenutzerVerwaltung
                 m_UserLoginTimer = Nothing
             End If
         End Try
+        End SyncLock
     End Sub
     Private m_iBenutzerNr As Integer = -1
     Private m_bAktUserAdr As Boolean = False
@@ -191,10 +194,18 @@ Public Class CBenutzerVerwaltung
         SchreibePV16(m_iBenutzerNr, m_pvAktUser, -1)
     End Sub
     Private Sub UserLoginTimeout(ByVal state As Object)
-        m_strSavedPassword = String.Empty
-        glb_OldUsername = m_AktBenutzer
-        m_AktBenutzer = String.Empty
-        m_AktuellerUser = m_User_Off
+        SyncLock m_objLoginLock
+            Dim rest As Double = (m_UserLoginTimerDate.AddSeconds(m_iUserLoginTimeOut) - Date.Now).TotalMilliseconds
+            If rest > 0 AndAlso Not m_UserLoginTimer Is Nothing Then
+                ' Zeit wurde zwischenzeitlich zurückgesetzt
+                m_UserLoginTimer.Change(CLng(rest), -1)
+                Exit Sub
+            End If
+            m_strSavedPassword = String.Empty
+            glb_OldUsername = m_AktBenutzer
+            m_AktBenutzer = String.Empty
+            m_AktuellerUser = m_User_Off
+        End SyncLock
     End Sub
     Public Function isWebRemoteLoginAllowed(ByVal username As String, ByVal password As String, ByVal sIP As String) As Boolean
         ' zb: isWebRemoteLoginAllowed("onlineuser","123","192.168.1.1")
@@ -359,22 +370,25 @@ Public Class CBenutzerVerwaltung
             Else
                 CheckforUpdate()    ' on harddisk
                 For Each Benutzer As CBenutzer In m_Benutzer
-                    If Benutzer.Benutzername.ToLower = Username.ToLower Then
+                    If Not Benutzer.Benutzername Is Nothing AndAlso Benutzer.Benutzername.ToLower = Username.ToLower Then
                         If Benutzer.BenutzerAccountAktiv = False Then
                             Dim HinWeis As frmBenutzerverwaltungHinWeis = New frmBenutzerverwaltungHinWeis
                             HinWeis.SetModus(2)
                             HinWeis.ShowDialog()
+                            HinWeis.Dispose()
                         End If
                         Return Benutzer.BenutzerAccountAktiv
                     End If
                 Next
             End If
         Catch ex As Exception
+            MsgBox("error benutzeraktiv" & vbCr & ex.ToString)
         End Try
     End Function
     Public Function AnmeldenOhnePW(ByVal Username As String) As Boolean
         Dim Userfound As Boolean = False
         Dim iUserNr As Integer = 1
+        SyncLock m_objLoginLock
         Try
             If Not LDAP Then
                 CheckforUpdate()    ' on harddisk
@@ -418,10 +432,12 @@ Public Class CBenutzerVerwaltung
         Catch ex As Exception
             MsgBox("error anmelden" & vbCr & ex.ToString)
         End Try
+        End SyncLock
     End Function
     Public Function Anmelden(ByVal Username As String, ByVal Passwort As String) As Boolean
         Dim Userfound As Boolean = False
         Dim iUserNr As Integer = 1
+        SyncLock m_objLoginLock
         Try
             If Not LDAP Then
                 CheckforUpdate()    ' on harddisk
@@ -468,12 +484,8 @@ Public Class CBenutzerVerwaltung
                 End If
             End If
             If Userfound = False Then
-                Dim HinWeis As New frmBenutzerverwaltungHinWeis
-                HinWeis.SetModus(1)
-                HinWeis.ShowDialog()
-                HinWeis.Dispose()
-                HinWeis = Nothing
-                Return False
+                ' Hinweis erst nach der Sperre (s.u.), damit Timer und Script nicht auf den Dialog warten
+                Exit Try
             End If
             m_iBenutzerNr = m_AktuellerUser.Benutzernummer
             If Userfound Then
@@ -490,7 +502,15 @@ Public Class CBenutzerVerwaltung
             Return Userfound
         Catch ex As Exception
             MsgBox("error anmelden" & vbCr & ex.ToString)
+            Return False
         End Try
+        End SyncLock
+        Dim HinWeis As New frmBenutzerverwaltungHinWeis
+        HinWeis.SetModus(1)
+        HinWeis.ShowDialog()
+        HinWeis.Dispose()
+        HinWeis = Nothing
+        Return False
     End Function
 
     Private Function CheckPWComplexity(ByVal pw As String) As Integer
@@ -605,6 +625,7 @@ Public Class CBenutzerVerwaltung
                         Dim HinWeis As frmBenutzerverwaltungHinWeis = New frmBenutzerverwaltungHinWeis
                         HinWeis.SetModus(2)
                         HinWeis.ShowDialog()
+                        HinWeis.Dispose()
                         Return False
                     End If
                     If CodeComplexity = 0 Then
@@ -615,6 +636,7 @@ Public Class CBenutzerVerwaltung
                             Dim HinWeis As frmBenutzerverwaltungHinWeis = New frmBenutzerverwaltungHinWeis
                             HinWeis.SetModus(1)
                             HinWeis.ShowDialog()
+                            HinWeis.Dispose()
                             Return False
                         End If
                     Else
@@ -626,6 +648,7 @@ Public Class CBenutzerVerwaltung
                             Dim HinWeis As frmBenutzerverwaltungHinWeis = New frmBenutzerverwaltungHinWeis
                             HinWeis.SetModus(1)
                             HinWeis.ShowDialog()
+                            HinWeis.Dispose()
                             Return False
                         End If
                     End If
@@ -1192,7 +1215,7 @@ Public Class CBenutzerVerwaltung
 
                 ' ****     Add Minimum length of User Password + CodeExpiration       **** 
                 wert = DateiIn.ReadLine()
-                If wert.Length > 0 Then
+                If Not wert Is Nothing AndAlso wert.Length > 0 Then
                     wert = DeHex(wert)
                     If wert <> "" Then
 
@@ -1201,14 +1224,14 @@ Public Class CBenutzerVerwaltung
                     End If
                 End If
                 wert = DateiIn.ReadLine()
-                If wert.Length > 0 Then
+                If Not wert Is Nothing AndAlso wert.Length > 0 Then
                     wert = DeHex(wert)
                     If wert <> "" Then
                         Me.CodeExpiration = Val(wert)
                     End If
                 End If
                 wert = DateiIn.ReadLine()
-                If wert.Length > 0 Then
+                If Not wert Is Nothing AndAlso wert.Length > 0 Then
                     wert = DeHex(wert)
                     If wert <> "" Then
                         Me.CodeComplexity = Val(wert)
@@ -1645,8 +1668,8 @@ Public Class CBenutzerVerwaltung
                     fs.Read(Buffer, 0, Buffer.Length)
                     ' bitmask web-remote login allowed
                     For IDx = 1 To Math.Min(32, Buffer.Length - 1)
-                        If Buffer(IDx) > 0 AndAlso Me.m_Benutzer(IDx) Is Nothing = False Then
-                            Me.m_Benutzer(IDx).WebRemoteLoginAllowed = True
+                        If Me.m_Benutzer(IDx) Is Nothing = False Then
+                            Me.m_Benutzer(IDx).WebRemoteLoginAllowed = Buffer(IDx) > 0
                         End If
                     Next
                 End If
