@@ -138,12 +138,12 @@ Public Class CChart
 
 #Region "public sub / function"
     ''' <summary>
-    ''' Upper bound, so each array below has 257 slots.
+    ''' Upper bound, so each value array below has 257 slots; vdfBCK holds two words per slot.
     ''' </summary>
     Private Const MaxMesswertAnzahl As Integer = 256
     Private MessWerte(MaxMesswertAnzahl) As Double '256 Messwerte
     Private PercentValues(MaxMesswertAnzahl) As Double
-    Private vdfBCK(MaxMesswertAnzahl) As Short
+    Private vdfBCK(2 * MaxMesswertAnzahl + 1) As Short
     Private MaxMessWert As Double
     Private GesamtWert As Double
     Private MesswertAnzahl As Integer
@@ -201,13 +201,13 @@ Public Class CChart
 
             If bl_Nusched Then
                 ' Change detection on the raw 16-bit words. vdfBCK keeps the last word seen at
-                ' each array position, so a change in any word, even of a 32-bit value, triggers a
-                ' recompute.
+                ' each position counted from ArrayItem, so a change in any word, even of a 32-bit
+                ' value, triggers a recompute.
                 For i = ArrayItem To ArrayItem + CInt(PVADResse.BitAnzahl / 16) - 1
                     Dim b As Short
                     b = ReadArrayItem(PVADResse.GR, PVADResse.PV, i)
-                    If vdfBCK(i) <> b Then
-                        vdfBCK(i) = b
+                    If vdfBCK(i - ArrayItem) <> b Then
+                        vdfBCK(i - ArrayItem) = b
                         bNuwerte = True
                     End If
                 Next ' i
@@ -222,7 +222,7 @@ Public Class CChart
                         For i = ArrayItem To ArrayItem + CInt(PVADResse.BitAnzahl / 16) - 1
                             ' Only elements inside the array are read. The others keep their
                             ' previous MessWerte entry but are still counted and clamped.
-                            If i < GetArraylength(PVADResse.GR, PVADResse.PV) - 1 Then
+                            If i < GetArraylength(PVADResse.GR, PVADResse.PV) Then
                                 MessWerte(i1) = ReadArrayItem(PVADResse.GR, PVADResse.PV, i)
                             End If
                             If MessWerte(i1) < 0 Then MessWerte(i1) = 0
@@ -236,7 +236,7 @@ Public Class CChart
                         ' Two words per value, low word first; i counts words and i1 counts
                         ' values.
                         For i = ArrayItem To ArrayItem + CInt(PVADResse.BitAnzahl / 16) - 1 Step 2
-                            If i < GetArraylength(PVADResse.GR, PVADResse.PV) - 2 Then
+                            If i < GetArraylength(PVADResse.GR, PVADResse.PV) - 1 Then
                                 IntAdrLo = ReadArrayItem(PVADResse.GR, PVADResse.PV, i)
                                 IntAdrHi = ReadArrayItem(PVADResse.GR, PVADResse.PV, i + 1)
                                 MessWerte(i1) = Int16ToInt32(Int32, IntAdrLo, IntAdrHi)
@@ -249,7 +249,7 @@ Public Class CChart
                         Dim RealAdrLo As Short
                         Dim RealAdrHi As Short
                         For i = ArrayItem To ArrayItem + CInt(PVADResse.BitAnzahl / 16) - 1 Step 2
-                            If i < GetArraylength(PVADResse.GR, PVADResse.PV) - 2 Then
+                            If i < GetArraylength(PVADResse.GR, PVADResse.PV) - 1 Then
                                 RealAdrLo = ReadArrayItem(PVADResse.GR, PVADResse.PV, i)
                                 RealAdrHi = ReadArrayItem(PVADResse.GR, PVADResse.PV, i + 1)
                                 MessWerte(i1) = Int16ToSingle(RealAdrLo, RealAdrHi)
@@ -268,7 +268,7 @@ Public Class CChart
                 dummyAdr.BitAnzahl = 16
                 Dim b As Short
 
-                For i = 0 To CInt(PVADResse.BitAnzahl / 16) - 1 'sizeof INT!!!!
+                For i = 0 To Math.Min(CInt(PVADResse.BitAnzahl / 16), vdfBCK.Length) - 1 'sizeof INT!!!!
                     b = LesePV16(dummyAdr)
                     If vdfBCK(i) <> b Then
                         vdfBCK(i) = b
@@ -359,11 +359,12 @@ SWWert:
     ''' labels and the method returns after them.
     ''' </summary>
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
+        Dim g As Graphics = Nothing
+        Dim MyFont As Font = Nothing
         Try
             If Clear_Active Then Exit Sub
             If Not m_Aktualisieren Then Exit Sub
 
-            Dim g As Graphics
             Dim Druck As Boolean
 
             Druck = False
@@ -426,7 +427,6 @@ SWWert:
             Dim WinkelDifferenz As Single
             Dim Farbe As System.Drawing.Color
             Dim MeinPen As Pen
-            Dim MyFont As Font
 
 
             ' Farben layout: 0 is the background, 1 the foreground and label colour, and 2 to 15
@@ -446,22 +446,22 @@ SWWert:
                     Case _CHART_TYP.Bar_Left_to_Right
                         'Grid Vertikal links nach rechts
                         For i = 0 To Width Step 20
-                            g.DrawLine(New Pen(ForeColor), i, 0, i, Height)
+                            g.DrawLine(Merke(New Pen(ForeColor)), i, 0, i, Height)
                         Next i
                     Case _CHART_TYP.Bar_Right_to_Left
                         'Grid Vertikal rechts nach links
                         For i = Width - 1 To 0 Step -20
-                            g.DrawLine(New Pen(ForeColor), i, 0, i, Height)
+                            g.DrawLine(Merke(New Pen(ForeColor)), i, 0, i, Height)
                         Next i
                     Case _CHART_TYP.Bar_Bottom_to_Top
                         'Grid Horizontal unten nach oben
                         For j = Height - 1 To 0 Step -20
-                            g.DrawLine(New Pen(ForeColor), 0, j, Width, j)
+                            g.DrawLine(Merke(New Pen(ForeColor)), 0, j, Width, j)
                         Next j
                     Case _CHART_TYP.Bar_Top_to_Bottom
                         'Grid Horizontal oben nach unten
                         For j = 0 To Height Step 20
-                            g.DrawLine(New Pen(ForeColor), 0, j, Width, j)
+                            g.DrawLine(Merke(New Pen(ForeColor)), 0, j, Width, j)
                         Next j
                 End Select
             End If
@@ -469,7 +469,7 @@ SWWert:
                 Case _CHART_TYP.Pie
                     If MesswertAnzahl > 0 Then
 
-                        MeinPen = New Pen(ForeColor, 1)
+                        MeinPen = Merke(New Pen(ForeColor, 1))
                         If Not Transparent Then
                             ' Cleared only when opaque and without effects. Otherwise the image
                             ' from DrawEffect or the copied parent background stays under the
@@ -493,12 +493,12 @@ SWWert:
                                 r1 = CInt(Me.Width / 2) - 5
                             Else
                             End If
-                            FillPie(g, New SolidBrush(Farben(1)), x1, y1, r1, 0, 360)
+                            FillPie(g, Merke(New SolidBrush(Farben(1))), x1, y1, r1, 0, 360)
 
                             x1 = (Me.Width / 2)
                             y1 = CInt(Me.Height / 2) - 1
                             r1 = CInt(Me.Width / 2) - 5
-                            FillPie(g, New SolidBrush(Farbe), x1, y1, r1, 0, 360)
+                            FillPie(g, Merke(New SolidBrush(Farbe)), x1, y1, r1, 0, 360)
                         Else
                             For i = 0 To MesswertAnzahl - 1
                                 Dim Perc As Double
@@ -522,7 +522,7 @@ SWWert:
                                     r1 = CInt(Me.Width / 2) - 5
                                 Else
                                 End If
-                                FillPie(g, New SolidBrush(Farbe), x1, y1, r1, WinkelAnfang, WinkelDifferenz + WinkelAnfang)
+                                FillPie(g, Merke(New SolidBrush(Farbe)), x1, y1, r1, WinkelAnfang, WinkelDifferenz + WinkelAnfang)
                                 ' Each slice starts 0.1° before the previous one ended, so
                                 ' neighbouring polygons overlap and leave no seam. Example: with
                                 ' two 25 % slices, the second spans 89.9° to 179.9°.
@@ -543,7 +543,7 @@ SWWert:
                                 j = i Mod 14
                                 Farbe = Farben(2 + j)
 
-                                FillPie(g, New SolidBrush(Farbe), CInt(Me.Width / 2), CInt(Me.Height / 2) - 1, CInt(Me.Width / 2) - 5, WinkelAnfang, WinkelDifferenz + WinkelAnfang)
+                                FillPie(g, Merke(New SolidBrush(Farbe)), CInt(Me.Width / 2), CInt(Me.Height / 2) - 1, CInt(Me.Width / 2) - 5, WinkelAnfang, WinkelDifferenz + WinkelAnfang)
                                 WinkelAnfang += CSng(WinkelDifferenz - 0.1)
                             Next i
                         End If
@@ -592,9 +592,9 @@ SWWert:
                                 If (MessWerte(i) <> 0 And GesamtWert > 0) Or (GesamtWert = 0) Then
                                     If MessWerte(i) = 0 And GesamtWert = 0 Then
                                         j = i Mod 14
-                                        g.FillRectangle(New SolidBrush(Farben(2 + j)), x1 - 4, y1 - 3, 4, 4)
+                                        g.FillRectangle(Merke(New SolidBrush(Farben(2 + j))), x1 - 4, y1 - 3, 4, 4)
                                     End If
-                                    g.DrawString(s, MyFont, New SolidBrush(ForeColor), x1, y1)
+                                    g.DrawString(s, MyFont, Merke(New SolidBrush(ForeColor)), x1, y1)
                                 End If
                                 WinkelAnfang += CSng(WinkelDifferenz - 0.1)
                             Next i
@@ -602,7 +602,7 @@ SWWert:
                     End If
                 Case _CHART_TYP.Ring
                     If MesswertAnzahl > 0 Then
-                        MeinPen = New Pen(ForeColor, 1)
+                        MeinPen = Merke(New Pen(ForeColor, 1))
                         If Not Transparent Then
                             If Effects = 0 Then g.Clear(BackColor)
                         End If
@@ -624,12 +624,12 @@ SWWert:
                             Else
                             End If
                             ' Same zero-total disc as the pie, drawn as a ring.
-                            FillRingPie(g, New SolidBrush(Farben(1)), x1, y1, r1, 0, 360)
+                            FillRingPie(g, Merke(New SolidBrush(Farben(1))), x1, y1, r1, 0, 360)
 
                             x1 = (Me.Width / 2)
                             y1 = (Me.Height / 2)
                             r1 = CInt(Me.Width / 2) - 5
-                            FillRingPie(g, New SolidBrush(Farbe), x1, y1, r1, 0, 360)
+                            FillRingPie(g, Merke(New SolidBrush(Farbe)), x1, y1, r1, 0, 360)
                         Else
                             For i = 0 To MesswertAnzahl - 1
                                 Dim Perc As Double
@@ -650,7 +650,7 @@ SWWert:
                                     r1 = CInt(Me.Width / 2) - 5
                                 Else
                                 End If
-                                FillRingPie(g, New SolidBrush(Farbe), x1, y1, r1, WinkelAnfang, WinkelDifferenz + WinkelAnfang)
+                                FillRingPie(g, Merke(New SolidBrush(Farbe)), x1, y1, r1, WinkelAnfang, WinkelDifferenz + WinkelAnfang)
                                 WinkelAnfang += CSng(WinkelDifferenz - 0.1)
                             Next i
 
@@ -661,7 +661,7 @@ SWWert:
                                 WinkelDifferenz = 360 * CSng(PercentValues(i) / 100)
                                 j = i Mod 14
                                 Farbe = Farben(2 + j)
-                                FillRingPie(g, New SolidBrush(Farbe), CInt(Me.Width / 2), CInt(Me.Height / 2), CInt(Me.Width / 2) - 5, WinkelAnfang, WinkelDifferenz + WinkelAnfang)
+                                FillRingPie(g, Merke(New SolidBrush(Farbe)), CInt(Me.Width / 2), CInt(Me.Height / 2), CInt(Me.Width / 2) - 5, WinkelAnfang, WinkelDifferenz + WinkelAnfang)
                                 WinkelAnfang += CSng(WinkelDifferenz - 0.1)
                             Next i
                         End If
@@ -703,9 +703,9 @@ SWWert:
                                 If (MessWerte(i) <> 0 And GesamtWert > 0) Or (GesamtWert = 0) Then
                                     If MessWerte(i) = 0 And GesamtWert = 0 Then
                                         j = i Mod 14
-                                        g.FillRectangle(New SolidBrush(Farben(2 + j)), x1 - 4, y1 - 3, 4, 4)
+                                        g.FillRectangle(Merke(New SolidBrush(Farben(2 + j))), x1 - 4, y1 - 3, 4, 4)
                                     End If
-                                    g.DrawString(s, MyFont, New SolidBrush(Farben(1)), x1, y1)
+                                    g.DrawString(s, MyFont, Merke(New SolidBrush(Farben(1))), x1, y1)
                                 End If
                                 WinkelAnfang += CSng(WinkelDifferenz - 0.1)
                             Next i
@@ -755,7 +755,7 @@ SWWert:
                             Dim orgColor As Color = Farben(2 + j)
                             Dim shadowColor As Color = Color.FromArgb(orgColor.R / 2, orgColor.G / 2, orgColor.B / 2)
                             If Effects = 0 Then
-                                g.FillRectangle(New SolidBrush(orgColor), r)
+                                g.FillRectangle(Merke(New SolidBrush(orgColor)), r)
                             Else
                                 FillEffectRectangle(g, r, orgColor, BackColor, Effects, CHART_TYP)
                             End If
@@ -857,10 +857,10 @@ SWWert:
                                 If (MessWerte(i) <> 0 And GesamtWert > 0) Or (GesamtWert = 0) Then
                                     If MessWerte(i) = 0 And GesamtWert = 0 Then
                                         j = i Mod 14
-                                        g.FillRectangle(New SolidBrush(Farben(2 + j)), X_Anfang - 4, Y_Anfang - 3, 4, 4)
+                                        g.FillRectangle(Merke(New SolidBrush(Farben(2 + j))), X_Anfang - 4, Y_Anfang - 3, 4, 4)
                                     End If
                                     If Winkel = 0 Then
-                                        g.DrawString(s, MyFont, New SolidBrush(ForeColor), X_Anfang, Y_Anfang)
+                                        g.DrawString(s, MyFont, Merke(New SolidBrush(ForeColor)), X_Anfang, Y_Anfang)
                                     Else
                                         Dim tx As Integer
                                         Dim ty As Integer
@@ -932,7 +932,7 @@ SWWert:
                                         Case _CHART_TYP.Bar_Bottom_to_Top
                                             o = Me.Height - 4
                                         Case _CHART_TYP.Bar_Top_to_Bottom
-                                            o = 4
+                                            Einz_Y_h = 3
                                     End Select
                                     t = 1
                                 End If
@@ -947,14 +947,14 @@ SWWert:
                                 j = i Mod 14
                                 orgColor = Farben(2 + j)
                                 If Effects = 0 Then
-                                    g.FillRectangle(New SolidBrush(orgColor), r)
+                                    g.FillRectangle(Merke(New SolidBrush(orgColor)), r)
                                 Else
                                     FillEffectRectangle(g, r, orgColor, BackColor, Effects, CHART_TYP)
                                 End If
 
                                 ' The outline is drawn only when Rounded is 0.
                                 If Rounded = 0 Then
-                                    g.DrawRectangle(New Pen(ForeColor), r)
+                                    g.DrawRectangle(Merke(New Pen(ForeColor)), r)
                                 End If
                             End If
                             Einz_Y_h_pos = (Einz_Y_h_pos + Einz_X_b)
@@ -1042,14 +1042,16 @@ SWWert:
                                         ' absent.
                                         If MessWerte(i) = 0 Then
                                             j = i Mod 14
-                                            g.FillRectangle(New SolidBrush(Farben(2 + j)), x - 4, y - 3, 4, 4)
+                                            g.FillRectangle(Merke(New SolidBrush(Farben(2 + j))), x - 4, y - 3, 4, 4)
                                         End If
-                                        g.DrawString(s, MyFont, New SolidBrush(ForeColor), x, y)
+                                        g.DrawString(s, MyFont, Merke(New SolidBrush(ForeColor)), x, y)
                                     End If
                                 Else
                                     Dim tx As Integer
                                     Dim ty As Integer
                                     Dim hWnd As New System.IntPtr
+                                    Dim Anteil As Double = 0
+                                    If MaxMessWert <> 0 Then Anteil = MessWerte(i) / MaxMessWert
 
                                     Select Case CHART_TYP
                                         Case _CHART_TYP.Bar_Bottom_to_Top
@@ -1064,12 +1066,12 @@ SWWert:
 
                                                     ' Rotated labels derive their position from value /
                                                     ' maximum × Height, the same scale as the columns.
-                                                    ty = CInt(MessWerte(i) / MaxMessWert * Me.Height) - 1
+                                                    ty = CInt(Anteil * Me.Height) - 1
                                                     ty = (Me.Height - ty) + CInt(MeasureString.Height)
                                                 Case 3
                                                     tx = Einz_Y_h_pos + CInt((Einz_X_b + MeasureString.Height) / 2)
 
-                                                    ty = Me.Height - CInt(MessWerte(i) / MaxMessWert * Me.Height)
+                                                    ty = Me.Height - CInt(Anteil * Me.Height)
                                                     If ty < 0 Then ty = 0
                                                     If ty + MeasureString.Width > Me.Height Then ty = Me.Height - CInt(MeasureString.Width)
                                             End Select
@@ -1077,14 +1079,14 @@ SWWert:
                                             Select Case Winkel
                                                 Case 1
                                                     tx = Einz_Y_h_pos + CInt((Einz_X_b - MeasureString.Height) / 2)
-                                                    ty = CInt(MessWerte(i) / MaxMessWert * Me.Height) - 1
+                                                    ty = CInt(Anteil * Me.Height) - 1
                                                     If ty - MeasureString.Width < 1 Then ty = MeasureString.Width
                                                 Case 2
                                                     tx = Einz_Y_h_pos + Einz_X_b - CInt((Einz_X_b - MeasureString.Width) / 2)
-                                                    ty = CInt(MessWerte(i) / MaxMessWert * Me.Height) - 1
+                                                    ty = CInt(Anteil * Me.Height) - 1
                                                 Case 3
                                                     tx = Einz_Y_h_pos + CInt((Einz_X_b + MeasureString.Height) / 2)
-                                                    ty = CInt(MessWerte(i) / MaxMessWert * Me.Height) - 1
+                                                    ty = CInt(Anteil * Me.Height) - 1
                                                     ty -= CInt(MeasureString.Width)
                                                     If ty < 0 Then ty = 0
                                             End Select
@@ -1092,7 +1094,7 @@ SWWert:
                                     If (MessWerte(i) <> 0 And GesamtWert > 0) Or (GesamtWert = 0) Then
                                         If MessWerte(i) = 0 Then
                                             j = i Mod 14
-                                            g.FillRectangle(New SolidBrush(Farben(2 + j)), tx - 4, ty - 3, 4, 4)
+                                            g.FillRectangle(Merke(New SolidBrush(Farben(2 + j))), tx - 4, ty - 3, 4, 4)
                                         End If
                                         '' Ausgabe
                                         hWnd = IntPtr.Zero
@@ -1167,12 +1169,12 @@ SWWert:
                                 j = i Mod 14
                                 orgColor = Farben(2 + j)
                                 If Effects = 0 Then
-                                    g.FillRectangle(New SolidBrush(orgColor), r)
+                                    g.FillRectangle(Merke(New SolidBrush(orgColor)), r)
                                 Else
                                     FillEffectRectangle(g, r, orgColor, BackColor, Effects, CHART_TYP)
                                 End If
                                 If Rounded = 0 Then
-                                    g.DrawRectangle(New Pen(ForeColor), r)
+                                    g.DrawRectangle(Merke(New Pen(ForeColor)), r)
                                 End If
                             End If
                             Einz_X_r_pos = (Einz_X_r_pos + Einz_Y_b)
@@ -1242,9 +1244,9 @@ SWWert:
                                 If (MessWerte(i) <> 0 And GesamtWert > 0) Or (GesamtWert = 0) Then
                                     If MessWerte(i) = 0 And GesamtWert = 0 Then
                                         j = i Mod 14
-                                        g.FillRectangle(New SolidBrush(Farben(2 + j)), x - 4, y - 3, 4, 4)
+                                        g.FillRectangle(Merke(New SolidBrush(Farben(2 + j))), x - 4, y - 3, 4, 4)
                                     End If
-                                    g.DrawString(s, MyFont, New SolidBrush(ForeColor), x, y)
+                                    g.DrawString(s, MyFont, Merke(New SolidBrush(ForeColor)), x, y)
                                 End If
                                 Einz_X_r_pos = (Einz_X_r_pos + Einz_Y_b)
                             Next
@@ -1252,6 +1254,7 @@ SWWert:
                     End If
             End Select
             If MyFont IsNot Nothing Then
+                MyFont.Dispose()
                 MyFont = Nothing
             End If
             ' Overlays are drawn last so they cover the chart, and are included in the single copy
@@ -1280,6 +1283,13 @@ SWBeenden:
             s = ex.ToString
             s = s
 
+        Finally
+            For Each o As IDisposable In m_GdiObjekte
+                o.Dispose()
+            Next
+            m_GdiObjekte.Clear()
+            If MyFont IsNot Nothing Then MyFont.Dispose()
+            If g IsNot Nothing Then g.Dispose()
         End Try
     End Sub
 #End Region
@@ -1420,8 +1430,8 @@ SWBeenden:
                         Gradient(g, x, y + CInt(h / 3 * 2), w, CInt(h / 3), BrightnessColor(fCol, 80), bCol, 0)
                     Case 3, 4, 5
                         'von links nach rechts
-                        Gradient(g, x, y, CInt(w / 3), y + h, bCol, BrightnessColor(fCol, 80), 1)
-                        Gradient(g, x + CInt(w / 3), y, CInt(w / 3 * 2), h, BrightnessColor(fCol, 80), bCol, 1)
+                        Gradient(g, x, y, CInt(w / 3), h, bCol, BrightnessColor(fCol, 80), 1)
+                        Gradient(g, x + CInt(w / 3 * 2), y, CInt(w / 3), h, BrightnessColor(fCol, 80), bCol, 1)
                 End Select
             Case FieldEffect.Metallic_2
                 ' Special colours need four colours from GetColors, one pair per half; with fewer,
@@ -1447,6 +1457,7 @@ SWBeenden:
                     Else
                         Dim mybrush As New System.Drawing.SolidBrush(fCol)
                         g.FillRectangle(mybrush, MyRect)
+                        mybrush.Dispose()
                     End If
                     c = Nothing
                 Else
@@ -1590,6 +1601,11 @@ SWBeenden:
                 g.Clear(bCol)
 
         End Select
+    End Function
+    Private m_GdiObjekte As New System.Collections.Generic.List(Of IDisposable)
+    Private Function Merke(Of T As IDisposable)(ByVal o As T) As T
+        m_GdiObjekte.Add(o)
+        Return o
     End Function
     ''' <summary>
     ''' Fills a pie slice as a polygon: the centre, one arc point per whole degree from StartGrad,
