@@ -278,7 +278,6 @@ Public Class CDatum
                 Dim sprachIndex As Integer = Projekt.AktuelleSprache
                 If sprachIndex > 2 Then sprachIndex = 2
 
-                sprachIndex = 0
                 pr_name = m_Schriftarten(sprachIndex)
 
                 If (m_TextParameter(sprachIndex) And 1) <> 0 Then box_style = FontStyle.Bold
@@ -288,12 +287,12 @@ Public Class CDatum
                 schrift = New Font(pr_name, m_Schriftgrößen(sprachIndex), box_style)
             Else
                 ' Schriftart aus der externen Liste
-                pr_name = CStr(ModGlobal.glbFieldFontList(FieldFontEx(0).FontNR))
-                If (FieldFontEx(0).FontParameter And 1) <> 0 Then box_style = FontStyle.Bold
-                If (FieldFontEx(0).FontParameter And 2) <> 0 Then box_style = box_style Or FontStyle.Italic
-                If (FieldFontEx(0).FontParameter And 4) <> 0 Then box_style = box_style Or FontStyle.Strikeout
-                If (FieldFontEx(0).FontParameter And 8) <> 0 Then box_style = box_style Or FontStyle.Underline
-                schrift = New Font(pr_name, FieldFontEx(0).FontSize, box_style)
+                pr_name = CStr(ModGlobal.glbFieldFontList(FieldFontEx(Projekt.AktuelleSprache).FontNR))
+                If (FieldFontEx(Projekt.AktuelleSprache).FontParameter And 1) <> 0 Then box_style = FontStyle.Bold
+                If (FieldFontEx(Projekt.AktuelleSprache).FontParameter And 2) <> 0 Then box_style = box_style Or FontStyle.Italic
+                If (FieldFontEx(Projekt.AktuelleSprache).FontParameter And 4) <> 0 Then box_style = box_style Or FontStyle.Strikeout
+                If (FieldFontEx(Projekt.AktuelleSprache).FontParameter And 8) <> 0 Then box_style = box_style Or FontStyle.Underline
+                schrift = New Font(pr_name, FieldFontEx(Projekt.AktuelleSprache).FontSize, box_style)
             End If
         Catch
             schrift = Nothing
@@ -326,8 +325,6 @@ Public Class CDatum
                 Dim sprachIndex As Integer = Projekt.AktuelleSprache
                 If sprachIndex > 2 Then sprachIndex = 2
 
-                sprachIndex = 0
-
                 If (m_TextParameter(sprachIndex) And 1) <> 0 Then box_style = FontStyle.Bold
                 If (m_TextParameter(sprachIndex) And 2) <> 0 Then box_style = box_style Or FontStyle.Italic
                 If (m_TextParameter(sprachIndex) And 4) <> 0 Then box_style = box_style Or FontStyle.Strikeout
@@ -335,11 +332,11 @@ Public Class CDatum
                 schrift = New Font(pr_name, m_Schriftgrößen(sprachIndex), box_style)
             Else
                 ' Schriftart aus der externen Liste
-                If (FieldFontEx(0).FontParameter And 1) <> 0 Then box_style = FontStyle.Bold
-                If (FieldFontEx(0).FontParameter And 2) <> 0 Then box_style = box_style Or FontStyle.Italic
-                If (FieldFontEx(0).FontParameter And 4) <> 0 Then box_style = box_style Or FontStyle.Strikeout
-                If (FieldFontEx(0).FontParameter And 8) <> 0 Then box_style = box_style Or FontStyle.Underline
-                schrift = New Font(pr_name, FieldFontEx(0).FontSize, box_style)
+                If (FieldFontEx(Projekt.AktuelleSprache).FontParameter And 1) <> 0 Then box_style = FontStyle.Bold
+                If (FieldFontEx(Projekt.AktuelleSprache).FontParameter And 2) <> 0 Then box_style = box_style Or FontStyle.Italic
+                If (FieldFontEx(Projekt.AktuelleSprache).FontParameter And 4) <> 0 Then box_style = box_style Or FontStyle.Strikeout
+                If (FieldFontEx(Projekt.AktuelleSprache).FontParameter And 8) <> 0 Then box_style = box_style Or FontStyle.Underline
+                schrift = New Font(pr_name, FieldFontEx(Projekt.AktuelleSprache).FontSize, box_style)
             End If
         Catch
             schrift = Nothing
@@ -371,7 +368,7 @@ Public Class CDatum
         Try
             ' Rounded fields are not drawn into the parent bitmap.
             If (Rounded > 0) Then Exit Sub
-            Dim g As Drawing.Graphics = Drawing.Graphics.FromImage(m_Bitmap)
+            Using g As Drawing.Graphics = Drawing.Graphics.FromImage(m_Bitmap)
             ForeColor = Vordergrundfarbe
             BackColor = Hintergrundfarbe
 
@@ -421,9 +418,13 @@ Public Class CDatum
                 End If
 
                 Dim zeichenfont As Font = HoleSchriftart()
+                If zeichenfont Is Nothing Then
+                    zeichenfont = HoleErsatzSchriftart()
+                End If
                 ModGlobal.DrawStringWordWrapped(g, anzeigeText, x, y, w, h, ForeColor, zeichenfont, 2)
                 zeichenfont.Dispose()
             End If
+            End Using
         Catch
         End Try
 
