@@ -514,6 +514,7 @@ Public Class CAufruf
                 End If
             End If
 
+            gr.Dispose()
         Catch ex As Exception
         End Try
     End Sub

@@ -447,6 +447,13 @@ Public Class CDezimal
 
     End Function
 
+    Private Function VorkommaAuffüllen(ByVal strZahl As String, ByVal iBreite As Integer) As String
+        If strZahl.StartsWith("-") Then
+            Return "-" & strZahl.Substring(1).PadLeft(iBreite - 1, "0"c)
+        End If
+        Return strZahl.PadLeft(iBreite, "0"c)
+    End Function
+
     Public Sub BlinkzustandWechseln()
         m_BlinkZustand = Not m_BlinkZustand
         Invalidate()
@@ -468,6 +475,7 @@ Public Class CDezimal
 
 
     Public Sub PaintParent(ByRef m_Bitmap As Bitmap)
+        Dim g As Graphics = Nothing
         Try
             Me.Aktualisieren()
             ' Rounded fields are not drawn here, but Aktualisieren has already run for them.
@@ -479,7 +487,7 @@ Public Class CDezimal
 
             ' This draws in parent coordinates (Left, Top). Any exception ends the drawing without
             ' notice.
-            Dim g As Graphics = Graphics.FromImage(m_Bitmap)
+            g = Graphics.FromImage(m_Bitmap)
             Dim iHintergrundNr As Integer = 0
 
             If Me.m_MaxGWErreicht Then
@@ -595,7 +603,7 @@ Public Class CDezimal
 
         Catch
         Finally
-
+            If Not g Is Nothing Then g.Dispose()
         End Try
 
 
@@ -642,6 +650,7 @@ Public Class CDezimal
 
             ' Außengraphik gewechselt
             If (m_bmpOff.Width <> Me.ClientSize.Width) Or (m_bmpOff.Height <> Me.ClientSize.Height) Then
+                If Not gOff Is Nothing Then gOff.Dispose()
                 m_bmpOff.Dispose()
                 m_bmpOff = Nothing
                 Try
@@ -796,7 +805,7 @@ Public Class CDezimal
             ' In the rotated case, the bitmap goes to the screen first. CFont.DrawTextExt then
             ' draws the text, turned by TextWinkel quarter turns (1 gives 90 degrees, 3 gives
             ' 270).
-            e.Graphics.DrawImage(m_bmpOff, 0, 0)
+            If Not m_bmpOff Is Nothing Then e.Graphics.DrawImage(m_bmpOff, 0, 0)
             Dim hdc As IntPtr = IntPtr.Zero
             hdc = GetHwnd(Me)
             CFont.DrawTextExt(gOff, hdc, strAnzeige, Me.GetFontName, Me.GetFontSize, Me.GetFontStyle, Me.GetForeColor, TextWinkel * 90, x, y, wdth, hght, iAusrichtung)
@@ -844,7 +853,7 @@ Public Class CDezimal
                     End If
                 End If
             End If
-            e.Graphics.DrawImage(m_bmpOff, 0, 0)
+            If Not m_bmpOff Is Nothing Then e.Graphics.DrawImage(m_bmpOff, 0, 0)
         End If
 
 
@@ -1008,8 +1017,10 @@ Public Class CDezimal
                 ' through to the Double path below.
                 Select Case Me.Darstellung
                     Case 0, 2
-                        ' Here the limits are compared with the raw, unscaled reading. This path
-                        ' only sets the flags, so a flag set on an earlier call stays set.
+                        ' Here the limits are compared with the raw, unscaled reading. Both flags
+                        ' are cleared first, then set from the current reading.
+                        m_MaxGWErreicht = False
+                        m_MinGWErreicht = False
                         If Me.m_MaxGWAdr.BitAnzahl > 0 And lAdresse > lWertMaximumGW Then
                             m_MaxGWErreicht = True
                             m_MinGWErreicht = False
@@ -1047,12 +1058,12 @@ Public Class CDezimal
                         Else
 
                         End If
-                        If Me.MaxAdresse.BitAnzahl > 0 Then
+                        If Me.MaxAdresse.BitAnzahl > 0 AndAlso Not Funktion = 2 Then
                             If B > E Then
                                 B = E
                             End If
                         End If
-                        If Me.MinAdresse.BitAnzahl > 0 Then
+                        If Me.MinAdresse.BitAnzahl > 0 AndAlso Not Funktion = 2 Then
                             If B < D Then
                                 B = D
                             End If
@@ -1074,7 +1085,7 @@ Public Class CDezimal
                         m_strAnzeige = B.ToString
                         If m_Vorkommastellen >= 1 Then
                             If m_strAnzeige.Length < m_Vorkommastellen Then
-                                m_strAnzeige = m_strAnzeige.PadLeft(m_Vorkommastellen, "0"c)
+                                m_strAnzeige = VorkommaAuffüllen(m_strAnzeige, m_Vorkommastellen)
                             End If
                         End If
                         ' This returns before m_bInitialized is set and before Invalidate. While
@@ -1383,7 +1394,7 @@ Public Class CDezimal
 
                     'Vorkommastellen
                     If (alleVorkommastellen.ToString.Length < m_Vorkommastellen) Then
-                        m_strAnzeige = m_strAnzeige & alleVorkommastellen.ToString.PadLeft(m_Vorkommastellen, "0"c)
+                        m_strAnzeige = m_strAnzeige & VorkommaAuffüllen(alleVorkommastellen.ToString, m_Vorkommastellen)
                     Else
                         m_strAnzeige = m_strAnzeige & alleVorkommastellen.ToString
                     End If
@@ -1478,7 +1489,7 @@ Public Class CDezimal
 
                 Else
                     If m_strAnzeige.Length < Me.m_Vorkommastellen Then
-                        m_strAnzeige = m_strAnzeige.PadLeft(m_Vorkommastellen, "0"c)
+                        m_strAnzeige = VorkommaAuffüllen(m_strAnzeige, m_Vorkommastellen)
                     End If
                 End If
             End If
@@ -1524,6 +1535,7 @@ Public Class CDezimal
                 End If
 
                 If Not IsNothing(m_bmpOff) Then
+                    If Not gOff Is Nothing Then gOff.Dispose()
                     m_bmpOff.Dispose()
                     m_bmpOff = Nothing
 

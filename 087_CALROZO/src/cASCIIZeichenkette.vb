@@ -460,6 +460,7 @@ Public Class CASCIIZeichenkette
                     myfont.Dispose()
                 End If
             End If
+            m_grafics.Dispose()
         Catch ex As Exception
         End Try
 

@@ -475,6 +475,7 @@ Public Class CAnalogbalken
                     Draw3DBorder(g, Left, Top, Width, Height, 0)
                 End If
             End If
+            g.Dispose()
         Catch
 
         End Try

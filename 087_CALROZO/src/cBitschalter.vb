@@ -639,6 +639,7 @@ Public Class cBitschalter
                     Draw3DBorder(m_Graphics, Left, Top, Width, Height, 0)
                 End If
             End If
+            m_Graphics.Dispose()
         Catch ex As Exception
         End Try
     End Sub
