@@ -97,6 +97,11 @@ Public Module CFont
         ' draw the text. We don't have to specify a rectangle as technically there is no bounding box
 
         ModAPIWrapper.TextOut(hDC, x, y, New RECT1, m_Text, m_Text.Length)
+        If hFont.ToInt64 <> 0 Then
+            If hOldFont.ToInt64 <> 0 Then ModAPIWrapper.SelectObject(hDC, hOldFont)
+            ModAPIWrapper.DeleteObject(hFont)
+        End If
+        If hDC.ToInt64 <> 0 Then ReleaseDC(m_hwndForm, hDC)
     End Sub
 
     ''' <summary>
@@ -112,12 +117,14 @@ Public Module CFont
                      ByVal FontColor As Integer, _
                      ByVal m_degRotate As Integer, _
                              ByVal x As Integer, ByVal y As Integer, ByVal Breite As Integer, ByVal Höhe As Integer, ByVal Ausrichtung As Integer)
+        Dim hDC As IntPtr = IntPtr.Zero
+        Dim hFont As IntPtr = IntPtr.Zero
+        Dim hOldFont As IntPtr = IntPtr.Zero
+        Dim font As Font = Nothing
         Try
             If m_Text.Trim.Length = 0 Then Exit Sub
-            Dim hDC As IntPtr = GetDC(m_hwndForm)
-            Dim hFont As IntPtr = IntPtr.Zero
+            hDC = GetDC(m_hwndForm)
             hFont = CreateFont(hDC, Fontname, FontSize, FontStyle1, m_degRotate)
-            Dim hOldFont As IntPtr = IntPtr.Zero
 
             If hFont.ToInt64 <> 0 Then
                 hOldFont = ModAPIWrapper.SelectObject(hDC, hFont) ' select the rotated font into the DC
@@ -126,7 +133,7 @@ Public Module CFont
             End If
             ' This managed font is used only with MeasureString. The wrap and offset arithmetic
             ' assumes it measures like the GDI font created above.
-            Dim font As New Font(Fontname, FontSize, FontStyle1)
+            font = New Font(Fontname, FontSize, FontStyle1)
             Dim w As Single
             Dim i As Int32
             Dim txtarray() As String
@@ -308,6 +315,12 @@ Public Module CFont
             ' A DC from GetDC must be handed back with ReleaseDC on the same window handle.
             If hDC.ToInt64 <> 0 Then ReleaseDC(m_hwndForm, hDC)
         Catch ex As Exception
+            If font IsNot Nothing Then font.Dispose()
+            If hFont.ToInt64 <> 0 Then
+                If hOldFont.ToInt64 <> 0 Then ModAPIWrapper.SelectObject(hDC, hOldFont)
+                ModAPIWrapper.DeleteObject(hFont)
+            End If
+            If hDC.ToInt64 <> 0 Then ReleaseDC(m_hwndForm, hDC)
             ' Errors are shown in a message box and not rethrown, so callers continue after a
             ' failed draw.
             MsgBox("error on FormatString = " & m_Text & vbCrLf & "at angle " & m_degRotate.ToString & _
@@ -436,9 +449,9 @@ Public Module CFont
                                ByVal Align As Integer) As Integer
         Try
             If System.Environment.OSVersion.Platform = PlatformID.WinCE Then
-                SetTextAlign = ModAPIWrapper.WinCE_SetTextColor(hdc, Align)
+                SetTextAlign = WinCE_SetTextAlign(hdc, Align)
             Else
-                SetTextAlign = ModAPIWrapper.Win32_SetTextColor(hdc, Align)
+                SetTextAlign = Win32_SetTextAlign(hdc, Align)
             End If
         Catch ex As Exception
             Dim s1 As String
@@ -524,7 +537,7 @@ Public Module CFont
             faceName = System.Text.Encoding.ASCII.GetBytes(strFace)
 
             Dim I As Integer
-            For I = 0 To Math.Min(faceName.Length, cbNeeded) - 1
+            For I = 0 To Math.Min(faceName.Length, LF_FACESIZE - 1) - 1
                 Marshal.WriteByte(faceNamePtr, I, CType(faceName(I), Byte))
             Next I
 
