@@ -82,7 +82,9 @@ Public Class CFormFarbschalter
                             ' Two identical points set one pixel, filled as a 1x1 rectangle.
                             If m_Points(i).Y = m_Points(i + 1).Y Then
 
-                                m_graphics.FillRectangle(New SolidBrush(b), m_Points(i).X, m_Points(i).Y, 1, 1)
+                                Using br As New SolidBrush(b)
+                                    m_graphics.FillRectangle(br, m_Points(i).X, m_Points(i).Y, 1, 1)
+                                End Using
                             Else
                                 ' Equal X values give a vertical segment.
                                 m_graphics.DrawLine(m_pen, m_Points(i).X, m_Points(i).Y, m_Points(i).X, m_Points(i + 1).Y)
@@ -96,7 +98,9 @@ Public Class CFormFarbschalter
 
                     Next
 
+                    m_pen.Dispose()
                     m_pen = Nothing
+                    m_graphics.Dispose()
                     m_graphics = Nothing
                 End SyncLock
 
@@ -114,9 +118,13 @@ Public Class CFormFarbschalter
                     m_graphics = Graphics.FromImage(m_Hintergrundbild)
 
                     ' X and Y are the control's own properties backed by m_PosX and m_PosY.
-                    m_graphics.FillRectangle(New SolidBrush(b), X, Y, 1, 1)
+                    Using br As New SolidBrush(b)
+                        m_graphics.FillRectangle(br, X, Y, 1, 1)
+                    End Using
 
+                    m_pen.Dispose()
                     m_pen = Nothing
+                    m_graphics.Dispose()
                     m_graphics = Nothing
                 End SyncLock
 
@@ -129,7 +137,12 @@ Public Class CFormFarbschalter
         Finally
 
             If Not m_graphics Is Nothing Then
+                m_graphics.Dispose()
                 m_graphics = Nothing
+            End If
+            If Not m_pen Is Nothing Then
+                m_pen.Dispose()
+                m_pen = Nothing
             End If
 
 
