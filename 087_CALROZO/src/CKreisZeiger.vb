@@ -279,6 +279,8 @@ Public Class CKreisZeiger
 
                         g.DrawImage(bmp, New Rectangle(iInset, iInset, Me.Width - (2 * iInset), Me.Height - (2 * iInset)), 0, 0, bmp.Width, bmp.Height, GraphicsUnit.Pixel, ia)
 
+                        ia.Dispose()
+
                         bmp = Nothing
 
                     Case TypeOf Me.Symbole(0) Is IImage
@@ -472,12 +474,15 @@ Public Class CKreisZeiger
             colZeigerFarbe = New SolidBrush(Me.ForeColor)
 
             g.FillPolygon(colZeigerFarbe, pts)
+            colZeigerFarbe.Dispose()
 
             ' Narrow needles get no outline, so the fill stays visible.
             If py > 4 Then
-                g.DrawLine(New Pen(Color.Black), pts(0).X, pts(0).Y, pts(1).X, pts(1).Y)
-                g.DrawLine(New Pen(Color.Black), pts(0).X, pts(0).Y, pts(2).X, pts(2).Y)
-                g.DrawLine(New Pen(Color.Black), pts(1).X, pts(1).Y, pts(2).X, pts(2).Y)
+                Using penRahmen As New Pen(Color.Black)
+                    g.DrawLine(penRahmen, pts(0).X, pts(0).Y, pts(1).X, pts(1).Y)
+                    g.DrawLine(penRahmen, pts(0).X, pts(0).Y, pts(2).X, pts(2).Y)
+                    g.DrawLine(penRahmen, pts(1).X, pts(1).Y, pts(2).X, pts(2).Y)
+                End Using
             End If
 
             '=================================================================================================
@@ -503,6 +508,8 @@ Public Class CKreisZeiger
             End If
 
             If IsCurrentInputField() Then DrawInputFrame(g, Width, Height)
+
+            g.Dispose()
 
             ' The finished frame is copied once to avoid partial drawing on screen.
             e.Graphics.DrawImage(m_bmpOff, 0, 0)
