@@ -292,7 +292,7 @@ Public Class CLinienDiagramm
                                         End If
                                         If LD.AnzMW > _ARRAY_Content.INT_ARRAY.Length Then LD.AnzMW = _ARRAY_Content.INT_ARRAY.Length
                                     Case 1, 2 'Long & Real (32 Bit)
-                                        If LD.PVAdresse.ArrayIndex > 0 AndAlso LD.AnzMW * 2 + LD.PVAdresse.ArrayIndex \ 2 > _ARRAY_Content.INT_ARRAY.Length Then
+                                        If LD.PVAdresse.ArrayIndex > 0 AndAlso LD.AnzMW * 2 + LD.PVAdresse.ArrayIndex > _ARRAY_Content.INT_ARRAY.Length Then
                                             LD.AnzMW = _ARRAY_Content.INT_ARRAY.Length \ 2 - LD.PVAdresse.ArrayIndex \ 2
                                         End If
                                         If LD.AnzMW > _ARRAY_Content.INT_ARRAY.Length \ 2 Then LD.AnzMW = _ARRAY_Content.INT_ARRAY.Length \ 2
@@ -319,7 +319,7 @@ Public Class CLinienDiagramm
                                         LD.Abstand = (Width - 6) / (LD.AnzMW - 1)
                                     Else
                                         If LD.AnzMW > Width - 2 Then LD.AnzMW = Width - 2
-                                        LD.Abstand = (Width - 2) / (LD.AnzMW - 2)
+                                        LD.Abstand = (Width - 2) / (LD.AnzMW - 1)
                                     End If
                                 Case EnDiaOrientierung.ZeigerunterWert_ob, EnDiaOrientierung.ZeigerimWert_un
                                     If Darstellung_3D = True Then
@@ -327,19 +327,20 @@ Public Class CLinienDiagramm
                                         LD.Abstand = (Height - 6) / (LD.AnzMW - 1)
                                     Else
                                         If LD.AnzMW > Height - 2 Then LD.AnzMW = Height - 2
-                                        LD.Abstand = (Height - 2) / (LD.AnzMW - 2)
+                                        LD.Abstand = (Height - 2) / (LD.AnzMW - 1)
                                     End If
                             End Select
 
                             ' A start index past the end of the array would give a negative count.
                             ' It is set to 0, so the arrays below become empty.
                             If LD.AnzMW < 0 Then LD.AnzMW = 0
-                            ' LD_AnzahlMW is a Static local, so it keeps the count of the last
-                            ' array chart handled across calls and across all charts in the list.
-                            ' Preserve keeps the existing values, so a resize alone does not mark
-                            ' unchanged points as changed.
-                            If LD_AnzahlMW <> LD.AnzMW Then
+                            ' The arrays of each chart are resized whenever their length differs
+                            ' from its count. LD_AnzahlMW keeps the count of the last array chart.
+                            ' Preserve keeps the existing values; a resize forces a redraw, so
+                            ' values cut off by a shrunk count are no longer drawn.
+                            If LD.Messwerte Is Nothing OrElse LD.Messwerte.Length <> LD.AnzMW OrElse LD.Messwerte_Kopie Is Nothing OrElse LD.Messwerte_Kopie.Length <> LD.AnzMW Then
                                 LD_AnzahlMW = LD.AnzMW
+                                bRedraw = True
                                 ReDim Preserve LD.Messwerte_Kopie(LD.AnzMW - 1)
                                 ReDim Preserve LD.Messwerte(LD.AnzMW - 1)
                             End If
@@ -368,7 +369,7 @@ Public Class CLinienDiagramm
                                     Case enVariablenTyp.INTArray, enVariablenTyp.LongArray, enVariablenTyp.RealArray, enVariablenTyp.UINTArray, enVariablenTyp.ByteArray
                                         Select Case LD.DatenTypAnzeige
                                             Case 0 'Integer (16 Bit)
-                                                If index + ArrayItem < _ARRAY_Content.INT_ARRAY.Length Then
+                                                If index + LD.PVAdresse.ArrayIndex < _ARRAY_Content.INT_ARRAY.Length Then
                                                     dblTmp = _ARRAY_Content.INT_ARRAY(index + LD.PVAdresse.ArrayIndex)
                                                 End If
                                             Case 1, 2 'Long & Real (32 Bit)
@@ -722,7 +723,7 @@ Public Class CLinienDiagramm
                             Points = Nothing
                         End If
                     End If
-                    pen = Nothing : col = Nothing
+                    pen.Dispose() : pen = Nothing : col = Nothing
                 End If
                 LD = Nothing
             Next
@@ -731,6 +732,7 @@ Public Class CLinienDiagramm
                 Draw3DBorder(Me, gr, 0)
             End If
             e.Graphics.DrawImage(m_bmpOff, 0, 0)
+            gr.Dispose()
             gr = Nothing
         Catch ex As Exception
             ' If painting fails, the control shows a plain background with a hand-drawn 3D border,
@@ -753,6 +755,8 @@ Public Class CLinienDiagramm
                 penDark.Dispose()
             End If
             e.Graphics.DrawImage(bmpOff, 0, 0)
+            off.Dispose()
+            bmpOff.Dispose()
             If m_bFehlerOnPaint = False Then
                 Dim fVar As New CFehlerVariablen
                 CFehlerBehandlung.FehlerBehandeln(ex, "LinienDiagramm:OnPaint", fVar, False, False)
@@ -790,6 +794,7 @@ Public Class CLinienDiagramm
             GC.SuppressFinalize(Me)
         Catch
         Finally
+            MyBase.Dispose(disposing)
         End Try
     End Sub
     Private Sub CLinienDiagramm_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseUp
