@@ -426,16 +426,14 @@ Public Class CMeldetext
   ''' a transparent element draws nothing.
   ''' </summary>
   Public Sub PaintParent(ByRef m_Bitmap As Bitmap)
+    Dim g As Graphics = Nothing
     Try
       '-----------------------BORDER----------------------------
       If Me.Rounded > 0 Then
         Exit Sub
       End If
       '-----------------------Hintergrund----------------------------
-      Dim g As Graphics
-      Dim iOffset As Integer
       g = Graphics.FromImage(m_Bitmap)
-      iOffset = 1
       Dim farbe As Color
       If m_BlinkZustand Then
         MyBase.BackColor = Hintergrundfarben(IndexSetzen(m_Hintergründe))
@@ -494,16 +492,19 @@ Public Class CMeldetext
           Dim DC As IntPtr = IntPtr.Zero
           DC = ModAPIWrapper.GetHwnd(fr)
 
-          CFont.DrawTextExt(g, DC, Text, GetFontName, GetFontSize, GetFontStyle, GetForeColor, TextWinkel * 90, Left, Top, Width, Height, iOffset)
+          CFont.DrawTextExt(g, DC, Text, GetFontName, GetFontSize, GetFontStyle, GetForeColor, TextWinkel * 90, Left, Top, Width, Height, m_iAusrichtung)
         Else
           Dim SchriftArt As Font = HoleSchriftart()
-          Call ModGlobal.DrawStringWordWrapped(g, Text, Left, Top, Width, Height, farbe, SchriftArt, iOffset)
+          If SchriftArt Is Nothing Then SchriftArt = HoleErsatzSchriftart()
+          Call ModGlobal.DrawStringWordWrapped(g, Text, Left, Top, Width, Height, farbe, SchriftArt, m_iAusrichtung)
           SchriftArt.Dispose()
         End If
 
       End If
 
     Catch ex As Exception
+    Finally
+      If g IsNot Nothing Then g.Dispose()
     End Try
   End Sub
 
@@ -515,6 +516,7 @@ Public Class CMeldetext
   End Sub
 
   Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
+    Dim g As Graphics = Nothing
     Try
       Dim i As Integer = 0
       If m_MaxGWErreicht = True Then
@@ -564,7 +566,7 @@ Public Class CMeldetext
         End If
       End If
 
-      Dim g As Graphics = Graphics.FromImage(m_bmpOff)
+      g = Graphics.FromImage(m_bmpOff)
       '-----------------------Hintergrund----------------------------
       If Me.Transparent = True Then
         If ParentUpdate Then
@@ -651,6 +653,8 @@ Public Class CMeldetext
         e.Graphics.DrawImage(m_bmpOff, 0, 0)
       End If
     Catch ex As Exception
+    Finally
+      If g IsNot Nothing Then g.Dispose()
     End Try
     MyBase.OnPaint(e)
   End Sub
