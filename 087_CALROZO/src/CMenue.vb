@@ -232,7 +232,7 @@ Public Class CMenü
             ' A click needs a press on this control and a release inside its bounds. Releasing
             ' outside cancels the click. The coordinates are relative to the control.
             If e.X >= 0 AndAlso e.Y >= 0 AndAlso e.X < Width AndAlso e.Y < Height Then
-                If Me.IsEnabled = True Then
+                If Me.IsEnabled = True AndAlso Not m_bGesperrt Then
                     Me.ExtClick()
                 End If
             End If
