@@ -247,6 +247,7 @@ Partial Public Class CPbAlphaZeichen
 		' Pressing sets the inset state, and the repaint makes a Border 2 key show it.
 		m_Inset = True
 		Invalidate()
+		MyBase.OnMouseDown(e)
 
 
 	End Sub
@@ -257,6 +258,7 @@ Partial Public Class CPbAlphaZeichen
 	Protected Overrides Sub OnMouseUp(ByVal e As System.Windows.Forms.MouseEventArgs)
 		m_Inset = False
 		Invalidate()
+		MyBase.OnMouseUp(e)
 
 
 	End Sub
