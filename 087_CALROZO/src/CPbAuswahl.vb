@@ -213,6 +213,7 @@ Public Class CPbAuswahl
 				Dim Buffer As Bitmap = New Bitmap(1, iHeight, Imaging.PixelFormat.Format32bppRgb)
 				Dim g2 As Graphics = Graphics.FromImage(Buffer)
 				DrawEffectNew(g2, eEffect, 0, 0, 1, iHeight, cBackcolor, cForecolor)
+				g2.Dispose()
 				DrawStretchedImage(g, Buffer, 0, 0, Width, Height)
 				' The strip is now owned by EffectHash and reused by every tile with the same
 				' key, so it must not be disposed here.
