@@ -47,8 +47,9 @@ Public Class CProcess
 				PE32 = Nothing
 			Catch exc As Exception
 				Throw New Exception(ModGlobal.sLocale(13) + " Prozessinformation: " + exc.Message)
+			Finally
+				CloseToolhelp32Snapshot(snapshot)
 			End Try
-			CloseToolhelp32Snapshot(snapshot)
 			Return CType(arlProc.ToArray(GetType(String)), String())
 
 		End If
