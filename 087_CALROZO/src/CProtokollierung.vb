@@ -301,11 +301,13 @@ Public Class CProtokollierung
                 ' Buffer-Speicher
                 If Me.RefreshSQLHeader = True Then
                     Me.RefreshSQLHeader = False
-                    Me.m_DBTableInitialized(slot) = False
-                    If Me.m_headers(slot) IsNot Nothing Then Me.m_headers(slot) = Nothing
-                    If Me.m_params(slot) IsNot Nothing Then Me.m_params(slot) = Nothing
-                    If Me.m_dataTypes(slot) IsNot Nothing Then Me.m_dataTypes(slot) = Nothing
-                    If Me.m_columnSizes(slot) IsNot Nothing Then Me.m_columnSizes(slot) = Nothing
+                    For s As Integer = 0 To Me.m_headers.Length - 1
+                        Me.m_DBTableInitialized(s) = False
+                        If Me.m_headers(s) IsNot Nothing Then Me.m_headers(s) = Nothing
+                        If Me.m_params(s) IsNot Nothing Then Me.m_params(s) = Nothing
+                        If Me.m_dataTypes(s) IsNot Nothing Then Me.m_dataTypes(s) = Nothing
+                        If Me.m_columnSizes(s) IsNot Nothing Then Me.m_columnSizes(s) = Nothing
+                    Next
                 End If
 
                 ' Header, type and size lists are built only when both headers and data types are
@@ -317,6 +319,7 @@ Public Class CProtokollierung
                     If Me.m_params(slot) Is Nothing Then Me.m_params(slot) = New List(Of DBParamCollection)
                     If Me.m_dataTypes(slot) Is Nothing Then Me.m_dataTypes(slot) = New List(Of DBDataTypes)
                     If Me.m_columnSizes(slot) Is Nothing Then Me.m_columnSizes(slot) = New List(Of Integer)
+                    Me.m_maxPBlockSizes(slot) = 0
 
                     ' The SyncLock blocks below need a non-Nothing lock object for the slot. This
                     ' loop is the only place in the class that creates them, and it replaces the
@@ -610,13 +613,12 @@ Public Class CProtokollierung
                                                 _valueSet = True
                                         End Select
 
-                                        ' If no cached array exists for the block, no parameter is
-                                        ' added and ix is not advanced. Every later field of this
-                                        ' row then binds one number lower.
-                                        If _valueSet Then
-                                            param.Add(New FbParameter("@param" & ix.ToString, _value))
-                                            ix += 1
-                                        End If
+                                        ' If no cached array exists for the block, the parameter is
+                                        ' bound as NULL, so later fields of this row keep their
+                                        ' numbers.
+                                        If Not _valueSet Then _value = DBNull.Value
+                                        param.Add(New FbParameter("@param" & ix.ToString, _value))
+                                        ix += 1
                                     End If
                                 End If
                             Next
@@ -734,10 +736,9 @@ Public Class CProtokollierung
                                                 _valueSet = True
                                         End Select
 
-                                        If _valueSet Then
-                                            param.Add(New SqlParameter("@param" & ix.ToString, _value))
-                                            ix += 1
-                                        End If
+                                        If Not _valueSet Then _value = DBNull.Value
+                                        param.Add(New SqlParameter("@param" & ix.ToString, _value))
+                                        ix += 1
                                     End If
                                 End If
                             Next
@@ -855,10 +856,9 @@ Public Class CProtokollierung
                                                 _valueSet = True
                                         End Select
 
-                                        If _valueSet Then
-                                            param.Add(New MySqlParameter("@param" & ix.ToString, _value))
-                                            ix += 1
-                                        End If
+                                        If Not _valueSet Then _value = DBNull.Value
+                                        param.Add(New MySqlParameter("@param" & ix.ToString, _value))
+                                        ix += 1
                                     End If
                                 End If
                             Next
@@ -1953,7 +1953,9 @@ Public Class CProtokollierung
             Len_KA = System.Text.Encoding.Default.GetBytes(Zeichenkette & ChrW(13) & ChrW(10))
             m_fsProto.Write(Len_KA, 0, Len_KA.Length)
         Catch ex As System.Security.SecurityException
+            Throw
         Catch ex As Exception
+            Throw
         Finally
             Try
                 Dim tmp As Integer = CInt(m_fsProto.Length)
@@ -2506,13 +2508,17 @@ Public Class CProtokollierung
                                     End If
                                 End If
                             Case Else ' Integer
-                                PD2 = VDF(PD1.GR, PD1.PV + Dim_PD).Wert.ToString
+                                If Dim_PD < CInt(PD1.BitAnzahl / 16) Then
+                                    PD2 = VDF(PD1.GR, PD1.PV + Dim_PD).Wert.ToString
+                                Else
+                                    PD2 = "0"
+                                End If
                         End Select
 
                         Temp3 += 1
                         ' Placeholders are numbered in PVAL order, and each replacement touches
                         ' only the first occurrence. Block n therefore fills the n-th placeholder.
-                        Temp = Replace(Temp, "P" & Temp3.ToString & ";", PD2 & ";", 1, 1)
+                        Temp = Replace(Temp, "P" & Temp3.ToString & Me.m_chrCSVTrennzeichen, PD2 & Me.m_chrCSVTrennzeichen, 1, 1)
                     Next
 
                     sb.Append(Temp)
