@@ -377,11 +377,12 @@ Public Class CRezeptSchalter
     ''' swallowed, which can leave the bitmap partly drawn.
     ''' </summary>
     Public Sub PaintParent(ByRef m_Bitmap As Bitmap)
+        Dim gx As Graphics = Nothing
         Try
             If Rounded > 0 Then
                 Exit Sub
             End If
-            Dim gx As Graphics = Graphics.FromImage(m_Bitmap)
+            gx = Graphics.FromImage(m_Bitmap)
             Dim mouseDown As Integer = -CInt(IsBit16(VDF(PVADResse.GR, PVADResse.PV).Wert, PVADResse.Offset))
             If mouseDown < 0 Then mouseDown = 1
             Dim DrawText As Integer = 1
@@ -430,8 +431,13 @@ Public Class CRezeptSchalter
                     CFont.DrawTextExt(gx, hWnd, Inschrift, Me.GetFontName, Me.GetFontSize, Me.GetFontStyle, Me.GetForeColor, Me.TextWinkel * 90, Left, Top, Breite, Hoehe, DrawText)
                 Else
                     Dim objSchrift As Font = Me.HoleSchriftart
+                    If objSchrift Is Nothing Then
+                        objSchrift = Me.HoleErsatzSchriftart()
+                    End If
                     DrawStringWordWrapped(gx, Inschrift, Left, Top, Breite, Hoehe, Color, objSchrift, DrawText)
-                    objSchrift.Dispose()
+                    If Not objSchrift Is Nothing Then
+                        objSchrift.Dispose()
+                    End If
                 End If
 
 
@@ -481,6 +487,8 @@ Public Class CRezeptSchalter
 
 
         Catch exp As Exception
+        Finally
+            If Not gx Is Nothing Then gx.Dispose()
         End Try
 
     End Sub
@@ -576,15 +584,15 @@ Public Class CRezeptSchalter
                 Dim Breite As Integer
                 Dim Hoehe As Integer
                 If Me.Darstellung_3D Then
-                    Align = 0
-                    Top = 0
-                    Breite = Me.Width
-                    Hoehe = Me.Height
-                Else
                     Align = 2
                     Top = 2
                     Breite = Me.Width - 4
                     Hoehe = Me.Height - 4
+                Else
+                    Align = 0
+                    Top = 0
+                    Breite = Me.Width
+                    Hoehe = Me.Height
                 End If
 
                 ' The angle is TextWinkel times 90 degrees. For example, TextWinkel 2 gives 180.
@@ -653,6 +661,7 @@ Public Class CRezeptSchalter
             e.Graphics.DrawImage(m_bmpOff, 0, 0)
 
         End If
+        gx.Dispose()
     End Sub
     Protected Overrides Sub OnMouseDown(ByVal e As System.Windows.Forms.MouseEventArgs)
 
