@@ -332,7 +332,7 @@ Partial Public Class CRezeptur
                         [Global].schreibepvxx(m_Segmente(Segment_Index).SegmentAdr.GR, m_Segmente(Segment_Index).SegmentAdr.PV + RezeptKopfLänge, Anzahl_Worte, Werte, 1)
                     End If
 
-                    Segment_Übertrag = (m_Verkettungen(Segment_Index) <> 0)
+                    Segment_Übertrag = (Segment_Index < 15 AndAlso m_Verkettungen(Segment_Index) <> 0)
                     Segment_Index = Segment_Index + 1
                 Loop While Segment_Übertrag = True
 
@@ -454,7 +454,7 @@ Partial Public Class CRezeptur
                         SegmentName.PV = SegmentName.PV + 1
                     Next
 
-                    Segment_Übertrag = (m_Verkettungen(Segment_Index) <> 0)
+                    Segment_Übertrag = (Segment_Index < 15 AndAlso m_Verkettungen(Segment_Index) <> 0)
                     Segment_Index = Segment_Index + 1
                 Loop While Segment_Übertrag = True
 
@@ -623,7 +623,8 @@ Partial Public Class CRezeptur
                 End If
             End SyncLock
 
-        Catch
+        Catch ex As Exception
+            Call DB_Logging("Recipe:RezeptSQL()", ex.Message)
         Finally
             If (Not sqlParams Is Nothing) Then
                 sqlParams.Clear()
@@ -1542,7 +1543,7 @@ Partial Public Class CRezeptur
             ' The loop follows the panel's current chain flags, not the stored Chained column.
             isChained = m_Segmente(Segment - 1).Verkettet
             Segment += 1
-        Loop While (Segment <= 15) AndAlso (isChained <> False)
+        Loop While (Segment <= 16) AndAlso (isChained <> False)
 
         prefix = Nothing
         suffix = Nothing
