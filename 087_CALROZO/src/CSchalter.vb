@@ -472,6 +472,7 @@ Public Class CSchalter
     ''' </summary>
     Overridable Sub PaintParent(ByRef m_Bitmap As Bitmap)
 
+        Dim gr As Graphics = Nothing
         Try
             If Me.Rounded > 0 Then Exit Sub
 
@@ -483,7 +484,7 @@ Public Class CSchalter
             Dim Schrift As Font
 
 
-            Dim gr As Graphics = System.Drawing.Graphics.FromImage(m_Bitmap)
+            gr = System.Drawing.Graphics.FromImage(m_Bitmap)
             Dim ir As Integer = [Global].IsBit16(VDF(PVADResse.GR, PVADResse.PV).Wert, CByte(PVADResse.Offset))
             If ir < 0 Then
                 ir = 1
@@ -553,6 +554,7 @@ Public Class CSchalter
                         CFont.DrawTextExt(gr, mHDC, sText, Me.GetFontName, Me.GetFontSize, GetFontStyle, Me.GetForeColor, MyBase.TextWinkel * 90, tLeft, tTop, tWidth, tHeight, m_iAusrichtung)
                     Else
                         Schrift = Me.HoleSchriftart
+                        If Schrift Is Nothing Then Schrift = Me.HoleErsatzSchriftart
                         DrawStringWordWrapped(gr, sText, tLeft, tTop, tWidth, tHeight, fc, Schrift, m_iAusrichtung)
                         Schrift.Dispose()
                     End If
@@ -598,6 +600,7 @@ Public Class CSchalter
                             gr.DrawImage(Grafik, New Rectangle(Left + iHalbeLinieDicke, Top + iHalbeLinieDicke, Width - CInt(2 * iHalbeLinieDicke), Height - CInt(2 * iHalbeLinieDicke)), _
                                         0, 0, Grafik.Width, Grafik.Height, GraphicsUnit.Pixel, Att)
                         End If
+                        Att.Dispose()
                         Grafik = Nothing
                     Else
                         If TypeOf m_Symbole(iSymb) Is AlphaImaging.IImage Then
@@ -631,6 +634,8 @@ Public Class CSchalter
 
         Catch ex As Exception
 
+        Finally
+            If gr IsNot Nothing Then gr.Dispose()
         End Try
 
 
@@ -687,7 +692,7 @@ Public Class CSchalter
             Dim iVC As Integer
             Dim iSymb As Integer
             Dim yData As Decimal
-            Dim gr As Graphics
+            Dim gr As Graphics = Nothing
             Try
                 'Keine unnötige Verarbeitung durchführen
                 If ModGlobal.Clear_Active Then Exit Sub
@@ -968,6 +973,8 @@ Public Class CSchalter
 
             Catch ex As Exception
 
+            Finally
+                If gr IsNot Nothing AndAlso gr IsNot e.Graphics Then gr.Dispose()
             End Try
         End If
     End Sub
