@@ -813,6 +813,8 @@ Public MustInherit Class CSteuerelement
                         End If
 
                 End Select
+                pen.Dispose()
+                pen2.Dispose()
                 pen = Nothing
                 pen2 = Nothing
                 color1 = Nothing
