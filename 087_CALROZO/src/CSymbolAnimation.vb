@@ -184,7 +184,10 @@ Public Class CSymbolAnimation
                     Size = New Drawing.Size(Me.Ausgangsgröße.Width + Me.m_MinGW, Me.Ausgangsgröße.Height + Me.m_MaxGW)
                     ' OnPaint also reallocates m_bmpOff whenever its size differs from the client
                     ' size.
-                    If Me.m_MinGW > 0 Or Me.m_MaxGW > 0 Then m_bmpOff = New Drawing.Bitmap(Me.Size.Width, Me.Size.Height, PixelFormat.Format32bppRgb)
+                    If Me.m_MinGW > 0 Or Me.m_MaxGW > 0 Then
+                        If m_bmpOff IsNot Nothing Then m_bmpOff.Dispose()
+                        m_bmpOff = New Drawing.Bitmap(Me.Size.Width, Me.Size.Height, PixelFormat.Format32bppRgb)
+                    End If
                     
                     If m_animated Then
                     End If
@@ -310,6 +313,7 @@ Public Class CSymbolAnimation
 
                 If l_Rekursion Then Exit Sub
                 l_Rekursion = True
+                Dim l_OffScr As Graphics = Nothing
                 Try
                     ' Größenveränderung
                     If Clear_Active Then
@@ -365,7 +369,7 @@ Public Class CSymbolAnimation
                     End If
                     ' If the allocation above failed, m_bmpOff is Nothing and this throws into the
                     ' yellow/red fallback.
-                    Dim l_OffScr As Graphics = Drawing.Graphics.FromImage(m_bmpOff)
+                    l_OffScr = Drawing.Graphics.FromImage(m_bmpOff)
 
                     ' Parent Form Aktualisiert Backgroung im Herkunftsfeld
                     If Me.Transparent Then
@@ -469,21 +473,29 @@ Public Class CSymbolAnimation
                     ' Alternating yellow and red on each failed paint makes a repeating failure
                     ' visible as flicker. The text shows the field number and the symbol index.
                     If Not bBreak Then
-                        e.Graphics.FillRectangle(New SolidBrush(Color.Yellow), ClientRectangle)
+                        Using l_Brush As New SolidBrush(Color.Yellow)
+                            e.Graphics.FillRectangle(l_Brush, ClientRectangle)
+                        End Using
                     Else
-                        e.Graphics.FillRectangle(New SolidBrush(Color.Red), ClientRectangle)
+                        Using l_Brush As New SolidBrush(Color.Red)
+                            e.Graphics.FillRectangle(l_Brush, ClientRectangle)
+                        End Using
                     End If
                     Dim message As String = ""
 
                     message = Feldnummer.ToString & ":" & index.ToString
 
 
-                    e.Graphics.DrawString(message, New Font("Time New Roman", 8, FontStyle.Bold), New SolidBrush(Color.Black), 0, 0)
+                    Using l_Font As New Font("Time New Roman", 8, FontStyle.Bold), l_Brush As New SolidBrush(Color.Black)
+                        e.Graphics.DrawString(message, l_Font, l_Brush, 0, 0)
+                    End Using
                     bBreak = Not bBreak
                     fr.ResumeLayout()
 
                     l_Rekursion = False
                     Exit Sub
+                Finally
+                    If l_OffScr IsNot Nothing Then l_OffScr.Dispose()
                 End Try
             Catch ex As Exception
                 Dim s As String = ex.ToString
