@@ -316,7 +316,7 @@ Public Class CTaster
             If m_BlinkZustand Then
                 i = Vordergrundfarben(IndexSetzen(m_Vordergründe)).ToArgb
             Else
-                i = Vordergrundfarben(IndexSetzen(m_Hintergründe)).ToArgb
+                i = Hintergrundfarben(IndexSetzen(m_Hintergründe)).ToArgb
             End If
 
             B1 = BitConverter.GetBytes(i)
@@ -590,8 +590,13 @@ Public Class CTaster
 
                     Else
                         Dim zeichenschrift As Font = HoleSchriftart()
+                        If zeichenschrift Is Nothing Then
+                            zeichenschrift = HoleErsatzSchriftart()
+                        End If
                         DrawStringWordWrapped(G, ttxx, xx, yy, mpwdth, mphght, color2, zeichenschrift, AlignmentX)
-                        zeichenschrift.Dispose()
+                        If Not zeichenschrift Is Nothing Then
+                            zeichenschrift.Dispose()
+                        End If
                     End If
                 End If
             Else
@@ -662,6 +667,7 @@ Public Class CTaster
                     Call Draw3DBorder(G, Left, Top, Width, Height, 0)
                 End If
             End If
+            G.Dispose()
 
         Catch ex As Exception
         End Try
@@ -918,6 +924,7 @@ Public Class CTaster
 
                                     G.DrawImage(m_Bitmap2, New Rectangle(DoppelterRandBy3DDarstellung, DoppelterRandBy3DDarstellung, Width - (2 * DoppelterRandBy3DDarstellung), Height - (2 * DoppelterRandBy3DDarstellung)), 0, 0, m_Bitmap2.Width, m_Bitmap2.Height, GraphicsUnit.Pixel, attributes)
                                     m_Bitmap2 = Nothing
+                                    attributes.Dispose()
                                 Case TypeOf Me.Symbole(BildNummer) Is IImage
                                     Dim hdc As IntPtr = G.GetHdc()
                                     Dim m_Rectangle2 As New Rectangle(DoppelterRandBy3DDarstellung, DoppelterRandBy3DDarstellung, Width - DoppelterRandBy3DDarstellung, Height - DoppelterRandBy3DDarstellung)
@@ -988,6 +995,8 @@ Public Class CTaster
                     e.Graphics.DrawImage(m_bmpOff, 0, 0)
                 End If
             Catch ex As Exception
+            Finally
+                If G IsNot Nothing Then G.Dispose()
             End Try
         End If
 
@@ -1634,7 +1643,11 @@ Public Class CTaster
                         End If
                     Else
                         If Me.PVWert = 0 Then
-                            SchreibePV16(1, PVADResse, ArrayItem)
+                            If Is_ARRAY Then
+                                SchreibePV16(1, PVADResse, ArrayItem)
+                            Else
+                                SchreibePV16(1, PVADResse, -1)
+                            End If
                         End If
                     End If
 
