@@ -375,7 +375,7 @@ Public Class CTimeLine
                         Else
                             tempPVADR.GR = PVADResse.GR
                             tempPVADR.PV = PVADResse.PV
-                            tempPVADR.PV += (i - 1) * 2
+                            tempPVADR.PV += i * 2
                             tempPVADR.Offset = 0
                             tempPVADR.BitAnzahl = 16
                             tempValue = Timeline_Times(i)
@@ -552,6 +552,7 @@ Public Class CTimeLine
 
             Next
         End If
+        frmTLinput.Dispose()
         EingabeX = -1
         EingabeElement = 0
 
@@ -936,7 +937,7 @@ Public Class CTimeLine
                                 TMPPVADR.PV = .PV
                                 TMPPVADR.PV += (EingabeElement) * 2
 
-                                TMPPVADR.Offset = (.Offset = 0)
+                                TMPPVADR.Offset = 0
                                 TMPPVADR.BitAnzahl = 16
 
                                 SchreibePV16(element_x, TMPPVADR, -1)
@@ -1499,7 +1500,9 @@ Public Class CTimeLine
                 End If
                 If (Me.InputMethod = InputMethod.Slider_mit_Icon) Then
                     ' Paint Helpericon
-                    Dim img As Bitmap = New Bitmap(GetImageFromResource("SYSTEM_Werkzeug.PNG"))
+                    Dim quelle As Bitmap = GetImageFromResource("SYSTEM_Werkzeug.PNG")
+                    Dim img As Bitmap = New Bitmap(quelle)
+                    quelle.Dispose()
                     Dim height_ico As Integer = img.Height
                     Dim widt_ico As Integer = img.Width
                     Dim y As Integer
@@ -1525,11 +1528,14 @@ Public Class CTimeLine
                     WerkzeugW = img.Width
                     WerkzeugH = img.Height
 
+                    img.Dispose()
                     img = Nothing
 
 
                 End If
+                f2.Dispose()
                 f2 = Nothing
+                gr.Dispose()
 
 
             End If
@@ -1944,7 +1950,7 @@ SortVorgang:
                 Dim y As Int32 = fr.Top
                 y += Me.Top
 
-                If (y < fr.Top) Then x = fr.Top
+                If (y < fr.Top) Then y = fr.Top
                 ShowFormInput(-1, x, y)
             End If
 
