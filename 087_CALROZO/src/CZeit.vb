@@ -443,10 +443,11 @@ Public Class CZeit
             End If
             Str += ":"
 
-            ' For negative values VB's Mod returns a negative remainder. The sign is already on
-            ' the first part, so only its magnitude is shown. Example: -125 with 60 gives
-            ' "-02:05".
+            ' For negative values VB's Mod returns a negative remainder. The sign is shown on
+            ' the first part, or put in front when that part is zero, so only its magnitude is
+            ' shown. Example: -125 with 60 gives "-02:05".
             If S2 < 0 Then
+                If S1 = 0 Then Str = "-" & Str
                 S2 *= -1
             End If
             Str += S2.ToString("D2")
@@ -464,7 +465,7 @@ Public Class CZeit
             ' Rounded controls are never drawn into the parent bitmap.
             If Me.Rounded > 0 Then Exit Sub
 
-            Dim _graphX As Graphics = Graphics.FromImage(m_Bitmap)
+            Using _graphX As Graphics = Graphics.FromImage(m_Bitmap)
             Me.ForeColor = Vordergrundfarbe
             Me.BackColor = Hintergrundfarbe
             Dim bIsDDL As Boolean = False
@@ -517,18 +518,22 @@ Public Class CZeit
                 Else
                     Dim Font As Font
                     Font = HoleSchriftart()
+                    If Font Is Nothing Then
+                        Font = HoleersatzSchriftart()
+                    End If
                     ModGlobal.DrawStringWordWrapped(_graphX, Txt, X, Y, W, H, ForeColor, Font, 1)
                     Font.Dispose()
                 End If
 
             End If
+            End Using
         Catch
         End Try
     End Sub
 
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
 
-        Dim _graphX As Graphics
+        Dim _graphX As Graphics = Nothing
 
         Try
 
@@ -676,6 +681,8 @@ Public Class CZeit
             End If
 
         Catch ex As Exception
+        Finally
+            If _graphX IsNot Nothing Then _graphX.Dispose()
         End Try
     End Sub
 
