@@ -687,14 +687,16 @@ Public Class Cvkm
                                         If i1 > S.Werte.Length Then
                                             i1 = S.Werte.Length
                                         End If
+                                        If i1 > s_arr.Length - 30 Then
+                                            ReDim Preserve s_arr(i1 + 29)
+                                        End If
                                         s_arr(25) = i1
 
                                         Dim iTmp As String = ""
                                         Try
                                             Dim i As Int16
-                                            ' Values go into slots 30..29+i1. If they run past the
-                                            ' buffer, the exception stops the copy here and the
-                                            ' job is still sent with the count set above.
+                                            ' Values go into slots 30..29+i1. The buffer is grown
+                                            ' above so that they fit.
                                             For i = 1 To i1
                                                 s_arr(29 + i) = S.Werte(i - 1)
                                                 If DRANETRA_LOG And DRANETRA_LOG_JOB_CREATE > 0 Then
@@ -759,7 +761,7 @@ Public Class Cvkm
                                             Dim l1 As Integer
                                             If kAuftraege(Kanal).Count > 0 Then
                                                 For l1 = 0 To kAuftraege(Kanal).Count - 1
-                                                    Dim j As kAuftraege_Struct = kAuftraege(Kanal)(Kanal_Info(Kanal).AuftragsListe)
+                                                    Dim j As kAuftraege_Struct = kAuftraege(Kanal)(l1)
 
                                                     If VDF(j.GR, j.PV).Modus = 0 Then
                                                         Kanal_Info(Kanal).NeustartNötig = True
@@ -781,6 +783,7 @@ Public Class Cvkm
                         End If
                     Catch ex As Exception
                         Dim linenr As Integer = 2
+                        If DRANETRA_LOG Then Write_DRANETRA_LOG(Kanal + 1, "Err DRANETRA_VDF_BEARBEITEN : " & ex.ToString)
                     End Try
 
                 Loop
@@ -1073,6 +1076,7 @@ Public Class Cvkm
                                 If vtmp.Timestamp = 0 Then
                                     linenr = 41
                                     vtmp.Timestamp = DRANETRA_GetNextSeconds(VDF(vtmp.GR, vtmp.PV).Intervall)
+                                    Interval = vtmp.Timestamp
                                     kAuftraege(Kanal)(Kanal_Info(Kanal).AuftragsListe) = vtmp
                                     Kanal_Info(Kanal).GR = vtmp.GR
                                     Kanal_Info(Kanal).PV = vtmp.PV
