@@ -80,7 +80,7 @@ Public Class DBDataProvider
       ' The action fires only when the release lies inside the button and it is enabled, so
       ' sliding off before lifting cancels it.
       If ((((e.X >= 0) AndAlso (e.Y >= 0)) AndAlso (e.X < MyBase.Width)) AndAlso (e.Y < MyBase.Height)) AndAlso MyBase.IsEnabled Then
-        MyBase.OnClick(New EventArgs)
+        Me.OnClick(New EventArgs)
       End If
 
     End If
