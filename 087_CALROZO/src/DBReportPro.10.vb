@@ -310,7 +310,7 @@ Partial Public Class DBReportPro
                             If strWhere.Length > 0 Then
                                 strSQL += " AND " & strWhere
                             End If
-                            strSQL += sortString
+                            strSQL += " " & sortString
 
                             ModLOGGING.DB_Logging(GetErrorSourceString() & " LoadDataSQL() " & strSQL, "")
 
@@ -353,7 +353,7 @@ Partial Public Class DBReportPro
                                                 FirstElementSQL = "SELECT TOP 1 [" & pr_DBConnection.Use_Keyword & "]"
                                                 FirstElementSQL &= " FROM " & strTable
                                                 If strWhere.Length > 0 Then
-                                                    strSQL &= " WHERE " & strWhere & " "
+                                                    FirstElementSQL &= " WHERE " & strWhere & " "
                                                 End If
 
                                                 FirstElementSQL &= sortString.Trim
