@@ -44,9 +44,9 @@ Partial Public Class DBReportPro
 
         Dim sArray As String() = Nothing
 
-        ' At least two columns are needed. A single-column result gives max 0, and nothing is
+        ' At least one column is needed. A result without columns gives max -1, and nothing is
         ' read.
-        If max > 0 Then
+        If max >= 0 Then
 
             Select Case pr_view
 
@@ -56,11 +56,10 @@ Partial Public Class DBReportPro
 
                         Dim record As Int32 = 0
 
-                        ' This is derived from the column count, not the block size. Example: 5
-                        ' columns give max 4 and midRecIndex 2, so text values come from the third
-                        ' record of each full block. With a block size of 2 or less, full blocks
-                        ' then add no text at all.
-                        Dim midRecIndex As Integer = CInt((max / 2))
+                        ' This is derived from the block size. Example: a block size of 4 gives
+                        ' midRecIndex 2, so text values come from the third record of each full
+                        ' block.
+                        Dim midRecIndex As Integer = CInt((blockSize / 2))
 
                         ' Einzelne Records aufaddieren
                         Dim sumArray As Single() = New Single(max) {}
@@ -1089,9 +1088,8 @@ Partial Public Class DBReportPro
                 Next
             End If
 
-            ' The loop starts at 1, so column 0 keeps its min and max. The overall range is left
-            ' as it is.
-            For idx = 1 To pr_minValues.Length - 1
+            ' Every column's min and max is reset. The overall range is left as it is.
+            For idx = 0 To pr_minValues.Length - 1
                 pr_minValues(idx) = Single.MaxValue
                 pr_maxValues(idx) = Single.MinValue
             Next

@@ -436,7 +436,7 @@ Partial Public Class DBReportPro
         Dim tableDatarow() As String = Nothing
 
 
-        If (numberOfFieldsToRead > 0) Then
+        If (numberOfFieldsToRead >= 0) Then
 
             Select Case pr_view
                 Case DBReportView.Diagram
