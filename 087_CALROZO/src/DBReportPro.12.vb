@@ -150,10 +150,11 @@ Partial Public Class DBReportPro
     ''' entry is set to Nothing once used, so the list cannot be replayed after this call.
     ''' </summary>
     Private Sub AddTableItems(ByVal sender As Object, ByVal e As EventArgs)
+        Dim supressAddItemVisual As Boolean = False
         Try
             If pr_table IsNot Nothing AndAlso Me._disposed = False Then
                 If pr_stringTableItems IsNot Nothing AndAlso pr_stringTableItems.Count > 0 Then
-                    Dim supressAddItemVisual As Boolean = False
+                    supressAddItemVisual = False
                     ' For more than 10 rows the table is hidden and disabled while rows are added,
                     ' then shown again after the loop, including when the loop stops early.
                     If pr_stringTableItems.Count > 10 Then
@@ -212,6 +213,10 @@ Partial Public Class DBReportPro
         Catch ex As NullReferenceException
             ' Edge conditions happen on a mass load of data as Scrollbar values are change both 
             ' from within and outside the application and also during Form close (App closure)
+            If supressAddItemVisual AndAlso pr_table IsNot Nothing AndAlso Me._disposed = False Then
+                pr_table.Enabled = True
+                pr_table.Visible = True
+            End If
             Exit Sub
         Catch ex As Exception
             MsgBox("AddTableItems():" & vbNewLine & ex.ToString, MsgBoxStyle.OkOnly Or MsgBoxStyle.Exclamation)
@@ -861,11 +866,14 @@ Partial Public Class DBReportPro
     ''' <returns>The y value column of the diagram.</returns>
     Public Function GetLineString(ByVal index As Integer) As String
         If index >= 0 Then
-            If pr_headers IsNot Nothing AndAlso pr_headers.Length > index Then
-                If pr_headers(index) IsNot Nothing Then
-                    Return pr_headers(index)
-                Else
-                    Return ""
+            If pr_displayValues IsNot Nothing AndAlso pr_displayValues.Length > index Then
+                Dim col As Integer = pr_displayValues(index)
+                If col >= 0 AndAlso pr_headers IsNot Nothing AndAlso pr_headers.Length > col Then
+                    If pr_headers(col) IsNot Nothing Then
+                        Return pr_headers(col)
+                    Else
+                        Return ""
+                    End If
                 End If
             End If
         End If
@@ -904,9 +912,10 @@ Partial Public Class DBReportPro
     Public Function GetLinePV(ByVal index As Integer) As String
         If index >= 0 Then
             If pr_displayValues IsNot Nothing AndAlso pr_displayValues.Length > index Then
-                If pr_pvHashKeys(index) IsNot Nothing Then
+                Dim col As Integer = pr_displayValues(index)
+                If col >= 0 AndAlso pr_pvHashKeys IsNot Nothing AndAlso pr_pvHashKeys.Length > col AndAlso pr_pvHashKeys(col) IsNot Nothing Then
                     Dim tStr As String = ""
-                    tStr = pr_pvHashKeys(index)
+                    tStr = pr_pvHashKeys(col)
                     Return tStr
                 End If
             End If
@@ -945,16 +954,16 @@ Partial Public Class DBReportPro
         For i As Integer = 0 To pr_headers.Length - 1
             If pr_headers(i) IsNot Nothing Then
                 Dim tHead As String = pr_headers(i).ToLower.Trim
-                ' Returning here or at the Exit Sub below skips UpdateScaleFields after
-                ' ClearScaleFields has already run.
-                If tHead.Length = 0 Then Exit Sub
+                ' Leaving the search here or at the Exit For below still runs UpdateScaleFields
+                ' after ClearScaleFields.
+                If tHead.Length = 0 Then Exit For
                 ' column must not be Nothing.
                 If tHead = column.ToLower Then
                     pr_xMarking = i
                     Exit For
                 End If
             Else
-                Exit Sub
+                Exit For
             End If
         Next
         UpdateScaleFields()
