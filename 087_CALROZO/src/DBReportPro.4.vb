@@ -60,13 +60,14 @@ Partial Public Class DBReportPro
                                 End If
                             End If
                         Else
-                            ' Without a date range, the count is reduced by startIndex and capped
+                            ' Without a date range, the count is reduced by startIndex when it
+                            ' exceeds it, and capped
                             ' at maxCount, then divided by the canvas width. Example: 5000 rows,
                             ' startIndex 1000, maxCount 2000 and width 400 give 2000 / 400 = 5. A
                             ' count of 0 gives 0, and any positive count up to the width gives 1.
                             fbReadComm = New FirebirdSql.Data.FirebirdClient.FbCommand("SELECT COUNT(*) FROM """ & pr_DBConnection.Table & """", fbReadCon)
                             isTotalCountValid = CInt(fbReadComm.ExecuteScalar())
-                            If (startIndex > 0) Then
+                            If (startIndex > 0) AndAlso (isTotalCountValid > startIndex) Then
                                 isTotalCountValid = (isTotalCountValid - startIndex)
                             End If
                             If (isTotalCountValid > maxCount) Then
@@ -209,7 +210,7 @@ Partial Public Class DBReportPro
                             myReadCon.Open()
                             myReadComm = New MySql.Data.MySqlClient.MySqlCommand("SELECT COUNT(*) FROM `" & pr_DBConnection.Table & "`", myReadCon)
                             isTotalCountValid = CInt(myReadComm.ExecuteScalar())
-                            If (startIndex > 0) Then
+                            If (startIndex > 0) AndAlso (isTotalCountValid > startIndex) Then
                                 isTotalCountValid = (isTotalCountValid - startIndex)
                             End If
                             If (isTotalCountValid > maxCount) Then
