@@ -143,10 +143,9 @@ Partial Public Class DBReportPro
                                 For m = 0 To lines.Length - 1
                                     If Not lines(m) Is Nothing Then
                                         If lines(m).IndexOf("//", 0) >= 0 Then
-                                            ' Cuts the line before its last "//" and also drops
-                                            ' the one character just before it. This text is not
-                                            ' trimmed, so a leading LF stays in it.
-                                            buffString = lines(m).Substring(0, lines(m).LastIndexOf("//") - 1)
+                                            ' Cuts the line before its last "//" and trims the
+                                            ' rest, so a leading LF is removed as well.
+                                            buffString = lines(m).Substring(0, lines(m).LastIndexOf("//")).Trim
                                         Else
                                             buffString = lines(m).Trim
                                         End If
@@ -588,36 +587,36 @@ Partial Public Class DBReportPro
                                         End If
                                         colors(sfIndex).Add(pr_lineColors(index))
                                         Dim min As Single = pr_minValues(valueIndex)
-                                        If pr_minValues(valueIndex) < minValuesList(sfIndex) Then
-                                            If (pr_factors(index) <> 1.0) OrElse (pr_offsets(index) <> 0.0) Then
-                                                Try
-                                                    If (pr_offsetFirst) Then
-                                                        min = (min + pr_offsets(index)) * pr_factors(index)
-                                                    Else
-                                                        min = (min * pr_factors(index)) + pr_offsets(index)
-                                                    End If
-                                                Catch ex As Exception
-                                                    min = 0.0
-                                                End Try
-                                            End If
+                                        If (pr_factors(index) <> 1.0) OrElse (pr_offsets(index) <> 0.0) Then
+                                            Try
+                                                If (pr_offsetFirst) Then
+                                                    min = (min + pr_offsets(index)) * pr_factors(index)
+                                                Else
+                                                    min = (min * pr_factors(index)) + pr_offsets(index)
+                                                End If
+                                            Catch ex As Exception
+                                                min = 0.0
+                                            End Try
                                         End If
-                                        minValuesList(sfIndex) = min
+                                        If min < minValuesList(sfIndex) Then
+                                            minValuesList(sfIndex) = min
+                                        End If
 
                                         Dim max As Single = pr_maxValues(valueIndex)
-                                        If pr_maxValues(valueIndex) > maxValuesList(sfIndex) Then
-                                            If (pr_factors(index) <> 1.0) OrElse (pr_offsets(index) <> 0.0) Then
-                                                Try
-                                                    If (pr_offsetFirst) Then
-                                                        max = (max + pr_offsets(index)) * pr_factors(index)
-                                                    Else
-                                                        max = (max * pr_factors(index)) + pr_offsets(index)
-                                                    End If
-                                                Catch ex As Exception
-                                                    max = 0.0
-                                                End Try
-                                            End If
+                                        If (pr_factors(index) <> 1.0) OrElse (pr_offsets(index) <> 0.0) Then
+                                            Try
+                                                If (pr_offsetFirst) Then
+                                                    max = (max + pr_offsets(index)) * pr_factors(index)
+                                                Else
+                                                    max = (max * pr_factors(index)) + pr_offsets(index)
+                                                End If
+                                            Catch ex As Exception
+                                                max = 0.0
+                                            End Try
                                         End If
-                                        maxValuesList(sfIndex) = max
+                                        If max > maxValuesList(sfIndex) Then
+                                            maxValuesList(sfIndex) = max
+                                        End If
                                     End If
                                 Else
                                     feldNr.Add(scaleIndex)
