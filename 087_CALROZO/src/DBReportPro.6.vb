@@ -792,7 +792,11 @@ Partial Public Class DBReportPro
             ' The pattern also matches other segments whose number ends in the same digits,
             ' for example 13 for segment 3. The segment compare further down filters those
             ' out.
-            Dim archives() As String = Directory.GetFiles(pr_ProtokollDirectory, "*" & pr_Segment.ToString() & ".csv")
+            Dim mdbArchives() As String = Directory.GetFiles(pr_ProtokollDirectory, "*" & pr_Segment.ToString() & ".mdb")
+            Dim csvArchives() As String = Directory.GetFiles(pr_ProtokollDirectory, "*" & pr_Segment.ToString() & ".csv")
+            Dim archives(mdbArchives.Length + csvArchives.Length - 1) As String
+            mdbArchives.CopyTo(archives, 0)
+            csvArchives.CopyTo(archives, mdbArchives.Length)
             If archives IsNot Nothing AndAlso archives.Length > 0 Then
                 Dim dateParts() As String = Nothing
                 Dim filenameDay As Integer
