@@ -241,8 +241,8 @@ Partial Public Class DBReportPro
                         End If
                     Next
                     ' The two closing points sit at value 0 on the first and last X position. They
-                    ' are moved by the baseline and rotated like the samples, so the fill ends on
-                    ' the baseline.
+                    ' are scaled, moved by the baseline and rotated like the samples, so the fill
+                    ' ends on the line's zero.
                     If style = DBReportLineStyle.FilledArea Then
                         Select Case pr_Orientation
                             Case DiagramOrientation.Horizontal_LeftToRight, DiagramOrientation.Vertical_BottomUp
@@ -255,11 +255,12 @@ Partial Public Class DBReportPro
 
                         If (customFaktor <> 1) OrElse (customOffset <> 0) Then
                             If pr_offsetFirst Then
-                                value = (value - Offset) * customFaktor
+                                value = (value + customOffset) * customFaktor
                             Else
-                                value = value * customFaktor - customOffset
+                                value = value * customFaktor + customOffset
                             End If
                         End If
+                        If pr_Orientation = DiagramOrientation.Horizontal_LeftToRight OrElse pr_Orientation = DiagramOrientation.Vertical_BottomUp Then value *= -yFaktor Else value *= yFaktor
 
                         Select Case pr_Orientation
                             Case DiagramOrientation.Horizontal_LeftToRight, DiagramOrientation.Vertical_TopDown
@@ -304,17 +305,18 @@ Partial Public Class DBReportPro
 
                                 value = 0
                             Case DiagramOrientation.Horizontal_RightToLeft, DiagramOrientation.Vertical_TopDown
-                                x = valueCount * xFactor - pr_canvas.X
+                                x = (valueCount - 1) * xFactor - pr_canvas.X
                                 value = 0
                         End Select
 
                         If (customFaktor <> 1) OrElse (customOffset <> 0) Then
                             If pr_offsetFirst Then
-                                value = (value - Offset) * customFaktor
+                                value = (value + customOffset) * customFaktor
                             Else
-                                value = value * customFaktor - customOffset
+                                value = value * customFaktor + customOffset
                             End If
                         End If
+                        If pr_Orientation = DiagramOrientation.Horizontal_LeftToRight OrElse pr_Orientation = DiagramOrientation.Vertical_BottomUp Then value *= -yFaktor Else value *= yFaktor
 
                         Select Case pr_Orientation
                             Case DiagramOrientation.Horizontal_LeftToRight, DiagramOrientation.Vertical_TopDown
@@ -418,7 +420,7 @@ Partial Public Class DBReportPro
                         endIndex = maxValueCount - 1
                         valueCount = maxValueCount
                     End If
-                    tmpDistance = pr_canvas.Width / (endIndex - startIndex)
+                    tmpDistance = (pr_canvas.Width - 1) / (endIndex - startIndex)
                 Else
                     If (maxValueCount < pr_canvas.Width) Then
                         If (pr_maxValuesVisible > 0) AndAlso (pr_maxValuesVisible < maxValueCount) Then
@@ -440,9 +442,9 @@ Partial Public Class DBReportPro
                     endIndex = maxValueCount - 1
                     If (pr_maxValuesVisible > 1) AndAlso (pr_maxValuesVisible < pr_canvas.Width) Then
                         If maxValueCount >= pr_maxValuesVisible Then
-                            tmpDistance = pr_canvas.Width / (pr_maxValuesVisible - 1)
+                            tmpDistance = (pr_canvas.Width - 1) / (pr_maxValuesVisible - 1)
                         Else
-                            tmpDistance = pr_canvas.Width / (maxValueCount - 1)
+                            tmpDistance = (pr_canvas.Width - 1) / (maxValueCount - 1)
                         End If
                     ElseIf (pr_maxValuesVisible > 1) AndAlso (pr_maxValuesVisible > pr_canvas.Width) Then
                         If (maxValueCount < pr_canvas.Width) Then
@@ -600,7 +602,7 @@ Partial Public Class DBReportPro
                             ' The next call starts at the final byte of this read, so that byte is
                             ' read again. When nothing was appended, only this one byte comes
                             ' back, and Trim drops it if it is whitespace.
-                            pr_lastByteRead = inStream.Length - 1
+                            pr_lastByteRead = pr_lastByteRead + streamLnth - 1
                         End If
                     End If
                 Catch ex As Threading.ThreadAbortException
