@@ -65,9 +65,12 @@ Partial Public Class DBReportPro
                                         ' replaced, so other holders of the same list see the new
                                         ' contents.
                                         If pr_values(a) Is Nothing Then pr_values(a) = New ThreadSafeList(Of Single) Else pr_values(a).Clear()
+                                        If Not pr_stringValues(a) Is Nothing Then pr_stringValues(a).Clear()
 
                                         If blockSize > 1 Then
                                             cnt = 0
+                                            lastvaluesum = 0
+                                            lastvaluesum_c = 0
                                             dummy = CInt(blockSize / 2)
 
                                             ' Per the branch comments, VariablenTyp 8, 9, 12, 13
@@ -93,9 +96,8 @@ Partial Public Class DBReportPro
                                                             ' A block is closed at every blockSize-th index
                                                             ' after startIndex. With startIndex 10 and blockSize
                                                             ' 4 this happens at y = 14, 18, 22 and so on. The
-                                                            ' value at a closing index goes to the Else branch
-                                                            ' only on other indices, so it is not added to any
-                                                            ' sum.
+                                                            ' value at a closing index starts the sum of the
+                                                            ' next block.
                                                             If y > startIndex AndAlso (y - startIndex) Mod blockSize = 0 Then
                                                                 '' Wert der vor blocksize-Zyklen reingekommen ist für den Durchschnittswert speichern
                                                                 '' falls das letzte element ein ganzes blocksize elemente ausmacht
@@ -121,10 +123,10 @@ Partial Public Class DBReportPro
                                                                     pr_values(a).Add(0)
                                                                 End Try
 
-                                                                ' Sum and count restart here so the next block
-                                                                ' averages only its own values.
-                                                                lastvaluesum = 0
-                                                                lastvaluesum_c = 0
+                                                                ' Sum and count restart here with the closing value,
+                                                                ' so the next block averages only its own values.
+                                                                lastvaluesum = av_ht_ARRAY_Content.INT_ARRAY(y)
+                                                                lastvaluesum_c = 1
                                                             Else
                                                                 Try
                                                                     lastvaluesum += av_ht_ARRAY_Content.INT_ARRAY(y)
@@ -173,8 +175,8 @@ Partial Public Class DBReportPro
                                                                     pr_values(a).Add(0)
                                                                 End Try
 
-                                                                lastvaluesum = 0
-                                                                lastvaluesum_c = 0
+                                                                lastvaluesum = av_ht_ARRAY_Content.DOUBLE_ARRAY(y)
+                                                                lastvaluesum_c = 1
                                                             Else
                                                                 Try
                                                                     lastvaluesum += av_ht_ARRAY_Content.DOUBLE_ARRAY(y)
@@ -219,8 +221,8 @@ Partial Public Class DBReportPro
                                                                 End Try
 
                                                                 '' Wert der vor blocksize-Zyklen reingekommen ist für den Durchschnittswert speichern
-                                                                lastvaluesum = 0
-                                                                lastvaluesum_c = 0
+                                                                lastvaluesum = av_ht_ARRAY_Content.INT64_ARRAY(y)
+                                                                lastvaluesum_c = 1
                                                             Else
                                                                 Try
                                                                     lastvaluesum += av_ht_ARRAY_Content.INT64_ARRAY(y)
@@ -389,6 +391,7 @@ Partial Public Class DBReportPro
                                         av_ht_ARRAY_Content = CType(ht_ARRAY(pvHASHKey), ht_ARRAY_Content_Structure)
 
                                         If pr_values(a) Is Nothing Then pr_values(a) = New ThreadSafeList(Of Single) Else pr_values(a).Clear()
+                                        If Not pr_stringValues(a) Is Nothing Then pr_stringValues(a).Clear()
 
                                         If Not ModGlobal.VDF(av_ht_ARRAY_Content.GR, av_ht_ARRAY_Content.PV).GlobalName Is Nothing AndAlso ModGlobal.VDF(av_ht_ARRAY_Content.GR, av_ht_ARRAY_Content.PV).GlobalName <> String.Empty Then
                                             hl_config.Add(ModGlobal.VDF(av_ht_ARRAY_Content.GR, av_ht_ARRAY_Content.PV).GlobalName)
@@ -516,10 +519,10 @@ Partial Public Class DBReportPro
                                                 Next
 
                                             Case 15, 18
-                                                ' These branches walk only the variable's own array.
-                                                ' Rows past its end get neither a value nor a
+                                                ' These branches walk every row. Rows past the end
+                                                ' of the variable's own array get only the
                                                 ' separator.
-                                                For x As Integer = 0 To av_ht_ARRAY_Content.DOUBLE_ARRAY.Length - 1
+                                                For x As Integer = 0 To pr_stringTableItems.Count - 1
                                                     If av_ht_ARRAY_Content.DOUBLE_ARRAY.Length > x Then
                                                         pr_stringTableItems(x) &= av_ht_ARRAY_Content.DOUBLE_ARRAY(x).ToString
                                                     End If
@@ -530,7 +533,7 @@ Partial Public Class DBReportPro
                                                 Next
 
                                             Case 17
-                                                For x As Integer = 0 To av_ht_ARRAY_Content.INT64_ARRAY.Length - 1
+                                                For x As Integer = 0 To pr_stringTableItems.Count - 1
                                                     If av_ht_ARRAY_Content.INT64_ARRAY.Length > x Then
                                                         pr_stringTableItems(x) &= av_ht_ARRAY_Content.INT64_ARRAY(x).ToString
                                                     End If
@@ -541,7 +544,7 @@ Partial Public Class DBReportPro
                                                 Next
 
                                             Case 16
-                                                For x As Integer = 0 To av_ht_ARRAY_Content.STRING_Array.Length - 1
+                                                For x As Integer = 0 To pr_stringTableItems.Count - 1
                                                     If av_ht_ARRAY_Content.STRING_Array.Length > x Then
                                                         pr_stringTableItems(x) &= av_ht_ARRAY_Content.STRING_Array(x).ToString
                                                     End If
