@@ -742,8 +742,9 @@ Partial Public Class DBReportPro
                 If (fontParameter And 8) <> 0 Then style = style Or FontStyle.Underline
                 ' Each rebuild creates a new Font, which holds an unmanaged handle, so the
                 ' previous one is disposed before it is replaced.
+                Dim newFont As New Font(fontName, CSng(fontSize), style)
                 If pr_currentFont IsNot Nothing Then pr_currentFont.Dispose()
-                pr_currentFont = New Font(fontName, CSng(fontSize), style)
+                pr_currentFont = newFont
                 fontName = Nothing
             End If
         Catch ex As Exception
