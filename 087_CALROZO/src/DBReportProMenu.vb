@@ -5,8 +5,8 @@ Partial Public Class DBReportProMenu
     Private _dbReport As DBReportPro
     Private _settingsChanged As Boolean
     ''' <summary>
-    ''' This menu's own position in the zoom cycle. It starts at the enum's default value and is
-    ''' separate from _dbReport.ZoomMode, which is what the zoom icon shows.
+    ''' This menu's own position in the zoom cycle. It is taken from _dbReport.ZoomMode, which is
+    ''' what the zoom icon shows, before each step.
     ''' </summary>
     Private _zoomMode As ZoomMode
     ''' <summary>
@@ -278,6 +278,7 @@ Partial Public Class DBReportProMenu
                         End If
                     Case btnZoom.Name  'Zoom Zyklus durchlaufen No_Zoom > Zoom_XY > Zoom_X > Zoom_Y > No_Zoom
                         ' Any unknown state falls back to NoZoom, which restarts the cycle.
+                        _zoomMode = _dbReport.ZoomMode
                         Select Case _zoomMode
                             Case ZoomMode.NoZoom
                                 _zoomMode = ZoomMode.ZoomXY
