@@ -104,6 +104,8 @@ Public Class Lannetec_ISO_TCP_Client
                     Me.oTcpClient.GetStream.BeginRead(SendePuffer, 0, 1024, AddressOf StreamEmpfang, Nothing)
                 End If
             End SyncLock
+        Catch ex As System.IO.IOException
+            RaiseEvent Disconnected(Me)
         Catch
         End Try
     End Sub
@@ -118,7 +120,7 @@ Public Class Lannetec_ISO_TCP_Client
         Dim sendBytes As [Byte]() = Encoding.Default.GetBytes(Text)
 
         SyncLock Me.oTcpClient.GetStream
-            Me.oTcpClient.GetStream.BeginWrite(sendBytes, 0, Text.Length, Nothing, Nothing)
+            Me.oTcpClient.GetStream.BeginWrite(sendBytes, 0, sendBytes.Length, Nothing, Nothing)
         End SyncLock
 
     End Sub
