@@ -100,7 +100,11 @@ Public Class Lannetec_MODBUS_TCP_Client
                 End If
             End SyncLock
         Catch ex As Exception
-
+            Try
+                If oTcpClient IsNot Nothing Then oTcpClient.Close()
+            Catch
+            End Try
+            RaiseEvent Disconnected(Me)
         End Try
 
     End Sub
@@ -124,7 +128,7 @@ Public Class Lannetec_MODBUS_TCP_Client
         Dim der_Tex() As Byte
         der_Tex = System.Text.Encoding.Default.GetBytes(Text)
         SyncLock (Me.oTcpClient.GetStream)
-            Me.oTcpClient.GetStream().BeginWrite(der_Tex, 0, Text.Length, Nothing, Nothing)
+            Me.oTcpClient.GetStream().BeginWrite(der_Tex, 0, der_Tex.Length, Nothing, Nothing)
         End SyncLock
         der_Tex = Nothing
 
