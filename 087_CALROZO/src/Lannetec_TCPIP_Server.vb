@@ -260,19 +260,22 @@ Public Class Lannetec_TCPIP_Server 'TCP_Server
 
             Loop Until m_bStop
 
-            SyncLock TCP_Server_Clients
-                Dim i As IDictionaryEnumerator = TCP_Server_Clients.GetEnumerator
-                Do While i.MoveNext
-                    CType(i.Value, Lannetec_TCPIP_Client).CloseConnection()
-                Loop
-
-                TCP_Server_Clients.Clear()
-            End SyncLock
-
         Catch ex As System.Net.Sockets.SocketException
 
         Catch ex As Exception
 
+        Finally
+            Try
+                SyncLock TCP_Server_Clients
+                    Dim i As IDictionaryEnumerator = TCP_Server_Clients.GetEnumerator
+                    Do While i.MoveNext
+                        CType(i.Value, Lannetec_TCPIP_Client).CloseConnection()
+                    Loop
+
+                    TCP_Server_Clients.Clear()
+                End SyncLock
+            Catch ex As Exception
+            End Try
         End Try
     End Sub
 
@@ -627,8 +630,10 @@ Public Class Lannetec_TCPIP_Server 'TCP_Server
                                     End If
 
 
-                                    If SchreibAdresse.BitAnzahl < 16 Or (SchreibAdresse.BitAnzahl Mod 16) > 0 Then
-                                        'DO nothing!!!!
+                                    If SchreibAdresse.BitAnzahl < 16 Then
+                                        srWriteReq = True
+                                        client.SendString("<>3")
+                                        If DebugTCP Then DebugMeldung("TCP-S: <>3: " & tmps, DebugFlags.DebugEvents)
 
                                         '<>3:  Lesefehler Anzahl Bits
                                         '<>4:  Schreibfehler Anzahl Bits
@@ -745,6 +750,7 @@ Public Class Lannetec_TCPIP_Server 'TCP_Server
                                 Dim ArrayFlag As Boolean
                                 Dim sAntwort As System.Text.StringBuilder
                                 Dim bFoundVDFAddrArray1 As String
+                                SyncLock _ereignislistHash
                                 For xx = 0 To _ereignislist.Count - 1
                                     ce = CType(_ereignislist.Item(xx), EventVDF)
 
@@ -767,7 +773,7 @@ Public Class Lannetec_TCPIP_Server 'TCP_Server
                                         Dim Arrayvariable As ht_ARRAY_Content_Structure = New ht_ARRAY_Content_Structure
                                         Arrayvariable = CType(ht_ARRAY.Item(bFoundVDFAddrArray1), ht_ARRAY_Content_Structure)
                                         Dim yy As Integer
-                                        For yy = ce.sPV.Offset To ce.sPV.Offset + ValueCount
+                                        For yy = ce.sPV.ArrayIndex To ce.sPV.ArrayIndex + ValueCount - 1
                                             If yy < Arrayvariable.INT_ARRAY.Length Then
                                                 sAntwort = sAntwort.Append(Arrayvariable.INT_ARRAY(yy).ToString)
                                                 sAntwort = sAntwort.Append(";")
@@ -806,6 +812,7 @@ Public Class Lannetec_TCPIP_Server 'TCP_Server
                                         End Try
                                     End If
                                 Next
+                                End SyncLock
                             End If
                         End If
                     Catch ex As Exception
@@ -979,7 +986,7 @@ Public Class Lannetec_TCPIP_Server 'TCP_Server
                 Arrayvariable = New ht_ARRAY_Content_Structure
                 Arrayvariable = CType(ht_ARRAY.Item(bFoundVDFAddrArray1), ht_ARRAY_Content_Structure)
                 i = 0
-                For iii = remotePV.Offset To remotePV.Offset + BytesExpected
+                For iii = remotePV.ArrayIndex To remotePV.ArrayIndex + BytesExpected - 1
                     If iii < Arrayvariable.INT_ARRAY.Length Then
                         If i < ValuesArray.Length Then
                             Try
@@ -1057,6 +1064,7 @@ Public Class Lannetec_TCPIP_Server 'TCP_Server
 
 
                 Dim UniquekeyEreignisList As String = cvx16.cSocketID.ToString() & ":" & cvx16.sLeseAnfrage
+                SyncLock _ereignislistHash
                 Dim dbl As Boolean = False
                 If _ereignislistHash.Count > 0 Then
                     If _ereignislistHash.ContainsKey(UniquekeyEreignisList) Then dbl = True
@@ -1066,6 +1074,7 @@ Public Class Lannetec_TCPIP_Server 'TCP_Server
                     _ereignislistHash.Add(UniquekeyEreignisList, cvx16) 'HASH
                     _ereignislist.Add(cvx16) 'ARRAY
                 End If
+                End SyncLock
 
             End If
             Antwort = Nothing
@@ -1084,6 +1093,7 @@ Public Class Lannetec_TCPIP_Server 'TCP_Server
         m_bStop = True
 
         Try
+            If Not TCP_Server Is Nothing Then TCP_Server.Stop()
             Dim cx As IDictionaryEnumerator = TCP_Server_Clients.GetEnumerator()
             Do While cx.MoveNext()
                 Try
