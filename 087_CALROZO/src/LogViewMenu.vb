@@ -82,6 +82,7 @@ Public Class LogViewMenu
 		_showSysLog = showSysLog
 
 		Me.BackColor = System.Drawing.Color.FromArgb(222, 222, 222)
+		Me.ResizeRedraw = True
 
 		Me.initControls(lvm, mm, chartDisabled)
 		Me.SetMinimumSize()
@@ -383,8 +384,14 @@ Public Class LogViewMenu
 	Public Sub SetFont(ByVal ft As Font)
 		Try
 			If Not ft Is Nothing Then
+				Dim oldFont As Font = _font
 				_font = New Font(ft.Name, ft.Size, ft.Style)
-				If _lblDateRange IsNot Nothing Then _lblDateRange.Font = New Font(ft.Name, ft.Size, ft.Style)
+				If oldFont IsNot Nothing Then oldFont.Dispose()
+				If _lblDateRange IsNot Nothing Then
+					Dim oldLblFont As Font = _lblDateRange.Font
+					_lblDateRange.Font = New Font(ft.Name, ft.Size, ft.Style)
+					If oldLblFont IsNot Nothing AndAlso oldLblFont IsNot Me.Font Then oldLblFont.Dispose()
+				End If
 				SetHeight()
 			End If
 		Catch
@@ -552,8 +559,8 @@ Public Class LogViewMenu
 						_dtStart.Value = _dtStart.Value.AddDays(-1)
 						_dtEnd.Value = _dtEnd.Value.AddDays(-1)
 					Case pic Is _picNext
-						_dtStart.Value = _dtStart.Value.AddDays(1)
 						_dtEnd.Value = _dtEnd.Value.AddDays(1)
+						_dtStart.Value = _dtStart.Value.AddDays(1)
 				End Select
 
 				RaiseEvent DateRangeChanged(_dtStart.Value, _dtEnd.Value)
@@ -737,9 +744,9 @@ Public Class LogViewMenu
 	End Sub
 
 	''' <summary>
-	''' Raised from the panel's own Click.
+	''' Raised from the panel's own Click and from the label's Click.
 	''' </summary>
-	Private Sub _lblDateRange_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Click
+	Private Sub _lblDateRange_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Click, _lblDateRange.Click
 		RaiseEvent CompactMenuClicked()
 	End Sub
 
@@ -756,8 +763,12 @@ Public Class LogViewMenu
 		Dim shadowRect As Rectangle = Nothing
 
 		Try
-			' The bitmap is drawn once, at the size the panel has on first paint. Later paints
-			' reuse it as it is.
+			' The bitmap is drawn at the panel's current size. Later paints reuse it until
+			' the panel's size changes.
+			If _bmpOff IsNot Nothing AndAlso (_bmpOff.Width <> Me.Width OrElse _bmpOff.Height <> Me.Height) Then
+				_bmpOff.Dispose()
+				_bmpOff = Nothing
+			End If
 			If _bmpOff Is Nothing Then
 				_bmpOff = New Bitmap(Me.Width, Me.Height, System.Drawing.Imaging.PixelFormat.Format32bppRgb)
 				g = System.Drawing.Graphics.FromImage(_bmpOff)
@@ -794,14 +805,14 @@ Public Class LogViewMenu
 				' In NotificationLOG mode the separators sit left of the view buttons and left
 				' of the expand/collapse pair. In SysLOG mode one sits left of the log
 				' toggles.
-				If _lvm = LogViewMode.NotificationLOG Then
+				If _lvm = LogViewMode.NotificationLOG AndAlso _picNotificationLOG IsNot Nothing Then
 					Dim x1 As Int32 = _picNotificationLOG.Left - 1
 					Dim x2 As Int32 = _picExpandAll.Left - 1
 					g.DrawLine(shadowPen3, x1, top, x1, btom)
 					g.DrawLine(shadowPen4, x1 + 1, top, x1 + 1, btom)
 					g.DrawLine(shadowPen3, x2, top, x2, btom)
 					g.DrawLine(shadowPen4, x2 + 1, top, x2 + 1, btom)
-				ElseIf _lvm = LogViewMode.SysLOG Then
+				ElseIf _lvm = LogViewMode.SysLOG AndAlso _picSysLOG IsNot Nothing Then
 					Dim x1 As Int32 = _picSysLOG.Left - 1
 					g.DrawLine(shadowPen3, x1, top, x1, btom)
 					g.DrawLine(shadowPen4, x1 + 1, top, x1 + 1, btom)
