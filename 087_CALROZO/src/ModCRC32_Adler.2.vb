@@ -18,20 +18,14 @@ Partial Module ModCRC32_Adler
         c = init
         While (length >= 4)
 
-            d = ft(buf(index) Xor (c And &HFF))
+            c = ft(buf(index) Xor (c And &HFF)) Xor (c >> 8)
             index += 1
-            x = ft(buf(index) Xor ((c >> 8) And &HFF))
+            c = ft(buf(index) Xor (c And &HFF)) Xor (c >> 8)
             index += 1
-            d = (d << 2) Xor x
-            x = ft(buf(index) Xor ((c >> 16) And &HFF))
+            c = ft(buf(index) Xor (c And &HFF)) Xor (c >> 8)
             index += 1
-            d = (d << 2) Xor x
-            x = ft(buf(index) Xor ((c Xor (c >> 6)) And &HFF))
+            c = ft(buf(index) Xor (c And &HFF)) Xor (c >> 8)
             index += 1
-            d = (d << 2) Xor x
-            x = ft(buf(index) Xor ((c Xor (c >> 12)) And &HFF))
-            index += 1
-            c = (d << 2) Xor x
             length -= 4
         End While
 

@@ -88,7 +88,7 @@ Partial Module ModCRC32_Adler
 
             ' Length - 1 is 4, the upper index, so all five slots, the fifth always zero, go into
             ' the checksum.
-            crc = CRC32(crc, bytCRC, bytCRC.Length - 1)
+            crc = CRC32(crc, bytCRC, CLng(bytCRC.Length - 1))
 
             sittings = Nothing
 

@@ -16,7 +16,7 @@ Module ModSignData
                 Dim sourceCRC As Integer = CInt(Val("&H" & StringReverse(Microsoft.VisualBasic.Right(instring, 8))))
                 instring = Mid(instring, 7, instring.Length - 14)
                 Dim bytes() As Byte = Convert.FromBase64String(instring)
-                Dim aktCRC As Integer = ModCRC32_Adler.CRC32(Key, bytes, bytes.Length - 1)
+                Dim aktCRC As Integer = ModCRC32_Adler.CRC32(Key, bytes, CLng(bytes.Length - 1))
                 ByteCrypt(bytes)
                 UnSignData = B2String(bytes, 0, CShort(bytes.Length))
                 If (aktCRC <> sourceCRC) Then
@@ -47,7 +47,7 @@ Module ModSignData
         ByteCrypt(ba)
         SignData = Convert.ToBase64String(ba, 0, instring.Length)
 
-        Dim CRC As Integer = ModCRC32_Adler.CRC32(Key, ba, ba.Length - 1)
+        Dim CRC As Integer = ModCRC32_Adler.CRC32(Key, ba, CLng(ba.Length - 1))
         SignData = "LanneTec_" & SignData & StringReverse(Microsoft.VisualBasic.Right("00000000" & Hex(CRC), 8))
 
     End Function
