@@ -5,13 +5,15 @@ Partial Module ModCRC32_Adler
     Dim IsTableBuilded As Boolean
     Dim lngArrayCRCByte(255) As Integer
     Dim bolTableReady As Boolean
+    Dim bolCRCError As Boolean
 #End Region
     ''' <summary>
     ''' Returns 4 when the checksum computed from the four bytes at offset 128 equals the value
     ''' stored at offset 115, otherwise 0.
     ''' </summary>
     Public Function CheckFile(ByVal Filename As String) As Integer
-        If CreateCRCFromFile(Filename) = ReadCRC(Filename) Then
+        bolCRCError = False
+        If CreateCRCFromFile(Filename) = ReadCRC(Filename) AndAlso Not bolCRCError Then
             CheckFile = 4
         Else
             CheckFile = 0
@@ -44,6 +46,7 @@ Partial Module ModCRC32_Adler
             Return (crcvalue)
 
         Catch ex As Exception
+            bolCRCError = True
             Dim fs As System.IO.FileStream = Nothing
 
             ' Any error while writing the log is swallowed.
@@ -95,6 +98,7 @@ Partial Module ModCRC32_Adler
             Return crc
 
         Catch ex As Exception
+            bolCRCError = True
         End Try
 
     End Function
