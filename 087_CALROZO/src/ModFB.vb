@@ -76,7 +76,7 @@ Module ModFB
 
                 m_FB_WorkingTime_zyklisch = Environment.TickCount - t1
                 Tsum = Environment.TickCount - t1
-                If m_FB_WorkingTime_sekündlich > (999 - 9) Then
+                If Tsum > (999 - 9) Then
                     iCnt = 0
                     If DebugScript = True Then iCnt = 1
                     DebugMeldung("->FB ZYKL SUM TIME=" & Tsum.ToString & " ms", iCnt)
@@ -208,7 +208,7 @@ Module ModFB
     Sub FB_Handler_NON_THREADED()
         Static blnLoaded As Boolean = False
         Dim fb_Bildwechsel As Boolean = False
-        Dim lngLayerSteuerwort As Short = LayerSteuerwortWert
+        Static lngLayerSteuerwort As Short = LayerSteuerwortWert
         Dim t1, t3, Tdif1, t2, iCnt As Integer
         Dim FB_Info As String = ""
         Static LetzterScriptRun As DateTime = Now
@@ -399,7 +399,6 @@ Module ModFB
                     fbIstZeit = False
                     fb_Second_blocked = False
                 End If
-                If fbIstZeit = False Then fbIstZeit = True
             Else
                 fbIstZeit = False
                 fb_Second_blocked = False
@@ -432,7 +431,7 @@ Module ModFB
             FB_TriggerValues(FB_Trigger.Feldeingabe).T_Flag = False
         End If
 
-        ' This compares against the value read at the start of this call.
+        ' This compares against the value seen on the previous call.
         If lngLayerSteuerwort <> LayerSteuerwortWert Then
             lngLayerSteuerwort = LayerSteuerwortWert
             FB_TriggerValues(FB_Trigger.LayerÄnderung).T_Flag = True
@@ -485,11 +484,11 @@ Module ModFB
                         End If
                     End If
                 Case Else
-                    ' FB.Trigger indexes FB_TriggerValues directly, so it must lie in 0..LAST
-                    ' (37); Deaktiviert (255) throws IndexOutOfRangeException here. The flags for
+                    ' FB.Trigger indexes FB_TriggerValues only when it lies in 0..LAST (37);
+                    ' Deaktiviert (255) takes the Else branch. The flags for
                     ' VDF, UHRZEIT, Startabgeschlossen, Beenden, VDF_HIGH and VDF_LOW are never
                     ' computed, so those FBs always take the Else branch.
-                    If FB_TriggerValues(FB.Trigger).T_Flag = True Then
+                    If FB.Trigger <= FB_Trigger.LAST AndAlso FB_TriggerValues(FB.Trigger).T_Flag = True Then
                         FB.IsRunning = True
                         retVal = FB.iFB.FB_Execute()
                         FB.IsRunning = False
@@ -622,7 +621,7 @@ Module ModFB
             End If
         Next
 
-        m_FB_WorkingTime_zyklisch = Environment.TickCount - t3
+        m_FB_WorkingTime_zyklisch = Environment.TickCount - t2
 
         ' The per-second list runs only on the call where the Sekuendlich flag was raised above,
         ' which is once per change of DateTime.Now.Second.
@@ -761,17 +760,21 @@ Module ModFB
                                 ' Abort raises ThreadAbortException inside the worker. Errors from
                                 ' Abort itself are ignored so the restart goes on.
                                 th_FBS.Abort()
+                                th_FBS.Join()
                             Catch ex As Exception
                             End Try
                         End If
                         If Not th_FBZ Is Nothing Then
                             Try
                                 th_FBZ.Abort()
+                                th_FBZ.Join()
                             Catch ex As Exception
                             End Try
                         End If
-                        ' Closes the FB_LIST plug-ins before Load_FB_from_Project clears that
-                        ' list.
+                        ' Closes the plug-ins of all three lists before Load_FB_from_Project
+                        ' clears them.
+                        CloseFBList(FB_LIST_SEKÜNDLICH)
+                        CloseFBList(FB_LIST_ZYKLISCH)
                         FB_Close(-1)
                         ' Cleared before Continue Do; otherwise the next pass would restart again
                         ' at once.
@@ -914,7 +917,6 @@ Module ModFB
                                 fbIstZeit = False
                                 fb_Second_LastMinute = False
                             End If
-                            If fbIstZeit = False Then fbIstZeit = True
                         Else
                             fbIstZeit = False
                             fb_Second_LastMinute = False
@@ -996,13 +998,12 @@ Module ModFB
                                     End If
                                 End If
                             Case Else
-                                ' FB.Trigger must lie in 0..LAST (37) because it indexes the flag
-                                ' array. A larger value such as Deaktiviert (255) throws, and the
-                                ' Catch at the end of the pass then skips the remaining FBs of
-                                ' FB_LIST for that pass. VDF, UHRZEIT, Startabgeschlossen,
+                                ' FB.Trigger indexes the flag array only when it lies in 0..LAST
+                                ' (37). A larger value such as Deaktiviert (255) takes the Else
+                                ' branch. VDF, UHRZEIT, Startabgeschlossen,
                                 ' Beenden, VDF_HIGH and VDF_LOW never get a flag and always take
                                 ' the Else branch.
-                                If FB_TriggerValues(FB.Trigger).T_Flag = True Then
+                                If FB.Trigger <= FB_Trigger.LAST AndAlso FB_TriggerValues(FB.Trigger).T_Flag = True Then
                                     FB.IsRunning = True
                                     retVal = FB.iFB.FB_Execute()
                                     FB.IsRunning = False
@@ -1819,14 +1820,37 @@ Module ModFB
     Sub FB_Pause(ByVal FBNr As Integer)
         Dim FB As structFB = GetFB(FBNr)
         If FB.NR = FBNr Then
-            FB.Paused = True
+            SetFBPaused(FBNr, True)
         End If
     End Sub
     Sub FB_Resume(ByVal FBNr As Integer)
         Dim FB As structFB = GetFB(FBNr)
         If FB.NR = FBNr Then
-            FB.Paused = False
+            SetFBPaused(FBNr, False)
         End If
+    End Sub
+    Private Sub SetFBPaused(ByVal FBNr As Integer, ByVal Value As Boolean)
+        For Each fbL As ArrayList In New ArrayList() {FB_LIST, FB_LIST_SEKÜNDLICH, FB_LIST_ZYKLISCH}
+            For i As Integer = 0 To fbL.Count - 1
+                Dim FB As structFB = fbL.Item(i)
+                If FB.NR = FBNr Then
+                    FB.Paused = Value
+                    fbL.Item(i) = FB
+                    Exit Sub
+                End If
+            Next
+        Next
+    End Sub
+    Private Sub CloseFBList(ByVal fbL As ArrayList)
+        Dim FB As structFB
+        For i As Integer = 0 To fbL.Count - 1
+            FB = fbL.Item(i)
+            If Not FB.iFB Is Nothing Then
+                FB.iFB.FB_Close()
+                FB.iFB = Nothing
+                fbL.Item(i) = FB
+            End If
+        Next
     End Sub
     ''' <summary>
     ''' Search order is FB_LIST, then per-second, then cyclic. The first NR match wins, and a copy
