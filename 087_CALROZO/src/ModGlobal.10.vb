@@ -246,7 +246,7 @@ Partial Public Module ModGlobal
 			Loop
 
 		Catch ex As Exception
-
+			If DRANETRA_LOG Then Write_DRANETRA_LOG(Kanal + 1, " Error searching next intern job: " & ex.ToString)
 		End Try
 	End Function
 
