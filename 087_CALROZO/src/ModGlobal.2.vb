@@ -770,6 +770,7 @@ Partial Public Module ModGlobal
                 swUniWrite = New StreamReader(Filename, System.Text.Encoding.Default)
             End If
 
+            Try
             Dim s As String = " "
 
             ' InfoTextHash must already exist; it is only cleared here, never created.
@@ -802,7 +803,9 @@ Partial Public Module ModGlobal
                 End If
                 c = 0
             Loop
-            swUniWrite.Close()
+            Finally
+                swUniWrite.Close()
+            End Try
             Return InfoTextHash.Count
         Else
             ' nur ausgabe
