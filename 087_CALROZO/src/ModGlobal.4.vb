@@ -189,7 +189,7 @@ Partial Public Module ModGlobal
                 Projekt.MeldeSammelMeldung_PV.BitAnzahl = B2I(data(1055), data(1056))
                 Projekt.MeldeFernSammelquittierung_PV.GR = data(1009)
                 Projekt.MeldeFernSammelquittierung_PV.PV = data(1025)
-                Projekt.MeldeFernSammelquittierung_PV.Offset = data(1010)
+                Projekt.MeldeFernSammelquittierung_PV.Offset = data(1041)
                 Projekt.MeldeFernSammelquittierung_PV.BitAnzahl = B2I(data(1065), data(1066))
 
                 Projekt.MeldeSammelVon = B2I(data(1233), data(1234))

@@ -112,7 +112,7 @@ namespace ValvoTra
 				p.MeldeSammelMeldung_PV = LiesPV(d, 1004, 1020, 1036, 1055);
 				p.MeldeBildMeldung_PV = LiesPV(d, 1005, 1021, 1037, 1057);
 				p.MeldeAkustikMeldung_PV = LiesPV(d, 1006, 1022, 1038, 1059);
-				p.MeldeFernSammelquittierung_PV = LiesPV(d, 1009, 1025, 1010, 1065);
+				p.MeldeFernSammelquittierung_PV = LiesPV(d, 1009, 1025, 1041, 1065);
 				p.Systemereignisse_PV = LiesPV(d, 1014, 1030, 1046, 1075);
 				p.VDF_Auffrischen_PV = LiesPV(d, 1015, 1031, 1047, 1077);
 				p.SystemTimer_PV = LiesPV(d, 1016, 1032, 1048, 1079);
@@ -292,7 +292,7 @@ namespace ValvoTra
 				SchreibPV(d, p.MeldeSammelMeldung_PV, 1004, 1020, 1036, 1055);
 				SchreibPV(d, p.MeldeBildMeldung_PV, 1005, 1021, 1037, 1057);
 				SchreibPV(d, p.MeldeAkustikMeldung_PV, 1006, 1022, 1038, 1059);
-				SchreibPV(d, p.MeldeFernSammelquittierung_PV, 1009, 1025, 1010, 1065);
+				SchreibPV(d, p.MeldeFernSammelquittierung_PV, 1009, 1025, 1041, 1065);
 				SchreibPV(d, p.Systemereignisse_PV, 1014, 1030, 1046, 1075);
 				SchreibPV(d, p.VDF_Auffrischen_PV, 1015, 1031, 1047, 1077);
 				SchreibPV(d, p.SystemTimer_PV, 1016, 1032, 1048, 1079);
