@@ -40,6 +40,7 @@ Partial Public Module ModGlobal
                     sr = New StreamReader(sFile, System.Text.Encoding.Default)
                 End If
 
+                Try
                 sLine = " "
                 ' VB compares Nothing equal to "", so reading stops at the end of the file and
                 ' also at the first empty line.
@@ -65,7 +66,9 @@ Partial Public Module ModGlobal
                         End If
                     End If
                 End While
-                sr.Close()
+                Finally
+                    sr.Close()
+                End Try
             End If
         Catch ex As Exception
         End Try
@@ -557,7 +560,11 @@ Partial Public Module ModGlobal
                 If File.Exists(VDF_Globalnamen) Then
                     ' Global names are refreshed once, after all variables.
                     UpdateGlobalNametext(VDF_Globalnamen)
-                    VDF(GR, PV).GlobalNameChanged = True
+                    For GR = 0 To GRmax - 1
+                        For PV = 0 To ScriptAnzahlMax
+                            VDF(GR, PV).GlobalNameChanged = True
+                        Next
+                    Next
                 End If
             Else
                 MsgBox(sLocale(13) & " " & sLocale(27) & vbNewLine & VDF_File & vbNewLine & text_File)
@@ -592,13 +599,20 @@ Partial Public Module ModGlobal
                     Next
                     ' Produktionsaufträge
                     Select Case VDF(GR, PV).Modus
-                        ' Only modes 0, 1, 2 and 5 get their pending job back. Modes 3, 7 and 8
-                        ' lose their pending job here and are not re-added.
-                        Case 0, 1, 2, 5
+                        ' Modes 0, 1, 2, 3 and 5 get their pending job back; modes 7 and 8 get
+                        ' it back marked as called, as in LoadVDF_Setup.
+                        Case 0, 1, 2, 3, 5
                             Dim neuAuftrag As New kAuftraege_Struct
                             neuAuftrag.GR = CShort(GR)
                             neuAuftrag.PV = CShort(PV)
                             neuAuftrag.Wurdeaufgerufen = False
+                            neuAuftrag.Erstesmal_zurück = False
+                            kAuftraege(kad - 1).Add(neuAuftrag)
+                        Case 7, 8
+                            Dim neuAuftrag As New kAuftraege_Struct
+                            neuAuftrag.GR = CShort(GR)
+                            neuAuftrag.PV = CShort(PV)
+                            neuAuftrag.Wurdeaufgerufen = True
                             neuAuftrag.Erstesmal_zurück = False
                             kAuftraege(kad - 1).Add(neuAuftrag)
                     End Select
