@@ -79,11 +79,11 @@ Partial Public Module ModGlobal
                     glbEingabeDialogeSchliessen = False
 
                     Dim bildAnfang As DateTime = DateTime.Now
-                    ' Errors from the build are swallowed so that StehtAn is always reset below.
+                    ' Build errors are logged, not rethrown, so that StehtAn is always reset below.
                     Try
                         fr.BildErstellen(temp)
                     Catch ex As Exception
-
+                        SysLog(98, "ERR MENUPICTURECHANGE:" & ex.ToString)
                     End Try
                     If TIME_MAIN Then
                         Dim spät As DateTime = DateTime.Now
@@ -193,15 +193,17 @@ Partial Public Module ModGlobal
                                             m_PicturePushPop.Push(pusher_struct)
                                         End If
                                     End If
-                                    Call fr.BildErstellen(neueBildnummer)
+                                    Try
+                                        Call fr.BildErstellen(neueBildnummer)
+                                    Finally
+                                        ' Clearing the local value and the controller variable keeps
+                                        ' the same request from rebuilding the picture on every pass.
+                                        VDF(Projekt.RemoteBildNr_PV.GR, Projekt.RemoteBildNr_PV.PV).Wert = 0
 
-                                    ' Clearing the local value and the controller variable keeps
-                                    ' the same request from rebuilding the picture on every pass.
-                                    VDF(Projekt.RemoteBildNr_PV.GR, Projekt.RemoteBildNr_PV.PV).Wert = 0
+                                        SchreibePV16(0, Projekt.RemoteBildNr_PV, -1)
 
-                                    SchreibePV16(0, Projekt.RemoteBildNr_PV, -1)
-
-                                    Bildwechsel.StehtAn = False
+                                        Bildwechsel.StehtAn = False
+                                    End Try
                                 End If
                             End If 'Script ist zuständig
 
@@ -382,10 +384,11 @@ Partial Public Module ModGlobal
                 'Prüfen ob genügend kanäle spielbereit sind, generiert Systemereignisse...
                 Dim AuslesekanäleOk As Boolean = False
 
-                ' Start-up detection runs only until ErstesmalWurdeaufgefrischt is set. Channels
+                ' Start-up detection runs until ErstesmalWurdeaufgefrischt and
+                ' AlleKanaeleBearbeitetEinmal are both set. Channels
                 ' 10 to 18 never count here, and 10 and 11 are handled in the internal channel
                 ' step.
-                If ErstesmalWurdeaufgefrischt = False Then
+                If ErstesmalWurdeaufgefrischt = False Or AlleKanaeleBearbeitetEinmal = False Then
                     For x As Integer = 0 To MaxKanäle
                         If x < 10 Or x > 18 Then
                             If Kanal_Info(x).Aktiv Then
@@ -436,8 +439,8 @@ Partial Public Module ModGlobal
                         SetzeSystemEreigniss(Systemereignisse.CALROZO_Neustart_abgeschlossen)
                     End If
 
-                    ' This check runs only while the start-up block runs, that is, up to the pass
-                    ' that sets ErstesmalWurdeaufgefrischt. Later passes do not reach it.
+                    ' This check runs on every pass until AlleKanaeleBearbeitetEinmal has been
+                    ' set.
                     Dim AlleAusgewertetenKanaeleWareUndBeschreibbar As Boolean = True
 
                     'Auslesen darf nur als fertig gekennezeichnet werdern, wenn Gruppen so abgearbeitet sind
@@ -511,8 +514,11 @@ Partial Public Module ModGlobal
                                     Next VDFPvar
                                 Next VDFGruppe
                             Catch ex1 As Exception
+                                SysLog(98, "ERR REMANENT:" & ex1.ToString)
+                                If VDFSav IsNot Nothing Then VDFSav.Close() : VDFSav = Nothing
+                                If IO.File.Exists(vdfsavfile) Then IO.File.Delete(vdfsavfile)
                             Finally
-                                VDFSav.Close() : VDFSav = Nothing
+                                If VDFSav IsNot Nothing Then VDFSav.Close() : VDFSav = Nothing
                             End Try
                         End If
 
@@ -568,8 +574,9 @@ Partial Public Module ModGlobal
                                     End If
                                 End While
                             Catch ex As Exception
+                                SysLog(98, "ERR REMANENT:" & ex.ToString)
                             Finally
-                                VDFSav.Close() : VDFSav = Nothing
+                                If VDFSav IsNot Nothing Then VDFSav.Close() : VDFSav = Nothing
                             End Try
                         End If
 
