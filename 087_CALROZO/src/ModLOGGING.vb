@@ -28,10 +28,10 @@ Partial Module ModLOGGING
     Private m_threadRunning As Boolean
 
     ''' <summary> Thread-Sync.-Objekt </summary>
-    Private m_lock As Object
+    Private m_lock As Object = New Object
 
     ''' <summary> Interner LOG Buffer mit den Params zum Insert in die DB </summary>
-    Private m_params As List(Of DBParamCollection)
+    Private m_params As List(Of DBParamCollection) = New List(Of DBParamCollection)
 
     ''' <summary> Merker der letzten Tabelle Namen </summary>
     Private m_lastTableName As String
@@ -105,6 +105,7 @@ Partial Module ModLOGGING
             End If
         Else
             letzterText = iAktFeld.ToString & sLogText
+            letzterZeitwert = GetSeconds()
         End If
 
         Dim fLog As System.IO.FileStream
@@ -1073,8 +1074,8 @@ Partial Module ModLOGGING
 
             Try
 
-                ' The lock object and buffer are created on first use; until then, both are
-                ' Nothing.
+                ' The lock object and buffer are created with the module; these checks only
+                ' recreate them if they are missing.
                 If m_lock Is Nothing Then m_lock = New Object
 
                 If m_params Is Nothing Then m_params = New List(Of DBParamCollection)
@@ -1118,14 +1119,14 @@ Partial Module ModLOGGING
                         param.Add(New FbParameter("@param1", NR))
                         param.Add(New FbParameter("@param2", logType))
                         ' Left cuts to 60 characters to match the VARCHAR(60) columns; the
-                        ' text is also cut to 60 although its column holds 255.
+                        ' text is cut to 255 to match its column.
                         param.Add(New FbParameter("@param3", Left(sLogBenutzer, 60)))
                         param.Add(New FbParameter("@param4", iAktuBildNr))
                         param.Add(New FbParameter("@param5", iAktFeldLogVar))
                         param.Add(New FbParameter("@param6", Left(sFeldname, 60)))
                         param.Add(New FbParameter("@param7", Left(sLogAltWert, 60)))
                         param.Add(New FbParameter("@param8", Left(sLogNeuWert, 60)))
-                        param.Add(New FbParameter("@param9", Left(sLogText, 60)))
+                        param.Add(New FbParameter("@param9", Left(sLogText, 255)))
                     Case DBMS.Microsoft_SQL_Server
                         param.Add(New SqlParameter("@param0", timestamp))
                         param.Add(New SqlParameter("@param1", NR))
@@ -1136,7 +1137,7 @@ Partial Module ModLOGGING
                         param.Add(New SqlParameter("@param6", Left(sFeldname, 60)))
                         param.Add(New SqlParameter("@param7", Left(sLogAltWert, 60)))
                         param.Add(New SqlParameter("@param8", Left(sLogNeuWert, 60)))
-                        param.Add(New SqlParameter("@param9", Left(sLogText, 60)))
+                        param.Add(New SqlParameter("@param9", Left(sLogText, 255)))
                     Case DBMS.MySQL
                         param.Add(New MySqlParameter("@param0", timestamp))
                         param.Add(New MySqlParameter("@param1", NR))
@@ -1147,7 +1148,7 @@ Partial Module ModLOGGING
                         param.Add(New MySqlParameter("@param6", Left(sFeldname, 60)))
                         param.Add(New MySqlParameter("@param7", Left(sLogAltWert, 60)))
                         param.Add(New MySqlParameter("@param8", Left(sLogNeuWert, 60)))
-                        param.Add(New MySqlParameter("@param9", Left(sLogText, 60)))
+                        param.Add(New MySqlParameter("@param9", Left(sLogText, 255)))
                 End Select
 
                 SyncLock m_lock
