@@ -151,11 +151,12 @@ Module ModPrinting
 
                 fs.Write(formfeed, 0, 1)
             Catch ex As Exception
-
+                Throw
             Finally
                 fs.Close()
             End Try
         Catch ex As Exception
+            SysLog(98, "ERR PRINT:" & ex.ToString)
         End Try
 
     End Sub
