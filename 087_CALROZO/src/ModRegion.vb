@@ -484,8 +484,8 @@ Friend Module ModRegion
     Public Sub ClearEffectHashtable()
         ' Once cleared, the next DrawEffect for each key renders and caches its strip again.
         If EffectHash.Count > 0 Then
-            For i As Integer = 0 To EffectHash.Count - 1
-                EffectHash(i) = Nothing
+            For Each o As Object In EffectHash.Values
+                If TypeOf o Is Bitmap Then DirectCast(o, Bitmap).Dispose()
             Next
             EffectHash.Clear()
         End If
@@ -618,6 +618,7 @@ Friend Module ModRegion
         If C.Effects = FieldEffect.None Then
             Dim b As New SolidBrush(C.BackColor)
             g.FillRectangle(b, 0, 0, C.Width, C.Height)
+            b.Dispose()
         Else
             Dim w As Integer = C.Width
             Dim h As Integer = C.Height
@@ -634,6 +635,7 @@ Friend Module ModRegion
                 Dim BMP As New Bitmap(1, h, System.Drawing.Imaging.PixelFormat.Format32bppRgb)
                 Dim G2 As Graphics = Graphics.FromImage(BMP)
                 DrawEffectNew(C, G2)
+                G2.Dispose()
                 DrawStretchedImage(g, BMP, 0, 0, C.Width, C.Height)
                 EffectHash.Add(key, BMP)
             End If
