@@ -17,6 +17,7 @@ Friend Module ModSeriell
             End If
 
             Dim ccom As New SerialPort()
+            ccom.PortName = strport
             ccom.BaudRate = ProtokollierungBaudrate
             ccom.BaudRate = ProtokollierungBaudrate
             ccom.Parity = Parity.None
@@ -26,7 +27,7 @@ Friend Module ModSeriell
             ccom.Write(ch, 0, ch.Length)
             ccom.Close()
         Catch ex As Exception
-
+            SysLog(98, "ERR PRINT:" & ex.ToString)
         End Try
 
     End Sub
