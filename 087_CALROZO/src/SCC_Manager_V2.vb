@@ -267,8 +267,8 @@ Public Class DRANETRA_TYPE_SNMP
             BinNochDran = False
 
         Catch ex As System.Exception
-            ' Failures are only logged, and only with debug mode set. The host gets no
-            ' DRANETRA_AuftragFertig for this job; only the busy flag is cleared.
+            ' Failures are only logged, and only with debug mode set. The busy flag is cleared
+            ' and the host still gets DRANETRA_AuftragFertig for this job, with word 25 as 0.
             If iVKKDat(1) = 2 Then
                 If SNMP_DebugMode Then Me.DRANETRADebugMeldung("ERROR Reading " & ex.ToString)
             End If
@@ -277,6 +277,8 @@ Public Class DRANETRA_TYPE_SNMP
                 If SNMP_DebugMode Then Me.DRANETRADebugMeldung("ERROR Writing " & ex.ToString)
             End If
             BinNochDran = False
+            MyArray(25) = 0
+            If m_DRANETRA_Status IsNot Nothing Then m_DRANETRA_Status.DRANETRA_AuftragFertig(CShort(Me.Kanal), AuftragNR, MyArray)
         End Try
 
     End Sub
@@ -393,7 +395,7 @@ Public Class DRANETRA_TYPE_SNMP
 
             If System.IO.File.Exists(fName) Then
 
-                Dim sr As System.IO.StreamReader
+                Dim sr As System.IO.StreamReader = Nothing
                 Try
                     sr = New System.IO.StreamReader(fName)
                     While sr.EndOfStream = False
@@ -465,6 +467,8 @@ Public Class DRANETRA_TYPE_SNMP
                     Dim msg As String = ex.ToString
                     msg = msg
                     If DebugMode Then DebugMeldung("ERR INI FILE:  " & msg, 0)
+                Finally
+                    If sr IsNot Nothing Then sr.Close()
                 End Try
             Else
                 Me.DRANETRADebugMeldung(" missing " & fName)
