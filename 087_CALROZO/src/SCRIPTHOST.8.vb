@@ -128,12 +128,12 @@ Partial Public Class SCRIPTHost
                         Return R
                     End If
                 Else
-                    Dim tA As Integer = Anzahl - Offset
-                    If tA > 0 And tA < iADS.STRING_Array.Length - 1 Then
-                        Dim R(tA - Offset - 1) As String
+                    Dim tA As Integer = Anzahl
+                    If tA > 0 And Offset + tA <= iADS.STRING_Array.Length Then
+                        Dim R(tA - 1) As String
                         Dim c As Integer = 0
-                        For t1 As Integer = Offset To Offset + Anzahl
-                            If Offset + Anzahl < iADS.STRING_Array.Length Then
+                        For t1 As Integer = Offset To Offset + Anzahl - 1
+                            If t1 < iADS.STRING_Array.Length Then
                                 R(c) = iADS.STRING_Array(t1)
                                 c += 1
                             End If
@@ -321,9 +321,10 @@ Partial Public Class SCRIPTHost
                         End If
 
 
+                        Dim fs As System.IO.FileStream = Nothing
                         Try
 
-                            Dim fs As New System.IO.FileStream(Filename, IO.FileMode.Create)
+                            fs = New System.IO.FileStream(Filename, IO.FileMode.Create)
 
                             Dim sr As New System.IO.BinaryWriter(fs)
 
@@ -343,6 +344,10 @@ Partial Public Class SCRIPTHost
                             ' returns 0.
                             Array_Save = iADS.INT_ARRAY.Length
                         Catch ex As Exception
+                            Try
+                                If fs IsNot Nothing Then fs.Close()
+                            Catch
+                            End Try
                             Array_Save = 0
                         End Try
                 End Select
@@ -357,13 +362,14 @@ Partial Public Class SCRIPTHost
 
                 Select Case VDF(GR, PV).VariablenTyp
                     Case ModVar.VariablenTyp.Real159, ModVar.VariablenTyp.Real189, ModVar.VariablenTyp.Char, ModVar.VariablenTyp.String, ModVar.VariablenTyp.Animation
+                        Dim fs As System.IO.FileStream = Nothing
                         Try
                             ' A missing file returns 0 and leaves the array untouched.
                             If Not System.IO.File.Exists(Filename) Then Return 0
                             ' CInt throws for files longer than Integer.MaxValue bytes, and the
                             ' Catch turns that into 0.
                             Dim Anzahl As Integer = CInt(New System.IO.FileInfo(Filename).Length)
-                            Dim fs As New System.IO.FileStream(Filename, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
+                            fs = New System.IO.FileStream(Filename, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
                             Dim sr As New System.IO.BinaryReader(fs)
                             Dim Intvalues As Integer = 0
                             Dim count As Integer = 0
@@ -402,6 +408,7 @@ Partial Public Class SCRIPTHost
                             ' length.
                             Array_Load = wc
                         Catch ex As Exception
+                            If fs IsNot Nothing Then fs.Close()
                             Array_Load = 0
                         End Try
                 End Select
