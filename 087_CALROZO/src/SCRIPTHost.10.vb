@@ -116,8 +116,9 @@ Public Class SCRIPTHost
                     End Select
                     Return Reader.ReadToEnd
                 Catch ex As Exception
+                    Throw
                 Finally
-                    Reader.Close()
+                    If Not Reader Is Nothing Then Reader.Close()
                 End Try
 
             Catch ex As Exception
@@ -428,17 +429,16 @@ Public Class SCRIPTHost
 
         Sub GetLocalTime(ByRef Jahr As Integer, ByRef Monat As Integer, ByRef Tag As Integer, ByRef Stunde As Integer, ByRef Minute As Integer, ByRef Sekunde As Integer, ByRef WochenTag As Integer) Implements ScriptingInterfaces.Lannetec.IVOK.GetLocalTime, FB_Interfaces.Lannetec.IVOK.GetLocalTime
             Try
-                Dim tServerTime As ModAPIWrapper.SYSTEMTIME
                 ' On failure the ByRef arguments keep the values the caller passed in.
-                ModAPIWrapper.GetSystemTime(tServerTime)
+                Dim jetzt As DateTime = DateTime.Now
 
-                Jahr = tServerTime.wYear
-                Monat = tServerTime.wMonth
-                Tag = tServerTime.wDay
-                Stunde = tServerTime.wHour
-                Minute = tServerTime.wMinute
-                Sekunde = tServerTime.wSecond
-                WochenTag = tServerTime.wDayOfWeek
+                Jahr = jetzt.Year
+                Monat = jetzt.Month
+                Tag = jetzt.Day
+                Stunde = jetzt.Hour
+                Minute = jetzt.Minute
+                Sekunde = jetzt.Second
+                WochenTag = CInt(jetzt.DayOfWeek)
 
             Catch
             End Try
@@ -454,12 +454,14 @@ Public Class SCRIPTHost
                 ' values.
                 ModAPIWrapper.GetSystemTime(tServerTime)
 
-                tServerTime.wYear = CShort(Jahr)
-                tServerTime.wMonth = CShort(Monat)
-                tServerTime.wDay = CShort(Tag)
-                tServerTime.wHour = CShort(Stunde)
-                tServerTime.wMinute = CShort(Minute)
-                tServerTime.wSecond = CShort(Sekunde)
+                Dim dtUtc As DateTime = New DateTime(Jahr, Monat, Tag, Stunde, Minute, Sekunde, DateTimeKind.Local).ToUniversalTime()
+
+                tServerTime.wYear = CShort(dtUtc.Year)
+                tServerTime.wMonth = CShort(dtUtc.Month)
+                tServerTime.wDay = CShort(dtUtc.Day)
+                tServerTime.wHour = CShort(dtUtc.Hour)
+                tServerTime.wMinute = CShort(dtUtc.Minute)
+                tServerTime.wSecond = CShort(dtUtc.Second)
 
             Catch
             End Try
