@@ -87,6 +87,7 @@ Partial Public Class SCRIPTHost
                             s.Geändert_durchScript = True
                             s.SuspendLayout()
                             glb_FeldÄnderung_durchScripte = True
+                            Try
                             Select Case AttribNR
                                 Case 0 To 7
                                     ' Atribut 0-2   :   Farbe im Eingabe Zustand (Steuer bit Gesetzt)
@@ -1048,6 +1049,10 @@ Partial Public Class SCRIPTHost
                                     End If
 
                             End Select
+                            Finally
+                                s.ResumeLayout()
+                                fr.ResumeLayout()
+                            End Try
                             ' Only the first CSteuerelement with this field number is handled.
                             ' Later controls with the same number are left untouched.
                             Exit For
