@@ -83,7 +83,7 @@ Partial Public Class SCRIPTHost
                 glbMouseX = glbMouseX + fr.Left
                 glbMouseY = glbMouseY + fr.Top
                 If Not fr.m_statusLeisteOffset = 0 Then
-                    YPos += fr.m_statusLeisteOffset
+                    glbMouseY += fr.m_statusLeisteOffset
                 End If
 
                 SetCursorPos(glbMouseX, glbMouseY)
@@ -211,6 +211,9 @@ Partial Public Class SCRIPTHost
                 n = 15
             End If
 
+            If Protokollierung Is Nothing Then
+                Return 0
+            End If
             Return Protokollierung.GetLastSQLErrorNR(n)
         End Function
 
