@@ -267,8 +267,10 @@ Partial Public Class SCRIPTHost
                     Dim Pseudofister = "LPT" & LPTNR.ToString
                     WriteRaw(Pseudofister, MText)
                 End If
+                RPrint = 1
             Catch ex As Exception
                 Dim Fehler$ = ex.Message
+                RPrint = 0
             End Try
         End Function
 #End Region
