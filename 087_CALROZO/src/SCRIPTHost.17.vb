@@ -302,6 +302,7 @@ Partial Public Class SCRIPTHost
                 ' different local port. The host may be a name or a literal address. The byte
                 ' count is the character count, and a Nothing string throws, so nothing is
                 ' sent.
+                If SK_UDP IsNot Nothing Then SK_UDP.Close()
                 SK_UDP = New UdpClient
                 SK_UDP.Send(String2Bytes(Sendstring), Sendstring.Length, Adress, Port)
             Catch ex As Exception
@@ -319,7 +320,7 @@ Partial Public Class SCRIPTHost
             ' ScriptTimer.
             If TimerNR > -1 And TimerNR < 100 Then
                 TS = DateTime.Now.Subtract(ScriptTimer(TimerNR).Fire_TimeStamp)
-                Result = TS.TotalMilliseconds
+                Result = CInt(Math.Max(Int16.MinValue, Math.Min(Int16.MaxValue, TS.TotalMilliseconds)))
                 ' Elapsed milliseconds are clamped to the Int16 range, -32768 to 32767, so the
                 ' value saturates after about 32.8 s. A timer that fired 40 s ago reads 32767.
                 ' A Fire_TimeStamp in the future gives a negative value, and -1 then matches
