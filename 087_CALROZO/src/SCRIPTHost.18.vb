@@ -164,7 +164,7 @@ Partial Public Class SCRIPTHost
             End If
             Dim Tab As String(,) = TABExport_Stringarray(vaFeldNr)
             If Tab IsNot Nothing Then
-                Write_XLSX(Filename, Tab, "", 0)
+                Write_XLSX(Filename, Tab, TableName, 0)
             Else
             End If
             Return rc
