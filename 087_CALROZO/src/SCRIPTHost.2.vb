@@ -702,13 +702,13 @@ Partial Public Class SCRIPTHost
                         If s5format = 5 OrElse s5format = 25 Then 'Messumformer
                             Dim wert1 As Single
                             S5_FestpInGleitp(ReadDint(Gruppe, PVNR), wert1)
-                            wert = wert1
+                            Return wert1
                         End If
                         If s5format = 64 Then
                             If Projekt.KanalBackup(indx - 1, 7) = 0 Then
                                 Dim wert1 As Single
                                 S5_FestpInGleitp(ReadDint(Gruppe, PVNR), wert1)
-                                wert = wert1
+                                Return wert1
                             End If
                         End If
                         ' HL channels hold the high word in PVNR and the low word in PVNR + 1.
