@@ -265,21 +265,14 @@ Partial Public Class SCRIPTHost
             Dim tHandle As New structFilehandle
             tHandle.Name = Filename
             tHandle.Modus = Filemode
-            ' Any Handle other than -1 only selects the numbered branch. The entry is stored under
-            ' the next HandleCounter value, not under the number the caller passed.
+            ' Any Handle other than -1 selects the numbered branch. The entry is stored under the
+            ' number the caller passed, and an entry already held under that number is replaced.
             If Handle = -1 Then
                 tHandle.HandleNr = -1
                 ActualHandle = tHandle
             Else
-                HandleCounter = HandleCounter + 1
-                ' The counter wraps back to 1 above 2147483637, ten below Int32.MaxValue, so the
-                ' increment never overflows. After a wrap, a number still held in FileHandles
-                ' makes Add fail on the duplicate key.
-                If HandleCounter > 2147483637 Then
-                    HandleCounter = 1
-                End If
-                tHandle.HandleNr = HandleCounter
-                FileHandles.Add(HandleCounter, tHandle)
+                tHandle.HandleNr = Handle
+                FileHandles(Handle) = tHandle
             End If
 
             ' The handle is registered before this point, so a failed open still replaces
@@ -331,11 +324,22 @@ Partial Public Class SCRIPTHost
         Public Function File_WriteBin(ByVal Offset As Integer, ByVal Length As Integer, ByVal Content As String, Optional ByVal Handle As Integer = -1) As Integer Implements ScriptingInterfaces.Lannetec.IVOK.File_WriteBin, FB_Interfaces.Lannetec.IVOK.File_WriteBin
             Dim fstream As FileStream = Nothing
             Dim Filename As String = Nothing
+            Dim tHandle As structFilehandle
+            If Handle = -1 Then
+                tHandle = ActualHandle
+            Else
+                If FileHandles.Count > 0 Then
+                    If FileHandles.ContainsKey(Handle) Then
+                        tHandle = FileHandles(Handle)
+                    End If
+                End If
+            End If
+            Filename = tHandle.Name
             Dim bytecontent() As Byte = Nothing
             fstream = New FileStream(Filename, FileMode.OpenOrCreate, FileAccess.Write)
             fstream.Seek(Offset, SeekOrigin.Begin)
             bytecontent = System.Text.Encoding.Default.GetBytes(Content)
-            fstream.Write(bytecontent, 0, bytecontent.Length)
+            fstream.Write(bytecontent, 0, Math.Min(Length, bytecontent.Length))
             fstream.Close()
         End Function
         ''' <summary>
@@ -399,8 +403,12 @@ Partial Public Class SCRIPTHost
             Try
                 ' The source is deleted only when CopyFile reports more than 0 bytes. An empty
                 ' source file reports 0, so it stays in place.
-                If CopyFile(SourceFile, DestFile) > 0 Then
+                Dim kopiert As Integer = CopyFile(SourceFile, DestFile)
+                If kopiert > 0 Then
                     DeleteFile(SourceFile)
+                    If Not System.IO.File.Exists(SourceFile) Then
+                        ergebnis = kopiert
+                    End If
                 End If
             Catch ex As Exception
             Finally
@@ -474,9 +482,11 @@ Partial Public Class SCRIPTHost
 
         Public Function MoveFolder(ByVal SourceDir As String, ByVal DestDir As String) As Integer Implements ScriptingInterfaces.Lannetec.IVOK.MoveFolder, FB_Interfaces.Lannetec.IVOK.MoveFolder
             ' The source folder is deleted only when CopyFolder_ returns True.
-            If CopyFolder_(SourceDir, DestDir, True, True) Then
+            Dim kopiert As Boolean = CopyFolder_(SourceDir, DestDir, True, True)
+            If kopiert Then
                 DeleteFolder(SourceDir)
             End If
+            Return kopiert
         End Function
 
         ''' <summary>
@@ -486,7 +496,7 @@ Partial Public Class SCRIPTHost
         ''' <param name="DestDir">--</param>
         Public Function CopyFolder(ByVal SourceDir As String, ByVal DestDir As String) As Integer Implements ScriptingInterfaces.Lannetec.IVOK.CopyFolder, FB_Interfaces.Lannetec.IVOK.CopyFolder
             Try
-                CopyFolder_(SourceDir, DestDir, True, True)
+                Return CopyFolder_(SourceDir, DestDir, True, True)
             Catch ex As Exception
             Finally
             End Try
@@ -561,7 +571,7 @@ Partial Public Class SCRIPTHost
                             asFoldersInFolder(iFolders).Substring( _
                               asFoldersInFolder(iFolders).LastIndexOf("\") + 1)
                             CopyFolder_ = _
-                                CopyFolder_(asFoldersInFolder(iFolders), sDestPath & "\" & sFolderName, True, bOverWrite)
+                                CopyFolder_(asFoldersInFolder(iFolders), sDestPath & "\" & sFolderName, True, bOverWrite) And CopyFolder_
                         End If
                     Next
                 End If
