@@ -132,10 +132,11 @@ Partial Public Class SCRIPTHost
                    If SNMP_Server Is Nothing Then SNMP_Server = New c_SNMP_Server
                    Dim id As Integer
                    ' An empty sID leaves id at 0. A non-numeric sID or port throws and is
-                   ' swallowed without a log entry.
+                   ' logged like send errors.
                    If Not sID Is Nothing AndAlso sID.Length > 0 Then id = CInt(sID)
                    SNMP_Server.agent_SendInformation(DestinationIP, CInt(DestinationPort), id, OID, Content)
                Catch ex As Exception
+                   ModGlobal.DebugMeldung("exception SNMP_SendInformation:" & ex.ToString, 0)
                End Try
            End Function
            ''' <summary>
@@ -152,11 +153,11 @@ Partial Public Class SCRIPTHost
                    If SNMP_Server Is Nothing Then SNMP_Server = New c_SNMP_Server
                    Dim id As Integer
                    ' As in SNMP_SendInformation, an empty sID sends id 0, and conversion errors
-                   ' are swallowed without a log entry.
+                   ' are logged like send errors.
                    If Not sID Is Nothing AndAlso sID.Length > 0 Then id = CInt(sID)
                    SNMP_Server.agent_SendNotification(DestinationIP, CInt(DestinationPort), id, OID, Content)
                Catch ex As Exception
-
+                   ModGlobal.DebugMeldung("exception SNMP_SendNotification:" & ex.ToString, 0)
                End Try
            End Function
 
@@ -340,9 +341,13 @@ Partial Public Class SCRIPTHost
                    For j = 0 To zeilen
                        ' Each column gets its rounded share of the summed maximum lengths, so
                        ' maxima 3 and 1 give 75% and 25%. Rounding can make the total differ from
-                       ' 100. If every cell is empty, anz is 0, the division yields NaN, CInt
-                       ' throws, and the function returns False.
-                       SpWidth = CInt(MaxLaenge(j) / anz * 100)
+                       ' 100. If every cell is empty, anz is 0 and the columns share the width
+                       ' equally.
+                       If anz > 0 Then
+                           SpWidth = CInt(MaxLaenge(j) / anz * 100)
+                       Else
+                           SpWidth = CInt(100 / (zeilen + 1))
+                       End If
                        SpalteBreite(j) = " width = " & c & SpWidth.ToString & "%" & c & ""
                    Next
 
@@ -350,7 +355,7 @@ Partial Public Class SCRIPTHost
                    ' The refresh tag makes a browser reload the file every AutoIntervall seconds,
                    ' so the page follows each rewrite of the file.
                    sn.Append("<meta http-equiv=" & c & "refresh" & c & " content=" & c & Akt & c & ">")
-                   sn.Append("<meta content=" & c & "text/html; charset=ISO-8859-1" & c & " http-equiv=" & c & "content-Type" & c & ">")
+                   sn.Append("<meta content=" & c & "text/html; charset=UTF-8" & c & " http-equiv=" & c & "content-Type" & c & ">")
                    sn.Append("</head> <body>")
 
 
