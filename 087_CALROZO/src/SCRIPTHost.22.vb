@@ -421,6 +421,7 @@ Partial Public Class SCRIPTHost
             ' --- DataTable
             Dim myDataTable As DataTable = Nothing
             Dim ac_SelectString As String = ""
+            Dim result As String(,) = Nothing
             Try
 
                 ' --- Get Connection
@@ -478,7 +479,7 @@ Partial Public Class SCRIPTHost
                     End Try
                     '------------------------------------
                     ' --- If end request the loading process is canceled
-                    If Not myDBConn.LoadingCanceled Then
+                    If Not myDBConn.LoadingCanceled AndAlso Not myDBConn.DBBusy Then
                         '------------------------------------
                         ' --- datatable
                         myDataTable = myDBConn.DataTable()
@@ -520,7 +521,7 @@ Partial Public Class SCRIPTHost
                                     Next
                                 Next
 
-                                Return myReturnFields
+                                result = myReturnFields
                             Else
                                 ' Without headers, an empty table gives an upper bound of -1,
                                 ' which VB accepts as a zero-length dimension. The caller gets an
@@ -539,7 +540,7 @@ Partial Public Class SCRIPTHost
 
                                     Next
                                 Next
-                                Return myReturnFields
+                                result = myReturnFields
                             End If
                         End If
                     End If
@@ -563,7 +564,7 @@ Partial Public Class SCRIPTHost
                 myDBConn = Nothing
                 myDataTable = Nothing
             End Try
-            Return Nothing
+            Return result
         End Function
 
         Public Function DB_Export_CSV(ByVal dbConnection As String, ByVal Filename As String, Optional ByVal SQL As String = "") As Integer Implements ScriptingInterfaces.Lannetec.IVOK.DB_Export_CSV, FB_Interfaces.Lannetec.IVOK.DB_Export_CSV
