@@ -78,9 +78,10 @@ Partial Class SCRIPTHost
                 End If
             Catch ex As Exception
                 ' Only exceptions from queueing or from the direct call reach this handler, and
-                ' they are discarded, so the caller gets no error. Exceptions inside the queued
+                ' they go to the script debug output. Exceptions inside the queued
                 ' delegate are raised on fr's thread, not here.
                 Dim X = ex.ToString
+                DebugMeldung("ERR Goto_Picture:" & X, 1)
             End Try
         End Sub
 
@@ -110,6 +111,7 @@ Partial Class SCRIPTHost
             Catch ex As Exception
                 ' Named X1 because X is already a parameter.
                 Dim X1 = ex.ToString
+                DebugMeldung("ERR Call_Picture:" & X1, 1)
             End Try
         End Sub
 
