@@ -436,7 +436,7 @@ Partial Public Class SCRIPTHost
 
                 End If
             Catch ex As Exception
-
+                DebugMeldung("ERR WriteArrayItemASCII:" & ex.ToString, 1)
             End Try
 
 
