@@ -256,8 +256,7 @@ Partial Public Class SCRIPTHost
             ' Every entry whose trimmed GlobalName matches Arrayname, ignoring case, is shifted,
             ' so all segments of one named array receive the value. Arrayname itself is not
             ' trimmed, so surrounding spaces in it prevent any match.
-            For i As Integer = 0 To ht_ARRAY.Count - 1
-                arrayStruct = ht_ARRAY.Item(i)
+            For Each arrayStruct In New ArrayList(ht_ARRAY.Values)
                 Gr = arrayStruct.GR
                 Pv = arrayStruct.PV
                 If VDF(Gr, Pv).GlobalName.Trim.ToLower = Arrayname.ToLower Then
@@ -303,20 +302,26 @@ Partial Public Class SCRIPTHost
         ''' <remarks></remarks>
         Public Function AverageArray(ByVal Arrayname As String) As Integer Implements ScriptingInterfaces.Lannetec.IVDF.AverageArray, FB_Interfaces.Lannetec.IVDF.AverageArray
             Dim erg As Integer = 0
+            Dim summe As Double = 0
+            Dim anzahlGesamt As Integer = 0
             Dim arrayStruct As New ht_ARRAY_Content_Structure
             Dim Gr As Integer
             Dim Pv As Integer
-            ' Only the first entry with a matching name is averaged, and later segments with the
-            ' same name are not included. An unknown name returns 0.
-            For i As Integer = 0 To ht_ARRAY.Count - 1
-                arrayStruct = ht_ARRAY.Item(i)
+            ' The elements of all entries with a matching name are averaged together. An unknown
+            ' name returns 0.
+            For Each arrayStruct In New ArrayList(ht_ARRAY.Values)
                 Gr = arrayStruct.GR
                 Pv = arrayStruct.PV
                 If VDF(Gr, Pv).GlobalName.Trim.ToLower = Arrayname.ToLower Then
-                    erg = AverageArray(Gr, Pv)
-                    Exit For
+                    For j As Integer = 0 To arrayStruct.INT_ARRAY.Length - 1
+                        summe += arrayStruct.INT_ARRAY(j)
+                    Next
+                    anzahlGesamt += arrayStruct.INT_ARRAY.Length
                 End If
             Next
+            If anzahlGesamt > 0 Then
+                erg = summe / anzahlGesamt
+            End If
             Return erg
         End Function
 
@@ -468,15 +473,12 @@ Partial Public Class SCRIPTHost
             Dim arrayStruct As New ht_ARRAY_Content_Structure
             Dim Gr As Integer
             Dim Pv As Integer
-            ' Only the first entry with a matching name is shifted, whereas FifoArray by name
-            ' shifts every match.
-            For i As Integer = 0 To ht_ARRAY.Count - 1
-                arrayStruct = ht_ARRAY.Item(i)
+            ' Every entry with a matching name is shifted, as in FifoArray by name.
+            For Each arrayStruct In New ArrayList(ht_ARRAY.Values)
                 Gr = arrayStruct.GR
                 Pv = arrayStruct.PV
                 If VDF(Gr, Pv).GlobalName.Trim.ToLower = Arrayname.ToLower Then
                     FifoDINTArray(Gr, Pv, Value, Direction)
-                    Exit For
                 End If
             Next
         End Sub
@@ -539,12 +541,12 @@ Partial Public Class SCRIPTHost
                     End If
                 Else    'Beides gesetzt
                     Dim length As Integer
-                    length = Anzahl - Offset
-                    If length > 0 And length < arrayStruct.DOUBLE_ARRAY.Length - 1 Then
-                        Dim Daten(length - Offset - 1) As Double
+                    length = Anzahl
+                    If length > 0 And Offset + length <= arrayStruct.DOUBLE_ARRAY.Length Then
+                        Dim Daten(length - 1) As Double
                         Dim j As Integer = 0
-                        For i As Integer = Offset To Offset + Anzahl
-                            If Offset + Anzahl < arrayStruct.DOUBLE_ARRAY.Length Then
+                        For i As Integer = Offset To Offset + Anzahl - 1
+                            If Offset + Anzahl <= arrayStruct.DOUBLE_ARRAY.Length Then
                                 'Offset + Anzahl--> Letzten Index im Array ausgeben
                                 Daten(j) = arrayStruct.DOUBLE_ARRAY(i)
                                 j += 1
