@@ -39,7 +39,9 @@ Partial Public Class SCRIPTHost
                 If Offset >= 0 And Offset < iADS.INT64_ARRAY.Length Then
                     iADS.INT64_ARRAY(Offset) = Value
                     iADS.Timestamp = Now
-                    ht_ARRAY(key) = iADS
+                    SyncLock ht_ARRAY
+                        ht_ARRAY(key) = iADS
+                    End SyncLock
                 End If
             End If
 
@@ -88,7 +90,9 @@ Partial Public Class SCRIPTHost
                 ' Arrays shorter than 2 elements are left unchanged, but the timestamp is
                 ' refreshed anyway.
                 iADS.Timestamp = Now
-                ht_ARRAY(key) = iADS
+                SyncLock ht_ARRAY
+                    ht_ARRAY(key) = iADS
+                End SyncLock
             End If
         End Sub
 
@@ -207,7 +211,6 @@ Partial Public Class SCRIPTHost
                     End Try
                 End If
                 iADS.Timestamp = Now
-                ht_ARRAY(key) = iADS
                 SyncLock ht_ARRAY
                     ht_ARRAY(key) = iADS
                 End SyncLock
@@ -280,7 +283,9 @@ Partial Public Class SCRIPTHost
                     End If
                 End If
                 iADS.Timestamp = Now
-                ht_ARRAY(key) = iADS
+                SyncLock ht_ARRAY
+                    ht_ARRAY(key) = iADS
+                End SyncLock
             End If
         End Sub
 

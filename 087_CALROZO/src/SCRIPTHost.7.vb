@@ -259,7 +259,9 @@ Partial Public Class SCRIPTHost
                     End If
                 End If
                 Val.Timestamp = Now
-                ModGlobal.ht_ARRAY.Item(s) = Val
+                SyncLock ModGlobal.ht_ARRAY
+                    ModGlobal.ht_ARRAY.Item(s) = Val
+                End SyncLock
             End If
         End Sub
 
@@ -341,12 +343,12 @@ Partial Public Class SCRIPTHost
                         Return Buffer
                     End If
                 Else
-                    Dim Länge As Integer = Anzahl - Offset
-                    If Länge > 0 And Länge < Val.INT64_ARRAY.Length - 1 Then
-                        Dim Buffer(Länge - Offset - 1) As Long
+                    Dim Länge As Integer = Anzahl
+                    If Länge > 0 And Offset + Länge <= Val.INT64_ARRAY.Length Then
+                        Dim Buffer(Länge - 1) As Long
                         Dim j As Integer = 0
-                        For u As Integer = Offset To Offset + Anzahl
-                            If Offset + Anzahl < Val.INT64_ARRAY.Length Then
+                        For u As Integer = Offset To Offset + Anzahl - 1
+                            If u < Val.INT64_ARRAY.Length Then
                                 Buffer(j) = Val.INT64_ARRAY(u)
                                 j += 1
                             End If
@@ -428,7 +430,9 @@ Partial Public Class SCRIPTHost
                     End Try
                 End If
                 arf.Timestamp = Now
-                ModGlobal.ht_ARRAY.Item(s) = arf
+                SyncLock ModGlobal.ht_ARRAY
+                    ModGlobal.ht_ARRAY.Item(s) = arf
+                End SyncLock
             End If
         End Sub
     End Class
