@@ -92,10 +92,14 @@ Partial Public Class SCRIPTHost
         Public Function VBSplit(ByVal Wert As String, ByVal trenner As String) As String() Implements ScriptingInterfaces.Lannetec.IVISAMVB.VBSplit, FB_Interfaces.Lannetec.IVISAMVB.VBSplit
             VBSplit = Microsoft.VisualBasic.Split(Wert, trenner)
         End Function
+        <ThreadStatic> Private Shared RndGestartet As Boolean
         Public Function VBRnd(Optional ByVal Wert As Single = 1.0) As Single Implements ScriptingInterfaces.Lannetec.IVISAMVB.VBRnd, FB_Interfaces.Lannetec.IVISAMVB.VBRnd
-            Dim Wert1 As New System.Random
             Dim Wert2 As Single = 0.0
-            Wert2 = Wert1.NextDouble
+            If Not RndGestartet Then
+                Microsoft.VisualBasic.Randomize()
+                RndGestartet = True
+            End If
+            Wert2 = Microsoft.VisualBasic.Rnd(Wert)
             Return Wert2
         End Function
         Public Function VBInstr(ByVal Startpos As Integer, ByVal Data As String, ByVal Such As String) As Integer Implements ScriptingInterfaces.Lannetec.IVISAMVB.VBInstr, FB_Interfaces.Lannetec.IVISAMVB.VBInstr
@@ -352,11 +356,14 @@ Partial Public Class SCRIPTHost
                         n = NaGR
                         nPV = NaPV
 
-                        Do While nPV < NaPV + Anzahl
+                        i = NaPV
+                        Do While i < NaPV + Anzahl
+                            n = NaGR + i \ 256
+                            nPV = i Mod 256
                             ReadValueFromVDF(n, nPV)
                             ' Steps from block to block. A block starts at a cell and spans its
                             ' Anzahl + 1 cells.
-                            nPV = nPV + VDF(n, nPV).Anzahl + 1
+                            i = i + VDF(n, nPV).Anzahl + 1
                         Loop
                     End If
                 End If
