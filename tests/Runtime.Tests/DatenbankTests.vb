@@ -431,6 +431,34 @@ Public Class DatenbankTests
         End Sub)
     End Sub
 
+    ''' <summary>Linienschreiber, Tabellenliste: eine Tabelle mit nur einer Spalte zeigt in der Tabellenansicht ihre Zeilen.</summary>
+    <Fact>
+    Public Sub Linienschreiber_TabelleMitEinerSpalte()
+        Abfrage("DROP TABLE IF EXISTS calrozo_einzeln")
+        Abfrage("CREATE TABLE calrozo_einzeln (Wert INT)")
+        Abfrage("INSERT INTO calrozo_einzeln VALUES (1), (2)")
+        Getrennt(Befehlszeile, Sub(ordner)
+            ProtokollTests.Bild(50, 19)
+            ProtokollTests.Bild(51, 13)
+            Dim lw As DBReportPro = Feld(Of DBReportPro)(2)
+            Linienschreiberklick(lw)
+            Dim menü As DBReportProMenu = Offen(Of DBReportProMenu)()
+            Menüknopf(menü, menü.btnFiles)
+            Dim liste As frmProtokollFiles = Offen(Of frmProtokollFiles)()
+            Assert.True(Warten(Function() ImFenster(Function() liste.lstFiles.Items.Contains("calrozo_einzeln")), 10), "calrozo_einzeln fehlt in der Tabellenliste")
+            ImFenster(Function()
+                          liste.lstFiles.SelectedItem = "calrozo_einzeln"
+                          liste.btnLoad.PerformClick()
+                          liste.Close()
+                          Return True
+                      End Function)
+            Linienschreiberklick(lw)
+            menü = Offen(Of DBReportProMenu)()
+            Menüknopf(menü, menü.btnTable)
+            Assert.True(Warten(Function() ImFenster(Function() lw.View = DBReportView.Table AndAlso Not lw.IsLoading AndAlso lw.Controls.OfType(Of DBReportTable).Any AndAlso lw.Controls.OfType(Of DBReportTable).Single.Items.Count = 2), 10), "Tabelle mit einer Spalte zeigt keine Zeilen")
+        End Sub)
+    End Sub
+
     ''' <summary>
     ''' Firebird (DBMS 0, FirebirdSql.Data.FirebirdClient) eingebettet über Debians Firebird-3-Engine
     ''' (ServerType=1, libfbclient): die Verbindung Messwerte auf eine Datenbankdatei im Projektordner;
