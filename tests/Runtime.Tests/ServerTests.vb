@@ -134,6 +134,9 @@ Public Class ServerTests
             WhitelistNeuLesen()
             Assert.Equal("§V" & (version.Major * 100 + version.Minor * 10 + version.Revision) & "Z", Ansi.GetString(Senden(20100, "127.0.0.1", frage)))
             Assert.Empty(Senden(20100, "127.0.0.2", frage))
+            ' Ein Array-Auftrag liest ab dem Index der Anfrage: GR 7 PV 230 hält 10, 11, 12, 13, ab Index 2 zwei Werte
+            ModGlobal.ht_ARRAY("007230") = New ModGlobal.ht_ARRAY_Content_Structure With {.GR = 7, .PV = 230, .INT_ARRAY = {10, 11, 12, 13}}
+            Assert.Equal("§7/230/0/32#A12;13;Z", Ansi.GetString(Senden(20100, "127.0.0.1", Ansi.GetBytes("?A7/230/2/32§7/230/0/32"))))
 
             ' Treiber 127 (Kanal 9, Gegenstelle 127.0.0.1:20100): GR 7 PV 200 nach PV 210, 77 nach PV 201
             Treiber.Kanal(8, 0, "127.0.0.1", "20100")
