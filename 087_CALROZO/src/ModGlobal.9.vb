@@ -199,6 +199,8 @@ Partial Public Module ModGlobal
                 ' OnOff set to True means the script is skipped.
                 If Not Scripte(sktr).OnOff Then
                     Dim enter_time As Date = System.DateTime.Now
+                    erg = 0
+                    ErrLine = ""
 
                     If Scripte(sktr).Script.Modus = CSC_EXECUTION_MODE.exec_always Then ' Script läuft immer..
                         'anzeigen, wie oft vbscript angelaufen ist
@@ -256,8 +258,8 @@ Partial Public Module ModGlobal
                             ' Reached when the watchdog aborts this thread. The abort is raised
                             ' again at the end of this handler, so the outer ThreadAbortException
                             ' handler and the Finally block still run after it.
-                            SysLog(99, sLocale(29) + " " + ErrLine, 0, 0, BenutzerVerwaltung.Akt_Benutzer.Benutzername)
                             ErrLine = "WATCHDOG  " & SCRIPT_NAME & " (" & WatchDog_Script.Zeit.ToString & " sec)"
+                            SysLog(99, sLocale(29) + " " + ErrLine, 0, 0, BenutzerVerwaltung.Akt_Benutzer.Benutzername)
                             WatchDog_Script.Enabled = False
                             WatchDog_Script.Zeit = 0
 
