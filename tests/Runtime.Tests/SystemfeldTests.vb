@@ -83,9 +83,12 @@ Public Class SystemfeldTests
             Dim vdfDatei As String = Path.Combine(projekt, "VDF.bin")
             Dim vdf As Byte() = File.ReadAllBytes(vdfDatei)
             vdf(2 * 3840 + 209) = 6
+            ' der Modbus-Wert (GR 0 PV 20, Kanal 1) wird nur auf Anforderung (Modus 7) gelesen
+            vdf(1792 + 20) = 7
             File.WriteAllBytes(vdfDatei, vdf)
             Klicken(49)
             Assert.Equal(CByte(6), ModGlobal.VDF(2, 209).VariablenTyp)
+            Assert.Contains(ModGlobal.kAuftraege(0).ToArray.Cast(Of ModGlobal.kAuftraege_Struct), Function(a) a.GR = 0 AndAlso a.PV = 20)
 
             Dim fb As String = Path.Combine(projekt, "FB.XML")
             File.WriteAllText(fb, File.ReadAllText(fb).Replace("<Deactivated>False</Deactivated>", "<Deactivated>True</Deactivated>"))
