@@ -123,6 +123,27 @@ Public Class MeldeTests
         End Sub)
     End Sub
 
+    ''' <summary>
+    ''' Die Fern-Sammelquittierung (PV 151) mit dem Offset der Projektdatei (Bit 2): das Bit
+    ''' quittiert die anstehende Meldung und wird gelöscht.
+    ''' </summary>
+    <Fact>
+    Public Sub Fernsammelquittierung_AmOffsetDerProjektdatei()
+        Getrennt(Befehlszeile, Sub(ordner)
+            Bild35()
+            ModGlobal.VDF(6, 140).Wert = 1
+            Assert.True(Warten(Function() [Global].MeldeSystem.AnzahlMeldungen = 1, 10), "Meldung 1 kommt nicht")
+            ModGlobal.VDF(6, 151).Wert = 4
+            Assert.True(Warten(Function() [Global].MeldeSystem.IstQuittiert(0), 10), "Fern-Sammelquittierung quittiert nicht")
+            Assert.Equal(0, CInt(ModGlobal.VDF(6, 151).Wert))
+        End Sub, Vorbereiten:=Sub(ordner)
+            Dim prj As String = Path.Combine(ordner, "Beispiel.prj")
+            Dim daten As Byte() = File.ReadAllBytes(prj)
+            daten(1041) = 2
+            File.WriteAllBytes(prj, daten)
+        End Sub)
+    End Sub
+
     Private Shared Function Offen(Of T As Form)() As T
         Dim f As T = Nothing
         Warten(Function()
