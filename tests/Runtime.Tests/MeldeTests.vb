@@ -144,6 +144,25 @@ Public Class MeldeTests
         End Sub)
     End Sub
 
+    ''' <summary>
+    ''' Signierte Meldungen (Bit 2 der Protokollierung, Byte 1237): das Archiv hält die Meldung als
+    ''' signierte Zeile.
+    ''' </summary>
+    <Fact>
+    Public Sub Meldung_SigniertImArchiv()
+        Getrennt(Befehlszeile, Sub(ordner)
+            ModGlobal.VDF(6, 140).Wert = 1
+            Assert.True(Warten(Function() [Global].MeldeSystem.AnzahlMeldungen = 1, 10), "Meldung 1 kommt nicht")
+            Assert.True(Warten(Function() File.Exists(Path.Combine(ordner, "Beispiel", Now.ToString("dd_MM_yy") & ".MEL")) AndAlso Archiv(ordner).Length = 1, 10), "Archiv hält die signierte Meldung nicht")
+            Assert.StartsWith("LanneTec_", Archiv(ordner)(0))
+        End Sub, Vorbereiten:=Sub(ordner)
+            Dim prj As String = Path.Combine(ordner, "Beispiel.prj")
+            Dim daten As Byte() = File.ReadAllBytes(prj)
+            daten(1237) = 3
+            File.WriteAllBytes(prj, daten)
+        End Sub)
+    End Sub
+
     Private Shared Function Offen(Of T As Form)() As T
         Dim f As T = Nothing
         Warten(Function()
