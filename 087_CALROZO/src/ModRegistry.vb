@@ -39,6 +39,8 @@ Friend Module ModRegistry
     Private regdispResult As REGDISP
 
     Private Const cbMAX As Integer = 255
+    Private Const KEY_READ As Integer = &H20019
+    Private Const KEY_WRITE As Integer = &H20006
 #Region " API Declarations "
 
     Private Declare Function WinCe_RegCloseKey Lib "CoreDLL.DLL" Alias "RegCloseKey" ( _
@@ -196,7 +198,7 @@ Friend Module ModRegistry
     End Function
     Private Function RegCreateKeyEx(ByVal hKey As IntPtr, ByVal lpSubKey As String, ByVal Reserved As Integer, ByVal lpClass As String, ByVal dwOptions As Integer, ByVal samDesired As Integer, ByVal lpSecurityAttributes As IntPtr, ByRef phkResult As IntPtr, ByRef lpdwDisposition As REGDISP) As Integer
         If (System.Environment.OSVersion.Platform = PlatformID.WinCE) Then
-            Return WinCE_RegCreateKeyEx(hKey, lpSubKey, Reserved, lpClass, dwOptions, samDesired, lpSecurityAttributes, phkResult, lpdwDisposition)
+            Return WinCE_RegCreateKeyEx(hKey, lpSubKey, Reserved, lpClass, dwOptions, 0, lpSecurityAttributes, phkResult, lpdwDisposition)
         Else
             Return Win32_RegCreateKeyEx(hKey, lpSubKey, Reserved, lpClass, dwOptions, samDesired, lpSecurityAttributes, phkResult, lpdwDisposition)
         End If
@@ -214,7 +216,7 @@ Friend Module ModRegistry
         If (System.Environment.OSVersion.Platform = PlatformID.WinCE) Then
             Return WinCE_RegQueryValueEx(hKey, lpValueName, Res1, lpType, iptrData, lpcbData)
         Else
-            Return WinCE_RegQueryValueEx(hKey, lpValueName, Res1, lpType, iptrData, lpcbData)
+            Return Win32_RegQueryValueEx(hKey, lpValueName, Res1, lpType, iptrData, lpcbData)
         End If
 
     End Function
@@ -222,7 +224,7 @@ Friend Module ModRegistry
         If (System.Environment.OSVersion.Platform = PlatformID.WinCE) Then
             Return WinCE_RegQueryValueEx(hKey, lpValueName, Res1, lpType, strData, lpcbData)
         Else
-            Return WinCE_RegQueryValueEx(hKey, lpValueName, Res1, lpType, strData, lpcbData)
+            Return Win32_RegQueryValueEx(hKey, lpValueName, Res1, lpType, strData, lpcbData)
         End If
 
     End Function
@@ -230,7 +232,7 @@ Friend Module ModRegistry
         If (System.Environment.OSVersion.Platform = PlatformID.WinCE) Then
             Return WinCE_RegQueryValueEx(hKey, lpValueName, Res1, lpType, piData, lpcbData)
         Else
-            Return WinCE_RegQueryValueEx(hKey, lpValueName, Res1, lpType, piData, lpcbData)
+            Return Win32_RegQueryValueEx(hKey, lpValueName, Res1, lpType, piData, lpcbData)
         End If
 
     End Function
@@ -240,14 +242,14 @@ Friend Module ModRegistry
         If (System.Environment.OSVersion.Platform = PlatformID.WinCE) Then
             Return WinCe_RegSetValueEx(hKey, lpValueName, Res1, dwType, lpData, cbData)
         Else
-            Return WinCe_RegSetValueEx(hKey, lpValueName, Res1, dwType, lpData, cbData)
+            Return Win32_RegSetValueEx(hKey, lpValueName, Res1, dwType, lpData, cbData)
         End If
     End Function
     Private Function RegSetValueEx(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Res1 As Integer, ByVal dwType As REGTYPE, ByRef piData As Integer, ByVal cbData As Integer) As Integer
         If (System.Environment.OSVersion.Platform = PlatformID.WinCE) Then
             Return WinCe_RegSetValueEx(hKey, lpValueName, Res1, dwType, piData, cbData)
         Else
-            Return WinCe_RegSetValueEx(hKey, lpValueName, Res1, dwType, piData, cbData)
+            Return Win32_RegSetValueEx(hKey, lpValueName, Res1, dwType, piData, cbData)
         End If
     End Function
 
@@ -255,7 +257,7 @@ Friend Module ModRegistry
         If (System.Environment.OSVersion.Platform = PlatformID.WinCE) Then
             Return WinCe_RegSetValueEx(hKey, lpValueName, Res1, dwType, strData, cbData)
         Else
-            Return WinCe_RegSetValueEx(hKey, lpValueName, Res1, dwType, strData, cbData)
+            Return Win32_RegSetValueEx(hKey, lpValueName, Res1, dwType, strData, cbData)
         End If
     End Function
 
@@ -278,7 +280,7 @@ Friend Module ModRegistry
                                    0, _
                                    String.Empty, _
                                    0, _
-                                   0, _
+                                   KEY_READ, _
                                    IntPtr.Zero, _
                                    hkeyCurrent, _
                                    regdispResult)
@@ -298,6 +300,7 @@ Friend Module ModRegistry
                 cbValue)
 
         If intReturn <> 0 Then
+            RegCloseKey(hkeyCurrent)
             Return False
         End If
 
@@ -322,7 +325,7 @@ Friend Module ModRegistry
                                   0, _
                                   String.Empty, _
                                   0, _
-                                  0, _
+                                  KEY_READ, _
                                   IntPtr.Zero, _
                                   hkeyCurrent, _
                                   regdispResult)
@@ -340,6 +343,7 @@ Friend Module ModRegistry
                 cbValue)
 
         If intReturn <> 0 Then
+            RegCloseKey(hkeyCurrent)
             Return False
         End If
 
@@ -372,7 +376,7 @@ Friend Module ModRegistry
                                    0, _
                                    String.Empty, _
                                    0, _
-                                   0, _
+                                   KEY_WRITE, _
                                    IntPtr.Zero, _
                                    hkeyCurrent, _
                                    regdispResult)
@@ -386,9 +390,10 @@ Friend Module ModRegistry
                 0, _
                 REGTYPE.REG_SZ, _
                 strValue, _
-                (strValue.Length * 2) + 1)
+                (strValue.Length * 2) + 2)
 
         If intReturn <> 0 Then
+            RegCloseKey(hkeyCurrent)
             Return False
         End If
 
@@ -409,7 +414,7 @@ Friend Module ModRegistry
                                    0, _
                                    String.Empty, _
                                    0, _
-                                   0, _
+                                   KEY_WRITE, _
                                    IntPtr.Zero, _
                                    hkeyCurrent, _
                                    regdispResult)
@@ -418,10 +423,11 @@ Friend Module ModRegistry
             Return False
         End If
         intReturn = RegSetValueEx(hkeyCurrent, _
-                strValueName, 0, REGTYPE.REG_NONE, intValue, _
+                strValueName, 0, REGTYPE.REG_DWORD, intValue, _
                 Marshal.SizeOf(intValue))
 
         If intReturn <> 0 Then
+            RegCloseKey(hkeyCurrent)
             Return False
         End If
 
