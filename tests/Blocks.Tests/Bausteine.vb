@@ -655,9 +655,12 @@ Public Class Bausteine
         Lade("CounterRevise.FB", {P(8, 1, 0, 8, 1), P(0, 0, 0, 0, 0, "100000")}, {P(0, 3, 0, 0, 32), P(3, 2, 0, 3, 1)})
         Hochlauf()
         Feld(3, 0, 80)
+        ' Counter 2 has no input: revise keeps its stored pair.
+        cScriptVdf.WriteArrayItem(3, 0, 61, 5)
         Lauf()
         Bit(1, 0, 8, 1) : Lauf()
         Assert.Equal({&H86A0, 1}, {cScriptVdf.ReadArrayItem(3, 0, 59) And &HFFFF, cScriptVdf.ReadArrayItem(3, 0, 60)})
+        Assert.Equal(5, cScriptVdf.ReadArrayItem(3, 0, 61))
         Assert.Equal({0, 0}, {Bit(2, 0, 3), Bit(1, 0, 8)})
         Feld(3, 0, 10)
         Bit(1, 0, 8, 1) : Lauf()
