@@ -45,4 +45,33 @@ Public Class DRANETRA_56_Tests
             IO.File.Delete(Ini)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub VerbindetNeuNachdemDasGeraetGetrenntHat()
+        Dim g As New IbhGeraet, Trennen As Boolean
+        g.Bereich(&H31, 5)(10) = &H12 : g.Bereich(&H31, 5)(11) = &H34
+        Dim Ini As String = Laufzeit.Ordner & "Dranetra_IBHNET.INI"
+        IO.File.WriteAllText(Ini, "1=127.0.0.1:2" & vbCrLf)
+        Try
+            ' The device drops the connection once, as on a restart; a later job connects again.
+            Using New TcpGeraet(Function(p As List(Of Byte)) As Byte()
+                                    If Trennen Then Trennen = False : Throw New IO.IOException("Neustart")
+                                    Return g.Antwort(p)
+                                End Function, 0, 1099)
+                Laufzeit.Kanal(0, 56)
+                Laufzeit.Auftrag(0, 2, 6, 9, 5, 10, 1, "", 1)
+                Assert.Equal(&H1234, Laufzeit.Warte(6, 9, &H1234))
+                g.Bereich(&H31, 5)(10) = &H56 : g.Bereich(&H31, 5)(11) = &H78
+                Trennen = True
+                For i As Integer = 1 To 8
+                    Laufzeit.Auftrag(0, 2, 6, 9, 5, 10, 1, "", 1)
+                    If VDF(6, 9).Wert = &H5678 Then Exit For
+                Next
+                Assert.Equal(&H5678, Laufzeit.Warte(6, 9, &H5678))
+                Laufzeit.Beenden(0)
+            End Using
+        Finally
+            IO.File.Delete(Ini)
+        End Try
+    End Sub
 End Class
