@@ -134,6 +134,8 @@ Public Class FelderTests
             Bild(10)
             Zahleneingabe(Feld(Of CZeit)(25), "CLR", "2", ":", "3", "0", "OK")
             Assert.True(Warten(Function() Wert(4, 108) = 150, 5), "Zeit 2:30 kommt nicht als 150 in die PV")
+            ModGlobal.VDF(4, 108).Wert = -30
+            Assert.True(Warten(Function() ImFenster(Function() Feld(Of CZeit)(25).Text) = "-00:30", 5), "-30 s zeigt nicht -00:30")
 
             Dim tastenfeld As frmNumerisch = Dialog(Of frmNumerisch)(Sub() Feld(Of CDatum)(26).RaiseOnClick())
             Assert.True(Zahlen(tastenfeld, "CLR", "3", "2", ".", "0", "1", "OK"), "32.01 wurde angenommen")
@@ -300,6 +302,10 @@ Public Class FelderTests
                           Return True
                       End Function)
             Assert.True(Warten(Function() Wert(5, 202) = 480 AndAlso Wert(5, 203) = 1, 5), "Schaltpunkt 08:00 Ein kommt nicht in GR 5 PV 202/203")
+            ' Ein vom Gerät früher gesetzter Schaltpunkt 2 (07:00 Zustand 2) wird einsortiert und zurückgeschrieben.
+            ModGlobal.VDF(5, 205).Wert = 2
+            ModGlobal.VDF(5, 204).Wert = 420
+            Assert.True(Warten(Function() Wert(5, 202) = 420 AndAlso Wert(5, 203) = 2 AndAlso Wert(5, 204) = 480 AndAlso Wert(5, 205) = 1, 5), "Sortierte Schaltpunkte stehen nicht in GR 5 PV 202 bis 205")
         End Sub)
     End Sub
 

@@ -58,6 +58,11 @@ Public Class ProtokollTests
             Assert.EndsWith(";00012;00000;7;", zeilen(2))
             Assert.EndsWith(";00012;00000;8;", zeilen(3))
             Assert.Equal(4, zeilen.Length)
+            ' Mit dem Komma (Vorgabe ohne CSV_Trennzeichen) bekommen auch die Folgezeilen die Blockwerte.
+            [Global].Protokollierung.Trennzeichen = ","
+            StartTests.Eingeben(Feld(Of CDezimal)(7), "1", "OK")
+            Assert.True(Warten(Function() File.ReadAllLines(csv).Length = 7 AndAlso ModGlobal.VDF(6, 200).Wert = 0, 10), "Steuerwort schreibt kein zweites Protokoll")
+            Assert.EndsWith(",00012,00000,8,", File.ReadAllLines(csv)(6))
 
             ' Die Dateiliste des Linienschreibers, nach Datum für Segment 1
             Dim liste As frmProtokollFiles = ImFenster(Function() New frmProtokollFiles(New DBReportPro(CByte(DBReportMode.ByDate)), ModGlobal.Projekt.Protok6, 1, DBReportMode.ByDate, "dd.MM.yyyy"))
