@@ -197,7 +197,8 @@ Public Class BenutzerTests
     ''' Regeln, auf denen die Anmeldung ruht: ein Benutzer ohne die Passwortebene des Feldes wird
     ''' abgewiesen, ein gelöschter (inaktiver) Benutzer steht nicht in der Anmeldeliste und kommt nicht
     ''' hinein, und mit einer Anmeldezeit (T= der Benutzerliste) gilt die Anmeldung am Feld so lange
-    ''' ohne neue Frage und endet dann von selbst.
+    ''' ohne neue Frage und endet dann von selbst. Ein Web-Remote-Recht, das die Benutzerdatei
+    ''' VREEXT84.dat entzieht, gilt nach ihrem Neuladen nicht mehr.
     ''' </summary>
     <Fact>
     Public Sub Benutzer_OhneEbeneAbgewiesen_InaktivNichtAnmeldbar_AnmeldezeitMeldetAb()
@@ -208,6 +209,13 @@ Public Class BenutzerTests
             Next
             BenutzerVerwaltung(1)(1) = True
             BenutzerVerwaltung(3).BenutzerAccountAktiv = False
+
+            ' Web-Remote: MEIER darf, bis die neu geschriebene Datei das Recht entzieht
+            BenutzerVerwaltung(1).WebRemoteLoginAllowed = True
+            Assert.True(BenutzerVerwaltung.isWebRemoteLoginAllowed("MEIER", "1357", "localhost"))
+            File.WriteAllBytes(Path.Combine(ordner, "Beispiel", "VREEXT84.dat"), New Byte(32) {})
+            BenutzerVerwaltung.CheckforUpdate()
+            Assert.False(BenutzerVerwaltung.isWebRemoteLoginAllowed("MEIER", "1357", "localhost"), "Entzogenes Web-Remote-Recht gilt noch")
             Bild(15, 30)
 
             ' HUBER hat Ebene 1 nicht
