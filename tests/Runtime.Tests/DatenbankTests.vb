@@ -170,7 +170,8 @@ Public Class DatenbankTests
 
     ''' <summary>
     ''' Chart (Bild 52, Balken der PV 150 bis 153) und Trend (Linie über PV 160 bis 179, Grenzen PV
-    ''' 180/181) folgen den Eingaben in ihre PVs, die Hauptschleife frischt sie auf.
+    ''' 180/181) folgen den Eingaben in ihre PVs, die Hauptschleife frischt sie auf. Auf einem Array
+    ''' liest der Chart ab seinem Element bis zum letzten.
     ''' </summary>
     <Fact>
     Public Sub ChartUndTrend_ZeichnenDieLivePVs()
@@ -192,6 +193,16 @@ Public Class DatenbankTests
             ModGlobal.VDF(7, 181).Wert = 50
             Assert.True(Warten(Function() linie.MaxWert = 50 AndAlso linie.Messwerte(0) = 50, 10), "Trend begrenzt nicht auf PV 181")
             Assert.True(Pixel(Gezeichnet(trend), Color.FromArgb(0, 0, 200)) > 20, "Trend nicht gezeichnet")
+
+            ' Als Array (Typ 8) von 300 Elementen zeigt der Chart ab Element 296 dessen letzte vier
+            ModGlobal.ht_ARRAY("007150") = New ModGlobal.ht_ARRAY_Content_Structure With {.GR = 7, .PV = 150, .Anzahl = 300, .INT_ARRAY = Enumerable.Range(1, 300).ToArray}
+            ImFenster(Function()
+                          chart.ArrayItem = 296
+                          ModGlobal.VDF(7, 150).VariablenTyp = 8
+                          Return True
+                      End Function)
+            Assert.True(Warten(Function() CType(Privat(chart, "MessWerte"), Double())(0) = 297, 10), "Chart folgt dem Array nicht")
+            Assert.Equal(New Double() {297, 298, 299, 300}, CType(Privat(chart, "MessWerte"), Double()).Take(4))
         End Sub)
     End Sub
 
