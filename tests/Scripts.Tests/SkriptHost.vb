@@ -72,4 +72,45 @@ Partial Public Class ScriptConverterTests
         Assert.Contains(ModGlobal.m_ScriptError, File.ReadAllText(Path.Combine(Ordner, "DotNet", "Trigger_ERROR.txt")))
     End Sub
 
+    ' Ein Array des Projekts unter GR/PV mit seinem Globalnamen, in allen vier Typen.
+    Private Shared Sub ArrayAnlegen(ByVal GR As Integer, ByVal PV As Integer, ByVal Name As String, ByVal Werte As Integer())
+        Dim Inhalt As New ModGlobal.ht_ARRAY_Content_Structure
+        Inhalt.GR = GR : Inhalt.PV = PV : Inhalt.Anzahl = Werte.Length
+        Inhalt.INT_ARRAY = Werte
+        Inhalt.DOUBLE_ARRAY = Werte.Select(Function(w) CDbl(w)).ToArray
+        Inhalt.INT64_ARRAY = Werte.Select(Function(w) CLng(w)).ToArray
+        Inhalt.STRING_Array = Werte.Select(Function(w) w.ToString).ToArray
+        ModGlobal.ht_ARRAY(Format(GR, "000") & Format(PV, "000")) = Inhalt
+        ModGlobal.VDF(GR, PV).GlobalName = Name
+    End Sub
+
+    <Fact>
+    Public Sub Laufzeit_ArrayBereicheUndSegmente()
+        ModGlobal.ht_ARRAY.Clear()
+        ArrayAnlegen(4, 10, "Kurve", {1, 2, 3, 4, 5, 6, 7, 8, 9, 10})
+        ArrayAnlegen(4, 20, "Kurve", {30, 30})
+        Dim vdf As SCRIPTHost.CVDF = ModGlobal.cScriptVdf
+
+        ' Offset 2 und Anzahl 3 lesen die Elemente 2 bis 4
+        Assert.Equal({3.0, 4.0, 5.0}, vdf.ReadDoubleArray(4, 10, 2, 3))
+        Assert.Equal({3L, 4L, 5L}, vdf.ReadQUADArray(4, 10, 2, 3))
+        Assert.Equal({"3", "4", "5"}, vdf.ReadStringArray(4, 10, 2, 3))
+        ' Der Name mittelt über beide Segmente: (55 + 60) / 12
+        Assert.Equal(10, vdf.AverageArray("Kurve"))
+    End Sub
+
+    <Fact>
+    Public Sub Laufzeit_ZeitgeberUndDateiMitHandle()
+        Dim vok As New SCRIPTHost.CVOK
+        ' Ein Zeitgeber, der nie lief, steht auf dem Höchstwert
+        ModGlobal.ScriptTimer(99).Fire_TimeStamp = Nothing
+        Assert.Equal(32767, vok.GetTimer(99))
+
+        ' Schreiben über die Handlenummer, die das Skript beim Öffnen vergibt
+        Dim Datei As String = Path.Combine(NeuerProjektordner(), "Log.txt")
+        Assert.Equal(-1, vok.File_Open(Datei, -1, 7))
+        vok.File_WriteLine("Zeile 1", 7)
+        Assert.Equal("Zeile 1", File.ReadAllText(Datei))
+    End Sub
+
 End Class
