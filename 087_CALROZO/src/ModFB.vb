@@ -1818,16 +1818,10 @@ Module ModFB
         End If
     End Sub
     Sub FB_Pause(ByVal FBNr As Integer)
-        Dim FB As structFB = GetFB(FBNr)
-        If FB.NR = FBNr Then
-            SetFBPaused(FBNr, True)
-        End If
+        SetFBPaused(FBNr, True)
     End Sub
     Sub FB_Resume(ByVal FBNr As Integer)
-        Dim FB As structFB = GetFB(FBNr)
-        If FB.NR = FBNr Then
-            SetFBPaused(FBNr, False)
-        End If
+        SetFBPaused(FBNr, False)
     End Sub
     Private Sub SetFBPaused(ByVal FBNr As Integer, ByVal Value As Boolean)
         For Each fbL As ArrayList In New ArrayList() {FB_LIST, FB_LIST_SEKÜNDLICH, FB_LIST_ZYKLISCH}
