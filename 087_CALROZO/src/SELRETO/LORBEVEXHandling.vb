@@ -31,6 +31,7 @@ Module LORBEVEXHandling
 
     End Sub
     Public Function LoadLORBEVEXEinstellungen(ByVal Filename As String) As Boolean
+        Dim sr As IO.StreamReader = Nothing
 
        
         If System.IO.File.Exists(Filename) = False Then
@@ -48,7 +49,7 @@ Module LORBEVEXHandling
         End If
         Try
 
-            Dim sr As New IO.StreamReader(Filename, System.Text.Encoding.Default)
+            sr = New IO.StreamReader(Filename, System.Text.Encoding.Default)
             Dim S As String = " "
             S = sr.ReadLine  '0 kommentar "[LORBEVEX.INI]"
             S = sr.ReadLine  '2"[EMail-Comport]"
@@ -127,11 +128,11 @@ Module LORBEVEXHandling
             S = sr.ReadLine '43
             glbConfig.GSM_BackMessage = S
             S = sr.ReadLine
-            If S.Trim = "1" Then
+            If S IsNot Nothing AndAlso S.Trim = "1" Then
                 glbConfig.Check_For_Credit = True
             End If
             S = sr.ReadLine
-            If S.Trim = "1" Then
+            If S IsNot Nothing AndAlso S.Trim = "1" Then
                 glbConfig.UseSSL = True
             End If
             
@@ -154,6 +155,7 @@ Module LORBEVEXHandling
 
         Catch ex As Exception
 
+            If sr IsNot Nothing Then sr.Close()
             Return False
 
         End Try
@@ -165,12 +167,14 @@ Module LORBEVEXHandling
         Dim Rec As structNachricht
         If LORBEVEXListe Is Nothing Then Return -1
         If LORBEVEXResult.Count > 0 Then
-            For Each obj As structNachricht In LORBEVEXResult
-                Rec = CType(obj, structNachricht)
-                If Rec.NR = number Then
-                    Return Rec.Status 'Function Result
-                End If
-            Next
+            SyncLock LORBEVEXResult
+                For Each obj As structNachricht In LORBEVEXResult
+                    Rec = CType(obj, structNachricht)
+                    If Rec.NR = number Then
+                        Return Rec.Status 'Function Result
+                    End If
+                Next
+            End SyncLock
         End If
 
         Return -1
@@ -386,6 +390,14 @@ Module LORBEVEXHandling
             End If
         End Set
     End Property
+    Private GSM_BinDranLock As New Object
+    Private Function GSM_BinDranBelegen(ByVal THName As String) As Boolean
+        SyncLock GSM_BinDranLock
+            If GSM_BinDranFlag(THName) = True Then Return False
+            GSM_BinDranFlag(THName) = True
+            Return True
+        End SyncLock
+    End Function
 #Region " Sending routine "
     Private Sub GenerateGSMSMSAndSend()
         Try
@@ -512,12 +524,14 @@ Module LORBEVEXHandling
                 glbNachricht.Status = OK 'verschickt
 
 
-                If LORBEVEXResult.Count < 1024 Then
-                    LORBEVEXResult.Add(glbNachricht)
-                Else
-                    LORBEVEXResult.RemoveAt(0)
-                    LORBEVEXResult.Add(glbNachricht)
-                End If
+                SyncLock LORBEVEXResult
+                    If LORBEVEXResult.Count < 1024 Then
+                        LORBEVEXResult.Add(glbNachricht)
+                    Else
+                        LORBEVEXResult.RemoveAt(0)
+                        LORBEVEXResult.Add(glbNachricht)
+                    End If
+                End SyncLock
 
             Else
                 SendDebug(Now.ToString & " GSM_SMS Send Port Open ERORR RePush:" & glbNachricht.Empaenger & "=" & glbNachricht.Inhalt)
@@ -537,6 +551,7 @@ Module LORBEVEXHandling
             SyncLock LORBEVEXListe
                 LORBEVEXListe.Enqueue(glbNachricht)
             End SyncLock
+            IsRunning = False
         Finally
             GSM_BinDranFlag("GenerateGSMSMSAndSend") = False
             GSM_SendeNachricht = False
@@ -599,8 +614,7 @@ Module LORBEVEXHandling
     Public Function GSM_Delete(ByVal DeleteNR As Integer) As Integer
         Dim Result As Integer = 0
         Try
-            If GSM_BinDranFlag("GSM_Delete") = False Then
-                GSM_BinDranFlag("GSM_Delete") = True
+            If GSM_BinDranBelegen("GSM_Delete") Then
                 If GSM_OPENPORT() = True Then
                     Dim errorstring As String = ""
                     LeereBuffer()
@@ -630,8 +644,7 @@ Module LORBEVEXHandling
     Public Function GSM_rawF(ByVal raw As String) As String
         Dim Result As String = ""
         Try
-            If GSM_BinDranFlag("GSM_rawF") = False Then
-                GSM_BinDranFlag("GSM_rawF") = True
+            If GSM_BinDranBelegen("GSM_rawF") Then
                 Result = GSM_raw(raw)
                 GSM_BinDranFlag("GSM_rawF") = False
             End If
@@ -672,9 +685,8 @@ Module LORBEVEXHandling
         LastQualityCheck = DateTime.Now
         Dim QualityText As String = ""
         Try
-            If GSM_BinDranFlag("GSM_GetQuality") = False Then
+            If GSM_BinDranBelegen("GSM_GetQuality") Then
                 Try
-                    GSM_BinDranFlag("GSM_GetQuality") = True
                     If GSM_OPENPORT() = True Then
                         SendDebug(Now.ToString & " GSM GetQuality ?")
                         Dim errorstring As String = ""
@@ -712,8 +724,7 @@ Module LORBEVEXHandling
         Dim CreditString As String = ""
         Credit = 0
         Try
-            If GSM_BinDranFlag("GSM_GetCreditThread") = False Then
-                GSM_BinDranFlag("GSM_GetCreditThread") = True
+            If GSM_BinDranBelegen("GSM_GetCreditThread") Then
                 If GSM_OPENPORT() = True Then
                     Dim errorstring As String = ""
                     LeereBuffer()
@@ -857,8 +868,7 @@ Module LORBEVEXHandling
 
     Public Function GSM_count() As Integer
         Try
-            If GSM_BinDranFlag("GSM_count") = False Then
-                GSM_BinDranFlag("GSM_count") = True
+            If GSM_BinDranBelegen("GSM_count") Then
                 Dim Anzahl As Integer = pr_GSM_count()
                 pr_GSM_count()
                 GSM_BinDranFlag("GSM_count") = False
@@ -1161,7 +1171,6 @@ Module LORBEVEXHandling
                 End If
                 If InStr(1, Puffertext, "<CR>") > 0 OrElse InStr(1, Puffertext, "<LF>") > 0 Then
                     Result = True
-                    Warten = False
                 End If
                 If InStr(1, Puffertext, "ERROR") > 0 Then
                     Result = False
@@ -1603,9 +1612,11 @@ Module LORBEVEXHandling
     Private Sub GenerateSMSAndSend()
         glbNachricht.Status = 1
         ExecuteSendSMS(glbConfig.Comport, glbConfig.Dial_AT, glbConfig.HangUP_AT, glbConfig.Nebenstelle, glbConfig.NebenstelleT, _
-        glbConfig.Init_AT, glbConfig.D2Server, glbConfig.Empaenger, glbConfig.Inhalt)
+        glbConfig.Init_AT, glbConfig.D2Server, glbNachricht.Empaenger, glbNachricht.Inhalt)
         glbNachricht.Status = 2
-        LORBEVEXResult.Add(glbNachricht)
+        SyncLock LORBEVEXResult
+            LORBEVEXResult.Add(glbNachricht)
+        End SyncLock
         IsRunning = False
         Abort = False
     End Sub
@@ -1651,7 +1662,7 @@ Module LORBEVEXHandling
                         sr = New System.IO.StreamReader(Dateiname, System.Text.Encoding.Default)
                     End If
                     Dim S As String = " "
-                    Do Until S = Nothing
+                    Do Until S Is Nothing
                         S = sr.ReadLine
                         glbNachricht.Inhalt = glbNachricht.Inhalt & S & vbCrLf
                     Loop
@@ -1689,9 +1700,6 @@ Module LORBEVEXHandling
 
             End Try
 
-            IsRunning = False
-            Abort = False
-
             If ErrorResult = SMTP.SMTPErrors.NoError Then
                 Res = "Done try sending = " & ErrorResult.ToString
                 glbNachricht.Status = 2
@@ -1700,16 +1708,20 @@ Module LORBEVEXHandling
                 glbNachricht.Status = 3 + ErrorResult
             End If
 
-            For N = 0 To LORBEVEXResult.Count - 1
-                Dim NewMsg As structNachricht
-                NewMsg = LORBEVEXResult.Item(N)
-                If NewMsg.NR = glbNachricht.NR Then
-                    NewMsg.Status = glbNachricht.Status
-                    LORBEVEXResult.Item(N) = NewMsg
-                    Exit For
-                End If
-            Next
+            SyncLock LORBEVEXResult
+                For N = 0 To LORBEVEXResult.Count - 1
+                    Dim NewMsg As structNachricht
+                    NewMsg = LORBEVEXResult.Item(N)
+                    If NewMsg.NR = glbNachricht.NR Then
+                        NewMsg.Status = glbNachricht.Status
+                        LORBEVEXResult.Item(N) = NewMsg
+                        Exit For
+                    End If
+                Next
+            End SyncLock
             MyMailServer.Clear()
+            IsRunning = False
+            Abort = False
 
         Catch ex As Exception
             MsgBox("Error GenerateMail " & vbCrLf & ex.ToString)
@@ -1738,7 +1750,9 @@ Module LORBEVEXHandling
         If GlbNR > 30000 Then GlbNR = 1
         NF.NR = GlbNR
 
-        LORBEVEXListe.Enqueue(NF)
+        SyncLock LORBEVEXListe
+            LORBEVEXListe.Enqueue(NF)
+        End SyncLock
         Return GlbNR
 
     End Function
@@ -1773,7 +1787,9 @@ Module LORBEVEXHandling
                     GlbNR = GlbNR + 1
                     If GlbNR > 30000 Then GlbNR = 1
                     NF.NR = GlbNR
-                    LORBEVEXListe.Enqueue(NF)
+                    SyncLock LORBEVEXListe
+                        LORBEVEXListe.Enqueue(NF)
+                    End SyncLock
                 End If
             Next
         End If
@@ -1815,15 +1831,19 @@ Module LORBEVEXHandling
         If GlbNR > 30000 Then GlbNR = 1
         NF.NR = GlbNR
 
-        LORBEVEXListe.Enqueue(NF)
+        SyncLock LORBEVEXListe
+            LORBEVEXListe.Enqueue(NF)
+        End SyncLock
         ''Queue runs from first to last, so the oldes messages are at the beginning of queue
 
 
         NF.Status = 1 'Waiting in line wird beim check automatisch gesetzt
-        If LORBEVEXResult.Count > 128 Then
-            LORBEVEXResult.RemoveAt(0)
-        End If
-        LORBEVEXResult.Add(NF)
+        SyncLock LORBEVEXResult
+            If LORBEVEXResult.Count > 128 Then
+                LORBEVEXResult.RemoveAt(0)
+            End If
+            LORBEVEXResult.Add(NF)
+        End SyncLock
 
 
         Return GlbNR
@@ -1847,7 +1867,6 @@ Module LORBEVEXHandling
             glbNachricht.Status = 3
             Resp = strErrorMsg
             Abort = True
-            IsRunning = False
         Catch ex As Exception
             Resp = "Error OnError " & ex.ToString
         End Try
