@@ -6,6 +6,7 @@ Namespace SELRETO
 Friend Module SMSHandling
     Private WithEvents SerialPort As New SerialPort
     Private FromModem As String = ""
+    Private ReadOnly FromModemLock As New Object
     Private Abbruch As Boolean = False
     ''' <summary>
     ''' Returns 2 when a reply arrives, 3 on timeout after hanging up, and 0 when any exception is
@@ -49,6 +50,9 @@ Friend Module SMSHandling
             tmpNummer = D2Server
 
             System.Threading.Thread.Sleep(500)
+            SyncLock FromModemLock
+                FromModem = ""
+            End SyncLock
             If Nebenstelle = 0 Then
                 SerialPort.Write(DIAL_AT & " " & tmpNummer & Chr(13))
             End If
@@ -57,8 +61,8 @@ Friend Module SMSHandling
             End If
             System.Threading.Thread.Sleep(500)
 
-            FromModem = ""
             If InStr(1, FromModem, "NO CARRIER") > 0 Then
+                SerialPort.Close()
                 ExecuteSendSMS = 3
                 Exit Function
             End If
@@ -86,7 +90,9 @@ Friend Module SMSHandling
                     End Try
                 End If
             Loop
-            FromModem = ""
+            SyncLock FromModemLock
+                FromModem = ""
+            End SyncLock
             System.Threading.Thread.Sleep(1000)
 
             Dim myline As String
@@ -95,13 +101,13 @@ Friend Module SMSHandling
             myline = ""
             ' Fields are slash-separated; the leading zeros of the second field are later
             ' overwritten with the total record length.
-            myline = "00/00000/O/51/" & SNummer & "/" & Format(Now, "dmyy") & Format(Now, "hnn") & "//1///////////////3//"
+            myline = "00/00000/O/51/" & SNummer & "/" & Format(Now, "dMyy") & Format(Now, "Hmm") & "//1///////////////3//"
 
             ' The text is cut to 160 characters, and each character is sent as the hex of its
             ' character code, so "Hi" becomes "4869".
             sMessage = Left(sMessage, 160)
             For i = 1 To Len(sMessage)
-                myline = myline & Hex(Asc(Mid(sMessage, i, 1)))
+                myline = myline & Hex(Asc(Mid(sMessage, i, 1))).PadLeft(2, "0"c)
 
             Next i
 
@@ -142,7 +148,9 @@ Friend Module SMSHandling
             ' Only the last two hex digits of the sum are kept; a sum of 131 gives "83". The
             ' record is framed by STX and ETX, then a carriage return.
             myline = Chr(2) & myline & Right(Hex(ChecksummeFeld), 2) & Chr(3) & Chr(13)
-            FromModem = ""
+            SyncLock FromModemLock
+                FromModem = ""
+            End SyncLock
             SerialPort.Write(myline)
             System.Threading.Thread.Sleep(1000)
             LastSec = Second(Now)
@@ -176,6 +184,10 @@ Friend Module SMSHandling
 
         Catch ex As Exception
             ExecuteSendSMS = 0
+            Try
+                If SerialPort.IsOpen Then SerialPort.Close()
+            Catch
+            End Try
         End Try
 
     End Function
@@ -197,10 +209,10 @@ Friend Module SMSHandling
             End If
             Dim numRead, i As Integer
             Dim buffer As Byte() = ASCIIBuffer
-            SyncLock buffer
+            SyncLock FromModemLock
                 numRead = SerialPort.Read(ASCIIBuffer, 0, numBytes)
                 If numRead > 0 Then
-                    For i = 0 To ASCIIBuffer.Length - 1
+                    For i = 0 To numRead - 1
                         FromModem = FromModem & Chr(ASCIIBuffer(i))
                     Next
                 End If
