@@ -293,7 +293,7 @@ Partial Public Class SCRIPTHost
         End Function
 
         Public Function ReadIntB(ByVal Gruppe As Integer, ByVal Offset As Integer, ByVal Anzahl As Integer) As Integer() Implements ScriptingInterfaces.Lannetec.IVDF.ReadIntB, FB_Interfaces.Lannetec.IVDF.ReadIntB
-            Dim Werte(Anzahl) As Integer
+            Dim Werte(Anzahl - 1) As Integer
             Try
                 Dim i As Integer
                 For i = 0 To Anzahl - 1
