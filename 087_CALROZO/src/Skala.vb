@@ -536,8 +536,8 @@ Partial Public Class Skala
                     If pr_lastLanguage >= FieldFontEx.Length Then pr_lastLanguage = FieldFontEx.Length - 1
                     Dim Nr As Integer = FieldFontEx(pr_lastLanguage).FontNR
                     fontName = glbFieldFontList.Item(Nr).ToString
-                    fontSize = FieldFontEx(Projekt.AktuelleSprache).Fontsize
-                    fontParameter = FieldFontEx(Projekt.AktuelleSprache).FontParameter
+                    fontSize = FieldFontEx(pr_lastLanguage).Fontsize
+                    fontParameter = FieldFontEx(pr_lastLanguage).FontParameter
                 Else
                     If pr_lastLanguage > 2 Then pr_lastLanguage = 2
                     fontName = Me.Schriftarten(pr_lastLanguage)
@@ -612,6 +612,7 @@ Partial Public Class Skala
             If Not pr_tmpBMP Is Nothing Then
                 If Not (pr_tmpBMP.Width = ClientSize.Width) Or Not (pr_tmpBMP.Height = ClientSize.Height) Then
                     changed = True
+                    pr_tmpBMP.Dispose()
                     pr_tmpBMP = Nothing
                 End If
             End If
