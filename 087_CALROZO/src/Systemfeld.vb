@@ -73,6 +73,14 @@ Public Class Systemfeld
                 _blinkTimer = Nothing
             End If
 
+            If Not GroupedTimerEdit Is Nothing Then
+                GroupedTimerEdit.Dispose()
+            End If
+
+            If Not GroupedTimerEditEnd Is Nothing Then
+                GroupedTimerEditEnd.Dispose()
+            End If
+
             If Not _smallImageList Is Nothing Then
                 _smallImageList.Dispose()
                 _smallImageList = Nothing
@@ -649,7 +657,7 @@ Public Class Systemfeld
                             ' and refills the list. In the normal list the same column
                             ' acknowledges the row instead.
                             If _sortOrder = 0 Then _sortOrder = 4 Else _sortOrder = 0
-                            FülleListe(_tempModus)
+                            FülleListe(_tempModus, p_filter)
                         Else
                             ' Setze den Quittverändert-Pfeil auf grün (0)
                             currentListItem.ImageIndex = 0
@@ -657,7 +665,7 @@ Public Class Systemfeld
                             If Not MeldeSystem.IstQuittiert(CInt(currentListItem.Tag)) AndAlso _
                                Not _tempModus Then
                                 MeldeSystem.QuittiereMeldung(CInt(currentListItem.Tag), True)
-                                FülleListe()
+                                FülleListe(False, p_filter)
                             End If
                         End If
 
@@ -849,6 +857,8 @@ Public Class Systemfeld
                     glb_DesktopX = oldDesktopX
                     glb_DesktopY = oldDesktopY
                     FülleListe(_tempModus, p_filter)
+                    Dim filterPos As Integer = Me.Text.IndexOf("   " & "Filter:")
+                    If filterPos >= 0 Then Me.Text = Me.Text.Substring(0, filterPos)
                     If p_filter.Length > 0 Then
                         Me.Text = Me.Text & "   " & "Filter:" & p_filter
                     End If
@@ -915,6 +925,7 @@ Public Class Systemfeld
                         _bmpOff = New Bitmap(ClientSize.Width, ClientSize.Height, Drawing.Imaging.PixelFormat.Format32bppRgb)
                     Else
                         If _bmpOff.Width <> ClientSize.Width Or _bmpOff.Height <> ClientSize.Height Then
+                            _bmpOff.Dispose()
                             _bmpOff = Nothing
                             _bmpOff = New Bitmap(ClientSize.Width, ClientSize.Height, Drawing.Imaging.PixelFormat.Format32bppRgb)
                         End If
@@ -1019,6 +1030,7 @@ Public Class Systemfeld
                         _bmpOff = New Bitmap(ClientSize.Width, ClientSize.Height, Drawing.Imaging.PixelFormat.Format32bppRgb)
                     Else
                         If _bmpOff.Width <> ClientSize.Width Or _bmpOff.Height <> ClientSize.Height Then
+                            _bmpOff.Dispose()
                             _bmpOff = Nothing
                             _bmpOff = New Bitmap(ClientSize.Width, ClientSize.Height, Drawing.Imaging.PixelFormat.Format32bppRgb)
                         End If
@@ -1054,6 +1066,7 @@ Public Class Systemfeld
                     ' Forcing Height to Width keeps the dial round. If this changes the size, the
                     ' next paint finds a different ClientSize and rebuilds _bmpOff.
                     Me.Height = Me.Width
+                    pen1.Dispose()
                     pen1 = New Pen(ForeColor, 1)    ' was ist mit Hintergrundfarbe ?
 
                     ' zeichne die Zahlen
@@ -1076,7 +1089,9 @@ Public Class Systemfeld
                             If ForeColor = Color.Transparent Then
                                 'Darstellung von Hintergrundtext unterdrücken
                             Else
-                                grfx.DrawString(i.ToString, f, New SolidBrush(ForeColor), PxpositionNN, PypositionNN + PYposition + 1)
+                                Using br As New SolidBrush(ForeColor)
+                                    grfx.DrawString(i.ToString, f, br, PxpositionNN, PypositionNN + PYposition + 1)
+                                End Using
                             End If
                         Next
                     End If
@@ -1087,6 +1102,7 @@ Public Class Systemfeld
                     iStunde = Hour(Now)
 
                     ' Stundenzeiger berechnen
+                    pen1.Dispose()
                     pen1 = New Pen(Hintergrundfarben(1), 6)
                     ' The hour angle in degrees is (hour mod 12) × 30 plus half the minutes, so
                     ' 3:30 gives 105. / is floating division, so odd minutes add half degrees.
@@ -1100,6 +1116,7 @@ Public Class Systemfeld
                     PyheightInnen = CInt(Math.Cos(((iStunde Mod 12) * 30 + iMinute / 2) * Math.PI / 180 + Math.PI) * RadiusInnen + RadiusAussen)
                     grfx.DrawLine(pen1, Pxposition, PYposition, PxwidthInnen, PyheightInnen)
                     ' Minutenzeiger berechnen
+                    pen1.Dispose()
                     pen1 = New Pen(Vordergrundfarben(1), 4)
                     ' The minute angle is 6 degrees per minute plus 0.1 degree per second, so 15
                     ' minutes 30 seconds gives 93 degrees.
@@ -1109,6 +1126,7 @@ Public Class Systemfeld
                     PyheightInnen = CInt(Math.Cos(iMinute * Math.PI / 30 + iSekunde * Math.PI / 1800 + Math.PI) * RadiusAussenM + RadiusAussen)
                     grfx.DrawLine(pen1, Pxposition, PYposition, PxwidthInnen, PyheightInnen)
                     ' Sekundenzeiger berechnen
+                    pen1.Dispose()
                     pen1 = New Pen(Hintergrundfarben(2), 2)
                     ' The second angle is 6 degrees per second.
                     Pxposition = CInt(Math.Sin(iSekunde * Math.PI / 30 + Math.PI) * RadiusAussenS / 5 + RadiusAussen)
@@ -1116,6 +1134,7 @@ Public Class Systemfeld
                     PxwidthInnen = CInt(Math.Sin(iSekunde * Math.PI / 30) * RadiusAussenS + RadiusAussen)
                     PyheightInnen = CInt(Math.Cos(iSekunde * Math.PI / 30 + Math.PI) * RadiusAussenS + RadiusAussen)
                     grfx.DrawLine(pen1, Pxposition, PYposition, PxwidthInnen, PyheightInnen)
+                    pen1.Dispose()
                     ' Aufsetzrahmen beziehungsweise Feldumrandung zeichnen wenn gewünscht
                     If Darstellung_3D Then
                         Draw3DBorder(Me, grfx, 0)
@@ -1140,6 +1159,7 @@ Public Class Systemfeld
                             _bmpOff = New Bitmap(ClientSize.Width, ClientSize.Height, Drawing.Imaging.PixelFormat.Format32bppRgb)
                         Else
                             If _bmpOff.Width <> ClientSize.Width Or _bmpOff.Height <> ClientSize.Height Then
+                                _bmpOff.Dispose()
                                 _bmpOff = Nothing
                                 _bmpOff = New Bitmap(ClientSize.Width, ClientSize.Height, Drawing.Imaging.PixelFormat.Format32bppRgb)
                             End If
@@ -1195,6 +1215,7 @@ Public Class Systemfeld
                         _bmpOff = New Bitmap(ClientSize.Width, ClientSize.Height, Drawing.Imaging.PixelFormat.Format32bppRgb)
                     Else
                         If _bmpOff.Width <> ClientSize.Width Or _bmpOff.Height <> ClientSize.Height Then
+                            _bmpOff.Dispose()
                             _bmpOff = Nothing
                             _bmpOff = New Bitmap(ClientSize.Width, ClientSize.Height, Drawing.Imaging.PixelFormat.Format32bppRgb)
                         End If
@@ -1733,8 +1754,8 @@ Public Class Systemfeld
 
                 Try
 
-                    ' DBREPORT_Verriegelung blocks a second report window; this method only sets
-                    ' it.
+                    ' DBREPORT_Verriegelung blocks a second report window; it is cleared when the
+                    ' window closes or when none is opened.
                     If fr.DBREPORT_Verriegelung = True Then
                         Exit Sub
                     End If
@@ -1756,9 +1777,13 @@ Public Class Systemfeld
                         f.Ordner = Projekt.Meldeordner
                         f.frmTxtReportTextViewtyp = FrmTxtReport.TextViewTypEnum.Meldeprotokoll
                         f.Go()
+                        AddHandler f.FormClosed, Sub() fr.DBREPORT_Verriegelung = False
                         f.Show()
+                    Else
+                        fr.DBREPORT_Verriegelung = False
                     End If
                 Catch
+                    fr.DBREPORT_Verriegelung = False
                 End Try
 
             Else
@@ -1843,7 +1868,7 @@ Public Class Systemfeld
 
             If Not listGrouped Is Nothing AndAlso listGrouped.Count > 0 Then
 
-                Dim fs As New FileStream(fileName, FileMode.OpenOrCreate, FileAccess.Write)
+                Using fs As New FileStream(fileName, FileMode.OpenOrCreate, FileAccess.Write)
                 For c As Integer = 0 To listGrouped.Count - 1
                     Dim entry As Integer = listGrouped(c)
                     Dim byte_buffer() As Byte = BitConverter.GetBytes(entry)
@@ -1853,6 +1878,7 @@ Public Class Systemfeld
                     fs.Write(byte_buffer, 0, 2)
                 Next
                 fs.Close()
+                End Using
             Else
                 If File.Exists(fileName) Then
                     File.Delete(fileName)
@@ -1861,7 +1887,7 @@ Public Class Systemfeld
             End If
 
         Catch ex As Exception
-
+            DebugMeldung("Error writing group file: " & ex.Message, 0)
         End Try
     End Sub
 
