@@ -231,14 +231,18 @@ Public Class WebSocketConnection
                                     Dim blen(1) As Byte
                                     blen(0) = _dataBuffer(cpt + 3)
                                     blen(1) = _dataBuffer(cpt + 2)
-                                    length = BitConverter.ToInt16(blen, 0)
+                                    length = BitConverter.ToUInt16(blen, 0)
                                     lenIndex = cpt + 4
                                 ElseIf length = 127 Then
-                                    Dim blen(3) As Byte
-                                    blen(0) = _dataBuffer(cpt + 5)
-                                    blen(1) = _dataBuffer(cpt + 4)
-                                    blen(2) = _dataBuffer(cpt + 3)
-                                    blen(3) = _dataBuffer(cpt + 2)
+                                    Dim blen(7) As Byte
+                                    blen(0) = _dataBuffer(cpt + 9)
+                                    blen(1) = _dataBuffer(cpt + 8)
+                                    blen(2) = _dataBuffer(cpt + 7)
+                                    blen(3) = _dataBuffer(cpt + 6)
+                                    blen(4) = _dataBuffer(cpt + 5)
+                                    blen(5) = _dataBuffer(cpt + 4)
+                                    blen(6) = _dataBuffer(cpt + 3)
+                                    blen(7) = _dataBuffer(cpt + 2)
                                     length = CInt(BitConverter.ToInt64(blen, 0))
                                     lenIndex = cpt + 10
                                 End If
@@ -274,6 +278,7 @@ Public Class WebSocketConnection
                 End If
             End If
         Catch ex As Exception
+            Close()
         Finally
             maskBuffer = Nothing
             encoded = Nothing
@@ -429,6 +434,8 @@ Public Class WebSocketConnection
                                                                 End If
                                                             End If
 
+                                                        Else
+                                                            isAuthorised = True
                                                         End If
                                                     End If
                                                 End If
@@ -577,7 +584,7 @@ Public Class WebSocketConnection
 
                                                                 If pvData.Length >= 4 Then
 
-                                                                    [Global].IntegerTryParse(pvData(4), arrayoffset)
+                                                                    If pvData.Length >= 5 Then [Global].IntegerTryParse(pvData(4), arrayoffset) Else arrayoffset = 0
                                                                     'fuer arrayoffsets und anzeigetypen muessen die positionen in allen 3 listen stimmen
                                                                     arrayOffsets.Add(arrayoffset)
                                                                     anzeigeTypen.Add(CType(displayType, AnzeigeTyp))
@@ -859,7 +866,7 @@ Public Class WebSocketConnection
                                     pvadr.Offset = 0
                                     pvadr.BitAnzahl = 16
                                     If isarray Then
-                                        bitValue = CType([Global].ReadArrayItem(pv.GR, pv.PV, arrayOffset), Int16)
+                                        bitValue = CType([Global].ReadArrayItem(pv.GR, pv.PV, arrayOffset + i), Int16)
                                     Else
                                         bitValue = LesePV16(pvadr)
                                     End If
@@ -1017,15 +1024,15 @@ Public Class WebSocketConnection
 
 
                     Else
-                        bytes = New Byte(buffer.Length + 5) {}
+                        bytes = New Byte(buffer.Length + 9) {}
                         bytes(0) = 129
                         bytes(1) = 127
                         len = BitConverter.GetBytes(buffer.Length)
-                        bytes(2) = len(3)
-                        bytes(3) = len(2)
-                        bytes(4) = len(1)
-                        bytes(5) = len(0)
-                        buffer.CopyTo(bytes, 6)
+                        bytes(6) = len(3)
+                        bytes(7) = len(2)
+                        bytes(8) = len(1)
+                        bytes(9) = len(0)
+                        buffer.CopyTo(bytes, 10)
                     End If
 
                     _socket.Send(bytes, bytes.Length, SocketFlags.None)
@@ -1051,6 +1058,7 @@ Public Class WebSocketConnection
     Private Sub BeginUpdate()
 
         Try
+            If _updateThread IsNot Nothing AndAlso _updateThread.IsAlive Then Return
             _updateClient = True
             _updateThread = New Thread(AddressOf UpdateClient)
             _updateThread.Start()
@@ -1378,7 +1386,7 @@ Public Class WebSocketConnection
                                         pvadr.BitAnzahl = 16
                                         If isarray Then
                                             Dim word16 As Int16
-                                            word16 = CType([Global].ReadArrayItem(gr, pv, arrayoffset), Int16)
+                                            word16 = CType([Global].ReadArrayItem(gr, pv, arrayoffset + j), Int16)
                                             If [Global].IsBit16(word16, 0) Then
                                                 value += Math.Pow(2, j)
                                             End If
@@ -1478,7 +1486,7 @@ Public Class WebSocketConnection
                                             Case 0
                                                 'byte
                                                 pvadr.BitAnzahl = 16
-                                                value = value & LesePVA(pvadr, datatyp)
+                                                value = LesePVA(pvadr, datatyp)
                                                 pv_pv = pv_pv + 1
                                             Case 4
                                                 'single
@@ -1528,12 +1536,6 @@ Public Class WebSocketConnection
                                     End If
                                 End If
                         End Select
-                        lastValue = _lastValueList(i)
-                        If Not _initialized OrElse value <> lastValue Then
-                            _lastValueList(i) = CSng(value)
-                            sb.Append("$" & _pvList(i).GR.ToString & "/" & _pvList(i).PV.ToString & "/" & _pvList(i).Offset.ToString & "/" & _pvList(i).BitAnzahl.ToString & "/" & arrayoffset.ToString & "=" & value.ToString(System.Globalization.CultureInfo.InvariantCulture))
-                        End If
-
                         If AnzeigeTyp.ASCII = _anzeigeTypen(i) Then
                             laststringValue = _lastStringValueList(i)
                             If Not _initialized OrElse String.Compare(stringValue, laststringValue) <> 0 Then
