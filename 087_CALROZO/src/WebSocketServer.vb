@@ -238,6 +238,7 @@ Public Class WebSocketServer
             LogLine(DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss") & "> server started on " & _listenerSocket.LocalEndPoint.ToString, ServerLogLevel.Subtle)
             ListenForClients()
         Catch
+            Throw
         End Try
     End Sub
     Public Sub SetSessionPicturenumber(ByVal nIP As String, ByVal Picturenumber As Integer)
@@ -285,6 +286,7 @@ Public Class WebSocketServer
             Dim st As structWebRemote_IP_LIST
             Dim ox As Object
             If Not _acceptedConnections Is Nothing Then
+                SyncLock _acceptedConnections
                 d = _acceptedConnections.Count
                 If d > 0 Then
                     ' Every cell starts as an empty string, so callers never see Nothing inside
@@ -299,12 +301,15 @@ Public Class WebSocketServer
                         st.IP = ""
                         st.PictureNumber = 0
                         st.User = ""
-                        For Each ox In Me.WebRemote_IP_LIST.Keys
-                            st = DirectCast(Me.WebRemote_IP_LIST(ox.ToString()), structWebRemote_IP_LIST)
-                            If (_acceptedConnections.Item(a).IPADDRESS = ox.ToString()) Then
-                                Exit For
-                            End If
-                        Next
+                        st.lastAcess = Nothing
+                        SyncLock Me.WebRemote_IP_LIST
+                            For Each ox In Me.WebRemote_IP_LIST.Keys
+                                If (_acceptedConnections.Item(a).IPADDRESS = ox.ToString()) Then
+                                    st = DirectCast(Me.WebRemote_IP_LIST(ox.ToString()), structWebRemote_IP_LIST)
+                                    Exit For
+                                End If
+                            Next
+                        End SyncLock
                         vtmp(a, 0) = _acceptedConnections.Item(a).User
                         vtmp(a, 1) = st.PictureNumber.ToString
                         vtmp(a, 2) = _acceptedConnections.Item(a).IPADDRESS
@@ -317,6 +322,7 @@ Public Class WebSocketServer
                 Else
                     Return Nothing
                 End If
+                End SyncLock
             Else
                 Return Nothing
             End If
@@ -735,6 +741,9 @@ Public Class WebSocketServer
         Try
             If Not _stopServer Then
                 If Not _listenerSocket Is Nothing Then
+                    ' BeginAccept is re-armed first, so the next accept is queued before this
+                    ' connection is handled.
+                    ListenForClients()
                     socket = _listenerSocket.EndAccept(ar)
                     ' Endpoints are IPv4 because the listener is InterNetwork, so cutting at the
                     ' first colon leaves just the address.
@@ -743,7 +752,7 @@ Public Class WebSocketServer
                     If (WhiteList.ClientCount > 0) Then
                         If WhiteList.IsValid(client_ip) Then
                             ShakeHands(socket)
-                            LogLine(DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss") & "> new connection from " & socket.LocalEndPoint.ToString, ServerLogLevel.Subtle)
+                            LogLine(DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss") & "> new connection from " & socket.RemoteEndPoint.ToString, ServerLogLevel.Subtle)
                             connection = New WebSocketConnection(socket)
                             If Not _newConnections Is Nothing Then
                                 SyncLock _newConnections
@@ -771,9 +780,6 @@ Public Class WebSocketServer
 
                         End Try
                     End If
-                    ' BeginAccept is re-armed only here, so each handled connection queues the
-                    ' next accept.
-                    ListenForClients()
                 End If
             End If
         Catch
@@ -958,6 +964,8 @@ ex:
                 LogLine("Started listening to client", ServerLogLevel.Verbose)
             End If
         Catch
+            socket.Close()
+            Throw
         Finally
             incommingLine = Nothing
             secWebSocketKey = Nothing

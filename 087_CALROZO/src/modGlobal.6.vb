@@ -373,7 +373,11 @@ Partial Public Module ModGlobal
                         URLRoot = ("http://") + sWebSocketServerAddress + ":" + iWebSocketPort.ToString
                         wsServer = New WebSocketServer(iWebSocketPort, URLRoot, "ws://" + sWebSocketServerAddress + ":" + iWebSocketPort.ToString + "/chat", bHTTPSEnabled)
                         wsServer.AllowInput = bInputErlaubt
-                        wsServer.Start()
+                        Try
+                            wsServer.Start()
+                        Catch
+                            wsServer = Nothing
+                        End Try
                     End If
 
                     ' The HTTP server only starts when its port differs from the WebSocket port.
