@@ -61,7 +61,9 @@ Public Class cBitschalter
         Get
             If Me.AlsSymbol = False Then
                 ' Mono legt das Fenster nur mit einem Text an; ein leerer Eintrag ist Nothing.
-                Return m_Texte(IndexSetzen(m_Texte, 0), Projekt.AktuelleSprache) & ""
+                Dim lang As Integer = Projekt.AktuelleSprache
+                If lang > 2 Then lang = 2
+                Return m_Texte(IndexSetzen(m_Texte, 0), lang) & ""
             Else
                 Return String.Empty
             End If
@@ -317,7 +319,7 @@ Public Class cBitschalter
             If m_BlinkZustand Then
                 c = (Vordergrundfarben(IndexSetzen(m_Vordergründe))).ToArgb
             Else
-                c = (Vordergrundfarben(IndexSetzen(m_Hintergründe))).ToArgb
+                c = (Hintergrundfarben(IndexSetzen(m_Hintergründe))).ToArgb
             End If
             fColor = BitConverter.GetBytes(c)
             'und manuell wechseln.....
@@ -568,8 +570,13 @@ Public Class cBitschalter
 
 
                         Dim fnt As Font = HoleSchriftart()
+                        If fnt Is Nothing Then
+                            fnt = HoleErsatzSchriftart()
+                        End If
                         DrawStringWordWrapped(m_Graphics, sText, iLeft, iTop, iWidth, iHeight, cColor, fnt, AktiverText)
-                        fnt.Dispose()
+                        If fnt Is Nothing = False Then
+                            fnt.Dispose()
+                        End If
                     End If
 
                 End If
@@ -645,6 +652,7 @@ Public Class cBitschalter
     End Sub
 
     Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
+        Dim m_Graphics As Graphics = Nothing
         Try
             If Clear_Active Then
                 Exit Sub
@@ -694,7 +702,7 @@ Public Class cBitschalter
 
             End If
 
-            Dim m_Graphics As Graphics = Graphics.FromImage(m_bmpOff)
+            m_Graphics = Graphics.FromImage(m_bmpOff)
 
             If Me.Transparent = True Then
 
@@ -909,6 +917,8 @@ Public Class cBitschalter
             End If
 
         Catch
+        Finally
+            If m_Graphics IsNot Nothing Then m_Graphics.Dispose()
         End Try
     End Sub
 
@@ -1074,6 +1084,7 @@ Public Class cBitschalter
                             iArrayWert = iArrayWert + 2 ^ x
                         End If
                     Next
+                    iNeuerWert = iArrayWert
                 Else
                     Exit Sub
                 End If
@@ -1115,16 +1126,15 @@ Public Class cBitschalter
                 m_MinWert = MinimumNeu
                 m_MaxWert = MaximumNeu
 
-                Dim m_2NeuerWert As Short = 0
+                Dim m_2NeuerWert As Integer = 0
                 ' The blink mask for state n is 2^n. A state above the highest value the bits can
                 ' form uses 2^BitAnzahl − 1 instead. Example: BitAnzahl 2 and state 5 test FüNull
                 ' with mask 3.
                 If PVWert > 2 ^ PVADResse.BitAnzahl - 1 Then
                     m_2NeuerWert = 2 ^ PVADResse.BitAnzahl - 1
                 Else
-                    ' A state of 15 or more makes CShort(2^PVWert) overflow. The outer Catch then
-                    ' ends the update after PVWert is stored but before blinking and Invalidate.
-                    m_2NeuerWert = CShort(2 ^ PVWert)
+                    ' States of 8 or more give a mask outside the Byte FüNull, so they do not blink.
+                    m_2NeuerWert = CInt(2 ^ PVWert)
                 End If
 
                 If (Me.FüNull And m_2NeuerWert) <> 0 Then
