@@ -99,8 +99,9 @@ Public Class CProFormat
           Or InStr(1, m_strZeichenkette.ToUpper, "@SPAC=", CompareMethod.Binary) > 0 _
           Or InStr(1, m_strZeichenkette, "@SPACE=", CompareMethod.Binary) > 0 _
           Then
-            ' Skips a six-character prefix, so "@LEER=5" gives five spaces.
-            Dim inLaenge As Integer = CInt(Val(Strings.Right(m_strZeichenkette.ToUpper, Len(m_strZeichenkette) - 6)))
+            ' Skips the six- or seven-character prefix, so "@LEER=5" gives five spaces.
+            Dim inPrefix As Integer = If(InStr(1, m_strZeichenkette, "@SPACE=", CompareMethod.Binary) > 0, 7, 6)
+            Dim inLaenge As Integer = CInt(Val(Strings.Right(m_strZeichenkette.ToUpper, Len(m_strZeichenkette) - inPrefix)))
             Dim sbUL As StringBuilder = New StringBuilder(inLaenge)
             For inIndex = 1 To inLaenge
                 sbUL.Append(" ")
