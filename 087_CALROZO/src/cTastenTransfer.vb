@@ -459,6 +459,7 @@ Partial Public Class cTastenTransfer
                 Else
                     Dim tmpFont As System.Drawing.Font
                     tmpFont = HoleSchriftart()
+                    If tmpFont Is Nothing Then tmpFont = CType(Me.Font.Clone(), System.Drawing.Font)
                     DrawStringWordWrapped(gr, strText, 0, 0, Width, Height, Me.ForeColor, tmpFont, 1)
                     tmpFont.Dispose()
                 End If
@@ -484,6 +485,7 @@ Partial Public Class cTastenTransfer
                             objBmp = CType(Symbole(iIndex), System.Drawing.Bitmap)
                             gr.DrawImage(objBmp, New Rectangle(CInt(iPosTranslate), CInt(iPosTranslate), Width - 2 * iPosTranslate, Me.Height - 2 * iPosTranslate),
                             0, 0, objBmp.Width, objBmp.Height, GraphicsUnit.Pixel, imgAttrNormal)
+                            imgAttrNormal.Dispose()
                             objBmp = Nothing
                         Case Else
                             If TypeOf Symbole(iIndex) Is AlphaImaging.IImage Then
@@ -521,6 +523,8 @@ Partial Public Class cTastenTransfer
             e.Graphics.DrawImage(m_bmpOff, 0, 0)
 
         Catch
+        Finally
+            If gr IsNot Nothing Then gr.Dispose()
         End Try
     End Sub
 
