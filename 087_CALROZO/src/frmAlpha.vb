@@ -145,6 +145,8 @@ Partial Public Class frmAlpha
                             ' Steps back two because the common exit adds one. A caret at 5
                             ' removes the character at index 4, becomes 3 here and ends at 4.
                             SelectionStart -= 2 'Wo soll der Cursor hin?
+                        Else
+                            SelectionStart -= 1
                         End If
                     End If
                 Case "OK"

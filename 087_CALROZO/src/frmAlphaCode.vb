@@ -101,12 +101,13 @@ Public Class frmAlphaCode
         HochKant = Desktop_Height > Desktop_Width
 
         ' The form is laid out on a base of 320 by 240 times the factor. If that does not fit
-        ' the screen, the factor becomes width / 320. For example, glbNumerischFaktor 3 on an
-        ' 800 by 600 screen needs 960, which does not fit, so the factor becomes 2.5. A
-        ' 240-wide screen would give 0.75, which is raised to 1 below.
+        ' the screen, the factor becomes the smaller of width / 320 and height / 240. For
+        ' example, glbNumerischFaktor 3 on an 800 by 600 screen needs 960, which does not fit,
+        ' so the factor becomes 2.5. A 240-wide screen would give 0.75, which is raised to 1
+        ' below.
         If Desktop_Width < CInt(ButtonCountX * Faktor) Or Desktop_Height < CInt(ButtonCountY * Faktor) Then
             'Kleinerer Zoom
-            Faktor = Desktop_Width / ButtonCountX
+            Faktor = Math.Min(Desktop_Width / ButtonCountX, Desktop_Height / ButtonCountY)
         Else
             'Größerer Zoom
 
@@ -181,7 +182,6 @@ Public Class frmAlphaCode
                 If Button_Start < 300 Then Button_Start = 300
                 Dim scaleFactor As Drawing.SizeF = New Drawing.SizeF(myFactor, myFactor)
 
-                scaleFactor = New Drawing.SizeF(0.1F, 0.1F)
 
                 .Scale(scaleFactor)
 
@@ -263,9 +263,8 @@ Public Class frmAlphaCode
                     End If
                 Next n
 
-                ' With no active account the list is empty, and this assignment throws. The
-                ' catch below then leaves both boxes unadded to the form.
-                cmbUsername.SelectedIndex = Index
+                ' With no active account the list is empty, and no entry is selected.
+                If cmbUsername.Items.Count > 0 Then cmbUsername.SelectedIndex = Index
 
                 'UPGRADE_WARNING: Hinzufügen des Delegaten cmbUsername.SelectedIndexChanged verursacht ein Speicherleck. Klicken Sie hier, um weitere Informationen zu erhalten: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="FAED387D-0524-465E-B67A-F158F7BFA9D9"'
                 AddHandler cmbUsername.SelectedIndexChanged, AddressOf cmbUsername_SelectedIndexChanged
@@ -309,6 +308,7 @@ Public Class frmAlphaCode
 
             If m_activeControl Is cmbUsername Then
                 m_Text = cmbUsername.Text
+                cursorPos = m_Text.Length
             ElseIf m_activeControl Is TextAnzeige Then
                 m_Text = TextAnzeige.Text
                 cursorPos = TextAnzeige.SelectionStart
@@ -339,6 +339,8 @@ Public Class frmAlphaCode
                             ' Minus two, not minus one: one step for the removed character,
                             ' and one to cancel the +1 in the write-back.
                             cursorPos = cursorPos - 2
+                        Else
+                            cursorPos = cursorPos - 1
                         End If
                     End If
 
