@@ -94,12 +94,6 @@ Partial Class frmBenutzerverwaltung
             TaskbarVisible(e) = BenutzerVerwaltung(e).TaskbarVisible
             StartButtonVisible(e) = BenutzerVerwaltung(e).StartButtonVisible
             DesktopIconsVisible(e) = BenutzerVerwaltung(e).DesktopIconsVisible
-
-            ' Writes the display name (including a generated placeholder such as "7 - Benutzer")
-            ' and the code straight back into the live records at load time. This happens before
-            ' the admin password is asked for on closing.
-            BenutzerVerwaltung(e).Benutzername = Benutzer(e, 0)
-            BenutzerVerwaltung(e).Passwort = Benutzer(e, 1)
         Next
 
         For e As Integer = 0 To 32
@@ -364,7 +358,9 @@ Partial Class frmBenutzerverwaltung
                     stfrmNumerisch.MaxWert = 9999
                     stfrmNumerisch.sMaxWert = "9999"
 
-                    If d.ShowDialog <> DialogResult.OK Then Return
+                    Dim r As DialogResult = d.ShowDialog
+                    d.Dispose()
+                    If r <> DialogResult.OK Then Return
 
                     If stfrmNumerisch.sValue <> "" Then txt = stfrmNumerisch.sValue
                     If txt <> "" Then
@@ -389,7 +385,9 @@ Partial Class frmBenutzerverwaltung
                     stfrmNumerisch.MaxWert = 12
                     stfrmNumerisch.sMaxWert = "12"
 
-                    If d.ShowDialog <> DialogResult.OK Then Return
+                    Dim r As DialogResult = d.ShowDialog
+                    d.Dispose()
+                    If r <> DialogResult.OK Then Return
 
                     If stfrmNumerisch.sValue <> "" Then txt = stfrmNumerisch.sValue
                     If txt <> "" Then
@@ -411,7 +409,9 @@ Partial Class frmBenutzerverwaltung
                     stfrmNumerisch.MaxWert = 365
                     stfrmNumerisch.sMaxWert = "365"
 
-                    If d.ShowDialog <> DialogResult.OK Then Return
+                    Dim r As DialogResult = d.ShowDialog
+                    d.Dispose()
+                    If r <> DialogResult.OK Then Return
 
                     If stfrmNumerisch.sValue <> "" Then txt = stfrmNumerisch.sValue
                     If txt <> "" Then
@@ -432,7 +432,9 @@ Partial Class frmBenutzerverwaltung
                     stfrmNumerisch.MaxWert = 4
                     stfrmNumerisch.sMaxWert = "4"
 
-                    If d.ShowDialog <> DialogResult.OK Then Return
+                    Dim r As DialogResult = d.ShowDialog
+                    d.Dispose()
+                    If r <> DialogResult.OK Then Return
 
                     If stfrmNumerisch.sValue <> "" Then txt = stfrmNumerisch.sValue
                     If txt <> "" Then
@@ -656,8 +658,7 @@ Partial Class frmBenutzerverwaltung
                     End If
                     e.Node.Expand()
                 ' These tags toggle on tap. The parent is then selected so the same entry can be
-                ' tapped again; glbTV stays on the parent, so the mouse handlers after this tap
-                ' toggle nothing a second time.
+                ' tapped again.
                 Case "RIGHT", "CODEC", "ACCOU", "WEBRE"
                     glbTV = e.Node
                     ActEvents(glbTV)
@@ -993,7 +994,6 @@ Partial Class frmBenutzerverwaltung
 
     Private Sub TreeView1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TreeView1.MouseDown
         If e.Button = Windows.Forms.MouseButtons.Right Then Exit Sub
-        ActEvents(glbTV)
     End Sub
 
     Private Sub TreeView1_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles TreeView1.KeyDown
@@ -1003,7 +1003,6 @@ Partial Class frmBenutzerverwaltung
     End Sub
 
     Private Sub TreeView1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TreeView1.MouseUp
-        ActEvents(glbTV)
     End Sub
 
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -1165,6 +1164,7 @@ Partial Class frmBenutzerverwaltung
                 End If
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
 
         ' Placed outside the Try, so it runs even if saving threw.
