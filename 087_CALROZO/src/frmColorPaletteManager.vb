@@ -79,10 +79,12 @@ Public Class frmColorPaletteManager
     End Sub
 
     Private Sub txtPaletteName_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtPaletteName.TextChanged
-        If Not txtPaletteName.Text Is Nothing Then
-            ' The extension is appended here, so _paletteName is never empty once text is typed. A
-            ' blank box still yields ".cpl" and gets past the empty-name checks.
+        If Not txtPaletteName.Text Is Nothing AndAlso txtPaletteName.Text.Trim() <> String.Empty Then
+            ' The extension is appended here, so _paletteName is never empty once a name is typed. A
+            ' blank box leaves the name empty so the empty-name checks catch it.
             _paletteName = txtPaletteName.Text.Trim() & EXTENSION
+        Else
+            _paletteName = String.Empty
         End If
     End Sub
 

@@ -111,12 +111,16 @@ namespace ValvoTra
 
         private void txtPaletteName_TextChanged(System.Object sender, System.EventArgs e)
         {
-            if (txtPaletteName.Text != null)
+            if (txtPaletteName.Text != null && txtPaletteName.Text.Trim() != string.Empty)
             {
                 // Every keystroke rebuilds the file name with the extension appended, so typing
-                // "warm" gives "warm.cpl". Trimming means a name of only spaces still yields
-                // ".cpl", which passes the non-empty checks in GetPalette and SavePalette.
+                // "warm" gives "warm.cpl". A name of only spaces leaves it empty, so the
+                // non-empty checks in GetPalette and SavePalette catch it.
                 this._paletteName = txtPaletteName.Text.Trim() + EXTENSION;
+            }
+            else
+            {
+                this._paletteName = string.Empty;
             }
         }
 
