@@ -606,7 +606,7 @@ Public Class frmCustomColorDialog
 
         ' Example: RGB (255, 106, 0) gives max 1, diff 1, hue 0.416 * 60 = 24.9, so H 25, S 100, V
         ' 100. CInt rounds halves to even.
-        Me._H = CInt(hueValue)
+        Me._H = CInt(hueValue) Mod 360
         Me._S = CInt(satValue * 100)
         Me._V = CInt(valValue * 100)
 
