@@ -111,7 +111,7 @@ Public Class frmDBErrorList
             With tsc3
                 .MappingName = "ErrorSource"
                 .HeaderText = "Source"
-                If _col2Width > 0 Then
+                If _col3Width > 0 Then
                     .Width = _col3Width
                 Else
                     .Width = 100
@@ -120,7 +120,7 @@ Public Class frmDBErrorList
             With tsc4
                 .MappingName = "ErrorMsg"
                 .HeaderText = "Message"
-                If _col2Width > 0 Then
+                If _col4Width > 0 Then
                     .Width = _col4Width
                 Else
                     .Width = 280
