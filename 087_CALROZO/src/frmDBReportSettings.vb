@@ -3,8 +3,8 @@ Public Class frmDBReportSettings
 
     Private _DBRep As DBReportPro
     ''' <summary>
-    ''' The background is built on the first paint from the control positions at that moment and
-    ''' then reused. It is released in Dispose.
+    ''' The background is built on the first paint, and again after a column swap, from the control
+    ''' positions at that moment and then reused. It is released in Dispose.
     ''' </summary>
     Private _bmpOff As Bitmap 'Kopiervorlage
     Private _authorized As Boolean
@@ -80,7 +80,7 @@ Public Class frmDBReportSettings
 
     Private Sub frmDBReportSettings_CE_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         If fr IsNot Nothing AndAlso fr.Statusleiste IsNot Nothing Then
-            fr.Statusleiste.SuppressTopMost = True
+            fr.Statusleiste.SuppressTopMost = False
         End If
         ' Settings are written on close. Clearing _DBRep afterwards turns the guarded handlers
         ' into no-ops.
@@ -363,7 +363,7 @@ Public Class frmDBReportSettings
             btnMaxValuesVisible.Text = _DBRep.MaxValuesVisible.ToString()
             ' A swapped factor/offset order is restored by moving the buttons. No header repaint
             ' is requested here.
-            If _DBRep.OffsetFirst Then SwitchFactorOffset(False)
+            If _DBRep.OffsetFirst <> (btnOffset0.Left < btnFactor0.Left) Then SwitchFactorOffset(False)
 
             Dim iX As Integer = _DBRep.XMarking
             If cmbXMarking.Items IsNot Nothing AndAlso cmbXMarking.Items.Count > 0 Then
@@ -475,7 +475,7 @@ Public Class frmDBReportSettings
         Dim X2 As Integer = Math.Max(btnFactor0.Right, btnOffset0.Right)
         Dim Y1 As Integer = 0
         Dim Y2 As Integer = pnlValues.Top
-        If e.X >= X1 AndAlso e.X <= X2 AndAlso e.Y >= Y1 AndAlso e.Y <= Y2 Then
+        If _DBRep IsNot Nothing AndAlso _authorized AndAlso e.X >= X1 AndAlso e.X <= X2 AndAlso e.Y >= Y1 AndAlso e.Y <= Y2 Then
             SwitchFactorOffset(True)
             _DBRep.OffsetFirst = Not _DBRep.OffsetFirst
         End If
@@ -496,6 +496,8 @@ Public Class frmDBReportSettings
         X = btnOffset8.Left : btnOffset8.Left = btnFactor8.Left : btnFactor8.Left = X
         X = btnOffset9.Left : btnOffset9.Left = btnFactor9.Left : btnFactor9.Left = X
         If invalidateHeader Then
+            If _bmpOff IsNot Nothing Then _bmpOff.Dispose()
+            _bmpOff = Nothing
             ' This covers both header cells: left edge 229, width 38 + 38 = 76, height 25.
             Dim rct As Rectangle = New Rectangle(Math.Min(btnOffset0.Left, btnFactor0.Left), 0, btnOffset0.Width + btnFactor0.Width, 25)
             Me.Invalidate(rct)
