@@ -14,6 +14,7 @@ Public Class frmDateiAuswahl
     Dim m_RemoteBildSteuerungAus As Boolean
 
     Dim m_Location As Point
+    Private m_ResizeFont As Font
     Private WithEvents VonAussenSchliessenUeberwachung As New System.Windows.Forms.Timer
 
     ''' <summary>
@@ -97,6 +98,7 @@ Public Class frmDateiAuswahl
     End Sub
     Private Sub frmDateiAuswahl_Closing(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         Timer1.Enabled = False
+        VonAussenSchliessenUeberwachung.Enabled = False
         ' Restores the remote-control setting saved in Load. This runs however the dialog
         ' ends, whether by OK, ESC or a close request.
         RemoteBildSteuerungAus = m_RemoteBildSteuerungAus
@@ -253,7 +255,9 @@ Public Class frmDateiAuswahl
             If H > 700 Then FontGr = 50
             If H > 800 Then FontGr = 60
 
-            lbDateien.Font = New Font(FontFamily.GenericSansSerif, FontGr, FontStyle.Regular)
+            Dim alteSchrift As Font = m_ResizeFont
+            m_ResizeFont = New Font(FontFamily.GenericSansSerif, FontGr, FontStyle.Regular)
+            lbDateien.Font = m_ResizeFont
 
             btnESC.Location = New System.Drawing.Point(0, lbDateien.Height + 2)
             btnESC.Height = CInt(H * 0.25)
@@ -262,8 +266,9 @@ Public Class frmDateiAuswahl
             btnOK.Location = New System.Drawing.Point(CInt(W / 2), lbDateien.Height + 2)
             btnOK.Height = CInt(H * 0.25)
 
-            btnOK.Font = New Font(FontFamily.GenericSansSerif, FontGr, FontStyle.Regular)
-            btnESC.Font = New Font(FontFamily.GenericSansSerif, FontGr, FontStyle.Regular)
+            btnOK.Font = m_ResizeFont
+            btnESC.Font = m_ResizeFont
+            If alteSchrift IsNot Nothing Then alteSchrift.Dispose()
         Catch ex As Exception
         Finally
         End Try
