@@ -2,6 +2,10 @@ Partial Class frmDiaGramm
     Inherits System.Windows.Forms.Form
 
     Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso Not Me.Timer2 Is Nothing Then
+            Me.Timer2.Enabled = False
+            Me.Timer2.Dispose()
+        End If
         MyBase.Dispose(disposing)
     End Sub
 
