@@ -79,7 +79,7 @@ Public Class frmDiaGramm
         Dim Timemax As Long
         Dim sngArraySize As Integer
 
-        Dim oSW As StreamReader
+        Dim oSW As StreamReader = Nothing
 
         Dim EndTime As Long
         Dim t As Integer
@@ -214,6 +214,7 @@ Public Class frmDiaGramm
                 oSW.Close()
 
             Catch ex As Exception
+                If oSW IsNot Nothing Then oSW.Close()
                 ' Debugvar 2 means the failure happened while matching the header against the
                 ' configuration.
                 If Debugvar = 2 Then
@@ -247,20 +248,21 @@ Public Class frmDiaGramm
                     Dim DSum(10) As Double
                     Dim t2 As Integer
                     Dim tc As Long
+                    Dim tLast As Long
                     Try
                         For t = 0 To 9
                             If SpaltenArray(t) > -1 Then
                                 t2 = 1
+                                tLast = 0
                                 If AnzahlLines > InKaStep Then
-                                    ' Every InKaStep rows are averaged into one slot, starting at
-                                    ' slot 1. With 1000 rows and a step of 4 only 250 slots are
-                                    ' filled; slots 251 to X keep 0 and are plotted as the value
-                                    ' 0. Rows after the last full block are summed but never
-                                    ' written.
+                                    ' Row tc belongs to slot (tc − 1) × X \ AnzahlLines + 1, so
+                                    ' the rows split into X blocks of at most InKaStep rows. Each
+                                    ' block is averaged into its slot when its last row is
+                                    ' reached, and slots 1 to X are all filled.
                                     For tc = 1 To AnzahlLines
-                                        If (tc Mod InKaStep = 0) Then
+                                        If ((tc * X) \ AnzahlLines) <> (((tc - 1) * X) \ AnzahlLines) Then
                                             DSum(t) = DSum(t) + dblArray(t, tc)
-                                            MittelwertArray(t, t2) = DSum(t) / InKaStep
+                                            MittelwertArray(t, t2) = DSum(t) / (tc - tLast)
                                             ' Min and max come from the averages here, not from
                                             ' raw rows, so a spike inside one block does not widen
                                             ' the vertical range.
@@ -274,6 +276,7 @@ Public Class frmDiaGramm
                                             End If
 
                                             t2 = t2 + 1
+                                            tLast = tc
                                             DSum(t) = 0
                                         Else
                                             DSum(t) = DSum(t) + dblArray(t, tc)
@@ -533,7 +536,7 @@ Public Class frmDiaGramm
                     zeile_kompl = Trim(fy(index))
                     If zeile_kompl.Length > 0 Then
                         If zeile_kompl.IndexOf("//", 0) >= 0 Then
-                            zeile_kompl = zeile_kompl.Substring(0, zeile_kompl.LastIndexOf("//") - 1)
+                            zeile_kompl = zeile_kompl.Substring(0, zeile_kompl.LastIndexOf("//"))
                         End If
                         uebergabeparameter = zeile_kompl.Split("="c)
                         If uebergabeparameter(0).Trim.ToLower = Schlüssel.ToLower Then
@@ -650,7 +653,7 @@ Public Class frmDiaGramm
                 e.Graphics.DrawString(strOutput, font1, PixelierDRAW, 0, 0)
             End If
 
-            strOutput = Convert.ToString(SpanneIntern / 2 - dblMaxA)
+            strOutput = Convert.ToString(dblMaxA - SpanneIntern / 2)
             If strOutput.Length > 0 Then
                 e.Graphics.DrawString(strOutput, font1, PixelierDRAW, 0, (Y - size.Height) / 2)
             End If
@@ -679,6 +682,7 @@ Public Class frmDiaGramm
                 hDCOff = GDIWinCE.CreateCompatibleDC(hDC)
 
                 hBitmap = GDIWinCE.CreateCompatibleBitmap(hDC, PictureBox1.Width, PictureBox1.Height)
+                GDIWinCE.DeleteDC(hDCOff)
                 hDCOff = GDIWinCE.CreateCompatibleDC(hDC)
             End If
 
@@ -705,9 +709,12 @@ Public Class frmDiaGramm
                 ' The zero line is drawn only through the native WinCE path; the "0" label is
                 ' drawn on every platform.
                 If Environment.OSVersion.Platform = PlatformID.WinCE Then
-                    GDIWinCE.SelectObject(hDC, GDIWinCE.CreatePen(abstand, breite, style))
+                    Dim hPen As IntPtr = GDIWinCE.CreatePen(abstand, breite, style)
+                    Dim hOldPen As IntPtr = GDIWinCE.SelectObject(hDC, hPen)
                     'Nulllinie
                     GDIWinCE.Polyline(hDC, ptr, 2)
+                    GDIWinCE.SelectObject(hDC, hOldPen)
+                    GDIWinCE.DeleteObject(hPen)
                 End If
                 e.Graphics.DrawString("0", font1, PixelierDRAW, 0, kFaktor - (size.Height / 2)) 'Nullzeichen
             End If
@@ -784,7 +791,8 @@ Public Class frmDiaGramm
                 End Try
                 Try
                     If Environment.OSVersion.Platform = PlatformID.WinCE Then
-                        GDIWinCE.SelectObject(hDC, GDIWinCE.CreatePen(LineWeighT, Linespace, mycolor))
+                        Dim hPen As IntPtr = GDIWinCE.CreatePen(LineWeighT, Linespace, mycolor)
+                        Dim hOldPen As IntPtr = GDIWinCE.SelectObject(hDC, hPen)
                         Select Case counter
                             Case 0
                                 GDIWinCE.Polyline(hDC, la0, la0.Length - 1)
@@ -807,6 +815,8 @@ Public Class frmDiaGramm
                             Case 9
                                 GDIWinCE.Polyline(hDC, la9, la9.Length - 1)
                         End Select
+                        GDIWinCE.SelectObject(hDC, hOldPen)
+                        GDIWinCE.DeleteObject(hPen)
                     Else
                         Select Case counter
                             Case 0
@@ -1022,7 +1032,7 @@ Public Class frmDiaGramm
             End Try
 
         Catch ex As Exception
-
+            MsgBox("Error Loading Form" & vbCrLf & ex.ToString)
         End Try
 
     End Sub
@@ -1110,6 +1120,7 @@ Public Class frmDiaGramm
                                 If (result = DialogResult.OK) Then
                                     DBReportINI(Segment).LastDatei = Protokollpfad & dateiWählen.Dateiname
                                 End If
+                                dateiWählen.Dispose()
 
                                 CSV_Ueberschriften_Lesen(DBReportINI(Segment).LastDatei)
                             Catch ex As Exception
@@ -1152,6 +1163,7 @@ Public Class frmDiaGramm
             linienzeichnen2()
             SchreibeDBReportINI(Segment)
         End If
+        dateiWählen.Dispose()
         Call SetActiveWindowPos(ModAPIWrapper.GetHwnd(Me), HWND_TOPMOST, _
                                   Me.Left, Me.Top, 0, 0, SWP_NOSIZE Or _
                                   SWP_NOMOVE)
@@ -1197,10 +1209,10 @@ Public Class frmDiaGramm
             Dim zielarrayIndex As Integer
             legendtext = ""
             Try
-                ' strArray.Length is the allocated size, grown in 1024 steps, not AnzahlLines. The
-                ' index is clamped to its bounds.
-                Faktor = strArray.Length \ X
-                If Faktor < 1 Then Faktor = 1
+                ' The pixel offset is scaled by rows per pixel, AnzahlLines / X, and the index is
+                ' clamped to the bounds of strArray.
+                Faktor = AnzahlLines / X
+                If Faktor <= 0 Then Faktor = 1
                 zielarrayIndex = CInt((offset - XAbstand) * Faktor)
                 If zielarrayIndex < 0 Then zielarrayIndex = 0
                 If zielarrayIndex > strArray.Length - 1 Then zielarrayIndex = strArray.Length - 1
@@ -1332,6 +1344,7 @@ Public Class frmDiaGramm
             DBReportINI(Segment).LastDatei = Protokollpfad & dateiWählen.Dateiname
             linienzeichnen2()
         End If
+        dateiWählen.Dispose()
         Timer2.Enabled = True
         Call SetActiveWindowPos(ModAPIWrapper.GetHwnd(Me), HWND_TOPMOST, _
                                  Me.Left, Me.Top, 0, 0, 67)
