@@ -368,6 +368,7 @@ Public Class frmDiagrammSetup
             End Select
 
         End With
+        f2.Dispose()
         f2 = Nothing
 
     End Sub
@@ -423,6 +424,7 @@ Public Class frmDiagrammSetup
                 ' already end with one.
                 DBReportINI(Segment).LastDatei = Protokollpfad & frm.Dateiname ' File Name
             End If
+            frm.Dispose()
 
             SetActiveWindowPos(GetHwnd(Me), HWND_TOPMOST, Me.Left, Me.Top, 0, 0, 67)
 
@@ -573,6 +575,11 @@ Public Class frmDiagrammSetup
             Me.Close()
         End If
 
+    End Sub
+
+    Private Sub frmDiagrammSetup_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
+        VonAussenSchliessenUeberwachung.Enabled = False
+        VonAussenSchliessenUeberwachung.Dispose()
     End Sub
 
 End Class
