@@ -28,9 +28,10 @@ Public Class frmLadePrj
             ' m_appPath must end with a backslash.
             DirName = System.IO.Directory.GetFiles(m_appPath, "*.prj")
             If DirName.Length > 0 Then
-                If DirName.Length > 2 Then ShellSortString(DirName, DirName.Length)
+                If DirName.Length > 1 Then ShellSortString(DirName, DirName.Length)
                 If DirName.Length = 1 Then
                     'Only one:
+                    m_Project = System.IO.Path.GetFileNameWithoutExtension(DirName(0))
                     m_ProjectFile = m_appPath & (System.IO.Path.GetFileName(DirName(0)))
                     ' For "\Prog\Site.prj" this gives "\Prog\Site\".
                     m_ProjectFolder = m_appPath & (System.IO.Path.GetFileNameWithoutExtension(DirName(0))) & IO.Path.DirectorySeparatorChar
@@ -56,6 +57,8 @@ Public Class frmLadePrj
                 End If
             Else
                 MsgBox("no Projekt found!")
+                DialogResult = System.Windows.Forms.DialogResult.Abort
+                Close()
             End If
             
 		Catch 
