@@ -57,6 +57,7 @@ Public Class frmMaxÄnd
 
     Dim m_RemoteBildSteuerungAus As Boolean
     Private Sub frmNumerisch_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+        VonAussenSchliessenUeberwachung.Enabled = False
         RemoteBildSteuerungAus = m_RemoteBildSteuerungAus
     End Sub
     Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Timer1.Tick
