@@ -15,6 +15,7 @@ Public Class frmMeldeBox
     Private MeBoPV As Short
     Private MeESC As Boolean
     Dim bmpMSGBOXICON As Bitmap
+    Dim streamMSGBOXICON As Stream
 
     ''' <summary>
     ''' Shows the box non-modally and returns at once. The answer is written later by a button or
@@ -52,6 +53,8 @@ Public Class frmMeldeBox
             If MeBoFu >= 10 Then
                 MeESC = True
                 MeBoFu = MeBoFu - 10
+            Else
+                MeESC = False
             End If
 
             Me.Button1.Visible = False
@@ -110,6 +113,7 @@ Public Class frmMeldeBox
             ' of the setup still runs.
             Try
                 ' Any other value leaves the image from the previous call in place.
+                Dim oldBmp As Bitmap = bmpMSGBOXICON
                 Select Case MeBoSymb
                     Case 1
                         ' Get the stream of the Embedded icon file.
@@ -134,6 +138,11 @@ Public Class frmMeldeBox
                         bmpMSGBOXICON = New Bitmap(iconStream)
                         PictureBox1.Image = bmpMSGBOXICON
                 End Select
+                If Not bmpMSGBOXICON Is oldBmp Then
+                    If oldBmp IsNot Nothing Then oldBmp.Dispose()
+                    If streamMSGBOXICON IsNot Nothing Then streamMSGBOXICON.Dispose()
+                    streamMSGBOXICON = iconStream
+                End If
             Catch
 
             End Try
