@@ -321,7 +321,7 @@ Public Class frmMeldungsliste
                     SortOrder = 0
                 End If
 
-                FülleListe(TempModus)
+                FülleListe(TempModus, p_Filter)
                 VerriegeltClick = False
                 Exit Sub
             End If
@@ -336,7 +336,7 @@ Public Class frmMeldungsliste
                 Else
                     If TempModus = False Then
                         MeldeSystem.QuittiereMeldung(subItem.Tag, True)
-                        FülleListe(False)
+                        FülleListe(False, p_Filter)
                     End If
                 End If
             Else
@@ -681,7 +681,7 @@ Public Class frmMeldungsliste
             ' Column 2 takes the space left over by the fixed columns.
             lvMeldungen.Columns(3).Width = 20
             lvMeldungen.Columns(4).Width = 15
-            lvMeldungen.Columns(2).Width = lvMeldungen.Width - lvMeldungen.Columns(1).Width - lvMeldungen.Columns(0).Width - lvMeldungen.Columns(3).Width - (-lvMeldungen.Columns(4).Width) - 10
+            lvMeldungen.Columns(2).Width = lvMeldungen.Width - lvMeldungen.Columns(1).Width - lvMeldungen.Columns(0).Width - lvMeldungen.Columns(3).Width - lvMeldungen.Columns(4).Width - 10
 
 
             Dim i As Integer
