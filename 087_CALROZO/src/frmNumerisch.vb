@@ -94,7 +94,9 @@ Public Class frmNumerisch
 
             RemoteBildSteuerungAus = m_RemoteBildSteuerungAus
 
-            For Each Ctrl As Control In Me.Controls
+            Dim ctrls(Me.Controls.Count - 1) As Control
+            Me.Controls.CopyTo(ctrls, 0)
+            For Each Ctrl As Control In ctrls
                 Ctrl.Dispose()
             Next
 
@@ -394,6 +396,7 @@ Public Class frmNumerisch
             Dim aMessage As String
             aMessage = ex.ToString
             aMessage = aMessage
+            GetTimeValue = -1
         End Try
     End Function
 
