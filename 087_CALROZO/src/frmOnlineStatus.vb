@@ -315,7 +315,7 @@ Public Class frmOnlineStatus
             End If
 
             Dim a As String = lboxStatus.SelectedItem.ToString
-            If Strings.Left(a, 4) = "CALROZO(" Then
+            If Strings.Left(a, 8) = "CALROZO(" Then
                 GC.Collect()
                 Exit Sub
             End If
