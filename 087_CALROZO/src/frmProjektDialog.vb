@@ -37,7 +37,7 @@ Public Class frmProjektDialog
 
             strDateien = System.IO.Directory.GetFiles(glb_ProjekteOrdner, "*.prj")
             If strDateien.Length > 0 Then
-                If strDateien.Length > 2 Then
+                If strDateien.Length > 1 Then
                     ' Nach Name sortieren
                     ShellSortString(strDateien, strDateien.Length)
                 End If
@@ -97,8 +97,8 @@ Public Class frmProjektDialog
             ' With no selection, ToString throws and the Catch leaves DialogResult unset, so the
             ' dialog stays open.
             m_Project = Me.ListBox1.SelectedItem.ToString
-            m_ProjectFile = glb_ProjekteOrdner & "\" & m_Project & ".prj"
-            m_ProjectFolder = glb_ProjekteOrdner & "\" & m_Project & "\"
+            m_ProjectFile = glb_ProjekteOrdner & m_Project & ".prj"
+            m_ProjectFolder = glb_ProjekteOrdner & m_Project & "\"
             ' Setting DialogResult closes a modal dialog without a Close call.
             Me.DialogResult = Windows.Forms.DialogResult.OK
 
