@@ -135,7 +135,11 @@ Public Class frmProtokollFiles
         Select Case e.KeyCode
             Case Keys.Enter
                 e.Handled = True
-                LoadSelectedFile()
+                If _mode = DBReportMode.Database Then
+                    LoadSelectedTable()
+                Else
+                    LoadSelectedFile()
+                End If
 
             Case Keys.Escape
                 e.Handled = True
@@ -366,6 +370,7 @@ Public Class frmProtokollFiles
 
         Catch threadEx As System.Threading.ThreadAbortException
         Catch ex As Exception
+            DB_Logging("GetFiles()", ex.Message)
         Finally
             Me.setTitle(False)
         End Try
@@ -747,6 +752,10 @@ Public Class frmProtokollFiles
     ''' </summary>
     Private Sub setTitle(ByVal loading As Boolean)
         Try
+            If Me.InvokeRequired Then
+                Me.Invoke(New Action(Of Boolean)(AddressOf setTitle), loading)
+                Return
+            End If
             If loading Then
                 Select Case _mode
                     Case DBReportMode.ByDate, DBReportMode.ByName
