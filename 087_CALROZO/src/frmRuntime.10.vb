@@ -211,7 +211,7 @@ Partial Public Class frmRuntime
             If glb_GroupActiveMode AndAlso Not analog.FieldgroupableBlocked Then
                 ' SetGroupListValues receives the previous OldValue, which is only then replaced.
                 SetGroupListValues(analog, analog.OldValue)
-                analog.OldValue = wert
+                If AnswerBox = DialogResult.OK And stfrmNumerisch.sValue <> "" Then analog.OldValue = wert
 
             End If
 
@@ -244,7 +244,10 @@ Partial Public Class frmRuntime
         Dim AnswerBox As DialogResult
         AnswerBox = Frm.ShowDialog
         If AnswerBox = DialogResult.OK Then
-            Return Frm.Passwort
+            Passwort = Frm.Passwort
+            Frm.Dispose()
+            Frm = Nothing
+            Return Passwort
         Else
             Frm.Dispose()
             Frm = Nothing
