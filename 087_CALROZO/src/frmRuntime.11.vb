@@ -578,7 +578,10 @@ Partial Public Class frmRuntime
                     If s.Length > 0 Then
                         ' m_Graphics must be set before a text picker opens. The measured size is
                         ' then scaled by screenfactor once more.
-                        Dim sizef As System.Drawing.SizeF = m_Graphics.MeasureString(s, New Font(b.HoleSchriftart.Name, fSchriftGroesse, FontStyle.Regular))
+                        Dim sizef As System.Drawing.SizeF
+                        Using fntMessen As New Font(b.HoleSchriftart.Name, fSchriftGroesse, FontStyle.Regular)
+                            sizef = m_Graphics.MeasureString(s, fntMessen)
+                        End Using
                         sizef.Width = sizef.Width * screenfactor
                         sizef.Height = sizef.Height * screenfactor
 
