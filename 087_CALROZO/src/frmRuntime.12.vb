@@ -211,9 +211,9 @@ Partial Public Class frmRuntime
                     If obj_result = System.Windows.Forms.DialogResult.OK Then
                         Dim decAuswahl As Decimal = dt.Wert
 
-                        ' A zero factor would divide by zero. The handler then leaves without
-                        ' writing or logging anything.
-                        If cs.Faktor = 0 Then Exit Sub
+                        ' A zero factor would divide by zero. Nothing is then written or
+                        ' logged.
+                        If cs.Faktor <> 0 Then
                         ' Converts the chosen value back to the raw value as round((choice -
                         ' Offset) / Faktor). For example, choice 3, Offset 1 and Faktor 0.5 give
                         ' 4. Decimal.Round rounds halves to even, and ToInt16 throws
@@ -242,7 +242,9 @@ Partial Public Class frmRuntime
 
                         Dim c As CSteuerelement = CType(sender, CSteuerelement)
                         ModLOGGING.SysLog(2, "BITSWITCH CLICK", Me.m_iBildIndex, c.Feldnummer, c.Feldname, strOldValue, PVWert.ToString, "")
+                        End If
                     End If
+                    dt.Dispose()
 
                 Else
                     ' 24 pixels per row plus 8. For example, 4 choices give 104.
@@ -304,7 +306,9 @@ Partial Public Class frmRuntime
 
                     Dim Tsize As SizeF
                     ' m_Graphics must already hold a Graphics object when a text picker is opened.
-                    Tsize = m_Graphics.MeasureString(strFt, New Font(cs.HoleSchriftart.Name, ft, FontStyle.Regular))
+                    Using fMess As New Font(cs.HoleSchriftart.Name, ft, FontStyle.Regular)
+                        Tsize = m_Graphics.MeasureString(strFt, fMess)
+                    End Using
 
                     Tsize.Width *= la
                     Tsize.Height *= la
@@ -388,7 +392,7 @@ Partial Public Class frmRuntime
                     If obj_result = System.Windows.Forms.DialogResult.OK Then
                         Dim decAuswahl As Decimal = dt.Wert
 
-                        If cs.Faktor = 0 Then Exit Sub
+                        If cs.Faktor <> 0 Then
                         Dim PVWert As Int16 = Decimal.ToInt16(Decimal.Round((decAuswahl - CDec(cs.Offset)) / cs.Faktor, 0))
 
                         Dim iJ As Integer
@@ -411,8 +415,10 @@ Partial Public Class frmRuntime
                         Next
 
                         Dim c As CSteuerelement = CType(sender, CSteuerelement)
-                        ModLOGGING.SysLog(2, "BITSWITCH CLICK", Me.m_iBildIndex, c.Feldnummer, c.Feldname, strOldValue, cs.PVWert.ToString, "")
+                        ModLOGGING.SysLog(2, "BITSWITCH CLICK", Me.m_iBildIndex, c.Feldnummer, c.Feldname, strOldValue, PVWert.ToString, "")
+                        End If
                     End If
+                    dt.Dispose()
                 End If
             End If
             '=================================================================================================
