@@ -213,6 +213,7 @@ Partial Public Class frmRuntime
                 fNumerisch = Nothing
                 glb_DesktopX = StartPosX
                 glb_DesktopY = StartPosY
+                KeyStateTimer.Enabled = True
                 Exit Sub
             End If
             fNumerisch.Dispose()
@@ -272,7 +273,8 @@ Partial Public Class frmRuntime
                                 Dim MeldungMaxÄnd As New frmMaxÄnd(iTmp)
                                 Dim LangeWahl As Integer
                                 LangeWahl = MeldungMaxÄnd.ShowDialog
-                                If LangeWahl <> 1 Then Exit Sub
+                                MeldungMaxÄnd.Dispose()
+                                If LangeWahl <> 1 Then KeyStateTimer.Enabled = True : Exit Sub
                             End If
                         End If
 
@@ -324,7 +326,9 @@ Partial Public Class frmRuntime
                         If CType(iWertVorbereitung, Single) > cDez.Wert + CType(MaxGrenzwert, Single) Or CType(iWertVorbereitung, Single) < cDez.Wert - CType(MinGrenzwert, Single) Then
                             Dim MeldungMaxÄnd As New frmMaxÄnd(iWertVorbereitung)
                             bilstExist = CType(MeldungMaxÄnd.ShowDialog, DialogResult)
+                            MeldungMaxÄnd.Dispose()
                             If bilstExist <> DialogResult.OK Then
+                                KeyStateTimer.Enabled = True
                                 Exit Sub
                             End If
                         End If
@@ -366,6 +370,7 @@ Partial Public Class frmRuntime
                         End If
                         ' The array path returns here after the same group updates as at the end
                         ' of the method.
+                        KeyStateTimer.Enabled = True
                         Exit Sub
                     End If
 
