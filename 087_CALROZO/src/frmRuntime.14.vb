@@ -499,7 +499,7 @@ Partial Public Class frmRuntime
                 iFeld = BitConverter.ToInt32(m_pixelBuf, Buflge)
                 ' A zero length, or a record that reaches the end of the buffer, stops the search,
                 ' and Nothing is returned.
-                If iFeld = 0 Or Buflge + iFeld >= m_pixelBuf.Length Then Exit Do
+                If iFeld = 0 Or Buflge + 4 + iFeld > m_pixelBuf.Length Then Exit Do
 
                 Buflge += 4
                 ' Each point is two Int16 values (X, then Y), 4 bytes in total. Example: a length
