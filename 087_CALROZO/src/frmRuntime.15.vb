@@ -619,6 +619,8 @@ Partial Public Class frmRuntime
                             End If
                         End If
                     Catch ex As Exception
+                        MsgBox("Recipe not loaded" & vbCrLf & ex.Message)
+                        Exit Sub
                     End Try
 
                 Case CRezeptSchalter.SchalterFunktion.Speichern
@@ -695,7 +697,7 @@ Partial Public Class frmRuntime
                         End If
 
                     Catch ex As Exception
-
+                        MsgBox("Recipe not saved" & vbCrLf & ex.Message & vbCrLf & "Nothing saved!!")
                     Finally
 
                     End Try
@@ -789,12 +791,13 @@ Partial Public Class frmRuntime
             If (File.Exists(soundFile)) Then
                 ' MP3 files are opened through the shell's file association. WAV files go through
                 ' PlaySound instead.
-                Dim pi As New Process
-                With pi.StartInfo
-                    .FileName = soundFile
-                    .Arguments = ""
-                End With
-                pi.Start()
+                Using pi As New Process
+                    With pi.StartInfo
+                        .FileName = soundFile
+                        .Arguments = ""
+                    End With
+                    pi.Start()
+                End Using
 
             Else : soundFile = dir & PVWert.ToString & ".wav"
                 If (File.Exists(soundFile)) Then
