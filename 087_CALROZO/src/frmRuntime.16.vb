@@ -254,7 +254,7 @@ Partial Public Class frmRuntime
         Dim myFont As Font = Nothing
 
         Dim foreBrush As SolidBrush = Nothing
-        Dim textBrush As Brush
+        Dim textBrush As Brush = Nothing
         Dim ss() As String
         Dim ux As Single
         Dim uy As Single
@@ -443,6 +443,14 @@ Partial Public Class frmRuntime
             If Not foreBrush Is Nothing Then
                 foreBrush.Dispose()
                 foreBrush = Nothing
+            End If
+            If Not myFont Is Nothing Then
+                myFont.Dispose()
+                myFont = Nothing
+            End If
+            If Not textBrush Is Nothing Then
+                textBrush.Dispose()
+                textBrush = Nothing
             End If
 
         End Try
