@@ -321,6 +321,10 @@ Partial Public Class frmRuntime
             grOff.DrawLine(myPen, x - 1, y + h, x + w, y + h)
         Catch
 
+        Finally
+            If myPen1 IsNot Nothing Then myPen1.Dispose()
+            If myPen2 IsNot Nothing Then myPen2.Dispose()
+            If myPen IsNot Nothing Then myPen.Dispose()
         End Try
     End Sub
     Private Sub frmRuntime_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
@@ -729,11 +733,11 @@ Partial Public Class frmRuntime
                 End If
             End If
         Catch ex As Exception
-            ' Any exception ends the search silently. The function then returns 0 unless a result
-            ' was already assigned, for example when AktuellesEingabeFeld is not a valid list
-            ' position.
+            ' Any exception ends the search silently. The function then returns the current field
+            ' number, or 0 when no field is current, so that an arrow key picks the first field.
             Dim msg As String = ex.ToString
             msg = msg
+            If AktuellesEingabeFeld_FeldNummer > -1 Then Feld_Move_Cursor = AktuellesEingabeFeld_FeldNummer
         End Try
     End Function
 
