@@ -47,7 +47,10 @@ Partial Public Class frmRuntime
             If m_Hintergrundbild IsNot Nothing Then
                 Dim g As Graphics = Nothing
                 g = Graphics.FromImage(m_bmpOff)
-                g.FillRectangle(New SolidBrush((m_Hintergrundbild.GetPixel(0, 0))), 0, 0, Me.ClientRectangle.Width + 2, Me.ClientRectangle.Height + 2)
+                Using br As New SolidBrush((m_Hintergrundbild.GetPixel(0, 0)))
+                    g.FillRectangle(br, 0, 0, Me.ClientRectangle.Width + 2, Me.ClientRectangle.Height + 2)
+                End Using
+                g.Dispose()
             End If
         Else
             ' The buffer is recreated only when m_FormSize no longer matches it. A zero width or
@@ -59,11 +62,15 @@ Partial Public Class frmRuntime
                 If (m_FormSize.Height = 0) Then
                     m_FormSize.Height = 240
                 End If
+                m_bmpOff.Dispose()
                 m_bmpOff = New Bitmap(m_FormSize.Width, m_FormSize.Height, PixelFormat.Format32bppRgb)
                 If m_Hintergrundbild IsNot Nothing Then
                     Dim g As Graphics = Nothing
                     g = Graphics.FromImage(m_bmpOff)
-                    g.FillRectangle(New SolidBrush((m_Hintergrundbild.GetPixel(0, 0))), 0, 0, Me.ClientRectangle.Width + 2, Me.ClientRectangle.Height + 2)
+                    Using br As New SolidBrush((m_Hintergrundbild.GetPixel(0, 0)))
+                        g.FillRectangle(br, 0, 0, Me.ClientRectangle.Width + 2, Me.ClientRectangle.Height + 2)
+                    End Using
+                    g.Dispose()
                 End If
             End If
         End If
@@ -78,16 +85,22 @@ Partial Public Class frmRuntime
             Else
                 If Projekt.FensterModus = False Then
                     If m_Hintergrundbild.Width < Me.Width Then
-                        BitmapGraphics.FillRectangle(New SolidBrush((m_Hintergrundbild.GetPixel(0, 0))), m_Hintergrundbild.Width, 0, Me.Width - m_Hintergrundbild.Width, Me.Height + 2)
+                        Using br As New SolidBrush((m_Hintergrundbild.GetPixel(0, 0)))
+                            BitmapGraphics.FillRectangle(br, m_Hintergrundbild.Width, 0, Me.Width - m_Hintergrundbild.Width, Me.Height + 2)
+                        End Using
                     End If
                     If m_Hintergrundbild.Height < Me.Height Then
-                        BitmapGraphics.FillRectangle(New SolidBrush((m_Hintergrundbild.GetPixel(0, 0))), 0, m_Hintergrundbild.Height, Me.Width + 2, Me.Height - m_Hintergrundbild.Height + 2)
+                        Using br As New SolidBrush((m_Hintergrundbild.GetPixel(0, 0)))
+                            BitmapGraphics.FillRectangle(br, 0, m_Hintergrundbild.Height, Me.Width + 2, Me.Height - m_Hintergrundbild.Height + 2)
+                        End Using
                     End If
                     ' The full-buffer fill runs only once. Later paints just draw the picture over
                     ' the earlier content. Setting the flag back to False forces a full refill on
                     ' the next paint.
                     If Not EinmalHintergrundFüllen Then
-                        BitmapGraphics.FillRectangle(New SolidBrush((m_Hintergrundbild.GetPixel(0, 0))), 0, 0, Me.Width + 2, Me.Height + 2)
+                        Using br As New SolidBrush((m_Hintergrundbild.GetPixel(0, 0)))
+                            BitmapGraphics.FillRectangle(br, 0, 0, Me.Width + 2, Me.Height + 2)
+                        End Using
                         EinmalHintergrundFüllen = True
                     End If
                 Else
@@ -109,11 +122,12 @@ Partial Public Class frmRuntime
                 ' Width-1 and Height-1 keep the right and bottom lines of the border inside the
                 ' bitmap.
                 BitmapGraphics.DrawRectangle(wp, 0, 0, m_bmpOff.Width - 1, m_bmpOff.Height - 1)
+                wp.Dispose()
             End If
 
         End If
 
-        ' Draws on BitmapGraphics, which is only assigned when m_Hintergrundbild is set. A zero
+        ' Draws on BitmapGraphics, which is created here when no m_Hintergrundbild assigned it. A zero
         ' width or height means no rectangle is shown.
         If GLB_GroupFieldsSimple Then
             If GLB_GroupFieldsSimpleRect.Width <> 0 Then
@@ -139,6 +153,9 @@ Partial Public Class frmRuntime
                         r.Y = r.Y - r.Height
                     End If
 
+                    If BitmapGraphics Is Nothing Then
+                        BitmapGraphics = Graphics.FromImage(m_bmpOff)
+                    End If
                     BitmapGraphics.DrawRectangle(pStatusleisteAus, r)
 
                     ' Each outline is inset by one pixel per side, so width and height shrink by 2
@@ -153,11 +170,17 @@ Partial Public Class frmRuntime
                     r.Width -= 2
                     r.Height -= 2
                     BitmapGraphics.DrawRectangle(pStatusleisteAus2, r)
+                    pStatusleisteAus.Dispose()
+                    pStatusleisteAus1.Dispose()
+                    pStatusleisteAus2.Dispose()
                 End If
             End If
         End If
 
         e.Graphics.DrawImage(m_bmpOff, 0, 0)
+        If BitmapGraphics IsNot Nothing Then
+            BitmapGraphics.Dispose()
+        End If
 
 
         If Not EingabeRahmenUnsichtbar Then
@@ -756,7 +779,7 @@ Partial Public Class frmRuntime
                     m_PicturePushPop.Push(t)
                     glb_BildOffset_GR = Bild_Offset_GR
                     glb_BildOffset_PV = Bild_Offset_PV
-                    glb_BildOffset_PV = Bild_Offset_Array
+                    glb_BildOffset_Array = Bild_Offset_Array
                     ' Nothing or an empty string leaves the earlier global value unchanged. The
                     ' numeric offsets are always overwritten, with 0 as their default.
                     If Bild_Offset_Station IsNot Nothing AndAlso Bild_Offset_Station.Length > 0 Then
@@ -777,7 +800,7 @@ Partial Public Class frmRuntime
                 m_PicturePushPop.Push(t)
                 glb_BildOffset_GR = Bild_Offset_GR
                 glb_BildOffset_PV = Bild_Offset_PV
-                glb_BildOffset_PV = Bild_Offset_Array
+                glb_BildOffset_Array = Bild_Offset_Array
                 If Bild_Offset_Station IsNot Nothing AndAlso Bild_Offset_Station.Length > 0 Then
                     glb_BildOffset_Station = Bild_Offset_Station
                 End If
