@@ -486,6 +486,7 @@ Partial Public Class frmRuntime
                         If File.Exists(sFilename) Then
                             ' An error in one page is swallowed and the loop continues with the
                             ' next page.
+                            Dim frE As System.IO.FileStream = Nothing
                             Try
                                 Dim pb As CProtokollbild
                                 Dim ResourcePath As String
@@ -496,9 +497,13 @@ Partial Public Class frmRuntime
                                 frLB = New System.IO.FileStream(sFilename, IO.FileMode.Open, IO.FileAccess.Read)
                                 ' The whole FeldB file is copied into plb and the fields are
                                 ' parsed from the memory stream plbs. This is why the file itself
-                                ' can be closed after the first field.
+                                ' is closed right after reading.
                                 Dim plb(CInt(frLB.Length - 1)) As Byte
-                                frLB.Read(plb, 0, CInt(frLB.Length))
+                                Try
+                                    frLB.Read(plb, 0, CInt(frLB.Length))
+                                Finally
+                                    frLB.Close()
+                                End Try
 
                                 ResourcePath = m_ProjectFolder & "FELDE" & (FeldNummer + 1).ToString("D3")
 
@@ -517,7 +522,6 @@ Partial Public Class frmRuntime
                                     connected = True
 
                                 End If
-                                Dim frE As System.IO.FileStream
                                 If connected Then
                                     frE = System.IO.File.OpenRead(strFileToRead)
                                     streamLength = frE.Length
@@ -635,7 +639,7 @@ Partial Public Class frmRuntime
                                         End If
 
                                         streamPosition = (idx * 128) + 13
-                                        If streamPosition < streamLength - 1 Then
+                                        If streamPosition < streamLength - 3 Then
                                             Dim b(3) As Byte
                                             frE.Seek(streamPosition, System.IO.SeekOrigin.Begin)
                                             b(0) = CType(frE.ReadByte, Byte)
@@ -727,6 +731,7 @@ Partial Public Class frmRuntime
                                 Protokollierung.Bilder(FeldCounter).Aktualisieren = IsBit16(xBitzeile, CType(FeldCounter, Byte))
 
                             Catch ex As Exception
+                                If Not frE Is Nothing Then frE.Close()
                             End Try
 
                         Else
@@ -736,7 +741,7 @@ Partial Public Class frmRuntime
                             ClearBit16(Projekt.Protok5(1), CType(FeldCounter, Byte))
                             ClearBit16(Projekt.Protok5(2), CType(FeldCounter, Byte))
                             ClearBit16(Projekt.Protok5(4), CType(FeldCounter, Byte))
-                            ClearBit16(Projekt.Protok5(5), CType(FeldCounter, Byte))
+                            ClearBit16(Projekt.Protok5(6), CType(FeldCounter, Byte))
                         End If
                     End If
                 Next
