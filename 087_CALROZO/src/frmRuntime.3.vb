@@ -76,11 +76,12 @@ Partial Public Class frmRuntime
                     ' which step failed.
                     If File.Exists(symbolPfad) Then
                         Try
-                            Dim bm As New Bitmap(symbolPfad)
-                            ErrInfo = 2
-                            Ctrl.SymbolBreite = bm.Width
-                            ErrInfo = 3
-                            Ctrl.SymbolHöhe = bm.Height
+                            Using bm As New Bitmap(symbolPfad)
+                                ErrInfo = 2
+                                Ctrl.SymbolBreite = bm.Width
+                                ErrInfo = 3
+                                Ctrl.SymbolHöhe = bm.Height
+                            End Using
                         Catch ex As Exception
                             MsgBox(ErrInfo.ToString & vbCrLf & ex.ToString)
                         End Try
