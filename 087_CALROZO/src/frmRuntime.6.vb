@@ -290,7 +290,10 @@ Partial Public Class frmRuntime
         If TimeLine.DialogZeigen Then
             TimeLine.DialogZeigen = False
             Dim Zeit As TimeSpan = Now - gm
-            If Zeit.TotalSeconds < 1 Then Return
+            If Zeit.TotalSeconds < 1 Then
+                KeyStateTimer.Enabled = True
+                Return
+            End If
 
             TimeLine.ShowFormInput(-1, TimeLine.DialogX, TimeLine.DialogY)
             ' Stores the time of this dialog for the one-second lockout.
@@ -427,20 +430,20 @@ Partial Public Class frmRuntime
         Dezimalfeld.Textparameter(2) = ctl.TextPara(2)
 
         Dezimalfeld.Nachkommastellen = ctl.Nachkomma
-        ' A missing or non-numeric Aufruf is swallowed here, leaving Vorkommastellen at its
+        ' A non-numeric Aufruf is swallowed here, leaving Vorkommastellen at its
         ' default while Einheit may already be set.
         Try
 
             ' Aufruf has the form "digits|unit"; "5|bar" gives Einheit "bar" and 5 integer digits.
             ' A "|" in first position is not split and makes CInt fail.
-            s = ctl.Aufruf.TrimEnd()
+            s = If(ctl.Aufruf, "").TrimEnd()
             If s.Length > 0 Then
                 If InStr(1, s, "|") > 1 Then
                     Dezimalfeld.Einheit = Strings.Right(s, s.Length - InStr(1, s, "|"))
                     s = Strings.Left(s, InStr(1, s, "|") - 1)
                 End If
             End If
-            Dezimalfeld.Vorkommastellen = CInt(s)
+            If s.Trim.Length > 0 Then Dezimalfeld.Vorkommastellen = CInt(s)
 
             ' Integer digits are clamped to 0..10.
             If Dezimalfeld.Vorkommastellen < 0 Then Dezimalfeld.Vorkommastellen = 0
