@@ -35,7 +35,7 @@ Partial Public Class frmRuntime
             ' bBlinken turns true once 500 ms have passed since the last toggle and restarts the
             ' interval, so all blinking elements change phase together. m_iTicks starts at 0, so
             ' the first cycle blinks.
-            bBlinken = (m_iTicks <= (System.Environment.TickCount - 500))
+            bBlinken = (((CLng(System.Environment.TickCount) - CLng(m_iTicks)) And &HFFFFFFFFL) >= 500)
             If bBlinken Then
                 m_iTicks = System.Environment.TickCount
             End If
@@ -499,7 +499,11 @@ Partial Public Class frmRuntime
 
             iStatusNr = iStatusNr + 1000
             Catch ex2 As Exception
-            'kein Error Logging bei dieser subaktualisieren nötig.
+                Dim tmpError2 As String = "ERR Aktualsieren C " & ex2.ToString & " " & Me.BildIndex.ToString & "/" & iStatusNr.ToString & " " & Date.Now.Second.ToString
+                If tmpError2 <> Letzterfehler Then
+                    Letzterfehler = tmpError2
+                    SysLog(98, tmpError2, Me.BildIndex, iStatusNr)
+                End If
             End Try
             ' Ends the suspension opened before the control loop.
             Me.ResumeLayout()
@@ -628,6 +632,7 @@ Partial Public Class frmRuntime
             Nutzername = Abfrage.Username
             Code = Abfrage.Passwort
         Else
+            Abfrage.Dispose()
             Exit Sub
         End If
         Nutzername = Abfrage.Username
