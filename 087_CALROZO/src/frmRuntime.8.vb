@@ -16,6 +16,7 @@ Partial Public Class frmRuntime
 #Region "Controlcenter"
 
 	Private Sub OnTextReport(ByVal auf As CAufruf)
+		Dim bVerriegelt As Boolean = False
 		Try
 
 			Dim aufruf As String = auf.Aufruf
@@ -62,6 +63,7 @@ Partial Public Class frmRuntime
 					Exit Sub
 				End If
 				DBREPORT_Verriegelung = True
+				bVerriegelt = True
 				Dim txtReport As New FrmTxtReport
 				Select Case aufruf.ToLower
 					Case "meldeprotokoll", "m"
@@ -85,16 +87,19 @@ Partial Public Class frmRuntime
 			SysLog(2, "TXT-REPORT CALL", m_iBildIndex, 0, "", "", "", "")
 			EingabeErfolgt(auf.Feldnummer)
 
-		Catch
+		Catch ex As Exception
+			If bVerriegelt Then DBREPORT_Verriegelung = False
+			MsgBox("error aufruf txtreport !" & vbCrLf & ex.ToString)
 		End Try
 	End Sub
 
 	Private Sub ThreadedDBReport()
 		' While the lock is set, further report requests return without doing anything. The lock
-		' is set again inside DBREPORT_Bearbeiten and cleared there only after the dialogs close.
+		' is set here, set again inside DBREPORT_Bearbeiten and cleared there when the report ends.
 		If DBREPORT_Verriegelung = True Then
 			Exit Sub
 		End If
+		DBREPORT_Verriegelung = True
 		' When the client width is 320 pixels or less, the report runs on the calling thread and
 		' blocks it until the dialog closes. Wider screens run it on a separate thread.
 		If Me.ClientSize.Width <= 320 Then
@@ -108,6 +113,7 @@ Partial Public Class frmRuntime
 
 	Private Sub DBREPORT_Bearbeiten()
 		DBREPORT_Verriegelung = True
+		Try
 		Dim auf As String = DBREPORT_Thread_Aufruf
 		' The call string is "/T" (table) or "/D" (chart), with an optional "A=D" (date based, the
 		' default) or "A=U" (name based), then "/S=" and a segment number. For example,
@@ -163,7 +169,11 @@ Partial Public Class frmRuntime
 			diagramm = Nothing
 		End If
 
-		DBREPORT_Verriegelung = False
+		Catch ex As Exception
+			MsgBox("error aufruf dbreport !" & vbCrLf & ex.ToString)
+		Finally
+			DBREPORT_Verriegelung = False
+		End Try
 
     End Sub
     Private Sub OnDBReport(ByVal auf As CAufruf)
@@ -181,7 +191,7 @@ Partial Public Class frmRuntime
                     Exit Sub
                 End If
             End If
-            DBREPORT_Thread_Aufruf = aufruf
+            If DBREPORT_Verriegelung = False Then DBREPORT_Thread_Aufruf = aufruf
             ThreadedDBReport()
             ModGlobal.FehlerStehtAnVeriegelung = bMerkeStehtAnVeriegelung
         Catch ex As Exception
@@ -233,12 +243,12 @@ Partial Public Class frmRuntime
 
     End Sub
     Public Sub OnASCII_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        ' The desktop position is temporarily set to this form's position. The restore at the
+        ' end also runs if an exception occurs.
+        Dim d As Integer = glb_DesktopX
+        Dim f As Integer = glb_DesktopY
         Try
 
-            ' The desktop position is temporarily set to this form's position. The restore at the
-            ' end is skipped if an exception occurs.
-            Dim d As Integer = glb_DesktopX
-            Dim f As Integer = glb_DesktopY
             glb_DesktopX = Me.Left
             glb_DesktopY = Me.Top
 
@@ -348,6 +358,9 @@ Partial Public Class frmRuntime
                         If intASC2 <> ChrW(0) Then strOldText = strOldText & intASC1
                     Next
                 Else
+                    glb_DesktopX = d
+                    glb_DesktopY = f
+                    KeyStateTimer.Enabled = True
                     Exit Sub
                 End If
             Else
@@ -575,7 +588,9 @@ Partial Public Class frmRuntime
             glb_DesktopX = d
             glb_DesktopY = f
         Catch ex As Exception
-
+            glb_DesktopX = d
+            glb_DesktopY = f
+            MsgBox("error ascii input !" & vbCrLf & ex.Message)
         End Try
         ' This runs after the Catch, so an exception inside the editors still re-enables the
         ' timer.
