@@ -65,6 +65,8 @@ Partial Public Class frmRuntime
                     xf.GroupMode_Choosen = False
                 End If
                 xf.Invalidate()
+                glb_DesktopX = xoldDesktop
+                glb_DesktopY = yoldDesktop
                 Exit Sub
             End If
 
@@ -74,6 +76,8 @@ Partial Public Class frmRuntime
             ' Without permission the timer is switched back on before leaving.
             If ((xf.Passwort > 0 And Projekt.PasswortVerwaltung = 1) AndAlso Not BerechtigungVorhanden(xf.Passwort)) Then
                 KeyStateTimer.Enabled = True
+                glb_DesktopX = xoldDesktop
+                glb_DesktopY = yoldDesktop
                 Exit Sub
             End If
 
@@ -96,7 +100,7 @@ Partial Public Class frmRuntime
                 ' the last two digits after the colon. For any other Teilung the limits keep the
                 ' values from the previous use of stfrmNumerisch.
                 If xf.Teilung = 60 Then stfrmNumerisch.MinWert = -54607 : stfrmNumerisch.sMinWert = "-546:07"
-                If xf.Teilung = 100 Then stfrmNumerisch.MinWert = -0.01 : stfrmNumerisch.sMinWert = "-00:01"
+                If xf.Teilung = 100 Then stfrmNumerisch.MinWert = -1 : stfrmNumerisch.sMinWert = "-00:01"
             End If
             If xf.MaxAdresse.BitAnzahl > 0 Then
                 stfrmNumerisch.MaxWert = LesePVA(xf.MaxAdresse)
