@@ -189,7 +189,7 @@ Partial Public Class frmRuntime
             ' OldEingabeFeld. It holds the index of the last selected field, or -1 before the
             ' first change.
             Static OldEingabeFeld As Integer = -1
-            If OldEingabeFeld <> value Then
+            If OldEingabeFeld <> value OrElse Me.m_iAktuellesFeld <> value Then
                 If Eingabefeldliste.Count > 0 Then
                     ' With a single field, nothing is updated, not even the field number, so
                     ' that field stays as it is.
