@@ -56,6 +56,7 @@ Public Class frmSchAusBild
     Private m_Controls As CPbAuswahl()
 
     Private Sub frmSchAusBild_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+        VonAussenSchliessenUeberwachung.Enabled = False
         RemoteBildSteuerungAus = m_RemoteBildSteuerungAus
     End Sub
 
