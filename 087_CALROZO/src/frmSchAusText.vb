@@ -78,6 +78,7 @@ Public Class frmSchAusText
     End Sub
 
     Private Sub frmSchAusBild_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+        VonAussenSchliessenUeberwachung.Enabled = False
         ModGlobal.RemoteBildSteuerungAus = m_RemoteBildSteuerungAus
 
     End Sub
