@@ -109,6 +109,7 @@ Partial Public Class frmStatusleiste
         Me.Location = New System.Drawing.Point(5, 5)
         Me.MaximizeBox = False
         Me.MinimizeBox = False
+        Me.ResumeLayout(False)
 
     End Sub
 
