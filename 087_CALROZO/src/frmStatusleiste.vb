@@ -53,7 +53,7 @@ Public Class frmStatusleiste
 
         MyBase.New()
         InitializeComponent()
-        ' Runs before the bitmaps are loaded, so btnMeldung gets no image until Grau is set again.
+        ' Runs before the bitmaps are loaded, so btnMeldung gets its image once they are loaded below.
         Me.Grau = True
         ' Goes through the setter's else branch, which also hides the form.
         Me.FehlerStehtAn = False
@@ -107,7 +107,7 @@ Public Class frmStatusleiste
         If Me.lblDatumUhrzeit.Font.Size * dFaktor > 12 Then
             Me.lblDatumUhrzeit.Font = New Font(Me.lblDatumUhrzeit.Font.Name, 12.0, Me.lblDatumUhrzeit.Font.Style)
         Else
-            Me.lblDatumUhrzeit.Font = New Font(Me.lblDatumUhrzeit.Font.Name, CType(Me.lblDatumUhrzeit.Font.Size * dFaktor, Integer), Me.lblDatumUhrzeit.Font.Style)
+            Me.lblDatumUhrzeit.Font = New Font(Me.lblDatumUhrzeit.Font.Name, CType(Me.lblDatumUhrzeit.Font.Size * dFaktor, Single), Me.lblDatumUhrzeit.Font.Style)
         End If
 
         ' A failed resource load ends this block, leaving the later bitmaps and image assignments
@@ -140,6 +140,7 @@ Public Class frmStatusleiste
             ' visible to swap the connection icon.
             Me.picFehler2.Visible = False
             Me.picInfo.Image = Me.bmpInfo
+            Me.Grau = Me.m_grau
 
         Catch ex As System.Exception
         Finally
@@ -302,6 +303,8 @@ Public Class frmStatusleiste
             Me.bmpDG = Nothing
             Me.bmpInfo = Nothing
             Me.bmpBenutzer = Nothing
+            m_timer.Enabled = False
+            m_timer.Dispose()
             
         Catch ex As System.Exception
         End Try
@@ -352,6 +355,7 @@ Public Class frmStatusleiste
         Me.Hide()
         Dim frmVerInfo As New frmVerInfo
         frmVerInfo.ShowDialog()
+        frmVerInfo.Dispose()
         Me.Show()
     End Sub
 
@@ -360,7 +364,7 @@ Public Class frmStatusleiste
     Private Sub btnMeldung_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnMeldung.Click
         If Projekt.Melde = 0 Then Exit Sub
         'nur wenn keine aktive Meldung anliegt, und Projekteigenschaft dazu zugelassen ist
-        If Me.Grau And MeldeSystem.AnzahlTempMeldungen = 0 Then
+        If Me.Grau AndAlso (MeldeSystem Is Nothing OrElse MeldeSystem.AnzahlTempMeldungen = 0) Then
             ' The file log viewer is used only when the button is grey, no temporary messages are
             ' pending, bit 4 of MeldeProtoDatei is clear, a folder is set and MeldeProtoDatei is
             ' nonzero.
@@ -559,6 +563,8 @@ Public Class frmStatusleiste
             e.Graphics.DrawLine(thinBorderPen1, 0, 0, 0, Me.Height - 1)
             e.Graphics.DrawLine(thinBorderPen2, 0, Me.Height - 1, Me.Width - 1, Me.Height - 1)
             e.Graphics.DrawLine(thinBorderPen2, Me.Width - 1, 0, Me.Width - 1, Me.Height - 1)
+            thinBorderPen1.Dispose()
+            thinBorderPen2.Dispose()
         Catch ex As System.Exception
         End Try
     End Sub
