@@ -29,6 +29,11 @@ Public Class frmVerInfo
         End If
     End Sub
 
+    Private Sub frmVerInfo_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
+        Me.VonAussenSchliessenUeberwachung.Enabled = False
+        Me.VonAussenSchliessenUeberwachung.Dispose()
+    End Sub
+
     Private Sub frmVerInfo_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim Directory As String
         If MouseUnsichtbar Then ShowCursor(0)
