@@ -68,9 +68,9 @@ Public Class frm_ScriptDebug
         Try
 
             lBoxMeldungen.Top = Button1.Top + Button1.Height + 2
-            lBoxMeldungen.Height = Me.Height - lBoxMeldungen.Top
+            lBoxMeldungen.Height = Me.ClientSize.Height - lBoxMeldungen.Top
             lBoxMeldungen.Left = 0
-            lBoxMeldungen.Width = Me.Width - 2
+            lBoxMeldungen.Width = Me.ClientSize.Width
 
             ' Assumes about 9 pixels per entry, for example a height of 210 gives 23 lines.
             MaxDEBUGMeldungen = lBoxMeldungen.Height \ 9
