@@ -17,6 +17,7 @@ Partial Public Module ModGlobal
             Dim Wert As String
             Dim Name As String
             Dim i As Integer
+            Try
             While s <> ""
                 s = tr.ReadLine
                 If (Trim(s) <> "") Then
@@ -31,7 +32,9 @@ Partial Public Module ModGlobal
                     End If
                 End If
             End While
-            tr.Close()
+            Finally
+                tr.Close()
+            End Try
             Return FTextHash.Count
         End If
 
@@ -61,6 +64,7 @@ Partial Public Module ModGlobal
             End If
             ' Reading stops at the first empty line or at end of file, because ReadLine returns
             ' Nothing there and Nothing equals "". A line of spaces is skipped without stopping.
+            Try
             While s <> ""
                 s = tr.ReadLine
                 If (Trim(s) <> "") Then
@@ -77,7 +81,9 @@ Partial Public Module ModGlobal
                     End If
                 End If
             End While
-            tr.Close()
+            Finally
+                tr.Close()
+            End Try
             Return FTextHash.Count
         End If
 
@@ -99,6 +105,7 @@ Partial Public Module ModGlobal
                 fs.Close()
                 If temp(1) = 0 Then Return True Else Return False
             Else
+                fs.Close()
                 Return False
             End If
         End If
@@ -143,6 +150,8 @@ Partial Public Module ModGlobal
             End If
         Catch ex As Exception
             MsgBox("error loading groupname!" & vbCrLf & ex.ToString)
+        Finally
+            If tr IsNot Nothing Then tr.Close()
         End Try
     End Function
 
@@ -211,6 +220,8 @@ Partial Public Module ModGlobal
             End If
         Catch ex As Exception
             MsgBox("error loading globalname!" & vbCrLf & ex.ToString)
+        Finally
+            If tr IsNot Nothing Then tr.Close()
         End Try
     End Function
 
@@ -290,6 +301,8 @@ Partial Public Module ModGlobal
             End If
         Catch
 
+        Finally
+            If tr IsNot Nothing Then tr.Close()
         End Try
     End Function
 
