@@ -162,7 +162,7 @@ Public Class DRANETRA_Type
 
     Public Sub DRANETRA_Beenden(ByRef iVKKInit() As Short) Implements Schnittstellen.iDRANETRA_Type.DRANETRA_Beenden
         Try
-
+            resetVars()
         Catch ex As System.Threading.ThreadAbortException
 
         Catch ex As Exception
@@ -177,8 +177,9 @@ Public Class DRANETRA_Type
             '---------------------------------------------------------------------------------
             Dim Station As Byte = gAuftrag.Station
 
-            ' Runs on the first order only: connect and load the full state. starting is cleared
-            ' before connecting, and only resetVars sets it again.
+            If Not starting AndAlso (NetworkStream Is Nothing OrElse Not TCPClient.Client.Connected) Then resetVars()
+            ' Runs on the first order and after the link is lost: connect and load the full state.
+            ' starting is cleared before connecting, and only resetVars sets it again.
             If starting Then
                 starting = False
                 IP = gAuftrag.ServerName
@@ -195,7 +196,7 @@ Public Class DRANETRA_Type
             AuftragsCounter += 1
             ' This is checked only when an order arrives, so the cached status is not refreshed
             ' while the host sends no orders.
-            If (DateTime.Now - lastRefresh).Minutes >= 1 Then
+            If (DateTime.Now - lastRefresh).TotalMinutes >= 1 Then
                 AuftragsCounter = 0
                 lastRefresh = DateTime.Now
                 refreshLMessage()
@@ -210,8 +211,8 @@ Public Class DRANETRA_Type
                 Case 2
                     Select Case gAuftrag.Datenbereich
                         Case 0%  'Halbwort-Kanaele (GR = 0)
-                            ' If the lookup throws, MyArray(30) keeps the value copied in from
-                            ' iVKKDat and the order still completes.
+                            ' If the lookup throws, the error goes on to the outer Catch, which
+                            ' reports it through DRANETRA_Fehler.
                             Try
                                 Dim temperatur As Single = getTemperatur(Station)
                                 If gAuftrag.VarTyp = 5 Then
@@ -229,7 +230,7 @@ Public Class DRANETRA_Type
 
 
                             Catch ex As Exception
-
+                                Throw
                             End Try
 
                         Case 1%  'Variablen ab Datenbaustein
@@ -260,7 +261,7 @@ Public Class DRANETRA_Type
                         Case 4%  'Device config als Array
 
                             Dim configArray() As Short = getDeviceConfigArray(Station)
-                            For i As Integer = 0 To configArray.Length - 1
+                            For i As Integer = 0 To configArray.Length - 1 - gAuftrag.Offset
                                 MyArray(30 + i) = configArray(i + gAuftrag.Offset)
                             Next
 
@@ -760,9 +761,14 @@ Public Class DRANETRA_Type
     End Sub
 
     Private Sub resetVars()
-        NetworkStream.Close()
-        TCPClient.Close()
+        If NetworkStream IsNot Nothing Then NetworkStream.Close()
+        If TCPClient IsNot Nothing Then TCPClient.Close()
+        NetworkStream = Nothing
         starting = True
+        HMessageList.Clear()
+        MMessageList.Clear()
+        CMessageList.Clear()
+        CDeviceList.Clear()
         devices = Nothing
         rooms = Nothing
         deviceBytes = Nothing
