@@ -216,7 +216,7 @@ Public Class cFB
             KopfLogPfad = ""
             ' The log path is taken before the size checks so that the list errors logged below
             ' already go to the configured folder.
-            If Trim(sInhaltAry(1, 10)) <> "" Then KopfLogPfad = Trim(sInhaltAry(1, 10))
+            If iAnzZeilen >= 1 AndAlso iAnzSpalten >= 10 AndAlso Trim(sInhaltAry(1, 10)) <> "" Then KopfLogPfad = Trim(sInhaltAry(1, 10))
 
             If DebMode > 1 Then
                 DEBUG.DPrint("No of rows = " & iAnzZeilen.ToString)
@@ -385,6 +385,7 @@ Public Class cFB
                 ' The list is reloaded and the command bit is cleared again, so it acts as a
                 ' one-shot command.
                 CSV_Liste_Update()
+                If FormatFehler <= 0 AndAlso m_Out(1).Anzahl > 15 Then VDF.WriteInt(m_Out(1).GR, m_Out(1).PV, 0, 0)
                 VDF.WriteBitB(m_IN(Zeiger).GR, m_IN(Zeiger).PV, m_IN(Zeiger).Offset, 1, 0, 0)
             End If
             'Prüfen ob Updete ergab das FormatFehler>0 ist
@@ -635,7 +636,7 @@ Public Class cFB
             ' untracked rows all write to slot 0.
             iMsgID(Melde_ID) = MSG_ID
             If m_Out(3).Anzahl > 15 Then VDF.WriteInt(m_Out(3).GR, m_Out(3).PV, MSG_ID, 0)
-            If FrameTyp = "GSM" Then
+            If FrameTyp = "GSMSMS" Then
                 ' Outputs 4 and 5 are REAL slots and need Anzahl above 31.
                 If m_Out(4).Anzahl > 31 Then
                     Sequence = CALROZO.MSG_GetQuality
@@ -730,6 +731,7 @@ Public Class cFB
                 fs1.Write(ByteArray, 0, ByteArray.Length)
                 fs1.Flush()
             End If
+            fs1.Close()
         Catch ex As Exception
             p_ErrorString = ex.ToString
         End Try
