@@ -205,7 +205,7 @@ Public Class cFB
             iAnzZeilen = sInhaltAry.GetUpperBound(0)
             iAnzSpalten = sInhaltAry.GetUpperBound(1)
             KopfLogPfad = ""
-            If Trim(sInhaltAry(1, 10)) <> "" Then KopfLogPfad = Trim(sInhaltAry(1, 10))
+            If iAnzZeilen >= 1 AndAlso iAnzSpalten >= 10 AndAlso Trim(sInhaltAry(1, 10)) <> "" Then KopfLogPfad = Trim(sInhaltAry(1, 10))
             If DebMode > 1 Then
                 DEBUG.DPrint("No of rows = " + iAnzZeilen.ToString)
                 DEBUG.DPrint("No of columns = " + iAnzSpalten.ToString)
@@ -341,6 +341,7 @@ Public Class cFB
 
         Catch ex As Exception
             p_ErrorString = ex.ToString
+            FormatFehler = 99
         End Try
 
 
@@ -612,7 +613,7 @@ Public Class cFB
                 mpar = mpar + " " + MailPar2
             End If
             If Melde_ID > 0 Then
-                mpar = mpar + " -log " + Tempfolder + "CALLARO_M_MSG" + Melde_ID.ToString + ".vmm"
+                mpar = mpar + " -log " + """" + Tempfolder + "CALLARO_M_MSG" + Melde_ID.ToString + ".vmm" + """"
             End If
 
             If DebMode > 0 Then
