@@ -387,10 +387,10 @@ Public Class cFB
                     MaxWert = VDF.ReadReal(m_IN(i).GR, m_IN(i).PV)
                 End If
 
-                If m_Out(1).Anzahl = 32 Then
-                    AusgabeWert = VDF.ReadReal(m_Out(1).GR, m_Out(1).PV)
-                ElseIf m_Out(2).Anzahl = 16 Then
-                    AusgabeWert = VDF.ReadInt(m_Out(2).GR, m_Out(2).PV)
+                If m_Out(2).Anzahl = 32 Then
+                    AusgabeWert = VDF.ReadReal(m_Out(2).GR, m_Out(2).PV)
+                ElseIf m_Out(3).Anzahl = 16 Then
+                    AusgabeWert = VDF.ReadInt(m_Out(3).GR, m_Out(3).PV)
                 End If
 
 
