@@ -180,7 +180,7 @@ Public Class cFB
                 ' for the current status.
                 If VDF.ReadBitB(m_IN(2).GR, m_IN(2).PV, m_IN(2).Offset, 1) = 1 Then
                     Seku_Zaehler_AktStatus = 0
-                    For i = 0 To MaxStatusWert Step 1
+                    For i = 0 To MaxStatusWert - 1 Step 1
                         VDF.WriteArrayItem(m_Out(1).GR, m_Out(1).PV, 0 + i * 2, 0)
                         VDF.WriteArrayItem(m_Out(1).GR, m_Out(1).PV, 0 + i * 2 + 1, 0)
                     Next
@@ -214,14 +214,14 @@ Public Class cFB
                     ' zero.
                     If Seku_Zaehler_AktStatus > 2147483000 Then
                         Seku_Zaehler_AktStatus = 0
-                        For i = 0 To MaxStatusWert Step 1
+                        For i = 0 To MaxStatusWert - 1 Step 1
                             VDF.WriteArrayItem(m_Out(1).GR, m_Out(1).PV, 0 + i * 2, 0)
                             VDF.WriteArrayItem(m_Out(1).GR, m_Out(1).PV, 0 + i * 2 + 1, 0)
                         Next
                     End If
                     ' The pair for AktStatus has already been read above; only the write is
-                    ' skipped for a status beyond MaxStatusWert.
-                    If AktStatus <= MaxStatusWert Then
+                    ' skipped for a status of MaxStatusWert or more.
+                    If AktStatus < MaxStatusWert Then
                         Int32ToInt16(Seku_Zaehler_AktStatus, hWort, lWort)
                         VDF.WriteArrayItem(m_Out(1).GR, m_Out(1).PV, 0 + AktStatus * 2, hWort)
                         VDF.WriteArrayItem(m_Out(1).GR, m_Out(1).PV, 0 + AktStatus * 2 + 1, lWort)
@@ -229,7 +229,7 @@ Public Class cFB
                 End If
                 ' Updated on every call, also when the second has not changed, so the next
                 ' difference starts from this call.
-                Seku_Speicher = Second(Now)
+                Seku_Speicher = AktSeku
             End If
         Catch ex As Exception
             ' Any exception ends the call with its text in FB_ErrorText; totals written before the
