@@ -205,6 +205,7 @@ Public Class cFB
                     'geklickt
                     If m_Out(2).Anzahl > 0 Then VDF.WriteBitB(m_Out(2).GR, m_Out(2).PV, m_Out(2).Offset, 1, 1, 0)
                     lMeldfensterOpen = False
+                    If NewTrigger Then OldTrigger = 0
                     Exit Try
 
                 ElseIf MFClose = 1 Then
@@ -214,6 +215,7 @@ Public Class cFB
                     CALROZO.MeldefensterClose()
                     If m_Out(2).Anzahl > 0 Then VDF.WriteBitB(m_Out(2).GR, m_Out(2).PV, m_Out(2).Offset, 1, 1, 0)
                     lMeldfensterOpen = False
+                    If NewTrigger Then OldTrigger = 0
                     Exit Try
                 End If
             End If
@@ -314,8 +316,7 @@ Public Class cFB
                 ' Clearing the close input on open keeps a request left from before from closing
                 ' the new window. While no window is open the input is not read.
                 If m_IN(2).Anzahl > 0 Then VDF.WriteBitB(m_IN(2).GR, m_IN(2).PV, m_IN(2).Offset, 1, 0, 0)
-                ' The start time is taken only when autoclose is active at the moment of opening.
-                If Autoclose > 0 Then AutocloseTime = Now
+                AutocloseTime = Now
                 lMeldfensterOpen = True
             End If
 

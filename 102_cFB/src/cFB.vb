@@ -216,9 +216,8 @@ Public Class cFB
                 End If
             End If
 
-            ' AutocloseTime is only stamped when Autoclose is above zero at opening. If autoclose
-            ' is switched on while a window is open, the count runs from the previous stamp, or
-            ' from DateTime's default value if there never was one.
+            ' AutocloseTime is stamped at every opening. If autoclose is switched on while a
+            ' window is open, the count runs from that window's opening.
             If Autoclose > 0 AndAlso Opened = True Then 'Sofern ein Wert eingetragen wurde
                 ' The window closes on the first call whose second count exceeds the setting.
                 ' Autoclose = 5 closes at a count of 6 or more, never at 5.
@@ -229,9 +228,8 @@ Public Class cFB
 
             End If
 
-            ' Both branches below return before the open step. LastWert is already updated by
-            ' then, so a trigger rise seen in the same call as a close opens no window. It needs a
-            ' fall to 0 and a new rise.
+            ' Both branches below return before the open step. A trigger rise seen in the same
+            ' call as a close resets LastWert, so the window opens on the next call.
             If Opened = True Then
                 'Ergebniss ist da
                 If m_Out(1).Anzahl > 0 AndAlso VDF.ReadInt(m_Out(1).GR, m_Out(1).PV) <> 0 Then
@@ -241,6 +239,7 @@ Public Class cFB
                     ' came back. This check runs before the close request and does not call
                     ' MeldefensterClose.
                     Opened = False
+                    If changed = True Then LastWert = 0
                     Exit Function
                 End If
 
@@ -252,6 +251,7 @@ Public Class cFB
                     CALROZO.MeldefensterClose()
                     If m_Out(2).Anzahl > 0 Then VDF.WriteBitB(m_Out(2).GR, m_Out(2).PV, m_Out(2).Offset, 1, 1)  'Closed Rückgabe
                     Opened = False
+                    If changed = True Then LastWert = 0
                     Exit Function
                 End If
             End If
@@ -351,7 +351,7 @@ Public Class cFB
                 'Setzen des Close 
                 If m_IN(2).Anzahl > 0 Then VDF.WriteBitB(m_IN(2).GR, m_IN(2).PV, m_IN(2).Offset, 1, 0) 'Close disablen
 
-                If Autoclose > 0 Then AutocloseTime = DateTime.Now
+                AutocloseTime = DateTime.Now
 
                 ' Set last. If Meldefenster throws, Opened stays False, and with LastWert already
                 ' updated nothing retries until the trigger falls and rises again.
