@@ -182,10 +182,10 @@ Public Class cFB
                 End If
 
                 If Byteanzahl > 15 Then
-                    ' The division yields a Double that is rounded to even when stored in Int16.
+                    ' Integer division gives the index of the last word touched.
                     ' For example, 64 bits give 3 (words 0 to 3) and 32 bits give 1 (words 0 and
                     ' 1).
-                    Bytenr = (Byteanzahl / 16) - 1
+                    Bytenr = (Byteanzahl - 1) \ 16
                 Else
                     Bytenr = 0
                 End If
@@ -198,7 +198,7 @@ Public Class cFB
                     ' Words at address 256 or above are skipped, so a range reaching past that is
                     ' only partly scanned.
                     If m_IN(Idx).PV + j < 256 Then
-                        For i = 1 To Byteanzahl
+                        For i = j * 16 + 1 To Math.Min(Byteanzahl, j * 16 + 16)
 
 
                             ' Bit number i (1-based) is addressed as offset i-1-j*16 within word
@@ -232,6 +232,8 @@ Public Class cFB
                                 End If
 
 
+                            Else
+                                BitAry(i - 1) = False
                             End If
                         Next
 
