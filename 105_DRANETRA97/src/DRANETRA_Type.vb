@@ -132,10 +132,13 @@ Public Class DRANETRA_Type
             End If
             Zeit0 = Environment.TickCount
 
-            ' The retry count and error state start fresh with every job.
+            ' The retry count starts fresh with every job, and so does the error state, except
+            ' for the jobs that read it.
             retry = 1
-            errorFlag = False
-            errorCode = 0
+            If Not (gAuftrag.Auftragstyp = 2 And (gAuftrag.GlobalName = "%%SYSTEM.ErrorFlag%%" Or gAuftrag.GlobalName = "%%SYSTEM.ErrorCode%%")) Then
+                errorFlag = False
+                errorCode = 0
+            End If
             GoforGold()
         End If
         BinNochDran = False
@@ -183,16 +186,16 @@ Public Class DRANETRA_Type
                 Else 'GET
                     'convert CSV_Path to iDRANETRADat(30....(30+gAuftrag.Anzahl))
                     Dim teilanzahl As Integer = System.Text.Encoding.ASCII.GetByteCount(CSV_Path)
-                    ' The padding blank is stored back in CSV_Path, so it is added once, and a
-                    ' later SET trims it again. The words are written from index 30 on for the
-                    ' whole path, regardless of Anzahl.
+                    ' The padding blank goes into a copy, so CSV_Path keeps its value. The words
+                    ' are written from index 30 on for the whole path, regardless of Anzahl.
+                    Dim pfad As String = CSV_Path
                     If teilanzahl Mod 2 <> 0 Then
-                        CSV_Path = CSV_Path & " "
+                        pfad = pfad & " "
                         'Blank anhängen
                         teilanzahl += 1
                     End If
                     Dim b() As Byte
-                    b = System.Text.Encoding.ASCII.GetBytes(CSV_Path)
+                    b = System.Text.Encoding.ASCII.GetBytes(pfad)
                     For n = 0 To (teilanzahl \ 2 - 1)
                         MyArray(30 + n) = B2I(b(1 + 2 * n), b(0 + 2 * n))
                     Next
@@ -741,8 +744,8 @@ Public Class DRANETRA_Type
 
             End Select
             ' Closes the connection opened by the fetch, since each fetch opens its own.
-            Stream.Close()
-            TCPClient.Close()
+            If Stream IsNot Nothing Then Stream.Close()
+            If TCPClient IsNot Nothing Then TCPClient.Close()
 
 
         Catch ex As Exception
@@ -952,9 +955,9 @@ Public Class DRANETRA_Type
 
                 Try
 
-                    ' timeStamp is set before any field is converted, so a record whose conversion
-                    ' stops part way still counts as fresh. The Try keeps the fields filled so far
-                    ' and leaves the rest at their defaults.
+                    ' timeStamp is set before any field is converted. If a conversion stops part
+                    ' way, the Try keeps the fields filled so far, leaves the rest at their defaults
+                    ' and flags an error, so the record is not cached.
                     last.timeStamp = DateTime.Now
                     ' Fields are converted from text implicitly. Leading blanks are accepted and
                     ' fractions in UInt32 fields are rounded to whole numbers, while a negative
@@ -994,7 +997,8 @@ Public Class DRANETRA_Type
                                                 "; " & last.DateVal & "; " & last.TimeVal, 0, MyArray)
                     End If
                 Catch ex As Exception
-
+                    errorFlag = True
+                    errorCode = 202
                 End Try
 
                 getLastGuide = last
@@ -1155,7 +1159,8 @@ Public Class DRANETRA_Type
                     last.Val9 = output(15)
 
                 Catch ex As Exception
-
+                    errorFlag = True
+                    errorCode = 212
                 End Try
 
                 getLastGuideRates = last
@@ -1301,7 +1306,8 @@ Public Class DRANETRA_Type
                     last.Val5 = output(11)
 
                 Catch ex As Exception
-
+                    errorFlag = True
+                    errorCode = 222
                 End Try
 
                 getLastGuideRatios = last
@@ -1475,7 +1481,8 @@ Public Class DRANETRA_Type
                     last.Val6 = output(10)
 
                 Catch ex As Exception
-
+                    errorFlag = True
+                    errorCode = 232
                 End Try
 
                 getTRFIndicator = last
@@ -1611,11 +1618,13 @@ Public Class DRANETRA_Type
                     Dim anzahlDaten As Integer = 0
                     Try
                         ' The record count is the text between "GetData," and the next comma. If
-                        ' it does not parse, anzahlDaten stays 0, and nothing is read or written
-                        ' and no error is flagged.
+                        ' it does not parse, anzahlDaten stays 0, nothing is read or written
+                        ' and an error is flagged.
                         anzahlDaten = CInt(stringResult.Substring(start, ende - start))
 
                     Catch ex As Exception
+                        errorFlag = True
+                        errorCode = 500
                     End Try
                     If DebugMode Then
                         m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Number of data records found: " & anzahlDaten, 0, MyArray)
@@ -1657,12 +1666,14 @@ Public Class DRANETRA_Type
     End Sub
 
     Private Sub writeToCSV(DATA As List(Of String), EZHubID As Byte)
+        Dim objWriter As System.IO.StreamWriter = Nothing
         Try
             ' The path is concatenated directly, so CSV_Path has to end with a path separator. The
-            ' date part follows the current culture's short date format. False overwrites, so a
+            ' date part follows the current culture's short date format, with slashes replaced by
+            ' dashes. False overwrites, so a
             ' second export on the same day replaces the first file for that hub.
-            Dim objWriter As New System.IO.StreamWriter(CSV_Path & "export_EZHub_" & EZHubID & "_" &
-                                                        DateTime.Now.Date.ToShortDateString & ".csv", False, System.Text.Encoding.ASCII)
+            objWriter = New System.IO.StreamWriter(CSV_Path & "export_EZHub_" & EZHubID & "_" &
+                                                        DateTime.Now.Date.ToShortDateString.Replace("/", "-") & ".csv", False, System.Text.Encoding.ASCII)
 
             Dim header As String = "EZHubID, Value, Instrument, InstrumentID, GeneralStatus, GeneralError, Date, Time" &
                                    ", C2H4, C2H2, CH4, C2H6, CO2, CO, O2, H2, Moisture, N2" &
@@ -1683,6 +1694,8 @@ Public Class DRANETRA_Type
         Catch ex As Exception
             errorFlag = True
             errorCode = 550
+        Finally
+            If objWriter IsNot Nothing Then objWriter.Close()
         End Try
     End Sub
 
