@@ -243,7 +243,7 @@ Public Class cFB
             Select Case Index
                 Case 0
                     Return "BYTE"
-                Case 1, 2, 3, 4, 5, 6, 7
+                Case 1, 2, 3, 4, 5, 6, 7, 8
                     Return "INT"
                 Case Else : Return "BIT"
             End Select
@@ -254,7 +254,7 @@ Public Class cFB
         Get
             Select Case Index
                 Case 0 : Return 2
-                Case 1, 2, 3, 4, 5, 6, 7 : Return 1
+                Case 1, 2, 3, 4, 5, 6, 7, 8 : Return 1
                 Case Else : Return 0
             End Select
 
