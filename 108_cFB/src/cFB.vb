@@ -178,7 +178,9 @@ Public Class cFB
             Static low2high As Boolean = False
             'Min in Konstante in
             If m_IN(2).Konstante IsNot Nothing AndAlso m_IN(2).Konstante.Length > 0 Then
-                DoubleTryParse(m_IN(2).Konstante, m_Min)
+                If Not DoubleTryParse(m_IN(2).Konstante, m_Min) Then
+                    Throw New FormatException("Min Value: " & m_IN(2).Konstante)
+                End If
             ElseIf m_IN(2).Anzahl > 0 Then
                 m_Min = VDF.ReadReal(m_IN(2).GR, m_IN(2).PV)
             End If
@@ -189,7 +191,9 @@ Public Class cFB
             m_Max = 3.4028234663852886E+38
             'Max in Konstante in
             If m_IN(3).Konstante IsNot Nothing AndAlso m_IN(3).Konstante.Length > 0 Then
-                DoubleTryParse(m_IN(3).Konstante, m_Max)
+                If Not DoubleTryParse(m_IN(3).Konstante, m_Max) Then
+                    Throw New FormatException("Max Value: " & m_IN(3).Konstante)
+                End If
             ElseIf m_IN(3).Anzahl > 0 Then
                 m_Max = VDF.ReadReal(m_IN(3).GR, m_IN(3).PV)
             End If
