@@ -80,9 +80,10 @@ Public Class CALLAROService_Client
         If Me.Eventliste.Count > 0 Then
             ' A new pending event cancels an earlier suspend.
             Me.m_SuspendState = 0
-            ' Only one worker is started while m_EventRunning is set; the worker sets and resets
-            ' the flag itself.
+            ' Only one worker is started while m_EventRunning is set; the flag is set here before
+            ' the start and reset by the worker.
             If Me.m_EventRunning = False Then
+                Me.m_EventRunning = True
                 Me.m_EventThread = New Thread(New System.Threading.ThreadStart(AddressOf Me.EventBearbeiten))
                 ' A Nothing Benutzername gives the name "_eventhandling".
                 Me.m_EventThread.Name = Me.Benutzername & "_eventhandling"
@@ -94,11 +95,17 @@ Public Class CALLAROService_Client
 
     Sub EventListe_Bearbeiten_Suspend()
         Me.m_SuspendState = 1
-        ' Needs m_EventThread, which only exists after CheckForEvent has started a worker. The
+        ' Does nothing until CheckForEvent has started a worker or after it has finished. The
         ' thread keeps running, only at lower priority.
-        While (Me.m_EventThread.Priority <> ThreadPriority.Lowest)
-            Me.m_EventThread.Priority = ThreadPriority.Lowest
-        End While
+        Dim t As Thread = Me.m_EventThread
+        If t IsNot Nothing Then
+            Try
+                While (t.IsAlive AndAlso t.Priority <> ThreadPriority.Lowest)
+                    t.Priority = ThreadPriority.Lowest
+                End While
+            Catch ex As ThreadStateException
+            End Try
+        End If
 
     End Sub
 
@@ -138,6 +145,7 @@ Public Class CALLAROService_Client
         ' The lock is held for the whole send loop, so Add_Eventliste callers wait until every
         ' queued entry has been sent.
         System.Threading.Monitor.Enter(Eventliste)
+        Try
 
         'just handle the event if device is connected else ignore the event
         If (Me.CALROZO_Connection.Benutzername Is Nothing = False AndAlso Me.CALROZO_Connection.ConnectionState = TcpComTools.ConStates.Connected) Then
@@ -161,14 +169,17 @@ Public Class CALLAROService_Client
             Me.Eventliste.Clear()
         End If
 
-        System.Threading.Monitor.Exit(Eventliste)
-        Me.m_EventRunning = False
+        Finally
+            System.Threading.Monitor.Exit(Eventliste)
+            Me.m_EventRunning = False
+        End Try
     End Sub
 
 
     Public Sub CloseConnection()
         Me.CALROZO_Connection.CloseConnection()
         Me.m_Connected = False
+        CALLAROService_Client.clientList.Remove(Me)
     End Sub
 
     Public Property LZ As Integer
