@@ -486,7 +486,17 @@ Public Class CDezimal
     ''' Only in the True case may managed members such as cbBrush or cbBitMap be touched.
     ''' </summary>
     Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
-
+        Try
+            If disposing Then
+                If cbGraphics IsNot Nothing Then cbGraphics.Dispose() : cbGraphics = Nothing
+                If cbBitMap IsNot Nothing Then cbBitMap.Dispose() : cbBitMap = Nothing
+                If cbBrush IsNot Nothing Then cbBrush.Dispose() : cbBrush = Nothing
+                If cbPen1 IsNot Nothing Then cbPen1.Dispose() : cbPen1 = Nothing
+                If cbPen2 IsNot Nothing Then cbPen2.Dispose() : cbPen2 = Nothing
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
     End Sub
 
 End Class
