@@ -23,8 +23,8 @@ Public Class CFehlerVariablen
     Public Sub VariableHinzufügen(ByVal Name As String, ByVal Wert As Object)
         Dim ObjVar As New Variable
         ObjVar.Name = Name
-        ' A Wert of Nothing throws here.
-        ObjVar.Wert = Wert.ToString
+        ' A Wert of Nothing is stored as an empty string.
+        ObjVar.Wert = If(Wert Is Nothing, "", Wert.ToString)
         Variablen.Enqueue(ObjVar)
     End Sub
 End Class
@@ -72,11 +72,11 @@ Public Class CFehlerBehandlung
 
     Public Shared Sub FehlerBehandelnEx(ByVal strInnerEx As String, ByVal Modul As String, ByVal MsgBox As Boolean, ByVal AnwendungSchließen As Boolean)
         If Logging And m_MaxLogLen > 0 Then
-            ' Nothing as the inner text gives an empty Innerer Fehler element.
+            ' Nothing as the inner text gives an empty InnererFehler element.
             LoggeFehler(strInnerEx, Nothing, Modul, Nothing)
         End If
         If MsgBox Then
-            System.Windows.Forms.MessageBox.Show(Nothing, strInnerEx, MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
+            System.Windows.Forms.MessageBox.Show(strInnerEx, "", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
         End If
         If AnwendungSchließen Then
             Environment.Exit(1)
@@ -109,15 +109,15 @@ Public Class CFehlerBehandlung
             xmlStrArr(1) =
                 "<Datum>" & Now.Day & "." & Now.Month & "." & Now.Year & "  " & Now.Hour & ":" & Now.Minute & ":" &
                 Now.Second & "</Datum>"
-            xmlStrArr(2) = "<Modul>" & Modul & "</Modul>"
-            xmlStrArr(3) = "<Ausnahmefehler>" & strBaseEx & "</Ausnahmefehler>"
-            xmlStrArr(4) = "<Innerer Fehler>" & strInnerEx & "</Innerer Fehler>"
+            xmlStrArr(2) = "<Modul>" & System.Security.SecurityElement.Escape(Modul) & "</Modul>"
+            xmlStrArr(3) = "<Ausnahmefehler>" & System.Security.SecurityElement.Escape(strBaseEx) & "</Ausnahmefehler>"
+            xmlStrArr(4) = "<InnererFehler>" & System.Security.SecurityElement.Escape(strInnerEx) & "</InnererFehler>"
             ' Without variables the Variablen element stays empty.
             If Vars IsNot Nothing Then
                 Dim Enumerator As IEnumerator = Vars.Variablen.GetEnumerator()
                 While (Enumerator.MoveNext())
-                    xmlString &= "<Variable Name='" & DirectCast(Enumerator.Current, pb.CFehlerVariablen.Variable).Name &
-                                "'>" & DirectCast(Enumerator.Current, pb.CFehlerVariablen.Variable).Wert & "</Variable>"
+                    xmlString &= "<Variable Name='" & System.Security.SecurityElement.Escape(DirectCast(Enumerator.Current, pb.CFehlerVariablen.Variable).Name) &
+                                "'>" & System.Security.SecurityElement.Escape(DirectCast(Enumerator.Current, pb.CFehlerVariablen.Variable).Wert) & "</Variable>"
                 End While
             End If
             xmlString = xmlString.TrimEnd(",")
