@@ -163,7 +163,7 @@ Partial Public MustInherit Class COwnerDrawnList
 
         If index < Me.m_vScrollBar.Value Then
 
-            Me.m_vScrollBar.Value = index
+            Me.m_vScrollBar.Value = Math.Max(index, Me.m_vScrollBar.Minimum)
 
             Return
 
