@@ -221,29 +221,28 @@ Public Class CRezeptSchalter
         MyBase.New()
     End Sub
     ''' <summary>
-    ''' Every setter calls this, so Hintergrundfarben, Vordergrundfarben and Symbole must be
-    ''' assigned before any other property is set. Length on an unassigned array throws. A non-empty
+    ''' Every setter calls this. Arrays that are still unassigned are skipped. A non-empty
     ''' colour array must have more entries than m_Sprache.
     ''' </summary>
     Public Overrides Sub Aktualisieren()
 
-        If m_Hintergrundfarben.Length > 0 Then
+        If m_Hintergrundfarben IsNot Nothing AndAlso m_Hintergrundfarben.Length > 0 Then
             Me.BackColor = m_Hintergrundfarben(m_Sprache)
         End If
-        If m_Vordergrundfarben.Length > 0 Then
+        If m_Vordergrundfarben IsNot Nothing AndAlso m_Vordergrundfarben.Length > 0 Then
             Me.ForeColor = m_Vordergrundfarben(m_Sprache)
         End If
-        If m_Symbole.Length > m_Sprache Then
-            Me.Font = HoleSchriftart()
+        If m_Symbole IsNot Nothing AndAlso m_Symbole.Length > m_Sprache Then
+            If SchriftDatenVorhanden() Then Me.Font = HoleSchriftart()
             ' The entry must be a Bitmap, or CType throws. A copy is made, so the array entry
             ' itself is never drawn.
-            m_Bild = New Bitmap(CType(m_Symbole(m_Sprache), System.Drawing.Bitmap))
+            SetzeBild(New Bitmap(CType(m_Symbole(m_Sprache), System.Drawing.Bitmap)))
         Else
-            Me.Font = HoleSchriftart()
+            If SchriftDatenVorhanden() Then Me.Font = HoleSchriftart()
             ' A failed load is ignored and the previous m_Bild is kept. The relative path is
             ' resolved against the working directory.
             Try
-                m_Bild = New Bitmap(String.Format("Schaltexte\Buttons\RezeptSpeichern.BMP"))
+                SetzeBild(New Bitmap(String.Format("Schaltexte\Buttons\RezeptSpeichern.BMP")))
 
             Catch ex As Exception
             End Try
@@ -265,6 +264,15 @@ Public Class CRezeptSchalter
 
 
         Me.Invalidate()
+    End Sub
+
+    Private Function SchriftDatenVorhanden() As Boolean
+        Return m_Schriftarten IsNot Nothing AndAlso m_Textparameter IsNot Nothing AndAlso m_Schriftgrößen IsNot Nothing
+    End Function
+
+    Private Sub SetzeBild(ByVal neu As Bitmap)
+        If m_Bild IsNot Nothing Then m_Bild.Dispose()
+        m_Bild = neu
     End Sub
 
     '-------------------------------------------------------------------------------
@@ -303,7 +311,11 @@ Public Class CRezeptSchalter
         If NR >= 0 Then
             Try
                 g = Graphics.FromImage(m_Bitmap)
-                m_Bitmap = SimplePaint(g)
+                Try
+                    m_Bitmap = SimplePaint(g)
+                Finally
+                    g.Dispose()
+                End Try
                 m_Bitmap.MakeTransparent(m_Bitmap.GetPixel(0, 0))
 
             Catch ex As Exception
@@ -326,10 +338,10 @@ Public Class CRezeptSchalter
     '-------------------------------------------------------------------------------
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
 
-        ' m_Bild must already have been set by Aktualisieren. The image fills the whole client
+        ' No image is drawn until Aktualisieren has set m_Bild. The image fills the whole client
         ' area because the background is never erased.
-        e.Graphics.DrawImage(m_Bild, New Rectangle(0, 0, Width, Height))
-        If m_Gedrückt Then
+        If m_Bild IsNot Nothing Then e.Graphics.DrawImage(m_Bild, New Rectangle(0, 0, Width, Height))
+        If m_Gedrückt AndAlso m_Bild IsNot Nothing Then
             ' When pressed, the image is drawn a second time one pixel lower, over the first, to
             ' give the pressed look.
             e.Graphics.DrawImage(m_Bild, New Rectangle(0, 1, Width, Height))
@@ -337,7 +349,9 @@ Public Class CRezeptSchalter
         End If
         ' The caption always uses the system default font and black, so the Font and ForeColor set
         ' in Aktualisieren do not reach it.
-        e.Graphics.DrawString(m_Beschriftung, HoleErsatzSchriftart(), Brushes.Black, New Rectangle(0, 0, Width, Height))
+        Using Schrift As Font = HoleErsatzSchriftart()
+            e.Graphics.DrawString(m_Beschriftung, Schrift, Brushes.Black, New Rectangle(0, 0, Width, Height))
+        End Using
 
 
     End Sub
@@ -405,6 +419,10 @@ Public Class CRezeptSchalter
 
     '-------------------------------------------------------------------------------
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso m_Bild IsNot Nothing Then
+            m_Bild.Dispose()
+            m_Bild = Nothing
+        End If
         MyBase.Dispose(disposing)
     End Sub
 
