@@ -310,6 +310,7 @@ Public Class CSchalter
 	End Sub
 
 	Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+		MyBase.Dispose(disposing)
 
 	End Sub
 
