@@ -6,8 +6,12 @@ Public Class ClickThroughPictureBox
     Inherits PictureBox
     Private Shared PictureBoxListe As New ArrayList
     Sub New()
-        ' The shared list keeps a reference to every instance created, across all forms.
+        ' The shared list keeps a reference to every instance not yet disposed, across all forms.
         PictureBoxListe.Add(Me)
+    End Sub
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then PictureBoxListe.Remove(Me)
+        MyBase.Dispose(disposing)
     End Sub
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
         ' Message 132 is WM_NCHITTEST. Answering it with -1 (HTTRANSPARENT) makes Windows pass the
