@@ -38,8 +38,8 @@ Module NativeGestureMethods
     End Structure
 
     Public Structure GesturePoint
-        Public X As Integer
-        Public Y As Integer
+        Public X As Short
+        Public Y As Short
     End Structure
 
     ''' <summary>
