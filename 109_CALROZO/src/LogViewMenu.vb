@@ -442,8 +442,8 @@ Class LogViewMenu
     Public Sub SetDates(ByVal startDate As Date, ByVal endDate As Date)
         ' Handlers are attached, so each assignment that changes a value raises StartDateChanged
         ' or EndDateChanged.
-        _dtStart.Value = DateTime.Now.AddMonths(-1)
-        _dtEnd.Value = DateTime.Now
+        _dtStart.Value = startDate
+        _dtEnd.Value = endDate
         _dtStart.CustomFormat = Me.dateFormat
         _dtEnd.CustomFormat = Me.dateFormat
     End Sub
@@ -554,15 +554,16 @@ Class LogViewMenu
 
     Private Sub FilterPic_Clicked(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim critTmp As Criterion
-        Dim dateRangeForm As New LogDateRangeForm
         ' Only MeasurementLOG opens the dialog. Other modes raise FilterChanged at once with the
         ' current label text.
         Select Case Me.CurrentLogViewMode
             Case LogViewMode.MeasurementLOG
-                ' Cancelling the dialog skips FilterChanged entirely.
-                If dateRangeForm.ShowDialog <> DialogResult.OK Then Exit Sub
-                critTmp = dateRangeForm.Criterion.Left
-                Me.SetDates(critTmp.Right.ToDateTimeW, critTmp.Left.Right.ToDateTimeW)
+                Using dateRangeForm As New LogDateRangeForm
+                    ' Cancelling the dialog skips FilterChanged entirely.
+                    If dateRangeForm.ShowDialog <> DialogResult.OK Then Exit Sub
+                    critTmp = dateRangeForm.Criterion.Left
+                    Me.SetDates(critTmp.Right.ToDateTimeW, critTmp.Left.Right.ToDateTimeW)
+                End Using
         End Select
 
         ' The label text changes only through SetFilter; the dialog does not update it.
