@@ -76,7 +76,7 @@ Partial Public Class cCrypt
 #End Region
 
     Public Function GetRandomString() As String
-        Dim MyRandom As New Random
+        Static MyRandom As New Random
         Dim RandomValue As Integer
         Dim Temp As Integer
 
@@ -106,7 +106,6 @@ Partial Public Class cCrypt
 
 
         For iItera As Integer = 0 To Iteration
-            ReDim Preserve MyByteFound(UBound(MyByteFound) + 1)
             If iItera > UBound(MyByte) Then
                 For Iitem = 0 To UBound(MyByte)
                     ReDim Preserve MyByteFound(UBound(MyByteFound) + 1)
