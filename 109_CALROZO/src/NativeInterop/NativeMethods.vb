@@ -95,7 +95,7 @@ Partial Module NativeMethods
 	Public Sub ExitProcessCe(ByVal p0 As Int32)
 	End Sub
 
-	<DllImport("user32.dll", EntryPoint:="ExitProcess")> _
+	<DllImport("kernel32.dll", EntryPoint:="ExitProcess")> _
 	Public Sub ExitProcess(ByVal p0 As Int32)
 	End Sub
 
@@ -196,7 +196,7 @@ Partial Module NativeMethods
 	Public Function GetWindowThreadProcessId(ByVal p0 As IntPtr, ByRef p1 As Int32) As Int32
 	End Function
 
-	<DllImport("coredll.dll", EntryPoint:="GetWindowTextA")> _
+	<DllImport("coredll.dll", EntryPoint:="GetWindowTextW", CharSet:=CharSet.Unicode)> _
 	Public Function GetWindowTextCe(ByVal p0 As IntPtr, ByVal p1 As String, ByVal p2 As Int32) As Int32
 	End Function
 
@@ -204,7 +204,7 @@ Partial Module NativeMethods
 	Public Function GetWindowText(ByVal p0 As IntPtr, ByVal p1 As String, ByVal p2 As Int32) As Int32
 	End Function
 
-	<DllImport("coredll.dll", EntryPoint:="GetWindowTextA")> _
+	<DllImport("coredll.dll", EntryPoint:="GetWindowTextW", CharSet:=CharSet.Unicode)> _
 	Public Function GetWindowTextBuilderCe(ByVal p0 As IntPtr, ByVal p1 As StringBuilder, ByVal p2 As Int32) As Int32
 	End Function
 
@@ -245,11 +245,11 @@ Partial Module NativeMethods
 	End Function
 
 	<DllImport("coredll.dll", EntryPoint:="GetWindow")> _
-	Public Function GetWindowCe(ByVal p0 As IntPtr, ByRef p1 As Int32) As IntPtr
+	Public Function GetWindowCe(ByVal p0 As IntPtr, ByVal p1 As Int32) As IntPtr
 	End Function
 
 	<DllImport("user32.dll", EntryPoint:="GetWindow")> _
-	Public Function GetWindow(ByVal p0 As IntPtr, ByRef p1 As Int32) As IntPtr
+	Public Function GetWindow(ByVal p0 As IntPtr, ByVal p1 As Int32) As IntPtr
 	End Function
 
 	<DllImport("coredll.dll", EntryPoint:="GetDesktopWindow")> _
@@ -685,7 +685,7 @@ Partial Module NativeMethods
 	Public Function GlobalLock(ByVal p0 As IntPtr) As IntPtr
 	End Function
 
-	<DllImport("kernel32.dll", EntryPoint:="GlobalUnLock")> _
+	<DllImport("kernel32.dll", EntryPoint:="GlobalUnlock")> _
 	Public Function GlobalUnlock(ByVal p0 As IntPtr) As IntPtr
 	End Function
 
