@@ -44,7 +44,7 @@ Partial Module RegistryMethods
     Private Function CeRegCloseKey(ByVal hKey As IntPtr) As Integer
     End Function
 
-    <DllImport("Advapi.DLL", EntryPoint:="RegCloseKey")>
+    <DllImport("Advapi32.DLL", EntryPoint:="RegCloseKey")>
     Private Function NtRegCloseKey(ByVal hKey As IntPtr) As Integer
     End Function
 
@@ -90,7 +90,7 @@ Partial Module RegistryMethods
     Private Function CeRegQueryValueExString(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal lpReserved As Integer, ByRef lpType As RegistryValueKind2, ByVal lpData As StringBuilder, ByRef lpcbData As Integer) As Integer
     End Function
 
-    <DllImport("Advapi.DLL", EntryPoint:="RegQueryValueEx")>
+    <DllImport("Advapi32.DLL", EntryPoint:="RegQueryValueEx")>
     Private Function NtRegQueryValueExString(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal lpReserved As Integer, ByRef lpType As RegistryValueKind2, ByVal lpData As StringBuilder, ByRef lpcbData As Integer) As Integer
     End Function
 
@@ -101,7 +101,7 @@ Partial Module RegistryMethods
     Private Function CeRegQueryValueExInt(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal lpReserved As Integer, ByRef lpType As RegistryValueKind2, ByRef lpData As Integer, ByRef lpcbData As Integer) As Integer
     End Function
 
-    <DllImport("Advapi.DLL", EntryPoint:="RegQueryValueEx")>
+    <DllImport("Advapi32.DLL", EntryPoint:="RegQueryValueEx")>
     Private Function NtRegQueryValueExInt(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal lpReserved As Integer, ByRef lpType As RegistryValueKind2, ByRef lpData As Integer, ByRef lpcbData As Integer) As Integer
     End Function
 
@@ -128,11 +128,11 @@ Partial Module RegistryMethods
     End Function
 
     <DllImport("coredll.dll", EntryPoint:="RegSetValueEx")>
-    Private Function CeRegSetValueExPtr(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Reserved As Integer, ByVal dwType As RegistryValueKind2, ByRef lpData As IntPtr, ByVal cbData As Integer) As Integer
+    Private Function CeRegSetValueExPtr(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Reserved As Integer, ByVal dwType As RegistryValueKind2, ByVal lpData As IntPtr, ByVal cbData As Integer) As Integer
     End Function
 
-    <DllImport("Advapi.DLL", EntryPoint:="RegSetValueEx")>
-    Private Function NtRegSetValueExPtr(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Reserved As Integer, ByVal dwType As RegistryValueKind2, ByRef lpData As IntPtr, ByVal cbData As Integer) As Integer
+    <DllImport("Advapi32.DLL", EntryPoint:="RegSetValueEx")>
+    Private Function NtRegSetValueExPtr(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Reserved As Integer, ByVal dwType As RegistryValueKind2, ByVal lpData As IntPtr, ByVal cbData As Integer) As Integer
     End Function
 
     ''' <summary>
@@ -142,7 +142,7 @@ Partial Module RegistryMethods
     Private Function CeRegSetValueExInt(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Reserved As Integer, ByVal dwType As RegistryValueKind2, ByRef lpData As Integer, ByVal cbData As Integer) As Integer
     End Function
 
-    <DllImport("Advapi.DLL", EntryPoint:="RegSetValueEx")>
+    <DllImport("Advapi32.DLL", EntryPoint:="RegSetValueEx")>
     Private Function NtRegSetValueExInt(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Reserved As Integer, ByVal dwType As RegistryValueKind2, ByRef lpData As Integer, ByVal cbData As Integer) As Integer
     End Function
 
@@ -154,7 +154,7 @@ Partial Module RegistryMethods
     Private Function CeRegSetValueExString(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Reserved As Integer, ByVal dwType As RegistryValueKind2, ByVal lpData As String, ByVal cbData As Integer) As Integer
     End Function
 
-    <DllImport("Advapi.DLL", EntryPoint:="RegSetValueEx")>
+    <DllImport("Advapi32.DLL", EntryPoint:="RegSetValueEx")>
     Private Function NtRegSetValueExString(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Reserved As Integer, ByVal dwType As RegistryValueKind2, ByVal lpData As String, ByVal cbData As Integer) As Integer
     End Function
 
