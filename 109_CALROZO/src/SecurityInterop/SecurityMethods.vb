@@ -20,7 +20,7 @@ Friend Class SecurityMethods
     ''' </summary>
     Friend Declare Function SetSecurityDescriptorDacl Lib "Advapi32.DLL" (ByRef pSecurityDescriptor As SecurityDescriptor, ByVal bDaclPresent As Integer, ByVal pDacl As IntPtr, ByVal bDaclDefaulted As Integer) As Integer
     Friend Declare Function AllocateAndInitializeSid Lib "Advapi32.DLL" (ByRef pIdentifierAuthority As SidIdentifierAuthority, ByVal nSubAuthorityCount As Byte, ByVal nSubAuthority0 As Integer, ByVal nSubAuthority1 As Integer, ByVal nSubAuthority2 As Integer, ByVal nSubAuthority3 As Integer, ByVal nSubAuthority4 As Integer, ByVal nSubAuthority5 As Integer, ByVal nSubAuthority6 As Integer, ByVal nSubAuthority7 As Integer, ByRef pSid As IntPtr) As Integer
-    Friend Declare Function GetLengthSid Lib "Advapi32.DLL" (ByRef pSid As IntPtr) As Integer
+    Friend Declare Function GetLengthSid Lib "Advapi32.DLL" (ByVal pSid As IntPtr) As Integer
     Friend Declare Function IsValidSid Lib "Advapi32.DLL" (ByVal pSid As IntPtr) As Integer
     ''' <summary>
     ''' Pass the first element of a byte array of at least nAclLength bytes, and use revision 2. For
@@ -41,8 +41,8 @@ Friend Class SecurityMethods
     ''' <summary>
     ''' Each SID from AllocateAndInitializeSid is released here exactly once.
     ''' </summary>
-    Friend Declare Sub FreeSid Lib "Advapi32.DLL" (ByRef pSid As IntPtr)
-    Friend Declare Function GetSidIdentifierAuthority Lib "Advapi32.DLL" (ByRef pSid As IntPtr) As IntPtr
+    Friend Declare Sub FreeSid Lib "Advapi32.DLL" (ByVal pSid As IntPtr)
+    Friend Declare Function GetSidIdentifierAuthority Lib "Advapi32.DLL" (ByVal pSid As IntPtr) As IntPtr
     ''' <summary>
     ''' Only the thread that owns the mutex can release it.
     ''' </summary>
@@ -110,11 +110,11 @@ Friend Class SecurityMethods
     Friend Structure SecurityDescriptor
         Friend Revision As Byte
         Friend Sbz1 As Byte
-        Friend Control As Integer
-        Friend Owner As Integer
-        Friend Group As Integer
-        Friend Sacl As Acl
-        Friend Dacl As Acl
+        Friend Control As Short
+        Friend Owner As IntPtr
+        Friend Group As IntPtr
+        Friend Sacl As IntPtr
+        Friend Dacl As IntPtr
     End Structure
 
     ''' <summary>
@@ -122,7 +122,7 @@ Friend Class SecurityMethods
     ''' </summary>
     Friend Structure SecurityAttributes
         Friend Length As Integer
-        Friend SecurityDescriptor As Long
+        Friend SecurityDescriptor As IntPtr
         Friend InheritHandle As Integer
     End Structure
 
