@@ -161,9 +161,9 @@ ErrorHandler:
     Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
         MyBase.OnMouseDown(e)
 
-        ' GetAsyncKeyState is non-zero when Ctrl is held or was pressed since the previous call.
-        ' Both cases count as pressed.
-        If GetAsyncKeyState(Keys.ControlKey) <> 0 Then
+        ' GetAsyncKeyState sets its high bit while Ctrl is held. Only that case counts as
+        ' pressed.
+        If (GetAsyncKeyState(Keys.ControlKey) And &H8000) <> 0 Then
             m_CtrlPressed = True
         Else
             m_CtrlPressed = False
