@@ -265,7 +265,15 @@ Partial Public Class SCRIPTHost
         End Function
 
         Public Function VerifyLDAPUser(ByVal domain As String, ByVal user As String, ByVal pwd As String) As Boolean Implements ScriptingInterfaces.Lannetec.IVOK.VerifyLDAPUser, FB_Interfaces.Lannetec.IVOK.VerifyLDAPUser
-            Return True
+            If String.IsNullOrEmpty(user) OrElse String.IsNullOrEmpty(pwd) Then Return False
+            Try
+                Using entry As New DirectoryEntry("LDAP://" & domain, user, pwd, AuthenticationTypes.Secure)
+                    Dim native As Object = entry.NativeObject
+                End Using
+                Return True
+            Catch ex As Exception
+                Return False
+            End Try
         End Function
 
         Public Function GetLDAPGroups(ByVal domain As String, ByVal user As String, ByVal pwd As String) As String() Implements ScriptingInterfaces.Lannetec.IVOK.GetLDAPGroups, FB_Interfaces.Lannetec.IVOK.GetLDAPGroups
