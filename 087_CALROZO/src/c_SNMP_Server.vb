@@ -203,6 +203,7 @@ Public Class c_SNMP_Server
                             br.ErrorStatus = Dart.Snmp.ErrorStatus.NotWritable
                             agent.Send(br, request.Origin)
                             ro = True
+                            Exit For
                         End If
                     End If
                 Next
@@ -227,7 +228,7 @@ Public Class c_SNMP_Server
 
     End Sub
 
-    Private Sub agent1_Message(ByVal sender As Object, ByVal e As Dart.Snmp.MessageEventArgs) Handles agent1.Message
+    Private Sub agent1_Message(ByVal sender As Object, ByVal e As Dart.Snmp.MessageEventArgs) Handles agent1.Message, agent6.Message
 
         If TypeOf e.Messages(0) Is Dart.Snmp.SetMessage Then
             Dim req As Dart.Snmp.SetMessage = TryCast(e.Messages(0), Dart.Snmp.SetMessage)
@@ -410,6 +411,7 @@ Public Class c_SNMP_Server
             trapmsg.Id = 4711
             agent1.Send(trapmsg, DestinationIP, Destinationport)
         Catch ex As Exception
+            DebugMeldung("ERR SNMP Notification Send to " & DestinationIP & "#" & Destinationport.ToString & " " & ex.ToString, 1)
         End Try
     End Sub
 
@@ -592,7 +594,7 @@ Public Class c_SNMP_Server
             Case "sysobjectid"
                 IN_OID = "1.3.6.1.2.1.1.2.0"
             Case "sysuptime"
-                IN_OID = "1.3.6.1.2.1.1.3"
+                IN_OID = "1.3.6.1.2.1.1.3.0"
             Case "syscontact"
                 IN_OID = "1.3.6.1.2.1.1.4.0"
             Case "sysname"
@@ -649,7 +651,7 @@ Public Class c_SNMP_Server
                         sec.PrivacyProtocol = Dart.Snmp.PrivacyProtocol.TripleDes
                     Case Else
                         sec.PrivacyProtocol = Dart.Snmp.PrivacyProtocol.None
-                        SNMP_struct.Version = 1
+                        If sec.AuthenticationProtocol = Dart.Snmp.AuthenticationProtocol.None Then SNMP_struct.Version = 1
                 End Select
             End If
             Select Case SNMP_struct.Version
@@ -1021,6 +1023,7 @@ Public Class c_SNMP_Server
                         passwords = New Dart.Snmp.Passwords(usr.PWAuthMethod, auth, usr.PWPrivMethod, priv)
                     End If
                     agent1.AuthoritativeEngine.Users.Add(usr.Name, passwords)
+                    If Not agent6 Is Nothing Then agent6.AuthoritativeEngine.Users.Add(usr.Name, passwords)
 
                 Next
             End If
@@ -1106,7 +1109,7 @@ Public Class c_SNMP_Server
                     Dim lbound, ubound As Integer
                     lbound = csv.GetUpperBound(0)
                     ubound = csv.GetUpperBound(1)
-                    If ubound < 1 Then Return 0 'keine daten vorhanden
+                    If ubound < 0 Then Return 0 'keine daten vorhanden
                     For i As Integer = 1 To lbound
                         If snmp_White_list.Count > 0 Then
                             If snmp_White_list.ContainsKey(csv(i, 0)) Then Continue For
