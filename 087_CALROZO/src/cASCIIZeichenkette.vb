@@ -517,8 +517,7 @@ Public Class CASCIIZeichenkette
 
             End If
 
-            Dim m_grafics As Graphics
-            m_grafics = Graphics.FromImage(m_bmpOff)
+            Using m_grafics As Graphics = Graphics.FromImage(m_bmpOff)
 
             If Me.Transparent Then
                 If repaintParent Then
@@ -607,6 +606,7 @@ Public Class CASCIIZeichenkette
                 If Me.IsCurrentInputField() AndAlso Not bMouseDown Then DrawInputFrame(m_grafics, Me.Width, Me.Height)
                 e.Graphics.DrawImage(m_bmpOff, 0, 0)
             End If
+            End Using
         Catch exi As Exception
             Dim x As Exception = exi
         End Try
