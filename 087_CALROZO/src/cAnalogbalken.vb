@@ -540,7 +540,7 @@ Public Class CAnalogbalken
                 End If
             End If
 
-            g = Graphics.FromImage(m_bmpOff)
+            If g Is Nothing Then g = Graphics.FromImage(m_bmpOff)
 
             'Nur der Parent holt sich das Hintergrundbild.
             If Transparent Then
@@ -704,42 +704,42 @@ Public Class CAnalogbalken
                                 Rect.Width = 10
                                 Rect.Y = posCor
                                 Rect.Height = CInt(Height - 2 * posCor - 1)
-                                g.FillRectangle(New SolidBrush(Color.LightGray), Rect)
+                                g.FillRectangle(Brushes.LightGray, Rect)
 
                                 For i As Integer = -3 To 3 Step 3
                                     Rect.X = EingabeX + i
                                     Rect.Width = 1
-                                    g.DrawRectangle(New Pen(Color.DarkGray), Rect)
+                                    g.DrawRectangle(Pens.DarkGray, Rect)
                                 Next
 
                                 Rect.X = EingabeX - 5
                                 Rect.Width = 10
-                                g.DrawRectangle(New Pen(Color.Black), Rect)
+                                g.DrawRectangle(Pens.Black, Rect)
 
                                 Rect.X = EingabeX
                                 Rect.Width = 1
-                                g.DrawLine(New Pen(Color.Black), Rect.X, Rect.Y, Rect.X, Rect.Height)
+                                g.DrawLine(Pens.Black, Rect.X, Rect.Y, Rect.X, Rect.Height)
 
                             Case 1, 3 'unten/oben
                                 Rect.X = posCor
                                 Rect.Width = CInt(Width - 2 * posCor - 1)
                                 Rect.Y = EingabeY - 5
                                 Rect.Height = 10
-                                g.FillRectangle(New SolidBrush(Color.LightGray), Rect)
+                                g.FillRectangle(Brushes.LightGray, Rect)
 
                                 For i As Integer = -3 To 3 Step 3
                                     Rect.Y = EingabeY + i
                                     Rect.Height = 1
-                                    g.DrawRectangle(New Pen(Color.DarkGray), Rect)
+                                    g.DrawRectangle(Pens.DarkGray, Rect)
                                 Next
 
                                 Rect.Y = EingabeY - 5
                                 Rect.Height = 10
-                                g.DrawRectangle(New Pen(Color.Black), Rect)
+                                g.DrawRectangle(Pens.Black, Rect)
 
                                 Rect.Y = EingabeY
                                 Rect.Height = 1
-                                g.DrawLine(New Pen(Color.Black), Rect.X, Rect.Y, Rect.X + Rect.Width, Rect.Y)
+                                g.DrawLine(Pens.Black, Rect.X, Rect.Y, Rect.X + Rect.Width, Rect.Y)
 
                         End Select
                     Case 3, 4, 8 'Breiter Schieber 
@@ -753,7 +753,7 @@ Public Class CAnalogbalken
 
                                 Rect.X = EingabeX
                                 Rect.Width = 1
-                                g.DrawLine(New Pen(Color.LightGray), Rect.X, Rect.Y, Rect.X + Rect.Width, Rect.Y)
+                                g.DrawLine(Pens.LightGray, Rect.X, Rect.Y, Rect.X + Rect.Width, Rect.Y)
 
                                 Dim p(2) As Point
 
@@ -763,8 +763,8 @@ Public Class CAnalogbalken
                                 p(1).X = EingabeX + 5
                                 p(2).Y = Rect.Y + 10
                                 p(2).X = EingabeX
-                                g.FillPolygon(New SolidBrush(Color.White), p)
-                                g.DrawPolygon(New Pen(Color.DarkGray), p)
+                                g.FillPolygon(Brushes.White, p)
+                                g.DrawPolygon(Pens.DarkGray, p)
 
                                 p(0).Y = Rect.Height + posCor
                                 p(0).X = EingabeX - 5
@@ -772,8 +772,8 @@ Public Class CAnalogbalken
                                 p(1).X = EingabeX + 5
                                 p(2).Y = Rect.Height - 10 + posCor
                                 p(2).X = EingabeX
-                                g.FillPolygon(New SolidBrush(Color.White), p)
-                                g.DrawPolygon(New Pen(Color.DarkGray), p)
+                                g.FillPolygon(Brushes.White, p)
+                                g.DrawPolygon(Pens.DarkGray, p)
                             Case 1, 3 'unten/oben
                                 Rect.X = posCor
                                 Rect.Width = CInt(Width - 2 * posCor - 1)
@@ -781,7 +781,7 @@ Public Class CAnalogbalken
 
                                 Rect.Y = EingabeY
                                 Rect.Height = 1
-                                g.DrawLine(New Pen(Color.LightGray), Rect.X, Rect.Y, Rect.X + Rect.Width, Rect.Y)
+                                g.DrawLine(Pens.LightGray, Rect.X, Rect.Y, Rect.X + Rect.Width, Rect.Y)
 
                                 Rect.Y = EingabeY - 5
                                 Rect.Height = 10
@@ -792,8 +792,8 @@ Public Class CAnalogbalken
                                 p(1).X = Rect.X
                                 p(2).Y = EingabeY
                                 p(2).X = Rect.X + 10
-                                g.FillPolygon(New SolidBrush(Color.White), p)
-                                g.DrawPolygon(New Pen(Color.DarkGray), p)
+                                g.FillPolygon(Brushes.White, p)
+                                g.DrawPolygon(Pens.DarkGray, p)
 
                                 p(0).Y = EingabeY - 5
                                 p(0).X = Rect.X + Rect.Width + posCor
@@ -801,8 +801,8 @@ Public Class CAnalogbalken
                                 p(1).X = Rect.X + Rect.Width + posCor
                                 p(2).Y = EingabeY
                                 p(2).X = Rect.Width - 10
-                                g.FillPolygon(New SolidBrush(Color.White), p)
-                                g.DrawPolygon(New Pen(Color.DarkGray), p)
+                                g.FillPolygon(Brushes.White, p)
+                                g.DrawPolygon(Pens.DarkGray, p)
                         End Select
                     Case 5, 6, 9   'Drehregler 
 
@@ -822,16 +822,16 @@ Public Class CAnalogbalken
                                 Rect.Width = _wW
                                 Rect.Height = _wH
 
-                                g.FillRectangle(New SolidBrush(Color.LightGray), Rect)
+                                g.FillRectangle(Brushes.LightGray, Rect)
                                 Draw3DBorder(g, Rect.X, Rect.Y, Rect.Width, Rect.Height, 1)
 
                                 Rect.Height = _wH - 4
                                 Rect.Width = _wW / 4
                                 Rect.Y = CInt((Height - _wH) / 2) + posCor
                                 Rect.X = EingabeX - CInt(Rect.Width / 2) - CInt(posCor / 2)
-                                g.FillRectangle(New SolidBrush(Color.Gray), Rect)
-                                g.DrawLine(New Pen(Color.LightGray), EingabeX - 1, Rect.Y, EingabeX - 1, Rect.Y + Rect.Height)
-                                g.DrawLine(New Pen(Color.Black), EingabeX, Rect.Y, EingabeX, Rect.Y + Rect.Height)
+                                g.FillRectangle(Brushes.Gray, Rect)
+                                g.DrawLine(Pens.LightGray, EingabeX - 1, Rect.Y, EingabeX - 1, Rect.Y + Rect.Height)
+                                g.DrawLine(Pens.Black, EingabeX, Rect.Y, EingabeX, Rect.Y + Rect.Height)
 
                             Case 1, 3 'unten/oben
                                 Dim _wW As Integer = CInt((Width - 2 * posCor) / 4) * 3
@@ -842,17 +842,17 @@ Public Class CAnalogbalken
                                 Rect.Width = _wW
                                 Rect.Height = _wH
 
-                                g.FillRectangle(New SolidBrush(Color.LightGray), Rect)
+                                g.FillRectangle(Brushes.LightGray, Rect)
                                 Draw3DBorder(g, Rect.X, Rect.Y, Rect.Width, Rect.Height, 1)
 
                                 Rect.Height = _wH / 4
                                 Rect.Y = EingabeY - CInt(Rect.Height / 2)
                                 Rect.X = Rect.X + 2
                                 Rect.Width = Rect.Width - 4
-                                g.FillRectangle(New SolidBrush(Color.Gray), Rect)
+                                g.FillRectangle(Brushes.Gray, Rect)
                                 Rect.Y = EingabeY
-                                g.DrawLine(New Pen(Color.Black), Rect.X, Rect.Y, Rect.X + Rect.Width, Rect.Y)
-                                g.DrawLine(New Pen(Color.LightGray), Rect.X, Rect.Y - 1, Rect.X + Rect.Width, Rect.Y - 1)
+                                g.DrawLine(Pens.Black, Rect.X, Rect.Y, Rect.X + Rect.Width, Rect.Y)
+                                g.DrawLine(Pens.LightGray, Rect.X, Rect.Y - 1, Rect.X + Rect.Width, Rect.Y - 1)
 
                         End Select
 
@@ -994,7 +994,7 @@ Public Class CAnalogbalken
                         Wertmingw = LesePVA(MinGWAdresse)
                         Wertmaxgw = LesePVA(MaxGWAdresse)
 
-                        If Darstellung = 2 Then WertID = Convert.ToUInt32(WertID)
+                        If Darstellung = 2 Then WertID = Convert.ToUInt32(If(WertID < 0, WertID + 4294967296.0, WertID))
                 End Select
             End If
 
@@ -1293,6 +1293,8 @@ Public Class CAnalogbalken
             End If
 
             If v <> Me.m_PVWert Then
+                v = v - Offset
+                If Not Faktor = 0 AndAlso Not Faktor = 1 Then v /= Faktor
                 ' The address width decides the write: up to 16 bits as one word, otherwise by
                 ' Darstellung as a float or as two Short halves.
                 If PVADResse.BitAnzahl <= 16 Then
@@ -1328,6 +1330,8 @@ Public Class CAnalogbalken
             End If
 
             If v <> Me.m_PVWert Then
+                v = v - Offset
+                If Not Faktor = 0 AndAlso Not Faktor = 1 Then v /= Faktor
                 If PVADResse.BitAnzahl <= 16 Then
                     SchreibePV16(v, Me.PVADResse, -1)
                 Else
@@ -1397,6 +1401,8 @@ Public Class CAnalogbalken
     Protected Overrides Sub OnMouseUp(ByVal e As MouseEventArgs)
         SetzeSystemEreignisMaustaste(e)
         SetMouseUpStatus()
+        ' Releasing an armed grip drag commits the dragged value.
+        If MouseStatus = 1 AndAlso TouchUpHandled = False Then ProcessUpEvent(e)
         TouchUpHandled = False
 
         If bMouseDown Then
@@ -1641,7 +1647,7 @@ Public Class CAnalogbalken
             Skala = 0
             If MinWert < 0 Then
                 If MaxWert < 0 Then
-                    Skala = MaxWert * -1 - (MinWert * -1)
+                    Skala = MaxWert - MinWert
                 Else
                     Skala = MaxWert + MinWert * -1
                 End If
