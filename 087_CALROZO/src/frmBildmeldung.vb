@@ -31,9 +31,11 @@ Public Class frmBildmeldung
             nTitelleisteHoehe = Me.Height - Me.ClientRectangle.Height
 
             m_strBilddatei = Value
+            Dim bildAlt As System.Drawing.Image = pbBildmeldung.Image
             Using bild As New System.Drawing.Bitmap(Value)
                 pbBildmeldung.Image = New System.Drawing.Bitmap(bild)
             End Using
+            If bildAlt IsNot Nothing Then bildAlt.Dispose()
             ' An image taller than the client area or wider than the window is stretched into a
             ' fixed 320x240 window without keeping its aspect ratio. A smaller image gets a window
             ' exactly its own size.
@@ -69,8 +71,14 @@ Public Class frmBildmeldung
         End If
     End Sub
 
+    Private Sub frmBildmeldung_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
+        ' Load starts the watch again if the form is shown again.
+        VonAussenSchliessenUeberwachung.Enabled = False
+    End Sub
+
     Private Sub frmBildmeldung_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
         If pbBildmeldung.Image IsNot Nothing Then pbBildmeldung.Image.Dispose()
+        VonAussenSchliessenUeberwachung.Dispose()
     End Sub
 
     Private Sub frmBildmeldung_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
