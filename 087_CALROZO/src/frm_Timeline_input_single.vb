@@ -265,7 +265,10 @@ Partial Class frm_Timeline_input_single
         Next
         'Maximaler Schalter Text ermitteln
         Dim f As New System.Drawing.Font(FontFamily.GenericSansSerif, 12.0! * Me.myFactor, FontStyle.Regular)
-        TextToDraw_Width = CreateGraphics.MeasureString(TextToDraw, f).Width + 1
+        Using gMeasure As Graphics = CreateGraphics()
+            TextToDraw_Width = gMeasure.MeasureString(TextToDraw, f).Width + 1
+        End Using
+        f.Dispose()
         f = Nothing
         ' Widens the switch field to the measured text plus 4 px. It is never narrowed.
         If Me.SchalterfeldBreite < (TextToDraw_Width + 4) Then Me.SchalterfeldBreite = CInt(TextToDraw_Width + 4)
@@ -316,6 +319,10 @@ Partial Class frm_Timeline_input_single
 
                 ' Height allows for 6 rows plus two row pitches for the gap and the OK/ESC row.
                 ' For example, at TasteHeight 24 (pitch 26) it is 208 px.
+                If _bmpOff IsNot Nothing Then
+                    _bmpOff.Dispose()
+                    _bmpOff = Nothing
+                End If
                 _bmpOff = New System.Drawing.Bitmap(Me.ZeitfeldBreite + Me.SchalterfeldBreite + 3, (Me.p_Anzahl_SichtbarerSchaltpunkte + 2) * Abstand_FelderY, System.Drawing.Imaging.PixelFormat.Format32bppRgb)
                 g = System.Drawing.Graphics.FromImage(_bmpOff)
 
@@ -328,7 +335,11 @@ Partial Class frm_Timeline_input_single
                 MaxCount = Me.VScrollBar1.Value
                 Dim AnzeigeRow As Integer = 0
                 'zum max. Wert zählen
-                If Me.p_Anzahl_Schaltpunkte > Me.p_Anzahl_Schaltpunkte_Backup Then Me.p_Anzahl_Schaltpunkte = Me.p_Anzahl_Schaltpunkte_Backup
+                If Me.p_Anzahl_Schaltpunkte > Me.p_Anzahl_Schaltpunkte_Backup Then
+                    Me.p_Anzahl_Schaltpunkte = Me.p_Anzahl_Schaltpunkte_Backup
+                    Me.VScrollBar1.Maximum = Me.p_Anzahl_Schaltpunkte
+                    MaxCount = Me.VScrollBar1.Value
+                End If
                 ' Draws from the first visible index up to the count inclusive, and stops after 6
                 ' rows at the Exit For below.
                 For Z As Integer = MaxCount To Me.p_Anzahl_Schaltpunkte
@@ -471,6 +482,7 @@ Partial Class frm_Timeline_input_single
                 Dim _graphics As Graphics = Graphics.FromImage(_bitmap)
                 'Bitmap aufbauen
                 DrawEffectNew(_graphics, eff, 0, 0, 1, h, bcol, fcol)
+                _graphics.Dispose()
                 'Bitmap auf die Zielbitmap kopieren und skalieren
                 DrawStretchedImage(g, _bitmap, x0, y0, w, h)
                 EffectHash.Add(s, _bitmap)
@@ -713,6 +725,7 @@ Partial Class frm_Timeline_input_single
                         End If
                         f2.Dispose()
                         f2 = Nothing
+                        schrift.Dispose()
                         ' Without m_Changed set, this only redraws the cached bitmap.
                         Me.Invalidate()
                     End If
