@@ -336,7 +336,7 @@ Public Class DRANETRA_Type
                                             Daten_Hour = BitConverter.ToInt32(myBytes, 0)
                                             sTemp = Hex(bBuffer(10)) &
                                                 Right("00" & Hex(bBuffer(9)), 2) &
-                                                Hex(bBuffer(8)) &
+                                                Right("00" & Hex(bBuffer(8)), 2) &
                                                 Right("00" & Hex(bBuffer(7)), 2)
 
                                             Daten_Hour = Convert.ToInt32(sTemp)
@@ -362,7 +362,7 @@ Public Class DRANETRA_Type
                                             Dim MyData As Byte
                                             Dim MyIndex As Byte = 0
                                             Dim IDs As Integer
-                                            Dim StartIndex As Byte = 19
+                                            Dim StartIndex As Integer = 19
                                             Dim BiggieBW As Integer = 30
                                             Dim MyBoolean As Boolean = False
                                             Dim Zähler2 As Int16 = 0
@@ -394,9 +394,8 @@ Public Class DRANETRA_Type
 
                                             ' A record must start before the last three bytes,
                                             ' which keeps the checksum and stop byte out of header
-                                            ' parsing. StartIndex is a Byte, so a frame whose
-                                            ' records go past index 255 overflows and ends in the
-                                            ' 10009 error report.
+                                            ' parsing. StartIndex is an Integer, so records may
+                                            ' go past index 255.
                                             While StartIndex < MyReturn - 3
                                                 'IDs einlesen
                                                 Token = CType(Me.bBuffer(StartIndex), Byte)
@@ -440,7 +439,7 @@ Public Class DRANETRA_Type
                                                 End If
                                                 ' Moves to the first byte of the second header
                                                 ' group, which is also followed while bit 7 is set.
-                                                StartIndex = CType((StartIndex + MyIndex) + 1, Byte)
+                                                StartIndex = (StartIndex + MyIndex) + 1
                                                 Token = Me.bBuffer(StartIndex)
                                                 MyIndex = 0
                                                 'In diesem Fall geht die DIF-Zeile immer weiter
@@ -465,7 +464,7 @@ Public Class DRANETRA_Type
                                                 ' Select moves on to the next record. Example:
                                                 ' record 04 13 78 56 34 12 at 19 reads bytes 21..24
                                                 ' and continues at 25.
-                                                StartIndex = CType(StartIndex + MyIndex, Byte)
+                                                StartIndex = StartIndex + MyIndex
                                                 'Hier sind wir bereits im Datenfeld positioniert und der Wert kommt jetzt
 
                                                 Select Case PWert
@@ -475,17 +474,17 @@ Public Class DRANETRA_Type
                                                     Case &H0
                                                     Case &H1
                                                         MyArray(BiggieBW) = bBuffer(StartIndex + 1)
-                                                        StartIndex = CType(StartIndex + 1, Byte)
+                                                        StartIndex = StartIndex + 1
                                                         BiggieBW = BiggieBW + 1
                                                     Case &H2
                                                         Dim word1(1) As Byte
                                                         word1(0) = bBuffer(StartIndex + 1)
                                                         word1(1) = bBuffer(StartIndex + 2)
                                                         Dim intNC As Int16 = BitConverter.ToInt16(word1, 0)
-                                                        ' The first data byte becomes the high byte: data
-                                                        ' bytes 12h 34h give 1234h.
-                                                        MyArray(BiggieBW) = B2I(bBuffer(StartIndex + 2), bBuffer(StartIndex + 1))
-                                                        StartIndex = CType(StartIndex + 2, Byte)
+                                                        ' The first data byte is the low byte: data
+                                                        ' bytes 34h 12h give 1234h.
+                                                        MyArray(BiggieBW) = intNC
+                                                        StartIndex = StartIndex + 2
                                                         BiggieBW = BiggieBW + 1
                                                     ' Three bytes are read little-endian with the top
                                                     ' byte 0, then split into low word and high word.
@@ -503,7 +502,7 @@ Public Class DRANETRA_Type
                                                         BiggieBW = BiggieBW + 1
                                                         MyArray(BiggieBW) = BW2
                                                         BiggieBW = BiggieBW + 1
-                                                        StartIndex = CType(StartIndex + 3, Byte)
+                                                        StartIndex = StartIndex + 3
                                                     Case &H4
                                                         Dim word1(3) As Byte
                                                         word1(0) = bBuffer(StartIndex + 1)
@@ -519,7 +518,7 @@ Public Class DRANETRA_Type
                                                         BiggieBW = BiggieBW + 1
                                                         MyArray(BiggieBW) = BW2
                                                         BiggieBW = BiggieBW + 1
-                                                        StartIndex = CType(StartIndex + 4, Byte)
+                                                        StartIndex = StartIndex + 4
                                                     Case &H5
                                                         Dim word1(3) As Byte
                                                         word1(0) = bBuffer(StartIndex + 1)
@@ -536,7 +535,7 @@ Public Class DRANETRA_Type
                                                         BiggieBW = BiggieBW + 1
                                                         MyArray(BiggieBW) = BW2
                                                         BiggieBW = BiggieBW + 1
-                                                        StartIndex = CType(StartIndex + 4, Byte)
+                                                        StartIndex = StartIndex + 4
                                                     ' Six bytes are read little-endian into an Int64
                                                     ' with the top two bytes 0, so the fourth word is
                                                     ' always 0.
@@ -562,7 +561,7 @@ Public Class DRANETRA_Type
                                                         BiggieBW = BiggieBW + 1
                                                         MyArray(BiggieBW) = BW4
                                                         BiggieBW = BiggieBW + 1
-                                                        StartIndex = CType(StartIndex + 6, Byte)
+                                                        StartIndex = StartIndex + 6
 
                                                     ' Eight bytes give four words, written from the last
                                                     ' byte pair down to the first pair.
@@ -575,7 +574,7 @@ Public Class DRANETRA_Type
                                                         BiggieBW = BiggieBW + 1
                                                         MyArray(BiggieBW) = Me.B2I(bBuffer(StartIndex + 2), bBuffer(StartIndex + 1))
                                                         BiggieBW = BiggieBW + 1
-                                                        StartIndex = CType(StartIndex + 8, Byte)
+                                                        StartIndex = StartIndex + 8
                                                     Case &H8
                                                     Case &H9
                                                         'Nicht zu 100% sicher bei BCD
@@ -585,7 +584,7 @@ Public Class DRANETRA_Type
                                                         byNewArr = BitConverter.GetBytes(intNC)
                                                         MyArray(BiggieBW) = BitConverter.ToInt16(byNewArr, 0)
                                                         BiggieBW = BiggieBW + 1
-                                                        StartIndex = CType(StartIndex + 1, Byte)
+                                                        StartIndex = StartIndex + 1
                                                     Case &HA
                                                         ' Two BCD bytes, last byte first: bytes 34h 12h give
                                                         ' 1234.
@@ -595,13 +594,13 @@ Public Class DRANETRA_Type
                                                         byNewArr = BitConverter.GetBytes(intNC)
                                                         MyArray(BiggieBW) = BitConverter.ToInt16(byNewArr, 0)
                                                         BiggieBW = BiggieBW + 1
-                                                        StartIndex = CType(StartIndex + 2, Byte)
+                                                        StartIndex = StartIndex + 2
                                                     Case &HB
                                                         ' Three BCD bytes give a value of up to 999999
                                                         ' across two words: 56h 34h 12h give 123456, that is
                                                         ' words E240h and 0001h.
                                                         Dim ss As String = Right("00" & Hex(bBuffer(StartIndex + 3)), 2) &
-                                                            Hex(bBuffer(StartIndex + 2)) & Right("00" & Hex(bBuffer(StartIndex + 1)), 2)
+                                                            Right("00" & Hex(bBuffer(StartIndex + 2)), 2) & Right("00" & Hex(bBuffer(StartIndex + 1)), 2)
                                                         Dim intNC As Int64 = Convert.ToInt64(ss)
                                                         Dim byNewArr(7) As Byte
                                                         byNewArr = BitConverter.GetBytes(intNC)
@@ -609,10 +608,10 @@ Public Class DRANETRA_Type
                                                         BiggieBW = BiggieBW + 1
                                                         MyArray(BiggieBW) = BitConverter.ToInt16(byNewArr, 2)
                                                         BiggieBW = BiggieBW + 1
-                                                        StartIndex = CType(StartIndex + 3, Byte)
+                                                        StartIndex = StartIndex + 3
 
                                                     Case &HC
-                                                        Dim ss As String = Hex(bBuffer(StartIndex + 4)) & Right("00" & Hex(bBuffer(StartIndex + 3)), 2) & Hex(bBuffer(StartIndex + 2)) & Right("00" & Hex(bBuffer(StartIndex + 1)), 2)
+                                                        Dim ss As String = Hex(bBuffer(StartIndex + 4)) & Right("00" & Hex(bBuffer(StartIndex + 3)), 2) & Right("00" & Hex(bBuffer(StartIndex + 2)), 2) & Right("00" & Hex(bBuffer(StartIndex + 1)), 2)
                                                         Dim intNC As Int64 = Convert.ToInt64(ss)
                                                         Dim byNewArr(7) As Byte
                                                         byNewArr = BitConverter.GetBytes(intNC)
@@ -620,7 +619,7 @@ Public Class DRANETRA_Type
                                                         BiggieBW = BiggieBW + 1
                                                         MyArray(BiggieBW) = BitConverter.ToInt16(byNewArr, 2)
                                                         BiggieBW = BiggieBW + 1
-                                                        StartIndex = CType(StartIndex + 4, Byte)
+                                                        StartIndex = StartIndex + 4
 
                                                     Case &HD
                                                         Dim ss As String
@@ -629,7 +628,7 @@ Public Class DRANETRA_Type
                                                         ' four words, lowest word first.
                                                         Dim ss As String = Right("00" & Hex(bBuffer(StartIndex + 6)), 2) & Right("00" & Hex(bBuffer(StartIndex + 5)), 2)
                                                         ss = ss & Right("00" & Hex(bBuffer(StartIndex + 4)), 2) & Right("00" & Hex(bBuffer(StartIndex + 3)), 2)
-                                                        ss = ss & Hex(bBuffer(StartIndex + 2)) & Right("00" & Hex(bBuffer(StartIndex + 1)), 2)
+                                                        ss = ss & Right("00" & Hex(bBuffer(StartIndex + 2)), 2) & Right("00" & Hex(bBuffer(StartIndex + 1)), 2)
                                                         Dim intNC As Int64 = Convert.ToInt64(ss)
                                                         Dim byNewArr(7) As Byte
                                                         byNewArr = BitConverter.GetBytes(intNC)
@@ -641,8 +640,9 @@ Public Class DRANETRA_Type
                                                         BiggieBW = BiggieBW + 1
                                                         MyArray(BiggieBW) = BitConverter.ToInt16(byNewArr, 6)
                                                         BiggieBW = BiggieBW + 1
+                                                        StartIndex = StartIndex + 6
                                                 End Select
-                                                StartIndex = CType(StartIndex + 1, Byte)
+                                                StartIndex = StartIndex + 1
 
                                             End While
                                         End If
