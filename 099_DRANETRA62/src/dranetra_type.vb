@@ -34,6 +34,7 @@ Public Class DRANETRA_Type
     Dim Verbindungshandle As Integer
 
     Dim Buffer As String = String.Empty
+    Private ReadOnly BufferLock As New Object
     Public WithEvents SerialPort As New OpenNETCF.IO.Serial.Port("COM1")
 
     Dim SK_Status(255) As Int16
@@ -117,7 +118,9 @@ Public Class DRANETRA_Type
         If (b.Length > 0) Then
 
             ' ASCII decoding turns bytes above 127 into "?".
-            Buffer = Buffer & System.Text.Encoding.ASCII.GetString(b, 0, b.Length)
+            SyncLock BufferLock
+                Buffer = Buffer & System.Text.Encoding.ASCII.GetString(b, 0, b.Length)
+            End SyncLock
 
             If DebugMode = True Then
                 If (InStr(1, Buffer, vbCr) <> 0) Then
@@ -270,6 +273,7 @@ Public Class DRANETRA_Type
             LeereBuffer()
 
         Catch
+            If (SerialPort.IsOpen <> True) Then iVKKInit(9) = 1007
         End Try
     End Sub
 #End Region
@@ -444,14 +448,16 @@ wiederholung:
                 ' An echo of the sent command at the head of Buffer is dropped so only the
                 ' module's reply remains. If Buffer holds just the echo, it becomes empty and the
                 ' wait goes on.
-                If (Buffer.Length >= SOK.Length) AndAlso (Microsoft.VisualBasic.Left(Buffer, SOK.Length) = SOK) Then
-                    If (Buffer.Length > SOK.Length) Then
-                        Buffer = Microsoft.VisualBasic.Right(Buffer, Buffer.Length - SOK.Length)
+                SyncLock BufferLock
+                    If (Buffer.Length >= SOK.Length) AndAlso (Microsoft.VisualBasic.Left(Buffer, SOK.Length) = SOK) Then
+                        If (Buffer.Length > SOK.Length) Then
+                            Buffer = Microsoft.VisualBasic.Right(Buffer, Buffer.Length - SOK.Length)
 
-                    Else
-                        Buffer = ""
+                        Else
+                            Buffer = ""
+                        End If
                     End If
-                End If
+                End SyncLock
 
                 If (Microsoft.VisualBasic.Right(Buffer, 1) = vbCr) Then
                     Auswertung = True
@@ -676,7 +682,7 @@ DisCon:
 
                                     Case 4
                                         vWert = Val(Buffer)
-                                        NOP = Trim$(Hex$(vWert))
+                                        NOP = Microsoft.VisualBasic.Right$(Trim$(Hex$(vWert)), 8)
                                         If Len(NOP) < 8 Then NOP = StrDup(8 - Len(NOP), "0") & NOP
                                         iCalrozoAuftrPuffer(31) = Val("&h" & Microsoft.VisualBasic.Left$(NOP, 4))
                                         iCalrozoAuftrPuffer(30) = Val("&h" & Microsoft.VisualBasic.Right$(NOP, 4))
@@ -694,7 +700,7 @@ DisCon:
 
                                     Case 6
                                         vWert = Val(Buffer)
-                                        RetString = vWert
+                                        RetString = Buffer & StrDup(gAuftrag.Anzahl * 2, Chr(0))
                                         S = 0
                                         ' Characters are packed two per word, first one in the
                                         ' high byte: "12" gives 49 * 256 + 50 = 12594. P also
@@ -745,7 +751,7 @@ DisCon:
                                     Case 0, 1, 2, 3, 7
                                         iCalrozoAuftrPuffer(30) = vWert
                                     Case 4
-                                        NOP = Trim$(Hex$(vWert))
+                                        NOP = Microsoft.VisualBasic.Right$(Trim$(Hex$(vWert)), 8)
                                         If Len(NOP) < 8 Then NOP = StrDup(8 - Len(NOP), "0") & NOP
                                         iCalrozoAuftrPuffer(31) = Val("&h" & Microsoft.VisualBasic.Left$(NOP, 4))
                                         iCalrozoAuftrPuffer(30) = Val("&h" & Microsoft.VisualBasic.Right$(NOP, 4))
@@ -789,6 +795,7 @@ DisCon:
 
 
                 Case 3
+                    Daten = ""
                     If gAuftrag.Datenbereich = 0 Then ' RAM Bereich
                         Select Case gAuftrag.VarTyp ' 0-7 Int8, Int16 Int32 Float SZ
                             Case 0, 1, 2, 3, 7
@@ -798,10 +805,10 @@ DisCon:
                                 ' negative Int16 gives its four-digit pattern, so -1 becomes
                                 ' "FFFF".
                                 NOP = Microsoft.VisualBasic.Right$("0000" & Hex(iCalrozoAuftrPuffer(31)), 4) & Microsoft.VisualBasic.Right$("0000" & Hex(iCalrozoAuftrPuffer(30)), 4)
-                                vWert = CLng("&H" & NOP)
+                                vWert = Convert.ToInt32(NOP, 16)
                             Case 5
                                 ' E.g. words 31 = &H3F80 and 30 = 0 give &H3F800000, which is 1.0.
-                                RetLong = CLng("&H" & Microsoft.VisualBasic.Right$("0000" & Hex(iCalrozoAuftrPuffer(31)), 4) & Microsoft.VisualBasic.Right$("0000" & Hex(iCalrozoAuftrPuffer(30)), 4))
+                                RetLong = Convert.ToInt32(Microsoft.VisualBasic.Right$("0000" & Hex(iCalrozoAuftrPuffer(31)), 4) & Microsoft.VisualBasic.Right$("0000" & Hex(iCalrozoAuftrPuffer(30)), 4), 16)
                                 IEEE_FestpInGleitp(RetLong, RetSingle)
                                 vWert = RetSingle
                         End Select
@@ -823,10 +830,10 @@ DisCon:
                                 ' Only the last hex digit of Offset - 1 is sent, so channels 0 to
                                 ' 15 map to Offset 1 to 16, and Offset 17 wraps to "0".
                                 Daten = "#" & MakeStation(gAuftrag.Station) & "C" & Microsoft.VisualBasic.Right(Hex(gAuftrag.Offset - 1), 1) _
-                                        & Format(vWert, "00.000")
+                                        & RemoveKomma(Format(vWert, "00.000"))
                             Else
                                 Daten = "#" & MakeStation(gAuftrag.Station) & "C" & Microsoft.VisualBasic.Right(Hex(gAuftrag.Offset - 1), 1) _
-                                & "+" & Format(vWert, "00.000")
+                                & "+" & RemoveKomma(Format(vWert, "00.000"))
                             End If
                         End If
 
@@ -862,9 +869,9 @@ DisCon:
                                 vWert = iCalrozoAuftrPuffer(30)
                             Case 4
                                 NOP = Microsoft.VisualBasic.Right$("0000" & Hex(iCalrozoAuftrPuffer(31)), 4) & Microsoft.VisualBasic.Right$("0000" & Hex(iCalrozoAuftrPuffer(30)), 4)
-                                vWert = CLng("&H" & NOP)
+                                vWert = Convert.ToInt32(NOP, 16)
                             Case 5
-                                RetLong = CLng("&H" & Microsoft.VisualBasic.Right$("0000" & Hex(iCalrozoAuftrPuffer(31)), 4) & Microsoft.VisualBasic.Right$("0000" & Hex(iCalrozoAuftrPuffer(30)), 4))
+                                RetLong = Convert.ToInt32(Microsoft.VisualBasic.Right$("0000" & Hex(iCalrozoAuftrPuffer(31)), 4) & Microsoft.VisualBasic.Right$("0000" & Hex(iCalrozoAuftrPuffer(30)), 4), 16)
                                 IEEE_FestpInGleitp(RetLong, RetSingle)
                                 vWert = RetSingle
 
@@ -873,7 +880,7 @@ DisCon:
                         If (vWert < -99) Then vWert = -99
                         If gAuftrag.Offset = 0 Then
                             If vWert < 0 Then
-                                Daten = "#" & MakeStation(gAuftrag.Station) & "-" & RemoveKomma(Format(vWert, "00.000"))
+                                Daten = "#" & MakeStation(gAuftrag.Station) & RemoveKomma(Format(vWert, "00.000"))
                             Else
                                 Daten = "#" & MakeStation(gAuftrag.Station) & RemoveKomma(Format(vWert, "00.000"))
                             End If
@@ -894,7 +901,7 @@ DisCon:
 
                     ' For writes, success means only that a CR-terminated reply came back; its
                     ' content is not checked.
-                    Sekunde = Auswertung(Daten)
+                    If Daten <> "" Then Sekunde = Auswertung(Daten) Else Sekunde = 0
 
                     If Sekunde = True Then
                         If DebugMode = True Then
@@ -963,7 +970,7 @@ DisCon:
                     iCalrozoAuftrPuffer(30 + ioffset) = vWert
 
                 Case 4
-                    NOP = Trim$(Hex$(CLng(vWert)))
+                    NOP = Microsoft.VisualBasic.Right$(Trim$(Hex$(CLng(vWert))), 8)
                     If Len(NOP) < 8 Then NOP = Microsoft.VisualBasic.Right$("00000000" & NOP, 8)
                     iCalrozoAuftrPuffer(31 + ioffset) = Val("&h" + Microsoft.VisualBasic.Left$(NOP, 4))
                     iCalrozoAuftrPuffer(30 + ioffset) = Val("&h" + Microsoft.VisualBasic.Right$(NOP, 4))
@@ -1041,7 +1048,9 @@ DisCon:
     ''' </summary>
     Public Sub LeereBuffer()
         Try
-            Buffer = ""
+            SyncLock BufferLock
+                Buffer = ""
+            End SyncLock
             If SerialPort.IsOpen <> True Then Exit Sub
             Dim b() As Byte
             ReDim b(SerialPort.InBufferCount - 1)
