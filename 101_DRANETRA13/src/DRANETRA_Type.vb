@@ -123,7 +123,7 @@ Partial Public Class DRANETRA_Type
         Dim FQN As String
         Dim Verzeichnis As String
         Dim IniFile As String
-        Dim sr As System.IO.StreamReader
+        Dim sr As System.IO.StreamReader = Nothing
         Dim strHelp As String
         Dim DummyStelle As Integer
         Dim k As Integer
@@ -291,6 +291,7 @@ Partial Public Class DRANETRA_Type
         Catch ex As Exception
             ' ErrorNumber tells which step failed. The exception is only shown, not passed on, and
             ' DRANETRA_INIT returns normally.
+            If sr IsNot Nothing Then sr.Close()
             MsgBox("Error DRANETRA_INIT " & ErrorNumber.ToString & vbCrLf & ex.ToString)
         End Try
 
@@ -955,6 +956,14 @@ Partial Public Class DRANETRA_Type
 
         Try
 
+            If DBNR < 10001 Then
+                ' DB and register values go out in word pairs, so a single word is sent as two,
+                ' with a zero in MyArray(31).
+                If Anzahl = 1 Then
+                    Anzahl = 2
+                    MyArray(31) = 0
+                End If
+            End If
             ' For a DB write of 2 words, L1 = 11 + 4 = 15.
             L1 = 9 + Anzahl * 2
             If DBNR < 10000 Then
