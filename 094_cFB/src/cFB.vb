@@ -209,15 +209,15 @@ Public Class cFB
                         If Q = 1 And Res > 0 Then Feedback = True
                     Else
                         ' Status dropping to zero after the latch means the device went off by
-                        ' other means, so Q follows to 0 and both Q bits are cleared.
+                        ' other means, so Q follows to 0: the Q bit is cleared, the Q neg bit set.
                         If Res = 0 And Q = 1 Then
                             Q = 0
                             Feedback = False
 
                             ' Reset Q feedback now (Rückmeldung, dass Zustand für Q verlassen wurde)
                             If m_Out(1).Anzahl = 1 Then VDF.WriteBitB(m_Out(1).GR, m_Out(1).PV, m_Out(1).Offset, 1, 0)
-                            ' Reset Q neg feedback now 
-                            If m_Out(2).Anzahl = 1 Then VDF.WriteBitB(m_Out(2).GR, m_Out(2).PV, m_Out(2).Offset, 1, 0)
+                            ' Set Q neg feedback now 
+                            If m_Out(2).Anzahl = 1 Then VDF.WriteBitB(m_Out(2).GR, m_Out(2).PV, m_Out(2).Offset, 1, 1)
                         End If
                     End If
                     ' This runs after the block above in the same cycle, so a Q just forced to 0
@@ -232,8 +232,8 @@ Public Class cFB
                                 Q = 1
                                 OffFeedb = False
 
-                                ' Reset Q feedback now (Rückmeldung, dass Zustand für Q verlassen wurde)
-                                If m_Out(1).Anzahl = 1 Then VDF.WriteBitB(m_Out(1).GR, m_Out(1).PV, m_Out(1).Offset, 1, 0)
+                                ' Set Q feedback now
+                                If m_Out(1).Anzahl = 1 Then VDF.WriteBitB(m_Out(1).GR, m_Out(1).PV, m_Out(1).Offset, 1, 1)
                                 ' Reset Q neg feedback now 
                                 If m_Out(2).Anzahl = 1 Then VDF.WriteBitB(m_Out(2).GR, m_Out(2).PV, m_Out(2).Offset, 1, 0)
                             End If
