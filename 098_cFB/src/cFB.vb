@@ -238,7 +238,7 @@ Public Class cFB
                     End If
                 End If
 
-                Seku_Speicher = Second(DateAndTime.Now())
+                Seku_Speicher = AktSeku
             End If
 
             ' Outputs are written only when the count differs from the last published value. A
@@ -313,6 +313,7 @@ Public Class cFB
             End If
 
             T1 = System.Environment.TickCount
+            m_FB_RunningTime = T1 - T0
         Catch ex As Exception
             ' The error text stays in place until it is overwritten. It is not cleared on later
             ' successful runs.
