@@ -153,10 +153,14 @@ Public Class cFB
             ' Freigaben  ==================================================================
             'Reset
             i = 4
-            ' Reset only clears the flags. A running delay restarts on the next active cycle, and
-            ' a pending off-delay is abandoned without writing TON/TOFF.
+            ' Reset clears the flags and, if a delay was in progress, sets TON and TOFF to 0. A
+            ' running delay restarts on the next active cycle.
             If (m_IN(i).Anzahl > 0) Then
                 If VDF.ReadBitB(m_IN(i).GR, m_IN(i).PV, m_IN(i).Offset, 1) = 1 Then
+                    If HilfsBit Or Nachlauf Or TonMerker Then
+                        If m_Out(1).Anzahl = 1 Then VDF.WriteBitB(m_Out(1).GR, m_Out(1).PV, m_Out(1).Offset, 1, 0, 0)
+                        If m_Out(2).Anzahl = 1 Then VDF.WriteBitB(m_Out(2).GR, m_Out(2).PV, m_Out(2).Offset, 1, 0, 0)
+                    End If
                     HilfsBit = False
                     Nachlauf = False
                     TonMerker = False

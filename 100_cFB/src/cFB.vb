@@ -133,10 +133,19 @@ Public Class cFB
             ' m_IN slots are used from index 1: (1) input state, (2) delay in ms, (3) reset, (4)
             ' negation. m_Out(1) is TON, (2) TOFF and (3) active.
             If m_IN(3).Anzahl > 0 Then
-                ' Reset only clears the three flags and writes no output. It is checked before the
-                ' input, so an input that is still active counts as a new rising edge in this same
-                ' call and the on-delay starts again.
+                ' Reset clears the three flags and, if a delay was in progress, sets TON and TOFF to 0.
+                ' It is checked before the input, so an input that is still active counts as a new
+                ' rising edge in this same call and the on-delay starts again.
                 If VDF.ReadBitB(m_IN(3).GR, m_IN(3).PV, m_IN(3).Offset, 1) = 1 Then 'Abarbeitung aussetzen
+                    If HilfsBit Or Nachlauf Or TonMerker Then
+                        If m_Out(1).Anzahl = 1 Then
+                            VDF.WriteBitB(m_Out(1).GR, m_Out(1).PV, m_Out(1).Offset, 1, 0, 0)
+                        End If
+
+                        If m_Out(2).Anzahl = 1 Then
+                            VDF.WriteBitB(m_Out(2).GR, m_Out(2).PV, m_Out(2).Offset, 1, 0, 0)
+                        End If
+                    End If
                     HilfsBit = False
                     Nachlauf = False
                     TonMerker = False
