@@ -128,6 +128,22 @@ Public Class MeldungenVersandTests
     End Sub
 
     ''' <summary>
+    ''' Eine ältere LORBEVEX.INI ohne die letzten Optionen (Guthabenprüfung, SSL): die SMS geht
+    ''' trotzdem über das Modem.
+    ''' </summary>
+    <Fact>
+    Public Sub Sms_AeltereLorbevexIniOhneLetzteOptionen()
+        Getrennt(Befehlszeile, Sub(ordner) MitModem(ordner, Sub(speicher)
+            Eins(7)
+            Assert.True(Warten(Function() ModGlobal.VDF(2, 105).Wert = 2, 20), "SMS nicht gesendet, Zustand " & ModGlobal.VDF(2, 105).Wert)
+        End Sub), Vorbereiten:=Sub(ordner)
+            Dim ini As String = Path.Combine(ordner, "Beispiel", "LORBEVEX.INI")
+            Dim zeilen As String() = File.ReadAllLines(ini)
+            File.WriteAllLines(ini, zeilen.Take(zeilen.Length - 2))
+        End Sub)
+    End Sub
+
+    ''' <summary>
     ''' PV 113 = 1 schaltet den SMS-Empfang ein: die SMS "Licht an" von +491701234567 setzt nach
     ''' gsm_receive.txt GR 2 PV 110 = 1, wird im Modem gelöscht, und die Rückmeldung geht an den Absender.
     ''' </summary>

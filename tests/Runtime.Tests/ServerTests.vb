@@ -231,8 +231,11 @@ Public Class ServerTests
                 Assert.Equal("", b.Handshake)
             End Using
 
+            ' ein Client, der (noch) nichts sendet, sperrt die anderen nicht aus
+            Dim still As New TcpClient("127.0.0.1", 20180)
             Using b As New Browser("127.0.0.1")
                 Assert.StartsWith("HTTP/1.1 101", b.Handshake)
+                still.Close()
                 ' jede Zeile der Antwort endet mit CRLF, wie ein Browser es verlangt
                 Assert.DoesNotMatch("[^\r]\n", b.Handshake)
                 Assert.EndsWith(vbCrLf & vbCrLf, b.Handshake)
@@ -248,6 +251,9 @@ Public Class ServerTests
                 Assert.StartsWith("UPDATEPV$1$$7/200/0/16/0=1234", b.Empfangen())
                 b.Senden("SETPV$7/205/0/16/0/FPmitVZ=321")
                 Assert.True(Warten(Function() ModGlobal.VDF(7, 205).Wert = 321, 5), "SETPV kommt nicht in die VDF")
+                ' eine Adresse aus vier Teilen, ohne Array-Index; jeder Wert einmal
+                b.Senden("REGPV$3$7/200/0/16")
+                Assert.Equal("UPDATEPV$3$$7/200/0/16/0=1234", b.Empfangen())
 
                 Schreibschutz(ordner, "WEBREMOTE_READONLY")
                 b.Senden("SETPV$7/205/0/16/0/FPmitVZ=9")
