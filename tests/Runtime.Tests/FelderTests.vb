@@ -111,6 +111,14 @@ Public Class FelderTests
             Assert.True(Warten(Function() statusfenster() = 2 AndAlso Wert(4, 104) = 0, 5), "Bit 1 der PV löst den Tastentransfer nicht aus")
             ModGlobal.VDF(4, 104).Wert = 1
             Assert.True(Warten(Function() Not ImFenster(Function() Feld(Of cTastenTransfer)(23).Eingabefeld), 5), "Bit 0 der PV sperrt den Tastentransfer nicht")
+
+            ' Bitschalter auf einem Array: Bit 0 je Element bildet die Stufe, {1, 1} gibt Stufe 3
+            ModGlobal.ht_ARRAY("004101") = New ModGlobal.ht_ARRAY_Content_Structure With {.GR = 4, .PV = 101, .INT_ARRAY = {1, 1}}
+            ImFenster(Function()
+                          ModGlobal.VDF(4, 101).VariablenTyp = 8
+                          Return True
+                      End Function)
+            Assert.True(Warten(Function() ImFenster(Function() Feld(Of cBitschalter)(21).PVWert) = 3, 5), "Bitschalter zeigt die Stufe aus dem Array nicht")
         End Sub)
     End Sub
 
@@ -232,6 +240,18 @@ Public Class FelderTests
             Dim skala As Skala = Feld(Of Skala)(23)
             Assert.True(Warten(Function() ImFenster(Function() CType(Privat(skala, "pr_values"), List(Of Double))(0)) = 90, 5), "Skala folgt nicht")
             Assert.True(Warten(Function() farbe().ToArgb = Color.FromArgb(0, &H55, &HFF).ToArgb, 5), "Formfarbschalter füllt Farbe 14 nicht")
+
+            ' Taste + am Analogbalken (Faktor 0,5, Offset 5): 90 zeigt 50, 52 wird als (52 - 5) / 0,5 = 94 geschrieben
+            Dim balken As CAnalogbalken = Feld(Of CAnalogbalken)(22)
+            ImFenster(Function()
+                          balken.Faktor = 0.5D
+                          balken.Offset = 5
+                          balken.StepWidth = 2
+                          balken.Aktualisieren()
+                          Aufrufen(balken, "IncreaseValue")
+                          Return True
+                      End Function)
+            Assert.True(Warten(Function() Wert(4, 130) = 94, 5), "Taste + schreibt den Anzeigewert statt des Rohwerts")
 
             ModGlobal.VDF(4, 142).Wert = 50 + 256 * 100
             Dim linien As LAInfo = ImFenster(Function() CType(ModGlobal.fr.Controls.OfType(Of CLinienAnimation).Single.Diagramme(0), LAInfo))

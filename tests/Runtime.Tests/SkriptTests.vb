@@ -100,6 +100,7 @@ Public Class SkriptTests
             Assert.InRange(ModGlobal.VDF(2, 155).Wert, 20000S, 20010S)
             Assert.InRange(vdf.ReadInt("dienste_laeufe"), 20000, 20010)
             Assert.Equal(0, vdf.ReadInt("Gibt_es_nicht"))
+            Assert.Equal(3, vdf.ReadIntB(2, 155, 3).Length)
 
             ' Zeit der letzten Änderung
             Dim zeit As New Date(2024, 5, 6, 7, 8, 9)

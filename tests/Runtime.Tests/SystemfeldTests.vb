@@ -62,6 +62,19 @@ Public Class SystemfeldTests
             Dim sekunden As Integer = CInt(GetType(frmCleanScreen).GetField("_countdown", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(reinigen))
             Assert.InRange(sekunden, 7, 10)
             Schliessen(reinigen)
+
+            ' Meldeprotokoll (keine offenen Meldungen): ein leerer Ordner öffnet nichts, der Projektordner
+            ' den Text-Report; danach bleibt die Sperre der Reports nicht stehen
+            Dim melden As MethodInfo = GetType(Systemfeld).GetMethod("ShowNotificationWindow", BindingFlags.NonPublic Or BindingFlags.Instance)
+            Dim leer As String = Directory.CreateDirectory(Path.Combine(ordner, "Leer")).FullName
+            Dim projekt As String = ModGlobal.Projekt.Meldeordner
+            ModGlobal.Projekt.Meldeordner = leer
+            ImFenster(Function() melden.Invoke(datum, New Object() {0, 0}))
+            Assert.False(ModGlobal.fr.DBREPORT_Verriegelung, "Leerer Meldeordner sperrt die Reports")
+            ModGlobal.Projekt.Meldeordner = projekt
+            ImFenster(Function() melden.Invoke(datum, New Object() {0, 0}))
+            Schliessen(Fenster(Of FrmTxtReport)())
+            Assert.True(Warten(Function() Not ModGlobal.fr.DBREPORT_Verriegelung, 5), "Geschlossener Text-Report sperrt die Reports")
         End Sub)
     End Sub
 
