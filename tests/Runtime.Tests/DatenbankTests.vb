@@ -255,6 +255,13 @@ Public Class DatenbankTests
             Assert.Equal(12.0, werte(2, 0))
             Assert.Equal(34.0, Enumerable.Range(0, werte.GetLength(1)).Max(Function(x) werte(2, x)))
             Assert.Equal(40.0, CDbl(diagramm.Invoke(Function() Privat(diagramm, "dblMaxA"))))
+            ' Mehr Zeilen als Pixelspalten: jede Pixelspalte erhält den Mittelwert ihrer Zeilen, keine bleibt 0
+            Dim zeilen() As String = File.ReadAllLines(csv).Where(Function(z) z.Trim <> "").ToArray
+            Dim lang As String = Path.Combine(ordner, "lang9.CSV")
+            File.WriteAllLines(lang, {zeilen.First}.Concat(Enumerable.Repeat(zeilen.Last, 1000)))
+            diagramm.Invoke(Sub() diagramm.LoadFile2(lang))
+            werte = CType(diagramm.Invoke(Function() Privat(diagramm, "MittelwertArray")), Double(,))
+            Assert.Equal(34.0, Enumerable.Range(1, werte.GetLength(1) - 2).Min(Function(x) werte(2, x)))
             diagramm.BeginInvoke(New MethodInvoker(Sub() diagramm.GetType.GetMethod("PicBoxKonf_Click1", Alle).Invoke(diagramm, New Object() {Nothing, EventArgs.Empty})))
             Dim setup As frmDiagrammSetup = Offen(Of frmDiagrammSetup)()
             ' Unter Mono ist der Dialog sichtbar, bevor sein Load die Auswahllisten gefüllt hat
@@ -351,6 +358,7 @@ Public Class DatenbankTests
                           einstellungen.Close()
                           Return True
                       End Function)
+            Assert.False(ImFenster(Function() ModGlobal.fr.Statusleiste.SuppressTopMost), "Statusleiste bleibt nach den Einstellungen unterdrückt")
             ImFenster(Function() lw.ProcessKeyUp(Keys.None, Keys.B))
             menü = Offen(Of DBReportProMenu)()
             Menüknopf(menü, menü.btnTable)
