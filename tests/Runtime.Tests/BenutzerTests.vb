@@ -230,6 +230,17 @@ Public Class BenutzerTests
             Dim namen As ComboBox = CType(GetType(frmAlphaCode).GetField("cmbUsername", Privat).GetValue(code), ComboBox)
             Assert.Contains("HUBER", ImFenster(Function() namen.Items.Cast(Of String).ToArray))
             Assert.DoesNotContain("SCHULZ", ImFenster(Function() namen.Items.Cast(Of String).ToArray))
+            ' Auf den gezeichneten Tasten in das Namensfeld getippt, dann zurück zum Passwort
+            Dim tastenIn = Sub(Feld As String, Tasten As String())
+                               GetType(frmAlphaCode).GetMethod("Control_GotFocus", Privat).Invoke(code, New Object() {GetType(frmAlphaCode).GetField(Feld, Privat).GetValue(code), EventArgs.Empty})
+                               Array.ForEach(Tasten, AddressOf code.exTasteGedrückt)
+                           End Sub
+            ImFenster(Function()
+                          tastenIn("cmbUsername", {"CLR", "S", "C", "H", "U", "L", "Z"})
+                          tastenIn("TextAnzeige", {})
+                          Return True
+                      End Function)
+            Assert.Equal("SCHULZ", ImFenster(Function() namen.Text))
             ImFenster(Function()
                           namen.Text = "SCHULZ"
                           Return True
