@@ -135,13 +135,18 @@ Public Class FelderTests
         End Sub)
     End Sub
 
-    ''' <summary>Zeit (min:s) und Datum (Tag, Monat); ein falsches Datum wird abgelehnt.</summary>
+    ''' <summary>Zeit (min:s) und Datum (Tag, Monat); ein bloßes Minus als Zeit und ein falsches Datum werden abgelehnt.</summary>
     <Fact>
     Public Sub Zeit_und_Datum()
         Getrennt(Befehlszeile, Sub(ordner)
             Bild(10)
             Zahleneingabe(Feld(Of CZeit)(25), "CLR", "2", ":", "3", "0", "OK")
             Assert.True(Warten(Function() Wert(4, 108) = 150, 5), "Zeit 2:30 kommt nicht als 150 in die PV")
+            ' ein bloßes Minus ist keine Zeit: das Tastenfeld bleibt offen und schreibt nichts
+            Dim zeit As frmNumerisch = Dialog(Of frmNumerisch)(Sub() Feld(Of CZeit)(25).RaiseOnClick())
+            Assert.True(Zahlen(zeit, "CLR", "-", "OK"), "ein bloßes Minus wurde als Zeit 0 angenommen")
+            Assert.False(Zahlen(zeit, "ESC"), "ESC schließt die Zahleneingabe nicht")
+            Assert.Equal(150, CInt(Wert(4, 108)))
             ModGlobal.VDF(4, 108).Wert = -30
             Assert.True(Warten(Function() ImFenster(Function() Feld(Of CZeit)(25).Text) = "-00:30", 5), "-30 s zeigt nicht -00:30")
 
