@@ -182,7 +182,7 @@ Public Class SystemfeldTests
     Public Sub Statusleiste_BilderUndKnoepfe()
         Getrennt(Befehlszeile, Sub(ordner)
             Dim leiste As frmStatusleiste = ModGlobal.fr.Statusleiste
-            For Each bild As Image In ImFenster(Function() New Image() {leiste.picInfo.Image, leiste.picFehler.Image, leiste.picFehler2.Image, leiste.btnBenutzer.Image})
+            For Each bild As Image In ImFenster(Function() New Image() {leiste.picInfo.Image, leiste.picFehler.Image, leiste.picFehler2.Image, leiste.btnBenutzer.Image, leiste.btnMeldung.Image})
                 Assert.NotNull(bild)
                 Assert.InRange(bild.Width, 20, 32)
             Next
