@@ -388,7 +388,7 @@ Public Class DatenbankTests
 
     ''' <summary>
     ''' Linienschreiber, Tabellenliste (Menüknopf Dateien, frmProtokollFiles): in der Tabellenansicht, die das Schließen
-    ''' des Menüs für die Tabelle speichert, zeigt die noch einmal geladene Tabelle ihre Zeilen und Spalten einmal; eine
+    ''' des Menüs für die Tabelle speichert, zeigt die noch einmal (mit Enter) geladene Tabelle ihre Zeilen und Spalten einmal; eine
     ''' andere Tabelle (ohne eigene Einstellungen: Diagramm) danach in der Tabellenansicht nur ihre eigenen, ein
     ''' Datumsfilter darauf nur die Zeilen des Zeitbereichs.
     ''' </summary>
@@ -419,8 +419,8 @@ Public Class DatenbankTests
             Assert.Equal("2/6", tabelle())
             Linienschreiberklick(lw)
             Assert.True(Warten(Function() ImFenster(Function() Not Application.OpenForms.OfType(Of DBReportProMenu).Any), 10), "Menü schließt nicht")
-            ' Menü, Dateien, die Tabelle gewählt, Laden
-            Dim laden As Action(Of String) = Sub(name)
+            ' Menü, Dateien, die Tabelle gewählt, Laden (oder Enter in der Liste)
+            Dim laden As Action(Of String, Boolean) = Sub(name, enter)
                                                  Linienschreiberklick(lw)
                                                  menü = Offen(Of DBReportProMenu)()
                                                  Menüknopf(menü, menü.btnFiles)
@@ -428,14 +428,18 @@ Public Class DatenbankTests
                                                  Assert.True(Warten(Function() ImFenster(Function() liste.lstFiles.Items.Contains(name)), 10), name & " fehlt in der Tabellenliste")
                                                  ImFenster(Function()
                                                                liste.lstFiles.SelectedItem = name
-                                                               liste.btnLoad.PerformClick()
+                                                               If enter Then
+                                                                   liste.GetType.GetMethod("frmProtokollFiles_KeyUp", Alle).Invoke(liste, New Object() {liste, New KeyEventArgs(Keys.Enter)})
+                                                               Else
+                                                                   liste.btnLoad.PerformClick()
+                                                               End If
                                                                liste.Close()
                                                                Return True
                                                            End Function)
                                              End Sub
-            laden("calrozo_messwerte")
+            laden("calrozo_messwerte", True)
             Assert.Equal("2/6", tabelle())
-            laden("calrozo_zweite")
+            laden("calrozo_zweite", False)
             Assert.Equal(DBReportView.Diagram, ImFenster(Function() lw.View))
             Assert.Equal(0, ImFenster(Function() lw.Controls.OfType(Of DBReportTable).Count))
             Linienschreiberklick(lw)
