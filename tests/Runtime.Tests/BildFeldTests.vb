@@ -55,6 +55,21 @@ Public Class BildFeldTests
     End Sub
 
     ''' <summary>
+    ''' Ein Bildwechsel mit Offsets (Systemfeld, Meldeliste: GR, PV, Array) gibt dem neuen Bild den
+    ''' PV- und den Array-Offset.
+    ''' </summary>
+    <Fact>
+    Public Sub Bildwechsel_mitOffsets_setztPVundArrayOffset()
+        Getrennt(Befehlszeile, Sub(ordner)
+            Assert.Equal({5, 3}, ImFenster(Function()
+                                               ModGlobal.fr.BildWechselVorbereiten(2, False, 0, 5, 3)
+                                               Return {ModGlobal.glb_BildOffset_PV, ModGlobal.glb_BildOffset_Array}
+                                           End Function))
+            Assert.True(Warten(Function() ModGlobal.fr.BildIndex = 2, 20), "Bild 2 wurde nicht gebaut")
+        End Sub)
+    End Sub
+
+    ''' <summary>
     ''' Abbau von Bild 25 (ClearMem vor dem nächsten Bild): Skala und Linienschreiber halten den
     ''' Hintergrund des Bildes; das Fenster zeichnet danach weiter mit ihm (der Linienschreiber lässt
     ''' beim Abbau, solange er lädt, die Nachrichten und damit das Zeichnen laufen).
