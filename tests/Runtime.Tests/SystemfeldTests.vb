@@ -174,6 +174,25 @@ Public Class SystemfeldTests
         End Sub)
     End Sub
 
+    ''' <summary>Der Rahmen (FeldGruppierungRahmen) zeichnet auch auf einem Bild ohne Hintergrundbild.</summary>
+    <Fact>
+    Public Sub Rahmen_aufBildOhneHintergrund()
+        Getrennt(Befehlszeile, Sub(ordner)
+            ' die Fern-Bild-PV verlangt BILD_065.png, der Bildwechsel eines Feldes nur FELDB065
+            Assert.True(ImFenster(Function() ModGlobal.fr.BildWechselVorbereiten(65, False)))
+            Assert.True(Warten(Function() ModGlobal.fr.BildIndex = 65, 20), "Bild 65 wurde nicht gebaut")
+            Klicken(57)
+            ModGlobal.GLB_GroupFieldsSimpleRect = New Rectangle(170, 495, 320, 45)
+            ImFenster(Function()
+                          Using b As New Bitmap(ModGlobal.fr.Width, ModGlobal.fr.Height)
+                              ModGlobal.fr.DrawToBitmap(b, New Rectangle(0, 0, b.Width, b.Height))
+                          End Using
+                          Return True
+                      End Function)
+            Klicken(57)
+        End Sub, Vorbereiten:=Sub(ordner) File.Delete(Path.Combine(ordner, "Beispiel", "BILD_065.png")))
+    End Sub
+
     ''' <summary>
     ''' Die Statusleiste zeigt ihre eingebetteten Bilder (kein rotes Kreuz), und ihre Knöpfe öffnen
     ''' ihr Fenster: Info, Online-Status, Benutzer (Anmeldung), Meldungen (Meldeliste).
