@@ -135,6 +135,22 @@ Public Class FelderTests
         End Sub)
     End Sub
 
+    ''' <summary>
+    ''' Ein Eingabefeld, das nach dem Abwählen (-1, wie nach dem Schließen einer Tabelle) wieder
+    ''' gewählt wird, ist wieder das aktuelle.
+    ''' </summary>
+    <Fact>
+    Public Sub Eingabefeld_NachAbwahlWiederGewaehlt()
+        Getrennt(Befehlszeile, Sub(ordner)
+            Assert.Equal(5, ImFenster(Function()
+                                          ModGlobal.fr.AktuellesEingabeFeld = 5
+                                          ModGlobal.fr.AktuellesEingabeFeld = -1
+                                          ModGlobal.fr.AktuellesEingabeFeld = 5
+                                          Return ModGlobal.fr.AktuellesEingabeFeld_FeldNummer
+                                      End Function))
+        End Sub)
+    End Sub
+
     ''' <summary>Zeit (min:s) und Datum (Tag, Monat); ein bloßes Minus als Zeit und ein falsches Datum werden abgelehnt.</summary>
     <Fact>
     Public Sub Zeit_und_Datum()
