@@ -40,4 +40,17 @@ Public Class DRANETRA_95_Tests
             Laufzeit.Beenden(0)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub VerbindetNeuWennDerCubeErstSpaeterErreichbarIst()
+        Dim g As New MaxCubeGeraet With {.Ventil = 55}
+        Laufzeit.Kanal(0, 95, "127.0.0.1")
+        ' No cube yet: the first order fails, the next one connects anew.
+        Laufzeit.Auftrag(0, 2, 6, 27, 3, 0, 1, "", 1)
+        Using New TcpGeraet(Function(p) Nothing, 0, 62910, Text.Encoding.ASCII.GetBytes(g.Begruessung()))
+            Laufzeit.Auftrag(0, 2, 6, 27, 3, 0, 1, "", 1)
+            Assert.Equal(55, Laufzeit.Warte(6, 27, 55))
+            Laufzeit.Beenden(0)
+        End Using
+    End Sub
 End Class
