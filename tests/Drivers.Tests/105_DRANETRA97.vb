@@ -41,4 +41,16 @@ Public Class DRANETRA_97_Tests
             Laufzeit.Beenden(0)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub MeldetFehlgeschlageneAktualisierungImFehlerflag()
+        ' The hub greets but sends no measurement: the update fails, and the next job reads the error flag.
+        Using New TcpGeraet(Function(p) Nothing, 0, 23, Text.Encoding.ASCII.GetBytes("EZHub TN ready" & vbCrLf))
+            Laufzeit.Kanal(0, 97, "127.0.0.1")
+            Laufzeit.Auftrag(0, 3, 6, 26, 0, 0, 1, "%%SYSTEM.update%%", 1, 1)
+            Laufzeit.Auftrag(0, 2, 6, 25, 0, 0, 1, "%%SYSTEM.ErrorFlag%%", 1)
+            Assert.Equal(1, Laufzeit.Warte(6, 25, 1))
+            Laufzeit.Beenden(0)
+        End Using
+    End Sub
 End Class
