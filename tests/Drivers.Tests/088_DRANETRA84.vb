@@ -29,4 +29,16 @@ Public Class DRANETRA_84_Tests
                                                            Laufzeit.Beenden(0)
                                                        End Sub)
     End Sub
+
+    <Fact>
+    Public Sub LiestZweiByteWertEinesDatensatzes()
+        ' Header (ident number 12345678 in BCD, 8 further bytes), then one record: DIF 02h (16-bit integer), VIF 13h, bytes 34h 12h.
+        Dim g As New MbusGeraet With {.Daten = {&H78, &H56, &H34, &H12, 0, 0, 0, 0, 0, 0, 0, 0, 2, &H13, &H34, &H12}}
+        TreiberC.SeriellerPort(6, AddressOf g.Antwort, Sub()
+                                                           Laufzeit.Kanal(0, 84, Com:=6)
+                                                           Laufzeit.Auftrag(0, 2, 6, 15, 0, 0, 1, "", 1)
+                                                           Assert.Equal(&H1234, Laufzeit.Warte(6, 15, &H1234))
+                                                           Laufzeit.Beenden(0)
+                                                       End Sub)
+    End Sub
 End Class
