@@ -38,4 +38,16 @@ Public Class DRANETRA_62_Tests
         End Using
         Assert.Equal(42.0, g.Kanaele(3))
     End Sub
+
+    <Fact>
+    Public Sub SetztNegativenDoppelwortwert()
+        Dim g As New AdamGeraet
+        Using New TcpGeraet(AddressOf g.Antwort, 3)
+            Laufzeit.Kanal(0, 62)
+            CALROZO.ModGlobal.VDF(6, 24).VariablenTyp = 4
+            Laufzeit.Auftrag(0, 3, 6, 24, 0, 4, 2, "", 1, -2, -1)
+            Laufzeit.Beenden(0)
+        End Using
+        Assert.Equal(-2.0, g.Kanaele(3))
+    End Sub
 End Class
