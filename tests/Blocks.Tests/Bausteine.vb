@@ -149,6 +149,16 @@ Public Class Bausteine
     End Sub
 
     <Fact>
+    Public Sub B104_One_of_64_WiederEingeschaltetesBitWirdAktiv()
+        Lade("One_of_64.FB", {P(0, 1, 0, 0, 16)}, {P(0, 2, 0, 0, 8)})
+        Bit(1, 0, 2, 1) : Lauf()
+        Bit(1, 0, 2, 0) : Lauf()
+        Bit(1, 0, 5, 1) : Lauf()
+        Bit(1, 0, 2, 1) : Lauf()
+        Assert.Equal({3, 1, 0}, {cScriptVdf.ReadInt(2, 0), Bit(1, 0, 2), Bit(1, 0, 5)})
+    End Sub
+
+    <Fact>
     Public Sub B132_OOA_Switch()
         Lade("OOA_Switch.FB", {P(0, 1, 0, 0, 1), P(1, 1, 0, 1, 1), P(2, 1, 0, 2, 1)}, {P(0, 2, 0, 0, 2)})
         Bit(1, 0, 1, 1) : Lauf()
