@@ -503,6 +503,16 @@ Public Class Bausteine
     End Sub
 
     <Fact>
+    Public Sub B100_TON_TOFF_ResetImNachlaufSetztTOFFZurueck()
+        Lade("TON_TOFF.FB", {P(0, 1, 0, 0, 1), P(1, 0, 0, 0, 0, "5000"), P(2, 1, 0, 1, 1)}, {P(0, 2, 0, 0, 1), P(1, 2, 0, 1, 1)})
+        Bit(1, 0, 0, 1) : Lauf()
+        Bit(1, 0, 0, 0) : Lauf()
+        Assert.Equal(1, Bit(2, 0, 1))
+        Bit(1, 0, 1, 1) : Lauf()
+        Assert.Equal({0, 0}, {Bit(2, 0, 0), Bit(2, 0, 1)})
+    End Sub
+
+    <Fact>
     Public Sub B045_TON_AND()
         Lade("TON_AND.FB", {P(0, 1, 0, 0, 1), P(1, 1, 0, 1, 1), P(2, 0, 0, 0, 0, "50")}, {P(0, 2, 0, 0, 1), P(1, 2, 0, 1, 1)})
         Bit(1, 0, 0, 1) : Lauf()
