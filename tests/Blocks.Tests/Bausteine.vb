@@ -735,6 +735,18 @@ Public Class Bausteine
     End Sub
 
     <Fact>
+    Public Sub B094_RGB_LED_StatusVonAussenSchaltetQUndQneg()
+        Lade("RGB_LED.FB", {P(0, 1, 0, 0, 1), P(1, 1, 0, 1, 1)}, {P(0, 2, 0, 0, 1), P(1, 2, 0, 1, 1)})
+        Bit(1, 0, 0, 1) : Lauf()
+        Bit(1, 0, 0, 0) : Bit(1, 0, 1, 1) : Lauf()
+        ' The device goes off by other means, then on again.
+        Bit(1, 0, 1, 0) : Lauf()
+        Assert.Equal({0, 1}, {Bit(2, 0, 0), Bit(2, 0, 1)})
+        Bit(1, 0, 1, 1) : Lauf()
+        Assert.Equal({1, 0}, {Bit(2, 0, 0), Bit(2, 0, 1)})
+    End Sub
+
+    <Fact>
     Public Sub B130_MKT_ueberDemMittelwert()
         Lade("MKT.FB", {P(0, 1, 0, 0, 32), P(1, 0, 0, 0, 0, "83144"), P(2, 0, 0, 0, 0, "1")}, {P(0, 2, 0, 0, 32)})
         cScriptVdf.WriteReal(1, 0, 25.0F) : Lauf()
