@@ -1028,6 +1028,9 @@ Public Class Bausteine
     <Fact>
     Public Sub B090_CALLARO_Msg_List_GibtEinGesetztesBitDemMeldeserver()
         Lade("CALLARO_Msg_List.FB", {P(1, 1, 0, 0, 1)}, {P(0, 2, 0), P(1, 2, 1), P(2, 2, 2), P(5, 2, 5), P(6, 2, 6)})
+        ' No list file yet.
+        Lauf()
+        Assert.Equal(80, cScriptVdf.ReadInt(2, 0))
         Dim projekt As String = IO.Path.Combine(IO.Path.GetTempPath(), "fb_" & Guid.NewGuid.ToString("N")) & IO.Path.DirectorySeparatorChar
         IO.Directory.CreateDirectory(projekt)
         Dim leer As String = New String(";"c, 4)
@@ -1039,7 +1042,7 @@ Public Class Bausteine
         Bit(1, 0, 0, 1) : Bit(3, 0, 0, 1)
         Lauf()
         Dim id As Integer = cScriptVdf.ReadInt(2, 2)
-        Assert.Equal(1, cScriptVdf.ReadInt(2, 1))
+        Assert.Equal({0, 1}, {cScriptVdf.ReadInt(2, 0), cScriptVdf.ReadInt(2, 1)})
         Assert.True(id > 0)
         ' No mail server here: the runtime's message server reports the failed send back.
         For i As Integer = 1 To 100
