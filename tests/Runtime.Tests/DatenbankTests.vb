@@ -249,6 +249,8 @@ Public Class DatenbankTests
 
             Klicken(Feld(Of CAufruf)(12))
             Dim diagramm As frmDiaGramm = Offen(Of frmDiaGramm)()
+            ' Unter Mono ist das Diagramm sichtbar, bevor sein Load die Datei gelesen hat
+            Warten(Function() CLng(diagramm.Invoke(Function() Privat(diagramm, "AnzahlLines"))) > 0, 10)
             ' Je Pixelspalte ein Wert: die erste Zeile links, die zweite rechts
             Dim werte(,) As Double = CType(diagramm.Invoke(Function() Privat(diagramm, "MittelwertArray")), Double(,))
             Assert.Equal(2L, CLng(diagramm.Invoke(Function() Privat(diagramm, "AnzahlLines"))))
