@@ -364,7 +364,7 @@ Public Class frmStatusleiste
     Private Sub btnMeldung_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnMeldung.Click
         If Projekt.Melde = 0 Then Exit Sub
         'nur wenn keine aktive Meldung anliegt, und Projekteigenschaft dazu zugelassen ist
-        If Me.Grau AndAlso (MeldeSystem Is Nothing OrElse MeldeSystem.AnzahlTempMeldungen = 0) Then
+        If Me.Grau AndAlso MeldeSystem.AnzahlTempMeldungen = 0 Then
             ' The file log viewer is used only when the button is grey, no temporary messages are
             ' pending, bit 4 of MeldeProtoDatei is clear, a folder is set and MeldeProtoDatei is
             ' nonzero.
