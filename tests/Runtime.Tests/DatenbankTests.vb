@@ -245,7 +245,8 @@ Public Class DatenbankTests
                                End Function, 10), "DB-Report listet das Protokoll nicht: " & text)
             Assert.Contains(";00010;00034;00030;00040;", text)
             tabelle.Invoke(Sub() tabelle.Close())
-            Assert.True(Warten(Function() Not ImFenster(Function() Application.OpenForms.OfType(Of FrmTxtReport).Any), 10), "Tabelle schließt nicht")
+            ' Der Bericht läuft in seinem eigenen Thread; bis dieser endet, verwirft die Sperre jeden weiteren Aufruf
+            Assert.True(Warten(Function() Not ModGlobal.fr.DBREPORT_Verriegelung AndAlso Not ImFenster(Function() Application.OpenForms.OfType(Of FrmTxtReport).Any), 10), "Tabelle schließt nicht")
 
             Klicken(Feld(Of CAufruf)(12))
             Dim diagramm As frmDiaGramm = Offen(Of frmDiaGramm)()
@@ -273,7 +274,12 @@ Public Class DatenbankTests
                              setup.CBoxAuswahl5.SelectedItem = "Messwert1"
                              setup.GetType.GetMethod("ZurückButton_Click", Alle).Invoke(setup, New Object() {Nothing, EventArgs.Empty})
                          End Sub)
-            Assert.True(Warten(Function() File.ReadAllText(Path.Combine(ordner, "Beispiel", "DBREPORT_S9.ini")).Contains("LastCol_5= Messwert1"), 10), "Einstellung nicht gespeichert")
+            ' Gelesen, ohne das Schreiben zu sperren: unter Mono leert ein Öffnen zum Schreiben neben einem Leser die Datei und scheitert
+            Assert.True(Warten(Function()
+                                   Using leser As New StreamReader(New FileStream(Path.Combine(ordner, "Beispiel", "DBREPORT_S9.ini"), FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
+                                       Return leser.ReadToEnd.Contains("LastCol_5= Messwert1")
+                                   End Using
+                               End Function, 10), "Einstellung nicht gespeichert")
             diagramm.Invoke(Sub() diagramm.Close())
         End Sub)
     End Sub
