@@ -879,11 +879,7 @@ DisCon:
                         If (vWert > 99) Then vWert = 99
                         If (vWert < -99) Then vWert = -99
                         If gAuftrag.Offset = 0 Then
-                            If vWert < 0 Then
-                                Daten = "#" & MakeStation(gAuftrag.Station) & RemoveKomma(Format(vWert, "00.000"))
-                            Else
-                                Daten = "#" & MakeStation(gAuftrag.Station) & RemoveKomma(Format(vWert, "00.000"))
-                            End If
+                            Daten = "#" & MakeStation(gAuftrag.Station) & RemoveKomma(Format(vWert, "00.000"))
 
                         Else
                             If vWert < 0 Then

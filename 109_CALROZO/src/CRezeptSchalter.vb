@@ -419,10 +419,7 @@ Public Class CRezeptSchalter
 
     '-------------------------------------------------------------------------------
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
-        If disposing AndAlso m_Bild IsNot Nothing Then
-            m_Bild.Dispose()
-            m_Bild = Nothing
-        End If
+        If disposing Then SetzeBild(Nothing)
         MyBase.Dispose(disposing)
     End Sub
 

@@ -208,7 +208,6 @@ Friend Module SMSHandling
                 Exit Sub
             End If
             Dim numRead, i As Integer
-            Dim buffer As Byte() = ASCIIBuffer
             SyncLock FromModemLock
                 numRead = SerialPort.Read(ASCIIBuffer, 0, numBytes)
                 If numRead > 0 Then
