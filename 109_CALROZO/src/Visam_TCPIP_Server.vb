@@ -61,6 +61,7 @@ Public Class Visam_TCPIP_Server
         ' Threadliste anlegen
         threadList = New ArrayList(Port)
         ' Verbindungen suchen
+        stopped = False
         listenThread = New Thread(AddressOf Me.WatchClients)
         ' Thread starten
         listenThread.Start()
@@ -212,8 +213,6 @@ Public Class Visam_TCPIP_Server
         Exit Sub
     End Sub
     Private Sub ProcessRequest(ByRef a As Visam_TCPIP_Client, ByVal b As ModGlobal.PVADR32, ByVal c As String, ByVal d As Boolean, ByVal e As Boolean)
-        ' Debugging korrekt?
-        If Not (Debugger.IsAttached) Then Exit Sub
         ' The patterns below are all uppercase, so the request text is uppercased first to match
         ' any spelling.
         c = c.ToUpper
@@ -271,7 +270,7 @@ Public Class Visam_TCPIP_Server
         ' Sonderfunktion LOGIN
         If c Like "*LAYER=LOGIN*" Then
             ' Login-Formular im Browser aufrufen
-            For loopIndex = 0 To a.Query.Length - 9 Step 9
+            For loopIndex = 0 To a.Query.Length - 9
                 ' Suchstring aufbauen
                 If a.Query.Substring(loopIndex, 9) = "USERNAME=" Then
                     ' Pointer positionieren
@@ -293,16 +292,16 @@ Public Class Visam_TCPIP_Server
             Next
         End If
         ' Hier Controls mit name einlesen
-        For loopIndex = 0 To c.Length - ("<b name=""" & Chr58 & """>").Length Step ("<b name=""" & Chr58 & """>").Length
+        For loopIndex = 0 To c.Length - ("<b name=""" & Chr58 & """>").Length
             ' Text auf dieses Wort überprüfen
-            If c.Substring(loopIndex, ("<b name=""" & Chr58 & """>").Length) = "<b name=""" & Chr58 & """>" Then
+            If c.Substring(loopIndex, ("<b name=""" & Chr58 & """>").Length) = ("<b name=""" & Chr58 & """>").ToUpper Then
                 ' Name in 'foundPos' hinterlegen
                 foundPos = InStr(loopIndex, c, Quote)
                 ' Prüfen, ob ein Name dort steht
-                If c.Substring(foundPos, 7) <> "</b><b>" & ChrW(36) Then
+                If c.Substring(foundPos, 7) <> "</B><B>" & ChrW(36) Then
                     If a.FirstAccess = False Then
                         ' OPC-Text einsetzen
-                        c = c.Replace("{" & c.Substring(foundPos, InStr(foundPos, c, "</b>") - foundPos), "{" & c.Substring(foundPos + 7, InStr(foundPos + 7, c, "</b>") - (foundPos + 7)))
+                        c = c.Replace("{" & c.Substring(foundPos, InStr(foundPos, c, "</B>") - foundPos), "{" & c.Substring(foundPos + 7, InStr(foundPos + 7, c, "</B>") - (foundPos + 7)))
                     End If
                 End If
             End If
