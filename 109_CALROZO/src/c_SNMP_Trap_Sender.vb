@@ -14,7 +14,7 @@ Public Class c_SNMP_Trap_Sender
     End Sub
 
     Public Overloads Sub Dispose() Implements IDisposable.Dispose
-
+        Dispose(True)
     End Sub
 #End Region
 
