@@ -11,6 +11,7 @@ Public Class frmAlphaCode
     Public Sub New(ByVal Username As String, ByVal Passwort As String)
         MyBase.New()
         Me.Username = Username
+        Me.Passwort_ = Passwort
         'This call is required by the Windows Form Designer.
         InitializeComponent()
         'Add any initialization after the InitializeComponent() call
@@ -122,6 +123,7 @@ Public Class frmAlphaCode
     End Sub
 
     Protected Overrides Sub OnLoad(ByVal e As EventArgs)
+        MyBase.OnLoad(e)
 
         MoveToFront(Pane_)
 
@@ -212,7 +214,7 @@ Public Class frmAlphaCode
         If (e.Button = MouseButtons.Left) And bStartMove Then
 
             bStartMove = False
-            Location = New Point(ptStartCap.X, ptStartCap.Y)
+            Location = New Point(ptStartCap.X + PointToScreen(New Point(CInt(e.X), CInt(e.Y))).X - ptStartMove.X, ptStartCap.Y + PointToScreen(New Point(CInt(e.X), CInt(e.Y))).Y - ptStartMove.Y)
 
         End If
     End Sub
