@@ -99,7 +99,7 @@ Public Class frmBenutzerverwaltung
         ' AfterCheck again, which would otherwise re-enter this method for every node it touches.
         RemoveHandler TreeView1.AfterCheck, AddressOf Me.TreeView1_AfterCheck
 
-        bstr = e.Node.ToString
+        bstr = e.Node.Name
 
         Select Case bstr
             Case "Buchungen"
@@ -257,8 +257,10 @@ Public Class frmBenutzerverwaltung
             tmnu.Add("Kaka")
             ' Items are cleared before rebuilding so entries do not pile up across right-clicks.
             ContextMenuStrip1.Items.Clear()
-            AddNodesToContextMenu(TreeView1.Nodes.Item("Tests"))
-            ContextMenuStrip1.Show(TreeView1, e.Location)
+            If TreeView1.Nodes.Item("Tests") IsNot Nothing Then
+                AddNodesToContextMenu(TreeView1.Nodes.Item("Tests"))
+                ContextMenuStrip1.Show(TreeView1, e.Location)
+            End If
         End If
     End Sub
 
