@@ -27,6 +27,7 @@ Public Class frmDBErrorList
     Shared _frmClosing As Boolean = False
 
     Private Sub frmDBErrorList_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+        If _frmClosing Then Exit Sub
         If _errorList.Count = 0 Then
             _frmClosing = True
             Me.Close()
@@ -55,7 +56,8 @@ Public Class frmDBErrorList
     Public Shared Function GetInstance() As frmDBErrorList
         ' Only the first call builds and configures the form; later calls return the same
         ' instance.
-        If _instance Is Nothing Then
+        If _instance Is Nothing OrElse _instance.IsDisposed Then
+            _frmClosing = False
             _instance = New frmDBErrorList
             _instance.Owner = Form1
             ' The designer sets StartPosition to Manual, so these fixed coordinates take
