@@ -3,9 +3,9 @@ Imports System.Drawing.Drawing2D
 Public Class frmDBReportSettings
 
     ''' <summary>
-    ''' Shared by every instance, so each form queued here stays referenced after it closes.
+    ''' Held by this instance only, so a closed form is not kept referenced by the class.
     ''' </summary>
-    Private Shared ToSaveSettings As New ArrayList
+    Private ToSaveSettings As New ArrayList
     Private ReportPro As DBReportPro
 
     Public Sub New(ByVal DBRep As DBReportPro, ByVal authorized As Boolean)
@@ -28,8 +28,8 @@ Public Class frmDBReportSettings
                                     "MaxVerzug", "MinVerzug"})
             For i As Integer = 0 To UsedItems.Count - 1
                 ' "NoAvailable" stays in the list even when used, so several rows may hold it;
-                ' every other used item is offered only once.
-                If Not UsedItems(i) = "NoAvailable" Then
+                ' every other used item is offered only once, unless a grid row still holds it.
+                If Not UsedItems(i) = "NoAvailable" AndAlso Not IsValueInGrid(UsedItems(i)) Then
                     .Remove(UsedItems(i))
                 End If
             Next
@@ -40,6 +40,13 @@ Public Class frmDBReportSettings
     End Sub
 
 
+    Private Function IsValueInGrid(ByVal item As Object) As Boolean
+        For Each row As DataGridViewRow In Me.dgvSettings.Rows
+            If Object.Equals(row.Cells(Me.clmValue.Index).Value, item) Then Return True
+        Next
+        Return False
+    End Function
+
     Private Sub frmDBReportSettings_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         ToSaveSettings.Add(Me)
     End Sub
@@ -47,7 +54,7 @@ Public Class frmDBReportSettings
     Private Sub dgvSettings_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles dgvSettings.KeyDown
         If e.KeyCode = Keys.Delete Then
             'selektionlöschen
-            If Not Me.dgvSettings.SelectedRows.Count = 0 Then
+            If Not Me.dgvSettings.SelectedRows.Count = 0 AndAlso Not Me.dgvSettings.SelectedRows(0).IsNewRow Then
                 ' Only the first selected row is removed, even when several are selected.
                 Me.dgvSettings.Rows.Remove(Me.dgvSettings.SelectedRows(0))
             End If
