@@ -74,10 +74,10 @@ Partial Public Class frmDBReportStatistics
 
             Me.Cursor = Cursors.WaitCursor
 
-            calcStatistics()
-
             ' The scaling is loaded before addFields, which builds the header suffixes from it.
             _dgvSkalierung = CDBReportParser.getUserSkalierung(_table, _fieldName)
+
+            calcStatistics()
 
             addFields()
 
@@ -122,9 +122,11 @@ Partial Public Class frmDBReportStatistics
 #Region "form events"
     Private Sub frmDBReportStatistics_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
-        ' Closing is always cancelled, so the window is only ever hidden and the same instance is
+        ' Closing by the user is cancelled, so the window is only hidden and the same instance is
         ' shown again later.
-        e.Cancel = True
+        If e.CloseReason = CloseReason.UserClosing Then
+            e.Cancel = True
+        End If
 
     End Sub
 
