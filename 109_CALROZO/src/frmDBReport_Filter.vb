@@ -80,9 +80,16 @@ Partial Public Class frmDBReport_Filter
 #Region "Ablaufplan"
 
     Private Sub frmDBReport_Filter_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
-        ' Loading already runs SetFilter, so the current picker values are written to the report
-        ' and the dialog closes.
-        Loadsql()
+        ' Loading shows the period passed to the constructor; the end time is set after the end date
+        ' because changing the end date moves the end time. An unset date keeps the picker's default.
+        If Not startDate = Nothing Then
+            dtStartDate.Value = startDate
+            dtStartTime.Value = startDate
+        End If
+        If Not endDate = Nothing Then
+            dtEndDate.Value = endDate
+            dtEndTime.Value = endDate
+        End If
     End Sub
 
     Private Sub frmNotice_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
