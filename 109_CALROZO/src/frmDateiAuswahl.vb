@@ -51,6 +51,7 @@ Public Class frmDateiAuswahl
     Public Sub New(ByVal title As String, ByVal recipeNames As String())
         InitializeComponent()
         Me.Text = title
+        Me.strBeschriftung = title
         ' Names are added as given and in array order, with no conversion.
         For Each recipeName As String In recipeNames
             Me.lbDateien.Items.Add(recipeName)
