@@ -3,6 +3,8 @@ Partial Class frmMessageWnd
 
     'Form overrides dispose to clean up the component list.
     Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then components.Dispose()
+        MyBase.Dispose(disposing)
     End Sub
 
     'Required by the Windows Form Designer
