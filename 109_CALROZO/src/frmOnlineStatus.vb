@@ -51,9 +51,9 @@ Public Class frmOnlineStatus
         Dim r As Rectangle
         ' The sender is this form. The working area of its screen excludes the taskbar.
         r = Screen.FromControl(CType(a, Form)).WorkingArea
-        ' Redocks at the top right after every resize. A working area 1920 wide and a form 300
-        ' wide give x 1620, y 0.
-        MoveTo(Me, r.Width - Me.Width, 0)
+        ' Redocks at the top right after every resize. A working area with right edge 1920 and top 0
+        ' and a form 300 wide give x 1620, y 0.
+        MoveTo(Me, r.Right - Me.Width, r.Top)
     End Sub
 
     Private Sub frmOnlineStatus_Load(ByVal a As System.Object, ByVal b As System.EventArgs) Handles MyBase.Load
