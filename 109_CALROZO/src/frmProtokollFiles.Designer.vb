@@ -30,7 +30,7 @@ Partial Class frmProtokollFiles
         '
         Me.btnLoad.Anchor = CType(((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.btnLoad.Location = New System.Drawing.Point(4, 3)
+        Me.btnLoad.Location = New System.Drawing.Point(4, 60)
         Me.btnLoad.Name = "btnLoad"
         Me.btnLoad.Size = New System.Drawing.Size(243, 14)
         Me.btnLoad.TabIndex = 1
@@ -43,7 +43,7 @@ Partial Class frmProtokollFiles
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.lstFiles.Location = New System.Drawing.Point(4, 4)
         Me.lstFiles.Name = "lstFiles"
-        Me.lstFiles.Size = New System.Drawing.Size(243, 68)
+        Me.lstFiles.Size = New System.Drawing.Size(243, 54)
         Me.lstFiles.TabIndex = 4
         '
         'frmProtokollFiles
