@@ -96,6 +96,7 @@ Public Class frmProtokollFiles
 
         For Each file As String In files
             Dim fi As New FileInfo(file)
+            If fi.Extension <> ".dat" Then Continue For
             ' The list shows the file name without ".dat", and the same text is kept as the id;
             ' delete and properties append ".dat" again to rebuild the path.
             Me.m_entries.Add(New FileEntry(fi.Name.Replace(".dat", ""), fi.LastWriteTimeUtc, fi.Name.Replace(".dat", ""), False))
