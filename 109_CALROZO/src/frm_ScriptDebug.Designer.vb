@@ -14,7 +14,13 @@ Partial Class frm_ScriptDebug
 
     'Form überschreibt den Löschvorgang der Basisklasse und säubert die Komponentenliste.
     Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
-        MyBase.Dispose(disposing)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
     End Sub
 
     <System.Diagnostics.DebuggerStepThrough()>
