@@ -290,8 +290,8 @@ Public Class cFB : Implements Visam.IFB
                     Error_code = -11
                 End If
 
-                ' Error path: only the count output and the out-3 bit are written. The out-2 bit
-                ' keeps its previous state.
+                ' Error path: the count output gets the error code, the out-2 bit is cleared and
+                ' the out-3 bit is set.
                 If Error_code < 0 Then
                     'Fehlerfall!!
                     If m_Out(1).Anzahl > 15 Then
@@ -299,9 +299,13 @@ Public Class cFB : Implements Visam.IFB
                         VDF.WriteInt(m_Out(1).GR, m_Out(1).PV, CInt(Error_code), 0)
                     End If
 
+                    If m_Out(2).Anzahl = 1 Then
+                        VDF.WriteBitB(m_Out(2).GR, m_Out(2).PV, CInt(m_Out(2).Offset), 1, 0, 0)
+                    End If
+
                     If m_Out(3).Anzahl = 1 Then
 
-                        VDF.WriteBitB(m_Out(3).GR, m_Out(3).PV, CInt(m_Out(3).Offset), 1, 0, 0)
+                        VDF.WriteBitB(m_Out(3).GR, m_Out(3).PV, CInt(m_Out(3).Offset), 1, 1, 0)
 
 
                     End If

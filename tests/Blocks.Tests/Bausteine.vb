@@ -548,9 +548,11 @@ Public Class Bausteine
 
     <Fact>
     Public Sub B110_VDF_to_ArrayINT_ZielOhneFeldIstFehler()
-        Lade("VDF_to_ArrayINT.FB", {P(0, 0, 0, 0, 0, "1"), P(1, 0, 0, 0, 0, "0"), P(2, 0, 0, 0, 0, "3"), P(3, 0, 0, 0, 0, "3"), P(4, 0, 0, 0, 0, "1")}, {P(0, 2, 0)})
-        Lauf()
+        Lade("VDF_to_ArrayINT.FB", {P(0, 0, 0, 0, 0, "1"), P(1, 0, 0, 0, 0, "0"), P(2, 0, 0, 0, 0, "3"), P(3, 0, 0, 0, 0, "3"), P(4, 0, 0, 0, 0, "1")}, {P(0, 2, 0), P(1, 2, 1, 0, 1), P(2, 2, 1, 1, 1)})
+        Bit(2, 1, 0, 1) : Lauf()
         Assert.Equal(-10, cScriptVdf.ReadInt(2, 0))
+        ' The error clears "done" and sets "done neg.".
+        Assert.Equal({0, 1}, {Bit(2, 1, 0), Bit(2, 1, 1)})
         Feld(3, 1, 3)
         For pv As Integer = 0 To 2
             cScriptVdf.WriteInt(1, pv, 5 + pv)
