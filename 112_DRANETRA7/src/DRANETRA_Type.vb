@@ -204,7 +204,7 @@ Public Class DRANETRA_Type
                         MyArray(25) = gAuftrag.Anzahl
                         'Lesen des oder der Werte
                         ErrorNumber = 0
-                        If AnzahlPasstInPuffer(gAuftrag.Anzahl, SendeDatenSPS) Then
+                        If AnzahlPasstInPuffer(gAuftrag.Anzahl, SendeDatenSPS) AndAlso 30 + CInt(gAuftrag.Anzahl) <= MyArray.Length Then
                         ' Codes 30000 to 30002 select fixed areas and pass block number 0. Any
                         ' other value is passed on as the data block number.
                         Select Case gAuftrag.Datenbereich
@@ -242,8 +242,8 @@ Public Class DRANETRA_Type
 
                                 ' PLC words arrive high byte first, while B2I takes the low byte
                                 ' first, so the pair is passed swapped: bytes &H12, &H34 become
-                                ' &H1234. Results start at MyArray(30). With 301 slots, more than
-                                ' 271 words throws and ends in the catch block.
+                                ' &H1234. Results start at MyArray(30). With 301 slots, at most
+                                ' 271 words fit, so larger counts are rejected before the read.
                                 MyArray(30 + i) = B2I(SendeDatenSPS(i * 2 + 1), SendeDatenSPS(i * 2))
 
                             Next
@@ -257,6 +257,8 @@ Public Class DRANETRA_Type
                         For i = 0 To UBound(iVKKDat)
                             MyArray(i) = iVKKDat(i)
                         Next
+                        ErrorNumber = 0
+                        If AnzahlPasstInPuffer(gAuftrag.Anzahl, SendeDatenSPS) AndAlso 30 + CInt(gAuftrag.Anzahl) <= MyArray.Length Then
                         For i = 0 To gAuftrag.Anzahl - 1
                             val = MyArray(30 + i)
                             I2B(val, b1, b2)
@@ -266,8 +268,6 @@ Public Class DRANETRA_Type
                             SendeDatenSPS(i * 2 + 1) = b1
 
                         Next
-                        ErrorNumber = 0
-                        If AnzahlPasstInPuffer(gAuftrag.Anzahl, SendeDatenSPS) Then
                         Select Case gAuftrag.Datenbereich
                             Case 30000
                                 ErrorNumber = WriteVals(77, gAuftrag.Offset, 0, gAuftrag.Anzahl * 2, SendeDatenSPS(0))
@@ -290,19 +290,14 @@ Public Class DRANETRA_Type
                         If (DebugMode) Then
                             m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "WR (" & gAuftrag.GR.ToString & "/" & gAuftrag.PV.ToString & ") DB=" & gAuftrag.Datenbereich.ToString & " Off=" & gAuftrag.Offset.ToString & " anz=" & gAuftrag.Anzahl.ToString & " = " & ErrorNumber.ToString, 0, MyArray)
                         End If
+                        MyArray(13) = gAuftrag.GR
+                        MyArray(14) = gAuftrag.PV
+                        MyArray(25) = gAuftrag.Anzahl
                         If (ErrorNumber > 0) Then
                             m_DRANETRA_Status.DRANETRA_AuftragFertig(m_KanalNR, m_AuftragNR, MyArray)
                         Else
                             m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "-ERROR", 10180, MyArray)
                         End If
-
-                        MyArray(13) = gAuftrag.GR
-                        MyArray(14) = gAuftrag.PV
-                        MyArray(25) = gAuftrag.Anzahl
-                        ' This completion runs after either branch above. The host therefore sees
-                        ' two completions for a successful write, and an error followed by a
-                        ' completion for a failed one.
-                        m_DRANETRA_Status.DRANETRA_AuftragFertig(m_KanalNR, m_AuftragNR, MyArray)
 
                 End Select
                 'Auftrag ausgeführt
@@ -314,11 +309,17 @@ Public Class DRANETRA_Type
             BinNochDran = False
         Catch ex As Exception
             BinNochDran = False
-            ' Outside debug mode the exception is swallowed, and the host receives no reply for
-            ' the order.
+            ' In debug mode the exception text is reported as well. Read and write orders then
+            ' get their usual error code.
             If DebugMode Then
                 m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "ERROR VDF " & gAuftrag.GR.ToString & "/" & gAuftrag.PV.ToString & " " & ex.ToString, 0, MyArray)
             End If
+            Select Case gAuftrag.Auftragstyp
+                Case 2
+                    m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "-ERROR", 10080, MyArray)
+                Case 3
+                    m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "-ERROR", 10180, MyArray)
+            End Select
         End Try
     End Sub
 
@@ -420,7 +421,7 @@ Public Class DRANETRA_Type
         Bytes(7) = Byte8
 
 
-        Wert = BitConverter.ToSingle(Bytes, 0)
+        Wert = CSng(BitConverter.ToDouble(Bytes, 0))
         Return Wert
     End Function
 

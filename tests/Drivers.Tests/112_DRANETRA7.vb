@@ -11,4 +11,14 @@ Public Class DRANETRA_7_Tests
         Assert.Equal(42, Laufzeit.Warte(6, 19, 42))
         Laufzeit.Beenden(0)
     End Sub
+
+    <Fact>
+    Public Sub ZaehltAbgewiesenesSchreibenNichtAlsGut()
+        ' The soft PLC has no data block 2000: the write fails, and no good job may be counted.
+        Laufzeit.Kanal(0, 7)
+        Dim Gute As Long = CALROZO.ModGlobal.Kanal_Info(0).GuteAufträge
+        Laufzeit.Auftrag(0, 3, 6, 20, 2000, 0, 1, "", 0, 5)
+        Assert.Equal(Gute, CALROZO.ModGlobal.Kanal_Info(0).GuteAufträge)
+        Laufzeit.Beenden(0)
+    End Sub
 End Class
