@@ -372,14 +372,17 @@ Module ModSharedMemory
 
         Try
             Call APIHelper.InitializeSecurityDescriptor(SecDescriptor, 1)
-            Call APIHelper.SetSecurityDescriptorDacl(SecDescriptor, 1, New System.IntPtr(0), 0)
+            Call APIHelper.SetSecurityDescriptorDacl(SecDescriptor, 0, New System.IntPtr(0), 0)
 
             mMemorySecurityAttributes = New APIHelper.SECURITY_ATTRIBUTES
 
             mMemorySecurityAttributes.nLength = Marshal.SizeOf(mMemorySecurityAttributes)
             mMemorySecurityAttributes.bInheritHandle = 0
-            mMemorySecurityAttributes.lpSecurityDescriptor = APIHelper.VarPtr(SecDescriptor)
+            Dim pSecDescriptor As IntPtr = Marshal.AllocHGlobal(Marshal.SizeOf(SecDescriptor))
+            Marshal.StructureToPtr(SecDescriptor, pSecDescriptor, False)
+            mMemorySecurityAttributes.lpSecurityDescriptor = pSecDescriptor.ToInt32()
             pMemoryMap.intMapHandle = APIHelper.CreateFileMapping(New IntPtr(-1), mMemorySecurityAttributes, APIHelper.PAGE_READWRITE, 0, pMemoryMap.MemoryLength, pMemoryMap.strName)
+            Marshal.FreeHGlobal(pSecDescriptor)
             If pMemoryMap.intMapHandle = 0 Then
                 Throw New IOException("CreateFileMapping failed: " & APIHelper.GetWin32ErrorMessage(Marshal.GetLastWin32Error))
             End If
