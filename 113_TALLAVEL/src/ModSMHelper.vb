@@ -67,8 +67,9 @@ Module ModSMHelper
 
     Function ToggleBit16(ByRef iValue As Short, ByRef BitOffset As Byte) As Short
         Try
-            Dim Vergleichswert As Short = 2 ^ BitOffset
+            Dim Vergleichswert As Short = BitConverter.ToInt16(BitConverter.GetBytes(CInt(2 ^ BitOffset)), 0)
             iValue = iValue Xor Vergleichswert
+            ToggleBit16 = iValue
         Catch
         End Try
 
