@@ -151,10 +151,14 @@ Partial Public Class NETConnectorServer
         ' Exceptions are swallowed, including the NullReferenceException when OpenServer never
         ' created a server.
         Try
-            ' shutdown the server
-            server.Shutdown(True)
-            RemoveHandler server.RfcServerError, AddressOf OnRfcServerError
-            RemoveHandler server.RfcServerApplicationError, AddressOf OnRfcServerApplicationError
+            Try
+                ' shutdown the server
+                server.Shutdown(True)
+            Finally
+                RemoveHandler server.RfcServerError, AddressOf OnRfcServerError
+                RemoveHandler server.RfcServerApplicationError, AddressOf OnRfcServerApplicationError
+                RemoveHandler server.RfcServerStateChanged, AddressOf OnServerStateChanged
+            End Try
         Catch ex As Exception
         End Try
     End Sub
