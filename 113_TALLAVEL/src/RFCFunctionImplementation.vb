@@ -20,23 +20,23 @@ Class RFCFunctionImplementation
         'Hole Datensatz für die Kontrolle
         Dim myDataTableControl As SAP.Middleware.Connector.IRfcTable = rfcFunction.GetTable("IDOC_CONTROL_REC_40")
 
-        ' With several control rows, only the last row's values survive.
-        For Each entry As IRfcStructure In myDataTableControl
-            Dim myIDOCTYP As String = entry.GetString("IDOCTYP")
-            Dim myMESTYP As String = entry.GetString("MESTYP")
+        ' Each control row is queued as its own IDOC with the data rows that carry its DOCNUM.
+        For Each ctrlEntry As IRfcStructure In myDataTableControl
+            Dim myIDOCTYP As String = ctrlEntry.GetString("IDOCTYP")
+            Dim myMESTYP As String = ctrlEntry.GetString("MESTYP")
             ' Implicit String-to-Long conversion throws InvalidCastException on empty or
             ' non-numeric DOCNUM.
-            Dim myDOCNUM As Long = entry.GetString("DOCNUM")
+            Dim myDOCNUM As Long = ctrlEntry.GetString("DOCNUM")
             idoc_Value.Typ = Mod_DRANETRA.IDOC.IDOCTypen.ControlRecord
             idoc_Value.IDOCTYP = myIDOCTYP
             idoc_Value.MESTYP = myMESTYP
             idoc_Value.DOCNUM = myDOCNUM
             idoc_Value.counter = ServerInboundCount
-        Next
         Dim myDataTableData As SAP.Middleware.Connector.IRfcTable = rfcFunction.GetTable("IDOC_DATA_REC_40")
 
         Dim myValueList As New List(Of Mod_DRANETRA.IDOCVALUES)
         For Each entry As IRfcStructure In myDataTableData
+            If myDataTableControl.Count > 1 AndAlso entry.GetString("DOCNUM") <> ctrlEntry.GetString("DOCNUM") Then Continue For
             Dim mySegValues As New List(Of String)
             Dim mySEGNUM As String = entry.GetString("SEGNUM")
             Dim mySEGNAM As String = entry.GetString("SEGNAM")
@@ -56,6 +56,7 @@ Class RFCFunctionImplementation
         SyncLock LesepufferLock
             Lesepuffer.Enqueue(idoc_Value)
         End SyncLock
+        Next
 
 
     End Sub
