@@ -62,8 +62,7 @@ Public Class TIDStore
     End Function
 
     ''' <summary>
-    ''' Any failure, including a failed connect, gives Nothing instead of an exception, so the SQL
-    ''' error itself is not passed on.
+    ''' Any failure, including a failed connect, is passed on to the caller as the SQL exception.
     ''' </summary>
     Private Function GetSQLQuery(SQLQuery As String, ByVal ParamArray parameters As SqlParameter()) As DataTable
 
@@ -85,7 +84,7 @@ Public Class TIDStore
                 Return dTable
             End Using
         Catch e As Exception
-            Return Nothing
+            Throw
         End Try
 
     End Function
@@ -285,9 +284,8 @@ Public Class TIDStore
                     ' Executed and Confirmed match no case, so they end here and return False.
                     Exit Function
                 Catch ex As Exception
-                    ' The exception text is shown, and False is then returned, so the transaction
-                    ' is not run.
-                    MsgBox("CheckTID ex: " & ex.ToString)
+                    ' The exception is passed on to the connector, so the transaction is not run.
+                    Throw
                 End Try
             Case TIDUnderlyingImplementation.TXT
 
