@@ -259,6 +259,7 @@ Public Class cFB
                     lastSendCommand.CommandNo = -1
                     lastSendCommand.TimeStamp = New Date
                     lastSendCommand.errorCount = 0
+                    ErrorNumber = 0
                     readCSV()
 
 
@@ -279,7 +280,7 @@ Public Class cFB
             End If
 
             ' 400 and 404 come from readCSV. While either is set, the code is written to the error
-            ' output and nothing is sent or evaluated. readCSV never sets ErrorNumber back.
+            ' output and nothing is sent or evaluated. The reload above clears it before readCSV.
             If ErrorNumber = 400 Or ErrorNumber = 404 Then ' CSV reading
                 index = 1
 
@@ -399,7 +400,7 @@ Public Class cFB
                 i = 9 'run cycle
                 Dim cycleExecute As Boolean = False
                 If m_IN(i).Anzahl = 1 Then
-                    cycleExecute = VDF.ReadBitB(m_IN(i).GR, m_IN(i).PV, 0, 1)
+                    cycleExecute = VDF.ReadBitB(m_IN(i).GR, m_IN(i).PV, m_IN(i).Offset, 1)
                 End If
 
 
@@ -477,7 +478,7 @@ Public Class cFB
                                     positiveTokenleft = False
                                     positiveTokenRight = False
                                     positiveTokenleftPosition = receiveStringNew.IndexOf(positiveStringLeft)
-                                    positiveTokenRightPosition = receiveStringNew.IndexOf(positiveStringRight)
+                                    positiveTokenRightPosition = If(positiveStringRight.Length > 0, receiveStringNew.IndexOf(positiveStringRight), receiveStringNew.Length)
 
 
                                     If positiveStringLeft.Length > 0 Then
@@ -506,9 +507,8 @@ Public Class cFB
                                             ' of the reply, so the right text must first occur
                                             ' after the left text. Otherwise the Substring length
                                             ' is negative, the call throws and the outer Catch
-                                            ' ends the pass. An empty right half gives position 0,
-                                            ' which has the same result unless the left half is
-                                            ' empty too.
+                                            ' ends the pass. An empty right half takes the end of
+                                            ' the reply as its position.
                                             receiveVarBit = receiveStringNew.Substring(positiveTokenleftPosition + positiveStringLeft.Length, positiveTokenRightPosition - positiveTokenleftPosition - positiveStringLeft.Length)
                                         Else
                                             receiveVarZyk = receiveStringNew.Substring(positiveTokenleftPosition + positiveStringLeft.Length, positiveTokenRightPosition - positiveTokenleftPosition - positiveStringLeft.Length)
@@ -557,7 +557,7 @@ Public Class cFB
                                     negativetokenleft = False
                                     negativetokenRight = False
                                     negativeTokenleftPosition = receiveStringNew.IndexOf(positiveStringLeft)
-                                    negativeTokenRightPosition = receiveStringNew.IndexOf(positiveStringRight)
+                                    negativeTokenRightPosition = If(positiveStringRight.Length > 0, receiveStringNew.IndexOf(positiveStringRight), receiveStringNew.Length)
 
 
                                     If positiveStringLeft.Length > 0 Then

@@ -817,9 +817,14 @@ Public Class Bausteine
     <Fact>
     Public Sub B114_ASCII_COMM_OhneBefehlsdatei404()
         Dim datei As String = IO.Path.Combine(IO.Path.GetTempPath(), "fehlt_" & Guid.NewGuid.ToString("N") & ".csv")
-        Lade("ASCII_COMM.FB", {P(0, 0, 0, 0, 0, datei)}, {P(6, 2, 7)})
+        Lade("ASCII_COMM.FB", {P(0, 0, 0, 0, 0, datei), P(1, 1, 0, 0, 1), P(2, 1, 2), P(8, 1, 1, 3, 1), P(9, 0, 0, 0, 0, "1")}, {P(6, 2, 7), P(7, 2, 8)})
         Lauf()
         Assert.Equal(404, cScriptVdf.ReadInt(2, 7))
+        ' The file given and reloaded, the block sends its cycle command, switched on by a bit at offset 3.
+        IO.File.WriteAllText(datei, "Nr;Name;Befehl;Pos;Neg;FPos;FNeg" & vbLf & "1;Abfrage;ABC;0;0;0;0" & vbLf)
+        Bit(1, 0, 0, 1) : Bit(1, 1, 3, 1) : Lauf()
+        IO.File.Delete(datei)
+        Assert.Equal({0, 3}, {cScriptVdf.ReadInt(2, 7), cScriptVdf.ReadInt(2, 8)})
     End Sub
 
     <Fact>
