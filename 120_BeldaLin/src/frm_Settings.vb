@@ -104,10 +104,11 @@ Public Class frm_Settings
                         CB_Obj_IntV.Checked = True
                     Case BacnetObjectTypes.OBJECT_POSITIVE_INTEGER_VALUE
                         CB_Obj_pIntV.Checked = True
+                    Case BacnetObjectTypes.OBJECT_DEVICE
+                        CB_Obj_Device.Checked = True
                     ' These types have no box in the dialog. They are matched so that they are
                     ' passed over without ticking anything.
                     Case BacnetObjectTypes.OBJECT_COMMAND
-                    Case BacnetObjectTypes.OBJECT_DEVICE
                     Case BacnetObjectTypes.OBJECT_EVENT_ENROLLMENT
                     Case BacnetObjectTypes.OBJECT_FILE
                     Case BacnetObjectTypes.OBJECT_GROUP
@@ -121,6 +122,10 @@ Public Class frm_Settings
                     Case BacnetObjectTypes.OBJECT_DATETIME_VALUE
                 End Select
             Next
+            ' A list holding every defined type can only come from an earlier OK with All ticked.
+            If Array.TrueForAll(DirectCast(System.Enum.GetValues(GetType(BacnetObjectTypes)), BacnetObjectTypes()), Function(t) Obj_Result.Contains(t)) Then
+                CB_Obj_ALL.Checked = True
+            End If
         Else
             ' These are the defaults when no earlier object choice was passed in.
             CB_Obj_AI.Checked = True
@@ -255,6 +260,8 @@ Public Class frm_Settings
                                 Obj_Result.Add(BacnetObjectTypes.OBJECT_INTEGER_VALUE)
                             Case "CB_Obj_pIntV"
                                 Obj_Result.Add(BacnetObjectTypes.OBJECT_POSITIVE_INTEGER_VALUE)
+                            Case "CB_Obj_Device"
+                                Obj_Result.Add(BacnetObjectTypes.OBJECT_DEVICE)
                         End Select
                     End If
                 End If

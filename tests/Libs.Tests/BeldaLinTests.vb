@@ -13,10 +13,12 @@ Public Class BeldaLinTests
             geraet.Setzen(New BacnetObjectId(BacnetObjectTypes.OBJECT_BINARY_OUTPUT, 2), "Ventilator", 1UI)
             Dim browser As New BeldaLin.Browser
             browser.Show()
-            ' The settings dialog as it opens (its default choices), closed with OK.
+            ' The settings dialog as it opens (its default choices and the Device box), closed with OK.
             browser.Einstellungen.Show()
+            CType(browser.Einstellungen.Controls.Find("CB_Obj_Device", True)(0), CheckBox).Checked = True
             CType(browser.Einstellungen.Controls.Find("B_OK", True)(0), Button).PerformClick()
             Assert.Contains(BacnetObjectTypes.OBJECT_ANALOG_INPUT, browser.Einstellungen.Obj_Result)
+            Assert.Contains(BacnetObjectTypes.OBJECT_DEVICE, browser.Einstellungen.Obj_Result)
             Assert.DoesNotContain(BacnetObjectTypes.OBJECT_BINARY_OUTPUT, browser.Einstellungen.Obj_Result)
             Try
                 browser.Suchen("127.0.0.4")
@@ -37,6 +39,13 @@ Public Class BeldaLinTests
             Finally
                 browser.Close()
             End Try
+        End Using
+        ' Reopened with the list of an earlier OK with All objects ticked, OK keeps every type.
+        Using einstellungen As New BeldaLin.frm_Settings
+            einstellungen.Obj_Result.AddRange(CType([Enum].GetValues(GetType(BacnetObjectTypes)), BacnetObjectTypes()))
+            einstellungen.Show()
+            CType(einstellungen.Controls.Find("B_OK", True)(0), Button).PerformClick()
+            Assert.Contains(BacnetObjectTypes.OBJECT_COMMAND, einstellungen.Obj_Result)
         End Using
     End Sub
 
