@@ -287,6 +287,9 @@ Partial Public Class DRANETRA_Type
                 ' An IOException on write marks the link as down, so the next request reconnects.
                 ' This request is not retried.
                 Try
+                    Do While Stream.DataAvailable
+                        Stream.Read(RecBuffer, 0, RecBuffer.Length)
+                    Loop
                     Stream.Write(SendBuffer, 0, SendBuffer.Length)
                 Catch ex As System.IO.IOException
                     m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "communication error: connection broken --> try to reconnect", 400, MyArray)
@@ -308,9 +311,9 @@ Partial Public Class DRANETRA_Type
                     ' following loop waits for.
                     count = Stream.Read(RecBuffer, 0, 2)
                     Dim ReadStart As DateTime = Now
-                    ' Keeps reading until count reaches the value of byte 1. Each read appends at
-                    ' the current count.
-                    Do While count < RecBuffer(1)
+                    ' Keeps reading until count reaches the value of byte 1 plus the two bytes
+                    ' before it. Each read appends at the current count.
+                    Do While count < RecBuffer(1) + 2
                         Sleep(10)
                         If Stream.DataAvailable Then
                             count = count + Stream.Read(RecBuffer, count, RecBuffer(1))
@@ -339,6 +342,7 @@ Partial Public Class DRANETRA_Type
             Else
                 ' Serial errors never clear initDone; the port stays as DRANETRA_INIT opened it.
                 Try
+                    SerialPort.DiscardInBuffer()
                     SerialPort.Write(SendBuffer, 0, SendBuffer.Length)
                 Catch ex As Exception
                     m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "communication error serial", 400, MyArray)
@@ -357,7 +361,7 @@ Partial Public Class DRANETRA_Type
                 Try
                     count = SerialPort.Read(RecBuffer, 0, 2)
                     Dim ReadStart As DateTime = Now
-                    Do While count < RecBuffer(1)
+                    Do While count < RecBuffer(1) + 2
                         Sleep(100)
                         If SerialPort.BytesToRead > 0 Then
                             count = count + SerialPort.Read(RecBuffer, count, RecBuffer(1))
@@ -1076,6 +1080,7 @@ Partial Public Class DRANETRA_Type
                                     myResult(5) = BitConverter.ToInt16(RecBuffer, 12 + gAuftrag.Offset * 10)
                                 Else
                                     m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "(" & gAuftrag.GR & "/" & gAuftrag.PV & ") offset not possible ", 1400 + gAuftrag.Datenbereich, MyArray)
+                                    Return Nothing
                                 End If
                             Else
                                 m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "(" & gAuftrag.GR & "/" & gAuftrag.PV & ") received command not matching ", 1400 + gAuftrag.Datenbereich, MyArray)
