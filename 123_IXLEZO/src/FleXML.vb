@@ -40,9 +40,8 @@ Public Class FleXML
     ''' </summary>
     Private Function GetXMLByteBuffer(ByVal XMLData As String) As Byte()
         Try
-            ' Length is counted in characters, which equals the encoded byte count only while the
-            ' body is ASCII.
-            Dim XMLLEN As Integer = XMLData.Length
+            ' Length is counted in UTF-8 encoded bytes of the body.
+            Dim XMLLEN As Integer = System.Text.Encoding.UTF8.GetByteCount(XMLData)
             ' The CRC covers the UTF-8 bytes of the body only, not the header or the NUL
             ' separators, and is written as an unsigned decimal number.
             Dim CRC As String = CalculateCRC(XMLData)
