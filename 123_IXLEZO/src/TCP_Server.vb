@@ -69,7 +69,16 @@ Public Class TCP_Server
                             DebugString = "Client Connected: " & Port & vbCrLf & DebugString
                         End If
                         'Write the TCP Client object back to an Event that fires in the Form
-                        RaiseEvent NewConnectionEstablished(Me, New NewConnectionEventArgs(TempClient))
+                        If NewConnectionEstablishedEvent Is Nothing Then
+                            TempClient.Close()
+                        Else
+                            Try
+                                RaiseEvent NewConnectionEstablished(Me, New NewConnectionEventArgs(TempClient))
+                            Catch
+                                TempClient.Close()
+                                Throw
+                            End Try
+                        End If
                     End If
 
                 Catch ex As Exception
