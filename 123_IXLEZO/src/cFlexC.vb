@@ -822,7 +822,7 @@ nextPacket:
 
                     'Poll Message control
                     If successFlag AndAlso LastPollMessage <> Nothing Then
-                        Dim IDCheck As Integer = (Date.Now - Me.LastPollMessage).Seconds
+                        Dim IDCheck As Integer = CInt(Math.Floor((Date.Now - Me.LastPollMessage).TotalSeconds))
                         If IDCheck > PollIntervall And Not (lastError = IDCheck) Then
                             lastError = IDCheck
                             Me.ServerState = 4
@@ -902,11 +902,7 @@ nextPacket:
 
     Private Function ReplaceSonderzeichenInXML(XML As String) As String
         XML = XML.Replace(Chr(0), " ")
-        XML = XML.Replace("&amp;", "&")
-        XML = XML.Replace("&apos;", "'")
-        XML = XML.Replace("&lt;", "<")
         XML = XML.Replace("&gt;", ">")
-        XML = XML.Replace("&quot;", Chr(34))
         XML = XML.Replace("&#196;", "Ä")
         XML = XML.Replace("&#214;", "Ö")
         XML = XML.Replace("&#220;", "Ü")
@@ -1185,8 +1181,8 @@ nextPacket:
             ' Header part - 16 Bytes
             DataArray(0) = 70
             DataArray(1) = FrameVersion
-            DataArray(2) = 0
-            DataArray(3) = DATA.Length \ 16
+            DataArray(2) = CByte((DATA.Length \ 16) >> 8)
+            DataArray(3) = CByte((DATA.Length \ 16) And &HFF)
             If Me.DebugFlag Then DebugString = "Data Size: " & DataArray.Length & " (" & DataArray(3) & ")" & vbNewLine & DebugString
 
             Dim Generator As New Random
