@@ -117,18 +117,18 @@ Public Class frm_Debug
     End Sub
 
     Private Sub Button6_Click(sender As Object, e As EventArgs) Handles Button6.Click
-        Clipboard.SetText(TextBox2.Text)
+        If TextBox2.Text.Length > 0 Then Clipboard.SetText(TextBox2.Text)
     End Sub
 
     Private Sub Button7_Click(sender As Object, e As EventArgs) Handles Button7.Click
-        Clipboard.SetText(TextBox5.Text)
+        If TextBox5.Text.Length > 0 Then Clipboard.SetText(TextBox5.Text)
     End Sub
 
     Private Sub Button8_Click(sender As Object, e As EventArgs) Handles Button8.Click
-        Clipboard.SetText(TextBox6.Text)
+        If TextBox6.Text.Length > 0 Then Clipboard.SetText(TextBox6.Text)
     End Sub
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
-        Clipboard.SetText(TextBox3.Text)
+        If TextBox3.Text.Length > 0 Then Clipboard.SetText(TextBox3.Text)
     End Sub
 End Class
