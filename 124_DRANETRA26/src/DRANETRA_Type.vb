@@ -159,8 +159,8 @@ Public Class DRANETRA_Type
     End Sub
 
     Public Sub GoforGold()
-        ' This local z1 hides the field z1, so the connect and repeat counts start at zero on
-        ' every call and are not carried from one job to the next.
+        ' This local z1 hides the field z1, so the repeat counts start at zero on every call. The
+        ' connect count uses the field (Me.z1) and is carried until a connect succeeds or gives up.
         Dim z1 As Integer
         Static loopCounter As Short
         Static z2 As Integer
@@ -253,13 +253,14 @@ Public Class DRANETRA_Type
                     SK(gAuftrag.Station).LingerState.LingerTime = 1
                     SK(gAuftrag.Station).Connect(System.Net.IPAddress.Parse(Chasis), TCPIP_Port)
                     SK_Status(gAuftrag.Station) = 2
+                    Me.z1 = 0
                     m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "connected to " & Chasis, 0, MyArray)
                 Catch ex As Exception
                     Sleep(100)
                     SK_Status(gAuftrag.Station) = 1
-                    If z1 < Fehlertoleranz Then
-                        z1 = z1 + 1
-                        If DebugMode Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, m_AuftragNR.ToString & " (" & gAuftrag.GR.ToString & "/" & gAuftrag.PV.ToString & ") Wiederh." & z1.ToString, 0, MyArray)
+                    If Me.z1 < Fehlertoleranz Then
+                        Me.z1 = Me.z1 + 1
+                        If DebugMode Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, m_AuftragNR.ToString & " (" & gAuftrag.GR.ToString & "/" & gAuftrag.PV.ToString & ") Wiederh." & Me.z1.ToString, 0, MyArray)
                         Sleep(100)
                         ' SK_Status is 1 here, so the While loop below exits at once, and the next
                         ' DRANETRA_Auftrag call tries to connect again.
@@ -267,6 +268,7 @@ Public Class DRANETRA_Type
                     Else
                         IsRunning = False
                         Ergebnis = ""
+                        Me.z1 = 0
                         m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Cannot connect to " & Chasis, 10008, MyArray)
                         Exit Sub
                     End If
@@ -344,8 +346,6 @@ While True
 
                 End Select
                 q = 10
-
-                DebugMode = True
 
                 If DebugMode Then
                     Dim ausgabe6 As String = ""

@@ -42,4 +42,20 @@ Public Class DRANETRA_26_Tests
             Laufzeit.Beenden(0)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub MeldetNichtErreichbareSps()
+        ' Nothing listens on the port: after the tolerated repeats the job is reported as failed.
+        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        l.Start()
+        Dim Port As Integer = CType(l.LocalEndpoint, Net.IPEndPoint).Port
+        l.Stop()
+        CALROZO.ModGlobal.VDF(6, 5).ValidOnlineValue = True
+        Laufzeit.Kanal(0, 26, "127.0.0.1", Port.ToString)
+        For i As Integer = 1 To 3
+            Laufzeit.Auftrag(0, 2, 6, 5, 0, 100, 1, "", 0)
+        Next
+        Assert.False(CALROZO.ModGlobal.VDF(6, 5).ValidOnlineValue)
+        Laufzeit.Beenden(0)
+    End Sub
 End Class
