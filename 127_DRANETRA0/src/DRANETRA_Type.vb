@@ -174,7 +174,8 @@ Partial Public Class DRANETRA_Type
                     m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "examine " + sSKFile, 0, MyArray)
                     Dim reader As IO.StreamReader = New IO.StreamReader(sSKFile)
                     Dim sLine As String = "1"
-                    While (sLine <> Nothing)
+                    Try
+                    While (sLine IsNot Nothing)
                         sLine = reader.ReadLine
                         Dim el() As String = Split(sLine, ",")
 
@@ -183,16 +184,18 @@ Partial Public Class DRANETRA_Type
                         If (el.Length > 1) Then
                             Dim iStationNR As Integer
                             Dim sIPAdress As String = el(1)
-                            iStationNR = CInt(el(0))
+                            If Integer.TryParse(el(0), iStationNR) AndAlso (iStationNR <= 255) Then
                             If (iStationNR > 0) Then
                                 SKS(iStationNR).ADRESS = sIPAdress.Trim()
                             End If
                             m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Station " + iStationNR.ToString + " = " + el(1), 0, MyArray)
+                            End If
 
                         End If
                     End While
-
+                    Finally
                     reader.Close()
+                    End Try
                 End If
             Else
                 m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "not found :" + sSKFile, 0, MyArray)
@@ -253,7 +256,7 @@ Partial Public Class DRANETRA_Type
         Try
 
             ' Each character becomes one byte through Asc, so the text is sent in the system's
-            ' ANSI code page. Send errors are swallowed.
+            ' ANSI code page. Send errors go to the caller.
             Laenge = Len(Message)
             ReDim sendBytes(Laenge - 1)
             For i = 1 To Laenge
@@ -268,6 +271,7 @@ Partial Public Class DRANETRA_Type
         Catch er As Exception
             Dim er1 As String = er.ToString
             er1 = er1
+            Throw
         End Try
     End Sub
   
@@ -318,6 +322,7 @@ Partial Public Class DRANETRA_Type
 
             End If
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
@@ -348,8 +353,8 @@ Partial Public Class DRANETRA_Type
     Private Sub CheckForEvent(ByRef sdata As String)
 
         Dim p1, p2 As Integer
-        p1 = InStr(1, SKS(gAuftrag.Station).sData, "R")
-        p2 = InStr(1, SKS(gAuftrag.Station).sData, "Z")
+        p1 = InStr(1, sdata, "R")
+        p2 = InStr(p1 + 1, sdata, "Z")
 
         If (p1 > 0) And (p2 > 0) Then
             Dim s As String

@@ -75,4 +75,23 @@ Public Class DRANETRA_0_Tests
         End Using
         Assert.False(VDF(5, 30).ValidOnlineValue)
     End Sub
+
+    <Fact>
+    Public Sub LiestStationsadresseAusAdressdatei()
+        ' The address file beside the driver has a heading and a blank line before the station.
+        Dim g As New InternGeraet
+        g.Worte(3 * 256 + 7) = 55
+        Dim Datei As String = Laufzeit.Ordner & "#IP_Adr.DAT"
+        IO.File.WriteAllText(Datei, "Station,IP" & vbCrLf & vbCrLf & "2,127.0.0.1" & vbCrLf)
+        Try
+            Using d As New TcpGeraet(AddressOf g.Antwort)
+                Laufzeit.Kanal(8, 0, "!#IP_Adr_File", d.Port.ToString)
+                Laufzeit.Auftrag(8, 2, 5, 27, 3, 7, 1, "", 2)
+                Laufzeit.Beenden(8)
+            End Using
+        Finally
+            IO.File.Delete(Datei)
+        End Try
+        Assert.Equal(55S, VDF(5, 27).Wert)
+    End Sub
 End Class
