@@ -199,8 +199,8 @@ Public Class DRANETRA_Type
 
 
     ''' <summary>
-    ''' Event layout: length 4, GR, PV, Anzahl, then the value held in EventStatus.Wert before this
-    ''' call. Wert then takes the current m_Status.
+    ''' Event layout: length 4, GR, PV, Anzahl, then the current m_Status, which Wert then takes
+    ''' as well.
     ''' </summary>
     Public Sub SendeStatus()
         Try
@@ -210,7 +210,7 @@ Public Class DRANETRA_Type
                 idata1(1) = SK(gAuftrag.Station).EventStatus.GR
                 idata1(2) = SK(gAuftrag.Station).EventStatus.PV
                 idata1(3) = SK(gAuftrag.Station).EventStatus.Anzahl
-                idata1(4) = SK(gAuftrag.Station).EventStatus.Wert   'Status Reserve 1        
+                idata1(4) = m_Status   'Status Reserve 1        
 
                 SK(gAuftrag.Station).EventStatus.Wert = m_Status    'Verbindungsstatus
 
@@ -658,9 +658,8 @@ Public Class DRANETRA_Type
                                         Thread.Sleep(100)
                                 End Select
 
-                                ' The status event fires only when the state changed. idata1(4) is
-                                ' read before Wert is updated, so it carries the previously stored
-                                ' value.
+                                ' The status event fires only when the state changed. idata1(4)
+                                ' carries the new value.
                                 If SK(gAuftrag.Station).EventStatus.Aktiv = 1 Then
                                     If SK(gAuftrag.Station).EventStatus.Wert <> m_Status Then
                                         Dim idata1(4) As Int16
@@ -668,7 +667,7 @@ Public Class DRANETRA_Type
                                         idata1(1) = SK(gAuftrag.Station).EventStatus.GR
                                         idata1(2) = SK(gAuftrag.Station).EventStatus.PV
                                         idata1(3) = SK(gAuftrag.Station).EventStatus.Anzahl
-                                        idata1(4) = SK(gAuftrag.Station).EventStatus.Wert   'Status Reserve 1        
+                                        idata1(4) = m_Status   'Status Reserve 1        
 
                                         SK(gAuftrag.Station).EventStatus.Wert = m_Status    'Verbindungsstatus
 

@@ -250,6 +250,7 @@ Public Class DRANETRA_Type
 
                      ' Reached only if reporting completion throws.
                      IsRunning = False
+                     BinNochDran = False
                      m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "reset socket done !", 0, MyArray)
 
                      Exit Sub
@@ -626,14 +627,13 @@ Public Class DRANETRA_Type
                         If SK(gAuftrag.Station).EventStatus.Aktiv = 1 Then
                            If SK(gAuftrag.Station).EventStatus.Wert <> m_Status Then
                               ' Sent only when the status differs from the last reported one.
-                              ' Word 0 is the count 4, and word 4 is the value stored before
-                              ' this change.
+                              ' Word 0 is the count 4, and word 4 is the new status value.
                               Dim Ereignis(4) As Int16
                               Ereignis(0) = 4
                               Ereignis(1) = SK(gAuftrag.Station).EventStatus.GR
                               Ereignis(2) = SK(gAuftrag.Station).EventStatus.PV
                               Ereignis(3) = SK(gAuftrag.Station).EventStatus.Anzahl
-                              Ereignis(4) = SK(gAuftrag.Station).EventStatus.Wert
+                              Ereignis(4) = m_Status
                               SK(gAuftrag.Station).EventStatus.Wert = m_Status
                               m_DRANETRA_Status.DRANETRA_Ereignis(m_KanalNR, Ereignis)
                            End If
@@ -660,7 +660,7 @@ Public Class DRANETRA_Type
                               Ereignis(1) = SK(gAuftrag.Station).EventStatus.GR
                               Ereignis(2) = SK(gAuftrag.Station).EventStatus.PV
                               Ereignis(3) = SK(gAuftrag.Station).EventStatus.Anzahl
-                              Ereignis(4) = SK(gAuftrag.Station).EventStatus.Wert
+                              Ereignis(4) = m_Status
                               SK(gAuftrag.Station).EventStatus.Wert = m_Status
                               m_DRANETRA_Status.DRANETRA_Ereignis(m_KanalNR, Ereignis)
                            End If
@@ -858,7 +858,7 @@ Public Class DRANETRA_Type
 
             MyArray(1) = 2  ' Auftragstyp setzen
 
-            MyArray(25) = SK(gAuftrag.Station).UDPBufferLength * 2
+            MyArray(25) = SK(gAuftrag.Station).EventReceive.Anzahl
             MyArray(13) = SK(gAuftrag.Station).EventReceive.GR
             MyArray(14) = SK(gAuftrag.Station).EventReceive.PV
 
