@@ -134,7 +134,7 @@ Public Class cFB
             '
             'entfernt ersten Wert falls Maxtemplist erreicht
             '
-            If tempList.Count >= intCount Then
+            If tempList.Count > 0 AndAlso tempList.Count >= intCount Then
                 tempList.RemoveAt(0)
             End If
 

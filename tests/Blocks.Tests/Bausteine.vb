@@ -755,6 +755,10 @@ Public Class Bausteine
         Assert.Equal(25.0, cScriptVdf.ReadReal(2, 0), 2)
         cScriptVdf.WriteReal(1, 0, 35.0F) : Lauf()
         Assert.InRange(cScriptVdf.ReadReal(2, 0), 30.1F, 35.0F)
+        ' No of values 0 on an empty list: the value still gives a result.
+        Lade("MKT.FB", {P(0, 1, 0, 0, 32), P(1, 0, 0, 0, 0, "83144"), P(2, 0, 0, 0, 0, "1"), P(5, 0, 0, 0, 0, "0")}, {P(0, 2, 0, 0, 32)})
+        cScriptVdf.WriteReal(1, 0, 25.0F) : Lauf()
+        Assert.Equal(25.0, cScriptVdf.ReadReal(2, 0), 2)
     End Sub
 
     <Fact>
