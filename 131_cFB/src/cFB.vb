@@ -153,7 +153,7 @@ Public Class cFB
         If VOKVERS > 11 Then
             VOKVERS_OK = True
         End If
-        If VOKVERS >= 11 And VOKBUILD >= 0 Then
+        If VOKVERS >= 11 And VOKBUILD > 0 Then
             VOKVERS_OK = True
         End If
         If VOKVERS >= 11 And VOKSUBBUILD >= 4 Then
@@ -249,7 +249,7 @@ Public Class cFB
                 ' Converts a channel number into the index of the 16-bit selection word that
                 ' holds it. Example: VKK_Start 40 gives 2, the word for channels 33 to 48.
                 ' Starts of 16 or below keep word 0.
-                ii = Fix(VKK_Start / 16)
+                ii = Fix((VKK_Start - 1) / 16)
                 If ii > 15 Then ii = 15
             End If
 
@@ -269,7 +269,7 @@ Public Class cFB
                 ' Last selection word touched by the selection and auto-init loops. Example:
                 ' VKK_End 100 gives 6. The default 15 covers words 0 to 15, i.e. channels 1 to
                 ' 256.
-                VKKReadOnly = Fix(VKK_End / 16)
+                VKKReadOnly = Fix((VKK_End - 1) / 16)
                 If VKKReadOnly > 15 Then VKKReadOnly = 15
             End If
 

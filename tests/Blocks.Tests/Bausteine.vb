@@ -1260,6 +1260,15 @@ Public Class Bausteine
     End Sub
 
     <Fact>
+    Public Sub B131_VKK_Status_Kanal32IstImZweitenAuswahlwort()
+        Lade("VKK_Status.FB", {P(0, 1, 0, 0, 1), P(3, 3, 0), P(4, 0, 0, 0, 0, "32"), P(5, 0, 0, 0, 0, "32")}, {})
+        Feld(3, 0, 16)
+        ' "off (all)" for channel 32 alone sets the selection word of channels 17 to 32, not the next one.
+        Bit(1, 0, 0, 1) : Lauf()
+        Assert.Equal({-1, 0}, {cScriptVdf.ReadArrayItem(3, 0, 1), cScriptVdf.ReadArrayItem(3, 0, 2)})
+    End Sub
+
+    <Fact>
     Public Sub B138_EXE_WORKLOAD_SpeicherUndHandlesDesTestprozesses_UnbekanntePIDMeldet()
         Dim pid As Integer = Process.GetCurrentProcess.Id
         Dim Aus As String() = {P(0, 2, 0, 0, 32), P(1, 2, 2, 0, 32), P(3, 2, 4, 0, 32), P(5, 2, 6), P(6, 2, 7, 0, 32)}
