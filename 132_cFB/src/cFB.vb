@@ -202,10 +202,10 @@ Public Class cFB
                                 VDF.WriteBitB(m_Out(1).GR, m_Out(1).PV, m_Out(1).Offset, 1, 0)
                                 VDF.WriteBitB(m_Out(1).GR, m_Out(1).PV, m_Out(1).Offset + 1, 1, 1)
                             End If
-                            If m_IN(1).Anzahl > 0 Then
+                            If m_IN(2).Anzahl > 0 Then
                                 VDF.WriteBitB(m_IN(2).GR, m_IN(2).PV, m_IN(2).Offset, 1, 0)
                             End If
-                            If m_IN(2).Anzahl > 0 Then
+                            If m_IN(3).Anzahl > 0 Then
                                 VDF.WriteBitB(m_IN(3).GR, m_IN(3).PV, m_IN(3).Offset, 1, 0)
                             End If
 

@@ -167,6 +167,10 @@ Public Class Bausteine
         Assert.Equal(2, cScriptVdf.ReadInt(2, 0))
         Bit(1, 0, 0, 1) : Lauf()
         Assert.Equal(0, cScriptVdf.ReadInt(2, 0))
+        ' Without an "on" input the "auto" trigger is cleared as well.
+        Lade("OOA_Switch.FB", {P(0, 1, 0, 0, 1), P(2, 1, 0, 2, 1)}, {P(0, 2, 0, 0, 2)})
+        Bit(1, 0, 2, 1) : Lauf()
+        Assert.Equal({2, 0}, {cScriptVdf.ReadInt(2, 0), Bit(1, 0, 2)})
     End Sub
 
     <Fact>
