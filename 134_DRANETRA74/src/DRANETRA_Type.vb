@@ -169,6 +169,7 @@ Public Class DRANETRA_Type
                             End If
                         End If
                     Loop
+                    input.Close()
                 End If
             End If
             ' The data directory is read only when DetectCommSettings returns 0. Otherwise init
@@ -311,9 +312,9 @@ Public Class DRANETRA_Type
             Case Else
                 If DebugMode Then
                     m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Unknow Type " & gAuftrag.Datenbereich.ToString, 10020, MyArray)
-                    BinNochDran = False
-                    Exit Sub
                 End If
+                BinNochDran = False
+                Exit Sub
         End Select
         RaumZeiger = RaumZeiger & ":" & gAuftrag.Offset.ToString
 
@@ -330,6 +331,7 @@ Public Class DRANETRA_Type
             ' the code itself.
             If DataFiles(j).FileNumber = DatenBereichtNummerung Then
                 ElementCount = DataFiles(j).NumberOfElements
+                If gAuftrag.Datenbereich = 8 Or (gAuftrag.Datenbereich >= 3073 And gAuftrag.Datenbereich <= 4096) Then ElementCount = ElementCount * 2
                 Exit For
             End If
         Next
@@ -367,20 +369,22 @@ Public Class DRANETRA_Type
             Case "T", "C"
                 Dim Aktualisieren As Boolean = False
                 Dim ixTC As TC
-                ' Cached T/C blocks are keyed by the full address including the offset, e.g.
-                ' "T4:0". An entry is reused until GetSeconds passes its timestamp plus VarZeit.
+                ' Cached T/C blocks are keyed by the station and the full address including the
+                ' offset, e.g. "1|T4:0". An entry is reused until GetSeconds passes its timestamp plus VarZeit.
                 ' VarZeit is not filled from iVKKDat, so at 0 an entry lasts only within the same
                 ' counted second.
-                If TCList.Contains(RaumZeiger) Then
-                    ixTC = CType(TCList.Item(RaumZeiger), TC)
-                    If GetSeconds() > (ixTC.Timestamp + gAuftrag.VarZeit) Then
-                        TCList.Remove(RaumZeiger)
+                Dim TCKey As String = gAuftrag.Station.ToString & "|" & RaumZeiger
+                If TCList.Contains(TCKey) Then
+                    ixTC = CType(TCList.Item(TCKey), TC)
+                    If GetSeconds() > (ixTC.Timestamp + gAuftrag.VarZeit) OrElse ixTC.Anzahl < gAuftrag.Anzahl Then
+                        TCList.Remove(TCKey)
                         Aktualisieren = True
                     End If
                 Else
                     Aktualisieren = True
                 End If
 
+                Try
                 If Aktualisieren Then
 
                     m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "R Buffer for:" & RaumZeiger, 0, MyArray)
@@ -403,7 +407,7 @@ Public Class DRANETRA_Type
                     ixTC.Anzahl = gAuftrag.Anzahl
                     ixTC.Offset = gAuftrag.Offset
                     ixTC.Timestamp = GetSeconds()
-                    TCList.Add(RaumZeiger, ixTC)
+                    TCList.Add(TCKey, ixTC)
                 End If
                 Select Case gAuftrag.Auftragstyp
                     Case 2
@@ -475,6 +479,14 @@ Public Class DRANETRA_Type
 
                 m_DRANETRA_Status.DRANETRA_AuftragFertig(m_KanalNR, m_AuftragNR, MyArray)
                 BinNochDran = False
+                Catch ex As Exception
+                    If gAuftrag.Auftragstyp = 3 Then
+                        m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Error writing:" & ex.ToString, 10180, MyArray)
+                    Else
+                        m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "PV " & gAuftrag.GR.ToString & "/" & gAuftrag.PV.ToString & " Error reading:" & ex.ToString, 10080, MyArray)
+                    End If
+                    BinNochDran = False
+                End Try
 
             Case Else
                 '***************************************************************************
