@@ -77,9 +77,7 @@ Partial Public Class frm_main
     End Sub
 
     Private Sub B_importScan_Click(sender As Object, e As EventArgs) Handles B_importScan.Click
-        ' The tree is cleared before the dialog opens, so cancelling leaves it empty.
-        TreeList1.Nodes.Clear()
-        beendenFlagHTTP = True
+        ' The tree is cleared only once a file has been chosen in the dialog.
         Using oOpenFileDialog As New OpenFileDialog()
 
             oOpenFileDialog.Title = "import scan"
@@ -88,14 +86,16 @@ Partial Public Class frm_main
             oOpenFileDialog.Filter = "Extensible Markup Language File | *.xml"
 
             If oOpenFileDialog.ShowDialog() = DialogResult.OK Then
-                Using s As New FileStream(oOpenFileDialog.FileName, FileMode.Open)
+                TreeList1.Nodes.Clear()
+                beendenFlagHTTP = True
+                Using s As New FileStream(oOpenFileDialog.FileName, FileMode.Open, FileAccess.Read)
                     TreeList1.ImportFromXml(s)
 
                 End Using
+                ' This is set only when a file was chosen.
+                scanIsImported = True
             End If
         End Using
-        ' This is set even when the dialog was cancelled.
-        scanIsImported = True
 
     End Sub
 
