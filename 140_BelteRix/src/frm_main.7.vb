@@ -18,8 +18,7 @@ Partial Public Class frm_main
         Dim q As Queue(Of Zone)
 
         ' This outer handler also covers the debug lines written outside the inner handlers.
-        ' When it catches, EnableScanControls and the reset of scanIsImported below are
-        ' skipped.
+        ' When it catches, the reset of scanIsImported below is skipped.
         Try
             ' The controls are disabled here and re-enabled at the end under the same
             ' InvokeRequired test, so they are toggled only when the scan runs off the UI
@@ -36,7 +35,7 @@ Partial Public Class frm_main
                 writeDebug("returned Status Code 429 (too many requests) - wait (" & WaitTime & " ms) then retry")
                 ' The wait counts as part of the request. WaitTime is in milliseconds, as the
                 ' debug text says.
-                System.Threading.Thread.Sleep(WaitTime)
+                Await System.Threading.Tasks.Task.Delay(WaitTime)
                 response_ = Await client.GetAsync("rest/v1/zones")
             End If
 
@@ -64,8 +63,9 @@ Partial Public Class frm_main
 
                     If q.Count > 0 Then
                         ' A zone whose parent is not yet in the tree goes back to the tail of
-                        ' the queue, so zones may arrive in any order. The loop ends only when
-                        ' every zone has been dequeued and placed.
+                        ' the queue, so zones may arrive in any order. The loop ends when every
+                        ' zone has been placed, or dropped after a full pass placed none.
+                        Dim requeued_ As Integer = 0
                         Do While q.Count > 0
                             ' The zone is dequeued before this Try. An exception while
                             ' handling it drops the zone for good, though any node already
@@ -78,6 +78,7 @@ Partial Public Class frm_main
                                 ' FindIndex returns -1 when no link has rel "parent". Such a
                                 ' zone becomes a top-level node.
                                 If index_ = -1 Then
+                                    requeued_ = 0
                                     ' add zone in tree
                                     Dim ziTree_node As DevExpress.XtraTreeList.Nodes.TreeListNode
                                     ' Invoke is synchronous, so ziTree_node is set by the time
@@ -120,7 +121,7 @@ Partial Public Class frm_main
 
                                             ' The log line is written before the success check,
                                             ' so failed calls are logged too.
-                                            writeDebug("rest/v1/zones/" & zona.id & "/services = " & response_.StatusCode & "-" & response_.ReasonPhrase & ": " & response_.Content.Headers.ContentType.ToString & " " & response_.Content.Headers.ContentLength)
+                                            writeDebug("rest/v1/zones/" & zona.id & "/services = " & response_.StatusCode & "-" & response_.ReasonPhrase & ": " & response_.Content.Headers.ContentType?.ToString & " " & response_.Content.Headers.ContentLength)
                                             If response_.IsSuccessStatusCode = True Then
                                                 Try
                                                     responseString_ = Await response_.Content.ReadAsStringAsync
@@ -230,7 +231,7 @@ Partial Public Class frm_main
                                                 response_ = Await client.GetAsync("rest/v1/zones/" & zona.id & "/devices")
                                             End If
 
-                                            writeDebug("rest/v1/zones/" & zona.id & "/devices = " & response_.StatusCode & "-" & response_.ReasonPhrase & ": " & response_.Content.Headers.ContentType.ToString & " " & response_.Content.Headers.ContentLength)
+                                            writeDebug("rest/v1/zones/" & zona.id & "/devices = " & response_.StatusCode & "-" & response_.ReasonPhrase & ": " & response_.Content.Headers.ContentType?.ToString & " " & response_.Content.Headers.ContentLength)
                                             If response_.IsSuccessStatusCode = True Then
                                                 Try
                                                     responseString_ = Await response_.Content.ReadAsStringAsync
@@ -279,7 +280,7 @@ Partial Public Class frm_main
                                                                 response_ = Await client.GetAsync("rest/v1/zones/" & zona.id & "/devices/" & coll_.id & "/services")
                                                             End If
 
-                                                            writeDebug("rest/v1/zones/" & zona.id & "/devices/" & coll_.id & "/services = " & response_.StatusCode & "-" & response_.ReasonPhrase & ": " & response_.Content.Headers.ContentType.ToString & " " & response_.Content.Headers.ContentLength)
+                                                            writeDebug("rest/v1/zones/" & zona.id & "/devices/" & coll_.id & "/services = " & response_.StatusCode & "-" & response_.ReasonPhrase & ": " & response_.Content.Headers.ContentType?.ToString & " " & response_.Content.Headers.ContentLength)
                                                             If response_.IsSuccessStatusCode = True Then
 
                                                                 Try
@@ -392,8 +393,14 @@ Partial Public Class frm_main
                                         ' The zone goes back to the tail of the queue and is
                                         ' tried again after the zones now ahead of it. PBAdd
                                         ' is not called for it yet.
-                                        q.Enqueue(zona)
+                                        requeued_ += 1
+                                        If requeued_ <= q.Count Then
+                                            q.Enqueue(zona)
+                                        Else
+                                            writeDebug("parent zone " & parent_id & " not found for zone " & zona.id)
+                                        End If
                                     Else
+                                        requeued_ = 0
                                         ' if the parent zone exists add the zone under it
                                         Dim ziTree_node As TreeListNode
                                         If InvokeRequired Then
@@ -428,7 +435,7 @@ Partial Public Class frm_main
                                                     response_ = Await client.GetAsync("rest/v1/zones/" & zona.id & "/services")
                                                 End If
 
-                                                writeDebug("rest/v1/zones/" & zona.id & "/services = " & response_.StatusCode & "-" & response_.ReasonPhrase & ": " & response_.Content.Headers.ContentType.ToString & " " & response_.Content.Headers.ContentLength)
+                                                writeDebug("rest/v1/zones/" & zona.id & "/services = " & response_.StatusCode & "-" & response_.ReasonPhrase & ": " & response_.Content.Headers.ContentType?.ToString & " " & response_.Content.Headers.ContentLength)
                                                 If response_.IsSuccessStatusCode = True Then
                                                     Try
                                                         responseString_ = Await response_.Content.ReadAsStringAsync
@@ -530,7 +537,7 @@ Partial Public Class frm_main
                                                     response_ = Await client.GetAsync("rest/v1/zones/" & zona.id & "/devices")
                                                 End If
 
-                                                writeDebug("rest/v1/zones/" & zona.id & "/devices = " & response_.StatusCode & "-" & response_.ReasonPhrase & ": " & response_.Content.Headers.ContentType.ToString & " " & response_.Content.Headers.ContentLength)
+                                                writeDebug("rest/v1/zones/" & zona.id & "/devices = " & response_.StatusCode & "-" & response_.ReasonPhrase & ": " & response_.Content.Headers.ContentType?.ToString & " " & response_.Content.Headers.ContentLength)
                                                 If response_.IsSuccessStatusCode = True Then
                                                     Try
                                                         responseString_ = Await response_.Content.ReadAsStringAsync
@@ -568,7 +575,7 @@ Partial Public Class frm_main
                                                                     response_ = Await client.GetAsync("rest/v1/zones/" & zona.id & "/devices/" & coll_.id & "/services")
                                                                 End If
 
-                                                                writeDebug("rest/v1/zones/" & zona.id & "/devices/" & coll_.id & "/services = " & response_.StatusCode & "-" & response_.ReasonPhrase & ": " & response_.Content.Headers.ContentType.ToString & " " & response_.Content.Headers.ContentLength)
+                                                                writeDebug("rest/v1/zones/" & zona.id & "/devices/" & coll_.id & "/services = " & response_.StatusCode & "-" & response_.ReasonPhrase & ": " & response_.Content.Headers.ContentType?.ToString & " " & response_.Content.Headers.ContentLength)
                                                                 If response_.IsSuccessStatusCode = True Then
 
                                                                     Try
@@ -686,8 +693,11 @@ Partial Public Class frm_main
             ' This reset runs only when the scan gets here without reaching the outer handler.
             scanIsImported = Nothing
         Catch ex As Exception
-            ' Reaching this handler skips the re-enabling of the controls and the reset above.
+            ' Reaching this handler skips the reset above; the controls are re-enabled here.
             writeDebug("error HTTPClientHandler 2: " & ex.ToString)
+            If InvokeRequired Then
+                Invoke(Sub() Me.EnableScanControls())
+            End If
         End Try
 
     End Sub

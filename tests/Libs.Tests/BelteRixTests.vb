@@ -45,6 +45,8 @@ Public Class BelteRixTests
             raum.Geraete.Add(leuchte)
             server.Zonen.Add(New Zone With {.Id = "1", .Name = "Gebaeude", .Ebene = "BUILDING"})
             server.Zonen.Add(raum)
+            ' A zone whose parent is not among the zones is left out, and the scan still ends.
+            server.Zonen.Add(New Zone With {.Id = "3", .Name = "Raum 2", .Ebene = "ROOM", .Eltern = "9"})
 
             Dim frm As New BelteRix.frm_main
             frm.Show()
@@ -64,8 +66,10 @@ Public Class BelteRixTests
                 Dim handler As New HttpClientHandler With {.ServerCertificateCustomValidationCallback = Function(m, c, ch, e) True}
                 Using client As New HttpClient(handler) With {.BaseAddress = New Uri("https://127.0.0.1:" & server.Port & "/")}
                     client.DefaultRequestHeaders.Authorization = New Headers.AuthenticationHeaderValue("Bearer", "abc")
-                    GetType(BelteRix.frm_main).GetMethod("ScanLitecom", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {client})
+                    ' Off the UI thread, as the form's HTTP thread runs it.
+                    Task.Run(Sub() GetType(BelteRix.frm_main).GetMethod("ScanLitecom", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {client}))
                     Warten(Function() tree.FindNode(Function(n) CStr(n(1)) = "SERVICE of DEVICE") IsNot Nothing)
+                    Warten(Function() frm.Controls.Find("B_importScan", True)(0).Enabled)
                 End Using
                 Dim zone = tree.FindNode(Function(n) CStr(n(2)) = "2")
                 Assert.Equal("Gebaeude/Raum 1", zone(0))
