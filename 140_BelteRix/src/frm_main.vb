@@ -36,6 +36,12 @@ Partial Public Class frm_main
 
     Private Sub B_Connect_Click(sender As Object, e As EventArgs) Handles B_Connect.Click
 
+        Dim portValue As Integer
+        If Not Integer.TryParse(TB_Port_REST.Text, portValue) Then
+            System.Windows.Forms.MessageBox.Show("Invalid REST port: " & TB_Port_REST.Text)
+            Exit Sub
+        End If
+
         TreeList1.Nodes.Clear()
         ProgressBar1.Visible = True
         L_Progress.Visible = True
@@ -58,7 +64,7 @@ Partial Public Class frm_main
         'noch gestoppt es eben und somit Reinitialisierungen durchführen und neustarten
 
         IP = TB_IP.Text
-        PortREST = CInt(TB_Port_REST.Text)
+        PortREST = portValue
         Token = TB_Token.Text
         ScanDevices = CB_scanDevices.Checked
         ScanServices = CB_scan_Services.Checked
@@ -141,7 +147,7 @@ Partial Public Class frm_main
         Dim certData As String = "TLS certificate:" & vbNewLine & certificate.Issuer & vbNewLine & certificate.Subject & vbNewLine & certificate.Thumbprint & vbNewLine & "Cert Errors: " & sslErrors.ToString
         writeDebug(certData)
 
-        Return True
+        Return sslErrors = SslPolicyErrors.None
 
     End Function
 
@@ -195,7 +201,12 @@ Partial Public Class frm_main
                     If IP.Contains(":") Then
                         Dim ipParts As String() = IP.Split(":"c)
                         IP = ipParts(0)
-                        PortREST = CInt(ipParts(1))
+                        Dim argPort As Integer
+                        If Integer.TryParse(ipParts(1), argPort) Then
+                            PortREST = argPort
+                        Else
+                            writeDebug("Invalid port in argument: " & ipParts(1) & vbNewLine)
+                        End If
                         TB_Port_REST.Text = CStr(PortREST)
                     End If
                     TB_IP.Text = IP
@@ -208,7 +219,7 @@ Partial Public Class frm_main
             End If
 
         Catch ex As Exception
-
+            writeDebug("Error reading command line: " & ex.Message & vbNewLine)
         End Try
 
         AddHandler TreeList1.PopupMenuShowing, AddressOf OnPopupMenuShowing

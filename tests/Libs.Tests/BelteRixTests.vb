@@ -9,7 +9,7 @@ Imports Xunit
 ' 140_BelteRix from its form, against the controller stand-in (stubs/LightingRest) on loopback.
 Public Class BelteRixTests
 
-    ' A certificate for the stand-in's HTTPS, made with openssl.
+    ' A certificate for the stand-in's HTTPS, made with openssl and trusted by this user (cert-sync).
     Private Shared Function Zertifikat() As X509Certificate2
         Dim dir As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
         Directory.CreateDirectory(dir)
@@ -20,6 +20,7 @@ Public Class BelteRixTests
                 p.StandardError.ReadToEnd()
                 p.WaitForExit()
             Next
+            Process.Start(New ProcessStartInfo("cert-sync", "--user c.pem") With {.WorkingDirectory = dir, .UseShellExecute = False}).WaitForExit()
             Return New X509Certificate2(File.ReadAllBytes(Path.Combine(dir, "s.pfx")), "x")
         Finally
             Directory.Delete(dir, True)
@@ -37,6 +38,10 @@ Public Class BelteRixTests
 
     <Fact>
     Public Sub Verbinden_scheitert_an_der_Lizenz_Scan_dahinter_baut_den_Baum()
+        ' The form takes only a certificate it trusts; the stand-in's is trusted during this test.
+        Dim vertraut As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), ".mono")
+        Directory.CreateDirectory(vertraut)
+        Dim vorher As String() = Directory.GetFiles(vertraut, "*", SearchOption.AllDirectories)
         Using server As New LightingRestServer(Zertifikat(), "abc")
             Dim raum As New Zone With {.Id = "2", .Name = "Raum 1", .Ebene = "ROOM", .Eltern = "1"}
             raum.Dienste.Add(New Dienst With {.Name = "Licht", .Typ = "DIMMABLE"})
@@ -52,7 +57,7 @@ Public Class BelteRixTests
             frm.Show()
             Try
                 Dim tree = CType(frm.Controls.Find("TreeList1", True)(0), TreeList)
-                frm.Controls.Find("TB_IP", True)(0).Text = "127.0.0.1"
+                frm.Controls.Find("TB_IP", True)(0).Text = "localhost"
                 frm.Controls.Find("TB_Port_REST", True)(0).Text = CStr(server.Port)
                 frm.Controls.Find("TB_Token", True)(0).Text = "abc"
                 CType(frm.Controls.Find("CB_completeScan", True)(0), CheckBox).Checked = True
@@ -82,6 +87,9 @@ Public Class BelteRixTests
                 Assert.Contains("GET /rest/v1/zones/2/devices/d1/services", server.Anfragen)
             Finally
                 frm.Close()
+                For Each f In Directory.GetFiles(vertraut, "*", SearchOption.AllDirectories).Except(vorher)
+                    File.Delete(f)
+                Next
             End Try
         End Using
     End Sub
