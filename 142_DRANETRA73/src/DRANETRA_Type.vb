@@ -218,6 +218,7 @@ Implements iDRANETRA_Type
 
             If SerialPort.IsOpen = False Then
                 iVKKInit(9) = 1007S
+                Exit Sub
             End If
 
             Fehlertoleranz = CType(iVKKInit(4) + 1, Short)
@@ -600,7 +601,9 @@ Implements iDRANETRA_Type
                 End If
 
             End If
-        Catch
+        Catch ex As Exception
+            If bAr IsNot Nothing AndAlso bAr.Length >= 6 AndAlso bAr(0) = Asc("S") AndAlso bAr(3) <> Asc("A") Then SchreibauftragUnterwegs = False
+            m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Error HoleDaten " & ex.Message, 0I, MyArray)
         End Try
 
     End Sub
@@ -626,6 +629,7 @@ Implements iDRANETRA_Type
             LeereBuffer()
 
         Catch ex As Exception
+            m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Error ResetPort " & ex.ToString, 0I, MyArray)
         End Try
     End Sub
 
