@@ -156,7 +156,7 @@ Public Class DRANETRA_Type
             If File.Exists(FileName) = True Then
                 Dim path As StreamReader = New StreamReader(FileName)
                 sSatz = "1"
-                While sSatz <> Nothing
+                While sSatz IsNot Nothing
                     sSatz = path.ReadLine
                     'kommentare löschen
                     If sSatz IsNot Nothing AndAlso sSatz.Trim.Length > 0 Then

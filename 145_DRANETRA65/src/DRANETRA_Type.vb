@@ -86,10 +86,11 @@ Public Class DRANETRA_Type
       If Not Path.EndsWith(IO.Path.DirectorySeparatorChar) Then Path = Path + IO.Path.DirectorySeparatorChar
       IniDatei = Path + "S7_ISO_ON_TCP.INI"
       If IO.File.Exists(IniDatei) Then
-        Dim filStream As New System.IO.StreamReader(IniDatei)
+        Using filStream As New System.IO.StreamReader(IniDatei)
         inhalt = "1"
-        While inhalt <> Nothing
+        While inhalt IsNot Nothing
           inhalt = filStream.ReadLine
+          Try
           'Commentar abschneiden.....
           If inhalt IsNot Nothing AndAlso inhalt.Trim.Length > 0 Then
             ' Text after // is ignored. A line must have the form group=..., where group indexes
@@ -156,15 +157,19 @@ Public Class DRANETRA_Type
               End If
             End If
           End If
+          Catch exZeile As Exception
+            If m_DRANETRA_Status IsNot Nothing Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "INI line not read: " & exZeile.Message, CShort(0), MyArray)
+          End Try
         End While
         filStream.Close()
+        End Using
 
       End If
 
       For lose = 0 To 255
-        ' Stations that already have a client are set back to 1, so the next job reconnects and
-        ' repeats both inits.
-        If SK(lose).Status <> 0 Then SK(lose).Status = 1
+        ' Stations that already have a client are closed and set back to 0, so the next job creates
+        ' a new client, reconnects and repeats both inits.
+        If SK(lose).Status <> 0 Then SK(lose).SK.Close() : SK(lose).Status = 0
       Next
 
     Catch ex As Exception
@@ -354,8 +359,7 @@ Public Class DRANETRA_Type
     Try
       Dim Lose As Short
 
-      ' Station 0 is not part of this loop.
-      For Lose = 1 To 255
+      For Lose = 0 To 255
         If SK(Lose).Status <> 0 Then
           SK(Lose).SK.Close()
         End If
@@ -645,7 +649,7 @@ Public Class DRANETRA_Type
             ' alOffset is a byte address, so it steps by twice the word count. alGr steps in words
             ' and indexes into MyArray.
             alOffset = gAuftrag.Offset + ((xFInde - 1) * maxAuftragsAnzahl) * 2
-            alGr = gAuftrag.Offset + ((xFInde - 1) * maxAuftragsAnzahl)
+            alGr = ((xFInde - 1) * maxAuftragsAnzahl)
             Anzahl = maxAuftragsAnzahl
             Auftragvorhanden = False
 
@@ -751,7 +755,7 @@ Public Class DRANETRA_Type
               End If
             End If
 
-            If Auftragvorhanden Then
+            If Auftragvorhanden And Not FehlerWahr Then
               FehlerWahr = False
               Stelle = 35
             Else
@@ -762,7 +766,7 @@ Public Class DRANETRA_Type
           'Rest
           If lAnzahlRest > 0 Then
             alOffset = gAuftrag.Offset + ((lAnzahlPLC) * maxAuftragsAnzahl) * 2
-            alGr = gAuftrag.Offset + ((lAnzahlPLC) * maxAuftragsAnzahl)
+            alGr = ((lAnzahlPLC) * maxAuftragsAnzahl)
             Select Case gAuftrag.Auftragstyp
               Case 2 'SET
                 InitLen = Leseauftrag(gAuftrag.Station, gAuftrag.Datenbereich, alOffset, lAnzahlRest, Stream_byte)
@@ -835,8 +839,6 @@ Public Class DRANETRA_Type
                   Exit Sub
                 End If
               End If
-              Stream_byte(12) = RefNR
-
               If CInt(Stream_byte(12)) = RefNR Then
                 'Richtige Antwort
                 Select Case gAuftrag.Auftragstyp
@@ -857,7 +859,7 @@ Public Class DRANETRA_Type
               End If
             End If
 
-            If Auftragvorhanden Then
+            If Auftragvorhanden And Not FehlerWahr Then
               FehlerWahr = False
               Stelle = 35
             Else
@@ -1098,6 +1100,7 @@ Public Class DRANETRA_Type
             Exit Sub
           ElseIf gAuftrag.Auftragstyp = 3 Then
             Stelle = 50
+            MyArray(25) = -1
             IsRunning = False
             Ergebnis = ""
             FehlerStation(gAuftrag.Station).Status = FehlerStation(gAuftrag.Station).Status Or 2
@@ -1118,9 +1121,10 @@ Public Class DRANETRA_Type
       FehlerStation(gAuftrag.Station).Status = FehlerStation(gAuftrag.Station).Status Or 2
       FehlerStation(gAuftrag.Station).Anzahl += 1
       If FehlerStation(gAuftrag.Station).Anzahl > 32000 Then FehlerStation(gAuftrag.Station).Anzahl = 0
-      m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "generell error [LAN??] " & Ergebnis, CShort(10000 + Stelle), MyArray)
+      m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "generell error [LAN??] " & ex.ToString(), CShort(10000 + Stelle), MyArray)
       ' After any exception the station drops to status 0, so the next job creates a new TcpClient
       ' and repeats connect and both inits.
+      If SK(gAuftrag.Station).SK IsNot Nothing Then SK(gAuftrag.Station).SK.Close()
       SK(gAuftrag.Station).Status = 0
       NotifyError()
       Exit Sub

@@ -49,6 +49,10 @@ Public Class DRANETRA_65_Tests
             Assert.Equal(&H1234, Laufzeit.Warte(6, 5, &H1234))
             Laufzeit.Auftrag(0, 3, 6, 6, 5, 20, 1, "", 0, 77)
             Assert.True(TreiberC.Bis(Function() g.Bereich(&H84, 5)(21) = 77))
+            ' A job over 110 words goes out in parts; its first word still lands on its own PV.
+            g.Bereich(&H84, 5)(2) = 1 : g.Bereich(&H84, 5)(3) = 2
+            Laufzeit.Auftrag(0, 2, 6, 60, 5, 2, 111, "", 0)
+            Assert.Equal(258, Laufzeit.Warte(6, 60, 258))
             Laufzeit.Beenden(0)
         End Using
     End Sub
