@@ -110,7 +110,7 @@ ByVal pSid As IntPtr) As Integer
 
     Friend Declare Sub FreeSid Lib "Advapi32.DLL" (ByVal pSid As IntPtr)
 
-    Friend Declare Function GetSidIdentifierAuthority Lib "Advapi32.DLL" (ByRef pSid As IntPtr) As IntPtr
+    Friend Declare Function GetSidIdentifierAuthority Lib "Advapi32.DLL" (ByVal pSid As IntPtr) As IntPtr
 
     Friend Declare Function ReleaseMutex Lib "kernel32" (ByVal hMutex As Integer) As Integer
 

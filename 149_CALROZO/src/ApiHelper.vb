@@ -89,7 +89,7 @@ Class ApiHelper
           ByVal nSubAuthority6 As Integer, ByVal nSubAuthority7 As Integer, _
           ByRef lpPSid As IntPtr) As Integer
     Friend Declare Function GetLengthSid Lib "Advapi32.DLL" ( _
-         ByRef pSid As IntPtr) As Integer
+         ByVal pSid As IntPtr) As Integer
     Friend Declare Function IsValidSid Lib "Advapi32.DLL" ( _
           ByVal pSid As IntPtr) As Integer
     ''' <summary>
@@ -111,8 +111,8 @@ Class ApiHelper
     Friend Declare Function CreateMutex Lib "kernel32" Alias "CreateMutexA" _
                 (ByRef lpMutexAttributes As SECURITY_ATTRIBUTES, _
                                 ByVal bInitialOwner As Integer, ByVal lpName As String) As Integer
-    Friend Declare Sub FreeSid Lib "Advapi32.DLL" (ByRef pSid As IntPtr)
-    Friend Declare Function GetSidIdentifierAuthority Lib "Advapi32.DLL" (ByRef pSid As System.IntPtr) As System.IntPtr
+    Friend Declare Sub FreeSid Lib "Advapi32.DLL" (ByVal pSid As IntPtr)
+    Friend Declare Function GetSidIdentifierAuthority Lib "Advapi32.DLL" (ByVal pSid As System.IntPtr) As System.IntPtr
     Friend Declare Function ReleaseMutex Lib "kernel32" (ByVal hMutex As Integer) As Integer
     Friend Declare Function OpenMutex Lib "kernel32" Alias "OpenMutexA" (ByVal dwDesiredAccess As Integer, ByVal bInheritHandle As Integer, ByVal lpName As String) As Integer
 
