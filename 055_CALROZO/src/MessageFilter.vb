@@ -2,7 +2,7 @@ Public Class MessageFilter
      Implements IMessageFilter
 
      Public Function PreFilterMessage(ByRef m As System.Windows.Forms.Message) As Boolean Implements IMessageFilter.PreFilterMessage
-          ' True discards every message, so no window receives any while registered.
-          Return True
+          ' False passes every message on, so windows receive them while registered.
+          Return False
      End Function
  End Class

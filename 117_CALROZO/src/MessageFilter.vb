@@ -6,6 +6,6 @@ Public Class MessageFilter
     ''' Runs for each queued message before dispatch; ByRef lets it change the message.
     ''' </summary>
     Public Function PreFilterMessage(ByRef m As Message) As Boolean Implements IMessageFilter.PreFilterMessage
-        Return True
+        Return False
     End Function
 End Class

@@ -3,8 +3,8 @@ Public Class MessageFilter
 
     Public Function PreFilterMessage(ByRef m As System.Windows.Forms.Message) As Boolean Implements System.Windows.Forms.IMessageFilter.PreFilterMessage
 
-        ' True marks every message handled, so none reaches any control.
-        Return True
+        ' False marks no message handled, so each reaches its control.
+        Return False
 
     End Function
 
