@@ -39,7 +39,7 @@ Module ModRegion
     ''' an 8-pixel radius. The shape is drawn with the pen and brush currently selected into hdc.
     ''' </summary>
     Declare Function WinCE_RoundRect Lib "coredll.dll" Alias "RoundRect" (ByVal hdc As IntPtr, ByVal nLeftRect As Integer, ByVal nTopRect As Integer, ByVal nRightRect As Integer, ByVal nBottomRect As Integer, ByVal nWidth As Integer, ByVal nHeight As Integer) As Integer
-    Declare Function Win32_RoundRect Lib "user32.dll" Alias "RoundRect" (ByVal hdc As IntPtr, ByVal nLeftRect As Integer, ByVal nTopRect As Integer, ByVal nRightRect As Integer, ByVal nBottomRect As Integer, ByVal nWidth As Integer, ByVal nHeight As Integer) As Integer
+    Declare Function Win32_RoundRect Lib "gdi32.dll" Alias "RoundRect" (ByVal hdc As IntPtr, ByVal nLeftRect As Integer, ByVal nTopRect As Integer, ByVal nRightRect As Integer, ByVal nBottomRect As Integer, ByVal nWidth As Integer, ByVal nHeight As Integer) As Integer
     Public Function RoundRect(ByVal hdc As IntPtr, ByVal nLeftRect As Integer, ByVal nTopRect As Integer, ByVal nRightRect As Integer, ByVal nBottomRect As Integer, ByVal nWidth As Integer, ByVal nHeight As Integer) As Integer
         Return 0
     End Function
