@@ -62,7 +62,7 @@ Module ModRegistry
 
     <DllImport("coredll.dll", EntryPoint:="RegCloseKey")> Private Function WinCe_RegCloseKey(ByVal hKey As IntPtr) As Integer
     End Function
-    <DllImport("Advapi.DLL", EntryPoint:="RegCloseKey")> Private Function Win32_RegCloseKey(ByVal hKey As IntPtr) As Integer
+    <DllImport("Advapi32.DLL", EntryPoint:="RegCloseKey")> Private Function Win32_RegCloseKey(ByVal hKey As IntPtr) As Integer
     End Function
 
     <DllImport("coredll.dll", EntryPoint:="RegCreateKeyEx")> Private Function WinCE_RegCreateKeyEx(ByVal hKey As IntPtr, ByVal lpSubKey As String, ByVal Reserved As Integer, ByVal lpClass As String, ByVal dwOptions As Integer, ByVal samDesired As Integer, ByVal lpSecurityAttributes As IntPtr, ByRef phkResult As IntPtr, ByRef lpdwDisposition As REGDISP) As Integer
@@ -89,14 +89,14 @@ Module ModRegistry
     ''' </summary>
     <DllImport("coredll.dll", EntryPoint:="RegQueryValueEx")> Private Function WinCE_RegQueryValueEx(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Res1 As Integer, ByRef lpType As REGTYPE, ByVal strData As System.Text.StringBuilder, ByRef lpcbData As Integer) As Integer
     End Function
-    <DllImport("Advapi.DLL", EntryPoint:="RegQueryValueEx")> Private Function Win32_RegQueryValueEx(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Res1 As Integer, ByRef lpType As REGTYPE, ByVal strData As System.Text.StringBuilder, ByRef lpcbData As Integer) As Integer
+    <DllImport("Advapi32.DLL", EntryPoint:="RegQueryValueEx")> Private Function Win32_RegQueryValueEx(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Res1 As Integer, ByRef lpType As REGTYPE, ByVal strData As System.Text.StringBuilder, ByRef lpcbData As Integer) As Integer
     End Function
     ''' <summary>
     ''' For REG_DWORD, pass lpcbData = 4.
     ''' </summary>
     <DllImport("coredll.dll", EntryPoint:="RegQueryValueEx")> Private Function WinCE_RegQueryValueEx(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Res1 As Integer, ByRef lpType As REGTYPE, ByRef piData As Integer, ByRef lpcbData As Integer) As Integer
     End Function
-    <DllImport("Advapi.DLL", EntryPoint:="RegQueryValueEx")> Private Function Win32_RegQueryValueEx(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Res1 As Integer, ByRef lpType As REGTYPE, ByRef piData As Integer, ByRef lpcbData As Integer) As Integer
+    <DllImport("Advapi32.DLL", EntryPoint:="RegQueryValueEx")> Private Function Win32_RegQueryValueEx(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Res1 As Integer, ByRef lpType As REGTYPE, ByRef piData As Integer, ByRef lpcbData As Integer) As Integer
     End Function
 
     <DllImport("coredll.dll", EntryPoint:="RegReplaceKey")> Private Function RegReplaceKey(ByVal hKey As IntPtr, ByVal lpSubKey As String, ByVal lpNewFile As String, ByVal lpOldFile As String) As Integer
@@ -111,7 +111,7 @@ Module ModRegistry
 
     <DllImport("coredll.dll", EntryPoint:="RegSetValueEx")> Private Function WinCe_RegSetValueEx(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Res1 As Integer, ByVal dwType As REGTYPE, ByRef lpData As IntPtr, ByVal cbData As Integer) As Integer
     End Function
-    <DllImport("Advapi.DLL", EntryPoint:="RegSetValueEx")> Private Function Win32_RegSetValueEx(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Res1 As Integer, ByVal dwType As REGTYPE, ByRef lpData As IntPtr, ByVal cbData As Integer) As Integer
+    <DllImport("Advapi32.DLL", EntryPoint:="RegSetValueEx")> Private Function Win32_RegSetValueEx(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Res1 As Integer, ByVal dwType As REGTYPE, ByRef lpData As IntPtr, ByVal cbData As Integer) As Integer
     End Function
 
     ''' <summary>
@@ -119,7 +119,7 @@ Module ModRegistry
     ''' </summary>
     <DllImport("coredll.dll", EntryPoint:="RegSetValueEx")> Private Function WinCe_RegSetValueEx(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Res1 As Integer, ByVal dwType As REGTYPE, ByRef piData As Integer, ByVal cbData As Integer) As Integer
     End Function
-    <DllImport("Advapi.DLL", EntryPoint:="RegSetValueEx")> Private Function Win32_RegSetValueEx(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Res1 As Integer, ByVal dwType As REGTYPE, ByRef piData As Integer, ByVal cbData As Integer) As Integer
+    <DllImport("Advapi32.DLL", EntryPoint:="RegSetValueEx")> Private Function Win32_RegSetValueEx(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Res1 As Integer, ByVal dwType As REGTYPE, ByRef piData As Integer, ByVal cbData As Integer) As Integer
     End Function
 
     ''' <summary>
@@ -128,7 +128,7 @@ Module ModRegistry
     ''' </summary>
     <DllImport("coredll.dll", EntryPoint:="RegSetValueEx")> Private Function WinCe_RegSetValueEx(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Res1 As Integer, ByVal dwType As REGTYPE, ByVal strData As String, ByVal cbData As Integer) As Integer
     End Function
-    <DllImport("Advapi.DLL", EntryPoint:="RegSetValueEx")> Private Function Win32_RegSetValueEx(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Res1 As Integer, ByVal dwType As REGTYPE, ByVal strData As String, ByVal cbData As Integer) As Integer
+    <DllImport("Advapi32.DLL", EntryPoint:="RegSetValueEx")> Private Function Win32_RegSetValueEx(ByVal hKey As IntPtr, ByVal lpValueName As String, ByVal Res1 As Integer, ByVal dwType As REGTYPE, ByVal strData As String, ByVal cbData As Integer) As Integer
     End Function
 
     ''' <summary>
