@@ -85,6 +85,7 @@ Public Class cFB
     Dim UnEqWwert As Integer
     Dim ImpLaeuft As Boolean = False
     Dim SpeichAusgWert As Integer
+    Dim SpeichGleich As Integer = -1
     Dim StartTime As DateTime
     Dim MilliSeconds_offset As Integer
     Dim Categories() As String = {"none", "logic", "data_management", "math_functions", "converter", "impulse_signal_gen", "management_ratios", "timer", "controlling", "handling_input_ass"}
@@ -308,8 +309,8 @@ Public Class cFB
                 If Gleich = True Then
 
                     ' With a hold time set, outputs are only rewritten when the stored output
-                    ' value changes. With StepT 0 they are written on every call.
-                    If SpeichAusgWert <> EqWwert Or StepT = 0 Then
+                    ' value or the result changes. With StepT 0 they are written on every call.
+                    If SpeichAusgWert <> EqWwert Or SpeichGleich <> 1 Or StepT = 0 Then
                         ' Anzahl 1 marks a bit link. The EQ and UnEq bits are always written as
                         ' opposites.
                         If m_Out(1).Anzahl = 1 Then 'Bit ausgang EQ
@@ -324,6 +325,7 @@ Public Class cFB
                             VDF.WriteInt(m_Out(3).GR, m_Out(3).PV, EqWwert, 0)
                         End If
                         SpeichAusgWert = EqWwert
+                        SpeichGleich = 1
                         ' StepT is taken as milliseconds. While the hold runs the scan is skipped
                         ' and the last Gleich stands.
                         If StepT > 0 Then
@@ -336,7 +338,7 @@ Public Class cFB
                         If ImpLaeuft = False Then Helper = True
                     End If
                 Else
-                    If SpeichAusgWert <> UnEqWwert Or StepT = 0 Then
+                    If SpeichAusgWert <> UnEqWwert Or SpeichGleich <> 0 Or StepT = 0 Then
                         If m_Out(1).Anzahl = 1 Then 'Bit ausgang EQ
                             VDF.WriteBitB(m_Out(1).GR, m_Out(1).PV, m_Out(1).Offset, 1, 0, 0)
                         End If
@@ -348,6 +350,7 @@ Public Class cFB
                             VDF.WriteInt(m_Out(3).GR, m_Out(3).PV, UnEqWwert, 0)
                         End If
                         SpeichAusgWert = UnEqWwert
+                        SpeichGleich = 0
                         Helper = True
 
                     End If
@@ -367,11 +370,11 @@ Public Class cFB
                     Dim lo As Object
                     lo = UnEqWwert
                     If m_Out(1).Anzahl = 1 Then 'Bit ausgang EQ
-                        VDF.WriteBitB(m_Out(1).GR, m_Out(1).PV, m_Out(1).Offset, 1, 1, 0)
+                        VDF.WriteBitB(m_Out(1).GR, m_Out(1).PV, m_Out(1).Offset, 1, 0, 0)
                     End If
 
                     If m_Out(2).Anzahl = 1 Then 'Bit ausgang invers UnEq
-                        VDF.WriteBitB(m_Out(2).GR, m_Out(2).PV, m_Out(2).Offset, 1, 0, 0)
+                        VDF.WriteBitB(m_Out(2).GR, m_Out(2).PV, m_Out(2).Offset, 1, 1, 0)
                     End If
 
                     If m_Out(3).Anzahl > 15 Then 'Value Ausgang

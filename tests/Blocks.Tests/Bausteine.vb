@@ -456,6 +456,10 @@ Public Class Bausteine
         cScriptVdf.WriteInt(1, 2, 7)
         Lauf()
         Assert.Equal({0, 1}, {Bit(2, 0, 0), Bit(2, 0, 1)})
+        ' With a hold time all equal 0s, as the cleared group has them, are shown too.
+        Lade("Compare_INT_Block.FB", {P(0, 1, 0), P(1, 1, 3), P(6, 0, 0, 0, 0, "30000")}, {P(0, 2, 0, 0, 1), P(1, 2, 0, 1, 1)})
+        Lauf()
+        Assert.Equal({1, 0}, {Bit(2, 0, 0), Bit(2, 0, 1)})
     End Sub
 
     <Fact>
