@@ -146,8 +146,8 @@ Public Class cFB
             If Me.FB_Paused = -1 Then Exit Function
             ' Both conversion directions are configured. The in-place mode below only runs when
             ' each input shares its address with the opposite output. If all four are set but the
-            ' addresses differ, neither conversion runs.
-            If m_IN(1).Anzahl > 0 And m_IN(2).Anzahl > 0 And m_Out(1).Anzahl > 0 And m_Out(2).Anzahl > 0 Then
+            ' addresses differ, the separate-address path below runs.
+            If (m_IN(1).Anzahl > 0 And m_IN(2).Anzahl > 0 And m_Out(1).Anzahl > 0 And m_Out(2).Anzahl > 0) AndAlso (m_IN(1).GR = m_Out(2).GR AndAlso m_IN(1).PV = m_Out(2).PV AndAlso m_IN(2).GR = m_Out(1).GR AndAlso m_IN(2).PV = m_Out(1).PV) Then
                 ' The HEX text input is also the HEX output, and the DEC input is also the DEC
                 ' output. Each direction overwrites the other's source, so the last values are
                 ' remembered to tell which side the user changed.

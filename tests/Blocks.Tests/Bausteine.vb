@@ -708,7 +708,7 @@ Public Class Bausteine
     End Sub
 
     <Fact>
-    Public Sub B153_HEX_DEC_InBeideRichtungen_GetrennteAdressenNicht()
+    Public Sub B153_HEX_DEC_InBeideRichtungen_AuchGetrennteAdressen()
         Lade("HEX_DEC.FB", {P(0, 1, 0, 0, 32), P(1, 1, 5)}, {P(0, 1, 5), P(1, 1, 0, 0, 32)})
         cScriptVdf.WriteASCII(1, 0, "1F4")
         Lauf()
@@ -719,7 +719,7 @@ Public Class Bausteine
         Lade("HEX_DEC.FB", {P(0, 1, 0, 0, 32), P(1, 1, 5)}, {P(0, 2, 0), P(1, 2, 5, 0, 32)})
         cScriptVdf.WriteASCII(1, 0, "1F4")
         Lauf()
-        Assert.Equal(0, cScriptVdf.ReadInt(2, 0))
+        Assert.Equal(500, cScriptVdf.ReadInt(2, 0))
     End Sub
 
     <Fact>
