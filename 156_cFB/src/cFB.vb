@@ -35,6 +35,7 @@ Public Class cFB
 
     Private m_min As Integer
     Private m_max As Integer
+    Private Shared ReadOnly s_Rand As New Random
 
     Dim strMessageboxtext As String = ""
 
@@ -154,7 +155,7 @@ Public Class cFB
     Public Function FB_Execute() As Integer Implements FB_Interfaces.Lannetec.IFB.FB_Execute
         Try
             If FB_Paused = -1 Then Exit Try
-            Dim Rand As New Random
+            Dim Rand As Random = s_Rand
             Dim index As Integer
             Dim min As Integer
             Dim max As Integer
@@ -190,10 +191,16 @@ Public Class cFB
                 Exit Try
             End If
 
-            ' Random.Next excludes its upper bound, so min 1 and max 6 yield 1 to 5 and max itself
-            ' is never written. If min is greater than max, Next throws and the Catch below
+            ' The exclusive upper bound of Random.Next is raised by one, so min 1 and max 6 yield
+            ' 1 to 6. If min is greater than max, Next throws and the Catch below
             ' records the exception without writing the output.
-            pvInteger = Rand.Next(min, max)
+            SyncLock Rand
+                If max < Integer.MaxValue Then
+                    pvInteger = Rand.Next(min, max + 1)
+                Else
+                    pvInteger = CInt(min + Math.Floor(Rand.NextDouble() * (CDbl(max) - min + 1)))
+                End If
+            End SyncLock
 
             index = 1
             ' Output slot 1 is written only when its Anzahl is above 15. Otherwise the random

@@ -282,10 +282,13 @@ Public Class Bausteine
     Public Sub B156_Random_INT_ImBereich_GleicheGrenzenLassenDenAusgang()
         Lade("Random_INT.FB", {P(0, 1, 0), P(1, 1, 1)}, {P(0, 2, 0)})
         cScriptVdf.WriteInt(1, 0, 10) : cScriptVdf.WriteInt(1, 1, 20)
-        For i As Integer = 1 To 20
+        Dim hoechster As Integer = 0
+        For i As Integer = 1 To 200
             Lauf()
-            Assert.InRange(cScriptVdf.ReadInt(2, 0), 10, 19)
+            Assert.InRange(cScriptVdf.ReadInt(2, 0), 10, 20)
+            hoechster = Math.Max(hoechster, cScriptVdf.ReadInt(2, 0))
         Next
+        Assert.Equal(20, hoechster)
         cScriptVdf.WriteInt(2, 0, -5) : cScriptVdf.WriteInt(1, 1, 10)
         Lauf()
         Assert.Equal(-5, cScriptVdf.ReadInt(2, 0))
