@@ -14,6 +14,13 @@ Partial Public Class Form1
 
     Private Sub Form1_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
 
+        If DebugModeDRANETRA AndAlso DRANETRA_Protokoll AndAlso TextBox2.Text.Length > 0 Then
+            Using mw As New IO.StreamWriter("C:\\Temp\RENSALIA_Log_" + Date.Now.Day.ToString() + "_" + Date.Now.Hour.ToString() + ".txt", True, System.Text.Encoding.UTF8)
+                mw.WriteLine(TextBox2.Text)
+            End Using
+            TextBox2.Text = ""
+        End If
+
         BeendenFlag = True
         mb1.Disconnect()
 
