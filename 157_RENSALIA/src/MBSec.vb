@@ -84,12 +84,14 @@ Public Class MBSec
         Try
             'Disconnect ISOM 
             ISOM.Disconnect()
-            ' If ISOM.Disconnect throws or ISOM is Nothing, the timer keeps running and
-            ' connectDone stays True.
+            ' If ISOM.Disconnect throws or ISOM is Nothing, the timer and connectDone are reset
+            ' in the Catch block.
             Me.Timer1.Enabled = False      'Timer beenden 
             connectDone = False            'Verbindung ist beendet 
         Catch ex As Exception
             'keine Exc. Ausgabe, wenn die Verbindung beendet ist bzw. verlohren wird !
+            If Me.Timer1 IsNot Nothing Then Me.Timer1.Enabled = False
+            connectDone = False
         End Try
 
     End Sub
@@ -227,13 +229,13 @@ Public Class MBSec
             If anzahl > 3 Then
                 ' id is a string here, so id + anzahl - 1 parses it as a number, and a non-numeric
                 ' id throws and is logged as error 5. Example: id "1001" with anzahl 6 gives
-                ' "1001-1006". With anzahl 3 or less only the one id is requested, which fills
+                ' "1001-1002". With anzahl 3 or less only the one id is requested, which fills
                 ' exactly one three-word block.
-                id = id & "-" & (id + anzahl - 1).ToString()              'ID updaten
+                id = id & "-" & (id + anzahl \ 3 - 1).ToString()              'ID updaten
             End If
 
             Dim encoded As String
-            ' The whole filter is URL-encoded. Example: "(id=LIST(1001-1006))" before encoding.
+            ' The whole filter is URL-encoded. Example: "(id=LIST(1001-1002))" before encoding.
             encoded = HttpUtility.UrlEncode(String.Format(IsomParameterNew, id))
             Dim uri As String = IsomUriPartitionState + encoded
 
