@@ -168,9 +168,11 @@ Public Class DRANETRA_Type
                 Me.MyArray(i) = iVKKDat(i)
             Next
 
-            GoForGold()
-
-            Me.BinNochDran = False
+            Try
+                GoForGold()
+            Finally
+                Me.BinNochDran = False
+            End Try
         End If
     End Sub
 
@@ -249,7 +251,10 @@ Public Class DRANETRA_Type
                 Dim id As Short = gAuftrag.Offset
                 ' The value to write comes from element 30 of the job data copied in DRANETRA_Auftrag.
                 Dim value As Short = MyArray(30)
-                WriteRegister(id, value)
+                If Not WriteRegister(id, value) And Not errorFlag Then
+                    errorCode = If(mode = 0, 120, 220)
+                    errorFlag = True
+                End If
 
                 If Not errorFlag Then
                     m_DRANETRA_Status.DRANETRA_AuftragFertig(m_KanalNR, m_AuftragNR, MyArray)
@@ -268,9 +273,9 @@ Public Class DRANETRA_Type
     Private Sub ConnectViaEthernet(ByVal IP As String, ByVal Port As Integer)
         Try
             ' ggf. altes Socket schließen
-            If ConnectionDone And mode = 0 Then
+            If TCPClient IsNot Nothing And mode = 0 Then
                 Try
-                    Stream.Close()
+                    If Stream IsNot Nothing Then Stream.Close()
                     TCPClient.Close()
                 Catch
                     ' wayne interessiert's!
@@ -419,7 +424,7 @@ Public Class DRANETRA_Type
                         Dim counter As Integer = 0
                         While numberOfBytesRead = 0
                             System.Threading.Thread.Sleep(500)
-                            COMPort.BaseStream.Read(myReadBuffer, 0, 1024)
+                            numberOfBytesRead = COMPort.BaseStream.Read(myReadBuffer, 0, 1024)
                             counter = counter + 1
                             If counter > 3 Then
                                 Exit While
@@ -556,7 +561,7 @@ Public Class DRANETRA_Type
                     Dim counter As Integer = 0
                     While numberOfBytesRead = 0
                         System.Threading.Thread.Sleep(500)
-                        COMPort.BaseStream.Read(myReadBuffer, 0, 1024)
+                        numberOfBytesRead = COMPort.BaseStream.Read(myReadBuffer, 0, 1024)
                         counter = counter + 1
                         If counter > 3 Then
                             Exit While
@@ -616,12 +621,14 @@ Public Class DRANETRA_Type
                 Try
                     ' POLL: compare
                     Dim currentValue As Short = ReadRegister(registerID)
-                    ' When the device already holds the value, no write is sent, but a response is
-                    ' still read below.
+                    ' When the device already holds the value, no write is sent and no response is
+                    ' awaited.
                     If currentValue <> value Then
                         ' send
                         Dim byteToSend As Byte() = WriteRegisterMsg(value)
                         Stream.Write(byteToSend, 0, byteToSend.Length)
+                    Else
+                        Return True
                     End If
                     ' read
                     Dim counter As Integer = 0
@@ -643,8 +650,8 @@ Public Class DRANETRA_Type
                         Dim newValue As Short
 
                         Dim value2 As Byte() = New Byte(2) {}
-                        value2(0) = CByte("&H" & (myStringReadBuffer.Substring(0, 2)))
-                        value2(1) = CByte("&H" & (myStringReadBuffer.Substring(2, 2)))
+                        value2(1) = CByte("&H" & (myStringReadBuffer.Substring(0, 2)))
+                        value2(0) = CByte("&H" & (myStringReadBuffer.Substring(2, 2)))
 
                         newValue = BitConverter.ToInt16(value2, 0)
 
@@ -669,6 +676,8 @@ Public Class DRANETRA_Type
                         ' send
                         Dim byteToSend As Byte() = WriteRegisterMsg(value)
                         COMPort.BaseStream.Write(byteToSend, 0, byteToSend.Length)
+                    Else
+                        Return True
                     End If
                     ' read
                     System.Threading.Thread.Sleep(500)
@@ -679,7 +688,7 @@ Public Class DRANETRA_Type
                     Dim counter As Integer = 0
                     While numberOfBytesRead = 0
                         System.Threading.Thread.Sleep(500)
-                        COMPort.BaseStream.Read(myReadBuffer, numberOfBytesRead, 1024)
+                        numberOfBytesRead = COMPort.BaseStream.Read(myReadBuffer, numberOfBytesRead, 1024)
                         counter = counter + 1
                         If counter > 3 Then
                             Exit While
@@ -697,8 +706,8 @@ Public Class DRANETRA_Type
                     Dim newValue As Short
 
                     Dim value2 As Byte() = New Byte(2) {}
-                    value2(0) = CByte("&H" & (myStringReadBuffer.Substring(0, 2)))
-                    value2(1) = CByte("&H" & (myStringReadBuffer.Substring(2, 2)))
+                    value2(1) = CByte("&H" & (myStringReadBuffer.Substring(0, 2)))
+                    value2(0) = CByte("&H" & (myStringReadBuffer.Substring(2, 2)))
 
                     newValue = BitConverter.ToInt16(value2, 0)
 

@@ -55,6 +55,10 @@ Public Class DRANETRA_96_Tests
             Assert.Equal(4711, Laufzeit.Warte(6, 11, 4711))
             Laufzeit.Auftrag(0, 3, 6, 12, 0, &H1B, 1, "", 1, -5)
             Assert.True(TreiberC.Bis(Function() g.Register.ContainsKey(&H1B) AndAlso g.Register(&H1B) = -5))
+            ' Writing the value the register already holds sends nothing and waits for no answer.
+            Dim w As New Threading.Thread(Sub() Laufzeit.Auftrag(0, 3, 6, 12, 0, &H1B, 1, "", 1, -5))
+            w.IsBackground = True : w.Start()
+            Assert.True(w.Join(10000))
             Laufzeit.Beenden(0)
         End Using
     End Sub
