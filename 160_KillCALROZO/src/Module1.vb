@@ -179,6 +179,7 @@ Module Module1
 
                             If phandle.ToInt32 Then
                                 TerminateProcess(phandle, IntPtr.Zero)
+                                CloseHandle(phandle)
                             End If
 
                         End If
@@ -232,6 +233,10 @@ Module Module1
     <DllImportAttribute("CoreDll.dll")> _
     Public Function TerminateProcess(ByVal processIdOrHandle As IntPtr, _
                                     ByVal exitCode As IntPtr) As Integer
+    End Function
+
+    <DllImport("coredll.dll")> _
+    Private Function CloseHandle(ByVal hObject As IntPtr) As Integer
     End Function
 
     <DllImport("toolhelp.dll", EntryPoint:="Process32Next")> _
