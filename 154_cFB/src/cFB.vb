@@ -157,17 +157,16 @@ Public Class cFB
                                 OutWertSpeicher(Inx) = AktAusgWert
                                 ' gleicht Änderungen ab, nicht ankommende Änderungen im Feld misachten
                             Else
-                                ' Reverse conversion runs only for modes 1 and 2; for other modes
-                                ' the input goes to the output unchanged. Example: 70 °F gives (70
+                                ' The memory holds the input as entered, in the unit of the
+                                ' forward conversion above, so a later input change is taken.
+                                OutWertSpeicher(Inx) = AktEingWert
+                                ' Reverse conversion as the forward one above: Kelvin for mode 2,
+                                ' Fahrenheit for every mode but 0. Example: 70 °F gives (70
                                 ' - 32) * 5 / 9 = 21.11, which rounds to 21. On the next cycle the
                                 ' forward conversion of 21 is 69.8, i.e. 70.
-                                If Modus = 1 Then AktEingWert = CShort((AktEingWert - 32) * 5 / 9) ' Fahrenheit, deshalb Scale etwas anders als bei °C
+                                If Modus <> 0 And Modus <> 2 Then AktEingWert = CShort((AktEingWert - 32) * 5 / 9) ' Fahrenheit, deshalb Scale etwas anders als bei °C
                                 If Modus = 2 Then AktEingWert = CShort((AktEingWert - 273.15)) ' kelvin
                                 vdf.WriteInt(m_Out(Inx).GR, m_Out(Inx).PV, AktEingWert, 0)
-                                ' The memory now holds the Celsius value. In modes 1 and 2 the
-                                ' next cycle therefore sees a difference and writes the rounded
-                                ' forward conversion back to the input.
-                                OutWertSpeicher(Inx) = AktEingWert
                             End If
                         End If
                     End If

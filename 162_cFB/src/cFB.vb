@@ -201,13 +201,13 @@ Public Class cFB
                             VDF.WriteReal(m_IN(Inx).GR, m_IN(Inx).PV, AktAusgWert, 0)
                             OutWertSpeicher(Inx) = AktAusgWert
                         Else
-                            ' Example for mode 2: an input of 3 gives 3 * 304.8 = 914.4 mm. Modes
-                            ' 0 and values above 3 are written unscaled.
-                            If Modus = 1 Then AktEingWert = AktEingWert * 25.4
+                            OutWertSpeicher(Inx) = AktEingWert
+                            ' Example for mode 2: an input of 3 gives 3 * 304.8 = 914.4 mm. Mode
+                            ' 0 is written unscaled.
+                            If Modus <> 0 And Modus <> 2 And Modus <> 3 Then AktEingWert = AktEingWert * 25.4
                             If Modus = 2 Then AktEingWert = AktEingWert * 304.8
                             If Modus = 3 Then AktEingWert = AktEingWert * 914.4
                             VDF.WriteReal(m_Out(Inx).GR, m_Out(Inx).PV, AktEingWert, 0)
-                            OutWertSpeicher(Inx) = AktEingWert
                         End If
                     End If
                 End If

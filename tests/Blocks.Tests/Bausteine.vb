@@ -245,6 +245,9 @@ Public Class Bausteine
         cScriptVdf.WriteReal(1, 2, 2.0F)
         Lauf()
         Assert.Equal(50.8F, cScriptVdf.ReadReal(2, 2), 3)
+        cScriptVdf.WriteReal(1, 2, 3.0F)
+        Lauf()
+        Assert.Equal(76.2F, cScriptVdf.ReadReal(2, 2), 3)
     End Sub
 
     <Fact>
