@@ -167,7 +167,7 @@ Public Class cFB
                     If ON_Status = 1 Then
                         OFF_Status = 0
                         AUTO_Status = 0
-                        If m_Out(1).Anzahl > 1 Then ' Der erste Ausgang ist immer "result"
+                        If m_Out(i).Anzahl > 1 Then ' Der erste Ausgang ist immer "result"
                             VDF.WriteBitB(m_Out(i).GR, m_Out(i).PV, m_Out(i).Offset, 1, 0, 0)
                             VDF.WriteBitB(m_Out(i).GR, m_Out(i).PV, m_Out(i).Offset + 1, 1, 0, 0)
                         End If
@@ -178,7 +178,7 @@ Public Class cFB
                         ' OFF writes 1 to the first result bit and 0 to the second. It then clears
                         ' the OFF and AUTO command bits.
                         If OFF_Status = 1 Then
-                            If m_Out(1).Anzahl > 1 Then ' Der erste Ausgang ist immer "result"
+                            If m_Out(i).Anzahl > 1 Then ' Der erste Ausgang ist immer "result"
                                 VDF.WriteBitB(m_Out(i).GR, m_Out(i).PV, m_Out(i).Offset, 1, 1, 0)
                                 VDF.WriteBitB(m_Out(i).GR, m_Out(i).PV, m_Out(i).Offset + 1, 1, 0, 0)
                             End If
@@ -192,7 +192,7 @@ Public Class cFB
                         ' a channel with only AUTO set ends with result bits 0 and 1 and all
                         ' command bits at 0.
                         If AUTO_Status = 1 Then
-                            If m_Out(1).Anzahl > 1 Then ' Der erste Ausgang ist immer "result"
+                            If m_Out(i).Anzahl > 1 Then ' Der erste Ausgang ist immer "result"
                                 VDF.WriteBitB(m_Out(i).GR, m_Out(i).PV, m_Out(i).Offset, 1, 0, 0)
                                 VDF.WriteBitB(m_Out(i).GR, m_Out(i).PV, m_Out(i).Offset + 1, 1, 1, 0)
                             End If

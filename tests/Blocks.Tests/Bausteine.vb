@@ -366,6 +366,10 @@ Public Class Bausteine
         Assert.Equal(2, cScriptVdf.ReadInt(2, 0))
         Bit(1, 0, 0, 1) : Lauf()
         Assert.Equal({0, 0}, {cScriptVdf.ReadInt(2, 0), cScriptVdf.ReadInt(1, 0)})
+        ' The last channel (NR 15) with its own output while the first output is not linked.
+        Lade("OOA_Multi_Switch.FB", {P(0, 1, 0, 0, 3), P(15, 1, 1, 0, 3)}, {P(15, 2, 1, 0, 2)})
+        Bit(1, 1, 1, 1) : Lauf()
+        Assert.Equal(1, cScriptVdf.ReadInt(2, 1))
     End Sub
 
     <Fact>
