@@ -131,6 +131,7 @@ Public Class DRANETRA_Type
                 Exit Sub
             End If
         Catch
+            iVKKInit(9) = 1007
         End Try
     End Sub
 
@@ -239,8 +240,10 @@ Public Class DRANETRA_Type
 
                     ' The buffer is cleared before every send so that bytes from an earlier
                     ' attempt are not parsed as the new reply.
-                    bAnzahl = 0
-                    LeereBuffer()
+                    SyncLock bBuffer
+                        bAnzahl = 0
+                        LeereBuffer()
+                    End SyncLock
                     Seriell_Output(inString)
                     Dim TimingSekunde As Integer = Now.Second
                     Dim Splitsec As Integer = 0
@@ -300,6 +303,7 @@ Public Class DRANETRA_Type
                                         mutex = False
                                         Exit Sub
                                     Else
+                                        LeseString = ""
                                         For i = 1 To bAnzahl
                                             LeseString = LeseString & Chr(bBuffer(CInt(i - 1)))
                                         Next
