@@ -114,10 +114,11 @@ Public Class cFB
             m_Out(i) = Out_P(i)
         Next
         If m_IN(1).Konstante IsNot Nothing AndAlso m_IN(1).Konstante.Length > 0 Then
-            ' This value is not clamped. A constant of "5" leaves VorhWert at 5; the first execute
-            ' clamps it to 1, sees a difference and writes all outputs once. A non-numeric
+            ' This value is clamped to a bit as in FB_Execute, so a constant of "5" seeds 1. A non-numeric
             ' constant throws out of FB_Init, since nothing here catches it.
             VorhWert = CInt(m_IN(1).Konstante)
+            If VorhWert < 0 Then VorhWert = 0
+            If VorhWert > 1 Then VorhWert = 1
         Else
             ' With neither a constant nor a single-bit input, VorhWert keeps its previous value,
             ' which is 0 after construction.
