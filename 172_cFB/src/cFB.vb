@@ -265,8 +265,8 @@ Public Class cFB
                 If z_Arraylength > z_Arraylength2 Then SES = -12
             Else
                 ' A count must not exceed either array length, otherwise -13. The start indices
-                ' take no part in this check.
-                If (Anzahl > z_Arraylength) Or (Anzahl > z_Arraylength2) Then SES = -13
+                ' are added to the count in this check.
+                If (sourceStart + Anzahl > z_Arraylength) Or (destinationStart + Anzahl > z_Arraylength2) Then SES = -13
             End If
 
             ' On error only the code is written to the first output. Exit Function leaves the
