@@ -514,7 +514,7 @@ Module Mod_DRANETRA
 
     Sub Bearbeiten()
         Dim iLeben As Integer = Now.Second
-        Dim MyStatusInt16(1024 * 2 - 1) As Int16 'Status-Block
+        Dim MyStatusInt16(1024 - 1) As Int16 'Status-Block
         Dim MyJob_Read(1024 * 2 - 1) As Int16     'Jobanforderungs-Block
         Dim MyJob_Write(1024 * 2 - 1) As Int16        'Jobausgabe-Block
         Dim bStatusInt16Changed As Boolean = False

@@ -595,7 +595,7 @@ Module Mod_DRANETRA
         ' Status words used: 1 string-info request from CALROZO, 3 number of pending callback entries,
         ' 4 end request, 5 text direction flag, 6 DRANETRA life counter, 7 CALROZO life counter, 9 error
         ' code. Words 512..767 hold text from CALROZO and words 768..1023 hold text to CALROZO.
-        Dim p(2047) As Int16       'Statusinformationen
+        Dim p(1023) As Int16       'Statusinformationen
         Dim Job(2047) As Int16     'Jobinformationen
         Dim Telegramm(2047) As Int16 'Zwischenspeicher zum Vergleich
         Dim Status As String

@@ -317,7 +317,7 @@ Module Mod_DRANETRA
 
     Public Sub Bearbeiten()
         Dim LastSecond As Integer = Second(Now)
-        Dim SMStatusArray(2047) As Short ' Diese Struktur besteht immer aus dem Kanal und dem Status ( Start = 1 Arbeiten = 2 Ende = 4 )
+        Dim SMStatusArray(1023) As Short ' Diese Struktur besteht immer aus dem Kanal und dem Status ( Start = 1 Arbeiten = 2 Ende = 4 )
         Dim SMJobArray_R(2047) As Short
 
         StartSM()

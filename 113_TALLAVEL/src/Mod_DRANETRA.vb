@@ -796,7 +796,7 @@ Module Mod_DRANETRA
         Dim Antwort As Boolean 'wenn TRUE dann Antwort vorhanden
 
         Ticks = Second(Now)
-        Dim DRANETRA_Status(2047) As Short
+        Dim DRANETRA_Status(1023) As Short
         Dim CALROZO_Status(2047) As Short
 
         StartSM()
@@ -1003,8 +1003,8 @@ Module Mod_DRANETRA
                         ' The telegram is copied to the CB area before the status write below
                         ' makes the CallBack count visible, so the control system never sees a new
                         ' count together with the previous batch. The lock is held from the first
-                        ' read until Clear, so an entry added by another thread cannot be cleared
-                        ' without being sent.
+                        ' read until the sent entries are removed, so an entry added by another
+                        ' thread cannot be removed without being sent.
                         ModSharedMemory.CopyToMemory(MemoryMap_DRANETRA_CB, CB_MasterTelegramm, 0, CB_MasterTelegramm.Length)    'Kopieren nach unten in den Shared Memory
                     End If
                 End If
@@ -1304,9 +1304,8 @@ Module Mod_DRANETRA
                                         ' Each word gives two characters, high byte first, with
                                         ' zero bytes turned into spaces, and the bytes are decoded
                                         ' with the system ANSI code page. If 40 + Anzahl exceeds
-                                        ' the 300 telegram words, the conversion returns Nothing
-                                        ' and GetString throws. The outer handler then logs EX1
-                                        ' without writing a reply.
+                                        ' the 300 telegram words, the conversion returns an empty
+                                        ' array and the data is treated as too short.
                                         Dim tmpStr As String = Text.Encoding.Default.GetString(Int16ArrayToByteArray(iVKKDat, 40, gAuftrag.Anzahl))
 
                                         If tmpStr.Length > 50 Then
@@ -1323,10 +1322,9 @@ Module Mod_DRANETRA
                                             Dim R2 As String = tmpStr.Substring(50, 1).Trim
                                             listvalues.Add(R2)
                                             ' The fields are cut at fixed character positions.
-                                            ' MATNR at 108..125 needs at least 126 characters; a
-                                            ' shorter string throws in Substring and ends in EX1
-                                            ' with no reply written.
-                                            Dim MATNR As String = tmpStr.Substring(108, 18).Trim
+                                            ' MATNR at 108..125 is taken as far as the data
+                                            ' reaches; shorter data gives an empty or cut MATNR.
+                                            Dim MATNR As String = Mid(tmpStr, 109, 18).Trim
                                             listvalues.Add(MATNR)
 
                                             DEBUG_Infos = "W: ZWMIDENT: LGNUM " & LGNUM & " LENUM " & LENUM & " letyp " & letyp & " pack " & pack & " R1 " & R1 & " R2 " & R2 & " MATNr " & MATNR & vbCrLf & DEBUG_Infos
@@ -1374,9 +1372,7 @@ Module Mod_DRANETRA
                                         Dim listvalues As New List(Of String)
                                         Dim tmpStr As String = Text.Encoding.Default.GetString(Int16ArrayToByteArray(iVKKDat, 40, gAuftrag.Anzahl))
 
-                                        ' MATNR at 44..61 needs at least 62 characters; a shorter
-                                        ' string throws in Substring and ends in EX1 with no reply
-                                        ' written.
+                                        ' MATNR at 44..61 is taken as far as the data reaches.
                                         If tmpStr.Length > 43 Then
                                             Dim LGNUM As String = tmpStr.Substring(0, 3).Trim
                                             listvalues.Add(LGNUM)
@@ -1384,7 +1380,7 @@ Module Mod_DRANETRA
                                             listvalues.Add(LENUM)
                                             Dim pack As String = tmpStr.Substring(24, 20).Trim
                                             listvalues.Add(pack)
-                                            Dim MATNR As String = tmpStr.Substring(44, 18).Trim
+                                            Dim MATNR As String = Mid(tmpStr, 45, 18).Trim
                                             listvalues.Add(MATNR)
 
 
@@ -1527,10 +1523,9 @@ Module Mod_DRANETRA
                                             listvalues.Add(tapos)
                                             Dim nlenr As String = tmpStr.Substring(20, 1).Trim
                                             listvalues.Add(nlenr)
-                                            ' rfenr at 22..101 needs at least 102 characters; a
-                                            ' shorter string throws in Substring and ends in EX1
-                                            ' with no reply written.
-                                            Dim rfenr As String = tmpStr.Substring(22, 80).Trim
+                                            ' rfenr at 22..101 is taken as far as the data
+                                            ' reaches.
+                                            Dim rfenr As String = Mid(tmpStr, 23, 80).Trim
                                             listvalues.Add(rfenr)
 
 
@@ -1671,9 +1666,8 @@ Module Mod_DRANETRA
 
     Private Function Int16ArrayToByteArray(int16Array() As Short, Optional startindex As Integer = 0, Optional Anzahl As Integer = 300) As Byte()
         Try
-            ' The result holds (Anzahl + startindex) * 2 + 1 bytes. Only the first Anzahl * 2 are
-            ' filled; the rest stay 0.
-            Dim byteArray(((Anzahl + startindex) * 2)) As Byte
+            ' The result holds Anzahl * 2 bytes, all of them filled.
+            Dim byteArray((Anzahl * 2) - 1) As Byte
 
             For i As Integer = startindex To Anzahl + startindex - 1
                 Dim tmpByte() As Byte = BitConverter.GetBytes(int16Array(i))
@@ -1689,7 +1683,7 @@ Module Mod_DRANETRA
         Catch ex As Exception
             resString = "EX2: " & ex.ToString & vbCrLf & resString
         End Try
-        Return Nothing
+        Return New Byte() {}
     End Function
 
     ''' <summary>
@@ -1809,6 +1803,7 @@ Module Mod_DRANETRA
             End While
 
         Catch ex As Exception
+            resString = "EX4.1: " & ex.ToString & vbCrLf & resString
         End Try
 
         ' Also runs when opening failed. ServerConnected goes False only after closing, and the

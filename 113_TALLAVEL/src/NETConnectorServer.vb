@@ -144,6 +144,7 @@ Partial Public Class NETConnectorServer
             ' No rethrow. The server may be left partly built, and callers must check
             ' ErrorFlagServer.
             ErrorFlagServer = True
+            resString = "EX4.2: " & ex.ToString & vbCrLf & resString
         End Try
     End Sub
 
