@@ -426,7 +426,7 @@ Public Module Mod_DRANETRA
 
     Public Sub Bearbeiten()
         Dim Ereignissekunde As Integer = Second(Now)
-        Dim sm_Inhalt(2047), sm_Inhalt2(2047), sm_Init_Inhalt(2047) As Int16
+        Dim sm_Inhalt(1023), sm_Inhalt2(2047), sm_Init_Inhalt(2047) As Int16
         Dim StatusChanged As Boolean
         DriverInit = True
         StartSM()
@@ -816,8 +816,7 @@ Public Module Mod_DRANETRA
                     ZeilenNR = 2
                     ' The topic format is port, user and password separated by Chr(255). All three
                     ' parts must be present, otherwise sUser and sPW stay empty. In that case the
-                    ' earlier user and password fields are kept, but StartServer still receives
-                    ' the empty strings.
+                    ' earlier user and password fields are kept and passed to StartServer.
                     If InStr(1, sTopicName, Chr(255), CompareMethod.Binary) > 0 Then
                         ZeilenNR = 2
                         Dim sArray() As String = Split(sTopicName, Chr(255))
@@ -850,7 +849,7 @@ Public Module Mod_DRANETRA
                     ZeilenNR = 8
                     Debug_infos = mFlexC.FilePath & vbCrLf & Debug_infos
                     ZeilenNR = 9
-                    mFlexC.StartServer(Port, sUser, sPW)
+                    mFlexC.StartServer(Port, If(user, sUser), If(PW, sPW))
                     ZeilenNR = 10
                     ' Clearing DriverInit means later jobs skip the connection setup and lets the
                     ' main loop start its timed polling. If StartServer throws, DriverInit stays
@@ -1152,7 +1151,7 @@ Public Module Mod_DRANETRA
 
         ' This is reached only for job types other than 2 and 3, or after the Catch. No reply is
         ' written, so the host sees no answer for such a job.
-        resString = "kein copy to memory: " & gAuftrag.AuftragNR & " " & gAuftrag.Auftragstyp & " " & gAuftrag.GlobalName
+        resString = "kein copy to memory: " & gAuftrag.AuftragNR & " " & gAuftrag.Auftragstyp & " " & gAuftrag.GlobalName & vbCrLf & resString
 
     End Sub
 
@@ -1244,7 +1243,9 @@ Public Module Mod_DRANETRA
                             If Not myKey.VariablenTyp = VDF_VarTypen.VDF_ARRAY_OF_INTEGER Then
                                 myKey.Wert(0) = 0
                                 Create_CB_Array(myKey.GR, myKey.PV, 0, 1, New Int16() {0})
-                                AreaDict(Reply.AREA_ID) = myKey
+                                SyncLock AreaDict
+                                    AreaDict(Reply.AREA_ID) = myKey
+                                End SyncLock
                             End If
                         End If
                     Case 3502, 3506 'Area Disarmed
@@ -1253,7 +1254,9 @@ Public Module Mod_DRANETRA
                             If Not myKey.VariablenTyp = VDF_VarTypen.VDF_ARRAY_OF_INTEGER Then
                                 myKey.Wert(0) = 1
                                 Create_CB_Array(myKey.GR, myKey.PV, 0, 1, New Int16() {1})
-                                AreaDict(Reply.AREA_ID) = myKey
+                                SyncLock AreaDict
+                                    AreaDict(Reply.AREA_ID) = myKey
+                                End SyncLock
                             End If
                         End If
                     Case 3503, 3507 'Area Partial
@@ -1262,7 +1265,9 @@ Public Module Mod_DRANETRA
                             If Not myKey.VariablenTyp = VDF_VarTypen.VDF_ARRAY_OF_INTEGER Then
                                 myKey.Wert(0) = 2
                                 Create_CB_Array(myKey.GR, myKey.PV, 0, 1, New Int16() {2})
-                                AreaDict(Reply.AREA_ID) = myKey
+                                SyncLock AreaDict
+                                    AreaDict(Reply.AREA_ID) = myKey
+                                End SyncLock
                             End If
                         End If
                     Case 3504, 3508 'Area Armed
@@ -1271,7 +1276,9 @@ Public Module Mod_DRANETRA
                             If Not myKey.VariablenTyp = VDF_VarTypen.VDF_ARRAY_OF_INTEGER Then
                                 myKey.Wert(0) = 3
                                 Create_CB_Array(myKey.GR, myKey.PV, 0, 1, New Int16() {3})
-                                AreaDict(Reply.AREA_ID) = myKey
+                                SyncLock AreaDict
+                                    AreaDict(Reply.AREA_ID) = myKey
+                                End SyncLock
                             End If
                         End If
                     ' This code sets every mapped scalar area to 0 at once, and 3521 below sets
@@ -1702,7 +1709,9 @@ Public Module Mod_DRANETRA
                                 ' the same 0 to 3 scale as the area events.
                                 myKey.Wert(0) = CShort(stat)
                                 Create_CB_Array(myKey.GR, myKey.PV, 0, 1, New Int16() {CShort(stat)})
-                                AreaDict(ID) = myKey
+                                SyncLock AreaDict
+                                    AreaDict(ID) = myKey
+                                End SyncLock
                             End If
                         End If
                     Catch ex As Exception
@@ -1715,7 +1724,7 @@ Public Module Mod_DRANETRA
 
     Private Sub HandelReplyGroup(ByVal Reply As REPLYGETZONESTATUS)
 
-        If Not Reply Is Nothing Then
+        If Not Reply Is Nothing AndAlso Not Reply.ZONE_STATUS Is Nothing Then
             For Each aStatus As ZONESTATUS In Reply.ZONE_STATUS
                 Try
                     Dim Groupname As String = aStatus.ZONENAME
@@ -1747,7 +1756,7 @@ Public Module Mod_DRANETRA
 
     Private Sub HandelReplyMG(ByVal Reply As REPLYGETMGSTATUS)
 
-        If Not Reply Is Nothing Then
+        If Not Reply Is Nothing AndAlso Not Reply.MG_STATUS Is Nothing Then
             For Each aStatus As MGSTATUS In Reply.MG_STATUS
                 Try
                     Dim MGname As String = aStatus.MGNAME
@@ -1772,7 +1781,7 @@ Public Module Mod_DRANETRA
     End Sub
     Private Sub HandelReplyDoor(ByVal Reply As REPLYGETDOORSTATUS)
 
-        If Not Reply Is Nothing Then
+        If Not Reply Is Nothing AndAlso Not Reply.DOOR_STATUS Is Nothing Then
             For Each aStatus As DOORSTATUS In Reply.DOOR_STATUS
                 Try
                     Dim doorid As Integer = aStatus.DOORID
