@@ -297,6 +297,7 @@ Public Class cFB
             InitMilliSeconds()
 
             Dim ret As DateTime = DateTime.Now
+            ret = ret.AddTicks(-(ret.Ticks Mod TimeSpan.TicksPerSecond))
             ret = ret.AddMilliseconds(Milliseconds)
 
             GetNow = ret
