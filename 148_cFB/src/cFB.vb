@@ -161,10 +161,8 @@ Public Class cFB
                    i = 1
                    If m_IN(i).Anzahl > 0 Then
                        If VDF.ReadBitB(m_IN(i).GR, m_IN(i).PV, m_IN(i).Offset, 1) = 1 Then
-                           ' HilfsBit is set before the time is read. If the CInt or the field
-                           ' read below throws, the catch keeps it True with StartTime = now, so
-                           ' the block still runs and fires on the next call.
-                           HilfsBit = True
+                           ' HilfsBit is set only after the time is read. If the CInt or the field
+                           ' read below throws, the timer stays unarmed.
                            StartTime = GetNow()
                            Dim Zeit As Integer
                            i = 2
@@ -187,6 +185,7 @@ Public Class cFB
                            ' From here StartTime holds the deadline, not the start. Example:
                            ' start seen at 10:00:00.000 with Zeit 1500 gives 10:00:01.500.
                            StartTime = StartTime.AddMilliseconds(Zeit)
+                           HilfsBit = True
                        End If
                    End If
                Else
