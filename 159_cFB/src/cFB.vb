@@ -218,7 +218,7 @@ Public Class cFB
                     ' the input is 0.0.
                     If Not m_In_Backup(i) = tempIn Then
                         ' Errors are dropped per pair, so one failing pair does not stop the
-                        ' others.
+                        ' others. A failed copy resets the backups, so it is tried again.
                         Try
                             ' While the hold time from the last copy is running, an input change
                             ' is not taken. Its backup stays as it was, so the change is picked up
@@ -241,6 +241,8 @@ Public Class cFB
                                 End If
                             End If
                         Catch ex As Exception
+                            m_In_Backup(i) = tempOut
+                            m_Out_Backup(i) = tempOut
                         End Try
                     Else
                         ' Same steps as the input side with the roles swapped. This branch is
@@ -258,6 +260,8 @@ Public Class cFB
                                     End If
                                 End If
                             Catch ex As Exception
+                                m_In_Backup(i) = tempIn
+                                m_Out_Backup(i) = tempIn
                             End Try
                         End If
                     End If
@@ -644,7 +648,7 @@ MyExit:
     ''' <summary>
     ''' Runs only once. It busy-waits until the seconds of Now roll over, which takes up to about
     ''' one second. TickCount mod 1000 at that moment is taken as the offset of the second boundary.
-    ''' The result is made positive because TickCount turns negative after it wraps.
+    ''' A negative result is shifted by 1000 because TickCount turns negative after it wraps.
     ''' </summary>
     Private Sub InitMilliSeconds()
         If MilliSeconds_initialized = True Then
