@@ -198,10 +198,9 @@ Public Class cFB
 			Dim jetzt As Date = Now
 			Dim aktuellZeit As New Date(jetzt.Year, jetzt.Month, jetzt.Day, jetzt.Hour, jetzt.Minute, jetzt.Second)
 			Dim uhrzeit As TimeSpan = aktuellZeit - startDatum
-			' Assigning the Double to an Integer rounds to the nearest whole number, with
-			' halves going to even, so the value can run ahead of full minutes. For example,
-			' 2021-01-01 00:01:40 gives 1.67 and writes 2.
-			ein_Minuten = uhrzeit.TotalMinutes
+			' The Double is cut down to whole elapsed minutes. For example,
+			' 2021-01-01 00:01:40 gives 1.67 and writes 1.
+			ein_Minuten = CInt(Floor(uhrzeit.TotalMinutes))
 			
 			' Trigger Bit ----------------------------------------------------------------------------------------------------------------
 			Call VDF.WriteDint(m_Out(1).GR, m_Out(1).PV, ein_Minuten, 1)
@@ -225,9 +224,8 @@ Public Class cFB
 			' Maximale Minuten Wert erreicht? Trigger und reset des counters
 			i = indexMinuten
 			
-			' first moves forward only when the minute difference equals the interval exactly;
-			' a larger difference leaves first and the trigger bit as they are.
-			If myDIFFDT = i Then
+			' first moves forward once the minute difference reaches or exceeds the interval.
+			If myDIFFDT >= i Then
 				first = init
 				' Minute erreicht -> trigger
 				If Not triggerBit Then
@@ -258,6 +256,7 @@ Public Class cFB
 			Call VDF.WriteInt(m_Out(6).GR, m_Out(6).PV, 999, 0)
 			Call VDF.WriteInt(m_Out(7).GR, m_Out(7).PV, 999, 0)
 		Catch ex As Exception
+			p_ErrorString = ex.Message
 		End Try
 	End Function
 	
