@@ -442,7 +442,7 @@ Public Class cFB
                     End If
 
                 End If
-                Seku_Speicher = Second(Now)
+                Seku_Speicher = AktSeku
             End If
 
             If update Then
