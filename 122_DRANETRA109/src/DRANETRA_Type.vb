@@ -99,14 +99,14 @@ Partial Public Class DRANETRA_Type
                 Exit Sub
             End If
 
-            SerialPort.PortName = "COM" & iVKKInit(1).ToString()
-
             ' An already open port is closed and given 500 ms before it is reconfigured and
             ' reopened.
             If SerialPort.IsOpen Then
                 SerialPort.Close()
                 Sleep(500)
             End If
+
+            SerialPort.PortName = "COM" & iVKKInit(1).ToString()
 
             SerialPort.BaudRate = 38400
             SerialPort.Parity = IO.Ports.Parity.None
@@ -117,7 +117,10 @@ Partial Public Class DRANETRA_Type
             SerialPort.ReadBufferSize = 5 * 128
             SerialPort.DiscardNull = False
             iVKKInit(9) = 0 ' reset error conditions
-            SerialPort.Open()
+            Try
+                SerialPort.Open()
+            Catch
+            End Try
 
             If SerialPort.IsOpen = False Then
                 iVKKInit(9) = 1007 'Port could not be opened
@@ -272,10 +275,16 @@ Partial Public Class DRANETRA_Type
     Public Sub DRANETRA_Beenden(ByRef iVKKInit() As Short) Implements Schnittstellen.iDRANETRA_Type.DRANETRA_Beenden
         'Gestartet von Client
         Try
-            ' Only the TCP objects are closed here; initDone is cleared so that the next
-            ' request connects again.
+            ' The TCP objects and the serial port are closed here; initDone is cleared so that
+            ' the next request connects again. A failing stream does not keep the client or the
+            ' port open.
             If Stream IsNot Nothing Then Stream.Close()
+        Catch
+        End Try
+        Try
             If TCPClient IsNot Nothing Then TCPClient.Close()
+            RemoveHandler SerialPort.DataReceived, AddressOf SeriellDataReceived
+            If SerialPort.IsOpen Then SerialPort.Close()
 
         Catch threadEx As System.Threading.ThreadAbortException
         Catch ex As Exception
