@@ -76,6 +76,7 @@ Public Class DRANETRA_Type
     Dim Verbindungshandle As Integer
 
     Public Buffer As String 'Empfangsbuffer
+    Private ReadOnly BufferLock As New Object
 
     Public ReadOnly Property DRANETRA_Version() As String Implements Schnittstellen.iDRANETRA_Type.DRANETRA_Version
         Get
@@ -171,8 +172,6 @@ Public Class DRANETRA_Type
                 Me.SerialPort.Settings.StopBits = OpenNETCF.IO.Serial.StopBits.one
             End If
 
-            Me.SerialPort.Settings.BaudRate = BaudRates.CBR_9600
-
             Me.SerialPort.InputLen = 0
             ' With InputLen 0 each read takes all waiting bytes, and a threshold of 1 raises the
             ' receive event as soon as one byte arrives.
@@ -201,7 +200,7 @@ Public Class DRANETRA_Type
             If Me.SerialPort.IsOpen Then iVKKInit(9) = 0
 
         Catch
-
+            iVKKInit(9) = 1007
         End Try
 
     End Sub
@@ -343,9 +342,11 @@ Public Class DRANETRA_Type
                 If gAuftrag.Datenbereich = 0 Then
                     ' The area 0 request holds two commands, so the first reply line is dropped
                     ' and a second line is awaited.
-                    If InStr(1, Buffer, vbCrLf) > 0 Then
-                        Buffer = Right(Buffer, Len(Buffer) - InStr(1, Buffer, vbCrLf))
-                    End If
+                    SyncLock BufferLock
+                        If InStr(1, Buffer, vbCrLf) > 0 Then
+                            Buffer = Right(Buffer, Len(Buffer) - InStr(1, Buffer, vbCrLf))
+                        End If
+                    End SyncLock
 
                     ' In event mode the second line arrives by itself, so no further wait is
                     ' started here.
@@ -357,9 +358,11 @@ Public Class DRANETRA_Type
 
                 ' Only the first line is kept, so trailing lines or a partial second reply are not
                 ' parsed.
-                If InStr(1, Buffer, vbCrLf) > 0 Then  '20080207
-                    Buffer = Left(Buffer, InStr(1, Buffer, vbCrLf) - 1)
-                End If
+                SyncLock BufferLock
+                    If InStr(1, Buffer, vbCrLf) > 0 Then  '20080207
+                        Buffer = Left(Buffer, InStr(1, Buffer, vbCrLf) - 1)
+                    End If
+                End SyncLock
 
                 Select Case gAuftrag.Auftragstyp
 
@@ -372,10 +375,12 @@ Public Class DRANETRA_Type
                             MyArray(13) = gAuftrag.GR
                             MyArray(14) = gAuftrag.PV
 
-                            Buffer = Buffer.Trim
+                            SyncLock BufferLock
+                                Buffer = Buffer.Trim
 
-                            ' An all-blank reply becomes "0" so CLng does not throw.
-                            If Buffer.Length = 0 Then Buffer = "0"
+                                ' An all-blank reply becomes "0" so CLng does not throw.
+                                If Buffer.Length = 0 Then Buffer = "0"
+                            End SyncLock
 
                             Select Case gAuftrag.Datenbereich
                                 Case 0, 5, 10       'Komplette SK-Kofi
@@ -394,7 +399,9 @@ Public Class DRANETRA_Type
                                     ' Pads or cuts the reply to exactly Anzahl*2 characters and
                                     ' packs each pair into one word, first character as the high
                                     ' byte. Example: "AB" gives &H4142 = 16706.
-                                    Buffer = Left(Buffer & Space(gAuftrag.Anzahl * 2), gAuftrag.Anzahl * 2)
+                                    SyncLock BufferLock
+                                        Buffer = Left(Buffer & Space(gAuftrag.Anzahl * 2), gAuftrag.Anzahl * 2)
+                                    End SyncLock
 
                                     Dim s As Integer
                                     Dim sa(Buffer.Length) As Char
@@ -513,15 +520,17 @@ Public Class DRANETRA_Type
             m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "comport not open", 10000, MyArray)
             Exit Sub
         Else
-            Dim x() As Byte
-            ReDim x(Me.SerialPort.InBufferCount - 1)
+            SyncLock BufferLock
+                Dim x() As Byte
+                ReDim x(Me.SerialPort.InBufferCount - 1)
 
-            x = Me.SerialPort.Input
+                x = Me.SerialPort.Input
 
-            If x.Length > 0 Then Buffer = Buffer & System.Text.Encoding.Default.GetString(x, 0, x.Length)
-            ' Whatever is already waiting is read and thrown away, so a stale reply cannot be
-            ' taken as the answer to the command about to be sent.
-            Buffer = ""
+                If x.Length > 0 Then Buffer = Buffer & System.Text.Encoding.Default.GetString(x, 0, x.Length)
+                ' Whatever is already waiting is read and thrown away, so a stale reply cannot be
+                ' taken as the answer to the command about to be sent.
+                Buffer = ""
+            End SyncLock
         End If
     End Sub
 
@@ -615,12 +624,14 @@ Public Sub Seriell_Output(ByRef Instring As String)
             Exit Sub
         End If
 
-        Dim b() As Byte
-        ReDim b(Me.SerialPort.InBufferCount - 1)
+        SyncLock BufferLock
+            Dim b() As Byte
+            ReDim b(Me.SerialPort.InBufferCount - 1)
 
-        b = Me.SerialPort.Input
+            b = Me.SerialPort.Input
 
-        If b.Length > 0 Then Buffer = Buffer & System.Text.Encoding.Default.GetString(b, 0, b.Length)
+            If b.Length > 0 Then Buffer = Buffer & System.Text.Encoding.Default.GetString(b, 0, b.Length)
+        End SyncLock
 
     End Sub
 
@@ -750,7 +761,7 @@ Fehler:
                 ls1 = Right("0000" & Hex(data1), 4)
                 ls2 = Right("0000" & Hex(data2), 4)
                 sWrite = "&h" & ls2 & ls1
-                l = CType(sWrite, Long)
+                l = BitConverter.ToInt32(BitConverter.GetBytes(CType(sWrite, Long)), 0)
 
                 sWrite = "TAV" & Trim(Str(l)) & ";"    'Input Temperature Offset: TAV<n>
 

@@ -32,8 +32,11 @@ Public Class DRANETRA_28_Tests
             Laufzeit.Auftrag(0, 2, 5, 17, 1, 0, 2, "", 1)
             Assert.Equal(250, Laufzeit.Warte(5, 17, 250))
             Laufzeit.Auftrag(0, 3, 5, 17, 1, 0, 2, "", 1, 300)
+            ' A negative temperature offset (area 5, low word first) goes out signed.
+            Laufzeit.Auftrag(0, 3, 5, 18, 5, 0, 2, "", 1, -5, -1)
             Laufzeit.Beenden(0)
         End Using
         Assert.Equal(300L, g.Werte("ASS"))
+        Assert.Equal(-5L, g.Werte("TAV"))
     End Sub
 End Class
