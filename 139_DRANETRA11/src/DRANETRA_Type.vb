@@ -165,6 +165,8 @@ Public Class DRANETRA_Type
 
 
         Catch
+            iVKKInit(0) = 0
+            iVKKInit(9) = 1000
         End Try
 
 
@@ -483,6 +485,7 @@ RepeatSendeAuftrag:
                         SerialPort.Output = RepeatPuff
 
                         ReDim Response(RecvTelegrammLength)
+                        Laeufer2 = 0
 
                         For Laeufer1 = 0 To RecvTelegrammLength - 1
                             Response(Laeufer2) = bBuffer(Laeufer1)
@@ -496,14 +499,15 @@ RepeatSendeAuftrag:
 
                         Dim mBCC As Byte
 
-                        mBCC = Response(0)
+                        mBCC = bBuffer(0)
 
-                        For LaeuferBCC = 1 To UProtokoll - 2
-                            mBCC = mBCC Xor Response(LaeuferBCC)
+                        For LaeuferBCC = 1 To RecvTelegrammLength - 2
+                            mBCC = mBCC Xor bBuffer(LaeuferBCC)
 
                         Next
 
-                        If (mBCC <> Response(UProtokoll - 1)) Then
+                        If (mBCC <> bBuffer(RecvTelegrammLength - 1)) Then
+                            GoTo RepeatNAK
                         End If
 
                         '''''''''''''''''''''''''''''''''''' empfangene Daten überprüfen
@@ -524,7 +528,7 @@ RepeatSendeAuftrag:
 
                                 g = 0
                                 Dim pString As String = "<- "
-                                For Laeufer = 4 To UProtokoll - 3 Step 2
+                                For Laeufer = 4 To UProtokoll - 5 Step 2
                                     If 30 + g > UBound(MyArray) Then Exit For
                                     MyArray(30 + g) = B2I(Response(Laeufer), Response(Laeufer + 1))
 
@@ -668,7 +672,7 @@ RepeatSendeAuftrag:
 
         i = i + 1
         If iS7Modus = 1 Then
-            If gAuftrag.Offset > 2 Then
+            If gAuftrag.Offset >= 2 Then
                 Data(i) = CByte(gAuftrag.Offset / 2)
             Else
                 Data(i) = 0

@@ -62,11 +62,17 @@ Public Class DRANETRA_11_Tests
     Public Sub LiestUndSchreibtDatenbaustein()
         Dim g As New R3964Geraet
         g.Worte(10 * 256 + 4) = 4112
+        g.Worte(10 * 256 + 1) = 16
         Using New TcpGeraet(AddressOf g.Antwort, 3)
             Laufzeit.Kanal(0, 11)
             Laufzeit.Auftrag(0, 2, 5, 15, 10, 4, 1, "", 1)
             Assert.Equal(4112, Laufzeit.Warte(5, 15, 4112))
             Laufzeit.Auftrag(0, 3, 5, 16, 10, 6, 1, "", 1, 1234)
+            Laufzeit.Beenden(0)
+            ' S7 mode (word 7 = 1) halves the byte offset: offset 2 is data word 1 (16, a DLE doubled on the line).
+            TreiberC.KanalMitWort7(0, 11, 1)
+            Laufzeit.Auftrag(0, 2, 5, 31, 10, 2, 1, "", 1)
+            Assert.Equal(16, Laufzeit.Warte(5, 31, 16))
             Laufzeit.Beenden(0)
         End Using
         Assert.Equal(1234S, g.Worte(10 * 256 + 6))
