@@ -377,9 +377,9 @@ Partial Public Class DRANETRA_Type
         Try
             If m_Modus Then
                 ' Offene Sockets schließen 
-                For ik As Int16 = 1 To 255
-                    ' Only sockets whose SK_Status is non-zero are closed, and index 0 is never
-                    ' touched. Errors are swallowed so that shutdown always returns.
+                For ik As Int16 = 0 To 255
+                    ' Only sockets whose SK_Status is non-zero are closed. Errors are swallowed so
+                    ' that shutdown always returns.
                     If SK_Status(ik) Then SK(ik).Close()
                 Next ik
 

@@ -144,6 +144,7 @@ Public Class DRANETRA_Type
             If si.Length > 0 Then
                 m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Try examine " & IniFileName, 0S, MyArray)
                 sr = New StreamReader(IniFileName)
+                Try
                 sLine = "1"
                 Do While sr.EndOfStream = False
                     sLine = sr.ReadLine
@@ -218,7 +219,9 @@ Public Class DRANETRA_Type
                         m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, sVar & ": Station " & lIx.ToString & " " & LinkToStationName & " UNIT_ID=" & UNIT_ID.ToString, 0S, MyArray)
                     End If
                 Loop
-                sr.Close()
+                Finally
+                    sr.Close()
+                End Try
             End If
         End If
     End Sub
@@ -388,8 +391,11 @@ Public Class DRANETRA_Type
     Sub DRANETRA_Beenden(ByRef iVKKInit() As Short) Implements Schnittstellen.iDRANETRA_Type.DRANETRA_Beenden
         Try
             Dim i As Short
-            For i = 1 To 255
-                If SK_Status(i) Then SK(i).Close()
+            For i = 0 To 255
+                Try
+                    If SK_Status(i) Then SK(i).Close()
+                Catch ex As Exception
+                End Try
             Next
         Catch ex As Exception
         End Try
@@ -561,6 +567,12 @@ StartVorgang:
                                 m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "close as existing connection ", -2S, MyArray)
                             End If
                             SK(gAuftrag.Station).Close()
+                            SK(gAuftrag.Station) = New System.Net.Sockets.TcpClient()
+                            SK(gAuftrag.Station).NoDelay = True
+                            If Environment.OSVersion.Platform <> PlatformID.WinCE Then
+                                SK(gAuftrag.Station).ReceiveTimeout = 1000
+                                SK(gAuftrag.Station).SendTimeout = 1000
+                            End If
                         End If
                     Catch ex As Exception
                     End Try
@@ -1399,7 +1411,7 @@ LoopWiederholung:
                     Daten(10) = 0
                     Daten(11) = 1
                     Daten(12) = anzahl2
-                    Return 12 + 1
+                    Return 12
                 Case 2
                     Daten(10) = 0
                     Daten(11) = 8
@@ -1432,7 +1444,7 @@ LoopWiederholung:
             m_DRANETRA_Status.DRANETRA_AuftragFertig(m_KanalNR, m_AuftragNR, dMyArray)
         End If
 
-        If FehlerStation(gAuftrag.Station).Counter_active = True Then
+        If FehlerStation(Station).Counter_active = True Then
             dMyArray(13) = FehlerStation(Station).GR_Counter
             dMyArray(14) = FehlerStation(Station).PV_counter
             dMyArray(30) = FehlerStation(Station).Anzahl
@@ -1523,6 +1535,8 @@ LoopWiederholung:
             Return (True)
         Catch ex As Exception
             MsgBox("allgemein=" & ex.ToString)
+        Finally
+            If pingSocket IsNot Nothing Then pingSocket.Close()
         End Try
 
     End Function

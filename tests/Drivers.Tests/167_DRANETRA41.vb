@@ -66,6 +66,13 @@ Public Class DRANETRA_41_Tests
             Assert.Equal(4711, Laufzeit.Warte(6, 1, 4711))
             Laufzeit.Auftrag(0, 3, 6, 2, 6, 200, 1, "", 0, 77)
             Assert.True(TreiberC.Bis(Function() g.Register(200) = 77))
+            ' A bool goes out as one coil (function 5, a 12-byte telegram), and the next job is understood.
+            VDF(6, 61).VariablenTyp = 1
+            Laufzeit.Auftrag(0, 3, 6, 61, 0, 5, 1, "", 0, 1)
+            Assert.True(TreiberC.Bis(Function() g.Spulen(5)))
+            g.Register(101) = 815
+            Laufzeit.Auftrag(0, 2, 6, 62, 6, 101, 1, "", 0)
+            Assert.Equal(815, Laufzeit.Warte(6, 62, 815))
             Laufzeit.Beenden(0)
         End Using
     End Sub
