@@ -1139,6 +1139,10 @@ Partial Public Class DBReportPro
 
             Me.Invoke(ef)
         Catch
+            ' Without a window handle (the field is being disposed) the call cannot run: the flags
+            ' are cleared here, or CancelLoading would wait for them forever.
+            pr_cancelLoading = False
+            pr_loading = False
         End Try
     End Sub
 
@@ -1157,6 +1161,10 @@ Partial Public Class DBReportPro
 
             Me.Invoke(ef)
         Catch
+            ' Without a window handle (the field is being disposed) the call cannot run: the flags
+            ' are cleared here, or CancelLoading would wait for them forever.
+            pr_cancelLoading = False
+            pr_loading = False
         End Try
     End Sub
 
