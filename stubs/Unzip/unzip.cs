@@ -1,5 +1,5 @@
 // Stand-in for unzip.exe, the Windows Info-ZIP program that the editor starts from its own folder to
-// import a project (032 frmMain.4.cs: unzip "archive.zip" -d "folder"): Debian's unzip (package
+// import a project (032 frmMain.ProjektImport.cs: unzip "archive.zip" -d "folder"): Debian's unzip (package
 // unzip) does the work, its output passed through.
 using System;
 using System.Collections.Generic;
