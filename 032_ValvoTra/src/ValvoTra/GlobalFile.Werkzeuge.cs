@@ -77,7 +77,7 @@ namespace ValvoTra
 		}
 
 		// Web-Zugang des Projekts in WebRemote.xml (Projektordner) unter den Namen, die die Laufzeit
-		// liest (modGlobal.6: Schalter als 1/0); Sprache, Bilder und Startbild liest nur der Editor.
+		// liest (ModGlobal.Server: Schalter als 1/0); Sprache, Bilder und Startbild liest nur der Editor.
 		public static void saveWebRemoteSettings()
 		{
 			WebRemoteSettings w = glbProject.webRemoteSettings;
