@@ -1,5 +1,5 @@
 ''' <summary>
-''' Werte von VDF-Variablen (SCRIPTHOST.8: Array_Save/Array_Load).
+''' Werte von VDF-Variablen (SCRIPTHost.CVDF.StringArray: Array_Save/Array_Load).
 ''' </summary>
 Public Module ModVar
     ''' <summary>
