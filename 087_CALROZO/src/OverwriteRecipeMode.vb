@@ -1,5 +1,5 @@
 ''' <summary>
-''' Verhalten beim Überschreiben eines Rezepts; Feldwert 0 = Yes, 2 = No, sonst Ask (frmRuntime.15).
+''' Verhalten beim Überschreiben eines Rezepts; Feldwert 0 = Yes, 2 = No, sonst Ask (frmRuntime.Widgets).
 ''' </summary>
 Public Enum OverwriteRecipeMode
     Yes

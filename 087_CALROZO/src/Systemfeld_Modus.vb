@@ -1,5 +1,5 @@
 ''' <summary>
-''' Art des Systemfelds (Feldwert EinFeld, frmRuntime.5).
+''' Art des Systemfelds (Feldwert EinFeld, frmRuntime.Systemfeld).
 ''' </summary>
 Public Enum Systemfeld_Modus
     DateTime

@@ -1,5 +1,5 @@
 ' Stand-in for mstat.exe, the outside alarm-statistics program that the runtime's Meldestatistik
-' field starts (087 frmRuntime.7.vb OnMeldestatistik: "<path>" /DOTNET /P=<project file> /S=1); the
+' field starts (087 frmRuntime.Aktualisieren.vb OnMeldestatistik: "<path>" /DOTNET /P=<project file> /S=1); the
 ' program itself is not to be had. It reads the project's alarm archive, the day files *.MEL in the
 ' alarm folder of the project file (bytes 1639-1698; an empty or relative folder lies in the project
 ' folder, as the runtime takes it), counts each alarm's arrivals and their time with the runtime's own
