@@ -159,39 +159,39 @@ Public Class cFB
                 delay = m_VDF.ReadInt(m_IN(3).GR, m_IN(3).PV) * 100
             End If
             If Not m_IN(4).Konstante Is Nothing AndAlso m_IN(4).Konstante.Length > 0 Then
-                sendfolder = CType(m_IN(4).Konstante, String).Trim
+                sendfolder = m_IN(4).Konstante.Trim
             Else
                 sendfolder = m_VDF.ReadArrayItemASCII(m_IN(4).GR, m_IN(4).PV, 0, CInt(m_IN(4).Anzahl / 8)).Trim
             End If
             If Not m_IN(5).Konstante Is Nothing AndAlso m_IN(5).Konstante.Length > 0 Then
-                donefolder = CType(m_IN(5).Konstante, String).Trim
+                donefolder = m_IN(5).Konstante.Trim
             Else
                 donefolder = m_VDF.ReadArrayItemASCII(m_IN(5).GR, m_IN(5).PV, 0, CInt(m_IN(5).Anzahl / 8)).Trim
             End If
             If Not m_IN(6).Konstante Is Nothing AndAlso m_IN(6).Konstante.Length > 0 Then
-                sender = CType(m_IN(6).Konstante, String).Trim
+                sender = m_IN(6).Konstante.Trim
             Else
                 sender = m_VDF.ReadArrayItemASCII(m_IN(6).GR, m_IN(6).PV, 0, CInt(m_IN(6).Anzahl / 8)).Trim
             End If
             If Not m_IN(7).Konstante Is Nothing AndAlso m_IN(7).Konstante.Length > 0 Then
-                subject = CType(m_IN(7).Konstante, String).Trim
+                subject = m_IN(7).Konstante.Trim
             Else
                 subject = m_VDF.ReadArrayItemASCII(m_IN(7).GR, m_IN(7).PV, 0, CInt(m_IN(7).Anzahl / 8)).Trim
             End If
             If Not m_IN(8).Konstante Is Nothing AndAlso m_IN(8).Konstante.Length > 0 Then
-                message = CType(m_IN(8).Konstante, String).Trim
+                message = m_IN(8).Konstante.Trim
                 message = m_CALROZO.GetStringWithoutUmlauts(message)
             Else  '  Remove umlauts
                 message = m_VDF.ReadArrayItemASCII(m_IN(8).GR, m_IN(8).PV, 0, CInt(m_IN(8).Anzahl / 8)).Trim
                 message = m_CALROZO.GetStringWithoutUmlauts(message)
             End If
             If Not m_IN(9).Konstante Is Nothing AndAlso m_IN(9).Konstante.Length > 0 Then
-                sendto = CType(m_IN(9).Konstante, String).Trim
+                sendto = m_IN(9).Konstante.Trim
             Else
                 sendto = m_VDF.ReadArrayItemASCII(m_IN(9).GR, m_IN(9).PV, 0, CInt(m_IN(9).Anzahl / 8)).Trim
             End If
             If Not m_IN(10).Konstante Is Nothing AndAlso m_IN(10).Konstante.Length > 0 Then
-                cc = CType(m_IN(10).Konstante, String).Trim
+                cc = m_IN(10).Konstante.Trim
             Else
                 cc = m_VDF.ReadArrayItemASCII(m_IN(10).GR, m_IN(10).PV, 0, CInt(m_IN(10).Anzahl / 8)).Trim
             End If
@@ -501,14 +501,14 @@ Public Class cFB
 
                             If IO.File.Exists(IO.Path.Combine(donefolder, "Success", Format(Now, "yyyy_MM_dd"), done)) Then
                                 Try
-                                    IO.File.Move(CStr(attachment), IO.Path.Combine(donefolder, "Success", Format(Now, "yyyy_MM_dd"), Format(Now, "dd_MM_yyyy-HH_mm_ss") & "_" + done))
+                                    IO.File.Move(attachment, IO.Path.Combine(donefolder, "Success", Format(Now, "yyyy_MM_dd"), Format(Now, "dd_MM_yyyy-HH_mm_ss") & "_" + done))
                                 Catch ioException As IOException
                                     Thread.Sleep(100)
                                     p_ErrorString = ioException.ToString()
                                 End Try
                             Else
                                 Try
-                                    IO.File.Move(CStr(attachment), IO.Path.Combine(donefolder, "Success", Format(Now, "yyyy_MM_dd"), done))
+                                    IO.File.Move(attachment, IO.Path.Combine(donefolder, "Success", Format(Now, "yyyy_MM_dd"), done))
                                 Catch ioException As IOException
                                     Thread.Sleep(100)
                                     p_ErrorString = ioException.ToString()
@@ -538,14 +538,14 @@ Public Class cFB
                                 Case 1
                                     If IO.File.Exists(IO.Path.Combine(donefolder, "Error", Format(Now, "yyyy_MM_dd"), done)) Then
                                         Try
-                                            IO.File.Move(CStr(attachment), IO.Path.Combine(donefolder, "Error", Format(Now, "yyyy_MM_dd"), Format(Now, "dd_MM_yyyy-HH_mm_ss") & "_" + done))
+                                            IO.File.Move(attachment, IO.Path.Combine(donefolder, "Error", Format(Now, "yyyy_MM_dd"), Format(Now, "dd_MM_yyyy-HH_mm_ss") & "_" + done))
                                         Catch ioException As IOException
                                             Thread.Sleep(100)
                                             p_ErrorString = ioException.ToString()
                                         End Try
                                     Else
                                         Try
-                                            IO.File.Move(CStr(attachment), IO.Path.Combine(donefolder, "Error", Format(Now, "yyyy_MM_dd"), done))
+                                            IO.File.Move(attachment, IO.Path.Combine(donefolder, "Error", Format(Now, "yyyy_MM_dd"), done))
                                         Catch ioException As IOException
                                             Thread.Sleep(100)
                                             p_ErrorString = ioException.ToString()
@@ -771,14 +771,14 @@ Public Class cFB
 
                             If IO.File.Exists(donefolder + "\Success\" + Format(Now, "yyyy_MM_dd") & "\" + done) Then
                                 Try
-                                    IO.File.Move(CStr(attachment), donefolder + "\Success\" + Format(Now, "yyyy_MM_dd") & "\" + Format(Now, "dd_MM_yyyy-HH_mm_ss") & "_" + done)
+                                    IO.File.Move(attachment, donefolder + "\Success\" + Format(Now, "yyyy_MM_dd") & "\" + Format(Now, "dd_MM_yyyy-HH_mm_ss") & "_" + done)
                                 Catch ioException As IOException
                                     Thread.Sleep(100)
                                     p_ErrorString = ioException.ToString()
                                 End Try
                             Else
                                 Try
-                                    IO.File.Move(CStr(attachment), donefolder + "\Success\" + Format(Now, "yyyy_MM_dd") & "\" + done)
+                                    IO.File.Move(attachment, donefolder + "\Success\" + Format(Now, "yyyy_MM_dd") & "\" + done)
                                 Catch ioException As IOException
                                     Thread.Sleep(100)
                                     p_ErrorString = ioException.ToString()
@@ -808,14 +808,14 @@ Public Class cFB
                                 Case 1
                                     If IO.File.Exists(donefolder + "\Error\" + Format(Now, "yyyy_MM_dd") & "\" + done) Then
                                         Try
-                                            IO.File.Move(CStr(attachment), donefolder + "\Error\" + Format(Now, "yyyy_MM_dd") & "\" + Format(Now, "dd_MM_yyyy-HH_mm_ss") & "_" + done)
+                                            IO.File.Move(attachment, donefolder + "\Error\" + Format(Now, "yyyy_MM_dd") & "\" + Format(Now, "dd_MM_yyyy-HH_mm_ss") & "_" + done)
                                         Catch ioException As IOException
                                             Thread.Sleep(100)
                                             p_ErrorString = ioException.ToString()
                                         End Try
                                     Else
                                         Try
-                                            IO.File.Move(CStr(attachment), donefolder + "\Error\" + Format(Now, "yyyy_MM_dd") & "\" + done)
+                                            IO.File.Move(attachment, donefolder + "\Error\" + Format(Now, "yyyy_MM_dd") & "\" + done)
                                         Catch ioException As IOException
                                             Thread.Sleep(100)
                                             p_ErrorString = ioException.ToString()
@@ -936,7 +936,7 @@ weiterlesen:
             maxtime = m_VDF.ReadInt(m_IN(12).GR, m_IN(12).PV) * 100
         End If
         If Not m_IN(5).Konstante Is Nothing AndAlso m_IN(5).Konstante.Length > 0 Then
-            godonefolder = CType(m_IN(5).Konstante, String).Trim
+            godonefolder = m_IN(5).Konstante.Trim
         Else
             godonefolder = m_VDF.ReadArrayItemASCII(m_IN(5).GR, m_IN(5).PV, 0, CInt(m_IN(5).Anzahl / 8)).Trim
         End If
