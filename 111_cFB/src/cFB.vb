@@ -288,7 +288,7 @@ Public Class cFB
             End If
         Else
             If m_IN(10).Anzahl > 7 Then
-                asTag = CType(VDF.ReadBitB(m_IN(10).GR, m_IN(10).PV, m_IN(10).Offset, 8), Integer)
+                asTag = VDF.ReadBitB(m_IN(10).GR, m_IN(10).PV, m_IN(10).Offset, 8)
             End If
         End If
         asMonat = 0
@@ -298,7 +298,7 @@ Public Class cFB
             End If
         Else
             If m_IN(11).Anzahl > 7 Then
-                asMonat = CType(VDF.ReadBitB(m_IN(11).GR, m_IN(11).PV, m_IN(11).Offset, 8), Integer)
+                asMonat = VDF.ReadBitB(m_IN(11).GR, m_IN(11).PV, m_IN(11).Offset, 8)
             End If
         End If
         ' aktuelle VisamVersion ermitteln CALROZO_VISAM
@@ -582,7 +582,7 @@ Public Class cFB
                                     If Not (m_IN(EingangNR).Konstante Is Nothing) AndAlso m_IN(EingangNR).Konstante.Length > 0 Then '   Maxwert konstant im Editor eingegeben
                                         MaxWert = CType(m_IN(EingangNR).Konstante, Long)
                                     ElseIf m_IN(EingangNR).Anzahl > 31 Then                '                   Maxwert als DINT verknüpft
-                                        MaxWert = CType(VDF.ReadDint(m_IN(EingangNR).GR, m_IN(EingangNR).PV), Integer)
+                                        MaxWert = VDF.ReadDint(m_IN(EingangNR).GR, m_IN(EingangNR).PV)
                                     ElseIf m_IN(EingangNR).Anzahl > 15 Then                '                   Maxwert als INT verknüpft
                                         MaxWert = VDF.ReadInt(m_IN(EingangNR).GR, m_IN(EingangNR).PV)
                                     End If
@@ -676,7 +676,7 @@ Public Class cFB
                                     If Not (m_IN(EingangNR).Konstante Is Nothing) AndAlso m_IN(EingangNR).Konstante.Length > 0 Then '   Maxwert konstant im Editor eingegeben
                                         MaxWert = CType(m_IN(EingangNR).Konstante, Long)
                                     ElseIf m_IN(EingangNR).Anzahl > 31 Then                '                   Maxwert als DINT verknüpft
-                                        MaxWert = CType(VDF.ReadDint(m_IN(EingangNR).GR, m_IN(EingangNR).PV), Integer)
+                                        MaxWert = VDF.ReadDint(m_IN(EingangNR).GR, m_IN(EingangNR).PV)
                                     ElseIf m_IN(EingangNR).Anzahl > 15 Then                '                   Maxwert als INT verknüpft
                                         MaxWert = VDF.ReadInt(m_IN(EingangNR).GR, m_IN(EingangNR).PV)
                                     End If
@@ -795,7 +795,7 @@ Public Class cFB
                                     If Not (m_IN(EingangNR).Konstante Is Nothing) AndAlso m_IN(EingangNR).Konstante.Length > 0 Then '   Maxwert konstant im Editor eingegeben
                                         MaxWert = CType(m_IN(EingangNR).Konstante, Long)
                                     ElseIf m_IN(EingangNR).Anzahl > 31 Then                '                   Maxwert als DINT verknüpft
-                                        MaxWert = CType(VDF.ReadDint(m_IN(EingangNR).GR, m_IN(EingangNR).PV), Integer)
+                                        MaxWert = VDF.ReadDint(m_IN(EingangNR).GR, m_IN(EingangNR).PV)
                                     ElseIf m_IN(EingangNR).Anzahl > 15 Then                '                   Maxwert als INT verknüpft
                                         MaxWert = VDF.ReadInt(m_IN(EingangNR).GR, m_IN(EingangNR).PV)
                                     End If
@@ -876,7 +876,7 @@ Public Class cFB
                                     If Not (m_IN(EingangNR).Konstante Is Nothing) AndAlso m_IN(EingangNR).Konstante.Length > 0 Then '   Maxwert konstant im Editor eingegeben
                                         MaxWert = CType(m_IN(EingangNR).Konstante, Long)
                                     ElseIf m_IN(EingangNR).Anzahl > 31 Then                '                   Maxwert als DINT verknüpft
-                                        MaxWert = CType(VDF.ReadDint(m_IN(EingangNR).GR, m_IN(EingangNR).PV), Integer)
+                                        MaxWert = VDF.ReadDint(m_IN(EingangNR).GR, m_IN(EingangNR).PV)
                                     ElseIf m_IN(EingangNR).Anzahl > 15 Then                '                   Maxwert als INT verknüpft
                                         MaxWert = VDF.ReadInt(m_IN(EingangNR).GR, m_IN(EingangNR).PV)
                                     End If
@@ -962,7 +962,7 @@ Public Class cFB
                                     If Not (m_IN(EingangNR).Konstante Is Nothing) AndAlso m_IN(EingangNR).Konstante.Length > 0 Then '   Maxwert konstant im Editor eingegeben
                                         MaxWert = CType(m_IN(EingangNR).Konstante, Long)
                                     ElseIf m_IN(EingangNR).Anzahl > 31 Then                '                   Maxwert als DINT verknüpft
-                                        MaxWert = CType(VDF.ReadDint(m_IN(EingangNR).GR, m_IN(EingangNR).PV), Integer)
+                                        MaxWert = VDF.ReadDint(m_IN(EingangNR).GR, m_IN(EingangNR).PV)
                                     ElseIf m_IN(EingangNR).Anzahl > 15 Then                '                   Maxwert als INT verknüpft
                                         MaxWert = VDF.ReadInt(m_IN(EingangNR).GR, m_IN(EingangNR).PV)
                                     End If
@@ -1100,7 +1100,7 @@ Public Class cFB
                                     If Not (m_IN(EingangNR).Konstante Is Nothing) AndAlso m_IN(EingangNR).Konstante.Length > 0 Then '   Maxwert konstant im Editor eingegeben
                                         MaxWert = CType(m_IN(EingangNR).Konstante, Long)
                                     ElseIf m_IN(EingangNR).Anzahl > 31 Then                '                   Maxwert als DINT verknüpft
-                                        MaxWert = CType(VDF.ReadDint(m_IN(EingangNR).GR, m_IN(EingangNR).PV), Integer)
+                                        MaxWert = VDF.ReadDint(m_IN(EingangNR).GR, m_IN(EingangNR).PV)
                                     ElseIf m_IN(EingangNR).Anzahl > 15 Then                '                   Maxwert als INT verknüpft
                                         MaxWert = VDF.ReadInt(m_IN(EingangNR).GR, m_IN(EingangNR).PV)
                                     End If
@@ -1189,7 +1189,7 @@ Public Class cFB
                                     If Not (m_IN(EingangNR).Konstante Is Nothing) AndAlso m_IN(EingangNR).Konstante.Length > 0 Then '   Maxwert konstant im Editor eingegeben
                                         MaxWert = CType(m_IN(EingangNR).Konstante, Long)
                                     ElseIf m_IN(EingangNR).Anzahl > 31 Then                '                   Maxwert als DINT verknüpft
-                                        MaxWert = CType(VDF.ReadDint(m_IN(EingangNR).GR, m_IN(EingangNR).PV), Integer)
+                                        MaxWert = VDF.ReadDint(m_IN(EingangNR).GR, m_IN(EingangNR).PV)
                                     ElseIf m_IN(EingangNR).Anzahl > 15 Then                '                   Maxwert als INT verknüpft
                                         MaxWert = VDF.ReadInt(m_IN(EingangNR).GR, m_IN(EingangNR).PV)
                                     End If
