@@ -193,7 +193,7 @@ Public Class cFB
                     ' change in one cycle the output value wins and the input change is
                     ' overwritten.
                     If AktAusgWert <> OutWertSpeicher(Inx) Then
-                        DEBUG.DPrint("Ausg = " & CType(AktAusgWert, String) & "  Speicher = " & CType(OutWertSpeicher(Inx), String))
+                        DEBUG.DPrint("Ausg = " & AktAusgWert & "  Speicher = " & OutWertSpeicher(Inx))
                         VDF.WriteReal(m_IN(Inx).GR, m_IN(Inx).PV, AktAusgWert, 0)
                         ' Remembering the value just written to the input keeps the next cycle
                         ' from seeing the same output value as a new change. Example: memory 5,
@@ -203,7 +203,7 @@ Public Class cFB
                     Else
                         AktEingWert = VDF.ReadReal(m_IN(Inx).GR, m_IN(Inx).PV)
                         If AktEingWert <> AktAusgWert Then
-                            DEBUG.DPrint("Ausg = " & CType(AktAusgWert, String) & " Eing = " & CType(AktEingWert, String))
+                            DEBUG.DPrint("Ausg = " & AktAusgWert & " Eing = " & AktEingWert)
                             VDF.WriteSiT(m_Out(Inx).GR, m_Out(Inx).PV, AktEingWert, 0)
                             ' The memory follows the value written to the output, so on the next
                             ' cycle the output reads as unchanged and the value is not copied back
