@@ -166,7 +166,7 @@ Public Class cFB
                 leseKostante = m_IN(i).Konstante
                 eingang3 = Convert.ToInt32(leseKostante) 'einlesen der int Konstante 
             Else
-                If m_IN(i).Anzahl = 16 Then eingang3 = CInt(VDF.ReadInt(m_IN(i).GR, m_IN(i).PV))
+                If m_IN(i).Anzahl = 16 Then eingang3 = VDF.ReadInt(m_IN(i).GR, m_IN(i).PV)
             End If
             ' The period is capped at one hour, so slot and forecast arithmetic stays within
             ' one hour. There is no lower limit. A 0 period makes the Mod and the later
@@ -175,7 +175,7 @@ Public Class cFB
 
 
             i = 4
-            If m_IN(i).Anzahl > 15 Then eingang4 = CInt(VDF.ReadInt(m_IN(i).GR, m_IN(i).PV))
+            If m_IN(i).Anzahl > 15 Then eingang4 = VDF.ReadInt(m_IN(i).GR, m_IN(i).PV)
 
             i = 6 'Mengenoffset aus VDF lesen
             If m_IN(i).Konstante IsNot Nothing AndAlso m_IN(i).Konstante.Length > 0 Then ' Konstante belegt
@@ -184,7 +184,7 @@ Public Class cFB
             Else
                 ' MengenOffset is a field, so it keeps its previous value when the input has
                 ' neither a constant nor a wide enough variable.
-                If m_IN(i).Anzahl > 31 Then MengenOffset = CInt(VDF.ReadDint(m_IN(i).GR, m_IN(i).PV))
+                If m_IN(i).Anzahl > 31 Then MengenOffset = VDF.ReadDint(m_IN(i).GR, m_IN(i).PV)
             End If
 
             ' A drop in the period count is taken as a counter reset. This check must run
@@ -199,7 +199,7 @@ Public Class cFB
             letzterZählwert = eingang4
 
             i = 5
-            If m_IN(i).Anzahl = 16 Then eingang5 = CInt(VDF.ReadInt(m_IN(i).GR, m_IN(i).PV))
+            If m_IN(i).Anzahl = 16 Then eingang5 = VDF.ReadInt(m_IN(i).GR, m_IN(i).PV)
 
 
             ' All outputs are calculated before any write. An exception in any calculation
