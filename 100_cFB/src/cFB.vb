@@ -206,7 +206,7 @@ Public Class cFB
                             Zeitwert = CInt(m_IN(2).Konstante)
                         Else
                             If m_IN(2).Anzahl = 16 Then Zeitwert = VDF.ReadInt(m_IN(2).GR, m_IN(2).PV)
-                            If m_IN(2).Anzahl = 32 Then Zeitwert = CInt(VDF.ReadDint(m_IN(2).GR, m_IN(2).PV))
+                            If m_IN(2).Anzahl = 32 Then Zeitwert = VDF.ReadDint(m_IN(2).GR, m_IN(2).PV)
 
                         End If
                         ' Deadline = now + delay. For example, a constant "500" read at
