@@ -141,11 +141,11 @@ Public Class cFB
   ''' </summary>
   Public Function FB_Execute() As Integer Implements IFB.FB_Execute
     If FB_Paused = -1 Then Exit Function
-    Dim tmp As Integer
+    Dim BitWert As Integer
     Try
 
-      If tmp < 0 Then tmp = 0
-      If tmp > 1 Then tmp = 1
+      If BitWert < 0 Then BitWert = 0
+      If BitWert > 1 Then BitWert = 1
 
 
       ' Output slots are 1 to 16, so slot 0 of m_Out is never read here. Bit ii - 1 goes to output
@@ -156,15 +156,15 @@ Public Class cFB
         ' The input's Anzahl limits how many bits are copied. With Anzahl 8, only outputs 1 to 8
         ' are touched and outputs 9 to 16 keep their last value.
         If m_IN(1).Anzahl >= ii Then
-          tmp = VDF.ReadBitB(m_IN(1).GR, m_IN(1).PV, ii - 1, 1)
+          BitWert = VDF.ReadBitB(m_IN(1).GR, m_IN(1).PV, ii - 1, 1)
 
 
           ' Only outputs whose Anzahl is exactly 1 are written. Other outputs are skipped without
           ' any error.
           If m_Out(ii).Anzahl = 1 Then
             ' kopiere nur bei Änderung.
-            If VDF.ReadBitB(m_Out(ii).GR, m_Out(ii).PV, m_Out(ii).Offset, 1) <> tmp Then
-              VDF.WriteBitB(m_Out(ii).GR, m_Out(ii).PV, m_Out(ii).Offset, 1, tmp, 0)
+            If VDF.ReadBitB(m_Out(ii).GR, m_Out(ii).PV, m_Out(ii).Offset, 1) <> BitWert Then
+              VDF.WriteBitB(m_Out(ii).GR, m_Out(ii).PV, m_Out(ii).Offset, 1, BitWert, 0)
             End If
           End If
 
@@ -216,14 +216,14 @@ Public Class cFB
   ''' </summary>
   Public Function FB_CRC(ByVal t As String) As String Implements IFB.FB_CRC
     If t.Length = 0 Then Return ""
-    Dim tmp As Integer
+    Dim crc As Integer
     For ii As Integer = 0 To t.Length - 1
-      tmp += Asc(t.Substring(ii, 1))
+      crc += Asc(t.Substring(ii, 1))
     Next
     ' CInt rounds to the nearest integer rather than truncating, so a root of 11.5 or more gives
     ' 12.
-    tmp = CInt(Math.Sqrt(tmp))
-    Return tmp.ToString()
+    crc = CInt(Math.Sqrt(crc))
+    Return crc.ToString()
   End Function
 
   Public ReadOnly Property FB_RunningTime() As Long Implements IFB.FB_RunningTime
