@@ -550,13 +550,13 @@ Public Class cFB
     Public Function FB_CRC(ByVal t As String) As String Implements FB_Interfaces.Lannetec.IFB.FB_CRC
         If t.Length = 0 Then Return ""
         Dim i As Integer
-        Dim str As Integer
+        Dim crc As Integer
         For i = 0 To t.Length - 1
-            str = str + Asc(t.Substring(i, 1))
+            crc = crc + Asc(t.Substring(i, 1))
         Next
-        str = Math.Sqrt(str)
+        crc = Math.Sqrt(crc)
 
-        Return str.ToString()
+        Return crc.ToString()
     End Function
 
     Public ReadOnly Property [FB_RunningTime]() As Long Implements FB_Interfaces.Lannetec.IFB.FB_RunningTime
