@@ -361,17 +361,17 @@ Public Class cFB
     ''' 100 - 400 = 700.
     ''' </summary>
     Private Function Milliseconds() As Integer
-        Dim nac As Integer
+        Dim tickMs As Integer
 
-        nac = (Environment.TickCount Mod 1000)
-        If (nac < 0) Then
-            nac += 1000
+        tickMs = (Environment.TickCount Mod 1000)
+        If (tickMs < 0) Then
+            tickMs += 1000
         End If
 
-        If (nac >= MilliSeconds_offset) Then
-            Milliseconds = (nac - MilliSeconds_offset)
+        If (tickMs >= MilliSeconds_offset) Then
+            Milliseconds = (tickMs - MilliSeconds_offset)
         Else
-            Milliseconds = (1000 + nac - MilliSeconds_offset)
+            Milliseconds = (1000 + tickMs - MilliSeconds_offset)
         End If
 
         If (Milliseconds < 0) Then
@@ -438,13 +438,13 @@ Public Class cFB
     ''' </summary>
     Public Function FB_CRC(t As String) As String Implements FB_Interfaces.Lannetec.IFB.FB_CRC
         If t.Length = 0 Then Return ""
-        Dim eol As Integer = 0
+        Dim crc As Integer = 0
         For i As Integer = 0 To t.Length - 1
-            eol = eol + Asc(t.Substring(i, 1))
+            crc = crc + Asc(t.Substring(i, 1))
         Next
         ' CInt rounds halves to the nearest even integer.
-        eol = CInt(System.Math.Sqrt(eol))
-        Return eol.ToString
+        crc = CInt(System.Math.Sqrt(crc))
+        Return crc.ToString
 
     End Function
 
