@@ -398,12 +398,12 @@ Public Class cFB
     Public Function FB_CRC(ByVal t As String) As String Implements IFB.FB_CRC
         'CRC über den übergebenen Text berechnen und als Wert zurückgeben
         If t.Length = 0 Then Return ""
-        Dim tmp As Integer
+        Dim crc As Integer
         For i As Integer = 0 To t.Length - 1
-            tmp += Asc(t.Substring(i, 1))
+            crc += Asc(t.Substring(i, 1))
         Next
-        tmp = CInt(Math.Sqrt(tmp))
-        FB_CRC = tmp.ToString
+        crc = CInt(Math.Sqrt(crc))
+        FB_CRC = crc.ToString
     End Function
 
 
