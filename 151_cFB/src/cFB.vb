@@ -528,13 +528,13 @@ Public Class cFB
     ''' </summary>
     Public Function FB_CRC(ByVal t As String) As String Implements IFB.FB_CRC
         If t.Length = 0 Then Return ""
-        Dim temp As Integer
+        Dim crc As Integer
 
         For i As Integer = 0 To t.Length - 1
-            temp += Asc(t.Substring(i, 1))
+            crc += Asc(t.Substring(i, 1))
         Next
-        temp = CInt(Math.Sqrt(temp))
-        Return temp.ToString
+        crc = CInt(Math.Sqrt(crc))
+        Return crc.ToString
     End Function
 
     Public ReadOnly Property FB_RunningTime() As Long Implements IFB.FB_RunningTime
