@@ -233,7 +233,7 @@ Public Class cFB
 
         Dim i As Integer
         Dim i2 As Integer
-        Dim booltemp As Boolean
+        Dim reloadBit As Boolean
 
         Dim Temp As Object
         Dim iBitArray As Integer
@@ -251,8 +251,8 @@ Public Class cFB
             ' 200 ms gate opens at once. The bit is cleared afterwards so that one set bit reloads
             ' once.
             If m_IN(i).Anzahl = 1 Then
-                booltemp = VDF.ReadBitB(m_IN(i).GR, m_IN(i).PV, m_IN(i).Offset, 1)
-                If booltemp = True Then
+                reloadBit = VDF.ReadBitB(m_IN(i).GR, m_IN(i).PV, m_IN(i).Offset, 1)
+                If reloadBit = True Then
                     index = -1
                     VDF.WriteInt(m_IN(3).GR, m_IN(3).PV, 0, 0) 'StringReceiveCounter auf 0 setzen
                     CommandList.Clear()
@@ -1102,12 +1102,12 @@ Public Class cFB
     Public Function FB_CRC(ByVal t As String) As String Implements IFB.FB_CRC
         If t.Length = 0 Then Return ""
         Dim i As Integer
-        Dim d As Integer
+        Dim crc As Integer
         For i = 0 To t.Length - 1
-            d += Asc(t.Substring(i, 1))
+            crc += Asc(t.Substring(i, 1))
         Next
-        d = System.Math.Sqrt(d)
-        Return d.ToString
+        crc = System.Math.Sqrt(crc)
+        Return crc.ToString
     End Function
 
     Public ReadOnly Property FB_RunningTime As Long Implements IFB.FB_RunningTime
