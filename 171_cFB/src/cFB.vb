@@ -234,15 +234,13 @@ Public Class cFB
     ''' "11". Empty text gives "", and a null string throws NullReferenceException on t.Length.
     ''' </summary>
     Public Function FB_CRC(ByVal t As String) As String Implements FB_Interfaces.Lannetec.IFB.FB_CRC
-        Dim fb As String
         If t.Length = 0 Then Return ""
         Dim s As Integer
         For i = 0 To t.Length - 1
             s = s + Asc(t.Substring(i, 1))
         Next
         s = CInt(Math.Sqrt(s))
-        fb = s.ToString
-        Return fb
+        Return s.ToString
     End Function
 
     ReadOnly Property FB_RunningTime() As Long Implements FB_Interfaces.Lannetec.IFB.FB_RunningTime
