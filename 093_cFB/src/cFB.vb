@@ -239,15 +239,15 @@ Public Class cFB
 
 
         Dim res As Integer
-        Dim tmp As Integer
-        tmp = Environment.TickCount Mod 1000
-        If tmp < 0 Then
-            tmp += 1000
+        Dim tickMs As Integer
+        tickMs = Environment.TickCount Mod 1000
+        If tickMs < 0 Then
+            tickMs += 1000
         End If
-        If tmp >= MilliSeconds_offset Then
-            res = tmp - MilliSeconds_offset
+        If tickMs >= MilliSeconds_offset Then
+            res = tickMs - MilliSeconds_offset
         Else
-            res = 1000 + tmp - MilliSeconds_offset
+            res = 1000 + tickMs - MilliSeconds_offset
         End If
         If res < 0 Then
             res = 0
