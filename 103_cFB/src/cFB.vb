@@ -306,15 +306,15 @@ Public Class cFB
     End Sub
 
     Private Function Milliseconds() As Integer
-        Dim tmp As Integer, ms As Integer
-        tmp = Environment.TickCount Mod 1000
-        If tmp < 0 Then tmp = tmp + 1000
+        Dim tickMs As Integer, ms As Integer
+        tickMs = Environment.TickCount Mod 1000
+        If tickMs < 0 Then tickMs = tickMs + 1000
         ' With offset 300, a remainder of 750 gives 450 ms, and a remainder of 100 gives 1000 +
         ' 100 - 300 = 800 ms. Equal values give 0.
-        If tmp >= MilliSeconds_offset Then
-            ms = tmp - MilliSeconds_offset
+        If tickMs >= MilliSeconds_offset Then
+            ms = tickMs - MilliSeconds_offset
         Else
-            ms = 1000 + tmp - MilliSeconds_offset
+            ms = 1000 + tickMs - MilliSeconds_offset
         End If
         If ms < 0 Then ms = 0
         If ms > 999 Then ms = 999
