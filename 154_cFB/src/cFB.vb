@@ -214,15 +214,15 @@ Public Class cFB
     End Sub
     Private Function Milliseconds() As Integer
         ' Rückgabe Millisekunden
-        Dim temp As Integer = (Environment.TickCount Mod 1000)
-        If temp < 0 Then temp += 1000
+        Dim tickMs As Integer = (Environment.TickCount Mod 1000)
+        If tickMs < 0 Then tickMs += 1000
         Dim Ret As Integer
         ' Example: offset 400, tick part 650 gives 250; tick part 100 gives 1000 + 100 - 400 =
         ' 700. Equal values give 0.
-        If temp >= MilliSeconds_offset Then
-            Ret = temp - MilliSeconds_offset
+        If tickMs >= MilliSeconds_offset Then
+            Ret = tickMs - MilliSeconds_offset
         Else
-            Ret = 1000 + temp - MilliSeconds_offset
+            Ret = 1000 + tickMs - MilliSeconds_offset
         End If
 
         If Ret < 0 Then Ret = 0
