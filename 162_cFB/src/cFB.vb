@@ -260,19 +260,19 @@ Ende:
     ''' Fixes Windows Ce bug!!!!
     ''' </summary>
     Private Function Milliseconds() As Integer
-        Dim tmp As Integer = 0
+        Dim tickMs As Integer = 0
 
         ' TickCount can be negative after it wraps, and Mod keeps the sign, so 1000 is added to
         ' the remainder.
-        tmp = System.Environment.TickCount Mod 1000
-        If tmp < 0 Then tmp = tmp + 1000
+        tickMs = System.Environment.TickCount Mod 1000
+        If tickMs < 0 Then tickMs = tickMs + 1000
 
         ' Example: an offset of 300 and a remainder of 150 give 1000 + 150 - 300 = 850. An equal
         ' remainder gives 0.
-        If (tmp >= MilliSeconds_offset) Then
-            Milliseconds = tmp - MilliSeconds_offset
+        If (tickMs >= MilliSeconds_offset) Then
+            Milliseconds = tickMs - MilliSeconds_offset
         Else
-            Milliseconds = 1000 + tmp - MilliSeconds_offset
+            Milliseconds = 1000 + tickMs - MilliSeconds_offset
         End If
 
         ' Keeps the result within 0 to 999 so AddMilliseconds never crosses into the next second.
