@@ -1240,22 +1240,22 @@ Public Class cFB
 
     Private Function LowWord(ByVal s As Single) As Short
         Try
-            Dim array As Byte() = New Byte(3) {}
+            Dim Bytes As Byte() = New Byte(3) {}
 
             ' BitConverter uses the machine byte order. On little-endian systems, bytes 0 and 1
             ' are the low half of the IEEE bit pattern. Example: 1.0 gives low word 0 and high
             ' word 16256. On an exception the function returns 0.
-            array = BitConverter.GetBytes(s)
-            LowWord = BitConverter.ToInt16(array, 0)
+            Bytes = BitConverter.GetBytes(s)
+            LowWord = BitConverter.ToInt16(Bytes, 0)
         Catch
         End Try
     End Function
 
     Private Function HighWord(ByVal s As Single) As Short
         Try
-            Dim array As Byte() = New Byte(3) {}
-            array = BitConverter.GetBytes(s)
-            HighWord = BitConverter.ToInt16(array, 2)
+            Dim Bytes As Byte() = New Byte(3) {}
+            Bytes = BitConverter.GetBytes(s)
+            HighWord = BitConverter.ToInt16(Bytes, 2)
         Catch
         End Try
     End Function
@@ -1263,10 +1263,10 @@ Public Class cFB
         ' achtet auf Little / BigEndian, macht aus einem Int32 2 INT16 Werte
         Try
             ' Same split as LowWord/HighWord, but for an Int32.
-            Dim array As Byte() = New Byte(3) {}
-            array = BitConverter.GetBytes(s)
-            w1 = BitConverter.ToInt16(array, 0)
-            w2 = BitConverter.ToInt16(array, 2)
+            Dim Bytes As Byte() = New Byte(3) {}
+            Bytes = BitConverter.GetBytes(s)
+            w1 = BitConverter.ToInt16(Bytes, 0)
+            w2 = BitConverter.ToInt16(Bytes, 2)
         Catch
         End Try
     End Sub
@@ -1274,13 +1274,13 @@ Public Class cFB
         ' achtet auf Little / BigEndian, macht aus 2 INT16 Werte 1 Int32
         Dim ComponentArray1 As Byte()
         Dim ComponentArray2 As Byte()
-        Dim array3 As Byte() = New Byte(3) {}
+        Dim Bytes As Byte() = New Byte(3) {}
 
         ComponentArray1 = BitConverter.GetBytes(w1)
         ComponentArray2 = BitConverter.GetBytes(w2)
-        ComponentArray1.CopyTo(array3, 0)
-        ComponentArray2.CopyTo(array3, 2)
-        s = CInt(BitConverter.ToInt32(array3, 0))
+        ComponentArray1.CopyTo(Bytes, 0)
+        ComponentArray2.CopyTo(Bytes, 2)
+        s = BitConverter.ToInt32(Bytes, 0)
 
         Int16ToInt32 = s
     End Function
@@ -1288,15 +1288,15 @@ Public Class cFB
         ' achtet auf Little / BigEndian, macht aus 2 INT16 Werte 1 Real
         Dim ComponentArray1 As Byte()
         Dim ComponentArray2 As Byte()
-        Dim array3 As Byte() = New Byte(3) {}
+        Dim Bytes As Byte() = New Byte(3) {}
 
         ' Inverse of LowWord/HighWord: w1 goes to bytes 0 and 1, w2 to bytes 2 and 3. s is set as
         ' well as returned.
         ComponentArray1 = BitConverter.GetBytes(w1)
         ComponentArray2 = BitConverter.GetBytes(w2)
-        ComponentArray1.CopyTo(array3, 0)
-        ComponentArray2.CopyTo(array3, 2)
-        s = BitConverter.ToSingle(array3, 0)
+        ComponentArray1.CopyTo(Bytes, 0)
+        ComponentArray2.CopyTo(Bytes, 2)
+        s = BitConverter.ToSingle(Bytes, 0)
 
         Int16ToReal = s
     End Function
