@@ -430,23 +430,23 @@ Public Class cFB
                 ' cycle nothing differs, so nothing is written.
                 Select Case Changed
                     Case 1
-                        Dim temp As Integer
-                        temp = Me.ToBCD(HelperNew1)
-                        VDF.WriteInt(m_Out(1).GR, m_Out(1).PV, temp, 0)
+                        Dim BcdWert As Integer
+                        BcdWert = Me.ToBCD(HelperNew1)
+                        VDF.WriteInt(m_Out(1).GR, m_Out(1).PV, BcdWert, 0)
                         ' Out 1 is the BCD input data point. Recording the value just written
                         ' there stops the next cycle from treating it as a user change and
                         ' converting it back.
-                        HelperOld2 = temp
+                        HelperOld2 = BcdWert
                         HelperOld1 = HelperNew1
                     Case 2
-                        Dim temp As Integer
-                        temp = Me.BCD2Int(HelperNew2)
-                        VDF.WriteInt(m_Out(2).GR, m_Out(2).PV, temp, 0)
-                        ' Out 2 is the decimal input data point. Storing temp, which may be 0
+                        Dim DezimalWert As Integer
+                        DezimalWert = Me.BCD2Int(HelperNew2)
+                        VDF.WriteInt(m_Out(2).GR, m_Out(2).PV, DezimalWert, 0)
+                        ' Out 2 is the decimal input data point. Storing DezimalWert, which may be 0
                         ' after a rejected BCD value, keeps HelperOld1 equal to what that
                         ' point now holds.
                         HelperOld2 = HelperNew2
-                        HelperOld1 = temp
+                        HelperOld1 = DezimalWert
                     ' When neither input changed, nothing is written. In this mode outputs are
                     ' only refreshed on a change.
                     Case Else
