@@ -296,7 +296,7 @@ Public Class cFB : Implements Visam.IFB
                     'Fehlerfall!!
                     If m_Out(1).Anzahl > 15 Then
                         ' Fehler out
-                        VDF.WriteInt(m_Out(1).GR, m_Out(1).PV, CInt(Error_code), 0)
+                        VDF.WriteInt(m_Out(1).GR, m_Out(1).PV, Error_code, 0)
                     End If
 
                     If m_Out(2).Anzahl = 1 Then
@@ -364,7 +364,7 @@ Public Class cFB : Implements Visam.IFB
                         nWert = VDF.ReadInt(nVQuellGR, j)
 
                         'Schreiben
-                        VDF.WriteArrayItem(nVZielGR, nVZielPV, CInt(nOpIndex) + CInt(ervalue), nWert)
+                        VDF.WriteArrayItem(nVZielGR, nVZielPV, nOpIndex + ervalue, nWert)
                         ervalue = ervalue + 1
 
                     Next
@@ -377,7 +377,7 @@ Public Class cFB : Implements Visam.IFB
                                 nWert = VDF.ReadInt(i2, j)
 
                                 'Schreiben
-                                VDF.WriteArrayItem(nVZielGR, nVZielPV, CInt(nOpIndex) + CInt(ervalue), nWert)
+                                VDF.WriteArrayItem(nVZielGR, nVZielPV, nOpIndex + ervalue, nWert)
                                 ervalue = ervalue + 1
 
                             Next
@@ -394,7 +394,7 @@ Public Class cFB : Implements Visam.IFB
                             nWert = VDF.ReadInt(nVQuellGR + anzahl_max_e_p + 1, j)
 
 
-                            VDF.WriteArrayItem(nVZielGR, nVZielPV, CInt(nOpIndex) + CInt(ervalue), nWert)
+                            VDF.WriteArrayItem(nVZielGR, nVZielPV, nOpIndex + ervalue, nWert)
                             ervalue = ervalue + 1
 
 
@@ -406,7 +406,7 @@ Public Class cFB : Implements Visam.IFB
                     ' The reported count is the clipped count, not the requested one.
                     If m_Out(1).Anzahl > 15 Then
                         '  bits out
-                        VDF.WriteInt(m_Out(1).GR, m_Out(1).PV, CInt(nCount), 0)
+                        VDF.WriteInt(m_Out(1).GR, m_Out(1).PV, nCount, 0)
                     End If
                     'fehler aus
                     If m_Out(2).Anzahl = 1 Then
