@@ -192,22 +192,22 @@ Public Class cFB
                 If VDF.ReadArrayItem(m_Out(Ausgang).GR, m_Out(Ausgang).PV, 140) = Day(Now) Then
                     If VDF.ReadArrayItem(m_Out(Ausgang).GR, m_Out(Ausgang).PV, 141) = Month(Now) Then
                         Helper = True
-                        Dim iTemp As Integer
-                        Dim iTemp2 As Integer
+                        Dim iLowWord As Integer
+                        Dim iHighWord As Integer
                         ' 66 counters are stored as pairs in slots 0–131. Slots 132/133 hold total
                         ' downtime, 134/135 production seconds, 139 the shift and 140–144 the
                         ' shift start.
                         For i = 0 To 65
-                            iTemp = VDF.ReadArrayItem(m_Out(Ausgang).GR, m_Out(Ausgang).PV, i * 2)
-                            iTemp2 = VDF.ReadArrayItem(m_Out(Ausgang).GR, m_Out(Ausgang).PV, (i * 2) + 1)
-                            iStillstZaehler(Schicht, i) = Int16ToInt32(StillstWert, iTemp, iTemp2)
+                            iLowWord = VDF.ReadArrayItem(m_Out(Ausgang).GR, m_Out(Ausgang).PV, i * 2)
+                            iHighWord = VDF.ReadArrayItem(m_Out(Ausgang).GR, m_Out(Ausgang).PV, (i * 2) + 1)
+                            iStillstZaehler(Schicht, i) = Int16ToInt32(StillstWert, iLowWord, iHighWord)
                         Next
-                        iTemp = VDF.ReadArrayItem(m_Out(Ausgang).GR, m_Out(Ausgang).PV, 132)
-                        iTemp2 = VDF.ReadArrayItem(m_Out(Ausgang).GR, m_Out(Ausgang).PV, 133)
-                        iStillStGesSum(Schicht) = Int16ToInt32(StillstWert, iTemp, iTemp2)
-                        iTemp = VDF.ReadArrayItem(m_Out(Ausgang).GR, m_Out(Ausgang).PV, 134)
-                        iTemp2 = VDF.ReadArrayItem(m_Out(Ausgang).GR, m_Out(Ausgang).PV, 135)
-                        iProdZaehler(Schicht) = Int16ToInt32(StillstWert, iTemp, iTemp2)
+                        iLowWord = VDF.ReadArrayItem(m_Out(Ausgang).GR, m_Out(Ausgang).PV, 132)
+                        iHighWord = VDF.ReadArrayItem(m_Out(Ausgang).GR, m_Out(Ausgang).PV, 133)
+                        iStillStGesSum(Schicht) = Int16ToInt32(StillstWert, iLowWord, iHighWord)
+                        iLowWord = VDF.ReadArrayItem(m_Out(Ausgang).GR, m_Out(Ausgang).PV, 134)
+                        iHighWord = VDF.ReadArrayItem(m_Out(Ausgang).GR, m_Out(Ausgang).PV, 135)
+                        iProdZaehler(Schicht) = Int16ToInt32(StillstWert, iLowWord, iHighWord)
                         SchiBegTag(Schicht) = VDF.ReadArrayItem(m_Out(Ausgang).GR, m_Out(Ausgang).PV, 140)
                         SchiBegMonat(Schicht) = VDF.ReadArrayItem(m_Out(Ausgang).GR, m_Out(Ausgang).PV, 141)
                         SchiBegStunde(Schicht) = VDF.ReadArrayItem(m_Out(Ausgang).GR, m_Out(Ausgang).PV, 142)
