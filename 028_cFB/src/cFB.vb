@@ -993,15 +993,15 @@ Exit_FB:
 
     Private Sub AktuelleKalWocheQuartal(ByRef WoTag As Integer, ByRef KalWo As Integer, ByRef Quartal As Integer)
 
-        Dim TEMP As Date
-        TEMP = DateAndTime.Now
+        Dim Jetzt As Date
+        Jetzt = DateAndTime.Now
 
         ' With Monday as first day, WoTag runs from 1 (Monday) to 7 (Sunday).
         ' DateTime.DayOfWeek in FB_Execute instead counts Sunday as 0. WeekOfYear uses the
         ' default rule that the week containing 1 January is week 1.
-        WoTag = CShort(DateAndTime.DatePart(DateInterval.Weekday, TEMP, Microsoft.VisualBasic.FirstDayOfWeek.Monday))
-        KalWo = CShort(DateAndTime.DatePart(DateInterval.WeekOfYear, TEMP, Microsoft.VisualBasic.FirstDayOfWeek.Monday))
-        Quartal = CShort(DateAndTime.DatePart(DateInterval.Quarter, TEMP, Microsoft.VisualBasic.FirstDayOfWeek.Monday))
+        WoTag = CShort(DateAndTime.DatePart(DateInterval.Weekday, Jetzt, Microsoft.VisualBasic.FirstDayOfWeek.Monday))
+        KalWo = CShort(DateAndTime.DatePart(DateInterval.WeekOfYear, Jetzt, Microsoft.VisualBasic.FirstDayOfWeek.Monday))
+        Quartal = CShort(DateAndTime.DatePart(DateInterval.Quarter, Jetzt, Microsoft.VisualBasic.FirstDayOfWeek.Monday))
 
     End Sub
 
