@@ -458,14 +458,14 @@ Public Class cFB
             Exit Function
         End If
 
-        Dim tmpint As Integer
+        Dim crc As Integer
         Dim i As Integer
 
         For i = 0 To t.Length - 1
-            tmpint += Asc(t.Substring(i, 1))
+            crc += Asc(t.Substring(i, 1))
         Next
-        tmpint = CInt(Math.Sqrt(tmpint))
-        FB_CRC = tmpint.ToString
+        crc = CInt(Math.Sqrt(crc))
+        FB_CRC = crc.ToString
 
     End Function
 
