@@ -681,21 +681,21 @@ Public Class cFB
         ' TickCount to be  where we want so that we are back compatible.
 
         Dim rv As Integer
-        Dim intItemp As Integer
+        Dim tickMs As Integer
 
         ' Mod keeps the sign of TickCount, which turns negative after about 24.9 days of uptime.
-        intItemp = Environment.TickCount Mod 1000
+        tickMs = Environment.TickCount Mod 1000
 
         'Fix the value if it is negative and the remainder operator produces a negative value
-        If intItemp < 0 Then
-            intItemp += 1000
+        If tickMs < 0 Then
+            tickMs += 1000
         End If
 
         ' Example: offset 400 and remainder 150 give 1000 + 150 - 400 = 750.
-        If intItemp >= MilliSeconds_offset Then
-            rv = intItemp - MilliSeconds_offset
+        If tickMs >= MilliSeconds_offset Then
+            rv = tickMs - MilliSeconds_offset
         Else
-            rv = 1000 + intItemp - MilliSeconds_offset
+            rv = 1000 + tickMs - MilliSeconds_offset
         End If
 
         ' A remainder equal to the offset gives 0.
