@@ -87,7 +87,7 @@ Public Class DRANETRA_Type
             ' Das COM-Port muss zwischen 1 und 99 liegen
             If ((iVKKInit(1) < 1) Or (iVKKInit(1) > 99)) Then
                 ' The port is left as it was. No open or close happens for an invalid COM number.
-                iVKKInit(9) = CType(1000, Int16)
+                iVKKInit(9) = 1000
             Else
                 Me.SerialPort.PortName = "COM" & iVKKInit(1).ToString
                 ' Port settings can only change while the port is closed, so an already open port
@@ -141,7 +141,7 @@ Public Class DRANETRA_Type
                 iVKKInit(9) = 0 'Alles OK
                 Me.SerialPort.Open()
                 If Not (Me.SerialPort.IsOpen) Then
-                    iVKKInit(9) = CType(1007, Int16)
+                    iVKKInit(9) = 1007
                 Else
                     Me.SerialPort.RtsEnable = True
                     Me.SerialPort.DtrEnable = True
@@ -256,7 +256,7 @@ Public Class DRANETRA_Type
                     Else
                         FehlerStation(gAuftrag.Station).Status = MyArray(30)
                     End If
-                    MyArray(25) = CType(1, Int16)
+                    MyArray(25) = 1
                     MyArray(13) = gAuftrag.GR
                     MyArray(14) = gAuftrag.PV
                     Me.m_DRANETRA_Status.DRANETRA_AuftragFertig(Me.m_KanalNR, Me.m_AuftragNR, MyArray)
@@ -398,7 +398,7 @@ Public Class DRANETRA_Type
                                             ' go past index 255.
                                             While StartIndex < MyReturn - 3
                                                 'IDs einlesen
-                                                Token = CType(Me.bBuffer(StartIndex), Byte)
+                                                Token = Me.bBuffer(StartIndex)
                                                 Dim l As Integer
                                                 ' Token split: bits 0-3 select the value length and
                                                 ' format below, bits 4-5 and bit 6 are extracted
@@ -413,7 +413,7 @@ Public Class DRANETRA_Type
                                                 'In diesem Fall geht die IDs-Zeile immer weiter
                                                 While Sign = 1
                                                     MyIndex = CType(MyIndex + 1, Byte)
-                                                    Token = CType(Me.bBuffer(StartIndex + MyIndex), Byte)
+                                                    Token = Me.bBuffer(StartIndex + MyIndex)
                                                     Sign = CType(GetBits16(Token, 7, 1), Byte)
                                                     ' At most 11 extension bytes are followed, so a run
                                                     ' of bytes with bit 7 set cannot walk off the frame.
@@ -685,15 +685,15 @@ Public Class DRANETRA_Type
                         ' Fall-through for a read with no frame: word 25 = 0, then an error
                         ' report, then the common completion report after the Select, so the host
                         ' gets both.
-                        MyArray(25) = CType(0, Int16)
+                        MyArray(25) = 0
                         MyArray(13) = gAuftrag.GR
                         MyArray(14) = gAuftrag.PV
                         If MyReturn = 0 Then
                             ' 10000 marks a timeout with no complete answer within the Lesen time
                             ' window.
-                            Me.m_DRANETRA_Status.DRANETRA_Fehler(Me.m_KanalNR, "R VDF(" & gAuftrag.GR.ToString & "/" & gAuftrag.PV.ToString & ") :No Data (Timeout)", CType(10000, Int16), MyArray)
+                            Me.m_DRANETRA_Status.DRANETRA_Fehler(Me.m_KanalNR, "R VDF(" & gAuftrag.GR.ToString & "/" & gAuftrag.PV.ToString & ") :No Data (Timeout)", 10000, MyArray)
                         Else
-                            Me.m_DRANETRA_Status.DRANETRA_Fehler(Me.m_KanalNR, "R VDF(" & gAuftrag.GR.ToString & "/" & gAuftrag.PV.ToString & ") : PLC ERROR", CType(10080, Int16), MyArray)
+                            Me.m_DRANETRA_Status.DRANETRA_Fehler(Me.m_KanalNR, "R VDF(" & gAuftrag.GR.ToString & "/" & gAuftrag.PV.ToString & ") : PLC ERROR", 10080, MyArray)
                         End If
                     End If
                     'Auftragstyp 3 = SCHREIBEN
@@ -704,20 +704,20 @@ Public Class DRANETRA_Type
                         'Schreiben
                         Dim MyReturn As Integer
                         If MyReturn > 0 Then
-                            MyArray(2) = CType(3, Int16)
+                            MyArray(2) = 3
                             MyArray(25) = gAuftrag.Anzahl
                             MyArray(13) = gAuftrag.GR
                             MyArray(14) = gAuftrag.PV
                             Me.m_DRANETRA_Status.DRANETRA_AuftragFertig(Me.m_KanalNR, Me.m_AuftragNR, MyArray)
                             Exit Sub
                         Else
-                            MyArray(25) = CType(0, Int16)
+                            MyArray(25) = 0
                             MyArray(13) = gAuftrag.GR
                             MyArray(14) = gAuftrag.PV
                         End If
                     End If
             End Select
-            MyArray(25) = CType(0, Int16)
+            MyArray(25) = 0
             MyArray(13) = gAuftrag.GR
             MyArray(14) = gAuftrag.PV
             Me.m_DRANETRA_Status.DRANETRA_AuftragFertig(Me.m_KanalNR, Me.m_AuftragNR, MyArray)
@@ -924,7 +924,7 @@ Public Class DRANETRA_Type
                 End If
             Next
             Try
-                byTokenArr = CType(BitConverter.GetBytes(I), Byte())
+                byTokenArr = BitConverter.GetBytes(I)
                 GetBits16 = BitConverter.ToInt16(byTokenArr, 0)
             Catch ex As Exception
 
@@ -967,7 +967,7 @@ Public Class DRANETRA_Type
     Private Function Lesen(ByRef gauftrag As Auftrag_Structure) As Integer
         'Hier wird das Datenfeld initialisiert
         Me.LeereBuffer()
-        Dim byTemp() As Byte = Me.KurzRahmen(gauftrag.Station, CType(&H40, Byte))
+        Dim byTemp() As Byte = Me.KurzRahmen(gauftrag.Station, &H40)
         Me.SerialPort.Write(byTemp, 0, byTemp.Length)
         Dim MadeFirstContact As Integer = 0
         ' The timeout counts changes of the wall-clock second, polled every 1 ms. It gives up
@@ -1002,7 +1002,7 @@ Step1:
         Dim varSize As Byte
         Dim irequest As Int16
         irequest = gauftrag.Datenbereich
-        byTemp = Me.KurzRahmen(gauftrag.Station, CType(&H7B, Byte))
+        byTemp = Me.KurzRahmen(gauftrag.Station, &H7B)
         Me.SerialPort.Write(byTemp, 0, byTemp.Length)
 
         LastActionSecond = Second(Now)
@@ -1056,7 +1056,7 @@ Step2:
         For i = 2 To Instring.Length
             Dim byTemp2 As Byte
             byTemp2 = CType(Asc(Mid(Instring, i, 1)), Byte)
-            byTemp = CType(byTemp Xor byTemp2, Byte)
+            byTemp = byTemp Xor byTemp2
         Next
         CheckSum = Right("00" & Hex(byTemp), 2)
     End Function
@@ -1119,7 +1119,7 @@ Step2:
     ''' </summary>
     Private Sub SerialPort_ErrorReceived(sender As Object, e As SerialErrorReceivedEventArgs) Handles SerialPort.ErrorReceived
         If DebugMode Then
-            Me.m_DRANETRA_Status.DRANETRA_Fehler(Me.m_KanalNR, "Serial Port Error " & e.EventType.ToString, CType(0, Int16), MyArray)
+            Me.m_DRANETRA_Status.DRANETRA_Fehler(Me.m_KanalNR, "Serial Port Error " & e.EventType.ToString, 0, MyArray)
         End If
         Sleep(50)
     End Sub
