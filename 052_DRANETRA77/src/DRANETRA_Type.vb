@@ -403,7 +403,7 @@ Public Class DRANETRA_Type : Implements iDRANETRA_Type
                                         Dim sAusgabe As String = "Auto-> "
                                         For i = 1 To astructauto.Befehl.Length
                                             If bBuffer(i - 1) > 29 Then
-                                                sAusgabe &= CType(Microsoft.VisualBasic.Strings.Chr(bBuffer(i - 1)), Char)
+                                                sAusgabe &= Microsoft.VisualBasic.Strings.Chr(bBuffer(i - 1))
                                             Else
                                                 sAusgabe &= "[" & Hex(bBuffer(i - 1)) & "]"
                                             End If
@@ -662,7 +662,7 @@ cplus2:
                                             Dim sAusgabe As String = "Auto-> "
                                             For i = 1 To astructauto.Befehl.Length
                                                 If bBuffer(i - 1) > 29 Then
-                                                    sAusgabe &= CType(Microsoft.VisualBasic.Strings.Chr(bBuffer(i - 1)), Char)
+                                                    sAusgabe &= Microsoft.VisualBasic.Strings.Chr(bBuffer(i - 1))
                                                 Else
                                                     sAusgabe &= "[" & Hex(bBuffer(i - 1)) & "]"
                                                 End If
@@ -698,7 +698,7 @@ AutoEnde:
                                             ' Single.
                                             Select Case gAuftrag.VarTyp
                                                 Case 0, 2, 3
-                                                    wert = CStr(CType(MyArray(30), Integer))
+                                                    wert = CStr(MyArray(30))
                                                 Case 1
                                                     If MyArray(30) = 0 Then wert = "false" Else wert = "true"
                                                 Case 4
@@ -851,7 +851,7 @@ AutoEnde2:
                                             Dim wert As String = ""
                                             Select Case gAuftrag.VarTyp
                                                 Case 0, 2, 3
-                                                    wert = CStr(CType(MyArray(30), Integer))
+                                                    wert = CStr(MyArray(30))
                                                 Case 1
                                                     If MyArray(30) = 0 Then wert = "false" Else wert = "true"
                                                 Case 4
@@ -968,7 +968,7 @@ AutoEnde2:
                             For i = 1 To gAuftrag.GlobalName.Length
                                 ' In the trace, bytes below 30 are shown as [hex].
                                 If bBuffer(i - 1) > 29 Then
-                                    sAusgabe &= CType(Microsoft.VisualBasic.Strings.Chr(bBuffer(i - 1)), Char)
+                                    sAusgabe &= Microsoft.VisualBasic.Strings.Chr(bBuffer(i - 1))
                                 Else
                                     sAusgabe &= "[" & Hex(bBuffer(i - 1)) & "]"
                                 End If
