@@ -232,7 +232,7 @@ Public Class DRANETRA_Type
                 End Select
                 If DebugMode Then
                     If gAuftrag.Auftragstyp = 3 Then
-                        m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "->" & inString, CShort(-2), MyArray)
+                        m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "->" & inString, -2, MyArray)
                     End If
                 End If
 
@@ -279,9 +279,9 @@ Public Class DRANETRA_Type
                                     m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "SPSError : " & Chr(bBuffer(4)) & Chr(bBuffer(5)), 10000, MyArray)
                                     If gAuftrag.Auftragstyp = 3 Then
                                         For i = 1 To bAnzahl
-                                            LeseString2 = LeseString2 & Chr(bBuffer(CInt(i - 1)))
+                                            LeseString2 = LeseString2 & Chr(bBuffer(i - 1))
                                         Next
-                                        If DebugMode Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, LeseString2, CShort(-2), MyArray)
+                                        If DebugMode Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, LeseString2, -2, MyArray)
                                     End If
                                     mutex = False
                                     Exit Sub
@@ -305,11 +305,11 @@ Public Class DRANETRA_Type
                                     Else
                                         LeseString = ""
                                         For i = 1 To bAnzahl
-                                            LeseString = LeseString & Chr(bBuffer(CInt(i - 1)))
+                                            LeseString = LeseString & Chr(bBuffer(i - 1))
                                         Next
                                         If DebugMode Then
                                             If gAuftrag.Auftragstyp = 3 Then
-                                                m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, LeseString, CShort(-2), MyArray)
+                                                m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, LeseString, -2, MyArray)
                                             End If
                                         End If
                                         ' The checksum covers everything except its own two
@@ -327,9 +327,9 @@ Public Class DRANETRA_Type
                                                 ' six-character reply header.
                                                 MyArray(30 + k) = CShort(Val("&h" & Mid(LeseString, 9 + (k * 4), 2) & Mid(LeseString, 7 + (k * 4), 2)))
                                             Next
-                                            MyArray(CInt(25)) = gAuftrag.Anzahl
-                                            MyArray(CInt(13)) = gAuftrag.GR
-                                            MyArray(CInt(14)) = gAuftrag.PV
+                                            MyArray(25) = gAuftrag.Anzahl
+                                            MyArray(13) = gAuftrag.GR
+                                            MyArray(14) = gAuftrag.PV
                                             m_DRANETRA_Status.DRANETRA_AuftragFertig(m_KanalNR, m_AuftragNR, MyArray)
 
                                             Ergebnis = "" 'nur zum testen
@@ -444,7 +444,7 @@ Public Class DRANETRA_Type
 
         Output1 = ""
         For i = 0 To Anzahl - 1
-            Wert = (Right("0000" & Hex(feld(CInt(30 + i))), 4))
+            Wert = (Right("0000" & Hex(feld(30 + i)), 4))
             ' Each word is written as four hex digits with the low byte first; &h1234 goes out as
             ' "3412".
             Output1 = Output1 & Right(Wert, 2) & Left(Wert, 2)
@@ -531,7 +531,7 @@ Public Class DRANETRA_Type
             Exit Sub
         End If
         ' Each character becomes one byte through Asc, so frames must be plain ASCII.
-        Dim Outarray(CInt(Len(Instring)) - 1) As Byte
+        Dim Outarray(Len(Instring) - 1) As Byte
 
         'die Variable Instring transformieren
         For l As Integer = 1 To Len(Instring)
@@ -547,7 +547,7 @@ Public Class DRANETRA_Type
     End Sub
 
     Private Sub SerialPort_OnError(ByVal Description As String) Handles SerialPort.OnError
-        If DebugMode Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Serial Port" & Description, CShort(0), MyArray)
+        If DebugMode Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Serial Port" & Description, 0, MyArray)
         ' A port error pauses the calling thread for 50 ms.
         Call Sleep(50)
     End Sub
