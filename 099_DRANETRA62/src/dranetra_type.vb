@@ -232,32 +232,32 @@ Public Class DRANETRA_Type
             ' with 7 data bits.
             If (iVKKInit(6) And 4) Then
                 If (iVKKInit(6) And 8) Then
-                    SerialPort.Settings.Parity = CType(1, OpenNETCF.IO.Serial.Parity)
+                    SerialPort.Settings.Parity = OpenNETCF.IO.Serial.Parity.odd
                 Else
-                    SerialPort.Settings.Parity = CType(2, OpenNETCF.IO.Serial.Parity)
+                    SerialPort.Settings.Parity = OpenNETCF.IO.Serial.Parity.even
                 End If
 
             Else
-                SerialPort.Settings.Parity = CType(0, OpenNETCF.IO.Serial.Parity)
+                SerialPort.Settings.Parity = OpenNETCF.IO.Serial.Parity.none
             End If
 
 
             If (iVKKInit(6) And 1) Then
-                SerialPort.Settings.ByteSize = CInt(7)
+                SerialPort.Settings.ByteSize = 7
             Else
-                SerialPort.Settings.ByteSize = CInt(8)
+                SerialPort.Settings.ByteSize = 8
             End If
 
             If (iVKKInit(6) And 2) Then
-                SerialPort.Settings.StopBits = CType(2, OpenNETCF.IO.Serial.StopBits)
+                SerialPort.Settings.StopBits = OpenNETCF.IO.Serial.StopBits.two
             Else
-                SerialPort.Settings.StopBits = CType(0, OpenNETCF.IO.Serial.StopBits)
+                SerialPort.Settings.StopBits = OpenNETCF.IO.Serial.StopBits.one
             End If
 
             SerialPort.InputLen = 0
             SerialPort.RThreshold = 1      ' Number of bytes in input buffer before DataReceived gets triggered
             SerialPort.SThreshold = 0         'nicht auf Ausgabeleere warten
-            SerialPort.DetailedSettings.RTSControl = CType(1, OpenNETCF.IO.Serial.RTSControlFlows)
+            SerialPort.DetailedSettings.RTSControl = OpenNETCF.IO.Serial.RTSControlFlows.enable
 
             SerialPort.Open()
             If (SerialPort.IsOpen <> True) Then
