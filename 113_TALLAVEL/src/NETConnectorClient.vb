@@ -217,30 +217,30 @@ Public Class NETConnectorClient
         ' Needs at least 7 values. LSet pads with spaces or truncates to the exact width. Layout:
         ' 3+20+3+20+1+1 = 48 chars, then 28 "D", then 18, for a total of 94.
         Dim sb As New StringBuilder
-        Dim tmp As String = ""
-        tmp = LSet(values(0), 3)
-        sb.Append(tmp)
-        tmp = LSet(values(1), 20)
-        sb.Append(tmp)
-        tmp = LSet(values(2), 3)
-        sb.Append(tmp)
-        tmp = LSet(values(3), 20)
-        sb.Append(tmp)
-        tmp = LSet(values(4), 1)
-        sb.Append(tmp)
-        tmp = LSet(values(5), 1)
-        sb.Append(tmp)
+        Dim field As String = ""
+        field = LSet(values(0), 3)
+        sb.Append(field)
+        field = LSet(values(1), 20)
+        sb.Append(field)
+        field = LSet(values(2), 3)
+        sb.Append(field)
+        field = LSet(values(3), 20)
+        sb.Append(field)
+        field = LSet(values(4), 1)
+        sb.Append(field)
+        field = LSet(values(5), 1)
+        sb.Append(field)
 
         ' The loop runs for i = 3 to 30, which is 28 passes, filling positions 49 to 76 with "D".
         For i = 3 To 30
-            tmp = LSet("D", 1)
-            sb.Append(tmp)
+            field = LSet("D", 1)
+            sb.Append(field)
         Next
 
         ' values(6) starts at offset 76 (0-based), right after the "D" block.
-        tmp = LSet(values(6), 18)
+        field = LSet(values(6), 18)
 
-        sb.Append(tmp)
+        sb.Append(field)
 
         Return sb.ToString
     End Function
@@ -253,15 +253,15 @@ Public Class NETConnectorClient
     Function buildSDATA_ZWMHUANL(values As List(Of String)) As String
         ' Needs 4 values. Layout: 3+20+20+18 = 61 chars.
         Dim sb As New StringBuilder
-        Dim tmp As String = ""
-        tmp = LSet(values(0), 3)
-        sb.Append(tmp)
-        tmp = LSet(values(1), 20)
-        sb.Append(tmp)
-        tmp = LSet(values(2), 20)
-        sb.Append(tmp)
-        tmp = LSet(values(3), 18)
-        sb.Append(tmp)
+        Dim field As String = ""
+        field = LSet(values(0), 3)
+        sb.Append(field)
+        field = LSet(values(1), 20)
+        sb.Append(field)
+        field = LSet(values(2), 20)
+        sb.Append(field)
+        field = LSet(values(3), 18)
+        sb.Append(field)
         Return sb.ToString
     End Function
 
@@ -275,39 +275,39 @@ Public Class NETConnectorClient
         ' Segment 0 is 13 chars, segment 1 is 165 and segment 2 is 20. Any other segment number
         ' returns "".
         Dim sb As New StringBuilder
-        Dim tmp As String = ""
+        Dim field As String = ""
 
         '0 in Constants to define which segment will be build
         Select Case segment
             Case 0
-                tmp = LSet(values(0), 3) '1 Warehouse number/warehouse complex
-                sb.Append(tmp)
-                tmp = LSet(values(1), 10) '1 Transfer order number
-                sb.Append(tmp)
+                field = LSet(values(0), 3) '1 Warehouse number/warehouse complex
+                sb.Append(field)
+                field = LSet(values(1), 10) '1 Transfer order number
+                sb.Append(field)
             Case 1
-                tmp = LSet(values(2), 4) '2 Item number of transfer order
-                sb.Append(tmp)
-                tmp = LSet(values(3), 1)  '2 Confirmation
-                sb.Append(tmp)
-                tmp = LSet(" ", 148) 'Item Data Filler
-                sb.Append(tmp)
+                field = LSet(values(2), 4) '2 Item number of transfer order
+                sb.Append(field)
+                field = LSet(values(3), 1)  '2 Confirmation
+                sb.Append(field)
+                field = LSet(" ", 148) 'Item Data Filler
+                sb.Append(field)
                 ' Offset 153 within the segment: 4 + 1 + 148 filler.
-                tmp = LSet(values(7), 10) '3 Destination storage bin
-                sb.Append(tmp)
-                tmp = LSet(values(8), 2)
-                sb.Append(tmp)
+                field = LSet(values(7), 10) '3 Destination storage bin
+                sb.Append(field)
+                field = LSet(values(8), 2)
+                sb.Append(field)
             Case 2
-                tmp = LSet(" ", 2) 'ITEM COMMENT Filler
-                sb.Append(tmp)
-                tmp = LSet(values(4), 1) '4 Error Flag
-                sb.Append(tmp)
+                field = LSet(" ", 2) 'ITEM COMMENT Filler
+                sb.Append(field)
+                field = LSet(values(4), 1) '4 Error Flag
+                sb.Append(field)
                 ' Only the first 3 characters of values(5) are kept.
-                tmp = LSet(values(5), 3) '4 Error Text / Information on Item
-                sb.Append(tmp)
-                tmp = LSet(" ", 13) 'COMMENT Filler
-                sb.Append(tmp)
-                tmp = LSet(values(6), 1)
-                sb.Append(tmp)
+                field = LSet(values(5), 3) '4 Error Text / Information on Item
+                sb.Append(field)
+                field = LSet(" ", 13) 'COMMENT Filler
+                sb.Append(field)
+                field = LSet(values(6), 1)
+                sb.Append(field)
         End Select
 
         Return sb.ToString
@@ -322,28 +322,28 @@ Public Class NETConnectorClient
         ' Needs 6 values (indices 0 to 5). Segment 0 is 3+10+13+1 = 27 chars and segment 1 is
         ' 4+40+1+80 = 125. Any other segment number returns "".
         Dim sb As New StringBuilder
-        Dim tmp As String = ""
+        Dim field As String = ""
 
         '0 in Constants to define which segment will be build
         Select Case segment
             Case 0
-                tmp = LSet(values(0), 3) '1 Warehouse number/warehouse complex
-                sb.Append(tmp)
-                tmp = LSet(values(1), 10) '1 Transfer order number
-                sb.Append(tmp)
-                tmp = LSet(" ", 13) 'Header Data Filler
-                sb.Append(tmp)
-                tmp = LSet(values(2), 1) '1 Partial/Complete Cancellation of Transfer Order
-                sb.Append(tmp)
+                field = LSet(values(0), 3) '1 Warehouse number/warehouse complex
+                sb.Append(field)
+                field = LSet(values(1), 10) '1 Transfer order number
+                sb.Append(field)
+                field = LSet(" ", 13) 'Header Data Filler
+                sb.Append(field)
+                field = LSet(values(2), 1) '1 Partial/Complete Cancellation of Transfer Order
+                sb.Append(field)
             Case 1
-                tmp = LSet(values(3), 4) '3 Item number of transfer order
-                sb.Append(tmp)
-                tmp = LSet(" ", 40) 'Item Data Filler
-                sb.Append(tmp)
-                tmp = LSet(values(4), 1) '4 Processing status
-                sb.Append(tmp)
-                tmp = LSet(values(5), 80) '4 Status text
-                sb.Append(tmp)
+                field = LSet(values(3), 4) '3 Item number of transfer order
+                sb.Append(field)
+                field = LSet(" ", 40) 'Item Data Filler
+                sb.Append(field)
+                field = LSet(values(4), 1) '4 Processing status
+                sb.Append(field)
+                field = LSet(values(5), 80) '4 Status text
+                sb.Append(field)
         End Select
 
         Return sb.ToString
@@ -368,8 +368,7 @@ Public Class NETConnectorClient
                 IdocDataTable.Append()
                 IdocDataTable.SetValue("SEGNUM", 1)
                 IdocDataTable.SetValue("SEGNAM", "ZWMIDENT")
-                Dim tmp = buildSDATA_ZWMIDENT(values)
-                IdocDataTable.SetValue("SDATA", tmp)
+                IdocDataTable.SetValue("SDATA", buildSDATA_ZWMIDENT(values))
 
                 Dim IdocControlTable As SAP.Middleware.Connector.IRfcTable = sendFunction.GetTable("IDOC_CONTROL_REC_40")
                 IdocControlTable.Append()
@@ -385,8 +384,7 @@ Public Class NETConnectorClient
                 IdocDataTable.Append()
                 IdocDataTable.SetValue("SEGNUM", 1)
                 IdocDataTable.SetValue("SEGNAM", "ZWMHUAN")
-                Dim tmp = buildSDATA_ZWMHUANL(values)
-                IdocDataTable.SetValue("SDATA", tmp)
+                IdocDataTable.SetValue("SDATA", buildSDATA_ZWMHUANL(values))
 
                 Dim IdocControlTable As SAP.Middleware.Connector.IRfcTable = sendFunction.GetTable("IDOC_CONTROL_REC_40")
                 IdocControlTable.Append()
@@ -406,24 +404,21 @@ Public Class NETConnectorClient
                 ' 3, with HLEVEL going 2, 3, 4.
                 IdocDataTable.SetValue("PSGNUM", 0)
                 IdocDataTable.SetValue("HLEVEL", 2)
-                Dim tmp = buildSDATA_WMTOCO(0, values)
-                IdocDataTable.SetValue("SDATA", tmp)
+                IdocDataTable.SetValue("SDATA", buildSDATA_WMTOCO(0, values))
 
                 IdocDataTable.Append()
                 IdocDataTable.SetValue("SEGNUM", 2)
                 IdocDataTable.SetValue("SEGNAM", "E1LTCOI")
                 IdocDataTable.SetValue("PSGNUM", 1)
                 IdocDataTable.SetValue("HLEVEL", 3)
-                tmp = buildSDATA_WMTOCO(1, values)
-                IdocDataTable.SetValue("SDATA", tmp)
+                IdocDataTable.SetValue("SDATA", buildSDATA_WMTOCO(1, values))
 
                 IdocDataTable.Append()
                 IdocDataTable.SetValue("SEGNUM", 3)
                 IdocDataTable.SetValue("SEGNAM", "ZE1LTCOI_MFR")
                 IdocDataTable.SetValue("PSGNUM", 2)
                 IdocDataTable.SetValue("HLEVEL", 4)
-                tmp = buildSDATA_WMTOCO(2, values)
-                IdocDataTable.SetValue("SDATA", tmp)
+                IdocDataTable.SetValue("SDATA", buildSDATA_WMTOCO(2, values))
 
                 Dim IdocControlTable As SAP.Middleware.Connector.IRfcTable = sendFunction.GetTable("IDOC_CONTROL_REC_40")
                 IdocControlTable.Append()
@@ -445,16 +440,14 @@ Public Class NETConnectorClient
                 ' Segment 2 is the child of segment 1, at HLEVEL 1 and 2.
                 IdocDataTable.SetValue("PSGNUM", 0)
                 IdocDataTable.SetValue("HLEVEL", 1)
-                Dim tmp = buildSDATA_WMCATO(0, values)
-                IdocDataTable.SetValue("SDATA", tmp)
+                IdocDataTable.SetValue("SDATA", buildSDATA_WMCATO(0, values))
 
                 IdocDataTable.Append()
                 IdocDataTable.SetValue("SEGNUM", 2)
                 IdocDataTable.SetValue("SEGNAM", "E1LTCAI")
                 IdocDataTable.SetValue("PSGNUM", 1)
                 IdocDataTable.SetValue("HLEVEL", 2)
-                tmp = buildSDATA_WMCATO(1, values)
-                IdocDataTable.SetValue("SDATA", tmp)
+                IdocDataTable.SetValue("SDATA", buildSDATA_WMCATO(1, values))
 
                 Dim IdocControlTable As SAP.Middleware.Connector.IRfcTable = sendFunction.GetTable("IDOC_CONTROL_REC_40")
                 IdocControlTable.Append()
