@@ -15,8 +15,8 @@ Public Class NETConnectorClient
     Private Store As TIDStore ' maybe you will decide to store it to disc
 
     ''' <summary>
-    ''' These numbers must match the literal Case values in CreateFunctionSendIDOC (1 to 4), because
-    ''' callers pass them to SendIDOC as plain integers.
+    ''' CreateFunctionSendIDOC selects on these members; callers pass them to SendIDOC as plain
+    ''' integers.
     ''' </summary>
     Public Enum ImplementedIDOCS
         ZWMIDENT = 1
@@ -361,7 +361,7 @@ Public Class NETConnectorClient
 
         ' Case numbers follow ImplementedIDOCS.
         Select Case IDOCTyp
-            Case 1 'ZWMIDENT
+            Case ImplementedIDOCS.ZWMIDENT
                 Dim IdocDataTable As SAP.Middleware.Connector.IRfcTable = sendFunction.GetTable("IDOC_DATA_REC_40")
                 ' Append adds a row and makes it current, so the following SetValue calls fill
                 ' that row.
@@ -379,7 +379,7 @@ Public Class NETConnectorClient
                 IdocControlTable.SetValue("SNDPOR", "ZMFRWSF")
                 IdocControlTable.SetValue("SNDPRN", "ZMFRWSF")
                 IdocControlTable.SetValue("RCVPOR", "ZMFRWSF")
-            Case 4 'ZWMHUANL
+            Case ImplementedIDOCS.ZWMHUANL
                 Dim IdocDataTable As SAP.Middleware.Connector.IRfcTable = sendFunction.GetTable("IDOC_DATA_REC_40")
                 IdocDataTable.Append()
                 IdocDataTable.SetValue("SEGNUM", 1)
@@ -395,7 +395,7 @@ Public Class NETConnectorClient
                 IdocControlTable.SetValue("SNDPOR", "ZMFRWSF")
                 IdocControlTable.SetValue("SNDPRN", "ZMFRWSF")
                 IdocControlTable.SetValue("RCVPOR", "ZMFRWSF")
-            Case 2 'WMTOCO
+            Case ImplementedIDOCS.WMTOCO
                 Dim IdocDataTable As SAP.Middleware.Connector.IRfcTable = sendFunction.GetTable("IDOC_DATA_REC_40")
                 IdocDataTable.Append()
                 IdocDataTable.SetValue("SEGNUM", 1)
@@ -432,7 +432,7 @@ Public Class NETConnectorClient
                 IdocControlTable.SetValue("SNDPOR", "ZMFRWSF")
                 IdocControlTable.SetValue("SNDPRN", "ZMFRWSF")
                 IdocControlTable.SetValue("RCVPOR", "ZMFRWSF")
-            Case 3 'WMCATO
+            Case ImplementedIDOCS.WMCATO
                 Dim IdocDataTable As SAP.Middleware.Connector.IRfcTable = sendFunction.GetTable("IDOC_DATA_REC_40")
                 IdocDataTable.Append()
                 IdocDataTable.SetValue("SEGNUM", 1)
