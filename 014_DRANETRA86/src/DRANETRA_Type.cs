@@ -248,8 +248,7 @@ namespace DRANETRA_86
             catch (Exception ex)
             {
 
-                var r = ex;
-                Interaction.MsgBox("Error Init dranetra : " + r.ToString());
+                Interaction.MsgBox("Error Init dranetra : " + ex.ToString());
             }
         }
         #endregion
@@ -283,11 +282,11 @@ namespace DRANETRA_86
             {
                 case 2:
                     for (short i = 0; i <= 29; i = checked((short)unchecked(i + 1)))
-                        MyArray[(int) i] = iVKKDat[(int) i];
+                        MyArray[i] = iVKKDat[i];
                     break;
                 case 3:
                     for (short i = 0; i <= Information.UBound(iVKKDat); i = checked((short)unchecked(i + 1)))
-                        MyArray[(int)i] = iVKKDat[(int)i];
+                        MyArray[i] = iVKKDat[i];
                     break;
             }
 
@@ -385,10 +384,9 @@ namespace DRANETRA_86
                     GoforGold();
 
                 }
-                catch (Exception ex)
+                catch (Exception)
                 {
 
-                    var r = ex;
             }
             BinNochDran = false;
 
@@ -898,9 +896,8 @@ namespace DRANETRA_86
                                     Str2I(Antwort, gAuftrag.Anzahl);
                                     break;
                             }
-                        } catch (Exception ex)
+                        } catch (Exception)
                         {
-                            var r = ex;
                             m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "conversion error at " +
                                                                 gAuftrag.GR.ToString() + "/" +
                                                                 gAuftrag.PV.ToString() + " = " + Antwort, 10000, ref MyArray);
@@ -929,16 +926,15 @@ namespace DRANETRA_86
                 IsRunning = false;
             }  catch (Exception e)
             {
-                var r = e;
                 MyArray[13] = gAuftrag.GR;
                 MyArray[14] = gAuftrag.PV;
                 m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "error digitalstrom at " +
                                                     gAuftrag.GR.ToString() + "/" +
-                                                    gAuftrag.PV.ToString() + " = " + r.Message, 10000, ref MyArray);
+                                                    gAuftrag.PV.ToString() + " = " + e.Message, 10000, ref MyArray);
                 MyArray[25] = 0;
                 if (DebugMode)
                 {
-                    m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Exception Go :" + r.ToString(), 0, ref MyArray);
+                    m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Exception Go :" + e.ToString(), 0, ref MyArray);
                 }
             }           
             finally { IsRunning = false; }
@@ -951,8 +947,7 @@ namespace DRANETRA_86
             ByteTemp[0] = Byte2;
             ByteTemp[1] = Byte1;
 
-            short B2I = BitConverter.ToInt16(ByteTemp, 0);
-            return B2I;
+            return BitConverter.ToInt16(ByteTemp, 0);
         }
 
         private int Int16ToInt32(short w1, short w2)
@@ -967,8 +962,7 @@ namespace DRANETRA_86
             b1.CopyTo(b, 0);
             b2.CopyTo(b, 2);
 
-            int l = BitConverter.ToInt32(b, 0);
-            return l;
+            return BitConverter.ToInt32(b, 0);
         }
         private float Int16ToSingle(short i1, short i2)
         {
@@ -984,12 +978,10 @@ namespace DRANETRA_86
                 b1.CopyTo(b, 0);
                 b2.CopyTo(b, 2);
 
-                float fl = BitConverter.ToSingle(b, 0);
-                return fl;
+                return BitConverter.ToSingle(b, 0);
 
-            }  catch (Exception ex)
+            }  catch (Exception)
             {
-                var r = ex;
                 return Convert.ToSingle(0);
             }
         }
@@ -1005,8 +997,7 @@ namespace DRANETRA_86
                 bWert2 = bByte[1];
             }  catch (Exception ex)
             {
-                var r = ex;
-                Interaction.MsgBox(r.ToString());
+                Interaction.MsgBox(ex.ToString());
             }
         }
 
@@ -1070,9 +1061,8 @@ namespace DRANETRA_86
                 tempByte = BitConverter.GetBytes(s);
                 w1 = BitConverter.ToInt16(tempByte, 0);
                 w2 = BitConverter.ToInt16(tempByte, 2);
-            }  catch (Exception ex)
+            }  catch (Exception)
             {
-                var r = ex;
             }
         }
 
@@ -1095,8 +1085,7 @@ namespace DRANETRA_86
                 bWert2 = bByte[1];
             }  catch (Exception ex)
             {
-                var r = ex;
-                Interaction.MsgBox(r.ToString());
+                Interaction.MsgBox(ex.ToString());
             }
         }
 
