@@ -2118,8 +2118,7 @@ gefunden:
 
 
                         If bAnzahl + i < bBuffer.Length Then
-                            Dim bbb As Byte = CType(SerialBytes(i), Byte)
-                            bBuffer(bAnzahl + i) = bbb
+                            bBuffer(bAnzahl + i) = SerialBytes(i)
                         Else
                         End If
                     Catch ex As Exception
