@@ -11,12 +11,12 @@ Public Class Crc32
             temp = i
             For j As Integer = 8 To 1 Step -1
                 If (temp And 1) = 1 Then
-                    temp = CType((CType(temp >> 1, UInt32) Xor poly), UInt32)
+                    temp = (temp >> 1) Xor poly
                 Else
                     temp >>= 1
                 End If
             Next j
-            table(CInt(i)) = CType(temp, UInt32)
+            table(CInt(i)) = temp
         Next i
     End Sub
 
@@ -26,8 +26,8 @@ Public Class Crc32
         Dim crc As UInt32 = &HFFFFFFFFUI
         For i As Integer = 0 To bytes.Length - 1
             Dim index As Byte = CType(((crc) And &HFF) Xor bytes(i), Byte)
-            crc = CType(((crc >> 8) Xor table(index)), UInt32)
+            crc = (crc >> 8) Xor table(index)
         Next i
-        Return CType((Not crc), UInt32)
+        Return Not crc
     End Function
 End Class
