@@ -66,7 +66,7 @@ Public Class DRANETRA_Type
       IsRunning = False
       BinNochDran = False
 
-      If DebugMode Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Initialize Driver", CShort(0), MyArray)
+      If DebugMode Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Initialize Driver", 0, MyArray)
 
       ' The INI file is looked up next to this assembly, not in the working directory.
       Dim sAss As String = System.Reflection.Assembly.GetExecutingAssembly.GetModules()(0).FullyQualifiedName
@@ -158,7 +158,7 @@ Public Class DRANETRA_Type
             End If
           End If
           Catch exZeile As Exception
-            If m_DRANETRA_Status IsNot Nothing Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "INI line not read: " & exZeile.Message, CShort(0), MyArray)
+            If m_DRANETRA_Status IsNot Nothing Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "INI line not read: " & exZeile.Message, 0, MyArray)
           End Try
         End While
         filStream.Close()
@@ -542,7 +542,7 @@ Public Class DRANETRA_Type
           'aufbau erfolgreich
           SK(gAuftrag.Station).Status = 2
           Stelle = 14
-          If DebugMode Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "connected to " & SK(gAuftrag.Station).Adresse & " TSAP=" & SK(gAuftrag.Station).Rack.ToString & "/" & SK(gAuftrag.Station).Position.ToString, CShort(0), MyArray)
+          If DebugMode Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "connected to " & SK(gAuftrag.Station).Adresse & " TSAP=" & SK(gAuftrag.Station).Rack.ToString & "/" & SK(gAuftrag.Station).Position.ToString, 0, MyArray)
         Catch ex As Exception
           Stelle = 15
           SK(gAuftrag.Station).Status = 1
@@ -564,7 +564,7 @@ Public Class DRANETRA_Type
       'Init ausfuehren
       If SK(gAuftrag.Station).Status = 2 Then
         Dim xJunk As Integer
-        If DebugMode And SK(gAuftrag.Station).Logo Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Init to SIEMENS LOGO!  " & SK(gAuftrag.Station).Adresse, CShort(0), MyArray)
+        If DebugMode And SK(gAuftrag.Station).Logo Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Init to SIEMENS LOGO!  " & SK(gAuftrag.Station).Adresse, 0, MyArray)
         InitLen = InitCPU_1(SK(gAuftrag.Station).Rack, SK(gAuftrag.Station).Position, Stream_byte)
         ms = SK(gAuftrag.Station).SK.GetStream
         Stelle = 17
@@ -575,7 +575,7 @@ Public Class DRANETRA_Type
         If ms.DataAvailable Then xJunk = ms.Read(Stream_byte, xJunk, Stream_byte.Length)
 
         SK(gAuftrag.Station).Status = 3
-        If DebugMode Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Init-1 to " & SK(gAuftrag.Station).Adresse, CShort(0), MyArray)
+        If DebugMode Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Init-1 to " & SK(gAuftrag.Station).Adresse, 0, MyArray)
 
       End If
 
@@ -590,7 +590,7 @@ Public Class DRANETRA_Type
         If ms.DataAvailable Then xJunk2 = ms.Read(Stream_byte, xJunk2, Stream_byte.Length)
 
         SK(gAuftrag.Station).Status = 4
-        If DebugMode Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Init-2 to " & SK(gAuftrag.Station).Adresse, CShort(0), MyArray)
+        If DebugMode Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Init-2 to " & SK(gAuftrag.Station).Adresse, 0, MyArray)
 
       End If
 
@@ -607,13 +607,13 @@ Public Class DRANETRA_Type
 
         If DebugMode Then
           If gAuftrag.Auftragstyp = 2 Then
-            m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "R (" & gAuftrag.GR.ToString & "/" & gAuftrag.PV.ToString & ") at DB" & gAuftrag.Datenbereich.ToString & ":" & gAuftrag.Offset.ToString & " anz=" & gAuftrag.Anzahl.ToString, CShort(0), MyArray)
+            m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "R (" & gAuftrag.GR.ToString & "/" & gAuftrag.PV.ToString & ") at DB" & gAuftrag.Datenbereich.ToString & ":" & gAuftrag.Offset.ToString & " anz=" & gAuftrag.Anzahl.ToString, 0, MyArray)
           End If
           If gAuftrag.Auftragstyp = 3 Then
             If gAuftrag.Anzahl = 1 Then
-              m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "W (" & gAuftrag.GR.ToString & "/" & gAuftrag.PV.ToString & ") at DB" & gAuftrag.Datenbereich.ToString & ":" & gAuftrag.Offset.ToString & " Value=" & MyArray(30).ToString, CShort(0), MyArray)
+              m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "W (" & gAuftrag.GR.ToString & "/" & gAuftrag.PV.ToString & ") at DB" & gAuftrag.Datenbereich.ToString & ":" & gAuftrag.Offset.ToString & " Value=" & MyArray(30).ToString, 0, MyArray)
             Else
-              m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "W (" & gAuftrag.GR.ToString & "/" & gAuftrag.PV.ToString & ") at DB" & gAuftrag.Datenbereich.ToString & ":" & gAuftrag.Offset.ToString & " anz=" & gAuftrag.Anzahl.ToString, CShort(0), MyArray)
+              m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "W (" & gAuftrag.GR.ToString & "/" & gAuftrag.PV.ToString & ") at DB" & gAuftrag.Datenbereich.ToString & ":" & gAuftrag.Offset.ToString & " anz=" & gAuftrag.Anzahl.ToString, 0, MyArray)
             End If
           End If
         End If
@@ -874,7 +874,7 @@ Public Class DRANETRA_Type
           Ergebnis = ""
           Stelle = 39
           If Not FehlerWahr Then
-            If DebugMode Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, " Auftrag fertig", CShort(0), MyArray)
+            If DebugMode Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, " Auftrag fertig", 0, MyArray)
             ' Success clears only bit 2. Subtracting is safe because the bit was tested first.
             If FehlerStation(gAuftrag.Station).Status And 2 Then FehlerStation(gAuftrag.Station).Status = FehlerStation(gAuftrag.Station).Status - 2
             m_DRANETRA_Status.DRANETRA_AuftragFertig(m_KanalNR, m_AuftragNR, MyArray)
@@ -903,7 +903,7 @@ Public Class DRANETRA_Type
             For j = 1 To gAuftrag.Anzahl
               I2B(MyArray(29 + j), Stream_byte(36 + ((j - 1) * 2)), Stream_byte(35 + ((j - 1) * 2)))
             Next
-            If DebugMode Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, ">W (" & gAuftrag.GR.ToString & "/" & gAuftrag.PV.ToString & ") at DB" & gAuftrag.Datenbereich.ToString & ":" & gAuftrag.Offset.ToString & " anz=" & gAuftrag.Anzahl.ToString & " " & MyArray(30).ToString, CShort(0), MyArray)
+            If DebugMode Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, ">W (" & gAuftrag.GR.ToString & "/" & gAuftrag.PV.ToString & ") at DB" & gAuftrag.Datenbereich.ToString & ":" & gAuftrag.Offset.ToString & " anz=" & gAuftrag.Anzahl.ToString & " " & MyArray(30).ToString, 0, MyArray)
             InitLen = InitLen + (2 * gAuftrag.Anzahl)
             GlbAnzahl = 22
           Case Else
@@ -923,7 +923,7 @@ Public Class DRANETRA_Type
           For Lose = 0 To InitLen
             myhex = myhex + Stream_byte(Lose).ToString + ";"
           Next
-          m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "->Data =" & myhex, CShort(0), MyArray)
+          m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "->Data =" & myhex, 0, MyArray)
         End If
 
         Stelle = 44
@@ -942,7 +942,7 @@ Public Class DRANETRA_Type
             If iTimeCount > 4 Then
               iZeit = System.Environment.TickCount
               Timeout_Auftrag = iZeit - iStartZeit
-              If DebugMode Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "timeout->" & gAuftrag.GlobalName & " " & i.ToString, CShort(-2), MyArray)
+              If DebugMode Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "timeout->" & gAuftrag.GlobalName & " " & i.ToString, -2, MyArray)
               FehlerStation(gAuftrag.Station).Status = FehlerStation(gAuftrag.Station).Status Or 2
               FehlerStation(gAuftrag.Station).Anzahl += 1
               If FehlerStation(gAuftrag.Station).Anzahl > 32000 Then FehlerStation(gAuftrag.Station).Anzahl = 0
@@ -958,7 +958,7 @@ Public Class DRANETRA_Type
           If (i >= 19) AndAlso (Stream_byte(3) = 19) AndAlso (Stream_byte(8) = 2) AndAlso (Stream_byte(17) = 129 And Stream_byte(18) = 4) Then
             nopg_com = True
             noPutGetKommunication = True
-            If DebugMode Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "NoPutGetKommunication = True ->" & gAuftrag.GlobalName & " " & i.ToString, CShort(-2), MyArray)
+            If DebugMode Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "NoPutGetKommunication = True ->" & gAuftrag.GlobalName & " " & i.ToString, -2, MyArray)
           End If
           If ms.DataAvailable Then
             iJunk2 = ms.Read(Stream_byte, i, Stream_byte.Length - i)
@@ -977,7 +977,7 @@ Public Class DRANETRA_Type
         ' below.
         If (i > 0) Then
           If (noPutGetKommunication) Then
-            m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "PLC-ERR , PUT/GET access not activated in S71200/1500, Check TiaPortal to fix", CShort(10000), MyArray)
+            m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "PLC-ERR , PUT/GET access not activated in S71200/1500, Check TiaPortal to fix", 10000, MyArray)
             MyArray(25) = -1
             MyArray(13) = gAuftrag.GR
             MyArray(14) = gAuftrag.PV
@@ -1023,7 +1023,7 @@ Public Class DRANETRA_Type
 
           If (DebugMode) Then
             If (resulterror.Length > 0) Then
-              m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, resulterror, CShort(-2), MyArray)
+              m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, resulterror, -2, MyArray)
             End If
           End If
 
@@ -1048,7 +1048,7 @@ Public Class DRANETRA_Type
                 For j = 0 To (i - 1)
                   resulterror = resulterror + Hex(Stream_byte(j)) + ";"
                 Next
-                m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Read PV " & gAuftrag.GR.ToString & "/" & gAuftrag.PV.ToString & " OK in " & Timeout_Auftrag.ToString & "ms for " & i.ToString & " bytes : " & resulterror, CShort(0), MyArray)
+                m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Read PV " & gAuftrag.GR.ToString & "/" & gAuftrag.PV.ToString & " OK in " & Timeout_Auftrag.ToString & "ms for " & i.ToString & " bytes : " & resulterror, 0, MyArray)
               End If
               'Auftrag OK
               If (FehlerStation(gAuftrag.Station).Status And 2) Then FehlerStation(gAuftrag.Station).Status = FehlerStation(gAuftrag.Station).Status - 2
@@ -1070,7 +1070,7 @@ Public Class DRANETRA_Type
                   For Lose = 0 To i
                     myhex = myhex + Hex(Stream_byte(Lose)) + ";"
                   Next
-                  m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "<-Data =" & myhex, CShort(0), MyArray)
+                  m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "<-Data =" & myhex, 0, MyArray)
                 End If
               End If
               Exit Sub
@@ -1411,7 +1411,7 @@ Public Class DRANETRA_Type
 
 
     If SK(gAuftrag.Station).Logo Then
-      If DebugMode Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Init to SIEMENS LOGO!", CShort(0), MyArray)
+      If DebugMode Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Init to SIEMENS LOGO!", 0, MyArray)
       BA(8) = 1
       BA(9) = 0
       BA(10) = 0
@@ -1428,7 +1428,7 @@ Public Class DRANETRA_Type
       BA(21) = 9
     ElseIf (Rack = 255) And (Position = 255) Then
       'Settings-1 S7-200
-      If DebugMode Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Init to S7-200", CShort(0), MyArray)
+      If DebugMode Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Init to S7-200", 0, MyArray)
       BA(8) = 0
       BA(9) = 2
       BA(10) = 0
@@ -1444,7 +1444,7 @@ Public Class DRANETRA_Type
       BA(20) = 77
       BA(21) = 87
     Else
-      If DebugMode Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "InitCPU1 to S7 TSAP=" & Rack.ToString & "/" & Position.ToString, CShort(0), MyArray)
+      If DebugMode Then m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "InitCPU1 to S7 TSAP=" & Rack.ToString & "/" & Position.ToString, 0, MyArray)
       'Settings-1 S7
       BA(8) = 0
       BA(9) = 136
