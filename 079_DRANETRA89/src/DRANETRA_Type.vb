@@ -359,17 +359,17 @@ Public Class DRANETRA_Type
                 Try
                     If IsNumeric(data) Then
                         If CInt(data) > 0 Then
-                            MyArray(30) = CShort(1)
+                            MyArray(30) = 1
                         Else
-                            MyArray(30) = CShort(0)
+                            MyArray(30) = 0
                         End If
                         Return True
                     Else
                         If data = "true" Then
-                            MyArray(30) = CShort(1)
+                            MyArray(30) = 1
                             Return True
                         ElseIf data = "false" Then
-                            MyArray(30) = CShort(0)
+                            MyArray(30) = 0
                             Return True
                         Else
                             WriteStatusMessage("Error matching received DataType to VDFDataType for " & gAuftrag.GR & "/" & gAuftrag.PV, 602)
@@ -998,15 +998,15 @@ Public Class DRANETRA_Type
                 End If
 
             Case ControlPacketType.PUBLISH
-                Dim topicNameLength As Int32 = CInt(buffer(endOfHeader + 1) + buffer(endOfHeader) * 256)
+                Dim topicNameLength As Int32 = buffer(endOfHeader + 1) + buffer(endOfHeader) * 256
                 Dim topicName As String = getTextFromBuffer(buffer, endOfHeader + 2, topicNameLength)
                 Dim QoS As Int32 = 0
                 If (flags And &H2) Then QoS = 1
                 If (flags And &H4) Then QoS = 2
                 Dim value As String = ""
-                Dim messageIdentString As Int32 = -1
+                Dim messageID As Int32 = -1
                 If QoS = 1 Or QoS = 2 Then
-                    messageIdentString = CInt(buffer(endOfHeader + 2 + topicNameLength + 1) + buffer(endOfHeader + 2 + topicNameLength) * 256)
+                    messageID = buffer(endOfHeader + 2 + topicNameLength + 1) + buffer(endOfHeader + 2 + topicNameLength) * 256
                     value = getTextFromBuffer(buffer, endOfHeader + 4 + topicNameLength, remaininglength - 2 - topicNameLength - 2)
                 Else
                     value = getTextFromBuffer(buffer, endOfHeader + 2 + topicNameLength, remaininglength - 2 - topicNameLength)
@@ -1017,58 +1017,58 @@ Public Class DRANETRA_Type
                     TopicValues.Add(topicName, value.Trim())
                 End If
 
-                If messageIdentString = -1 Then
+                If messageID = -1 Then
                     WriteStatusMessage("[RECEIVED QoS " & QoS & "] #" & topicName & "#: #" & value & "#", 0)
                 Else
-                    WriteStatusMessage("[RECEIVED QoS " & QoS & "] ID: " & messageIdentString & ", #" & topicName & "#: #" & value & "#", 0)
+                    WriteStatusMessage("[RECEIVED QoS " & QoS & "] ID: " & messageID & ", #" & topicName & "#: #" & value & "#", 0)
                 End If
 
                 Select Case QoS
                     Case 1
-                        If messageIdentString > 0 Then Send_PUBACK(messageIdentString)
+                        If messageID > 0 Then Send_PUBACK(messageID)
                     Case 2
-                        If messageIdentString > 0 Then Send_PUBREC(messageIdentString)
+                        If messageID > 0 Then Send_PUBREC(messageID)
                 End Select
 
             Case ControlPacketType.PUBACK
-                Dim messageIdentString As Int32 = CInt(buffer(endOfHeader + 1) + buffer(endOfHeader) * 256)
-                WriteStatusMessage("RECEIVED PUBACK ID: " & messageIdentString, 0)
-                If QoSMessageState.ContainsKey(messageIdentString) Then
-                    QoSMessageState.Remove(messageIdentString)
+                Dim messageID As Int32 = buffer(endOfHeader + 1) + buffer(endOfHeader) * 256
+                WriteStatusMessage("RECEIVED PUBACK ID: " & messageID, 0)
+                If QoSMessageState.ContainsKey(messageID) Then
+                    QoSMessageState.Remove(messageID)
                 End If
 
             Case ControlPacketType.PUBREC
-                Dim messageIdentString As Int32 = CInt(buffer(endOfHeader + 1) + buffer(endOfHeader) * 256)
+                Dim messageID As Int32 = buffer(endOfHeader + 1) + buffer(endOfHeader) * 256
                 Dim retrievedQosMessage As New QoSMessage
 
-                WriteStatusMessage("RECEIVED PUBREC ID: " & messageIdentString, 0)
-                If QoSMessageState.TryGetValue(messageIdentString, retrievedQosMessage) Then
+                WriteStatusMessage("RECEIVED PUBREC ID: " & messageID, 0)
+                If QoSMessageState.TryGetValue(messageID, retrievedQosMessage) Then
                     retrievedQosMessage.QoSState = 1
-                    QoSMessageState(messageIdentString) = retrievedQosMessage
+                    QoSMessageState(messageID) = retrievedQosMessage
                 End If
-                If messageIdentString > 0 Then Send_PUBREL(messageIdentString)
+                If messageID > 0 Then Send_PUBREL(messageID)
 
             Case ControlPacketType.PUBREL
-                Dim messageIdentString As Int32 = CInt(buffer(endOfHeader + 1) + buffer(endOfHeader) * 256)
-                WriteStatusMessage("RECEIVED PUBREL ID: " & messageIdentString, 0)
-                If messageIdentString > 0 Then Send_PUBCOMP(messageIdentString)
+                Dim messageID As Int32 = buffer(endOfHeader + 1) + buffer(endOfHeader) * 256
+                WriteStatusMessage("RECEIVED PUBREL ID: " & messageID, 0)
+                If messageID > 0 Then Send_PUBCOMP(messageID)
 
             Case ControlPacketType.PUBCOMP
-                Dim messageIdentString As Int32 = CInt(buffer(endOfHeader + 1) + buffer(endOfHeader) * 256)
-                WriteStatusMessage("RECEIVED PUBCOMP ID: " & messageIdentString, 0)
-                If QoSMessageState.ContainsKey(messageIdentString) Then
-                    QoSMessageState.Remove(messageIdentString)
+                Dim messageID As Int32 = buffer(endOfHeader + 1) + buffer(endOfHeader) * 256
+                WriteStatusMessage("RECEIVED PUBCOMP ID: " & messageID, 0)
+                If QoSMessageState.ContainsKey(messageID) Then
+                    QoSMessageState.Remove(messageID)
                 End If
 
             Case ControlPacketType.SUBACK
-                Dim messageIdentString As Int32 = CInt(buffer(endOfHeader + 1) + buffer(endOfHeader) * 256)
+                Dim messageID As Int32 = buffer(endOfHeader + 1) + buffer(endOfHeader) * 256
                 Dim value As Int32 = CInt(buffer(endOfHeader + 2))
                 Select Case value
                     Case 0
                     Case 1
                     Case 2
                     Case Else
-                        WriteStatusMessage("error subscribing to topic: " & messageIdentString, 100)
+                        WriteStatusMessage("error subscribing to topic: " & messageID, 100)
                 End Select
 
             Case ControlPacketType.UNSUBACK
