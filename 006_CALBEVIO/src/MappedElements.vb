@@ -26,8 +26,8 @@ Public Class AreaList
                     ' CInt throws on non-numeric or out-of-range text, which aborts the load and
                     ' leaves Areas partly filled.
                     TempAreaElement.ID = CInt(TextAreaElements(0))
-                    TempAreaElement.Name = CStr(TextAreaElements(1))
-                    TempAreaElement.CurrentState = CStr(TextAreaElements(2))
+                    TempAreaElement.Name = TextAreaElements(1)
+                    TempAreaElement.CurrentState = TextAreaElements(2)
                     ' Field 3 counts seconds from 2000-01-01 00:00:00, so 86400 gives 2000-01-02
                     ' 00:00:00. The result has DateTimeKind Unspecified.
                     TempAreaElement.TimeOfLastChange = New Date(2000, 1, 1, 0, 0, 0).AddSeconds(CInt(TextAreaElements(3)))
@@ -36,7 +36,7 @@ Public Class AreaList
                     TempAreaElement.AreaInAccessTIme = CBool(TextAreaElements(4))
                     TempAreaElement.TimeProfileID = CInt(TextAreaElements(5))
                     TempAreaElement.AreaType = CInt(TextAreaElements(6))
-                    TempAreaElement.InputListInArea = CStr(TextAreaElements(7))
+                    TempAreaElement.InputListInArea = TextAreaElements(7)
                     ' Add throws on a duplicate ID, unlike the indexer in the single-line path.
                     Areas.Add(TempAreaElement.ID, TempAreaElement)
                     Command_Debug &= vbCrLf & "Area(" & TempAreaElement.ID & ") " & TempAreaElement.Name & " = " & TempAreaElement.CurrentState
@@ -48,13 +48,13 @@ Public Class AreaList
             Dim TextAreaElements() As String = Text.Split(";")
             If TextAreaElements.Length > 7 Then
                 TempAreaElement.ID = CInt(TextAreaElements(0))
-                TempAreaElement.Name = CStr(TextAreaElements(1))
-                TempAreaElement.CurrentState = CStr(TextAreaElements(2))
+                TempAreaElement.Name = TextAreaElements(1)
+                TempAreaElement.CurrentState = TextAreaElements(2)
                 TempAreaElement.TimeOfLastChange = New Date(2000, 1, 1, 0, 0, 0).AddSeconds(CInt(TextAreaElements(3)))
                 TempAreaElement.AreaInAccessTIme = CBool(TextAreaElements(4))
                 TempAreaElement.TimeProfileID = CInt(TextAreaElements(5))
                 TempAreaElement.AreaType = CInt(TextAreaElements(6))
-                TempAreaElement.InputListInArea = CStr(TextAreaElements(7))
+                TempAreaElement.InputListInArea = TextAreaElements(7)
                 ' The indexer overwrites an existing ID or adds a new one.
                 Areas(TempAreaElement.ID) = TempAreaElement
                 Command_Debug &= vbCrLf & "Area(" & TempAreaElement.ID & ") " & TempAreaElement.Name & " = " & TempAreaElement.CurrentState
@@ -93,8 +93,8 @@ Public Class AreaTypesList
             ' A line needs at least 4 fields; shorter lines are skipped.
             If TextAreaTypeElements.Length > 3 Then
                 TempAreaTypeElement.ID = CInt(TextAreaTypeElements(0))
-                TempAreaTypeElement.Name = CStr(TextAreaTypeElements(1))
-                TempAreaTypeElement.AllowedStates = CStr(TextAreaTypeElements(2))
+                TempAreaTypeElement.Name = TextAreaTypeElements(1)
+                TempAreaTypeElement.AllowedStates = TextAreaTypeElements(2)
                 TempAreaTypeElement.DefaultState = CInt(TextAreaTypeElements(3))
                 AreaTypes.Add(TempAreaTypeElement)
             End If
@@ -124,8 +124,8 @@ Public Class AreaStatesList
             ' A line needs at least 5 fields; shorter lines are skipped.
             If TextAreaStatesElements.Length > 4 Then
                 TempAreaStateElement.ID = CInt(TextAreaStatesElements(0))
-                TempAreaStateElement.Name = CStr(TextAreaStatesElements(1))
-                TempAreaStateElement.AllowedStates = CStr(TextAreaStatesElements(2))
+                TempAreaStateElement.Name = TextAreaStatesElements(1)
+                TempAreaStateElement.AllowedStates = TextAreaStatesElements(2)
                 TempAreaStateElement.IsUnsetState = CBool(TextAreaStatesElements(3))
                 TempAreaStateElement.TempStateTime = CBool(TextAreaStatesElements(4))
                 AreaStates.Add(TempAreaStateElement)
@@ -158,8 +158,8 @@ Public Class AreaGroupsList
             ' A line needs at least 3 fields; shorter lines are skipped.
             If TextAreaGroupElements.Length > 2 Then
                 TempAreaGroupeElement.ID = CInt(TextAreaGroupElements(0))
-                TempAreaGroupeElement.Name = CStr(TextAreaGroupElements(1))
-                TempAreaGroupeElement.AreaList = CStr(TextAreaGroupElements(2))
+                TempAreaGroupeElement.Name = TextAreaGroupElements(1)
+                TempAreaGroupeElement.AreaList = TextAreaGroupElements(2)
                 AreaGroupes.Add(TempAreaGroupeElement)
             End If
         Next
@@ -201,15 +201,15 @@ Public Class InputList
                 Dim TextInputElements() As String = TextInputs(i).Split(";")
                 If TextInputElements.Length > 7 Then
                     TempInputElement.ID = CInt(TextInputElements(0))
-                    TempInputElement.Name = CStr(TextInputElements(1))
-                    TempInputElement.InputIDNr = CStr(TextInputElements(2))
+                    TempInputElement.Name = TextInputElements(1)
+                    TempInputElement.InputIDNr = TextInputElements(2)
                     TempInputElement.InputProfilID = CInt(TextInputElements(3))
                     TempInputElement.CurrentState = CInt(TextInputElements(4))
                     ' Field 5 counts seconds from 2000-01-01 00:00:00, the same as the area change
                     ' time.
                     TempInputElement.TimeLastChange = New Date(2000, 1, 1, 0, 0, 0).AddSeconds(CInt(TextInputElements(5)))
                     TempInputElement.IsStateDeactivated = CBool(TextInputElements(6))
-                    TempInputElement.ListOfAreas = CStr(TextInputElements(7))
+                    TempInputElement.ListOfAreas = TextInputElements(7)
                     ' Add throws on a duplicate ID. The single-line path overwrites instead.
                     InputsList.Add(TempInputElement.ID, TempInputElement)
                 End If
@@ -220,13 +220,13 @@ Public Class InputList
             Dim TextInputElements() As String = Text.Split(";")
             If TextInputElements.Length > 7 Then
                 TempInputElement.ID = CInt(TextInputElements(0))
-                TempInputElement.Name = CStr(TextInputElements(1))
-                TempInputElement.InputIDNr = CStr(TextInputElements(2))
+                TempInputElement.Name = TextInputElements(1)
+                TempInputElement.InputIDNr = TextInputElements(2)
                 TempInputElement.InputProfilID = CInt(TextInputElements(3))
                 TempInputElement.CurrentState = CInt(TextInputElements(4))
                 TempInputElement.TimeLastChange = New Date(2000, 1, 1, 0, 0, 0).AddSeconds(CInt(TextInputElements(5)))
                 TempInputElement.IsStateDeactivated = CBool(TextInputElements(6))
-                TempInputElement.ListOfAreas = CStr(TextInputElements(7))
+                TempInputElement.ListOfAreas = TextInputElements(7)
                 InputsList(TempInputElement.ID) = TempInputElement
             End If
         End If
@@ -262,16 +262,16 @@ Public Class AlarmList
             If TextAlarmElements.Length > 9 Then
                 TempAlarmElement.ID = CInt(TextAlarmElements(0))
                 TempAlarmElement.InputID = CInt(TextAlarmElements(1))
-                TempAlarmElement.AreasID = CStr(TextAlarmElements(2))
-                TempAlarmElement.AlarmType = CStr(TextAlarmElements(3))
+                TempAlarmElement.AreasID = TextAlarmElements(2)
+                TempAlarmElement.AlarmType = TextAlarmElements(3)
                 ' Field 4 counts seconds from 2000-01-01 00:00:00, so 3600 gives 01:00 on that
                 ' day.
                 TempAlarmElement.AlarmTime = New Date(2000, 1, 1, 0, 0, 0).AddSeconds(CInt(TextAlarmElements(4)))
-                TempAlarmElement.UniqueID = CStr(TextAlarmElements(5))
-                TempAlarmElement.AlarmText = CStr(TextAlarmElements(6))
-                TempAlarmElement.AlarmtypeName = CStr(TextAlarmElements(7))
-                TempAlarmElement.AreaName = CStr(TextAlarmElements(8))
-                TempAlarmElement.InputName = CStr(TextAlarmElements(9))
+                TempAlarmElement.UniqueID = TextAlarmElements(5)
+                TempAlarmElement.AlarmText = TextAlarmElements(6)
+                TempAlarmElement.AlarmtypeName = TextAlarmElements(7)
+                TempAlarmElement.AreaName = TextAlarmElements(8)
+                TempAlarmElement.InputName = TextAlarmElements(9)
                 AlarmsList.Add(TempAlarmElement)
             End If
         Next
