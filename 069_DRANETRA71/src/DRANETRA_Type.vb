@@ -285,7 +285,7 @@ Public Class DRANETRA_Type
             If HighMpi = 0 Then HighMpi = 31
             ' A setting of 0 gives 1 and 2 gives 3, while 3 (which would give 4) is cut back to 2.
             ' This value scales every wait and retry count.
-            Fehlertoleranz = (CShort(iVKKInit(4)) + 1S)
+            Fehlertoleranz = (iVKKInit(4) + 1S)
             If Fehlertoleranz > 3S Then Fehlertoleranz = 2S
 
             ' The port was opened at 9600, and the other rates are tried in this order. If all
@@ -780,7 +780,7 @@ Public Class DRANETRA_Type
                 End Select
                 SerialPort.UpdateSettings()
             Else
-                SerialPortW.BaudRate = CInt(Value * 10)
+                SerialPortW.BaudRate = Value * 10
 
             End If
         Catch
@@ -811,12 +811,12 @@ Public Class DRANETRA_Type
         Dim iWert As Integer
         Dim iZaehler As Integer
         Try
-            iWert = CInt(Microsoft.VisualBasic.DateAndTime.Second(Microsoft.VisualBasic.DateAndTime.Now))
+            iWert = Microsoft.VisualBasic.DateAndTime.Second(Microsoft.VisualBasic.DateAndTime.Now)
             iZaehler = 0
 1:          Sleep(1)
             If Microsoft.VisualBasic.DateAndTime.Second(Microsoft.VisualBasic.DateAndTime.Now) <> iWert Then
                 iZaehler = iZaehler + 1
-                iWert = CInt(Microsoft.VisualBasic.DateAndTime.Second(Microsoft.VisualBasic.DateAndTime.Now))
+                iWert = Microsoft.VisualBasic.DateAndTime.Second(Microsoft.VisualBasic.DateAndTime.Now)
             End If
             GetBuffer()
 
@@ -841,12 +841,12 @@ Public Class DRANETRA_Type
         Dim iZaehler As Integer
         Dim myMsg, myMsg1 As String
         Try
-            iWert = CInt(Microsoft.VisualBasic.DateAndTime.Second(Microsoft.VisualBasic.DateAndTime.Now))
+            iWert = Microsoft.VisualBasic.DateAndTime.Second(Microsoft.VisualBasic.DateAndTime.Now)
             iZaehler = 0
 1:          System.Threading.Thread.Sleep(1)
             If Microsoft.VisualBasic.DateAndTime.Second(Microsoft.VisualBasic.DateAndTime.Now) <> iWert Then
                 iZaehler = iZaehler + 1
-                iWert = CInt(Microsoft.VisualBasic.DateAndTime.Second(Microsoft.VisualBasic.DateAndTime.Now))
+                iWert = Microsoft.VisualBasic.DateAndTime.Second(Microsoft.VisualBasic.DateAndTime.Now)
             End If
             GetBuffer()
 
@@ -874,12 +874,12 @@ Public Class DRANETRA_Type
         Dim iZaehler As Integer
         Dim myMsg, myInMsg, mInMsg As String
         Try
-            iWert = CInt(Microsoft.VisualBasic.DateAndTime.Second(Microsoft.VisualBasic.DateAndTime.Now))
+            iWert = Microsoft.VisualBasic.DateAndTime.Second(Microsoft.VisualBasic.DateAndTime.Now)
             iZaehler = 0
 1:          System.Threading.Thread.Sleep(1)
             If Microsoft.VisualBasic.DateAndTime.Second(Microsoft.VisualBasic.DateAndTime.Now) <> iWert Then
                 iZaehler = iZaehler + 1
-                iWert = CInt(Microsoft.VisualBasic.DateAndTime.Second(Microsoft.VisualBasic.DateAndTime.Now))
+                iWert = Microsoft.VisualBasic.DateAndTime.Second(Microsoft.VisualBasic.DateAndTime.Now)
             End If
             GetBuffer()
 
@@ -1014,7 +1014,7 @@ Public Class DRANETRA_Type
                             Seriell_Output(DLE)
 
 
-                            CheckMessage2 = Microsoft.VisualBasic.Mid(Instring, 3, CInt(pStart - 3))
+                            CheckMessage2 = Microsoft.VisualBasic.Mid(Instring, 3, pStart - 3)
                             Exit Function
                         End If
 
@@ -1100,7 +1100,7 @@ Public Class DRANETRA_Type
         Try
             Dim Telegramm As String
             Dim iWert As Integer
-            Telegramm = CStr("!" & Chr(131S))
+            Telegramm = "!" & Chr(131S)
             Telegramm = Telegramm & Chr(0S)
             Telegramm = Telegramm & Chr(0S)
             Telegramm = Telegramm & Chr(0S)
@@ -1142,7 +1142,7 @@ Ab1:
         Try
             Dim Telegramm As String
             Dim iWert As Integer
-            Telegramm = CStr("!" & Chr(131S))
+            Telegramm = "!" & Chr(131S)
             Telegramm = Telegramm & Chr(0S)
             Telegramm = Telegramm & Chr(0S)
             Telegramm = Telegramm & Chr(0S)
@@ -1197,7 +1197,7 @@ Ab1:
             Next
             i = Len(Telegramm)
             Telegramm = CheckDLE(Telegramm)
-            Telegramm2 = CStr("!" & Chr(128S))
+            Telegramm2 = "!" & Chr(128S)
             Telegramm2 = Telegramm2 & Chr(0S)
             Telegramm2 = Telegramm2 & Chr(0S)
             Telegramm2 = Telegramm2 & Chr(0S)
@@ -1241,7 +1241,7 @@ Ab1:        Buffer = ""
         Try
             Dim Telegramm As String
             Dim iWert As Integer
-            Telegramm = CStr("!" & Chr(129S))
+            Telegramm = "!" & Chr(129S)
             Telegramm = Telegramm & Chr(0S)
             Telegramm = Telegramm & Chr(0S)
             Telegramm = Telegramm & Chr(0S)
@@ -1304,7 +1304,7 @@ Ab1:
             SK_Status(31) = CShort(SK_Status(31) + 1)
             Dim tStartTime As Single = Environment.TickCount
             'Funktionscode setzen
-            Anzahl = CShort(Anzahl * 2S)
+            Anzahl = Anzahl * 2S
             ' Areas from 30000 up are not data blocks. GoForGold logs 30000, 30001 and 30002 as M,
             ' E and A. Every other number uses the data-block code, and the write codes are these
             ' plus one.
@@ -1326,41 +1326,36 @@ Ab1:
             If DBNR < 30000 Then
                 Dim myLowHightChar As String
                 myLowHightChar = Microsoft.VisualBasic.Right("0000" & Hex(DBNR), 4S)
-                Telegramm2 = CStr( _
+                Telegramm2 = _
                                Chr(CInt(Val("&H" & Microsoft.VisualBasic.Left(myLowHightChar, 2S)))) & _
-                               Chr(CInt(Val("&H" & Microsoft.VisualBasic.Right(myLowHightChar, 2S)))) _
-                                  )
+                               Chr(CInt(Val("&H" & Microsoft.VisualBasic.Right(myLowHightChar, 2S))))
 
                 myLowHightChar = Microsoft.VisualBasic.Right("0000" & Hex(Offset), 4S)
-                Telegramm2 = Telegramm2 & CStr( _
+                Telegramm2 = Telegramm2 & _
                           Chr(CInt(Val("&H" & Microsoft.VisualBasic.Left(myLowHightChar, 2S)))) & _
-                          Chr(CInt(Val("&H" & Microsoft.VisualBasic.Right(myLowHightChar, 2S)))) _
-                            )
+                          Chr(CInt(Val("&H" & Microsoft.VisualBasic.Right(myLowHightChar, 2S))))
 
                 myLowHightChar = Microsoft.VisualBasic.Right("0000" & Hex(Anzahl), 4S)
-                Telegramm2 = Telegramm2 & CStr( _
+                Telegramm2 = Telegramm2 & _
                             Chr(CInt(Val("&H" & Microsoft.VisualBasic.Left(myLowHightChar, 2S)))) & _
-                          Chr(CInt(Val("&H" & Microsoft.VisualBasic.Right(myLowHightChar, 2S)))) _
-                            )
+                          Chr(CInt(Val("&H" & Microsoft.VisualBasic.Right(myLowHightChar, 2S))))
             Else
                 Dim myLowHightChar As String
                 myLowHightChar = Microsoft.VisualBasic.Right("0000" & Hex(Offset), 4S)
-                Telegramm2 = Telegramm2 & CStr( _
+                Telegramm2 = Telegramm2 & _
                                            Chr(CInt(Val("&H" & Microsoft.VisualBasic.Left(myLowHightChar, 2S)))) & _
-                                           Chr(CInt(Val("&H" & Microsoft.VisualBasic.Right(myLowHightChar, 2S)))) _
-                                             )
+                                           Chr(CInt(Val("&H" & Microsoft.VisualBasic.Right(myLowHightChar, 2S))))
 
                 myLowHightChar = Microsoft.VisualBasic.Right("0000" & Hex(Anzahl), 4S)
-                Telegramm2 = Telegramm2 & CStr( _
+                Telegramm2 = Telegramm2 & _
                                            Chr(CInt(Val("&H" & Microsoft.VisualBasic.Left(myLowHightChar, 2S)))) & _
-                                           Chr(CInt(Val("&H" & Microsoft.VisualBasic.Right(myLowHightChar, 2S)))) _
-                                             )
+                                           Chr(CInt(Val("&H" & Microsoft.VisualBasic.Right(myLowHightChar, 2S))))
 
             End If
             ' The length byte counts the unescaped payload: 6 bytes for a data block, 4 for other
             ' areas. CheckDLE below may lengthen the frame without changing this byte.
             anzB = Len(Telegramm2)
-            Telegramm = CStr("!" & Chr(Funktionscode))
+            Telegramm = "!" & Chr(Funktionscode)
             Telegramm = Telegramm & Chr(0S)
             Telegramm = Telegramm & Chr(0S)
             Telegramm = Telegramm & Chr(0S)
@@ -1468,41 +1463,35 @@ Ab1:
             If DBNR < 30000 Then
 
                 myLowHightChar = Microsoft.VisualBasic.Right("0000" & Hex(DBNR), 4)
-                Telegramm2 = CStr( _
+                Telegramm2 = _
                                Chr(CInt(Val("&H" & Microsoft.VisualBasic.Left(myLowHightChar, 2)))) & _
-                               Chr(CInt(Val("&H" & Microsoft.VisualBasic.Right(myLowHightChar, 2)))) _
-                                  )
+                               Chr(CInt(Val("&H" & Microsoft.VisualBasic.Right(myLowHightChar, 2))))
                 myLowHightChar = Microsoft.VisualBasic.Right("0000" & Hex(Offset), 4)
-                Telegramm2 = Telegramm2 & CStr( _
+                Telegramm2 = Telegramm2 & _
                               Chr(CInt(Val("&H" & Microsoft.VisualBasic.Left(myLowHightChar, 2)))) & _
-                              Chr(CInt(Val("&H" & Microsoft.VisualBasic.Right(myLowHightChar, 2)))) _
-                                 )
+                              Chr(CInt(Val("&H" & Microsoft.VisualBasic.Right(myLowHightChar, 2))))
                 myLowHightChar = Microsoft.VisualBasic.Right("0000" & Hex(Anzahl), 4)
-                Telegramm2 = Telegramm2 & CStr( _
+                Telegramm2 = Telegramm2 & _
                             Chr(CInt(Val("&H" & Microsoft.VisualBasic.Left(myLowHightChar, 2)))) & _
-                            Chr(CInt(Val("&H" & Microsoft.VisualBasic.Right(myLowHightChar, 2)))) _
-                              )
+                            Chr(CInt(Val("&H" & Microsoft.VisualBasic.Right(myLowHightChar, 2))))
             Else
 
                 myLowHightChar = Microsoft.VisualBasic.Right("0000" & Hex(Offset), 4)
-                Telegramm2 = Telegramm2 & CStr( _
+                Telegramm2 = Telegramm2 & _
                               Chr(CInt(Val("&H" & Microsoft.VisualBasic.Left(myLowHightChar, 2)))) & _
-                              Chr(CInt(Val("&H" & Microsoft.VisualBasic.Right(myLowHightChar, 2)))) _
-                                 )
+                              Chr(CInt(Val("&H" & Microsoft.VisualBasic.Right(myLowHightChar, 2))))
 
                 myLowHightChar = Microsoft.VisualBasic.Right("0000" & Hex(Anzahl), 4)
-                Telegramm2 = Telegramm2 & CStr( _
+                Telegramm2 = Telegramm2 & _
                             Chr(CInt(Val("&H" & Microsoft.VisualBasic.Left(myLowHightChar, 2)))) & _
-                            Chr(CInt(Val("&H" & Microsoft.VisualBasic.Right(myLowHightChar, 2)))) _
-                              )
+                            Chr(CInt(Val("&H" & Microsoft.VisualBasic.Right(myLowHightChar, 2))))
             End If
             ' Data words go out big-endian from DBFeld(30) onward, so 300 is sent as &H01,&H2C.
             For i = 1 To CInt(Anzahl / 2)
                 myLowHightChar = Microsoft.VisualBasic.Right("0000" & Hex(DBFeld(29S + i)), 4S)
-                Telegramm2 = Telegramm2 & CStr( _
+                Telegramm2 = Telegramm2 & _
                               Chr(CInt(Val("&H" & Microsoft.VisualBasic.Left(myLowHightChar, 2)))) & _
-                              Chr(CInt(Val("&H" & Microsoft.VisualBasic.Right(myLowHightChar, 2)))) _
-                                 )
+                              Chr(CInt(Val("&H" & Microsoft.VisualBasic.Right(myLowHightChar, 2))))
             Next i
 
             ' The payload length goes into a single byte, so it must stay at most 255. That allows
