@@ -425,7 +425,7 @@ Implements iDRANETRA_Type
                             MyArray(4) = CShort(EventFehler.Wert)
                             m_DRANETRA_Status.DRANETRA_Ereignis(m_KanalNR, MyArray)
                         End If
-                        m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "no ack", CShort(11000), MyArray)
+                        m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "no ack", 11000, MyArray)
                         ResetPort()
                     Next
 
@@ -511,7 +511,7 @@ Implements iDRANETRA_Type
 
     Private Function String2Array(ByVal Instring As String) As Byte()
 
-        Dim The_Array(CInt(Instring.Length - 1)) As Byte
+        Dim The_Array(Instring.Length - 1) As Byte
         Dim i As Integer
         For i = 1 To Instring.Length
             The_Array(i - 1) = CByte(Asc(Mid(Instring, i, 1)))
