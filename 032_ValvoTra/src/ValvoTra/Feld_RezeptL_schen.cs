@@ -400,80 +400,80 @@ namespace ValvoTra
                 this.Winkel = f.Winkel;
                 this.Ausrichtung = 1;
                 this.pr_Farbwahl = new System.Collections.Generic.List<Color>();
-                int num4 = 0;
+                int colorIndex = 0;
                 do
                 {
-                    Color color = Color.FromArgb((int)f[num4]);
+                    Color color = Color.FromArgb((int)f[colorIndex]);
                     // The old file format stores colours with red and blue swapped, so the bytes
                     // are swapped back and alpha is forced to opaque. For example, a stored
                     // 0x000000FF reads as blue 0xFF and becomes pure red (255, 0, 0).
                     this.pr_Farbwahl.Add(Color.FromArgb(0xff, color.B, color.G, color.R));
-                    num4 = (num4 + 1);
+                    colorIndex = (colorIndex + 1);
                 }
-                while (num4 <= 3);
+                while (colorIndex <= 3);
                 this.BackColor = this.Farbwahl[0];
-                int num = 0;
+                int fontIndex = 0;
                 do
                 {
                     // The old format always holds three fonts, one for each of the first three
                     // languages.
-                    this.pr_Sprache.Add(f.getFont(num));
-                    num = (num + 1);
+                    this.pr_Sprache.Add(f.getFont(fontIndex));
+                    fontIndex = (fontIndex + 1);
                 }
-                while (num <= 2);
+                while (fontIndex <= 2);
                 // Projects with more than three languages get a default sans-serif 10pt font for
                 // each extra language, so pr_Sprache can be indexed by every language number.
                 if ((GlobalFile.glbProject.LanguageCount > 3))
                 {
-                    int num9 = (GlobalFile.glbProject.LanguageCount - 1);
-                    int num8 = 3;
+                    int lastLanguage = (GlobalFile.glbProject.LanguageCount - 1);
+                    int languageIndex = 3;
                     do
                     {
                         this.pr_Sprache.Add(new Font(FontFamily.GenericSansSerif, 10f));
-                        num8 = (num8 + 1);
+                        languageIndex = (languageIndex + 1);
                     }
-                    while (num8 <= num9);
+                    while (languageIndex <= lastLanguage);
                 }
                 if (((f.get_TextPara(0) & 0x80) == 0))
                 {
                     int upperBound = this.pr_TextNR.Length - 1;
-                    int num2 = 0;
+                    int textIndex = 0;
                     do
                     {
-                        this.set_TextNr(num2, f.get_TextVote(num2));
-                        num2 = (num2 + 1);
+                        this.set_TextNr(textIndex, f.get_TextVote(textIndex));
+                        textIndex = (textIndex + 1);
                     }
-                    while (num2 <= upperBound);
+                    while (textIndex <= upperBound);
                 }
                 else
                 {
-                    int num6 = this.pr_SymbolNR.Length - 1;
-                    int num5 = 0;
+                    int lastSymbol = this.pr_SymbolNR.Length - 1;
+                    int symbolIndex = 0;
                     do
                     {
                         // The indexer is used on purpose instead of the array because it also
                         // resets pr_lastWinkel.
-                        this[num5] = f.get_TextVote(num5);
-                        num5 = (num5 + 1);
+                        this[symbolIndex] = f.get_TextVote(symbolIndex);
+                        symbolIndex = (symbolIndex + 1);
                     }
-                    while (num5 <= num6);
+                    while (symbolIndex <= lastSymbol);
                 }
 
                 // This runs in both the text and the symbol branch. In text mode the symbol
                 // numbers stay 0, so the names become "00\00".
-                int num7 = pr_SymbolNR.Length - 1;
-                int num3 = 0;
+                int lastName = pr_SymbolNR.Length - 1;
+                int nameIndex = 0;
                 do
                 {
-                    int num11 = this[num3] / 100;
-                    int ff = this[num3] % 100;
+                    int folderNr = this[nameIndex] / 100;
+                    int fileNr = this[nameIndex] % 100;
                     // The symbol number is split into a two-digit folder and a two-digit file
                     // name. For example, 1234 gives "12\34" and 5 gives "00\05". Strings.Right
                     // keeps only the last two digits, so 12345 gives folder "23".
-                    set_SymbolName(num3, GlobalFile.SymbolPath + Strings.Right("00" + Convert.ToString(num11), 2) + @"\" + Strings.Right("00" + Convert.ToString(ff), 2));
-                    num3++;
+                    set_SymbolName(nameIndex, GlobalFile.SymbolPath + Strings.Right("00" + Convert.ToString(folderNr), 2) + @"\" + Strings.Right("00" + Convert.ToString(fileNr), 2));
+                    nameIndex++;
                 }
-                while (num3 <= num7);
+                while (nameIndex <= lastName);
 
                 // Bit 6 of text parameter 0 marks a transparent background. The field is set
                 // directly so the change flag is not raised.
@@ -500,15 +500,15 @@ namespace ValvoTra
             ((PictureBox)this).ForeColor = this.Farbwahl[2];
             int width = this.Width;
             int height = this.Height;
-            int num = default(int);
-            int num2 = default(int);
+            int left = default(int);
+            int top = default(int);
 
             // With a 3D border, content is drawn inset by 2 pixels and is 4 pixels smaller,
             // leaving room for the bevel.
             if (this.pr_Mode3D)
             {
-                num = 2;
-                num2 = 2;
+                left = 2;
+                top = 2;
                 width = checked(width - 4);
                 height = checked(height - 4);
             }
@@ -533,7 +533,7 @@ namespace ValvoTra
                 graphics = pe.Graphics;
                 int languageIndex = GlobalFile.glbProject.AktuelleSprache;
                 Font font = this.pr_Sprache[languageIndex];
-                this.DrawStringWordWrapped(ref graphics, text, num, num2, width, height, this.pr_Farbwahl[2], ref font, this.pr_Ausrichtung, this.pr_Winkel);
+                this.DrawStringWordWrapped(ref graphics, text, left, top, width, height, this.pr_Farbwahl[2], ref font, this.pr_Ausrichtung, this.pr_Winkel);
                 // DrawStringWordWrapped gets the font by ref and may replace it, so the result is
                 // stored back for this language.
                 this.pr_Sprache[languageIndex] = font;
@@ -545,7 +545,7 @@ namespace ValvoTra
                 if ((((this.pr_SymbolNR[0] >= 0) && (width > 0)) && (height > 0)))
                 {
                     Image symbolFromCache = GlobalFile.GetSymbolFromCache(this.get_SymbolName(0), this.Winkel, false);
-                    GlobalFile.DrawImage(pe.Graphics, symbolFromCache, num, num2, width, height, false);
+                    GlobalFile.DrawImage(pe.Graphics, symbolFromCache, left, top, width, height, false);
                     symbolFromCache = null;
                 }
             }
@@ -802,7 +802,7 @@ namespace ValvoTra
             string text;
             StringBuilder builder = null;
             string rotSuffix = null;
-            string text5 = null;
+            string fontText = null;
             Font font;
             checked
             {
@@ -811,23 +811,23 @@ namespace ValvoTra
                     string[] textArray;
                     StringBuilder builder2;
                     builder = new StringBuilder();
-                    text5 = string.Empty;
+                    fontText = string.Empty;
                     // The web remote language counts from 1 and is clamped to the fonts that
                     // exist. For example, language 5 with three fonts uses index 2, and language 0
                     // uses index 0.
                     font = this.pr_Sprache[Math.Max(Math.Min((GlobalFile.glbProject.webRemoteSettings.language - 1), this.pr_Sprache.Count - 1), 0)];
                     if (font.Bold)
                     {
-                        text5 = text5 + "Bold ";
+                        fontText = fontText + "Bold ";
                     }
                     if (font.Italic)
                     {
-                        text5 = text5 + "Italic ";
+                        fontText = fontText + "Italic ";
                     }
                     // Builds a CSS font string such as "Bold 10pt Arial". The size is given in
                     // points, as held by the Font.
-                    text5 = (text5 + font.Size.ToString(System.Globalization.CultureInfo.InvariantCulture) + "pt ");
-                    text5 = text5 + font.Name;
+                    fontText = (fontText + font.Size.ToString(System.Globalization.CultureInfo.InvariantCulture) + "pt ");
+                    fontText = fontText + font.Name;
                     font = null;
                     // Winkel 1..3 select pre-rotated symbol files; 0 and any other value use the
                     // unrotated file.
@@ -869,7 +869,7 @@ namespace ValvoTra
                     builder2.AppendLine(string.Concat(textArray));
                     textArray = new string[] { "           fieldList[", Conversions.ToString(fieldIndex), "].rezeptsegment = ", Conversions.ToString(this.pr_RezeptSegment), ";" };
                     builder2.AppendLine(string.Concat(textArray));
-                    textArray = new string[] { "           fieldList[", Conversions.ToString(fieldIndex), "].font = '", text5, "';" };
+                    textArray = new string[] { "           fieldList[", Conversions.ToString(fieldIndex), "].font = '", fontText, "';" };
                     builder2.AppendLine(string.Concat(textArray));
                     textArray = new string[] { "           fieldList[", Conversions.ToString(fieldIndex), "].bg_colors[0] = '", ColorTranslator.ToHtml(this.pr_Farbwahl[0]), "';" };
                     builder2.AppendLine(string.Concat(textArray));
@@ -892,31 +892,31 @@ namespace ValvoTra
                     }
                     if ((this.pr_AnzeigeAls == 0))
                     {
-                        int num5 = 0;
+                        int textIndex = 0;
                         do
                         {
-                            TextKey key = new TextKey(this.pr_TextNR[num5], GlobalFile.glbProject.webRemoteSettings.language);
-                            builder2.AppendLine(Conversions.ToString(Operators.ConcatenateObject(Operators.ConcatenateObject("           fieldList[" + Conversions.ToString(fieldIndex) + "].anzeige[" + Conversions.ToString(num5) + "] = '", System.Web.HttpUtility.JavaScriptStringEncode(Conversions.ToString(GlobalFile.glbProject.FieldTextList[key]))), "';")));
-                            num5 = (num5 + 1);
+                            TextKey key = new TextKey(this.pr_TextNR[textIndex], GlobalFile.glbProject.webRemoteSettings.language);
+                            builder2.AppendLine(Conversions.ToString(Operators.ConcatenateObject(Operators.ConcatenateObject("           fieldList[" + Conversions.ToString(fieldIndex) + "].anzeige[" + Conversions.ToString(textIndex) + "] = '", System.Web.HttpUtility.JavaScriptStringEncode(Conversions.ToString(GlobalFile.glbProject.FieldTextList[key]))), "';")));
+                            textIndex = (textIndex + 1);
                         }
-                        while (num5 <= 1);
+                        while (textIndex <= 1);
                     }
                     else
                     {
-                        int num7 = 0;
+                        int symbolIndex = 0;
                         do
                         {
-                            if ((this.pr_SymbolNR[num7] >= 0))
+                            if ((this.pr_SymbolNR[symbolIndex] >= 0))
                             {
                                 // Web symbol path, for example symbol 1234 at Winkel 1 gives
                                 // "Symbols/12/34_90.png". Negative symbol numbers leave the entry
                                 // unset.
-                                textArray = new string[] { "           fieldList[", Conversions.ToString(fieldIndex), "].anzeige[", Conversions.ToString(num7), "] = 'Symbols/", Strings.Format(this.pr_SymbolNR[num7] / 100, "00"), "/", Strings.Format(this.pr_SymbolNR[num7] % 100, "00"), rotSuffix, ".png';" };
+                                textArray = new string[] { "           fieldList[", Conversions.ToString(fieldIndex), "].anzeige[", Conversions.ToString(symbolIndex), "] = 'Symbols/", Strings.Format(this.pr_SymbolNR[symbolIndex] / 100, "00"), "/", Strings.Format(this.pr_SymbolNR[symbolIndex] % 100, "00"), rotSuffix, ".png';" };
                                 builder2.AppendLine(string.Concat(textArray));
                             }
-                            num7 = (num7 + 1);
+                            symbolIndex = (symbolIndex + 1);
                         }
-                        while (num7 <= 1);
+                        while (symbolIndex <= 1);
                     }
                     // Mouse and touch handlers are attached only when the remote allows input, so
                     // a view-only remote shows a static button.
@@ -962,8 +962,8 @@ namespace ValvoTra
                     if (tmp is Feld_RezeptLöschen)
                     {
                         Feld_RezeptLöschen löschen = (Feld_RezeptLöschen)tmp;
-                        int num3;
-                        int num2;
+                        int folderNr;
+                        int fileNr;
                         checked
                         {
                             if (!existingField)
@@ -972,61 +972,61 @@ namespace ValvoTra
                                 this.Height = löschen.Height;
                                 this.pr_AnzeigeAls = löschen.AnzeigeAls;
                                 this.pr_Winkel = löschen.Winkel;
-                                int num7 = this.pr_SymbolNR.Length - 1;
-                                int num6 = 0;
+                                int lastSymbol = this.pr_SymbolNR.Length - 1;
+                                int symbolIndex = 0;
                                 do
                                 {
-                                    this.pr_SymbolNR[num6] = löschen[num6];
-                                    this.pr_TextNR[num6] = löschen.get_TextNr(num6);
-                                    num3 = this[num6] / 100;
-                                    num2 = this[num6] % 100;
-                                    this.set_SymbolName(num6, GlobalFile.SymbolPath + Strings.Right("00" + Conversions.ToString(num3), 2) + @"\" + Strings.Right("00" + Conversions.ToString(num2), 2));
-                                    num6 = (num6 + 1);
+                                    this.pr_SymbolNR[symbolIndex] = löschen[symbolIndex];
+                                    this.pr_TextNR[symbolIndex] = löschen.get_TextNr(symbolIndex);
+                                    folderNr = this[symbolIndex] / 100;
+                                    fileNr = this[symbolIndex] % 100;
+                                    this.set_SymbolName(symbolIndex, GlobalFile.SymbolPath + Strings.Right("00" + Conversions.ToString(folderNr), 2) + @"\" + Strings.Right("00" + Conversions.ToString(fileNr), 2));
+                                    symbolIndex = (symbolIndex + 1);
                                 }
-                                while (num6 <= num7);
+                                while (symbolIndex <= lastSymbol);
                             }
                             this.pr_Mode3D = löschen.Mode3D;
                             this.pr_transparent = löschen.Transparent;
                             this.RoundCorners = löschen.RoundCorners;
                             this.Effect = löschen.Effect;
                             this.pr_Farbwahl = new System.Collections.Generic.List<Color>();
-                            int num10 = 0;
+                            int colorIndex = 0;
                             do
                             {
                                 // Exactly four colours are copied: background 0 and 1, then
                                 // foreground 0 and 1, the order GetHTML writes them in.
-                                this.pr_Farbwahl.Add(löschen.Farbwahl[num10]);
-                                num10 = (num10 + 1);
+                                this.pr_Farbwahl.Add(löschen.Farbwahl[colorIndex]);
+                                colorIndex = (colorIndex + 1);
                             }
-                            while (num10 <= 3);
+                            while (colorIndex <= 3);
                             this.BackColor = this.Farbwahl[0];
                             this.pr_Sprache = new System.Collections.Generic.List<Font>();
-                            int num5 = löschen.Sprache.Count - 1;
-                            for (int num4 = 0; num4 <= num5; num4++)
+                            int lastFont = löschen.Sprache.Count - 1;
+                            for (int fontIndex = 0; fontIndex <= lastFont; fontIndex++)
                             {
                                 // Fonts are copied into a new list that takes the place of the old one.
-                                this.pr_Sprache.Add(löschen.Sprache[num4]);
+                                this.pr_Sprache.Add(löschen.Sprache[fontIndex]);
                             }
                             // Each language beyond the template's font count gets the font named
                             // in RemoteZusatz for that language, or a sans-serif 10pt font when
                             // none is named.
                             if ((GlobalFile.glbProject.LanguageCount > löschen.Sprache.Count))
                             {
-                                int num8 = GlobalFile.glbProject.LanguageCount - 1;
-                                int num11 = löschen.Sprache.Count;
+                                int lastLanguage = GlobalFile.glbProject.LanguageCount - 1;
+                                int languageIndex = löschen.Sprache.Count;
                                 do
                                 {
-                                    if ((GlobalFile.glbProject.RemoteZusatz[num11] != null) && (GlobalFile.glbProject.RemoteZusatz[num11] != string.Empty))
+                                    if ((GlobalFile.glbProject.RemoteZusatz[languageIndex] != null) && (GlobalFile.glbProject.RemoteZusatz[languageIndex] != string.Empty))
                                     {
-                                        this.pr_Sprache.Add(GlobalFile.GetFontWithSupportedFontStyle(GlobalFile.glbProject.RemoteZusatz[num11]));
+                                        this.pr_Sprache.Add(GlobalFile.GetFontWithSupportedFontStyle(GlobalFile.glbProject.RemoteZusatz[languageIndex]));
                                     }
                                     else
                                     {
                                         this.pr_Sprache.Add(new Font(FontFamily.GenericSansSerif, 10f));
                                     }
-                                    ++num11;
+                                    ++languageIndex;
                                 }
-                                while (num11 <= num8);
+                                while (languageIndex <= lastLanguage);
                             }
                         }
                         löschen = null;
