@@ -19,88 +19,87 @@ namespace ValvoTra
 			// int.MinValue means "no match": a name that is neither one of the 16 layer names nor
 			// one of the two localized "all" entries leaves it unchanged and returns below without
 			// touching any screen or menu.
-			int num = int.MinValue;
+			int layerIndex = int.MinValue;
 			// CompareString with textCompare false is a binary, case-sensitive comparison, so the
 			// name must match the layer's ToString() exactly.
 			if (Operators.CompareString(layer, GlobalFile.Layers[0].ToString(), false) == 0)
 			{
-				num = 0;
+				layerIndex = 0;
 			}
 			else if (Operators.CompareString(layer, GlobalFile.Layers[1].ToString(), false) == 0)
 			{
-				num = 1;
+				layerIndex = 1;
 			}
 			else if (Operators.CompareString(layer, GlobalFile.Layers[2].ToString(), false) == 0)
 			{
-				num = 2;
+				layerIndex = 2;
 			}
 			else if (Operators.CompareString(layer, GlobalFile.Layers[3].ToString(), false) == 0)
 			{
-				num = 3;
+				layerIndex = 3;
 			}
 			else if (Operators.CompareString(layer, GlobalFile.Layers[4].ToString(), false) == 0)
 			{
-				num = 4;
+				layerIndex = 4;
 			}
 			else if (Operators.CompareString(layer, GlobalFile.Layers[5].ToString(), false) == 0)
 			{
-				num = 5;
+				layerIndex = 5;
 			}
 			else if (Operators.CompareString(layer, GlobalFile.Layers[6].ToString(), false) == 0)
 			{
-				num = 6;
+				layerIndex = 6;
 			}
 			else if (Operators.CompareString(layer, GlobalFile.Layers[7].ToString(), false) == 0)
 			{
-				num = 7;
+				layerIndex = 7;
 			}
 			else if (Operators.CompareString(layer, GlobalFile.Layers[8].ToString(), false) == 0)
 			{
-				num = 8;
+				layerIndex = 8;
 			}
 			else if (Operators.CompareString(layer, GlobalFile.Layers[9].ToString(), false) == 0)
 			{
-				num = 9;
+				layerIndex = 9;
 			}
 			else if (Operators.CompareString(layer, GlobalFile.Layers[10].ToString(), false) == 0)
 			{
-				num = 10;
+				layerIndex = 10;
 			}
 			else if (Operators.CompareString(layer, GlobalFile.Layers[11].ToString(), false) == 0)
 			{
-				num = 11;
+				layerIndex = 11;
 			}
 			else if (Operators.CompareString(layer, GlobalFile.Layers[12].ToString(), false) == 0)
 			{
-				num = 12;
+				layerIndex = 12;
 			}
 			else if (Operators.CompareString(layer, GlobalFile.Layers[13].ToString(), false) == 0)
 			{
-				num = 13;
+				layerIndex = 13;
 			}
 			else if (Operators.CompareString(layer, GlobalFile.Layers[14].ToString(), false) == 0)
 			{
-				num = 14;
+				layerIndex = 14;
 			}
 			else if (Operators.CompareString(layer, GlobalFile.Layers[15].ToString(), false) == 0)
 			{
-				num = 15;
+				layerIndex = 15;
 			}
 			else if (Operators.CompareString(layer, GlobalFile.Language.GetString("*Layer_All"), false) == 0)
 			{
-				num = -1;
+				layerIndex = -1;
 			}
 			else if (Operators.CompareString(layer, GlobalFile.Language.GetString("*Layer_AllOff"), false) == 0)
 			{
-				num = -2;
+				layerIndex = -2;
 			}
-			if (num == -1)
+			if (layerIndex == -1)
 			{
 				// Both bulk loops start at 1, so layer 0 is never switched by "all on" or "all
 				// off". It changes only through its own entry, in the 0..15 branch.
-				int num2 = 1;
-				int num3 = GlobalFile.Layers.Length - 1;
-				for (int i = num2; i <= num3; i++)
+				int lastLayer = GlobalFile.Layers.Length - 1;
+				for (int i = 1; i <= lastLayer; i++)
 				{
 					if (!GlobalFile.Layers[i].isVisible)
 					{
@@ -108,11 +107,10 @@ namespace ValvoTra
 					}
 				}
 			}
-			else if (num == -2)
+			else if (layerIndex == -2)
 			{
-				int num4 = 1;
-				int num5 = GlobalFile.Layers.Length - 1;
-				for (int j = num4; j <= num5; j++)
+				int lastLayer = GlobalFile.Layers.Length - 1;
+				for (int j = 1; j <= lastLayer; j++)
 				{
 					if (GlobalFile.Layers[j].isVisible)
 					{
@@ -149,14 +147,14 @@ namespace ValvoTra
 					}
 				}
 			}
-			else if (num >= 0 && num <= 15)
+			else if (layerIndex >= 0 && layerIndex <= 15)
 			{
 				// The visibility flag is set before selections are pruned, so anything that reads
 				// the layer state during the pruning already sees the new value.
-				GlobalFile.Layers[num].isVisible = visible;
+				GlobalFile.Layers[layerIndex].isVisible = visible;
 				// Only hiding a layer above 0 prunes selections. Showing a layer, or hiding layer
 				// 0, keeps the current selection as it is.
-				if (num > 0 && !visible)
+				if (layerIndex > 0 && !visible)
 				{
 					foreach (WeifenLuo.WinFormsUI.Docking.IDockContent content2 in this.dockPanel.Contents)
 					{
@@ -164,7 +162,7 @@ namespace ValvoTra
 						if (form2 is FrmBild)
 						{
 							FrmBild frmBild2 = (FrmBild)form2;
-							if (frmBild2.currentField != null && frmBild2.currentField.Layer == num)
+							if (frmBild2.currentField != null && frmBild2.currentField.Layer == layerIndex)
 							{
 								frmBild2.Marker_Visible(false);
 								frmBild2.currentField = null;
@@ -177,7 +175,7 @@ namespace ValvoTra
 								List<Feld> list = new List<Feld>();
 								foreach (Feld feld2 in frmBild2.selectedFields)
 								{
-									if (feld2.Layer == num)
+									if (feld2.Layer == layerIndex)
 									{
 										feld2.isMarkiert = false;
 										list.Add(feld2);
@@ -199,7 +197,7 @@ namespace ValvoTra
 							// is cast to Feld, so the grid must hold only field wrappers here.
 							foreach (ValvoTra.CustomPropertyGrid.cPropertyDescriptorWrapper cPropertyDescriptorWrapper in GlobalFile.frmProperties0.PropertyGrid.SelectedObjects)
 							{
-								if (cPropertyDescriptorWrapper.Unwrap != null && ((Feld)cPropertyDescriptorWrapper.Unwrap).Layer != num)
+								if (cPropertyDescriptorWrapper.Unwrap != null && ((Feld)cPropertyDescriptorWrapper.Unwrap).Layer != layerIndex)
 								{
 									list2.Add((Feld)cPropertyDescriptorWrapper.Unwrap);
 								}
@@ -225,16 +223,16 @@ namespace ValvoTra
 					Control control = ((FrmBild)form3).ScrollPanel.Controls["ZOOMEDIMAGE"];
 					if (control != null && control is ZoomedImage)
 					{
-						((ZoomedImage)control).SetLayer(num, visible);
+						((ZoomedImage)control).SetLayer(layerIndex, visible);
 					}
 				}
 			}
 			foreach (WeifenLuo.WinFormsUI.Docking.IDockContent dockContent2 in GlobalFile.frmMain0.dockPanel.Contents)
 			{
 				Form form4 = (Form)dockContent2;
-				// This check applies only when the current field's layer equals num and visible is
+				// This check applies only when the current field's layer equals layerIndex and visible is
 				// false. For -1 and -2 it never matches a real layer.
-				if (form4 is FrmBild && ((FrmBild)form4).currentField != null && ((FrmBild)form4).currentField.Layer == num && !visible)
+				if (form4 is FrmBild && ((FrmBild)form4).currentField != null && ((FrmBild)form4).currentField.Layer == layerIndex && !visible)
 				{
 					((FrmBild)form4).Marker_Visible(false);
 					GlobalFile.frmProperties0.PropertyGrid.SelectedObject = null;
@@ -353,8 +351,8 @@ namespace ValvoTra
 			foreach (ToolStripItem alt in new System.Collections.ArrayList(this.PictureChangeNameToolStripMenuItem.DropDownItems)) alt.Dispose();
 			this.PictureChangeNameToolStripMenuItem.DropDownItems.Clear();
 			this.PictureRemoveContainerToolStripMenuItem.DropDownItems.Clear();
-			int num = 0;
-			int num2 = 0;
+			int maxNameLength = 0;
+			int nameIndex = 0;
 			// Arithmetic in this block is checked, so an overflowing size or index throws
 			// OverflowException instead of wrapping.
 			checked
@@ -364,66 +362,63 @@ namespace ValvoTra
 				// built.
 				do
 				{
-					if (Operators.CompareString(GlobalFile.glbProject.Projectname, null, false) != 0 && GlobalFile.glbProject.BildBackgroundPicture[num2] != null && num < GlobalFile.glbProject.BildNamen[num2].Length)
+					if (Operators.CompareString(GlobalFile.glbProject.Projectname, null, false) != 0 && GlobalFile.glbProject.BildBackgroundPicture[nameIndex] != null && maxNameLength < GlobalFile.glbProject.BildNamen[nameIndex].Length)
 					{
-						num = GlobalFile.glbProject.BildNamen[num2].Length;
+						maxNameLength = GlobalFile.glbProject.BildNamen[nameIndex].Length;
 					}
-					num2++;
+					nameIndex++;
 				}
-				while (num2 <= 9998);
-				int num3 = 0;
+				while (nameIndex <= 9998);
+				int pictureIndex = 0;
 				do
 				{
-					if (Operators.CompareString(GlobalFile.glbProject.Projectname, null, false) != 0 && GlobalFile.glbProject.BildBackgroundPicture[num3] != null)
+					if (Operators.CompareString(GlobalFile.glbProject.Projectname, null, false) != 0 && GlobalFile.glbProject.BildBackgroundPicture[pictureIndex] != null)
 					{
 						// Screens are numbered from 1 in the menu: index 41 gives "0042".
-						string text = Strings.Format(num3 + 1, "0000");
-						if (GlobalFile.glbProject.BildNamen[num3].Length > 0)
+						string text = Strings.Format(pictureIndex + 1, "0000");
+						if (GlobalFile.glbProject.BildNamen[pictureIndex].Length > 0)
 						{
-							text = text + " " + GlobalFile.glbProject.BildNamen[num3];
+							text = text + " " + GlobalFile.glbProject.BildNamen[pictureIndex];
 						}
 						ToolStripTextBox toolStripTextBox = new ToolStripTextBox();
-						toolStripTextBox.Name = "txt" + (num3 + 1).ToString();
-						toolStripTextBox.Text = GlobalFile.glbProject.BildNamen[num3];
+						toolStripTextBox.Name = "txt" + (pictureIndex + 1).ToString();
+						toolStripTextBox.Text = GlobalFile.glbProject.BildNamen[pictureIndex];
 						// The width is 8 pixels per character of the longest name. A 12-character
 						// name gives 96 pixels, and a project whose names are all empty gives
 						// boxes 0 pixels wide.
-						toolStripTextBox.Size = new Size(num * 8, 22);
+						toolStripTextBox.Size = new Size(maxNameLength * 8, 22);
 						this.PictureChangeNameToolStripMenuItem.DropDownItems.Add(toolStripTextBox);
 					}
-					num3++;
+					pictureIndex++;
 				}
-				while (num3 <= 9998);
+				while (pictureIndex <= 9998);
 				// Handlers are attached only after all boxes are added. The cast holds because
 				// this collection was cleared above and then filled only with text boxes.
-				foreach (object obj in this.PictureChangeNameToolStripMenuItem.DropDownItems)
+				foreach (object item in this.PictureChangeNameToolStripMenuItem.DropDownItems)
 				{
-					ToolStripTextBox toolStripTextBox2 = (ToolStripTextBox)obj;
+					ToolStripTextBox toolStripTextBox2 = (ToolStripTextBox)item;
 					toolStripTextBox2.TextChanged += new EventHandler(this.changePictureName);
 				}
 				FrmBild currentPicture = this.currentPicture;
 				if (currentPicture != null)
 				{
-					int num4 = 0;
-					int num5 = GlobalFile.glbProject.ContainerNames.Length - 1;
-					int num6 = num4;
+					int lastContainer = GlobalFile.glbProject.ContainerNames.Length - 1;
+					int containerIndex = 0;
 					for (;;)
 					{
-						int num7 = num6;
-						int num8 = num5;
-						if (num7 > num8)
+						if (containerIndex > lastContainer)
 						{
 							break;
 						}
 						// Container files are named by a three-digit index. Index 7 is looked up
 						// as "CntrV007.bmp", first in the project folder and then in its tmpImg
 						// folder. The first container found is enough to enable insertion.
-						if (File.Exists(GlobalFile.glbProject.Path + "/CntrV" + Strings.Format(num6, "000").ToString() + ".bmp") || File.Exists(GlobalFile.glbProject.Path + "/tmpImg/CntrV" + Strings.Format(num6, "000").ToString() + ".bmp"))
+						if (File.Exists(GlobalFile.glbProject.Path + "/CntrV" + Strings.Format(containerIndex, "000").ToString() + ".bmp") || File.Exists(GlobalFile.glbProject.Path + "/tmpImg/CntrV" + Strings.Format(containerIndex, "000").ToString() + ".bmp"))
 						{
 							this.PictureInsertContainerToolStripMenuItem.Enabled = true;
 							break;
 						}
-						num6++;
+						containerIndex++;
 					}
 					// Containers can be removed only from screens with Nr above 0.
 					if (currentPicture.Nr > 0)
@@ -444,7 +439,7 @@ namespace ValvoTra
 								else
 								{
 									ToolStripItemCollection dropDownItems = this.PictureRemoveContainerToolStripMenuItem.DropDownItems;
-									string[] array = new string[]
+									string[] labelParts = new string[]
 									{
 										"[",
 										GlobalFile.Language.GetString("*Container_Generell"),
@@ -452,7 +447,7 @@ namespace ValvoTra
 										Strings.Format(container.Nummer, "000").ToString(),
 										"]"
 									};
-									dropDownItems.Add(string.Concat(array));
+									dropDownItems.Add(string.Concat(labelParts));
 								}
 								// The handler goes onto the item just added, which is always the
 								// last one in the collection.
@@ -550,61 +545,57 @@ namespace ValvoTra
 				this.ContainerDeleteToolStripMenuItem.DropDownItems.Clear();
 				foreach (ToolStripItem alt in new System.Collections.ArrayList(this.ContainerChangeNameToolStripMenuItem.DropDownItems)) alt.Dispose();
 				this.ContainerChangeNameToolStripMenuItem.DropDownItems.Clear();
-				int num = 0;
-				int num2 = 0;
+				int maxNameLength = 0;
 				checked
 				{
-					int num3 = GlobalFile.glbProject.ContainerNames.Length - 1;
-					int num4 = num2;
+					int lastMeasured = GlobalFile.glbProject.ContainerNames.Length - 1;
+					int measureIndex = 0;
 					for (;;)
 					{
-						int num5 = num4;
-						int num6 = num3;
-						if (num5 > num6)
+						if (measureIndex > lastMeasured)
 						{
 							break;
 						}
 						// This width pass also counts containers that exist only as .png files.
 						// The list below includes only .bmp files, so a .png-only container can
 						// widen the boxes without getting an entry.
-						if (File.Exists(GlobalFile.glbProject.Path + "/CntrV" + Strings.Format(num4, "000").ToString() + ".bmp") || File.Exists(GlobalFile.glbProject.Path + "/tmpImg/CntrV" + Strings.Format(num4, "000").ToString() + ".bmp") || File.Exists(GlobalFile.glbProject.Path + "/CntrV" + Strings.Format(num4, "000").ToString() + ".png"))
+						if (File.Exists(GlobalFile.glbProject.Path + "/CntrV" + Strings.Format(measureIndex, "000").ToString() + ".bmp") || File.Exists(GlobalFile.glbProject.Path + "/tmpImg/CntrV" + Strings.Format(measureIndex, "000").ToString() + ".bmp") || File.Exists(GlobalFile.glbProject.Path + "/CntrV" + Strings.Format(measureIndex, "000").ToString() + ".png"))
 						{
-							if (Operators.CompareString(GlobalFile.glbProject.ContainerNames[num4], "", false) != 0 && GlobalFile.glbProject.ContainerNames[num4] != null && num < GlobalFile.glbProject.ContainerNames[num4].Length)
+							if (Operators.CompareString(GlobalFile.glbProject.ContainerNames[measureIndex], "", false) != 0 && GlobalFile.glbProject.ContainerNames[measureIndex] != null && maxNameLength < GlobalFile.glbProject.ContainerNames[measureIndex].Length)
 							{
-								num = GlobalFile.glbProject.ContainerNames[num4].Length;
+								maxNameLength = GlobalFile.glbProject.ContainerNames[measureIndex].Length;
 							}
 						}
-						num4++;
+						measureIndex++;
 					}
-					int num7 = 0;
-					int num8 = GlobalFile.glbProject.ContainerNames.Length - 1;
-					int num9 = num7;
+					int lastContainer = GlobalFile.glbProject.ContainerNames.Length - 1;
+					int containerIndex = 0;
 					// Each existing container gets a rename box on every screen. The insert entry
 					// is added only on screens with Nr above 0.
-					while (num9 <= num8)
+					while (containerIndex <= lastContainer)
 					{
-						if (System.IO.File.Exists(GlobalFile.glbProject.Path + "/CntrV" + Strings.Format(num9, "000").ToString() + ".bmp") || System.IO.File.Exists(GlobalFile.glbProject.Path + "/tmpImg/CntrV" + Strings.Format(num9, "000").ToString() + ".bmp"))
+						if (System.IO.File.Exists(GlobalFile.glbProject.Path + "/CntrV" + Strings.Format(containerIndex, "000").ToString() + ".bmp") || System.IO.File.Exists(GlobalFile.glbProject.Path + "/tmpImg/CntrV" + Strings.Format(containerIndex, "000").ToString() + ".bmp"))
 						{
-							string text2;
-							if (Operators.CompareString(GlobalFile.glbProject.ContainerNames[num9], "", false) != 0)
+							string containerLabel;
+							if (Operators.CompareString(GlobalFile.glbProject.ContainerNames[containerIndex], "", false) != 0)
 							{
-								text2 = GlobalFile.glbProject.ContainerNames[num9];
+								containerLabel = GlobalFile.glbProject.ContainerNames[containerIndex];
 							}
 							else
 							{
-								string[] array = new string[]
+								string[] labelParts = new string[]
 								{
 									"[",
 									GlobalFile.Language.GetString("*Container_Generell"),
 									" ",
-									Strings.Format(num9, "000"),
+									Strings.Format(containerIndex, "000"),
 									"]"
 								};
-								text2 = string.Concat(array);
+								containerLabel = string.Concat(labelParts);
 							}
 							if (currentPicture.Nr > 0)
 							{
-								this.ContainerInsertInPictureToolStripMenuItem.DropDownItems.Add(text2);
+								this.ContainerInsertInPictureToolStripMenuItem.DropDownItems.Add(containerLabel);
 								this.ContainerInsertInPictureToolStripMenuItem.DropDownItems[this.ContainerInsertInPictureToolStripMenuItem.DropDownItems.Count - 1].Click += new EventHandler(currentPicture.loadContainer);
 							}
 							// A failure while building one rename box is written to the error log
@@ -612,9 +603,9 @@ namespace ValvoTra
 							try
 							{
 								ToolStripTextBox toolStripTextBox = new ToolStripTextBox();
-								toolStripTextBox.Name = "txtRenameContainer" + Strings.Format(num9, "000").ToString();
-								toolStripTextBox.Text = text2;
-								toolStripTextBox.Size = new Size(num * 8, 22);
+								toolStripTextBox.Name = "txtRenameContainer" + Strings.Format(containerIndex, "000").ToString();
+								toolStripTextBox.Text = containerLabel;
+								toolStripTextBox.Size = new Size(maxNameLength * 8, 22);
 								this.ContainerChangeNameToolStripMenuItem.DropDownItems.Add(toolStripTextBox);
 								this.ContainerChangeNameToolStripMenuItem.DropDownItems[this.ContainerChangeNameToolStripMenuItem.DropDownItems.Count - 1].TextChanged += new EventHandler(this.changeContainerName);
 							}
@@ -626,7 +617,7 @@ namespace ValvoTra
 								ProjectData.ClearProjectError();
 							}
 						}
-						num9++;
+						containerIndex++;
 					}
 					if (currentPicture.Nr > 0)
 					{
@@ -642,7 +633,7 @@ namespace ValvoTra
 								else
 								{
 									ToolStripItemCollection dropDownItems = this.ContainerRemovefromPictureToolStripMenuItem.DropDownItems;
-									string[] array = new string[]
+									string[] labelParts = new string[]
 									{
 										"[",
 										GlobalFile.Language.GetString("*Container_Generell"),
@@ -650,7 +641,7 @@ namespace ValvoTra
 										Strings.Format(container.Nummer, "000").ToString(),
 										"]"
 									};
-									dropDownItems.Add(string.Concat(array));
+									dropDownItems.Add(string.Concat(labelParts));
 								}
 								this.ContainerRemovefromPictureToolStripMenuItem.DropDownItems[this.ContainerRemovefromPictureToolStripMenuItem.DropDownItems.Count - 1].Click += new EventHandler(currentPicture.removeContainer);
 							}
