@@ -128,30 +128,30 @@ namespace ValvoTra
                     _lastLeftMouseDownArgs = null;
                     _dragBoxFromMouseDown = Rectangle.Empty;
                     DataGridView.HitTestInfo hitTestInfo = base.HitTest(e.X, e.Y);
-                    bool flag = false;
+                    bool isDoubleClick = false;
                     Size doubleClickSize = SystemInformation.DoubleClickSize;
                     // The double-click box is centred on the previous left mouse-up: with a 4x4
                     // system size and a previous up at x=100, a new up counts only for x from 98
                     // to 102.
-                    int num = checked((int)Math.Round((double)_lastMouseUpX - (double)doubleClickSize.Width / 2.0));
-                    int num2 = checked((int)Math.Round((double)_lastMouseUpX + (double)doubleClickSize.Width / 2.0));
-                    int num3 = checked((int)Math.Round((double)_lastMouseUpY - (double)doubleClickSize.Height / 2.0));
-                    int num4 = checked((int)Math.Round((double)_lastMouseUpY + (double)doubleClickSize.Height / 2.0));
+                    int boxLeft = checked((int)Math.Round((double)_lastMouseUpX - (double)doubleClickSize.Width / 2.0));
+                    int boxRight = checked((int)Math.Round((double)_lastMouseUpX + (double)doubleClickSize.Width / 2.0));
+                    int boxTop = checked((int)Math.Round((double)_lastMouseUpY - (double)doubleClickSize.Height / 2.0));
+                    int boxBottom = checked((int)Math.Round((double)_lastMouseUpY + (double)doubleClickSize.Height / 2.0));
                     DateTime now = DateTime.Now;
-                    TimeSpan t = now.Subtract(_lastMouseUpTime);
-                    TimeSpan t2 = new TimeSpan(0, 0, 0, 0, SystemInformation.DoubleClickTime);
+                    TimeSpan sinceLastUp = now.Subtract(_lastMouseUpTime);
+                    TimeSpan doubleClickTime = new TimeSpan(0, 0, 0, 0, SystemInformation.DoubleClickTime);
                     // A second left release counts as a double click only when it falls within the
                     // system double-click time and inside that box; both ends are inclusive.
-                    if (t <= t2 && e.X >= num && e.X <= num2 && e.Y >= num3 && e.Y <= num4)
+                    if (sinceLastUp <= doubleClickTime && e.X >= boxLeft && e.X <= boxRight && e.Y >= boxTop && e.Y <= boxBottom)
                     {
-                        flag = true;
+                        isDoubleClick = true;
                     }
                     // The time and position are recorded on every left release, so a third quick
                     // click in place counts as another double click against the second.
                     _lastMouseUpTime = now;
                     _lastMouseUpX = e.X;
                     _lastMouseUpY = e.Y;
-                    if (flag)
+                    if (isDoubleClick)
                     {
                         // On a double click only the clicked cell stays selected before the
                         // double-click handler runs, and the base mouse-up handling is skipped for
@@ -241,28 +241,28 @@ namespace ValvoTra
                 {
                     // Cells reserve a 12-pixel inset at the top and left for the row and column
                     // label drawn in the corner.
-                    int num = 12;
-                    int num2 = 12;
+                    int insetLeft = 12;
+                    int insetTop = 12;
                     checked
                     {
-                        int num3 = e.CellBounds.Width - num;
+                        int areaWidth = e.CellBounds.Width - insetLeft;
                         checked
                         {
-                            int num4 = e.CellBounds.Height - num2;
-                            // num5 is the largest side an image may take: with a 64-pixel cell
+                            int areaHeight = e.CellBounds.Height - insetTop;
+                            // maxImageSide is the largest side an image may take: with a 64-pixel cell
                             // size it is 64 - 12 - 4 = 48.
-                            int num5 = _cellSize - num - 4;
+                            int maxImageSide = _cellSize - insetLeft - 4;
                             if (e.Value != null && e.Value is Image)
                             {
                                 e.Handled = true;
-                                bool flag = (e.State & DataGridViewElementStates.Selected) == DataGridViewElementStates.Selected;
+                                bool selected = (e.State & DataGridViewElementStates.Selected) == DataGridViewElementStates.Selected;
                                 // While a new selection is starting, cells are drawn as unselected
                                 // even when the grid marks them selected.
                                 if (_startNewSelection)
                                 {
-                                    flag = false;
+                                    selected = false;
                                 }
-                                if (_dragging && flag)
+                                if (_dragging && selected)
                                 {
                                     // Drag images are keyed by offset from the top-left selected
                                     // cell set through setMinSelection, not by absolute position,
@@ -285,25 +285,25 @@ namespace ValvoTra
                                 }
                                 int width;
                                 int height;
-                                // Images larger than num5 on either side shrink with their aspect
-                                // ratio kept: a 96x48 image with num5 48 becomes 48x24. Smaller
+                                // Images larger than maxImageSide on either side shrink with their aspect
+                                // ratio kept: a 96x48 image with maxImageSide 48 becomes 48x24. Smaller
                                 // images keep their size and are never enlarged.
-                                if ((double)image.Width > (double)num5 || (double)image.Height > (double)num5)
+                                if (image.Width > maxImageSide || image.Height > maxImageSide)
                                 {
-                                    if ((double)image.Width > (double)image.Height)
+                                    if (image.Width > image.Height)
                                     {
-                                        width = num5;
-                                        height = checked((int)Math.Round((double)image.Height * ((double)num5 / (double)image.Width)));
+                                        width = maxImageSide;
+                                        height = checked((int)Math.Round((double)image.Height * ((double)maxImageSide / (double)image.Width)));
                                     }
-                                    else if ((double)image.Height > (double)image.Width)
+                                    else if (image.Height > image.Width)
                                     {
-                                        width = checked((int)Math.Round((double)image.Width * ((double)num5 / (double)image.Height)));
-                                        height = num5;
+                                        width = checked((int)Math.Round((double)image.Width * ((double)maxImageSide / (double)image.Height)));
+                                        height = maxImageSide;
                                     }
                                     else
                                     {
-                                        width = num5;
-                                        height = num5;
+                                        width = maxImageSide;
+                                        height = maxImageSide;
                                     }
                                 }
                                 else
@@ -312,7 +312,7 @@ namespace ValvoTra
                                     height = image.Height;
                                 }
                                 font = new Font(FontFamily.GenericSansSerif, 8f, FontStyle.Bold);
-                                if (flag)
+                                if (selected)
                                 {
                                     solidBrush = new SolidBrush(Color.LightGreen);
                                 }
@@ -321,31 +321,29 @@ namespace ValvoTra
                                     solidBrush = new SolidBrush(Color.Green);
                                 }
                                 // The image is centred in the area below and right of the inset:
-                                // in a 64-pixel cell with a 24-pixel-high image, num4 is 52 and
+                                // in a 64-pixel cell with a 24-pixel-high image, areaHeight is 52 and
                                 // the top is 12 + 26 - 12 = 26.
-                                int num6 = checked((int)Math.Round((double)num + (double)num3 / 2.0 - (double)width / 2.0));
-                                int num7 = checked((int)Math.Round((double)num2 + (double)num4 / 2.0 - (double)height / 2.0));
+                                int imageX = checked((int)Math.Round((double)insetLeft + (double)areaWidth / 2.0 - (double)width / 2.0));
+                                int imageY = checked((int)Math.Round((double)insetTop + (double)areaHeight / 2.0 - (double)height / 2.0));
                                 bitmap = new Bitmap(e.CellBounds.Width, e.CellBounds.Height);
                                 graphics = Graphics.FromImage(bitmap);
-                                DataGridViewCellPaintingEventArgs dataGridViewCellPaintingEventArgs = e;
-                                Rectangle clipBounds = e.ClipBounds;
-                                int num8;
+                                int paintSelected;
                                 // The selection highlight background is painted only when not
                                 // dragging, so the dark overlay below is not laid over the
                                 // highlight colour.
-                                if (flag && !_dragging)
+                                if (selected && !_dragging)
                                 {
-                                    num8 = 1;
+                                    paintSelected = 1;
                                 }
                                 else
                                 {
-                                    num8 = 0;
+                                    paintSelected = 0;
                                 }
-                                dataGridViewCellPaintingEventArgs.PaintBackground(clipBounds, num8 != 0);
-                                if (_dragging && flag)
+                                e.PaintBackground(e.ClipBounds, paintSelected != 0);
+                                if (_dragging && selected)
                                 {
                                     e.Graphics.DrawString(e.RowIndex.ToString() + e.ColumnIndex.ToString(), font, solidBrush, (float)e.CellBounds.Left, (float)e.CellBounds.Top);
-                                    graphics.DrawImage(image, num6, num7, width, height);
+                                    graphics.DrawImage(image, imageX, imageY, width, height);
                                     e.Graphics.DrawImage((Image)bitmap, e.CellBounds.Left, e.CellBounds.Top);
                                     // A 120-alpha black fill darkens the selected cell while a
                                     // drag is under way, on top of the image and the label.
@@ -353,7 +351,7 @@ namespace ValvoTra
                                 }
                                 else
                                 {
-                                    graphics.DrawImage(image, num6, num7, width, height);
+                                    graphics.DrawImage(image, imageX, imageY, width, height);
                                     e.Graphics.DrawImage((Image)bitmap, e.CellBounds.Left, e.CellBounds.Top);
                                     e.Graphics.DrawString(e.RowIndex.ToString() + e.ColumnIndex.ToString(), font, solidBrush, (float)e.CellBounds.Left, (float)e.CellBounds.Top);
                                 }
@@ -363,13 +361,13 @@ namespace ValvoTra
                                 // Cells with no image are still handled here, so the base never
                                 // paints their text or value.
                                 e.Handled = true;
-                                bool flag2 = (e.State & DataGridViewElementStates.Selected) == DataGridViewElementStates.Selected;
+                                bool selected = (e.State & DataGridViewElementStates.Selected) == DataGridViewElementStates.Selected;
                                 if (_startNewSelection)
                                 {
-                                    flag2 = false;
+                                    selected = false;
                                 }
                                 font = new Font(FontFamily.GenericSansSerif, 8f);
-                                if (flag2 && !_dragging)
+                                if (selected && !_dragging)
                                 {
                                     solidBrush = new SolidBrush(Color.White);
                                 }
@@ -379,19 +377,17 @@ namespace ValvoTra
                                 }
                                 bitmap = new Bitmap(e.CellBounds.Width, e.CellBounds.Height);
                                 graphics = Graphics.FromImage(bitmap);
-                                DataGridViewCellPaintingEventArgs dataGridViewCellPaintingEventArgs2 = e;
-                                Rectangle clipBounds2 = e.ClipBounds;
-                                int num9;
-                                if (flag2 && !_dragging)
+                                int paintSelected;
+                                if (selected && !_dragging)
                                 {
-                                    num9 = 1;
+                                    paintSelected = 1;
                                 }
                                 else
                                 {
-                                    num9 = 0;
+                                    paintSelected = 0;
                                 }
-                                dataGridViewCellPaintingEventArgs2.PaintBackground(clipBounds2, num9 != 0);
-                                if (_dragging && flag2)
+                                e.PaintBackground(e.ClipBounds, paintSelected != 0);
+                                if (_dragging && selected)
                                 {
                                     e.Graphics.DrawString(e.RowIndex.ToString() + e.ColumnIndex.ToString(), font, solidBrush, (float)e.CellBounds.Left, (float)e.CellBounds.Top);
                                     // During a drag an empty selected cell can show the dragged
@@ -408,22 +404,22 @@ namespace ValvoTra
                                                 image = (Image)value2;
                                                 int width2;
                                                 int height2;
-                                                if ((double)image.Width > (double)num5 || (double)image.Height > (double)num5)
+                                                if (image.Width > maxImageSide || image.Height > maxImageSide)
                                                 {
-                                                    if ((double)image.Width > (double)image.Height)
+                                                    if (image.Width > image.Height)
                                                     {
-                                                        width2 = num5;
-                                                        height2 = checked((int)Math.Round((double)image.Height * ((double)num5 / (double)image.Width)));
+                                                        width2 = maxImageSide;
+                                                        height2 = checked((int)Math.Round((double)image.Height * ((double)maxImageSide / (double)image.Width)));
                                                     }
-                                                    else if ((double)image.Height > (double)image.Width)
+                                                    else if (image.Height > image.Width)
                                                     {
-                                                        width2 = checked((int)Math.Round((double)image.Width * ((double)num5 / (double)image.Height)));
-                                                        height2 = num5;
+                                                        width2 = checked((int)Math.Round((double)image.Width * ((double)maxImageSide / (double)image.Height)));
+                                                        height2 = maxImageSide;
                                                     }
                                                     else
                                                     {
-                                                        width2 = num5;
-                                                        height2 = num5;
+                                                        width2 = maxImageSide;
+                                                        height2 = maxImageSide;
                                                     }
                                                 }
                                                 else
@@ -434,8 +430,8 @@ namespace ValvoTra
                                                 // This image is drawn straight onto the grid, so the
                                                 // cell's left and top are added to the centring
                                                 // offset.
-                                                int x = checked(e.CellBounds.Left + (int)Math.Round((double)num + (double)num3 / 2.0 - (double)width2 / 2.0));
-                                                int y = checked(e.CellBounds.Top + (int)Math.Round((double)num2 + (double)num4 / 2.0 - (double)height2 / 2.0));
+                                                int x = checked(e.CellBounds.Left + (int)Math.Round((double)insetLeft + (double)areaWidth / 2.0 - (double)width2 / 2.0));
+                                                int y = checked(e.CellBounds.Top + (int)Math.Round((double)insetTop + (double)areaHeight / 2.0 - (double)height2 / 2.0));
                                                 e.Graphics.DrawImage(image, x, y, width2, height2);
                                             }
                                         }
@@ -549,13 +545,13 @@ namespace ValvoTra
                 _cellSize = sz;
                 checked
                 {
-                    int num = Columns.Count - 1;
-                    for (int i = 0; i <= num; i++)
+                    int lastColumn = Columns.Count - 1;
+                    for (int i = 0; i <= lastColumn; i++)
                     {
                         Columns[i].Width = _cellSize;
                     }
-                    int num2 = Rows.Count - 1;
-                    for (int i = 0; i <= num2; i++)
+                    int lastRow = Rows.Count - 1;
+                    for (int i = 0; i <= lastRow; i++)
                     {
                         Rows[i].Height = _cellSize;
                     }
@@ -576,8 +572,8 @@ namespace ValvoTra
                 {
                     checked
                     {
-                        int num = _dragDropCells.Count - 1;
-                        for (int i = 0; i <= num; i++)
+                        int lastCell = _dragDropCells.Count - 1;
+                        for (int i = 0; i <= lastCell; i++)
                         {
                             Point point = _dragDropCells[i];
                             int x = point.X;
