@@ -320,75 +320,72 @@ namespace ValvoTra
         /// </summary>
         protected override void OnPaint(PaintEventArgs pe)
         {
-            int num = 0;
+            int margin = 0;
             Graphics graphics = pe.Graphics;
             SolidBrush brush = new SolidBrush(pr_Farbwahl[2]);
             Rectangle clientRectangle = base.ClientRectangle;
-            int x = clientRectangle.X + num;
-            Rectangle rectangle2 = base.ClientRectangle;
-            int y = rectangle2.Y + num;
-            Rectangle rectangle3 = base.ClientRectangle;
-            int width = rectangle3.Width - (2 * num);
-            Rectangle rectangle4 = base.ClientRectangle;
-            graphics.FillRectangle(brush, x, y, width, rectangle4.Height - (2 * num));
-            int num2 = 0;
+            int x = clientRectangle.X + margin;
+            int y = clientRectangle.Y + margin;
+            int width = clientRectangle.Width - (2 * margin);
+            graphics.FillRectangle(brush, x, y, width, clientRectangle.Height - (2 * margin));
+            int row = 0;
             do
             {
                 // The preview grid uses 26-pixel (0x1a) rows: 11 rows are drawn (index 0 to 10),
                 // each 25 pixels high, so row n starts at y = 26n - 1. Row 0 is the header row and
                 // uses Farbwahl[1] across all four columns.
-                pe.Graphics.FillRectangle(new SolidBrush(pr_Farbwahl[1]), num, num + (num2 * 0x1a) - 1, 0x1a, 0x19);
-                if (num2 == 0)
+                pe.Graphics.FillRectangle(new SolidBrush(pr_Farbwahl[1]), margin, margin + (row * 0x1a) - 1, 0x1a, 0x19);
+                if (row == 0)
                 {
                     // Header cells use the row top without the -1 shift, so they start at y = 0
                     // rather than -1.
-                    pe.Graphics.FillRectangle(new SolidBrush(pr_Farbwahl[1]), 0x1b, num + (num2 * 0x1a), 0x23, 0x19);
-                    pe.Graphics.FillRectangle(new SolidBrush(pr_Farbwahl[1]), 0x3e, num + (num2 * 0x1a), 0x23, 0x19);
-                    pe.Graphics.FillRectangle(new SolidBrush(pr_Farbwahl[1]), 0x61, num + (num2 * 0x1a), 0x23, 0x19);
+                    pe.Graphics.FillRectangle(new SolidBrush(pr_Farbwahl[1]), 0x1b, margin + (row * 0x1a), 0x23, 0x19);
+                    pe.Graphics.FillRectangle(new SolidBrush(pr_Farbwahl[1]), 0x3e, margin + (row * 0x1a), 0x23, 0x19);
+                    pe.Graphics.FillRectangle(new SolidBrush(pr_Farbwahl[1]), 0x61, margin + (row * 0x1a), 0x23, 0x19);
                 }
                 else
                 {
                     // Data rows: the first 26-pixel column keeps the header colour, and the three
                     // 35-pixel (0x23) cells at x = 27, 62 and 97 use Farbwahl[0].
-                    pe.Graphics.FillRectangle(new SolidBrush(pr_Farbwahl[0]), 0x1b, (num + (num2 * 0x1a)) - 1, 0x23, 0x19);
-                    pe.Graphics.FillRectangle(new SolidBrush(pr_Farbwahl[0]), 0x3e, (num + (num2 * 0x1a)) - 1, 0x23, 0x19);
-                    pe.Graphics.FillRectangle(new SolidBrush(pr_Farbwahl[0]), 0x61, (num + (num2 * 0x1a)) - 1, 0x23, 0x19);
+                    pe.Graphics.FillRectangle(new SolidBrush(pr_Farbwahl[0]), 0x1b, (margin + (row * 0x1a)) - 1, 0x23, 0x19);
+                    pe.Graphics.FillRectangle(new SolidBrush(pr_Farbwahl[0]), 0x3e, (margin + (row * 0x1a)) - 1, 0x23, 0x19);
+                    pe.Graphics.FillRectangle(new SolidBrush(pr_Farbwahl[0]), 0x61, (margin + (row * 0x1a)) - 1, 0x23, 0x19);
                 }
-                num2++;
+                row++;
             }
-            while (num2 <= 10);
+            while (row <= 10);
 
-            int num3 = 1;
+            int line = 1;
             do
             {
-                if (num3 == 1)
+                if (line == 1)
                 {
                     // Horizontal separators sit 2 pixels above each row boundary, at y = 26n - 2
                     // for n = 1 to 11. Only the line under the header runs black across the full
                     // width of 130; the others are black in the number column and Farbwahl[6] in
                     // the data area.
-                    pe.Graphics.DrawLine(Pens.Black, num, (int)(num3 * 0x1a - 2), 130, (int)(num3 * 0x1a - 2));
+                    pe.Graphics.DrawLine(Pens.Black, margin, line * 0x1a - 2, 130, line * 0x1a - 2);
                 }
                 else
                 {
-                    pe.Graphics.DrawLine(Pens.Black, num, (int)(num3 * 0x1a - 2), 0x1a, (int)(num3 * 0x1a - 2));
-                    pe.Graphics.DrawLine(new Pen(pr_Farbwahl[6]), 0x1a, (int)(num3 * 0x1a - 2), 130, (int)(num3 * 0x1a - 2));
+                    pe.Graphics.DrawLine(Pens.Black, margin, line * 0x1a - 2, 0x1a, line * 0x1a - 2);
+                    pe.Graphics.DrawLine(new Pen(pr_Farbwahl[6]), 0x1a, line * 0x1a - 2, 130, line * 0x1a - 2);
                 }
-                num3++;
+                line++;
             }
-            while (num3 <= 11);
-            int num4 = 1;
+            while (line <= 11);
+            int rowNumber = 1;
             do
             {
-                float num6 = 26f;
-                SizeF size = pe.Graphics.MeasureString(num4.ToString(), new Font(FontFamily.GenericSansSerif, 10f));
+                float numberRight = 26f;
+                SizeF size = pe.Graphics.MeasureString(rowNumber.ToString(), new Font(FontFamily.GenericSansSerif, 10f));
                 // Row numbers 1 to 10 are right-aligned against x = 26 by subtracting the measured
                 // text width; for example, text measured at 9.4 pixels is drawn at x = 17.
-                int textX = (int)Math.Round((double)(num6 - size.Width));
-                pe.Graphics.DrawString(num4.ToString(), new Font(FontFamily.GenericSansSerif, 10f), new SolidBrush(pr_Farbwahl[5]), (float)textX, (float)((num4 * 0x1a) + 6));
-                num4++;
+                int textX = (int)Math.Round((double)(numberRight - size.Width));
+                pe.Graphics.DrawString(rowNumber.ToString(), new Font(FontFamily.GenericSansSerif, 10f), new SolidBrush(pr_Farbwahl[5]), (float)textX, (float)((rowNumber * 0x1a) + 6));
+                rowNumber++;
             }
-            while (num4 <= 10);
+            while (rowNumber <= 10);
             pe.Graphics.DrawString("A", new Font(FontFamily.GenericSansSerif, 10f), new SolidBrush(pr_Farbwahl[5]), 28f, 6f);
             pe.Graphics.DrawString("B", new Font(FontFamily.GenericSansSerif, 10f), new SolidBrush(pr_Farbwahl[5]), 63f, 6f);
             pe.Graphics.DrawString("C", new Font(FontFamily.GenericSansSerif, 10f), new SolidBrush(pr_Farbwahl[5]), 98f, 6f);
@@ -398,11 +395,11 @@ namespace ValvoTra
             // Vertical lines run down to y = 284 (0x11c); the data-column dividers at x = 61 and
             // 96 are drawn in Farbwahl[6] first and then overdrawn in black only across the header
             // (to y = 24).
-            pe.Graphics.DrawLine(Pens.Black, 26, num, 26, 0x11c);
-            pe.Graphics.DrawLine(new Pen(pr_Farbwahl[6]), 0x3d, num, 0x3d, 0x11c);
-            pe.Graphics.DrawLine(new Pen(pr_Farbwahl[6]), 0x60, num, 0x60, 0x11c);
-            pe.Graphics.DrawLine(Pens.Black, 0x3d, num, 0x3d, 0x18);
-            pe.Graphics.DrawLine(Pens.Black, 0x60, num, 0x60, 0x18);
+            pe.Graphics.DrawLine(Pens.Black, 26, margin, 26, 0x11c);
+            pe.Graphics.DrawLine(new Pen(pr_Farbwahl[6]), 0x3d, margin, 0x3d, 0x11c);
+            pe.Graphics.DrawLine(new Pen(pr_Farbwahl[6]), 0x60, margin, 0x60, 0x11c);
+            pe.Graphics.DrawLine(Pens.Black, 0x3d, margin, 0x3d, 0x18);
+            pe.Graphics.DrawLine(Pens.Black, 0x60, margin, 0x60, 0x18);
 
             // The 3D frame is drawn last so it covers the grid edges: dark lines on the top and
             // left, light lines on the bottom and right, two pixels deep.
