@@ -298,15 +298,15 @@ public class frmStyles : Form
             // afterwards.
             _lstStyles.Sort(new CALLAROFieldStyleComparer());
 
-            int num = 0;
-            int num2 = _lstStyles.Count - 1;
-            for (int i = num; i <= num2; i++)
+            int newStyleRow = 0;
+            int lastStyle = _lstStyles.Count - 1;
+            for (int i = newStyleRow; i <= lastStyle; i++)
             {
-                // This is a case-insensitive match on Name. If nothing matches, num stays 0 and
+                // This is a case-insensitive match on Name. If nothing matches, newStyleRow stays 0 and
                 // the first row is selected.
                 if (_lstStyles[i] != null && string.Compare(_lstStyles[i].Name, newStyleName, true) == 0)
                 {
-                    num = i;
+                    newStyleRow = i;
                     break;
                 }
             }
@@ -315,7 +315,7 @@ public class frmStyles : Form
             // Resetting _lastSelectedIndex makes the preview redraw for the new style, even when
             // it takes the row index that was shown before.
             _lastSelectedIndex = -1;
-            dgvStyles.CurrentCell = dgvStyles[0, num];
+            dgvStyles.CurrentCell = dgvStyles[0, newStyleRow];
             ShowStylePreview();
             btnDeleteStyle.Enabled = true;
         }
@@ -379,8 +379,8 @@ public class frmStyles : Form
 
     private void ShowStylePreview()
     {
-        int num = 0;
-        int num2 = 0;
+        int previewTop = 0;
+        int previewRight = 0;
         CALLAROFieldStyle callaRoFieldStyle = null;
         Label label = null;
         try
@@ -398,20 +398,19 @@ public class frmStyles : Form
                     {
                         // The global change flag is saved here and restored after the preview is
                         // built, so filling the preview leaves that flag as it was.
-                        bool flag = GlobalFile.ChangeFlag();
+                        bool savedChangeFlag = GlobalFile.ChangeFlag();
                         pnlPreview.SuspendLayout();
                         // Only the children of picPreview are cleared. picPreview itself stays
                         // inside pnlPreview.
                         picPreview.Controls.Clear();
                         pnlPreview.VerticalScroll.Value = 0;
-                        int num3 = 0;
-                        int num4 = callaRoFieldStyle.Fieldlist.Count - 1;
-                        for (int i = num3; i <= num4; i++)
+                        int lastField = callaRoFieldStyle.Fieldlist.Count - 1;
+                        for (int i = 0; i <= lastField; i++)
                         {
                             label = new Label
                             {
                                 Left = 0,
-                                Top = num
+                                Top = previewTop
                             };
                             label.Text = callaRoFieldStyle.Fieldlist[i].ToString();
                             picPreview.Controls.Add(label);
@@ -421,20 +420,20 @@ public class frmStyles : Form
                             // The last control in the collection is the field just added. It is
                             // placed to the right of its caption label.
                             picPreview.Controls[picPreview.Controls.Count - 1].Left = label.Width;
-                            picPreview.Controls[picPreview.Controls.Count - 1].Top = num;
-                            if (picPreview.Controls[picPreview.Controls.Count - 1].Right > num2)
-                                num2 = picPreview.Controls[picPreview.Controls.Count - 1].Right;
+                            picPreview.Controls[picPreview.Controls.Count - 1].Top = previewTop;
+                            if (picPreview.Controls[picPreview.Controls.Count - 1].Right > previewRight)
+                                previewRight = picPreview.Controls[picPreview.Controls.Count - 1].Right;
 
                             // Rows stack downward, each field's height plus PREVIEW_SPACE (20).
                             // Example: fields 30 and 40 high start at y = 0 and y = 50.
-                            num += picPreview.Controls[picPreview.Controls.Count - 1].Height + PREVIEW_SPACE;
+                            previewTop += picPreview.Controls[picPreview.Controls.Count - 1].Height + PREVIEW_SPACE;
                         }
 
                         // The bitmap is padded 50 px beyond the widest right edge and the last
                         // bottom. Example: right 200, bottom 300 gives a 250 × 350 image.
                         int bottom = picPreview.Controls[picPreview.Controls.Count - 1].Bottom;
-                        checked { createPreviewBackground(num2 + 50, bottom + 50); }
-                        GlobalFile.SetChangeFlag(flag);
+                        checked { createPreviewBackground(previewRight + 50, bottom + 50); }
+                        GlobalFile.SetChangeFlag(savedChangeFlag);
                         pnlPreview.ResumeLayout();
                     }
                 }
@@ -461,9 +460,8 @@ public class frmStyles : Form
                 if (files is { } && files.Length > 0)
                 {
                     _lstStyles = new List<CALLAROFieldStyle>();
-                    int num = 0;
-                    int num2 = files.Length - 1;
-                    for (int i = num; i <= num2; i++)
+                    int lastFile = files.Length - 1;
+                    for (int i = 0; i <= lastFile; i++)
                         _lstStyles.Add(new CALLAROFieldStyle(files[i]));
 
                     dgvStyles.DataSource = _lstStyles;
@@ -490,27 +488,26 @@ public class frmStyles : Form
     private string getNewStyleName()
     {
         string text = null;
-        bool flag = false;
-        int num = 0;
+        bool nameTaken = false;
+        int styleNumber = 0;
         try
         {
-            checked { num = 1; }
-            text = GlobalFile.Language.GetString("*newFieldStyle") + " " + num;
+            checked { styleNumber = 1; }
+            text = GlobalFile.Language.GetString("*newFieldStyle") + " " + styleNumber;
             if (_lstStyles is { } && _lstStyles.Count > 0)
             {
-                flag = true;
-                while (flag)
+                nameTaken = true;
+                while (nameTaken)
                 {
-                    flag = false;
-                    int num2 = 0;
-                    int num3 = _lstStyles.Count - 1;
-                    for (int i = num2; i <= num3; i++)
+                    nameTaken = false;
+                    int lastStyle = _lstStyles.Count - 1;
+                    for (int i = 0; i <= lastStyle; i++)
                     {
                         if (string.Compare(_lstStyles[i].ToString(), text, true) == 0)
                         {
-                            checked { num++; }
-                            text = GlobalFile.Language.GetString("*newFieldStyle") + " " + num;
-                            flag = true;
+                            checked { styleNumber++; }
+                            text = GlobalFile.Language.GetString("*newFieldStyle") + " " + styleNumber;
+                            nameTaken = true;
                             break;
                         }
                     }
@@ -527,8 +524,8 @@ public class frmStyles : Form
 
     private void setStyleAsDefault()
     {
-        string text = null;
-        string text2 = null;
+        string defaultPath = null;
+        string styleName = null;
         try
         {
             if (dgvStyles.RowCount > 0 && dgvStyles.CurrentCell is { } && dgvStyles.CurrentCell.RowIndex >= 0)
@@ -536,10 +533,10 @@ public class frmStyles : Form
                 int rowIndex = dgvStyles.CurrentCell.RowIndex;
                 if (_lstStyles is { } && _lstStyles.Count > rowIndex && _lstStyles[rowIndex] is { })
                 {
-                    text2 = _lstStyles[rowIndex].Name;
+                    styleName = _lstStyles[rowIndex].Name;
                     // "XXX" in the localized text is the placeholder for the style name.
                     var msgBoxResult = Interaction.MsgBox(
-                        GlobalFile.Language.GetString("*ReallySetAsDefault").Replace("XXX", text2),
+                        GlobalFile.Language.GetString("*ReallySetAsDefault").Replace("XXX", styleName),
                         MsgBoxStyle.YesNo);
 
                     if (msgBoxResult == MsgBoxResult.Yes)
@@ -547,8 +544,8 @@ public class frmStyles : Form
                         // The chosen style is copied over the fixed defaults file in SysPath,
                         // overwriting it, and the defaults are reloaded so the change takes effect
                         // immediately.
-                        text = Path.Combine(GlobalFile.SysPath, "Felder.default");
-                        _lstStyles[rowIndex].copyTo(text, true);
+                        defaultPath = Path.Combine(GlobalFile.SysPath, "Felder.default");
+                        _lstStyles[rowIndex].copyTo(defaultPath, true);
                         GlobalFile.loadFieldDefaults();
                     }
                 }
@@ -618,44 +615,42 @@ public class frmStyles : Form
     /// </summary>
     private void deleteStyleFiles()
     {
-        string[] array = null;
+        string[] files = null;
         CALLAROFieldStyle callaRoFieldStyle = null;
-        bool flag = false;
+        bool isOrphan = false;
         try
         {
             if (Directory.Exists(_styleDirectory))
             {
-                array = Directory.GetFiles(_styleDirectory);
-                if (array is { } && array.Length > 0)
+                files = Directory.GetFiles(_styleDirectory);
+                if (files is { } && files.Length > 0)
                 {
-                    int num = 0;
-                    int num2 = array.Length - 1;
-                    for (int i = num; i <= num2; i++)
+                    int lastFile = files.Length - 1;
+                    for (int i = 0; i <= lastFile; i++)
                     {
-                        flag = true;
+                        isOrphan = true;
                         if (_lstStyles is { } && _lstStyles.Count > 0)
                         {
-                            int num3 = 0;
-                            int num4 = _lstStyles.Count - 1;
-                            for (int j = num3; j <= num4; j++)
+                            int lastStyle = _lstStyles.Count - 1;
+                            for (int j = 0; j <= lastStyle; j++)
                             {
                                 if (_lstStyles[j] is { })
                                 {
                                     callaRoFieldStyle = _lstStyles[j];
-                                    if (string.Compare(callaRoFieldStyle.Filename, array[i], true) == 0)
+                                    if (string.Compare(callaRoFieldStyle.Filename, files[i], true) == 0)
                                     {
-                                        flag = false;
+                                        isOrphan = false;
                                         break;
                                     }
                                 }
                             }
                         }
 
-                        if (flag)
+                        if (isOrphan)
                         {
                             try
                             {
-                                File.Delete(array[i]);
+                                File.Delete(files[i]);
                             }
                             catch (Exception ex)
                             {
@@ -681,9 +676,8 @@ public class frmStyles : Form
                 if (!Directory.Exists(_styleDirectory))
                     Directory.CreateDirectory(_styleDirectory);
 
-                int num = 0;
-                int num2 = _lstStyles.Count - 1;
-                for (int i = num; i <= num2; i++)
+                int lastStyle = _lstStyles.Count - 1;
+                for (int i = 0; i <= lastStyle; i++)
                 {
                     if (_lstStyles[i] is { })
                     {
@@ -695,10 +689,10 @@ public class frmStyles : Form
                             fileStream = new FileStream(_lstStyles[i].Filename, FileMode.Open, FileAccess.Read);
                             // The checked cast throws for files over int.MaxValue bytes. The catch
                             // below then stops saving the remaining styles.
-                            int num3 = checked((int)fileStream.Length);
+                            int fileLength = checked((int)fileStream.Length);
                             fileStream.Close();
                             fileStream = null;
-                            if (num3 < 12008)
+                            if (fileLength < 12008)
                                 _lstStyles[i].save();
                         }
 
