@@ -106,39 +106,39 @@ namespace ValvoTra
 				// which is picture x 600.
 				if (point2.X >= 0 && Operators.ConditionalCompareObjectLessEqual(Operators.AddObject(point2.X, NewLateBinding.LateGet(sender, null, "Width", new object[0], null, null, null)), _pic.MyPicture.Image.Width, false))
 				{
-					object[] array = new object[1];
-					array[0] = point.X;
-					NewLateBinding.LateSet(sender, null, "Left", array, null, null);
+					object[] leftArgs = new object[1];
+					leftArgs[0] = point.X;
+					NewLateBinding.LateSet(sender, null, "Left", leftArgs, null, null);
 				}
 				else if (point2.X < 0)
 				{
-					object[] array2 = new object[1];
-					array2[0] = checked(-_pic.ScrollPanel.HorizontalScroll.Value);
-					NewLateBinding.LateSet(sender, null, "Left", array2, null, null);
+					object[] leftArgs = new object[1];
+					leftArgs[0] = checked(-_pic.ScrollPanel.HorizontalScroll.Value);
+					NewLateBinding.LateSet(sender, null, "Left", leftArgs, null, null);
 				}
 				else if (Operators.ConditionalCompareObjectGreater(Operators.AddObject(point2.X, NewLateBinding.LateGet(sender, null, "Width", new object[0], null, null, null)), _pic.MyPicture.Image.Width, false))
 				{
-					object[] array3 = new object[1];
-					array3[0] = Operators.SubtractObject(Operators.SubtractObject(_pic.MyPicture.Image.Width, NewLateBinding.LateGet(sender, null, "Width", new object[0], null, null, null)), _pic.ScrollPanel.HorizontalScroll.Value);
-					NewLateBinding.LateSet(sender, null, "Left", array3, null, null);
+					object[] leftArgs = new object[1];
+					leftArgs[0] = Operators.SubtractObject(Operators.SubtractObject(_pic.MyPicture.Image.Width, NewLateBinding.LateGet(sender, null, "Width", new object[0], null, null, null)), _pic.ScrollPanel.HorizontalScroll.Value);
+					NewLateBinding.LateSet(sender, null, "Left", leftArgs, null, null);
 				}
 				if (point2.Y >= 0 && Operators.ConditionalCompareObjectLessEqual(Operators.AddObject(point2.Y, NewLateBinding.LateGet(sender, null, "Height", new object[0], null, null, null)), _pic.MyPicture.Image.Height, false))
 				{
-					object[] array4 = new object[1];
-					array4[0] = point.Y;
-					NewLateBinding.LateSet(sender, null, "Top", array4, null, null);
+					object[] topArgs = new object[1];
+					topArgs[0] = point.Y;
+					NewLateBinding.LateSet(sender, null, "Top", topArgs, null, null);
 				}
 				else if (point2.Y < 0)
 				{
-					object[] array5 = new object[1];
-					array5[0] = checked(-_pic.ScrollPanel.VerticalScroll.Value);
-					NewLateBinding.LateSet(sender, null, "Top", array5, null, null);
+					object[] topArgs = new object[1];
+					topArgs[0] = checked(-_pic.ScrollPanel.VerticalScroll.Value);
+					NewLateBinding.LateSet(sender, null, "Top", topArgs, null, null);
 				}
 				else if (Operators.ConditionalCompareObjectGreater(Operators.AddObject(point2.Y, NewLateBinding.LateGet(sender, null, "Height", new object[0], null, null, null)), _pic.MyPicture.Image.Height, false))
 				{
-					object[] array6 = new object[1];
-					array6[0] = Operators.SubtractObject(Operators.SubtractObject(_pic.MyPicture.Image.Height, NewLateBinding.LateGet(sender, null, "Height", new object[0], null, null, null)), _pic.ScrollPanel.VerticalScroll.Value);
-					NewLateBinding.LateSet(sender, null, "Top", array6, null, null);
+					object[] topArgs = new object[1];
+					topArgs[0] = Operators.SubtractObject(Operators.SubtractObject(_pic.MyPicture.Image.Height, NewLateBinding.LateGet(sender, null, "Height", new object[0], null, null, null)), _pic.ScrollPanel.VerticalScroll.Value);
+					NewLateBinding.LateSet(sender, null, "Top", topArgs, null, null);
 				}
 				point = default(Point);
 				point2 = default(Point);
@@ -331,38 +331,37 @@ namespace ValvoTra
 					// Only the segment between the last two recorded points is processed. With
 					// fewer than two points nothing changes.
 					Point[] pointsInBetween = GetPointsInBetween(_pointList[_pointList.Count - 1], _pointList[_pointList.Count - 2]);
-					Point[] array = pointsInBetween;
-					for (int i = 0; i < array.Length; i++)
+					for (int i = 0; i < pointsInBetween.Length; i++)
 					{
-						Point point = array[i];
+						Point point = pointsInBetween[i];
 						if (_zoomfactor > 1)
 						{
-							int num = width * _zoomfactor;
-							for (int j = 1; j <= num; j++)
+							int squareWidth = width * _zoomfactor;
+							for (int j = 1; j <= squareWidth; j++)
 							{
-								int num2 = width * _zoomfactor;
-								for (int k = 1; k <= num2; k++)
+								int squareHeight = width * _zoomfactor;
+								for (int k = 1; k <= squareHeight; k++)
 								{
 									// The square covers offsets -(size/2)+1 through size-size/2
 									// around the point. For size 3 that is 0..2, for size 4 it is
 									// -1..2.
-									int num3 = point.X - width * _zoomfactor / 2 + j;
-									int num4 = point.Y - width * _zoomfactor / 2 + k;
-									if (num3 >= 0 && num4 >= 0 && num3 < _zoomedImg.Image.Width && num4 < _zoomedImg.Image.Height)
+									int x = point.X - width * _zoomfactor / 2 + j;
+									int y = point.Y - width * _zoomfactor / 2 + k;
+									if (x >= 0 && y >= 0 && x < _zoomedImg.Image.Width && y < _zoomedImg.Image.Height)
 									{
-										if (((Bitmap)_zoomedImg.Image).GetPixel(num3, num4) == oldcolor)
+										if (((Bitmap)_zoomedImg.Image).GetPixel(x, y) == oldcolor)
 										{
-											((Bitmap)_zoomedImg.Image).SetPixel(num3, num4, newColor);
+											((Bitmap)_zoomedImg.Image).SetPixel(x, y, newColor);
 											// Several zoomed pixels map onto one picture pixel by
 											// integer division. The picture pixel is set whenever
 											// any of them matched oldcolor, without checking its
 											// own colour.
-											num3 /= _zoomfactor;
-											num4 /= _zoomfactor;
-											if (num3 >= 0 && num4 >= 0 && num3 < _pic.MyPicture.Image.Width && num4 < _pic.MyPicture.Image.Height)
+											x /= _zoomfactor;
+											y /= _zoomfactor;
+											if (x >= 0 && y >= 0 && x < _pic.MyPicture.Image.Width && y < _pic.MyPicture.Image.Height)
 											{
-												((Bitmap)_pic.MyPicture.Image).SetPixel(num3, num4, newColor);
-												_pic.MyPicture.Invalidate(new Rectangle(num3, num4, 1, 1), false);
+												((Bitmap)_pic.MyPicture.Image).SetPixel(x, y, newColor);
+												_pic.MyPicture.Invalidate(new Rectangle(x, y, 1, 1), false);
 											}
 										}
 									}
@@ -372,20 +371,20 @@ namespace ValvoTra
 						}
 						else
 						{
-							int num5 = width;
-							for (int j = 1; j <= num5; j++)
+							int squareWidth = width;
+							for (int j = 1; j <= squareWidth; j++)
 							{
-								int num2 = width;
-								for (int k = 1; k <= num2; k++)
+								int squareHeight = width;
+								for (int k = 1; k <= squareHeight; k++)
 								{
-									int num3 = point.X - unchecked(width / 2) + j;
-									int num4 = point.Y - unchecked(width / 2) + k;
-									if (num3 >= 0 && num4 >= 0 && num3 < _pic.MyPicture.Image.Width && num4 < _pic.MyPicture.Image.Height)
+									int x = point.X - unchecked(width / 2) + j;
+									int y = point.Y - unchecked(width / 2) + k;
+									if (x >= 0 && y >= 0 && x < _pic.MyPicture.Image.Width && y < _pic.MyPicture.Image.Height)
 									{
-										if (((Bitmap)_pic.MyPicture.Image).GetPixel(num3, num4) == oldcolor)
+										if (((Bitmap)_pic.MyPicture.Image).GetPixel(x, y) == oldcolor)
 										{
-											((Bitmap)_pic.MyPicture.Image).SetPixel(num3, num4, newColor);
-											_pic.MyPicture.Invalidate(new Rectangle(num3, num4, 1, 1), false);
+											((Bitmap)_pic.MyPicture.Image).SetPixel(x, y, newColor);
+											_pic.MyPicture.Invalidate(new Rectangle(x, y, 1, 1), false);
 										}
 									}
 								}
@@ -402,8 +401,8 @@ namespace ValvoTra
 			{
 				byte[] array = new byte[_pointList.Count - 1 + 1];
 				array[0] = 0;
-				int num = Information.UBound(array, 1);
-				for (int i = 1; i <= num; i++)
+				int upperBound = Information.UBound(array, 1);
+				for (int i = 1; i <= upperBound; i++)
 				{
 					array[i] = 1;
 				}
@@ -420,10 +419,9 @@ namespace ValvoTra
 					{
 					case LanneTecPaint.LineCapMode.Edged:
 					{
-						Point[] array2 = pointsInBetween;
-						for (int j = 0; j < array2.Length; j++)
+						for (int j = 0; j < pointsInBetween.Length; j++)
 						{
-							Point point = array2[j];
+							Point point = pointsInBetween[j];
 							if (_zoomedGraphics != null)
 							{
 								_zoomedGraphics.FillRectangle(solidBrush, point.X - Convert.ToInt32(lineWidth * _zoomfactor / 2), point.Y - Convert.ToInt32(lineWidth * _zoomfactor / 2), lineWidth * _zoomfactor, lineWidth * _zoomfactor);
@@ -440,10 +438,9 @@ namespace ValvoTra
 					}
 					case LanneTecPaint.LineCapMode.Rounded:
 					{
-						Point[] array3 = pointsInBetween;
-						for (int j = 0; j < array3.Length; j++)
+						for (int j = 0; j < pointsInBetween.Length; j++)
 						{
-							Point point2 = array3[j];
+							Point point2 = pointsInBetween[j];
 							if (_zoomedGraphics != null)
 							{
 								_zoomedGraphics.FillEllipse(solidBrush, point2.X - Convert.ToInt32(lineWidth * _zoomfactor / 2), point2.Y - Convert.ToInt32(lineWidth * _zoomfactor / 2), lineWidth * _zoomfactor, lineWidth * _zoomfactor);
