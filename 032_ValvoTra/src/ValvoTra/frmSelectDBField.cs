@@ -340,7 +340,7 @@ namespace ValvoTra
         this.lstConnections.Enabled = true;
         this.Cursor = Cursors.Default;
         GlobalFile.WriteToErrorLog(ex2.ToString());
-        int num = (int) VB.Interaction.MsgBox((object) ex2.Message, MsgBoxStyle.Exclamation, (object) null);
+        VB.Interaction.MsgBox(ex2.Message, MsgBoxStyle.Exclamation, null);
         ProjectData.ClearProjectError();
       }
     }
@@ -397,8 +397,8 @@ namespace ValvoTra
         this.AnalyzeSQLString(this._dbConn.SelectString);
         // Shows the query the marks are based on.
         this.Label1.Text = this._dbConn.SelectString;
-        int num = checked (this._list.Count - 1);
-        for (int index = 0; index <= num; ++index)
+        int lastField = checked (this._list.Count - 1);
+        for (int index = 0; index <= lastField; ++index)
         {
           // Only columns marked by AnalyzeSQLString are listed, in schema order.
           if (this._list[index] != null && this._list[index].Selected)
@@ -410,7 +410,7 @@ namespace ValvoTra
         ProjectData.SetProjectError(ex);
         Exception ex2 = ex;
         GlobalFile.WriteToErrorLog(ex2.ToString());
-        int num = (int) VB.Interaction.MsgBox((object) ex2.Message, MsgBoxStyle.Exclamation, (object) null);
+        VB.Interaction.MsgBox(ex2.Message, MsgBoxStyle.Exclamation, null);
         ProjectData.ClearProjectError();
       }
     }
@@ -428,8 +428,8 @@ namespace ValvoTra
         // the list indexes do not have to match the project's indexes.
         if (GlobalFile.glbProject.dbConnections == null || GlobalFile.glbProject.dbConnections.Count <= 0)
           return;
-        int num = checked (GlobalFile.glbProject.dbConnections.Count - 1);
-        for (int index = 0; index <= num; ++index)
+        int lastConnection = checked (GlobalFile.glbProject.dbConnections.Count - 1);
+        for (int index = 0; index <= lastConnection; ++index)
         {
           if (GlobalFile.glbProject.dbConnections[index] != null)
             this.lstConnections.Items.Add((object) GlobalFile.glbProject.dbConnections[index]);
@@ -459,7 +459,7 @@ namespace ValvoTra
     {
       if (this._dbConn == null)
         return;
-      string str = (string) null;
+      string errorText = (string) null;
       switch (this._dbConn.DBMS)
       {
         case DBMS.Firebird:
@@ -467,7 +467,7 @@ namespace ValvoTra
           FbConnection fbConnection = (FbConnection) null;
           FbCommand fbCommand = (FbCommand) null;
           FbDataReader fbDataReader = (FbDataReader) null;
-          DataTable tableFromDataReader1 = (DataTable) null;
+          DataTable fbSchemaTable = (DataTable) null;
           try
           {
             connectionString1 = this._dbConn.getConnectString();
@@ -478,16 +478,16 @@ namespace ValvoTra
             // quote: double quotes here, brackets for SQL Server, backticks for MySQL.
             fbCommand = new FbCommand("SELECT * FROM \"" + EscapeIdentifier(this._dbConn.Table, "\"") + "\"", fbConnection);
             fbDataReader = fbCommand.ExecuteReader(CommandBehavior.SchemaOnly);
-            tableFromDataReader1 = fbDataReader.GetSchemaTable();
-            if (tableFromDataReader1 != null && tableFromDataReader1.Rows.Count > 0)
+            fbSchemaTable = fbDataReader.GetSchemaTable();
+            if (fbSchemaTable != null && fbSchemaTable.Rows.Count > 0)
             {
-              int num = checked (tableFromDataReader1.Rows.Count - 1);
-              for (int index = 0; index <= num; ++index)
+              int lastRow = checked (fbSchemaTable.Rows.Count - 1);
+              for (int index = 0; index <= lastRow; ++index)
               {
                 // Each schema row describes one column. ProviderType is cast to the provider's own
                 // type enum so its name, not the raw number, is stored. Only columns that map to a
                 // non-empty LanneTec type are kept, so unmapped types never reach the list.
-                FieldInfo fieldInfo = new FieldInfo(VB.CompilerServices.Conversions.ToString(tableFromDataReader1.Rows[index]["ColumnName"]), ((FbDbType) tableFromDataReader1.Rows[index]["ProviderType"]).ToString(), (Type) tableFromDataReader1.Rows[index]["DataType"], VB.CompilerServices.Conversions.ToInteger(tableFromDataReader1.Rows[index]["ColumnSize"]));
+                FieldInfo fieldInfo = new FieldInfo(VB.CompilerServices.Conversions.ToString(fbSchemaTable.Rows[index]["ColumnName"]), ((FbDbType) fbSchemaTable.Rows[index]["ProviderType"]).ToString(), (Type) fbSchemaTable.Rows[index]["DataType"], VB.CompilerServices.Conversions.ToInteger(fbSchemaTable.Rows[index]["ColumnSize"]));
                 string lanneTecType = fieldInfo.GetLanneTecType();
                 if (lanneTecType != null && VB.CompilerServices.Operators.CompareString(lanneTecType, string.Empty, false) != 0)
                   this._list.Add(fieldInfo);
@@ -504,7 +504,7 @@ namespace ValvoTra
             FbException fbException = ex1;
             // Provider errors are formatted with their codes. Other exceptions are also written to
             // the error log.
-            str = "ErrorCode: " + VB.CompilerServices.Conversions.ToString(fbException.ErrorCode) + "\r\nErrorMsg: " + fbException.Message;
+            errorText = "ErrorCode: " + VB.CompilerServices.Conversions.ToString(fbException.ErrorCode) + "\r\nErrorMsg: " + fbException.Message;
             ProjectData.ClearProjectError();
             break;
           }
@@ -513,7 +513,7 @@ namespace ValvoTra
             ProjectData.SetProjectError(ex2);
             Exception exception = ex2;
             GlobalFile.WriteToErrorLog(exception.ToString());
-            str = exception.Message;
+            errorText = exception.Message;
             ProjectData.ClearProjectError();
             break;
           }
@@ -538,10 +538,10 @@ namespace ValvoTra
                 fbDataReader.Close();
               fbDataReader = (FbDataReader) null;
             }
-            if (tableFromDataReader1 != null)
+            if (fbSchemaTable != null)
             {
-              tableFromDataReader1.Dispose();
-              tableFromDataReader1 = (DataTable) null;
+              fbSchemaTable.Dispose();
+              fbSchemaTable = (DataTable) null;
             }
           }
         case DBMS.Microsoft_SQL_Server:
@@ -549,7 +549,7 @@ namespace ValvoTra
           SqlConnection cnnMSSQL = (SqlConnection) null;
           SqlCommand sqlCommand = (SqlCommand) null;
           SqlDataReader sqlDataReader = (SqlDataReader) null;
-          DataTable tableFromDataReader2 = (DataTable) null;
+          DataTable sqlSchemaTable = (DataTable) null;
           try
           {
             connectionString2 = this._dbConn.getConnectString();
@@ -557,13 +557,13 @@ namespace ValvoTra
             cnnMSSQL.Open();
             sqlCommand = new SqlCommand("SELECT * FROM [" + EscapeIdentifier(this._dbConn.Table, "]") + "]", cnnMSSQL);
             sqlDataReader = sqlCommand.ExecuteReader(CommandBehavior.SchemaOnly);
-            tableFromDataReader2 = sqlDataReader.GetSchemaTable();
-            if (tableFromDataReader2 != null && tableFromDataReader2.Rows.Count > 0)
+            sqlSchemaTable = sqlDataReader.GetSchemaTable();
+            if (sqlSchemaTable != null && sqlSchemaTable.Rows.Count > 0)
             {
-              int num = checked (tableFromDataReader2.Rows.Count - 1);
-              for (int index = 0; index <= num; ++index)
+              int lastRow = checked (sqlSchemaTable.Rows.Count - 1);
+              for (int index = 0; index <= lastRow; ++index)
               {
-                FieldInfo fieldInfo = new FieldInfo(VB.CompilerServices.Conversions.ToString(tableFromDataReader2.Rows[index]["ColumnName"]), ((SqlDbType) tableFromDataReader2.Rows[index]["ProviderType"]).ToString(), (Type) tableFromDataReader2.Rows[index]["DataType"], VB.CompilerServices.Conversions.ToInteger(tableFromDataReader2.Rows[index]["ColumnSize"]));
+                FieldInfo fieldInfo = new FieldInfo(VB.CompilerServices.Conversions.ToString(sqlSchemaTable.Rows[index]["ColumnName"]), ((SqlDbType) sqlSchemaTable.Rows[index]["ProviderType"]).ToString(), (Type) sqlSchemaTable.Rows[index]["DataType"], VB.CompilerServices.Conversions.ToInteger(sqlSchemaTable.Rows[index]["ColumnSize"]));
                 string lanneTecType = fieldInfo.GetLanneTecType();
                 if (lanneTecType != null && VB.CompilerServices.Operators.CompareString(lanneTecType, string.Empty, false) != 0)
                   this._list.Add(fieldInfo);
@@ -576,7 +576,7 @@ namespace ValvoTra
           {
             ProjectData.SetProjectError((Exception) ex1);
             SqlException sqlException = ex1;
-            str = "ErrorCode: " + VB.CompilerServices.Conversions.ToString(sqlException.ErrorCode) + "\r\nErrorNr: " + VB.CompilerServices.Conversions.ToString(sqlException.Number) + "\r\nErrorMsg: " + sqlException.Message;
+            errorText = "ErrorCode: " + VB.CompilerServices.Conversions.ToString(sqlException.ErrorCode) + "\r\nErrorNr: " + VB.CompilerServices.Conversions.ToString(sqlException.Number) + "\r\nErrorMsg: " + sqlException.Message;
             ProjectData.ClearProjectError();
             break;
           }
@@ -585,7 +585,7 @@ namespace ValvoTra
             ProjectData.SetProjectError(ex2);
             Exception exception = ex2;
             GlobalFile.WriteToErrorLog(exception.ToString());
-            str = exception.Message;
+            errorText = exception.Message;
             ProjectData.ClearProjectError();
             break;
           }
@@ -610,10 +610,10 @@ namespace ValvoTra
                 sqlDataReader.Close();
               sqlDataReader = (SqlDataReader) null;
             }
-            if (tableFromDataReader2 != null)
+            if (sqlSchemaTable != null)
             {
-              tableFromDataReader2.Dispose();
-              tableFromDataReader2 = (DataTable) null;
+              sqlSchemaTable.Dispose();
+              sqlSchemaTable = (DataTable) null;
             }
           }
         case DBMS.MySQL:
@@ -621,7 +621,7 @@ namespace ValvoTra
           MySqlConnection mySqlConnection = (MySqlConnection) null;
           MySqlCommand mySqlCommand = (MySqlCommand) null;
           MySqlDataReader mySqlDataReader = (MySqlDataReader) null;
-          DataTable tableFromDataReader3 = (DataTable) null;
+          DataTable mySqlSchemaTable = (DataTable) null;
           try
           {
             connectionString3 = this._dbConn.getConnectString();
@@ -629,13 +629,13 @@ namespace ValvoTra
             mySqlConnection.Open();
             mySqlCommand = new MySqlCommand("SELECT * FROM `" + EscapeIdentifier(this._dbConn.Table, "`") + "`", mySqlConnection);
             mySqlDataReader = mySqlCommand.ExecuteReader(CommandBehavior.SchemaOnly);
-            tableFromDataReader3 = mySqlDataReader.GetSchemaTable();
-            if (tableFromDataReader3 != null && tableFromDataReader3.Rows.Count > 0)
+            mySqlSchemaTable = mySqlDataReader.GetSchemaTable();
+            if (mySqlSchemaTable != null && mySqlSchemaTable.Rows.Count > 0)
             {
-              int num = checked (tableFromDataReader3.Rows.Count - 1);
-              for (int index = 0; index <= num; ++index)
+              int lastRow = checked (mySqlSchemaTable.Rows.Count - 1);
+              for (int index = 0; index <= lastRow; ++index)
               {
-                FieldInfo fieldInfo = new FieldInfo(VB.CompilerServices.Conversions.ToString(tableFromDataReader3.Rows[index]["ColumnName"]), ((MySqlDbType) tableFromDataReader3.Rows[index]["ProviderType"]).ToString(), (Type) tableFromDataReader3.Rows[index]["DataType"], VB.CompilerServices.Conversions.ToInteger(tableFromDataReader3.Rows[index]["ColumnSize"]));
+                FieldInfo fieldInfo = new FieldInfo(VB.CompilerServices.Conversions.ToString(mySqlSchemaTable.Rows[index]["ColumnName"]), ((MySqlDbType) mySqlSchemaTable.Rows[index]["ProviderType"]).ToString(), (Type) mySqlSchemaTable.Rows[index]["DataType"], VB.CompilerServices.Conversions.ToInteger(mySqlSchemaTable.Rows[index]["ColumnSize"]));
                 string lanneTecType = fieldInfo.GetLanneTecType();
                 if (lanneTecType != null && VB.CompilerServices.Operators.CompareString(lanneTecType, string.Empty, false) != 0)
                   this._list.Add(fieldInfo);
@@ -648,7 +648,7 @@ namespace ValvoTra
           {
             ProjectData.SetProjectError((Exception) ex1);
             MySqlException mySqlException = ex1;
-            str = "ErrorCode: " + VB.CompilerServices.Conversions.ToString(mySqlException.ErrorCode) + "\r\nErrorNr: " + VB.CompilerServices.Conversions.ToString(mySqlException.Number) + "\r\nErrorMsg: " + mySqlException.Message;
+            errorText = "ErrorCode: " + VB.CompilerServices.Conversions.ToString(mySqlException.ErrorCode) + "\r\nErrorNr: " + VB.CompilerServices.Conversions.ToString(mySqlException.Number) + "\r\nErrorMsg: " + mySqlException.Message;
             ProjectData.ClearProjectError();
             break;
           }
@@ -657,7 +657,7 @@ namespace ValvoTra
             ProjectData.SetProjectError(ex2);
             Exception exception = ex2;
             GlobalFile.WriteToErrorLog(exception.ToString());
-            str = exception.Message;
+            errorText = exception.Message;
             ProjectData.ClearProjectError();
             break;
           }
@@ -682,23 +682,23 @@ namespace ValvoTra
                 mySqlDataReader.Close();
               mySqlDataReader = (MySqlDataReader) null;
             }
-            if (tableFromDataReader3 != null)
+            if (mySqlSchemaTable != null)
             {
-              tableFromDataReader3.Dispose();
-              tableFromDataReader3 = (DataTable) null;
+              mySqlSchemaTable.Dispose();
+              mySqlSchemaTable = (DataTable) null;
             }
           }
       }
-      // str is only non-empty when one of the catch blocks ran, so a failed read shows the error
+      // errorText is only non-empty when one of the catch blocks ran, so a failed read shows the error
       // with the table and query for context and the field list is emptied. The message box
       // is raised from the worker thread.
-      if (str != null && VB.CompilerServices.Operators.CompareString(str, string.Empty, false) != 0)
+      if (errorText != null && VB.CompilerServices.Operators.CompareString(errorText, string.Empty, false) != 0)
       {
         if (this._dbConn.Table != null && this._dbConn.Table.Length > 0)
-          str = str + "\r\n\r\nTable = " + this._dbConn.Table;
+          errorText = errorText + "\r\n\r\nTable = " + this._dbConn.Table;
         if (this._dbConn.SelectString != null && this._dbConn.SelectString.Length > 0)
-          str = str + "\r\n\r\n" + this._dbConn.SelectString;
-        int num = (int) VB.Interaction.MsgBox((object) str, MsgBoxStyle.OkOnly, (object) null);
+          errorText = errorText + "\r\n\r\n" + this._dbConn.SelectString;
+        VB.Interaction.MsgBox(errorText, MsgBoxStyle.OkOnly, null);
         this._list.Clear();
         this.OnBindData();
       }
@@ -708,32 +708,31 @@ namespace ValvoTra
 
     private void AnalyzeSQLString(string sqlString)
     {
-      string str1 = (string) null;
-      string[] strArray = (string[]) null;
-      string str2 = (string) null;
-      char[] chArray1 = (char[]) null;
+      string selectList = (string) null;
+      string[] columnNames = (string[]) null;
+      string columnName = (string) null;
+      char[] quoteChars = (char[]) null;
       try
       {
         if (sqlString != null && VB.CompilerServices.Operators.CompareString(sqlString, string.Empty, false) != 0)
         {
           if (this._list != null && this._list.Count > 0)
           {
-            // Finds the select list between SELECT and FROM. For "SELECT a, b FROM t", num1 = 0 +
-            // 6 = 6 and num2 = 12 - 1 = 11, so the text is " a, b", which becomes "A, B". Without
-            // a FROM, num2 is -2, so no column is marked.
-            int num1 = checked (sqlString.IndexOf("SELECT", StringComparison.InvariantCultureIgnoreCase) + 6);
-            int num2 = checked (sqlString.IndexOf("FROM", StringComparison.InvariantCultureIgnoreCase) - 1);
-            if (num2 > num1)
+            // Finds the select list between SELECT and FROM. For "SELECT a, b FROM t", listStart = 0 +
+            // 6 = 6 and listEnd = 12 - 1 = 11, so the text is " a, b", which becomes "A, B". Without
+            // a FROM, listEnd is -2, so no column is marked.
+            int listStart = checked (sqlString.IndexOf("SELECT", StringComparison.InvariantCultureIgnoreCase) + 6);
+            int listEnd = checked (sqlString.IndexOf("FROM", StringComparison.InvariantCultureIgnoreCase) - 1);
+            if (listEnd > listStart)
             {
-              str1 = sqlString.Substring(num1, checked (num2 - num1)).Trim().ToUpper();
-              if (VB.CompilerServices.Operators.CompareString(str1, string.Empty, false) != 0)
+              selectList = sqlString.Substring(listStart, checked (listEnd - listStart)).Trim().ToUpper();
+              if (VB.CompilerServices.Operators.CompareString(selectList, string.Empty, false) != 0)
               {
                 // A '*' anywhere in the select list marks every column.
-                if (VB.Strings.InStr(1, str1, "*", VB.CompareMethod.Binary) > 0)
+                if (VB.Strings.InStr(1, selectList, "*", VB.CompareMethod.Binary) > 0)
                 {
-                  int num3 = 0;
-                  int num4 = checked (this._list.Count - 1);
-                  for (int index = num3; index <= num4; ++index)
+                  int lastField = checked (this._list.Count - 1);
+                  for (int index = 0; index <= lastField; ++index)
                   {
                     if (this._list[index] != null)
                       this._list[index].Selected = true;
@@ -744,18 +743,18 @@ namespace ValvoTra
                   // For a TOP or LAST prefix, only the text from the first '[' onward is kept.
                   // InStr is 1-based: "TOP 5 [A]" gives 7, and Right(9 - 7 + 1) leaves "[A]". With
                   // no '[', InStr is 0 and the whole string is kept.
-                  if (str1.StartsWith("TOP") || str1.StartsWith("LAST"))
+                  if (selectList.StartsWith("TOP") || selectList.StartsWith("LAST"))
                   {
-                    int num3 = VB.Strings.InStr(1, str1, "[", VB.CompareMethod.Binary);
-                    if (num2 > num3)
-                      str1 = VB.Strings.Right(str1, checked (str1.Length - num3 + 1));
+                    int bracketPos = VB.Strings.InStr(1, selectList, "[", VB.CompareMethod.Binary);
+                    if (listEnd > bracketPos)
+                      selectList = VB.Strings.Right(selectList, checked (selectList.Length - bracketPos + 1));
                   }
                   // Splitting on commas assumes a plain column list. An expression containing a
                   // comma splits into pieces that match no column name.
-                  strArray = str1.Split(',');
-                  if (strArray != null && strArray.Length > 0)
+                  columnNames = selectList.Split(',');
+                  if (columnNames != null && columnNames.Length > 0)
                   {
-                    chArray1 = new char[6]
+                    quoteChars = new char[6]
                     {
                       '`',
                       '`',
@@ -764,29 +763,27 @@ namespace ValvoTra
                       ']',
                       '"'
                     };
-                    int index1 = 0;
-                    int num3 = checked (strArray.Length - 1);
-                    int index2 = index1;
-                    while (index2 <= num3)
+                    int lastPart = checked (columnNames.Length - 1);
+                    int partIndex = 0;
+                    while (partIndex <= lastPart)
                     {
-                      if (strArray[index2] != null && VB.CompilerServices.Operators.CompareString(strArray[index2], string.Empty, false) != 0)
+                      if (columnNames[partIndex] != null && VB.CompilerServices.Operators.CompareString(columnNames[partIndex], string.Empty, false) != 0)
                       {
                         // Whitespace is trimmed first and then quote characters from both ends, so
                         // "`Name`" and "[Name]" both match the column Name. The comparison ignores
                         // case, and only the first matching column is marked.
-                        str2 = strArray[index2].Trim().Trim(chArray1);
-                        int num4 = 0;
-                        int num5 = checked (this._list.Count - 1);
-                        for (int index3 = num4; index3 <= num5; ++index3)
+                        columnName = columnNames[partIndex].Trim().Trim(quoteChars);
+                        int lastField = checked (this._list.Count - 1);
+                        for (int fieldIndex = 0; fieldIndex <= lastField; ++fieldIndex)
                         {
-                          if (this._list[index3] != null && this._list[index3].FieldName != null && string.Compare(this._list[index3].FieldName, str2, true) == 0)
+                          if (this._list[fieldIndex] != null && this._list[fieldIndex].FieldName != null && string.Compare(this._list[fieldIndex].FieldName, columnName, true) == 0)
                           {
-                            this._list[index3].Selected = true;
+                            this._list[fieldIndex].Selected = true;
                             break;
                           }
                         }
                       }
-                      checked { ++index2; }
+                      checked { ++partIndex; }
                     }
                   }
                 }
@@ -798,9 +795,8 @@ namespace ValvoTra
         {
           // With no SELECT string, every column is marked. BindData only calls this when _list is
           // non-empty.
-          int num6 = 0;
-          int num7 = checked (this._list.Count - 1);
-          for (int index = num6; index <= num7; ++index)
+          int lastField = checked (this._list.Count - 1);
+          for (int index = 0; index <= lastField; ++index)
           {
             if (this._list[index] != null)
               this._list[index].Selected = true;
@@ -812,15 +808,15 @@ namespace ValvoTra
         ProjectData.SetProjectError(ex);
         Exception ex2 = ex;
         GlobalFile.WriteToErrorLog(ex2.ToString());
-        int num = (int) VB.Interaction.MsgBox((object) ex2.Message, MsgBoxStyle.Exclamation, (object) null);
+        VB.Interaction.MsgBox(ex2.Message, MsgBoxStyle.Exclamation, null);
         ProjectData.ClearProjectError();
       }
       finally
       {
-        str1 = (string) null;
-        strArray = (string[]) null;
-        str2 = (string) null;
-        chArray1 = (char[]) null;
+        selectList = (string) null;
+        columnNames = (string[]) null;
+        columnName = (string) null;
+        quoteChars = (char[]) null;
       }
     }
   }
