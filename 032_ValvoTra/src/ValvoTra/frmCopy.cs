@@ -729,33 +729,33 @@ namespace ValvoTra
 															string crc32Dest;
 															crc32Dest = GlobalFile.GetCRC32(DestSrcPicture, crc32Table);
 															//// gleiches Symbol im Zielprojekt suchen
-															int num3 = 0;
+															int folderNr = 0;
 															do {
-																int num4 = 0;
+																int fileNr = 0;
 																do {
 																	string destPowerPic;
-																	string[] searchPath = { tarProjectFolder, "\\DotNet\\VisSymbo\\", Strings.Format(num3, "00"), "\\", Strings.Format(num4, "00"), DestChoicePicture };
+																	string[] searchPath = { tarProjectFolder, "\\DotNet\\VisSymbo\\", Strings.Format(folderNr, "00"), "\\", Strings.Format(fileNr, "00"), DestChoicePicture };
 																	destPowerPic = string.Concat(searchPath);
 																	if (File.Exists(destPowerPic)) {
 																		//Compare CRC32 of both files
 																		string crcFileDest = GlobalFile.GetCRC32(destPowerPic, crc32Table);
 																		if (string.Compare(crcFileDest, crc32Dest, StringComparison.Ordinal) == 0) {
 																			symbolFound = true;
-																			int tmp = num3 * 100;
-																			tmp += num4;
-																			feldB[cur + 300 + DialIndex * 2] = GlobalFile.I2B(tmp, 0);
-																			feldB[cur + 301 + DialIndex * 2] = GlobalFile.I2B(tmp, 1);
-																			copiedSymbols.Add(DialogNr, tmp);
+																			int symbolNr = folderNr * 100;
+																			symbolNr += fileNr;
+																			feldB[cur + 300 + DialIndex * 2] = GlobalFile.I2B(symbolNr, 0);
+																			feldB[cur + 301 + DialIndex * 2] = GlobalFile.I2B(symbolNr, 1);
+																			copiedSymbols.Add(DialogNr, symbolNr);
 																			break;
 																		}
 																	}
-																	num4++;
-																} while (num4 <= 99);
+																	fileNr++;
+																} while (fileNr <= 99);
 																if (symbolFound) {
 																	break;
 																}
-																num3++;
-															} while (num3 <= 99);
+																folderNr++;
+															} while (folderNr <= 99);
 															// copy symbol
 															if ( !symbolFound ) {
 																//create destination directory if not exists
@@ -808,25 +808,25 @@ namespace ValvoTra
 																if (string.Compare(crc32First, crc32Second, StringComparison.Ordinal) != 0) {
 																	bool symbolFound = false;
 																	//// search for empty ID and save file there
-																	for (int num6 = 0; num6 <= 99; num6++) {
-																		for (int num7 = 0; num7 <= 99; num7++) {
+																	for (int folderNr = 0; folderNr <= 99; folderNr++) {
+																		for (int fileNr = 0; fileNr <= 99; fileNr++) {
 																			string destDestPicExtended;
-																			string[] freePath = { tarProjectFolder, "\\DotNet\\VisSymbo\\", Strings.Format(num6, "00"), "\\", Strings.Format(num7, "00"), DestChoicePicture };
+																			string[] freePath = { tarProjectFolder, "\\DotNet\\VisSymbo\\", Strings.Format(folderNr, "00"), "\\", Strings.Format(fileNr, "00"), DestChoicePicture };
 																			destDestPicExtended = string.Concat(freePath);
 																			if ( !File.Exists(destDestPicExtended) ) {
 																				symbolFound = true;
-																				if ( !Directory.Exists(tarProjectFolder + "\\DotNet\\VisSymbo\\" + Strings.Format(num6, "00")) ) {
-																					Directory.CreateDirectory(tarProjectFolder + "\\DotNet\\VisSymbo\\" + Strings.Format(num6, "00"));
+																				if ( !Directory.Exists(tarProjectFolder + "\\DotNet\\VisSymbo\\" + Strings.Format(folderNr, "00")) ) {
+																					Directory.CreateDirectory(tarProjectFolder + "\\DotNet\\VisSymbo\\" + Strings.Format(folderNr, "00"));
 																				}
 																				DestDestPicture = destDestPicExtended;
 																				//copy file
 																				File.Copy(DestSrcPicture, DestDestPicture);
 																				//set new picture ID in bytearray
-																				int tmp = num6 * 100;
-																				tmp += num7;
-																				feldB[cur + 300 + DialIndex * 2] = GlobalFile.I2B(tmp, 0);
-																				feldB[cur + 301 + DialIndex * 2] = GlobalFile.I2B(tmp, 1);
-																				copiedSymbols.Add(DialogNr, tmp);
+																				int symbolNr = folderNr * 100;
+																				symbolNr += fileNr;
+																				feldB[cur + 300 + DialIndex * 2] = GlobalFile.I2B(symbolNr, 0);
+																				feldB[cur + 301 + DialIndex * 2] = GlobalFile.I2B(symbolNr, 1);
+																				copiedSymbols.Add(DialogNr, symbolNr);
 																				break;
 																			}
 																		}
@@ -1492,10 +1492,10 @@ namespace ValvoTra
 																	string crcFileDest = GlobalFile.GetCRC32(destPowerPic, crc32Table);
 																	if (string.Compare(crcFileDest, crc32Dest, StringComparison.Ordinal) == 0) {
 																		symbolFound = true;
-																		int num9 = zi * 100;
-																		num9 += zi1;
-																		feldC[cur + 300 + DialIndex * 2] = GlobalFile.I2B(num9, 0);
-																		feldC[cur + 301 + DialIndex * 2] = GlobalFile.I2B(num9, 1);
+																		int symbolNr = zi * 100;
+																		symbolNr += zi1;
+																		feldC[cur + 300 + DialIndex * 2] = GlobalFile.I2B(symbolNr, 0);
+																		feldC[cur + 301 + DialIndex * 2] = GlobalFile.I2B(symbolNr, 1);
 																		break;
 																	}
 																}
