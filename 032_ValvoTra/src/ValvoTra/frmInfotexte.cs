@@ -401,16 +401,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = btnCancel_Click;
+                EventHandler handler = btnCancel_Click;
                 if (_btnCancel != null)
                 {
-                    _btnCancel.Click -= obj;
+                    _btnCancel.Click -= handler;
                 }
 
                 _btnCancel = value;
                 if (_btnCancel != null)
                 {
-                    _btnCancel.Click += obj;
+                    _btnCancel.Click += handler;
                 }
             }
         }
@@ -425,16 +425,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = btnOK_Click;
+                EventHandler handler = btnOK_Click;
                 if (_btnOK != null)
                 {
-                    _btnOK.Click -= obj;
+                    _btnOK.Click -= handler;
                 }
 
                 _btnOK = value;
                 if (_btnOK != null)
                 {
-                    _btnOK.Click += obj;
+                    _btnOK.Click += handler;
                 }
             }
         }
@@ -449,37 +449,37 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                MouseEventHandler obj = dgvInfoTexte_MouseMove;
-                KeyEventHandler obj1 = dgvInfoTexte_KeyDown;
-                DragEventHandler obj2 = dgvInfoTexte_DragDrop;
-                MouseEventHandler obj3 = dgvTexte_MouseDown;
-                DragEventHandler obj4 = dgvInfoTexte_DragOver;
-                DragEventHandler obj5 = dgvInfoTexte_DragEnter;
-                DataGridViewRowsAddedEventHandler obj6 = dgvInfoTexte_RowsAdded;
-                MouseEventHandler obj7 = dgvInfoTexte_MouseUp;
+                MouseEventHandler mouseMoveHandler = dgvInfoTexte_MouseMove;
+                KeyEventHandler keyDownHandler = dgvInfoTexte_KeyDown;
+                DragEventHandler dragDropHandler = dgvInfoTexte_DragDrop;
+                MouseEventHandler mouseDownHandler = dgvTexte_MouseDown;
+                DragEventHandler dragOverHandler = dgvInfoTexte_DragOver;
+                DragEventHandler dragEnterHandler = dgvInfoTexte_DragEnter;
+                DataGridViewRowsAddedEventHandler rowsAddedHandler = dgvInfoTexte_RowsAdded;
+                MouseEventHandler mouseUpHandler = dgvInfoTexte_MouseUp;
                 if (_dgvInfoTexte != null)
                 {
-                    _dgvInfoTexte.MouseMove -= obj;
-                    _dgvInfoTexte.KeyDown -= obj1;
-                    _dgvInfoTexte.DragDrop -= obj2;
-                    _dgvInfoTexte.MouseDown -= obj3;
-                    _dgvInfoTexte.DragOver -= obj4;
-                    _dgvInfoTexte.DragEnter -= obj5;
-                    _dgvInfoTexte.RowsAdded -= obj6;
-                    _dgvInfoTexte.MouseUp -= obj7;
+                    _dgvInfoTexte.MouseMove -= mouseMoveHandler;
+                    _dgvInfoTexte.KeyDown -= keyDownHandler;
+                    _dgvInfoTexte.DragDrop -= dragDropHandler;
+                    _dgvInfoTexte.MouseDown -= mouseDownHandler;
+                    _dgvInfoTexte.DragOver -= dragOverHandler;
+                    _dgvInfoTexte.DragEnter -= dragEnterHandler;
+                    _dgvInfoTexte.RowsAdded -= rowsAddedHandler;
+                    _dgvInfoTexte.MouseUp -= mouseUpHandler;
                 }
 
                 _dgvInfoTexte = value;
                 if (_dgvInfoTexte != null)
                 {
-                    _dgvInfoTexte.MouseMove += obj;
-                    _dgvInfoTexte.KeyDown += obj1;
-                    _dgvInfoTexte.DragDrop += obj2;
-                    _dgvInfoTexte.MouseDown += obj3;
-                    _dgvInfoTexte.DragOver += obj4;
-                    _dgvInfoTexte.DragEnter += obj5;
-                    _dgvInfoTexte.RowsAdded += obj6;
-                    _dgvInfoTexte.MouseUp += obj7;
+                    _dgvInfoTexte.MouseMove += mouseMoveHandler;
+                    _dgvInfoTexte.KeyDown += keyDownHandler;
+                    _dgvInfoTexte.DragDrop += dragDropHandler;
+                    _dgvInfoTexte.MouseDown += mouseDownHandler;
+                    _dgvInfoTexte.DragOver += dragOverHandler;
+                    _dgvInfoTexte.DragEnter += dragEnterHandler;
+                    _dgvInfoTexte.RowsAdded += rowsAddedHandler;
+                    _dgvInfoTexte.MouseUp += mouseUpHandler;
                 }
             }
         }
@@ -508,16 +508,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = KopierenToolStripMenuItem_Click;
+                EventHandler handler = KopierenToolStripMenuItem_Click;
                 if (_KopierenToolStripMenuItem != null)
                 {
-                    _KopierenToolStripMenuItem.Click -= obj;
+                    _KopierenToolStripMenuItem.Click -= handler;
                 }
 
                 _KopierenToolStripMenuItem = value;
                 if (_KopierenToolStripMenuItem != null)
                 {
-                    _KopierenToolStripMenuItem.Click += obj;
+                    _KopierenToolStripMenuItem.Click += handler;
                 }
             }
         }
@@ -532,16 +532,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = EinfügenToolStripMenuItem_Click;
+                EventHandler handler = EinfügenToolStripMenuItem_Click;
                 if (_EinfügenToolStripMenuItem != null)
                 {
-                    _EinfügenToolStripMenuItem.Click -= obj;
+                    _EinfügenToolStripMenuItem.Click -= handler;
                 }
 
                 _EinfügenToolStripMenuItem = value;
                 if (_EinfügenToolStripMenuItem != null)
                 {
-                    _EinfügenToolStripMenuItem.Click += obj;
+                    _EinfügenToolStripMenuItem.Click += handler;
                 }
             }
         }
@@ -556,16 +556,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = CutToolStripMenuItem_Click;
+                EventHandler handler = CutToolStripMenuItem_Click;
                 if (_CutToolStripMenuItem != null)
                 {
-                    _CutToolStripMenuItem.Click -= obj;
+                    _CutToolStripMenuItem.Click -= handler;
                 }
 
                 _CutToolStripMenuItem = value;
                 if (_CutToolStripMenuItem != null)
                 {
-                    _CutToolStripMenuItem.Click += obj;
+                    _CutToolStripMenuItem.Click += handler;
                 }
             }
         }
@@ -594,16 +594,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = DeleteToolStripMenuItem_Click;
+                EventHandler handler = DeleteToolStripMenuItem_Click;
                 if (_DeleteToolStripMenuItem != null)
                 {
-                    _DeleteToolStripMenuItem.Click -= obj;
+                    _DeleteToolStripMenuItem.Click -= handler;
                 }
 
                 _DeleteToolStripMenuItem = value;
                 if (_DeleteToolStripMenuItem != null)
                 {
-                    _DeleteToolStripMenuItem.Click += obj;
+                    _DeleteToolStripMenuItem.Click += handler;
                 }
             }
         }
@@ -632,16 +632,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = btnAddLang_Click;
+                EventHandler handler = btnAddLang_Click;
                 if (_btnAddLang != null)
                 {
-                    _btnAddLang.Click -= obj;
+                    _btnAddLang.Click -= handler;
                 }
 
                 _btnAddLang = value;
                 if (_btnAddLang != null)
                 {
-                    _btnAddLang.Click += obj;
+                    _btnAddLang.Click += handler;
                 }
             }
         }
@@ -656,16 +656,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = btnRemoveLang_Click;
+                EventHandler handler = btnRemoveLang_Click;
                 if (_btnRemoveLang != null)
                 {
-                    _btnRemoveLang.Click -= obj;
+                    _btnRemoveLang.Click -= handler;
                 }
 
                 _btnRemoveLang = value;
                 if (_btnRemoveLang != null)
                 {
-                    _btnRemoveLang.Click += obj;
+                    _btnRemoveLang.Click += handler;
                 }
             }
         }
@@ -708,19 +708,19 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = txtGoTo_TextChanged;
-                KeyPressEventHandler obj1 = txtGoTo_KeyPress;
+                EventHandler textChangedHandler = txtGoTo_TextChanged;
+                KeyPressEventHandler keyPressHandler = txtGoTo_KeyPress;
                 if (_txtGoTo != null)
                 {
-                    _txtGoTo.TextChanged -= obj;
-                    _txtGoTo.KeyPress -= obj1;
+                    _txtGoTo.TextChanged -= textChangedHandler;
+                    _txtGoTo.KeyPress -= keyPressHandler;
                 }
 
                 _txtGoTo = value;
                 if (_txtGoTo != null)
                 {
-                    _txtGoTo.TextChanged += obj;
-                    _txtGoTo.KeyPress += obj1;
+                    _txtGoTo.TextChanged += textChangedHandler;
+                    _txtGoTo.KeyPress += keyPressHandler;
                 }
             }
         }
@@ -735,16 +735,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = btnDeleteRows_Click;
+                EventHandler handler = btnDeleteRows_Click;
                 if (_btnDeleteRows != null)
                 {
-                    _btnDeleteRows.Click -= obj;
+                    _btnDeleteRows.Click -= handler;
                 }
 
                 _btnDeleteRows = value;
                 if (_btnDeleteRows != null)
                 {
-                    _btnDeleteRows.Click += obj;
+                    _btnDeleteRows.Click += handler;
                 }
             }
         }
@@ -759,16 +759,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = btnSearchText_Click;
+                EventHandler handler = btnSearchText_Click;
                 if (_btnSearchText != null)
                 {
-                    _btnSearchText.Click -= obj;
+                    _btnSearchText.Click -= handler;
                 }
 
                 _btnSearchText = value;
                 if (_btnSearchText != null)
                 {
-                    _btnSearchText.Click += obj;
+                    _btnSearchText.Click += handler;
                 }
             }
         }
@@ -783,16 +783,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = ToolStripDropDownButton1_Click;
+                EventHandler handler = ToolStripDropDownButton1_Click;
                 if (_ToolStripDropDownButton1 != null)
                 {
-                    _ToolStripDropDownButton1.Click -= obj;
+                    _ToolStripDropDownButton1.Click -= handler;
                 }
 
                 _ToolStripDropDownButton1 = value;
                 if (_ToolStripDropDownButton1 != null)
                 {
-                    _ToolStripDropDownButton1.Click += obj;
+                    _ToolStripDropDownButton1.Click += handler;
                 }
             }
         }
@@ -807,16 +807,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = FrmVDFGruppeSiemensStep7ToolStripMenuItem_Click;
+                EventHandler handler = FrmVDFGruppeSiemensStep7ToolStripMenuItem_Click;
                 if (_FrmVDFGruppeSiemensStep7ToolStripMenuItem != null)
                 {
-                    _FrmVDFGruppeSiemensStep7ToolStripMenuItem.Click -= obj;
+                    _FrmVDFGruppeSiemensStep7ToolStripMenuItem.Click -= handler;
                 }
 
                 _FrmVDFGruppeSiemensStep7ToolStripMenuItem = value;
                 if (_FrmVDFGruppeSiemensStep7ToolStripMenuItem != null)
                 {
-                    _FrmVDFGruppeSiemensStep7ToolStripMenuItem.Click += obj;
+                    _FrmVDFGruppeSiemensStep7ToolStripMenuItem.Click += handler;
                 }
             }
         }
@@ -831,16 +831,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = FrmVDFGruppeOPCBrowserToolStripMenuItem_Click;
+                EventHandler handler = FrmVDFGruppeOPCBrowserToolStripMenuItem_Click;
                 if (_FrmVDFGruppeOPCBrowserToolStripMenuItem != null)
                 {
-                    _FrmVDFGruppeOPCBrowserToolStripMenuItem.Click -= obj;
+                    _FrmVDFGruppeOPCBrowserToolStripMenuItem.Click -= handler;
                 }
 
                 _FrmVDFGruppeOPCBrowserToolStripMenuItem = value;
                 if (_FrmVDFGruppeOPCBrowserToolStripMenuItem != null)
                 {
-                    _FrmVDFGruppeOPCBrowserToolStripMenuItem.Click += obj;
+                    _FrmVDFGruppeOPCBrowserToolStripMenuItem.Click += handler;
                 }
             }
         }
@@ -855,16 +855,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = FrmVDFGruppeCodeSysToolStripMenuItem_Click;
+                EventHandler handler = FrmVDFGruppeCodeSysToolStripMenuItem_Click;
                 if (_FrmVDFGruppeCodeSysToolStripMenuItem != null)
                 {
-                    _FrmVDFGruppeCodeSysToolStripMenuItem.Click -= obj;
+                    _FrmVDFGruppeCodeSysToolStripMenuItem.Click -= handler;
                 }
 
                 _FrmVDFGruppeCodeSysToolStripMenuItem = value;
                 if (_FrmVDFGruppeCodeSysToolStripMenuItem != null)
                 {
-                    _FrmVDFGruppeCodeSysToolStripMenuItem.Click += obj;
+                    _FrmVDFGruppeCodeSysToolStripMenuItem.Click += handler;
                 }
             }
         }
@@ -879,16 +879,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = btnReset_Click;
+                EventHandler handler = btnReset_Click;
                 if (_btnResetText != null)
                 {
-                    _btnResetText.Click -= obj;
+                    _btnResetText.Click -= handler;
                 }
 
                 _btnResetText = value;
                 if (_btnResetText != null)
                 {
-                    _btnResetText.Click += obj;
+                    _btnResetText.Click += handler;
                 }
             }
         }
@@ -917,16 +917,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = btnExportUsedTexts_Click;
+                EventHandler handler = btnExportUsedTexts_Click;
                 if (_btnExportUsedTexts != null)
                 {
-                    _btnExportUsedTexts.Click -= obj;
+                    _btnExportUsedTexts.Click -= handler;
                 }
 
                 _btnExportUsedTexts = value;
                 if (_btnExportUsedTexts != null)
                 {
-                    _btnExportUsedTexts.Click += obj;
+                    _btnExportUsedTexts.Click += handler;
                 }
             }
         }
@@ -941,16 +941,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = btnImportUsedTexts_Click;
+                EventHandler handler = btnImportUsedTexts_Click;
                 if (_btnImportUsedTexts != null)
                 {
-                    _btnImportUsedTexts.Click -= obj;
+                    _btnImportUsedTexts.Click -= handler;
                 }
 
                 _btnImportUsedTexts = value;
                 if (_btnImportUsedTexts != null)
                 {
-                    _btnImportUsedTexts.Click += obj;
+                    _btnImportUsedTexts.Click += handler;
                 }
             }
         }
@@ -965,16 +965,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = btnMarkUsedTexts_Click;
+                EventHandler handler = btnMarkUsedTexts_Click;
                 if (_btnMarkUsedTexts != null)
                 {
-                    _btnMarkUsedTexts.Click -= obj;
+                    _btnMarkUsedTexts.Click -= handler;
                 }
 
                 _btnMarkUsedTexts = value;
                 if (_btnMarkUsedTexts != null)
                 {
-                    _btnMarkUsedTexts.Click += obj;
+                    _btnMarkUsedTexts.Click += handler;
                 }
             }
         }
@@ -1003,16 +1003,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = FrmVDFGruppeExportXLSToolStripMenuItem_Click;
+                EventHandler handler = FrmVDFGruppeExportXLSToolStripMenuItem_Click;
                 if (_FrmVDFGruppeExportXLSToolStripMenuItem != null)
                 {
-                    _FrmVDFGruppeExportXLSToolStripMenuItem.Click -= obj;
+                    _FrmVDFGruppeExportXLSToolStripMenuItem.Click -= handler;
                 }
 
                 _FrmVDFGruppeExportXLSToolStripMenuItem = value;
                 if (_FrmVDFGruppeExportXLSToolStripMenuItem != null)
                 {
-                    _FrmVDFGruppeExportXLSToolStripMenuItem.Click += obj;
+                    _FrmVDFGruppeExportXLSToolStripMenuItem.Click += handler;
                 }
             }
         }
@@ -1027,16 +1027,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = FrmVDFGruppeImportXLSToolStripMenuItem_Click;
+                EventHandler handler = FrmVDFGruppeImportXLSToolStripMenuItem_Click;
                 if (_FrmVDFGruppeImportXLSToolStripMenuItem != null)
                 {
-                    _FrmVDFGruppeImportXLSToolStripMenuItem.Click -= obj;
+                    _FrmVDFGruppeImportXLSToolStripMenuItem.Click -= handler;
                 }
 
                 _FrmVDFGruppeImportXLSToolStripMenuItem = value;
                 if (_FrmVDFGruppeImportXLSToolStripMenuItem != null)
                 {
-                    _FrmVDFGruppeImportXLSToolStripMenuItem.Click += obj;
+                    _FrmVDFGruppeImportXLSToolStripMenuItem.Click += handler;
                 }
             }
         }
@@ -1051,16 +1051,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = btnTextMove_Click;
+                EventHandler handler = btnTextMove_Click;
                 if (_btnTextMove != null)
                 {
-                    _btnTextMove.Click -= obj;
+                    _btnTextMove.Click -= handler;
                 }
 
                 _btnTextMove = value;
                 if (_btnTextMove != null)
                 {
-                    _btnTextMove.Click += obj;
+                    _btnTextMove.Click += handler;
                 }
             }
         }
