@@ -132,21 +132,21 @@ namespace ValvoTra
             {
                 // Removing a handler only works when method and target match the ones added. These
                 // locals give the same pair for both -= and +=.
-                KeyPressEventHandler obj0 = ListBox1_KeyPress;
-                EventHandler obj1 = ListBox1_DoubleClick;
+                KeyPressEventHandler keyPressHandler = ListBox1_KeyPress;
+                EventHandler doubleClickHandler = ListBox1_DoubleClick;
 
                 if (_ListBox1 != null)
                 {
-                    _ListBox1.KeyPress -= obj0;
-                    _ListBox1.DoubleClick -= obj1;
+                    _ListBox1.KeyPress -= keyPressHandler;
+                    _ListBox1.DoubleClick -= doubleClickHandler;
                 }
 
                 _ListBox1 = value;
 
                 if (_ListBox1 != null)
                 {
-                    _ListBox1.KeyPress += obj0;
-                    _ListBox1.DoubleClick += obj1;
+                    _ListBox1.KeyPress += keyPressHandler;
+                    _ListBox1.DoubleClick += doubleClickHandler;
                 }
             }
         }
@@ -167,24 +167,24 @@ namespace ValvoTra
             {
                 // In virtual mode, finding an item by text goes through SearchForVirtualItem,
                 // since there are no stored items to search.
-                SearchForVirtualItemEventHandler obj0 = ListBox2_SearchForVirtualItem;
+                SearchForVirtualItemEventHandler searchForVirtualItemHandler = ListBox2_SearchForVirtualItem;
                 // ListBox2 runs in VirtualMode, so it keeps no items of its own. The list view
                 // asks RetrieveVirtualItem for every row it shows and throws if nobody answers, so
                 // this handler must stay attached while the list is visible.
-                RetrieveVirtualItemEventHandler obj1 = ListBox2_RetrieveVirtualItem;
-                EventHandler obj2 = ListBox2_LostFocus;
-                EventHandler obj3 = ListBox2_GotFocus;
-                KeyPressEventHandler obj4 = ListBox2_KeyPress;
+                RetrieveVirtualItemEventHandler retrieveVirtualItemHandler = ListBox2_RetrieveVirtualItem;
+                EventHandler lostFocusHandler = ListBox2_LostFocus;
+                EventHandler gotFocusHandler = ListBox2_GotFocus;
+                KeyPressEventHandler keyPressHandler = ListBox2_KeyPress;
 
                 // Remove old Event handler
 
                 if (_ListBox2 != null)
                 {
-                    _ListBox2.SearchForVirtualItem -= obj0;
-                    _ListBox2.RetrieveVirtualItem -= obj1;
-                    _ListBox2.LostFocus -= obj2;
-                    _ListBox2.GotFocus -= obj3;
-                    _ListBox2.KeyPress -= obj4;
+                    _ListBox2.SearchForVirtualItem -= searchForVirtualItemHandler;
+                    _ListBox2.RetrieveVirtualItem -= retrieveVirtualItemHandler;
+                    _ListBox2.LostFocus -= lostFocusHandler;
+                    _ListBox2.GotFocus -= gotFocusHandler;
+                    _ListBox2.KeyPress -= keyPressHandler;
                 }
 
                 // Apply new _ListBox2 variable
@@ -195,11 +195,11 @@ namespace ValvoTra
 
                 if (_ListBox2 != null)
                 {
-                    _ListBox2.SearchForVirtualItem += obj0;
-                    _ListBox2.RetrieveVirtualItem += obj1;
-                    _ListBox2.LostFocus += obj2;
-                    _ListBox2.GotFocus += obj3;
-                    _ListBox2.KeyPress += obj4;
+                    _ListBox2.SearchForVirtualItem += searchForVirtualItemHandler;
+                    _ListBox2.RetrieveVirtualItem += retrieveVirtualItemHandler;
+                    _ListBox2.LostFocus += lostFocusHandler;
+                    _ListBox2.GotFocus += gotFocusHandler;
+                    _ListBox2.KeyPress += keyPressHandler;
                 }
             }
         }
@@ -298,30 +298,30 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                MouseEventHandler obj0 = Panel_Frame_MouseUp;
-                MouseEventHandler obj1 = Panel_Frame_MouseDown;
-                MouseEventHandler obj2 = Panel_Frame_MouseMove;
-                EventHandler obj3 = Panel_Frame_MouseLeave;
-                EventHandler obj4 = Panel_Frame_MouseEnter;
+                MouseEventHandler mouseUpHandler = Panel_Frame_MouseUp;
+                MouseEventHandler mouseDownHandler = Panel_Frame_MouseDown;
+                MouseEventHandler mouseMoveHandler = Panel_Frame_MouseMove;
+                EventHandler mouseLeaveHandler = Panel_Frame_MouseLeave;
+                EventHandler mouseEnterHandler = Panel_Frame_MouseEnter;
 
                 if (_Panel_Frame != null)
                 {
-                    _Panel_Frame.MouseUp -= obj0;
-                    _Panel_Frame.MouseDown -= obj1;
-                    _Panel_Frame.MouseMove -= obj2;
-                    _Panel_Frame.MouseLeave -= obj3;
-                    _Panel_Frame.MouseEnter -= obj4;
+                    _Panel_Frame.MouseUp -= mouseUpHandler;
+                    _Panel_Frame.MouseDown -= mouseDownHandler;
+                    _Panel_Frame.MouseMove -= mouseMoveHandler;
+                    _Panel_Frame.MouseLeave -= mouseLeaveHandler;
+                    _Panel_Frame.MouseEnter -= mouseEnterHandler;
                 }
 
                 _Panel_Frame = value;
 
                 if (_Panel_Frame != null)
                 {
-                    _Panel_Frame.MouseUp += obj0;
-                    _Panel_Frame.MouseDown += obj1;
-                    _Panel_Frame.MouseMove += obj2;
-                    _Panel_Frame.MouseLeave += obj3;
-                    _Panel_Frame.MouseEnter += obj4;
+                    _Panel_Frame.MouseUp += mouseUpHandler;
+                    _Panel_Frame.MouseDown += mouseDownHandler;
+                    _Panel_Frame.MouseMove += mouseMoveHandler;
+                    _Panel_Frame.MouseLeave += mouseLeaveHandler;
+                    _Panel_Frame.MouseEnter += mouseEnterHandler;
                 }
             }
         }
@@ -336,18 +336,18 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                MouseEventHandler obj1 = Splitter_MouseMove;
+                MouseEventHandler handler = Splitter_MouseMove;
 
                 if (_Splitter != null)
                 {
-                    _Splitter.MouseMove -= obj1;
+                    _Splitter.MouseMove -= handler;
                 }
 
                 _Splitter = value;
 
                 if (_Splitter != null)
                 {
-                    _Splitter.MouseMove += obj1;
+                    _Splitter.MouseMove += handler;
                 }
             }
         }
@@ -363,18 +363,18 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                PaintEventHandler obj1 = Panel_LineNumbers_Paint;
+                PaintEventHandler handler = Panel_LineNumbers_Paint;
 
                 if (_Panel_LineNumbers != null)
                 {
-                    _Panel_LineNumbers.Paint -= obj1;
+                    _Panel_LineNumbers.Paint -= handler;
                 }
 
                 _Panel_LineNumbers = value;
 
                 if (_Panel_LineNumbers != null)
                 {
-                    _Panel_LineNumbers.Paint += obj1;
+                    _Panel_LineNumbers.Paint += handler;
                 }
             }
         }
@@ -393,51 +393,51 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                MouseEventHandler obj0 = RTF_MouseUp;
-                MouseEventHandler obj1 = RTF_MouseDown;
-                MouseEventHandler obj2 = RTF_MouseMove;
-                EventHandler obj3 = RTF_MouseLeave;
-                EventHandler obj4 = RTF_MouseEnter;
-                EventHandler obj5 = RTF_TextChanged;
-                KeyEventHandler obj6 = RTF_KeyUp;
-                KeyPressEventHandler obj7 = RTF_KeyPress;
-                KeyEventHandler obj8 = RTF_KeyDown;
-                EventHandler obj9 = RTF_Resize;
-                EventHandler obj10 = RTF_SelectionChanged;
-                EventHandler obj11 = RTF_VScroll;
+                MouseEventHandler mouseUpHandler = RTF_MouseUp;
+                MouseEventHandler mouseDownHandler = RTF_MouseDown;
+                MouseEventHandler mouseMoveHandler = RTF_MouseMove;
+                EventHandler mouseLeaveHandler = RTF_MouseLeave;
+                EventHandler mouseEnterHandler = RTF_MouseEnter;
+                EventHandler textChangedHandler = RTF_TextChanged;
+                KeyEventHandler keyUpHandler = RTF_KeyUp;
+                KeyPressEventHandler keyPressHandler = RTF_KeyPress;
+                KeyEventHandler keyDownHandler = RTF_KeyDown;
+                EventHandler resizeHandler = RTF_Resize;
+                EventHandler selectionChangedHandler = RTF_SelectionChanged;
+                EventHandler vScrollHandler = RTF_VScroll;
 
                 if (_RTF != null)
                 {
-                    _RTF.MouseUp -= obj0;
-                    _RTF.MouseDown -= obj1;
-                    _RTF.MouseMove -= obj2;
-                    _RTF.MouseLeave -= obj3;
-                    _RTF.MouseEnter -= obj4;
-                    _RTF.TextChanged -= obj5;
-                    _RTF.KeyUp -= obj6;
-                    _RTF.KeyPress -= obj7;
-                    _RTF.KeyDown -= obj8;
-                    _RTF.Resize -= obj9;
-                    _RTF.SelectionChanged -= obj10;
-                    _RTF.VScroll -= obj11;
+                    _RTF.MouseUp -= mouseUpHandler;
+                    _RTF.MouseDown -= mouseDownHandler;
+                    _RTF.MouseMove -= mouseMoveHandler;
+                    _RTF.MouseLeave -= mouseLeaveHandler;
+                    _RTF.MouseEnter -= mouseEnterHandler;
+                    _RTF.TextChanged -= textChangedHandler;
+                    _RTF.KeyUp -= keyUpHandler;
+                    _RTF.KeyPress -= keyPressHandler;
+                    _RTF.KeyDown -= keyDownHandler;
+                    _RTF.Resize -= resizeHandler;
+                    _RTF.SelectionChanged -= selectionChangedHandler;
+                    _RTF.VScroll -= vScrollHandler;
                 }
 
                 _RTF = value;
 
                 if (_RTF != null)
                 {
-                    _RTF.MouseUp += obj0;
-                    _RTF.MouseDown += obj1;
-                    _RTF.MouseMove += obj2;
-                    _RTF.MouseLeave += obj3;
-                    _RTF.MouseEnter += obj4;
-                    _RTF.TextChanged += obj5;
-                    _RTF.KeyUp += obj6;
-                    _RTF.KeyPress += obj7;
-                    _RTF.KeyDown += obj8;
-                    _RTF.Resize += obj9;
-                    _RTF.SelectionChanged += obj10;
-                    _RTF.VScroll += obj11;
+                    _RTF.MouseUp += mouseUpHandler;
+                    _RTF.MouseDown += mouseDownHandler;
+                    _RTF.MouseMove += mouseMoveHandler;
+                    _RTF.MouseLeave += mouseLeaveHandler;
+                    _RTF.MouseEnter += mouseEnterHandler;
+                    _RTF.TextChanged += textChangedHandler;
+                    _RTF.KeyUp += keyUpHandler;
+                    _RTF.KeyPress += keyPressHandler;
+                    _RTF.KeyDown += keyDownHandler;
+                    _RTF.Resize += resizeHandler;
+                    _RTF.SelectionChanged += selectionChangedHandler;
+                    _RTF.VScroll += vScrollHandler;
                 }
             }
         }
@@ -454,15 +454,15 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj0 = Timer1_Tick;
+                EventHandler handler = Timer1_Tick;
                 if (_Timer1 != null)
                 {
-                    _Timer1.Tick -= obj0;
+                    _Timer1.Tick -= handler;
                 }
                 _Timer1 = value;
                 if (_Timer1 != null)
                 {
-                    _Timer1.Tick += obj0;
+                    _Timer1.Tick += handler;
                 }
             }
         }
@@ -579,21 +579,21 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                PrintPageEventHandler obj0 = PrintDocument1_PrintPage;
-                PrintEventHandler obj1 = PrintDocument1_BeginPrint;
+                PrintPageEventHandler printPageHandler = PrintDocument1_PrintPage;
+                PrintEventHandler beginPrintHandler = PrintDocument1_BeginPrint;
 
                 if (_PrintDocument1 != null)
                 {
-                    _PrintDocument1.PrintPage -= obj0;
-                    _PrintDocument1.BeginPrint -= obj1;
+                    _PrintDocument1.PrintPage -= printPageHandler;
+                    _PrintDocument1.BeginPrint -= beginPrintHandler;
                 }
 
                 _PrintDocument1 = value;
 
                 if (_PrintDocument1 != null)
                 {
-                    _PrintDocument1.PrintPage += obj0;
-                    _PrintDocument1.BeginPrint += obj1;
+                    _PrintDocument1.PrintPage += printPageHandler;
+                    _PrintDocument1.BeginPrint += beginPrintHandler;
                 }
             }
         }
