@@ -156,10 +156,10 @@ namespace ValvoTra
 		{
 			try
 			{
-				int num = 0;
+				int port = 0;
 				try
 				{
-					num = Convert.ToInt32(this.Port.Text);
+					port = Convert.ToInt32(this.Port.Text);
 				}
 				catch (Exception ex)
 				{
@@ -168,7 +168,7 @@ namespace ValvoTra
 				}
 				// A port of 0, a negative port or text that does not parse is refused. The user
 				// gets a message and the field is reset to 161.
-				if (num > 0)
+				if (port > 0)
 				{
 					this.ChancelIP = false;
 					this.btnRefresh.Visible = false;
@@ -186,7 +186,7 @@ namespace ValvoTra
 						string community = this.txtbcommunity.Text;
 						// A single named host is probed directly on the UI thread with a 1000 ms
 						// timeout. The range scan uses 500 ms per address instead.
-						text = this.CheckSNMP(this.NamedAddress.Text, num, 1000, community);
+						text = this.CheckSNMP(this.NamedAddress.Text, port, 1000, community);
 						if (text != null && text.Length > 0)
 						{
 							this.ListBox1.Items.Add(text);
@@ -194,29 +194,29 @@ namespace ValvoTra
 					}
 					else
 					{
-						int[] array = new int[4];
-						int[] array2 = new int[4];
+						int[] ipStart = new int[4];
+						int[] ipEnd = new int[4];
 						// Convert.ToByte throws on text that is not a number or is above 255. The
 						// outer catch swallows the exception and the finally block restores the
 						// buttons and groups, so the scan simply does not run.
-						array[0] = Convert.ToByte(this.IP_Start_1.Text);
-						array[1] = Convert.ToByte(this.IP_Start_2.Text);
-						array[2] = Convert.ToByte(this.IP_Start_3.Text);
-						array[3] = Convert.ToByte(this.IP_Start_4.Text);
-						array2[0] = Convert.ToByte(this.IP_End_1.Text);
-						array2[1] = Convert.ToByte(this.IP_End_2.Text);
-						array2[2] = Convert.ToByte(this.IP_End_3.Text);
-						array2[3] = Convert.ToByte(this.IP_End_4.Text);
+						ipStart[0] = Convert.ToByte(this.IP_Start_1.Text);
+						ipStart[1] = Convert.ToByte(this.IP_Start_2.Text);
+						ipStart[2] = Convert.ToByte(this.IP_Start_3.Text);
+						ipStart[3] = Convert.ToByte(this.IP_Start_4.Text);
+						ipEnd[0] = Convert.ToByte(this.IP_End_1.Text);
+						ipEnd[1] = Convert.ToByte(this.IP_End_2.Text);
+						ipEnd[2] = Convert.ToByte(this.IP_End_3.Text);
+						ipEnd[3] = Convert.ToByte(this.IP_End_4.Text);
 						this.BackgroundWorker1.WorkerReportsProgress = true;
 						this.BackgroundWorker1.WorkerSupportsCancellation = true;
 						this.btnChancelIP.Visible = true;
-						for (int i = array[0]; i <= array2[0]; i++)
+						for (int i = ipStart[0]; i <= ipEnd[0]; i++)
 						{
-							for (int j = array[1]; j <= array2[1]; j++)
+							for (int j = ipStart[1]; j <= ipEnd[1]; j++)
 							{
-								for (int k = array[2]; k <= array2[2]; k++)
+								for (int k = ipStart[2]; k <= ipEnd[2]; k++)
 								{
-									for (int m = array[3]; m <= array2[3]; m++)
+									for (int m = ipStart[3]; m <= ipEnd[3]; m++)
 									{
 										string address = i.ToString() + "." + j.ToString() + "." + k.ToString() + "." + m.ToString();
 										this.Label1.Text = "Check for " + address;
@@ -337,7 +337,7 @@ namespace ValvoTra
 			string result;
 			try
 			{
-				string[] array = new string[]
+				string[] requestOids = new string[]
 				{
 					"1.3.6.1.2.1.1.1.0",
 					"1.3.6.1.2.1.1.5.0",
@@ -356,12 +356,12 @@ namespace ValvoTra
 				else
 				{
 					simpleSnmp.Timeout = Timeout;
-					Dictionary<Oid, AsnType> dictionary = simpleSnmp.Get(SnmpVersion.Ver1, array);
+					Dictionary<Oid, AsnType> dictionary = simpleSnmp.Get(SnmpVersion.Ver1, requestOids);
 					// If the fixed Get has no answer, a GetNext is tried on the start OID entered
 					// in the form, so devices without these objects can still be found.
 					if (dictionary == null)
 					{
-						dictionary = simpleSnmp.GetNext(SnmpVersion.Ver1, array = new string[]
+						dictionary = simpleSnmp.GetNext(SnmpVersion.Ver1, requestOids = new string[]
 						{
 							new Oid(this.StartOID.Text).ToString()
 						});
@@ -405,20 +405,20 @@ namespace ValvoTra
 					Community = "public";
 				}
 				Oid oid = new Oid(startOID);
-				// oid stays fixed as the subtree root, while oid2 moves forward to the last key
+				// oid stays fixed as the subtree root, while lastOid moves forward to the last key
 				// received so that each request continues from there.
-				Oid oid2 = oid;
-				bool flag = true;
+				Oid lastOid = oid;
+				bool walking = true;
 				SimpleSnmp simpleSnmp = new SimpleSnmp(Host, Community);
 				simpleSnmp.PeerPort = Port;
 				if (simpleSnmp.Valid)
 				{
 					bool cancelled = false;
-					while (flag && !cancelled)
+					while (walking && !cancelled)
 					{
 						Dictionary<Oid, AsnType> dictionary = simpleSnmp.GetNext(SnmpVersion.Ver1, new string[]
 						{
-							oid2.ToString()
+							lastOid.ToString()
 						});
 						if (dictionary != null)
 						{
@@ -429,8 +429,8 @@ namespace ValvoTra
 									string text = "";
 									text = current.Key.ToString();
 									text = this.GetOID_ClearName(text);
-									string text2 = "";
-									text2 = string.Concat(new string[]
+									string entry = "";
+									entry = string.Concat(new string[]
 									{
 										text,
 										"\t",
@@ -438,7 +438,7 @@ namespace ValvoTra
 										"\t",
 										current.Value.ToString()
 									});
-									this.BackgroundWorker2.ReportProgress(0, text2);
+									this.BackgroundWorker2.ReportProgress(0, entry);
 									// Cancellation is only checked after an entry inside the
 									// subtree has been reported. A walk that is waiting on a
 									// request stops only after that request returns.
@@ -447,19 +447,19 @@ namespace ValvoTra
 										cancelled = true;
 										break;
 									}
-									oid2 = current.Key;
+									lastOid = current.Key;
 								}
 								else
 								{
 									// The first key outside the root means the agent has moved
 									// past the subtree, so the walk stops there.
-									flag = false;
+									walking = false;
 								}
 							}
 						}
 						else
 						{
-							flag = false;
+							walking = false;
 						}
 					}
 				}
@@ -705,12 +705,12 @@ namespace ValvoTra
 			{
 				try
 				{
-					int num = Convert.ToInt32(text);
-					if (num < 0)
+					int value = Convert.ToInt32(text);
+					if (value < 0)
 					{
 						text = "0";
 					}
-					if (num > 255)
+					if (value > 255)
 					{
 						text = "255";
 					}
@@ -746,27 +746,27 @@ namespace ValvoTra
 					text = this.ListBox1.SelectedItem.ToString();
 					if (text != null && text.Length > 0)
 					{
-						string text2 = "";
+						string host = "";
 						// The line is split on Trennzeichen and then on ":" to get the host and
-						// port written by CheckSNMP. If there is no port part, indexing array[1]
+						// port written by CheckSNMP. If there is no port part, indexing parts[1]
 						// throws, the exception is swallowed, and the walk is skipped.
-						string[] array = Strings.Split(text, this.Trennzeichen, -1, CompareMethod.Binary);
-						if (array.Length > 0)
+						string[] parts = Strings.Split(text, this.Trennzeichen, -1, CompareMethod.Binary);
+						if (parts.Length > 0)
 						{
-							text = array[0];
-							array = Strings.Split(text, ":", -1, CompareMethod.Binary);
-							if (array.Length > 0)
+							text = parts[0];
+							parts = Strings.Split(text, ":", -1, CompareMethod.Binary);
+							if (parts.Length > 0)
 							{
-								string text3 = this.StartOID.Text;
-								if (text3 == null || text3.Trim().Length < 1)
+								string startOid = this.StartOID.Text;
+								if (startOid == null || startOid.Trim().Length < 1)
 								{
-									text3 = "1.3.6.1";
-									this.StartOID.Text = text3;
+									startOid = "1.3.6.1";
+									this.StartOID.Text = startOid;
 								}
-								text2 = array[0];
-								this.GlobHost = array[0];
-								this.GlobPort = Conversions.ToInteger(array[1]);
-								this.GlobStartOID = text3;
+								host = parts[0];
+								this.GlobHost = parts[0];
+								this.GlobPort = Conversions.ToInteger(parts[1]);
+								this.GlobStartOID = startOid;
 								this.BackgroundWorker2.WorkerReportsProgress = true;
 								this.BackgroundWorker2.WorkerSupportsCancellation = true;
 								this.ListView1.Items.Clear();
@@ -782,20 +782,20 @@ namespace ValvoTra
 								{
 									Application.DoEvents();
 								}
-								int num = 0;
+								int stripe = 0;
 								// Rows alternate colours starting with green: rows 1, 3, 5 … are
 								// green and rows 2, 4, 6 … are yellow.
 								for (int i = 0; i <= this.ListView1.Items.Count - 1; i++)
 								{
-									num++;
-									if (num == 1)
+									stripe++;
+									if (stripe == 1)
 									{
 										this.ListView1.Items[i].BackColor = Color.FromArgb(200, 255, 200);
 									}
 									else
 									{
 										this.ListView1.Items[i].BackColor = Color.FromArgb(255, 255, 200);
-										num = 0;
+										stripe = 0;
 									}
 								}
 								this.ListView1.ResumeLayout();
@@ -828,12 +828,12 @@ namespace ValvoTra
 			{
 				// The fields are split on tab in the order name, type, value. These match the
 				// three columns set up in frm_SNMP_Browser_Load.
-				string[] array = Strings.Split(text, "\t", -1, CompareMethod.Binary);
-				if (array.Length > 0)
+				string[] fields = Strings.Split(text, "\t", -1, CompareMethod.Binary);
+				if (fields.Length > 0)
 				{
-					ListViewItem listViewItem = this.ListView1.Items.Add(array[0], 0);
-					listViewItem.SubItems.Add(array[1]);
-					listViewItem.SubItems.Add(array[2]);
+					ListViewItem listViewItem = this.ListView1.Items.Add(fields[0], 0);
+					listViewItem.SubItems.Add(fields[1]);
+					listViewItem.SubItems.Add(fields[2]);
 				}
 				this.Text = GlobalFile.Language.GetString("*frm_SNMP_Browser") + " " + Conversions.ToString(this.ListView1.Items.Count) + " Items for " + this.GlobHost;
 			}
@@ -900,21 +900,21 @@ namespace ValvoTra
 					}
 				}
 				GlobalFile.LoadFormState(this, "");
-				ColumnHeader[] array = new ColumnHeader[]
+				ColumnHeader[] headers = new ColumnHeader[]
 				{
 					new ColumnHeader(),
 					new ColumnHeader(),
 					new ColumnHeader()
 				};
-				array[0].Text = GlobalFile.Language.GetString("*frm_SNMP_Browser_OID");
-				array[0].Width = 200;
-				array[1].Text = GlobalFile.Language.GetString("*frm_SNMP_Browser_Type");
-				array[1].Width = 100;
-				array[2].Text = GlobalFile.Language.GetString("*frm_SNMP_Browser_Value");
-				array[2].Width = 500;
+				headers[0].Text = GlobalFile.Language.GetString("*frm_SNMP_Browser_OID");
+				headers[0].Width = 200;
+				headers[1].Text = GlobalFile.Language.GetString("*frm_SNMP_Browser_Type");
+				headers[1].Width = 100;
+				headers[2].Text = GlobalFile.Language.GetString("*frm_SNMP_Browser_Value");
+				headers[2].Width = 500;
 				// Column order must match the sub-item order in BackgroundWorker2_ProgressChanged:
 				// OID name, type, value.
-				this.ListView1.Columns.AddRange(array);
+				this.ListView1.Columns.AddRange(headers);
 			}
 		}
 
@@ -930,9 +930,9 @@ namespace ValvoTra
 			checked
 			{
 				ListView.SelectedIndexCollection selectedIndices = this.ListView1.SelectedIndices;
-				for (int num3 = 0; num3 <= selectedIndices.Count - 1; num3++)
+				for (int index = 0; index <= selectedIndices.Count - 1; index++)
 				{
-					ListViewItem listViewItem = this.ListView1.Items[selectedIndices[num3]];
+					ListViewItem listViewItem = this.ListView1.Items[selectedIndices[index]];
 					// Each selected row becomes one line: "VDF_INSERT;SNMP;" + name + MyComment +
 					// ";" + KanalNr + ";" + type + ";" + length + ";0;" ending in "\r". Name and
 					// comment are joined with no separator between them.
@@ -949,23 +949,23 @@ namespace ValvoTra
 						listViewItem.SubItems[1].Text,
 						";"
 					});
-					string text2 = listViewItem.SubItems[1].Text.ToUpper();
-					int num4;
+					string typeName = listViewItem.SubItems[1].Text.ToUpper();
+					int length;
 					// Text-like types get a length of half the value's character count plus one.
 					// For example, 10 characters give 10/2+1 = 6, and an empty value gives 1.
 					// Every other type gets a fixed length of 2.
-					if (Operators.CompareString(text2, "OCTETSTRING", false) == 0 || Operators.CompareString(text2, "OBJECTID", false) == 0 || Operators.CompareString(text2, "IPADDRESS", false) == 0)
+					if (Operators.CompareString(typeName, "OCTETSTRING", false) == 0 || Operators.CompareString(typeName, "OBJECTID", false) == 0 || Operators.CompareString(typeName, "IPADDRESS", false) == 0)
 					{
 						if (listViewItem.SubItems[2].Text != null && listViewItem.SubItems[2].Text.Length > 0)
 						{
-							num4 = listViewItem.SubItems[2].Text.Length;
-							num4 = num4 / 2 + 1;
+							length = listViewItem.SubItems[2].Text.Length;
+							length = length / 2 + 1;
 						}
 						else
 						{
-							num4 = 1;
+							length = 1;
 						}
-						text = text + Conversions.ToString(num4) + ";";
+						text = text + Conversions.ToString(length) + ";";
 					}
 					else
 					{
