@@ -185,12 +185,12 @@ namespace ValvoTra
                 // A new delegate is built on every set, yet the -= below still removes the earlier
                 // subscription, because delegates to the same method on the same target compare
                 // equal.
-                EventHandler obj = new EventHandler(Timer1_Tick);
+                EventHandler handler = new EventHandler(Timer1_Tick);
                 if (_Timer1 != null)
                 {
                     // Detaching first means a replaced timer stops calling Timer1_Tick. Assigning
                     // the same timer again ends with exactly one subscription, not two.
-                    _Timer1.Tick -= obj;
+                    _Timer1.Tick -= handler;
                 }
 
                 _Timer1 = value;
@@ -198,7 +198,7 @@ namespace ValvoTra
                 // is assigned again.
                 if (_Timer1 != null)
                 {
-                    _Timer1.Tick += obj;
+                    _Timer1.Tick += handler;
                 }
             }
         }
@@ -215,16 +215,16 @@ namespace ValvoTra
             {
                 // Same detach-then-attach rule as Timer1: the click handler follows whichever menu
                 // item is currently assigned, and a replaced item stops calling it.
-                EventHandler obj = new EventHandler(FBIMPORTToolStripMenuItem_Click);
+                EventHandler handler = new EventHandler(FBIMPORTToolStripMenuItem_Click);
                 if (_FBIMPORTToolStripMenuItem != null)
                 {
-                    _FBIMPORTToolStripMenuItem.Click -= obj;
+                    _FBIMPORTToolStripMenuItem.Click -= handler;
                 }
 
                 _FBIMPORTToolStripMenuItem = value;
                 if (_FBIMPORTToolStripMenuItem != null)
                 {
-                    _FBIMPORTToolStripMenuItem.Click += obj;
+                    _FBIMPORTToolStripMenuItem.Click += handler;
                 }
             }
         }
@@ -300,16 +300,16 @@ namespace ValvoTra
                 // The IN, OUT and IN_OUT items each bind their own handler by name. The suffix on
                 // the property and on the handler must stay matched, or clicks land on the wrong
                 // direction.
-                EventHandler obj = new EventHandler(VDFGruppeToolStripMenuItem_IN_Click);
+                EventHandler handler = new EventHandler(VDFGruppeToolStripMenuItem_IN_Click);
                 if (_VDFGruppeToolStripMenuItem_IN != null)
                 {
-                    _VDFGruppeToolStripMenuItem_IN.Click -= obj;
+                    _VDFGruppeToolStripMenuItem_IN.Click -= handler;
                 }
 
                 _VDFGruppeToolStripMenuItem_IN = value;
                 if (_VDFGruppeToolStripMenuItem_IN != null)
                 {
-                    _VDFGruppeToolStripMenuItem_IN.Click += obj;
+                    _VDFGruppeToolStripMenuItem_IN.Click += handler;
                 }
             }
         }
@@ -324,16 +324,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = new EventHandler(VDFPVToolStripMenuItem_IN_Click);
+                EventHandler handler = new EventHandler(VDFPVToolStripMenuItem_IN_Click);
                 if (_VDFPVToolStripMenuItem_IN != null)
                 {
-                    _VDFPVToolStripMenuItem_IN.Click -= obj;
+                    _VDFPVToolStripMenuItem_IN.Click -= handler;
                 }
 
                 _VDFPVToolStripMenuItem_IN = value;
                 if (_VDFPVToolStripMenuItem_IN != null)
                 {
-                    _VDFPVToolStripMenuItem_IN.Click += obj;
+                    _VDFPVToolStripMenuItem_IN.Click += handler;
                 }
             }
         }
@@ -348,16 +348,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = new EventHandler(VDFGruppeToolStripMenuItem_OUT_Click);
+                EventHandler handler = new EventHandler(VDFGruppeToolStripMenuItem_OUT_Click);
                 if (_VDFGruppeToolStripMenuItem_OUT != null)
                 {
-                    _VDFGruppeToolStripMenuItem_OUT.Click -= obj;
+                    _VDFGruppeToolStripMenuItem_OUT.Click -= handler;
                 }
 
                 _VDFGruppeToolStripMenuItem_OUT = value;
                 if (_VDFGruppeToolStripMenuItem_OUT != null)
                 {
-                    _VDFGruppeToolStripMenuItem_OUT.Click += obj;
+                    _VDFGruppeToolStripMenuItem_OUT.Click += handler;
                 }
             }
         }
@@ -372,16 +372,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = new EventHandler(VDFPVToolStripMenuItem_OUT_Click);
+                EventHandler handler = new EventHandler(VDFPVToolStripMenuItem_OUT_Click);
                 if (_VDFPVToolStripMenuItem_OUT != null)
                 {
-                    _VDFPVToolStripMenuItem_OUT.Click -= obj;
+                    _VDFPVToolStripMenuItem_OUT.Click -= handler;
                 }
 
                 _VDFPVToolStripMenuItem_OUT = value;
                 if (_VDFPVToolStripMenuItem_OUT != null)
                 {
-                    _VDFPVToolStripMenuItem_OUT.Click += obj;
+                    _VDFPVToolStripMenuItem_OUT.Click += handler;
                 }
             }
         }
@@ -396,16 +396,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = new EventHandler(VDFGruppeToolStripMenuItem_IN_OUT_Click);
+                EventHandler handler = new EventHandler(VDFGruppeToolStripMenuItem_IN_OUT_Click);
                 if (_VDFGruppeToolStripMenuItem_IN_OUT != null)
                 {
-                    _VDFGruppeToolStripMenuItem_IN_OUT.Click -= obj;
+                    _VDFGruppeToolStripMenuItem_IN_OUT.Click -= handler;
                 }
 
                 _VDFGruppeToolStripMenuItem_IN_OUT = value;
                 if (_VDFGruppeToolStripMenuItem_IN_OUT != null)
                 {
-                    _VDFGruppeToolStripMenuItem_IN_OUT.Click += obj;
+                    _VDFGruppeToolStripMenuItem_IN_OUT.Click += handler;
                 }
             }
         }
@@ -420,16 +420,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = new EventHandler(VDFPVToolStripMenuItem_IN_OUT_Click);
+                EventHandler handler = new EventHandler(VDFPVToolStripMenuItem_IN_OUT_Click);
                 if (_VDFPVToolStripMenuItem_IN_OUT != null)
                 {
-                    _VDFPVToolStripMenuItem_IN_OUT.Click -= obj;
+                    _VDFPVToolStripMenuItem_IN_OUT.Click -= handler;
                 }
 
                 _VDFPVToolStripMenuItem_IN_OUT = value;
                 if (_VDFPVToolStripMenuItem_IN_OUT != null)
                 {
-                    _VDFPVToolStripMenuItem_IN_OUT.Click += obj;
+                    _VDFPVToolStripMenuItem_IN_OUT.Click += handler;
                 }
             }
         }
@@ -444,16 +444,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = new EventHandler(VDFOffsetToolStripMenuItem_IN_Click);
+                EventHandler handler = new EventHandler(VDFOffsetToolStripMenuItem_IN_Click);
                 if (_VDFOffsetToolStripMenuItem_IN != null)
                 {
-                    _VDFOffsetToolStripMenuItem_IN.Click -= obj;
+                    _VDFOffsetToolStripMenuItem_IN.Click -= handler;
                 }
 
                 _VDFOffsetToolStripMenuItem_IN = value;
                 if (_VDFOffsetToolStripMenuItem_IN != null)
                 {
-                    _VDFOffsetToolStripMenuItem_IN.Click += obj;
+                    _VDFOffsetToolStripMenuItem_IN.Click += handler;
                 }
             }
         }
@@ -468,16 +468,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = new EventHandler(VDFOffsetToolStripMenuItem_OUT_Click);
+                EventHandler handler = new EventHandler(VDFOffsetToolStripMenuItem_OUT_Click);
                 if (_VDFOffsetToolStripMenuItem_OUT != null)
                 {
-                    _VDFOffsetToolStripMenuItem_OUT.Click -= obj;
+                    _VDFOffsetToolStripMenuItem_OUT.Click -= handler;
                 }
 
                 _VDFOffsetToolStripMenuItem_OUT = value;
                 if (_VDFOffsetToolStripMenuItem_OUT != null)
                 {
-                    _VDFOffsetToolStripMenuItem_OUT.Click += obj;
+                    _VDFOffsetToolStripMenuItem_OUT.Click += handler;
                 }
             }
         }
@@ -492,16 +492,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = new EventHandler(VDFOffsetToolStripMenuItem_IN_OUT_Click);
+                EventHandler handler = new EventHandler(VDFOffsetToolStripMenuItem_IN_OUT_Click);
                 if (_VDFOffsetToolStripMenuItem_IN_OUT != null)
                 {
-                    _VDFOffsetToolStripMenuItem_IN_OUT.Click -= obj;
+                    _VDFOffsetToolStripMenuItem_IN_OUT.Click -= handler;
                 }
 
                 _VDFOffsetToolStripMenuItem_IN_OUT = value;
                 if (_VDFOffsetToolStripMenuItem_IN_OUT != null)
                 {
-                    _VDFOffsetToolStripMenuItem_IN_OUT.Click += obj;
+                    _VDFOffsetToolStripMenuItem_IN_OUT.Click += handler;
                 }
             }
         }
@@ -558,16 +558,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = new EventHandler(FieldchangePVAutoToolStripMenuItem_IN_Click);
+                EventHandler handler = new EventHandler(FieldchangePVAutoToolStripMenuItem_IN_Click);
                 if (_FieldchangePVAutoToolStripMenuItem_IN != null)
                 {
-                    _FieldchangePVAutoToolStripMenuItem_IN.Click -= obj;
+                    _FieldchangePVAutoToolStripMenuItem_IN.Click -= handler;
                 }
 
                 _FieldchangePVAutoToolStripMenuItem_IN = value;
                 if (_FieldchangePVAutoToolStripMenuItem_IN != null)
                 {
-                    _FieldchangePVAutoToolStripMenuItem_IN.Click += obj;
+                    _FieldchangePVAutoToolStripMenuItem_IN.Click += handler;
                 }
             }
         }
@@ -582,16 +582,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = new EventHandler(FieldchangePVAutoToolStripMenuItem_OUT_Click);
+                EventHandler handler = new EventHandler(FieldchangePVAutoToolStripMenuItem_OUT_Click);
                 if (_FieldchangePVAutoToolStripMenuItem_OUT != null)
                 {
-                    _FieldchangePVAutoToolStripMenuItem_OUT.Click -= obj;
+                    _FieldchangePVAutoToolStripMenuItem_OUT.Click -= handler;
                 }
 
                 _FieldchangePVAutoToolStripMenuItem_OUT = value;
                 if (_FieldchangePVAutoToolStripMenuItem_OUT != null)
                 {
-                    _FieldchangePVAutoToolStripMenuItem_OUT.Click += obj;
+                    _FieldchangePVAutoToolStripMenuItem_OUT.Click += handler;
                 }
             }
         }
@@ -606,16 +606,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = new EventHandler(FieldchangePVAutoToolStripMenuItem_IN_OUT_Click);
+                EventHandler handler = new EventHandler(FieldchangePVAutoToolStripMenuItem_IN_OUT_Click);
                 if (_FieldchangePVAutoToolStripMenuItem_IN_OUT != null)
                 {
-                    _FieldchangePVAutoToolStripMenuItem_IN_OUT.Click -= obj;
+                    _FieldchangePVAutoToolStripMenuItem_IN_OUT.Click -= handler;
                 }
 
                 _FieldchangePVAutoToolStripMenuItem_IN_OUT = value;
                 if (_FieldchangePVAutoToolStripMenuItem_IN_OUT != null)
                 {
-                    _FieldchangePVAutoToolStripMenuItem_IN_OUT.Click += obj;
+                    _FieldchangePVAutoToolStripMenuItem_IN_OUT.Click += handler;
                 }
             }
         }
@@ -630,16 +630,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = new EventHandler(FieldchangePVBitStructureToolStripMenuItem_IN_Click);
+                EventHandler handler = new EventHandler(FieldchangePVBitStructureToolStripMenuItem_IN_Click);
                 if (_FieldchangePVBitStructureToolStripMenuItem_IN != null)
                 {
-                    _FieldchangePVBitStructureToolStripMenuItem_IN.Click -= obj;
+                    _FieldchangePVBitStructureToolStripMenuItem_IN.Click -= handler;
                 }
 
                 _FieldchangePVBitStructureToolStripMenuItem_IN = value;
                 if (_FieldchangePVBitStructureToolStripMenuItem_IN != null)
                 {
-                    _FieldchangePVBitStructureToolStripMenuItem_IN.Click += obj;
+                    _FieldchangePVBitStructureToolStripMenuItem_IN.Click += handler;
                 }
             }
         }
@@ -654,16 +654,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = new EventHandler(FieldchangePVBitStructureToolStripMenuItem_OUT_Click);
+                EventHandler handler = new EventHandler(FieldchangePVBitStructureToolStripMenuItem_OUT_Click);
                 if (_FieldchangePVBitStructureToolStripMenuItem_OUT != null)
                 {
-                    _FieldchangePVBitStructureToolStripMenuItem_OUT.Click -= obj;
+                    _FieldchangePVBitStructureToolStripMenuItem_OUT.Click -= handler;
                 }
 
                 _FieldchangePVBitStructureToolStripMenuItem_OUT = value;
                 if (_FieldchangePVBitStructureToolStripMenuItem_OUT != null)
                 {
-                    _FieldchangePVBitStructureToolStripMenuItem_OUT.Click += obj;
+                    _FieldchangePVBitStructureToolStripMenuItem_OUT.Click += handler;
                 }
             }
         }
@@ -678,16 +678,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = new EventHandler(FieldchangePVBitStructureToolStripMenuItem_IN_OUT_Click);
+                EventHandler handler = new EventHandler(FieldchangePVBitStructureToolStripMenuItem_IN_OUT_Click);
                 if (_FieldchangePVBitStructureToolStripMenuItem_IN_OUT != null)
                 {
-                    _FieldchangePVBitStructureToolStripMenuItem_IN_OUT.Click -= obj;
+                    _FieldchangePVBitStructureToolStripMenuItem_IN_OUT.Click -= handler;
                 }
 
                 _FieldchangePVBitStructureToolStripMenuItem_IN_OUT = value;
                 if (_FieldchangePVBitStructureToolStripMenuItem_IN_OUT != null)
                 {
-                    _FieldchangePVBitStructureToolStripMenuItem_IN_OUT.Click += obj;
+                    _FieldchangePVBitStructureToolStripMenuItem_IN_OUT.Click += handler;
                 }
             }
         }
@@ -702,16 +702,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = new EventHandler(CommunicationPVMoveToolStripMenuItem_IN_Click);
+                EventHandler handler = new EventHandler(CommunicationPVMoveToolStripMenuItem_IN_Click);
                 if (_CommunicationPVMoveToolStripMenuItem_IN != null)
                 {
-                    _CommunicationPVMoveToolStripMenuItem_IN.Click -= obj;
+                    _CommunicationPVMoveToolStripMenuItem_IN.Click -= handler;
                 }
 
                 _CommunicationPVMoveToolStripMenuItem_IN = value;
                 if (_CommunicationPVMoveToolStripMenuItem_IN != null)
                 {
-                    _CommunicationPVMoveToolStripMenuItem_IN.Click += obj;
+                    _CommunicationPVMoveToolStripMenuItem_IN.Click += handler;
                 }
             }
         }
@@ -726,16 +726,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = new EventHandler(CommunicationPVMoveToolStripMenuItem_OUT_Click);
+                EventHandler handler = new EventHandler(CommunicationPVMoveToolStripMenuItem_OUT_Click);
                 if (_CommunicationPVMoveToolStripMenuItem_OUT != null)
                 {
-                    _CommunicationPVMoveToolStripMenuItem_OUT.Click -= obj;
+                    _CommunicationPVMoveToolStripMenuItem_OUT.Click -= handler;
                 }
 
                 _CommunicationPVMoveToolStripMenuItem_OUT = value;
                 if (_CommunicationPVMoveToolStripMenuItem_OUT != null)
                 {
-                    _CommunicationPVMoveToolStripMenuItem_OUT.Click += obj;
+                    _CommunicationPVMoveToolStripMenuItem_OUT.Click += handler;
                 }
             }
         }
@@ -750,16 +750,16 @@ namespace ValvoTra
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = new EventHandler(CommunicationPVMoveToolStripMenuItem_IN_OUT_Click);
+                EventHandler handler = new EventHandler(CommunicationPVMoveToolStripMenuItem_IN_OUT_Click);
                 if (_CommunicationPVMoveToolStripMenuItem_IN_OUT != null)
                 {
-                    _CommunicationPVMoveToolStripMenuItem_IN_OUT.Click -= obj;
+                    _CommunicationPVMoveToolStripMenuItem_IN_OUT.Click -= handler;
                 }
 
                 _CommunicationPVMoveToolStripMenuItem_IN_OUT = value;
                 if (_CommunicationPVMoveToolStripMenuItem_IN_OUT != null)
                 {
-                    _CommunicationPVMoveToolStripMenuItem_IN_OUT.Click += obj;
+                    _CommunicationPVMoveToolStripMenuItem_IN_OUT.Click += handler;
                 }
             }
         }
@@ -776,16 +776,16 @@ namespace ValvoTra
             {
                 // Saving runs only through this binding. If the button is replaced without going
                 // through this setter, the new button saves nothing.
-                EventHandler obj = new EventHandler(SAVEToolStripButton_Click);
+                EventHandler handler = new EventHandler(SAVEToolStripButton_Click);
                 if (_SAVEToolStripButton != null)
                 {
-                    _SAVEToolStripButton.Click -= obj;
+                    _SAVEToolStripButton.Click -= handler;
                 }
 
                 _SAVEToolStripButton = value;
                 if (_SAVEToolStripButton != null)
                 {
-                    _SAVEToolStripButton.Click += obj;
+                    _SAVEToolStripButton.Click += handler;
                 }
             }
         }
