@@ -61,9 +61,8 @@ namespace ValvoTra
 				FileSystem.FileClose(new int[] { dbHandle });
 				return;
 			}
-			int argFileNumber = dbHandle;
 			ValueType args = hdr;
-			FileSystem.FileGet(argFileNumber, ref args, -1L);
+			FileSystem.FileGet(dbHandle, ref args, -1L);
 			hdr = args == null ? default(fldHeaderRecord) : (fldHeaderRecord)args;
 			this.tRecs = hdr.recs;
 			// Each 32-byte descriptor follows the 32-byte file header, so (offset - 32) / 32 gives
@@ -78,12 +77,10 @@ namespace ValvoTra
 			// Field offsets are 1-based within the record buffer and start at 2 because the
 			// record's first byte is the deletion flag.
 			this.dfa[1].fldOffset = 2;
-			int num = 1;
-			int num2 = this.tFlds;
-			for (int i = num; i <= num2; i++) {
-				int argFileNumber2 = dbHandle;
+			int lastField = this.tFlds;
+			for (int i = 1; i <= lastField; i++) {
 				args = fld;
-				FileSystem.FileGet(argFileNumber2, ref args, -1L);
+				FileSystem.FileGet(dbHandle, ref args, -1L);
 				fld = args == null ? default(fldFldRecStruc) : (fldFldRecStruc)args;
 				dfa[i].fldName = fld.fldName;
 				dfa[i].fldType = fld.fldType;
@@ -106,44 +103,42 @@ namespace ValvoTra
 			long position = recOff(recNum);
 			FileSystem.Seek(dbHandle, position);
 			FileSystem.FileGet(dbHandle, ref text, -1L, false);
-			string result = text;
-			return result;
+			return text;
 		}
 		public string dbfGetMemoRecord(long recNum)
 		{
 			string text = "";
 			// The memo file shares the table's path and name, with the .DBT extension.
 			string pathname = this.DBF_Name + ".DBT";
-			string text2 = pathname;
-			int num = FileSystem.FreeFile();
-			FileSystem.FileOpen(num, text2, OpenMode.Binary, OpenAccess.Read, OpenShare.Shared, -1);
-			int num2 = checked((int)FileSystem.LOF(num));
-			if (num2 == 0) {
-				FileSystem.FileClose(new int[] { num });
+			int fileNumber = FileSystem.FreeFile();
+			FileSystem.FileOpen(fileNumber, pathname, OpenMode.Binary, OpenAccess.Read, OpenShare.Shared, -1);
+			int fileLength = checked((int)FileSystem.LOF(fileNumber));
+			if (fileLength == 0) {
+				FileSystem.FileClose(new int[] { fileNumber });
 				return "";
 			}
-			FileSystem.Seek(num, 1L);
-			int num4 = default(Int32);
-			FileSystem.FileGet(num, ref num4, -1L);
-			int num5 = default(Int32);
-			FileSystem.FileGet(num, ref num5, -1L);
+			FileSystem.Seek(fileNumber, 1L);
+			int blockMarker = default(Int32);
+			FileSystem.FileGet(fileNumber, ref blockMarker, -1L);
+			int memoLength = default(Int32);
+			FileSystem.FileGet(fileNumber, ref memoLength, -1L);
 			// Memo blocks are 512 bytes, so recNum is used as a block number; the 1 added below
 			// converts it to a 1-based position.
 			int position = checked((int)(recNum * 512L));
-			FileSystem.Seek(num, (long)checked(position + 1));
-			FileSystem.FileGet(num, ref num4, -1L);
-			FileSystem.FileGet(num, ref num5, -1L);
-			long available = (long)num2 - (long)position - 8L;
+			FileSystem.Seek(fileNumber, (long)checked(position + 1));
+			FileSystem.FileGet(fileNumber, ref blockMarker, -1L);
+			FileSystem.FileGet(fileNumber, ref memoLength, -1L);
+			long available = (long)fileLength - (long)position - 8L;
 			// The stored length is cut to what remains after the 8-byte block header, so a length
 			// past the end of the file cannot read beyond it.
-			if (num5 > available) {
-				num5 = (int)Math.Max(0L, available);
+			if (memoLength > available) {
+				memoLength = (int)Math.Max(0L, available);
 			}
-			if (num5 > 0) {
-				text = Strings.Space(num5);
-				FileSystem.FileGet(num, ref text, -1L, false);
+			if (memoLength > 0) {
+				text = Strings.Space(memoLength);
+				FileSystem.FileGet(fileNumber, ref text, -1L, false);
 			}
-			FileSystem.FileClose(new int[] { num });
+			FileSystem.FileClose(new int[] { fileNumber });
 			return text;
 		}
 		private long recOff(long recNum)
