@@ -252,17 +252,16 @@ public class Feld_Bezeichnung : Feld
         format.FormatFlags = StringFormatFlags.FitBlackBox;
         text = Strings.Trim(text);
         Graphics graphics = pe.Graphics;
-        string text2 = text;
         Font font = Sprache[GlobalFile.glbProject.AktuelleSprache];
         SizeF layoutArea = new SizeF(float.MaxValue, float.MaxValue);
-        SizeF sizeF = graphics.MeasureString(text2, font, layoutArea, format);
+        SizeF sizeF = graphics.MeasureString(text, font, layoutArea, format);
         int pr_Winkel = this.pr_Winkel;
-        float num = 0f;
+        float charWidth = 0f;
         if (Strings.Len(text) > 0)
         {
             // Average glyph width, taken from the width of the whole trimmed text; a 200 px wide
             // string of 20 characters gives 10 px per character.
-            num = sizeF.Width / (float)Strings.Len(text);
+            charWidth = sizeF.Width / (float)Strings.Len(text);
         }
         int chars = 0;
         // Wrap width in characters comes from the side the text runs along: Width for 0 and 2,
@@ -272,29 +271,29 @@ public class Feld_Bezeichnung : Feld
         {
             case 0:
             case 2:
-                if (num > 0f)
+                if (charWidth > 0f)
                 {
-                    chars = Convert.ToInt32((float)Width / num);
+                    chars = Convert.ToInt32((float)Width / charWidth);
                 }
                 break;
             default:
-                if (num > 0f)
+                if (charWidth > 0f)
                 {
-                    chars = Convert.ToInt32((float)Height / num);
+                    chars = Convert.ToInt32((float)Height / charWidth);
                 }
                 break;
         }
         // The pipe character serves as the line separator from WordWrapped_String, so a pipe
         // inside the label text itself is also treated as a line break.
-        string text3 = "|";
-        string text4 = WordWrapped_String(text, chars, text3, true);
+        string separator = "|";
+        string wrapped = WordWrapped_String(text, chars, separator, true);
         // A trailing separator is removed first so Split does not yield an empty last line.
-        if (Operators.CompareString(Strings.Right(text4, 1), text3, false) == 0)
+        if (Operators.CompareString(Strings.Right(wrapped, 1), separator, false) == 0)
         {
-            text4 = Strings.Left(text4, text4.Length - 1);
+            wrapped = Strings.Left(wrapped, wrapped.Length - 1);
         }
-        string[] array = Strings.Split(text4, text3);
-        text4 = "";
+        string[] lines = Strings.Split(wrapped, separator);
+        wrapped = "";
         // Rotation is applied to the whole Graphics before drawing. Each case translates the
         // origin to the corner that becomes top-left after rotating, so coordinates below stay in
         // the rotated frame. For 1 and 3, x runs along Height, which is why alignment uses Height
@@ -316,33 +315,32 @@ public class Feld_Bezeichnung : Feld
         }
         // UBound is 0 for a single line, so the per-line loop only runs when the wrap produced at
         // least two lines.
-        if (Information.UBound(array) > 0)
+        if (Information.UBound(lines) > 0)
         {
-            int num2 = 0;
-            int num3 = Information.UBound(array);
-            for (int i = num2; i <= num3; i = checked(i + 1))
+            int lastLine = Information.UBound(lines);
+            for (int i = 0; i <= lastLine; i = checked(i + 1))
             {
                 // Line width is measured in typographic format limited to Width, while line height
                 // is measured in the default format. Each line then moves down by its rounded
                 // height plus 1 px.
-                sizeF = pe.Graphics.MeasureString(array[i], Sprache[GlobalFile.glbProject.AktuelleSprache], Width, StringFormat.GenericTypographic);
-                int num4 = checked((int)Math.Round(sizeF.Width));
-                sizeF = pe.Graphics.MeasureString(array[i], Sprache[GlobalFile.glbProject.AktuelleSprache]);
-                int num5 = checked((int)Math.Round(sizeF.Height));
-                SizeF sizeF2 = new SizeF(num4, num5);
+                sizeF = pe.Graphics.MeasureString(lines[i], Sprache[GlobalFile.glbProject.AktuelleSprache], Width, StringFormat.GenericTypographic);
+                int lineWidth = checked((int)Math.Round(sizeF.Width));
+                sizeF = pe.Graphics.MeasureString(lines[i], Sprache[GlobalFile.glbProject.AktuelleSprache]);
+                int lineHeight = checked((int)Math.Round(sizeF.Height));
+                SizeF lineSize = new SizeF(lineWidth, lineHeight);
                 // Case 0 leaves x at 0, which is left alignment. Centre and right offsets are
                 // recomputed per line so each wrapped line is aligned on its own.
                 switch (this.pr_Ausrichtung)
                 {
                     case 1:
-                        x = ((pr_Winkel != 0 && pr_Winkel != 2) ? ((float)Height / 2f - sizeF2.Width / 2f) : ((float)Width / 2f - sizeF2.Width / 2f));
+                        x = ((pr_Winkel != 0 && pr_Winkel != 2) ? ((float)Height / 2f - lineSize.Width / 2f) : ((float)Width / 2f - lineSize.Width / 2f));
                         break;
                     case 2:
-                        x = ((pr_Winkel != 0 && pr_Winkel != 2) ? ((float)Height - sizeF2.Width) : ((float)Width - sizeF2.Width));
+                        x = ((pr_Winkel != 0 && pr_Winkel != 2) ? ((float)Height - lineSize.Width) : ((float)Width - lineSize.Width));
                         break;
                 }
-                pe.Graphics.DrawString(array[i], Sprache[GlobalFile.glbProject.AktuelleSprache], new SolidBrush(Fore_Color.ToColor(false)), x, y, format);
-                y = checked(y + (sizeF2.Height + 1f));
+                pe.Graphics.DrawString(lines[i], Sprache[GlobalFile.glbProject.AktuelleSprache], new SolidBrush(Fore_Color.ToColor(false)), x, y, format);
+                y = checked(y + (lineSize.Height + 1f));
             }
         }
         else
@@ -636,9 +634,8 @@ public class Feld_Bezeichnung : Feld
             Fore_Color = feld_Bezeichnung.Fore_Color;
             BackColor = Color.Transparent;
             pr_Sprache.Clear();
-            int num = 0;
-            int num2 = checked(feld_Bezeichnung.Sprache.Count - 1);
-            for (int i = num; i <= num2; i = checked(i + 1))
+            int lastFont = checked(feld_Bezeichnung.Sprache.Count - 1);
+            for (int i = 0; i <= lastFont; i = checked(i + 1))
             {
                 // Existing fonts are replaced by the source fonts. The
                 // Font objects are shared with the source field, not cloned.
@@ -648,9 +645,8 @@ public class Feld_Bezeichnung : Feld
             // set, or else a 10 pt sans-serif, so the list reaches LanguageCount entries.
             if (GlobalFile.glbProject.LanguageCount > feld_Bezeichnung.Sprache.Count)
             {
-                int num3 = feld_Bezeichnung.Sprache.Count;
-                int num4 = checked(GlobalFile.glbProject.LanguageCount - 1);
-                for (int j = num3; j <= num4; j = checked(j + 1))
+                int lastLanguage = checked(GlobalFile.glbProject.LanguageCount - 1);
+                for (int j = feld_Bezeichnung.Sprache.Count; j <= lastLanguage; j = checked(j + 1))
                 {
                     if (GlobalFile.glbProject.RemoteZusatz[j] != null && Operators.CompareString(GlobalFile.glbProject.RemoteZusatz[j], string.Empty, false) != 0)
                     {
