@@ -1945,8 +1945,8 @@ namespace ValvoTra
                 }
 
                 // Variables use the same 1-to-Count key rule as users.
-                int num = lclaClientSnmp.GetVariablen().Count;
-                for (int j = 1; j <= num; j++)
+                int variableCount = lclaClientSnmp.GetVariablen().Count;
+                for (int j = 1; j <= variableCount; j++)
                 {
                     DataRow row2 = dtVariables.NewRow();
                     row2["ID"] = lclaClientSnmp.GetVariablen()[j].nr;
@@ -2256,16 +2256,16 @@ namespace ValvoTra
         /// </summary>
         private void txtPort4_Validating(object sender, CancelEventArgs e)
         {
-            bool flag = false;
+            bool invalid = false;
             checked
             {
                 int port;
                 if (!int.TryParse(txtPort400.Text, out port) || port < 0 || port > 65535)
                 {
-                    flag = true;
+                    invalid = true;
                     Interaction.MsgBox(GlobalFile.Language.GetString("*txtSnmpServerPortError"));
                 }
-                e.Cancel = flag;
+                e.Cancel = invalid;
             }
         }
 
@@ -2274,16 +2274,16 @@ namespace ValvoTra
         /// </summary>
         private void txtPort6_Validating(object sender, CancelEventArgs e)
         {
-            bool flag = false;
+            bool invalid = false;
             checked
             {
                 int port;
                 if (!int.TryParse(txtPort66.Text, out port) || port < 0 || port > 65535)
                 {
-                    flag = true;
+                    invalid = true;
                     Interaction.MsgBox(GlobalFile.Language.GetString("*txtSnmpServerPortError"));
                 }
-                e.Cancel = flag;
+                e.Cancel = invalid;
             }
         }
 
@@ -2330,9 +2330,8 @@ namespace ValvoTra
             dtVariables.Rows.Add(dataRow);
             checked
             {
-                int num = 0;
-                int num2 = dgvVariablen.RowCount - 1;
-                for (int i = num; i <= num2; i++)
+                int lastRow = dgvVariablen.RowCount - 1;
+                for (int i = 0; i <= lastRow; i++)
                 {
                     if (Convert.ToInt32(dgvVariablen.Rows[i].Cells[0].Value.ToString()) == iOldIdVari)
                     {
@@ -2412,9 +2411,8 @@ namespace ValvoTra
                     dataRow["sPV"] = snmp_variable2.sPV;
                     dtVariables.Rows.Add(dataRow);
                     iNewCount++;
-                    int num = 0;
-                    int num2 = dgvVariablen.RowCount - 1;
-                    for (int i = num; i <= num2; i++)
+                    int lastRow = dgvVariablen.RowCount - 1;
+                    for (int i = 0; i <= lastRow; i++)
                     {
                         if (Convert.ToInt32(dgvVariablen.Rows[i].Cells[0].Value.ToString()) == snmp_variable2.nr)
                         {
@@ -2468,9 +2466,8 @@ namespace ValvoTra
                 ldtUsers.Rows.Add(dataRow);
                 checked
                 {
-                    int num = 0;
-                    int num2 = dgvUser.RowCount - 1;
-                    for (int i = num; i <= num2; i++)
+                    int lastRow = dgvUser.RowCount - 1;
+                    for (int i = 0; i <= lastRow; i++)
                     {
                         if (Convert.ToInt32(dgvUser.Rows[i].Cells[0].Value.ToString()) == iOldIdUser)
                         {
@@ -2558,9 +2555,8 @@ namespace ValvoTra
                         dataRow["Name"] = snmp_User2.Name;
                         ldtUsers.Rows.Add(dataRow);
                         iNewCount++;
-                        int num = 0;
-                        int num2 = dgvUser.RowCount - 1;
-                        for (int i = num; i <= num2; i++)
+                        int lastRow = dgvUser.RowCount - 1;
+                        for (int i = 0; i <= lastRow; i++)
                         {
                             if (Convert.ToInt32(dgvUser.Rows[i].Cells[0].Value.ToString()) == snmp_User2.nr)
                             {
@@ -2608,7 +2604,7 @@ namespace ValvoTra
                                 process.StartInfo.FileName = strFilename;
                                 process.StartInfo.Arguments = text;
                                 process.StartInfo.WindowStyle = ProcessWindowStyle.Hidden;
-                                int num = 0;
+                                int secondsWaited = 0;
                                 try
                                 {
                                     process.Start();
@@ -2623,9 +2619,9 @@ namespace ValvoTra
                                         Thread.Sleep(1);
                                         if (DateTime.Now.Second != second)
                                         {
-                                            num++;
+                                            secondsWaited++;
                                             second = DateTime.Now.Second;
-                                            if (num > 20)
+                                            if (secondsWaited > 20)
                                             {
                                                 Interaction.MsgBox("Error Timeout in \r\n" + strFilename + "\r\n" + text);
                                                 try
