@@ -545,20 +545,20 @@ namespace ValvoTra
             }
             while (index <= 3);
             this.BackColor = Farbwahl[(int)ColorPropriety.BackColor];
-            int num2 = 0;
+            int fontIndex = 0;
             do
             {
-                this.pr_Sprache.Add(f.getFont(num2));
-                num2++;
+                this.pr_Sprache.Add(f.getFont(fontIndex));
+                fontIndex++;
             }
-            while (num2 <= 2);
+            while (fontIndex <= 2);
             // The old format holds three fonts. Any further project languages get a default 10 pt
             // sans-serif font, so that pr_Sprache has one entry per language.
             if (GlobalFile.glbProject.LanguageCount > 3)
             {
-                int num3 = GlobalFile.glbProject.LanguageCount - 4;
+                int lastExtraFont = GlobalFile.glbProject.LanguageCount - 4;
                 int index2 = 0;
-                while (index2 <= num3)
+                while (index2 <= lastExtraFont)
                 {
                     this.pr_Sprache.Add(new Font(FontFamily.GenericSansSerif, 10F));
                     index2++;
@@ -584,17 +584,17 @@ namespace ValvoTra
                         break;
                     }
             }
-            int num4 = pr_SymbolNR.Length - 1;
-            int i2 = 0;
-            while (i2 <= num4)
+            int lastSymbol = pr_SymbolNR.Length - 1;
+            int symbolIndex = 0;
+            while (symbolIndex <= lastSymbol)
             {
                 // A symbol number encodes folder and file as folder*100+file. For example, 1234
                 // becomes folder "12" and file "34" under SymbolPath. Right(...,2) keeps only the
                 // last two digits.
-                int num5 = this[i2] / 100;
-                int num6 = this[i2] % 100;
-                this.set_SymbolName(i2 , GlobalFile.SymbolPath + Strings.Right(string.Concat("00", num5.ToString()), 2) + @"\" + Strings.Right(string.Concat("00", num6.ToString()), 2));
-                i2++;
+                int folderNr = this[symbolIndex] / 100;
+                int fileNr = this[symbolIndex] % 100;
+                this.set_SymbolName(symbolIndex , GlobalFile.SymbolPath + Strings.Right(string.Concat("00", folderNr.ToString()), 2) + @"\" + Strings.Right(string.Concat("00", fileNr.ToString()), 2));
+                symbolIndex++;
             }
             // Bit 6 of text parameter 0 marks a transparent background.
             if (GlobalFile.IsBit16(f.get_TextPara(0), 6))
