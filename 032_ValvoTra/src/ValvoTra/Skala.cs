@@ -1183,9 +1183,9 @@ namespace ValvoTra
             // drawing code skips symbols below 0.
             for (int index2 = 0; index2 <= pr_symbolNr.Length - 1; ++index2)
             {
-                int num1 = this[index2] / 100;
-                int num2 = this[index2] % 100;
-                set_SymbolName(index2, GlobalFile.SymbolPath + Strings.Right("00" + num1, 2) + "\\" + Strings.Right("00" + num2, 2));
+                int folderNr = this[index2] / 100;
+                int fileNr = this[index2] % 100;
+                set_SymbolName(index2, GlobalFile.SymbolPath + Strings.Right("00" + folderNr, 2) + "\\" + Strings.Right("00" + fileNr, 2));
             }
         }
 
@@ -3046,9 +3046,9 @@ namespace ValvoTra
                         for (int index = 0; index <= pr_symbolNr.Length - 1; ++index)
                         {
                             this.pr_symbolNr[index] = f[index];
-                            int num1 = this[index] / 100;
-                            int num2 = this[index] % 100;
-                            set_SymbolName(index, GlobalFile.SymbolPath + Strings.Right("00" + num1, 2) + "\\" + Strings.Right("00" + num2, 2));
+                            int folderNr = this[index] / 100;
+                            int fileNr = this[index] % 100;
+                            set_SymbolName(index, GlobalFile.SymbolPath + Strings.Right("00" + folderNr, 2) + "\\" + Strings.Right("00" + fileNr, 2));
                         }
                     }
                     
