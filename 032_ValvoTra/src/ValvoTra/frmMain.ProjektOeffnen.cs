@@ -161,10 +161,10 @@ namespace ValvoTra
 				if (GlobalFile.glbProject.fieldProperties != null)
 				{
 					// Walks backwards so every field is disposed before the list is cleared.
-					int num = GlobalFile.glbProject.fieldProperties.Count - 1;
-					for (int num2 = num; num2 >= 0; num2 += -1)
+					int lastField = GlobalFile.glbProject.fieldProperties.Count - 1;
+					for (int fieldIndex = lastField; fieldIndex >= 0; fieldIndex += -1)
 					{
-						Feld pFeld = GlobalFile.glbProject.fieldProperties[num2];
+						Feld pFeld = GlobalFile.glbProject.fieldProperties[fieldIndex];
 						pFeld.Dispose();
 					}
 					GlobalFile.glbProject.fieldProperties.Clear();
@@ -226,9 +226,8 @@ namespace ValvoTra
 						{
 							GlobalFile.recentProjects.MoveToTop(prjPath);
 							frmLoading frmLoading_ = LockAndLoadPictures(true, GlobalFile.recentProjects[0].openPictures.Count);
-							int num = 0;
-							int num2 = GlobalFile.recentProjects[0].openPictures.Count - 1;
-							for (int i = num; i <= num2; i++)
+							int lastPicture = GlobalFile.recentProjects[0].openPictures.Count - 1;
+							for (int i = 0; i <= lastPicture; i++)
 							{
 								Load_Existing_Picture(GlobalFile.glbProject.Filename, GlobalFile.recentProjects[0].openPictures[i]);
 								// The index is reported after each picture, so the bar ends at
@@ -543,12 +542,11 @@ namespace ValvoTra
 			GlobalFile.recentProjects[0].ClearPictures();
 			List<FrmBild> list = new List<FrmBild>();
 			IDockContent dockContent = null;
-			int num = 0;
-			int num2 = dockPanel.Contents.Count - 1;
-			int i = num;
+			int lastContent = dockPanel.Contents.Count - 1;
+			int i = 0;
 			while (true)
 			{
-				if (i > num2)
+				if (i > lastContent)
 				{
 					break;
 				}
@@ -560,12 +558,11 @@ namespace ValvoTra
 				i++;
 			}
 			dockContent = null;
-			int num3 = 0;
-			int num4 = list.Count - 1;
-			int j = num3;
+			int lastPicture = list.Count - 1;
+			int j = 0;
 			while (true)
 			{
-				if (j > num4)
+				if (j > lastPicture)
 				{
 					break;
 				}
@@ -584,13 +581,13 @@ namespace ValvoTra
 		private void frmMain_HelpRequested(object sender, HelpEventArgs hlpevent)
 		{
 			// 100 is the default topic; a pending m_HelpTopicID is used once and reset to 0.
-			int num = 100;
+			int topicId = 100;
 			if (m_HelpTopicID != 0)
 			{
-				num = m_HelpTopicID;
+				topicId = m_HelpTopicID;
 				m_HelpTopicID = 0;
 			}
-			GlobalFile.CallHelp(this, num);
+			GlobalFile.CallHelp(this, topicId);
 		}
 
 		private void frmMain_KeyDown(object sender, KeyEventArgs e)
@@ -652,11 +649,10 @@ namespace ValvoTra
 					// Pressing Ctrl alone rebuilds the cycle list: visible tool windows that are
 					// not documents, plus the current picture added once.
 					m_DockWindowList = new List<IDockContent>();
-					int num = 0;
-					int num2 = dockPanel.Contents.Count - 1;
-					int i = num;
+					int lastContent = dockPanel.Contents.Count - 1;
+					int i = 0;
 
-					while (i <= num2)
+					while (i <= lastContent)
 					{
 						if (dockPanel.Contents[i].DockHandler.DockState != DockState.Hidden && dockPanel.Contents[i].DockHandler.DockState != DockState.Unknown && dockPanel.Contents[i].DockHandler.DockState != DockState.Document && !(dockPanel.Contents[i] is FrmBild) && !m_DockWindowList.Contains(dockPanel.Contents[i]))
 						{
