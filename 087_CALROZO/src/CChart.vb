@@ -1332,7 +1332,7 @@ SWBeenden:
                 If Textparameter(AktSprache) And 4 Then Style = Style Or FontStyle.Strikeout
                 If Textparameter(AktSprache) And 8 Then Style = Style Or FontStyle.Underline
 
-                MyFont = New Font(s, Schriftgrößen(AktSprache), CType(Style, FontStyle))
+                MyFont = New Font(s, Schriftgrößen(AktSprache), Style)
 
             Else
 
@@ -1344,7 +1344,7 @@ SWBeenden:
                 If FieldFontEx(Projekt.AktuelleSprache).FontParameter And 4 Then Style = Style Or FontStyle.Strikeout
                 If FieldFontEx(Projekt.AktuelleSprache).FontParameter And 8 Then Style = Style Or FontStyle.Underline
 
-                MyFont = New Font(s, FieldFontEx(Projekt.AktuelleSprache).Fontsize, CType(Style, FontStyle))
+                MyFont = New Font(s, FieldFontEx(Projekt.AktuelleSprache).Fontsize, Style)
 
             End If
             Return (MyFont)
@@ -1383,7 +1383,7 @@ SWBeenden:
                 If Textparameter(AktSprache) And 4 Then Style = Style Or FontStyle.Strikeout
                 If Textparameter(AktSprache) And 8 Then Style = Style Or FontStyle.Underline
 
-                MyFont = New Font(s, Schriftgrößen(AktSprache), CType(Style, FontStyle))
+                MyFont = New Font(s, Schriftgrößen(AktSprache), Style)
 
             Else
                 If FieldFontEx(Projekt.AktuelleSprache).FontParameter And 1 Then Style = FontStyle.Bold
@@ -1391,7 +1391,7 @@ SWBeenden:
                 If FieldFontEx(Projekt.AktuelleSprache).FontParameter And 4 Then Style = Style Or FontStyle.Strikeout
                 If FieldFontEx(Projekt.AktuelleSprache).FontParameter And 8 Then Style = Style Or FontStyle.Underline
 
-                MyFont = New Font(s, FieldFontEx(Projekt.AktuelleSprache).Fontsize, CType(Style, FontStyle))
+                MyFont = New Font(s, FieldFontEx(Projekt.AktuelleSprache).Fontsize, Style)
 
             End If
             Return (MyFont)

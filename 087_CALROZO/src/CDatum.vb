@@ -137,7 +137,7 @@ Public Class CDatum
                 index = Projekt.AktuelleSprache
                 ' Language indexes above 2 fall back to the last entry of the three-element lists.
                 If index > 2 Then index = 2
-                GetFontName = CStr(m_Schriftarten(index))
+                GetFontName = m_Schriftarten(index)
             Else
                 ' Schriftart aus der externen Liste
                 GetFontName = CStr(ModGlobal.glbFieldFontList(FieldFontEx(Projekt.AktuelleSprache).FontNR))
@@ -222,7 +222,7 @@ Public Class CDatum
                 '--- Bereich prüfen
                 index = Projekt.AktuelleSprache
                 If index > 2 Then index = 2
-                GetFontSize = CInt(m_Schriftgrößen(index))
+                GetFontSize = m_Schriftgrößen(index)
             Else
                 ' Schriftart aus der externen Liste
                 GetFontSize = FieldFontEx(Projekt.AktuelleSprache).FontSize
@@ -354,7 +354,7 @@ Public Class CDatum
             End If
             ' D4 pads to four digits and the dot always goes after the first two characters: 503
             ' gives "05.03".
-            Dim wert As String = CStr(Me.PVWert.ToString("D4"))
+            Dim wert As String = Me.PVWert.ToString("D4")
             wert = wert.Insert(2, ".")
             ' Text returns this cached string; it is only set here.
             m_strDatum = wert
@@ -412,7 +412,7 @@ Public Class CDatum
                     ' The rotated text is drawn through the window handle of the form, not of this
                     ' field.
                     hwnd = ModAPIWrapper.GetHwnd(ModGlobal.fr)
-                    CFont.DrawTextExt(g, hwnd, anzeigeText, Me.GetFontName, Me.GetFontSize, GetFontStyle, GetForeColor, CInt(TextWinkel * 90), x, y, w, h, 2)
+                    CFont.DrawTextExt(g, hwnd, anzeigeText, Me.GetFontName, Me.GetFontSize, GetFontStyle, GetForeColor, TextWinkel * 90, x, y, w, h, 2)
                     ' Rotated text is finished here; the normal font path below is skipped.
                     Exit Sub
                 End If
@@ -511,7 +511,7 @@ Public Class CDatum
             hwnd = IntPtr.Zero
             hwnd = ModAPIWrapper.GetHwnd(Me)
             ' Rotation is TextWinkel in steps of 90 degrees: TextWinkel 2 gives 180.
-            CFont.DrawTextExt(e.Graphics, hwnd, anzeigeText, Me.GetFontName, Me.GetFontSize, GetFontStyle, GetForeColor, CInt(TextWinkel * 90), x, y, w, h, 1)
+            CFont.DrawTextExt(e.Graphics, hwnd, anzeigeText, Me.GetFontName, Me.GetFontSize, GetFontStyle, GetForeColor, TextWinkel * 90, x, y, w, h, 1)
         Else
             Dim zeichenfont As Font
             zeichenfont = HoleSchriftart()
@@ -665,12 +665,12 @@ Public Class CDatum
             textwert = "0000" & pv.ToString
             ' The value is split into two-digit parts after padding with "0000"; Mid is 1-based,
             ' so for pv = 1503 the text "00001503" gives tag_a = 15 and tag_c = 3.
-            tag_a = CInt(Mid(textwert, CInt(textwert.Length - 3), 2))
+            tag_a = CInt(Mid(textwert, textwert.Length - 3, 2))
             tag_c = CInt(Microsoft.VisualBasic.Right(textwert, 2))
 
             If Me.MinAdresse.BitAnzahl > 0 Then
                 textwert = "0000" & minwert.ToString
-                tag_min_a = CInt(Mid(textwert, CInt(textwert.Length - 3), 2))
+                tag_min_a = CInt(Mid(textwert, textwert.Length - 3, 2))
                 tag_min_c = CInt(Microsoft.VisualBasic.Right(textwert, 2))
                 ' The last two digits are compared first and the first two only break a tie, so
                 ' the last two digits rank higher; with min 1003, pv 0903 becomes 1003.
@@ -687,7 +687,7 @@ Public Class CDatum
             ' controller, so when both limits are broken the maximum wins.
             If Me.MaxAdresse.BitAnzahl > 0 Then
                 textwert = "0000" & maxwert.ToString
-                tag_max_a = CInt(Mid(textwert, CInt(textwert.Length - 3), 2))
+                tag_max_a = CInt(Mid(textwert, textwert.Length - 3, 2))
                 tag_max_c = CInt(Microsoft.VisualBasic.Right(textwert, 2))
                 If tag_c > tag_max_c Then
                     pv = maxwert

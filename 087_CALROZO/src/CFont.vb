@@ -144,7 +144,7 @@ Public Module CFont
             Else
                 ' This is the average character width of the whole text. A single character uses
                 ' its full width, so the division needs at least two characters.
-                w = CType(sizes.Width / Len(m_Text), Single)
+                w = sizes.Width / Len(m_Text)
             End If
             Select Case m_degRotate
                 Case 0, 180
@@ -206,7 +206,7 @@ Public Module CFont
                                 Case 1
                                     hoffset = CType(Breite / 2 - sizes.Width / 2, Single)
                                 Case 2
-                                    hoffset = CType(Breite - sizes.Width, Single)
+                                    hoffset = Breite - sizes.Width
                             End Select
                             ModAPIWrapper.TextOut(hDC, x + CType(hoffset, Int32), y + CType(woffset, Int32), New RECT1, txtarray(k), txtarray(k).Length)
                             ' Each line advances by the measured height plus one pixel. At 0
@@ -221,9 +221,9 @@ Public Module CFont
                                     ' alignment starts one text length below the top.
                                     hoffset = CType(Höhe - 2, Single)
                                 Case 1
-                                    hoffset = CType((Höhe - sizes.Width) / 2 + sizes.Width, Single)
+                                    hoffset = (Höhe - sizes.Width) / 2 + sizes.Width
                                 Case 2
-                                    hoffset = CType(sizes.Width + 2, Single)
+                                    hoffset = sizes.Width + 2
                             End Select
                             ModAPIWrapper.TextOut(hDC, x + CType(woffset, Int32), y + CType(hoffset, Int32), New RECT1, txtarray(k), txtarray(k).Length)
                             woffset += zheight + 1
@@ -233,7 +233,7 @@ Public Module CFont
                                 Case 1
                                     hoffset = CType(Breite / 2 - sizes.Width / 2, Single)
                                 Case 2
-                                    hoffset = CType(Breite - sizes.Width, Single)
+                                    hoffset = Breite - sizes.Width
                             End Select
                             ' Upside-down text runs right to left from its origin. So the start is
                             ' measured back from the right edge, and left alignment (hoffset 0)
@@ -245,9 +245,9 @@ Public Module CFont
                                 Case 0
                                     hoffset = CType(2, Single)
                                 Case 1
-                                    hoffset = CType((Höhe - sizes.Width) / 2, Single)
+                                    hoffset = (Höhe - sizes.Width) / 2
                                 Case 2
-                                    hoffset = CType(Höhe - sizes.Width - 2, Single)
+                                    hoffset = Höhe - sizes.Width - 2
                             End Select
                             ModAPIWrapper.TextOut(hDC, x - CType(woffset, Int32), y + CType(hoffset, Int32), New RECT1, txtarray(k), txtarray(k).Length)
                             woffset += zheight + 1
@@ -538,7 +538,7 @@ Public Module CFont
 
             Dim I As Integer
             For I = 0 To Math.Min(faceName.Length, LF_FACESIZE - 1) - 1
-                Marshal.WriteByte(faceNamePtr, I, CType(faceName(I), Byte))
+                Marshal.WriteByte(faceNamePtr, I, faceName(I))
             Next I
 
             ' Create the font.

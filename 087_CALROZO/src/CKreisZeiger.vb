@@ -222,7 +222,7 @@ Public Class CKreisZeiger
             ' If the bitmap cannot be created, m_bmpOff stays Nothing. Graphics.FromImage then
             ' throws, and the error frame is drawn.
             If m_bmpOff Is Nothing Then
-                m_bmpOff = New Bitmap(CInt(Me.Width), CInt(Me.Height), System.Drawing.Imaging.PixelFormat.Format32bppRgb)
+                m_bmpOff = New Bitmap(Me.Width, Me.Height, System.Drawing.Imaging.PixelFormat.Format32bppRgb)
             Else
                 If Not m_bmpOff.Width = Me.ClientSize.Width Or Not m_bmpOff.Height = Me.ClientSize.Height Then
                     m_bmpOff.Dispose()

@@ -607,7 +607,7 @@ Public Class CLinienDiagramm
                 If Me.HGAlsSymbol = False Then
                     ' Hintergrundfarbe is a GDI color with red in the low byte and blue in the
                     ' third byte. For example, &HE2EFF1 gives R = &HF1, G = &HEF and B = &HE2.
-                    gr.Clear(Color.FromArgb(CInt(Me.Hintergrundfarbe And &HFF), CInt(Me.Hintergrundfarbe \ &H100 And &HFF), CInt(Me.Hintergrundfarbe \ &H10000 And &HFF)))
+                    gr.Clear(Color.FromArgb(Me.Hintergrundfarbe And &HFF, Me.Hintergrundfarbe \ &H100 And &HFF, Me.Hintergrundfarbe \ &H10000 And &HFF))
                 Else
                     gr.DrawImage(m_hBGBitmapSymbol, 0, 0)
                 End If
@@ -633,7 +633,7 @@ Public Class CLinienDiagramm
                 End If
 
                 If bLayerVisible = True Then ' Layer ist im Layersteuerwort aktiv geschaltet
-                    Dim col As Color = Color.FromArgb(CInt(LD.VGFarbe And &HFF), CInt(LD.VGFarbe \ &H100 And &HFF), CInt(LD.VGFarbe \ &H10000 And &HFF))
+                    Dim col As Color = Color.FromArgb(LD.VGFarbe And &HFF, LD.VGFarbe \ &H100 And &HFF, LD.VGFarbe \ &H10000 And &HFF)
                     Dim pen As New Pen(col, LD.Linienbreite + 1)
                     ' With no count address and no values, a flat centre line is drawn in the
                     ' chart colour as a placeholder.
@@ -739,7 +739,7 @@ Public Class CLinienDiagramm
             ' and the error is reported once.
             Dim bmpOff As New Bitmap(Me.Width, Me.Height, Imaging.PixelFormat.Format32bppRgb)
             Dim off As Graphics = Graphics.FromImage(bmpOff)
-            off.Clear(Color.FromArgb(CInt(Me.Hintergrundfarbe And &HFF), CInt(Me.Hintergrundfarbe \ &H100 And &HFF), CInt(Me.Hintergrundfarbe \ &H10000 And &HFF)))
+            off.Clear(Color.FromArgb(Me.Hintergrundfarbe And &HFF, Me.Hintergrundfarbe \ &H100 And &HFF, Me.Hintergrundfarbe \ &H10000 And &HFF))
             If Me.Darstellung_3D = True Then
                 Dim penDark As New Pen(SystemColors.ControlDark)
                 Dim penLight As New Pen(SystemColors.ControlLight)

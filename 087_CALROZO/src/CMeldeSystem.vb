@@ -865,7 +865,7 @@ Partial Public Class CMeldeSystem
                         For xpv = 0 To CInt(BitAnzahl / 16 - 1)
                             Dim pvQuit As PVADR = m_pvQuitBits
                             pvQuit.PV += xpv
-                            Dim xGR2 As Integer = CInt(pvQuit.PV \ 256)
+                            Dim xGR2 As Integer = pvQuit.PV \ 256
                             If (xGR2 > 0) Then
                                 pvQuit.GR += xGR2
                                 pvQuit.PV = CType((pvQuit.PV Mod 256), Short)

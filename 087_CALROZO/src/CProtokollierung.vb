@@ -1126,7 +1126,7 @@ Public Class CProtokollierung
                                         Else
                                             DBZeile = New FirebirdSql.Data.FirebirdClient.FbCommand("SELECT RDB$FIELD_NAME FROM RDB$RELATION_FIELDS WHERE RDB$RELATION_NAME = @tabelle", connector)
                                             DBZeile.Parameters.Add(New FbParameter("@tabelle", conn.Table))
-                                            DBDataReader = CType(DBZeile.ExecuteReader, FirebirdSql.Data.FirebirdClient.FbDataReader)
+                                            DBDataReader = DBZeile.ExecuteReader
                                             existingFields = New List(Of String)
                                             While DBDataReader.Read()
                                                 If DBDataReader("RDB$FIELD_NAME") IsNot Nothing Then
@@ -1222,7 +1222,7 @@ Public Class CProtokollierung
                                         ' reused, because Parameters is not cleared between the
                                         ' two commands.
                                         DBZeile.CommandText = "SELECT [COLUMN_NAME] FROM INFORMATION_SCHEMA.COLUMNS WHERE [TABLE_NAME] = @tabelle"
-                                        DBDataReader = CType(DBZeile.ExecuteReader, SqlClient.SqlDataReader)
+                                        DBDataReader = DBZeile.ExecuteReader
                                         existingFields = New List(Of String)
                                         While DBDataReader.Read()
                                             If DBDataReader("COLUMN_NAME") IsNot Nothing Then
@@ -1318,7 +1318,7 @@ Public Class CProtokollierung
                                         DBZeile.ExecuteNonQuery()
 
                                         DBZeile.CommandText = "SHOW COLUMNS FROM " & es & conn.Table & ee
-                                        DBDataReader = CType(DBZeile.ExecuteReader, MySqlDataReader)
+                                        DBDataReader = DBZeile.ExecuteReader
                                         existingFields = New List(Of String)
                                         While DBDataReader.Read()
                                             If DBDataReader("Field") IsNot Nothing Then

@@ -597,7 +597,7 @@ Public Class CSchalter
                         ' On a transparent button, bitmaps with an alpha channel are not drawn
                         ' here.
                         If MyBase.Transparent = False OrElse [Global].BitmapHasAlpha(Grafik) = False Then
-                            gr.DrawImage(Grafik, New Rectangle(Left + iHalbeLinieDicke, Top + iHalbeLinieDicke, Width - CInt(2 * iHalbeLinieDicke), Height - CInt(2 * iHalbeLinieDicke)), _
+                            gr.DrawImage(Grafik, New Rectangle(Left + iHalbeLinieDicke, Top + iHalbeLinieDicke, Width - (2 * iHalbeLinieDicke), Height - (2 * iHalbeLinieDicke)), _
                                         0, 0, Grafik.Width, Grafik.Height, GraphicsUnit.Pixel, Att)
                         End If
                         Att.Dispose()
@@ -1250,7 +1250,7 @@ Public Class CSchalter
             End If
 
             'VDA-Änderung tangieren den Wert
-            bInvalidate = CBool((wert <> PVWert) Or (ltemp <> m_WertDarstellung) Or (maxwert <> m_MaxWert) Or (minwert <> m_MinWert) Or (wert <> PVWert))
+            bInvalidate = (wert <> PVWert) Or (ltemp <> m_WertDarstellung) Or (maxwert <> m_MaxWert) Or (minwert <> m_MinWert) Or (wert <> PVWert)
             'Erste Initialisierung | Änderung
             If Not m_bInitialized Or bInvalidate Then
 

@@ -451,7 +451,7 @@ Partial Public Class DBReportPro
 
 
                             For Each s As ht_ARRAY_Content_Structure In hs.Values
-                                Dim ar_content As ht_ARRAY_Content_Structure = CType(s, ht_ARRAY_Content_Structure)
+                                Dim ar_content As ht_ARRAY_Content_Structure = s
 
                                 Dim GR As Integer = ar_content.GR
                                 Dim PV As Integer = ar_content.PV

@@ -598,9 +598,9 @@ Partial Public Class DBReportPro
         Dim filename As String = pr_filename      'Process-Wide variable
         Dim maxValuesToRead As Integer
         If pr_maxValuesVisible > 0 Then
-            maxValuesToRead = CType(pr_maxValuesVisible, Integer)
+            maxValuesToRead = pr_maxValuesVisible
         Else
-            maxValuesToRead = CType(pr_canvas.Width, Integer)
+            maxValuesToRead = pr_canvas.Width
         End If
 
         ' Without a controller address for a limit, the limit starts at the opposite extreme,

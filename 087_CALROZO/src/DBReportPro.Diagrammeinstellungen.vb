@@ -780,7 +780,7 @@ Partial Public Class DBReportPro
                     If pr_crosshairIndex >= pr_values(lineNo).Count Then
                         pr_crosshairIndex = pr_values(lineNo).Count - 1
                     End If
-                    value = CSng(pr_values(lineNo)(pr_crosshairIndex))
+                    value = pr_values(lineNo)(pr_crosshairIndex)
                 End If
             End If
         Catch ex As Exception

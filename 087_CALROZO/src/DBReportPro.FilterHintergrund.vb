@@ -362,8 +362,8 @@ Partial Public Class DBReportPro
                                 ' Pixel rows are measured down from the top, so a higher limit
                                 ' gives a smaller row. Example: values 0..100, Height 200,
                                 ' maxGrenz 80, minGrenz 20 gives pmax 40 and pmin 160.
-                                Dim pmax As Integer = CInt(CSng((pr_maxValue - pr_maxGrenz) / valueRange * Me.Height))
-                                Dim pmin As Integer = CInt(CSng((pr_maxValue - pr_minGrenz) / valueRange * Me.Height))
+                                Dim pmax As Integer = CInt((pr_maxValue - pr_maxGrenz) / valueRange * Me.Height)
+                                Dim pmin As Integer = CInt((pr_maxValue - pr_minGrenz) / valueRange * Me.Height)
 
                                 ' Equal limits would make both bands meet on one row; moving
                                 ' pmax up by one keeps a separate pixel for each band.
@@ -439,8 +439,8 @@ Partial Public Class DBReportPro
                                 ' Columns are mirrored against Width, so larger values lie
                                 ' further right. Example: values 0..100, Width 300, maxGrenz
                                 ' 80, minGrenz 20 gives pmax 240 and pmin 60.
-                                Dim pmax As Integer = Me.Width - CInt(CSng((pr_maxValue - pr_maxGrenz) / valueRange * Me.Width))
-                                Dim pmin As Integer = Me.Width - CInt(CSng((pr_maxValue - pr_minGrenz) / valueRange * Me.Width))
+                                Dim pmax As Integer = Me.Width - CInt((pr_maxValue - pr_maxGrenz) / valueRange * Me.Width)
+                                Dim pmin As Integer = Me.Width - CInt((pr_maxValue - pr_minGrenz) / valueRange * Me.Width)
 
                                 ' Same as the horizontal case, but pmin is moved left by one
                                 ' so the two columns stay apart.

@@ -266,9 +266,9 @@ Public Module [Global]
         G = Col.G
         B = Col.B
         f = CSng(Brightness / 100.0#)
-        R = CInt(CSng(R * f))
-        G = CInt(CSng(G * f))
-        B = CInt(CSng(B * f))
+        R = CInt(R * f)
+        G = CInt(G * f)
+        B = CInt(B * f)
         ' clamp values into 0..255 range
         If (R > 255) Then R = 255
         If (G > 255) Then G = 255
@@ -2895,7 +2895,7 @@ Public Module [Global]
         'Return-Wert auf Überlauf prüfen!
         Try
             If BitOffset > 15 Then Return 0
-            Dim myValue As Byte() = BitConverter.GetBytes(CInt(iValue Or CInt(2 ^ BitOffset)))
+            Dim myValue As Byte() = BitConverter.GetBytes(iValue Or CInt(2 ^ BitOffset))
             Return BitConverter.ToInt16(myValue, 0)
         Catch ex As Exception
         End Try
@@ -3589,7 +3589,7 @@ Public Module [Global]
             End If
             lMant = Int(siGleitp * 2 ^ (23 - iExp)) And &H7FFFFF
             ' For 1.0 this is 127 * &H800000 = &H3F800000 with mantissa 0.
-            loFestpDW = "&H" & Hex(CInt((&H80000000 * iSign) + (&H800000 * (iExp + 127)) + lMant))
+            loFestpDW = "&H" & Hex((&H80000000 * iSign) + (&H800000 * (iExp + 127)) + lMant)
         End If
     End Sub
 

@@ -532,7 +532,7 @@ Partial Public Class LogView
                         ' and two-digit year with the extension .VLO. Days without a file are
                         ' skipped.
                         Do While dStart <= dEnd
-                            sRow = Path.Combine(Projekt.LOG_Kat, CStr(dStart.ToString("dd_MM_yy")) & ".VLO")
+                            sRow = Path.Combine(Projekt.LOG_Kat, dStart.ToString("dd_MM_yy") & ".VLO")
 
                             If File.Exists(sRow) Then
                                 ' A read error ends only this day's file. Rows already added from
@@ -573,7 +573,7 @@ Partial Public Class LogView
                                                 If _startDate = _endDate Then
                                                     arrData(0) = splitValue(1)
                                                 Else
-                                                    arrData(0) = CStr(dStart.ToShortDateString() & " " & splitValue(1))
+                                                    arrData(0) = dStart.ToShortDateString() & " " & splitValue(1)
                                                 End If
 
                                                 arrData(1) = splitValue(2) 'Log Type
@@ -795,7 +795,7 @@ Partial Public Class LogView
                             _dtTemp.BeginLoadData()
 
                             Do While dStart <= dEnd
-                                sRow = Path.Combine(Projekt.Meldeordner, CStr(dStart.ToString("dd_MM_yy")) & ".MEL")
+                                sRow = Path.Combine(Projekt.Meldeordner, dStart.ToString("dd_MM_yy") & ".MEL")
                                 'Filter?
                                 If File.Exists(sRow) Then
                                     txt = Nothing

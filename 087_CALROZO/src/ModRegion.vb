@@ -17,10 +17,10 @@ Friend Module ModRegion
             Me.y = y
             ' GradientFill takes 16-bit colour channels, so the 8-bit value moves into the high
             ' byte. Example: 100 becomes 25600.
-            Me.Red = CShort(red << 8)
-            Me.Green = CShort(green << 8)
-            Me.Blue = CShort(blue << 8)
-            Me.Alpha = CShort(alpha << 8)
+            Me.Red = red << 8
+            Me.Green = green << 8
+            Me.Blue = blue << 8
+            Me.Alpha = alpha << 8
         End Sub
     End Structure
 
@@ -1051,9 +1051,9 @@ Friend Module ModRegion
         gruen(0) = C2.G
         blau(0) = C2.B
 
-        rot(3) = CInt(rot(0) - rot(1))
-        gruen(3) = CInt(gruen(0) - gruen(1))
-        blau(3) = CInt(blau(0) - blau(1))
+        rot(3) = rot(0) - rot(1)
+        gruen(3) = gruen(0) - gruen(1)
+        blau(3) = blau(0) - blau(1)
 
         ' Richtung 0 or 2 runs top to bottom and 1 or 3 runs left to right. Any other value draws
         ' nothing.

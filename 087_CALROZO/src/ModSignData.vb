@@ -37,7 +37,7 @@ Module ModSignData
             If (i > reverse.Length) Then
                 i = 1
             End If
-            b(j) = CByte(b(j) Xor ca(i - 1))
+            b(j) = b(j) Xor ca(i - 1)
         Next
     End Sub
 

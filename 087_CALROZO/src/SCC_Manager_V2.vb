@@ -94,23 +94,23 @@ Public Class DRANETRA_TYPE_SNMP
 
             m_AuftragNR = AuftragNR
 
-            gAuftrag.Station = CType(iVKKDat(22), Short)
+            gAuftrag.Station = iVKKDat(22)
 
-            gAuftrag.GR = CType(iVKKDat(13), Short)
-            gAuftrag.PV = CType(iVKKDat(14), Short)
-            gAuftrag.VarTyp = CType(iVKKDat(15), Short)
+            gAuftrag.GR = iVKKDat(13)
+            gAuftrag.PV = iVKKDat(14)
+            gAuftrag.VarTyp = iVKKDat(15)
 
-            gAuftrag.Datenbereich = CType(iVKKDat(23), Short)
-            gAuftrag.Offset = CType(iVKKDat(24), Short)
-            gAuftrag.Anzahl = CType(iVKKDat(25), Short)
+            gAuftrag.Datenbereich = iVKKDat(23)
+            gAuftrag.Offset = iVKKDat(24)
+            gAuftrag.Anzahl = iVKKDat(25)
 
             gAuftrag.ServerName = Trim(sServerName)
             gAuftrag.TopicName = sTopicName
             gAuftrag.GlobalName = sGlobalName.Trim
 
-            gAuftrag.AuffrischModus = CType(iVKKDat(26), Short)
-            gAuftrag.Intervall = CType(iVKKDat(27), Short)
-            gAuftrag.Auftragstyp = CType(iVKKDat(1), Short)
+            gAuftrag.AuffrischModus = iVKKDat(26)
+            gAuftrag.Intervall = iVKKDat(27)
+            gAuftrag.Auftragstyp = iVKKDat(1)
 
             ' A value of 2 in word 29 turns on the global DebugMode but not SNMP_DebugMode,
             ' which needs exactly 1.
@@ -169,7 +169,7 @@ Public Class DRANETRA_TYPE_SNMP
                                     Dim sLeft, sRight As String
                                     Dim actSUBVal As Short
                                     sLeft = Microsoft.VisualBasic.Left(gAuftrag.ServerName, tmpCI)
-                                    sRight = CType((Microsoft.VisualBasic.Right(gAuftrag.ServerName, Len(gAuftrag.ServerName) - tmpCI)), String)
+                                    sRight = Microsoft.VisualBasic.Right(gAuftrag.ServerName, Len(gAuftrag.ServerName) - tmpCI)
                                     actSUBVal = CShort(CInt(sRight))
                                     GETSET_Security(CInt(gAuftrag.Station)).Adresse = sLeft & (actSUBVal + gAuftrag.Station).ToString
                                 Else
@@ -206,7 +206,7 @@ Public Class DRANETRA_TYPE_SNMP
 
                         Case VKenum.VkVariablenTypen.VKDWORD
                             Dim Value As Integer
-                            Call Int16ToInt32(Value, CShort(MyArray(30)), CShort(MyArray(31)))
+                            Call Int16ToInt32(Value, MyArray(30), MyArray(31))
 
                             newVar = Value.ToString()
 

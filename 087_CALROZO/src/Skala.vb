@@ -723,8 +723,8 @@ Partial Public Class Skala
                                     ' 100, Height 200, upper limit 80 and lower limit 20 give y1 =
                                     ' 40 and y2 = 160, so pr_col2 fills rows 0 to 40, pr_col1
                                     ' fills rows 160 to 200, and the back colour lies between.
-                                    y1 = CInt(CSng(pr_maxValue - pr_maxGrenz) / length * Me.Height)
-                                    y2 = CInt(CSng(pr_maxValue - pr_minGrenz) / length * Me.Height)
+                                    y1 = CInt((pr_maxValue - pr_maxGrenz) / length * Me.Height)
+                                    y2 = CInt((pr_maxValue - pr_minGrenz) / length * Me.Height)
                                     ' With equal limits the upper zone ends one row above the
                                     ' lower zone's first row, so the two fills do not overlap and
                                     ' no middle band is drawn.
@@ -780,8 +780,8 @@ Partial Public Class Skala
                                     ' 0 to 100, lower limit 20 and upper limit 80 give x2 = 40 and
                                     ' x1 = 160; pr_col1 fills left of x2 and pr_col2 fills from x1
                                     ' to the right edge.
-                                    x1 = Me.Width - CInt(CSng(pr_maxValue - pr_maxGrenz) / length * Me.Width)
-                                    x2 = Me.Width - CInt(CSng(pr_maxValue - pr_minGrenz) / length * Me.Width)
+                                    x1 = Me.Width - CInt((pr_maxValue - pr_maxGrenz) / length * Me.Width)
+                                    x2 = Me.Width - CInt((pr_maxValue - pr_minGrenz) / length * Me.Width)
                                     ' With equal limits the lower zone is shortened by one column,
                                     ' so it ends before the upper zone starts.
                                     If x1 = x2 Then x2 -= 1
@@ -1927,10 +1927,10 @@ Partial Public Class Skala
             ' maximum of 1000 into 100.
             If NebenAdressenBerechnung Then
                 If Not Me.Faktor = 0 And Not Me.Faktor = 1 Then
-                    tMinValue = CSng(tMinValue * Me.Faktor)
-                    tMaxValue = CSng(tMaxValue * Me.Faktor)
-                    tMinGrenze = CSng(tMinGrenze * Me.Faktor)
-                    tMaxGrenze = CSng(tMaxGrenze * Me.Faktor)
+                    tMinValue = tMinValue * Me.Faktor
+                    tMaxValue = tMaxValue * Me.Faktor
+                    tMinGrenze = tMinGrenze * Me.Faktor
+                    tMaxGrenze = tMaxGrenze * Me.Faktor
                 End If
             End If
             ' These comparisons run before the stored values are overwritten below. The flags stay
@@ -1946,7 +1946,7 @@ Partial Public Class Skala
                 ' The live value gets Faktor and Offset unless they are 1 and 0. Example: raw 500,
                 ' Faktor 0.1 and Offset -10 give 40.
                 If Not (Me.Faktor = 1 AndAlso Me.Offset = 0) Then
-                    currentValue = CSng(currentValue * Me.Faktor) + Me.Offset
+                    currentValue = (currentValue * Me.Faktor) + Me.Offset
                 End If
                 ' Without a minimum address the range falls back to the full span of the variable:
                 ' -32768 for up to 16 bits, half of Single.MinValue for floats, 0 in hex display,

@@ -680,7 +680,7 @@ Public Class Systemfeld
                                 ' displayed number, so 42 gives MSG0042. The extensions pdf, htm,
                                 ' html and txt are tried in that order, and the first one present
                                 ' is shown.
-                                pdfFile = System.IO.Path.Combine(m_ProjectFolder, "MSG" & CStr(Format(_nr, "0000")))
+                                pdfFile = System.IO.Path.Combine(m_ProjectFolder, "MSG" & Format(_nr, "0000"))
                                 If File.Exists(pdfFile & ".pdf") Then
                                     ShowPDFFile(pdfFile & ".pdf")
                                 ElseIf File.Exists(pdfFile & ".htm") Then
@@ -2037,7 +2037,7 @@ Public Class Systemfeld
                 whereIsMyMeldung = CInt(row("bit"))
 
                 ' set _pdfFile   
-                InfoPdfFilePath = System.IO.Path.Combine(m_ProjectFolder, "MSG" & CStr(Format(whereIsMyMeldung + 1, "0000")))
+                InfoPdfFilePath = System.IO.Path.Combine(m_ProjectFolder, "MSG" & Format(whereIsMyMeldung + 1, "0000"))
 
                 If File.Exists(InfoPdfFilePath & ".pdf") OrElse _
                    File.Exists(InfoPdfFilePath & ".htm") OrElse _
@@ -2247,7 +2247,7 @@ Public Class Systemfeld
 
                 ' There is one file per picture and field, for example "AlarmsConfig_3_7.txt". It
                 ' holds lines such as "C0:120" and an optional "Filter:" line.
-                dat = System.IO.Path.Combine(m_ProjectFolder, "AlarmsConfig_" & CStr(Bildnummer.ToString) & "_" & CStr(Feldnummer.ToString) & ".txt")
+                dat = System.IO.Path.Combine(m_ProjectFolder, "AlarmsConfig_" & Bildnummer.ToString & "_" & Feldnummer.ToString & ".txt")
                 writer = New StreamWriter(dat, False)
                 With writer
                     .WriteLine("C0:" & _listView.Columns(0).Width.ToString)
@@ -2286,7 +2286,7 @@ Public Class Systemfeld
                 If _listView.Columns.Count < 4 Then Exit Sub
 
                 ' Erzeuge ein Filenamen und lade infos von disk  
-                dat = System.IO.Path.Combine(m_ProjectFolder, "AlarmsConfig_" & CStr(Bildnummer.ToString) & "_" & CStr(Feldnummer.ToString) & ".txt")
+                dat = System.IO.Path.Combine(m_ProjectFolder, "AlarmsConfig_" & Bildnummer.ToString & "_" & Feldnummer.ToString & ".txt")
 
                 ' Falls vorhanden, laden
                 If File.Exists(dat) Then

@@ -256,7 +256,7 @@ Public Class WebSocketConnection
                             dataIndex = 0
 
                             For i As Integer = maskIndex To maskIndex + length - 1
-                                dataBuffer(dataIndex) = CByte(_dataBuffer(i) Xor maskBuffer((dataIndex Mod 4)))
+                                dataBuffer(dataIndex) = _dataBuffer(i) Xor maskBuffer((dataIndex Mod 4))
                                 dataIndex += 1
                             Next i
 
@@ -690,7 +690,7 @@ Public Class WebSocketConnection
                                                         pvAdr.BitAnzahl = CType(bitAnzahl, Int16)
 
                                                         If WhiteList.GetRights_WEB(Me.IPADDRESS, GR) = "W" Then
-                                                            SetPVValue(pvAdr, CStr(pvValue(1)), arrayoffset, CType(displayType, AnzeigeTyp))
+                                                            SetPVValue(pvAdr, pvValue(1), arrayoffset, CType(displayType, AnzeigeTyp))
                                                         Else
                                                             DebugMeldung("WEBREMOTE Write NO RIGHTS " & Me.IPADDRESS, 2)
                                                             Return
@@ -935,7 +935,7 @@ Public Class WebSocketConnection
                         toggleValue = BitConverter.ToInt16(bytes, 0)
 
                         If isarray Then
-                            cScriptVdf.WriteArrayItem(pv.GR, pv.PV, arrayOffset, CType(toggleValue, Int16))
+                            cScriptVdf.WriteArrayItem(pv.GR, pv.PV, arrayOffset, toggleValue)
                         Else
                             SchreibePV16(toggleValue, pvadr, -1)
                         End If
@@ -1467,7 +1467,7 @@ Public Class WebSocketConnection
                                                 If q * 2 < dim_ Then
                                                     Dim word16 As Int16 = CType([Global].ReadArrayItem(gr, pv, arrayoffset + q * 2), Int16)
                                                     Dim highWord16 As Int16 = CType([Global].ReadArrayItem(gr, pv, arrayoffset + 1 + q * 2), Int16)
-                                                    value = CType([Global].Int16ToSingle(word16, highWord16), Single)
+                                                    value = [Global].Int16ToSingle(word16, highWord16)
                                                     stb.Append(value.ToString)
                                                     If q < anzahl - 1 Then stb.Append("#")
                                                 End If

@@ -703,7 +703,7 @@ Public Class CAnalogbalken
                                 Rect.X = EingabeX - 5
                                 Rect.Width = 10
                                 Rect.Y = posCor
-                                Rect.Height = CInt(Height - 2 * posCor - 1)
+                                Rect.Height = Height - 2 * posCor - 1
                                 g.FillRectangle(Brushes.LightGray, Rect)
 
                                 For i As Integer = -3 To 3 Step 3
@@ -722,7 +722,7 @@ Public Class CAnalogbalken
 
                             Case 1, 3 'unten/oben
                                 Rect.X = posCor
-                                Rect.Width = CInt(Width - 2 * posCor - 1)
+                                Rect.Width = Width - 2 * posCor - 1
                                 Rect.Y = EingabeY - 5
                                 Rect.Height = 10
                                 g.FillRectangle(Brushes.LightGray, Rect)
@@ -749,7 +749,7 @@ Public Class CAnalogbalken
                         Select Case m_iWinkel
                             Case 0, 2
                                 Rect.Y = posCor
-                                Rect.Height = CInt(Height - 2 * posCor - 1)
+                                Rect.Height = Height - 2 * posCor - 1
 
                                 Rect.X = EingabeX
                                 Rect.Width = 1
@@ -776,7 +776,7 @@ Public Class CAnalogbalken
                                 g.DrawPolygon(Pens.DarkGray, p)
                             Case 1, 3 'unten/oben
                                 Rect.X = posCor
-                                Rect.Width = CInt(Width - 2 * posCor - 1)
+                                Rect.Width = Width - 2 * posCor - 1
 
 
                                 Rect.Y = EingabeY

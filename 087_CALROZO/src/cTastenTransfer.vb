@@ -483,7 +483,7 @@ Partial Public Class cTastenTransfer
                         Case True
                             imgAttrNormal = New System.Drawing.Imaging.ImageAttributes()
                             objBmp = CType(Symbole(iIndex), System.Drawing.Bitmap)
-                            gr.DrawImage(objBmp, New Rectangle(CInt(iPosTranslate), CInt(iPosTranslate), Width - 2 * iPosTranslate, Me.Height - 2 * iPosTranslate),
+                            gr.DrawImage(objBmp, New Rectangle(iPosTranslate, iPosTranslate, Width - 2 * iPosTranslate, Me.Height - 2 * iPosTranslate),
                             0, 0, objBmp.Width, objBmp.Height, GraphicsUnit.Pixel, imgAttrNormal)
                             imgAttrNormal.Dispose()
                             objBmp = Nothing

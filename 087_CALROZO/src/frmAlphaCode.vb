@@ -1392,15 +1392,15 @@ Public Class frmAlphaCode
                 ' and OK across rows 3 and 4. These places match the labels. In landscape, row
                 ' 1 and column 10 give index 1 * 11 + 10 = 21, which is CLR.
                 g.DrawImage(bmpTasteCLR, (buttonsPerRow - 1) * TasteHeight, TasteHeight)
-                g.DrawImage(bmpTasteOK, (buttonsPerRow - 1) * TasteHeight, CInt(3 * TasteHeight))
+                g.DrawImage(bmpTasteOK, (buttonsPerRow - 1) * TasteHeight, 3 * TasteHeight)
                 If HochKant Then
 
                 Else
                     ' Only landscape gives the toggle key a coloured background, in row 4 and
                     ' the second-to-last column (index 53).
-                    g.DrawImage(bmpTasteUmschalt, (buttonsPerRow - 2) * TasteHeight, CInt(4 * TasteHeight))
+                    g.DrawImage(bmpTasteUmschalt, (buttonsPerRow - 2) * TasteHeight, 4 * TasteHeight)
                 End If
-                g.DrawImage(bmpTasteEsc, (buttonsPerRow - 1) * TasteHeight, CInt(2 * TasteHeight))
+                g.DrawImage(bmpTasteEsc, (buttonsPerRow - 1) * TasteHeight, 2 * TasteHeight)
 
                 fontBig = New Font(FontFamily.GenericSansSerif, 12.0F * myFactor, FontStyle.Regular)
                 fontSmall = New Font(FontFamily.GenericSansSerif, 8.0F * myFactor, FontStyle.Regular)

@@ -25,49 +25,49 @@ Public Class frmColorPicker
 		' The designer paints every panel Firebrick, so these assignments are what the user
 		' actually sees. Each one must match the RGB triple in that panel's click handler.
 		With Panel1
-			.BackColor = System.Drawing.Color.FromArgb(CType(0, Integer), CType(255, Integer), CType(0, Integer))
+			.BackColor = System.Drawing.Color.FromArgb(0, 255, 0)
 		End With
 		With Panel2
-			.BackColor = Color.FromArgb(CType(255, Integer), CType(0, Integer), CType(0, Integer))
+			.BackColor = Color.FromArgb(255, 0, 0)
 		End With
 		With Panel3
-			.BackColor = Color.FromArgb(CType(0, Integer), CType(0, Integer), CType(255, Integer))
+			.BackColor = Color.FromArgb(0, 0, 255)
 		End With
 		With Panel4
-			.BackColor = Color.FromArgb(CType(150, Integer), CType(0, Integer), CType(0, Integer))
+			.BackColor = Color.FromArgb(150, 0, 0)
 		End With
 		With Panel5
-			.BackColor = Color.FromArgb(CType(150, Integer), CType(150, Integer), CType(0, Integer))
+			.BackColor = Color.FromArgb(150, 150, 0)
 		End With
 		With Panel6
-			.BackColor = Color.FromArgb(CType(150, Integer), CType(150, Integer), CType(150, Integer))
+			.BackColor = Color.FromArgb(150, 150, 150)
 		End With
 		With Panel7
-			.BackColor = Color.FromArgb(CType(0, Integer), CType(150, Integer), CType(150, Integer))
+			.BackColor = Color.FromArgb(0, 150, 150)
 		End With
 		With Panel8
-			.BackColor = Color.FromArgb(CType(0, Integer), CType(0, Integer), CType(150, Integer))
+			.BackColor = Color.FromArgb(0, 0, 150)
 		End With
 		With Panel9
-			.BackColor = Color.FromArgb(CType(100, Integer), CType(100, Integer), CType(100, Integer))
+			.BackColor = Color.FromArgb(100, 100, 100)
 		End With
 		With Panel10
-			.BackColor = Color.FromArgb(CType(0, Integer), CType(0, Integer), CType(0, Integer))
+			.BackColor = Color.FromArgb(0, 0, 0)
 		End With
 		With Panel11
-			.BackColor = Color.FromArgb(CType(255, Integer), CType(255, Integer), CType(0, Integer))
+			.BackColor = Color.FromArgb(255, 255, 0)
 		End With
 		With Panel12
-			.BackColor = Color.FromArgb(CType(255, Integer), CType(128, Integer), CType(0, Integer))
+			.BackColor = Color.FromArgb(255, 128, 0)
 		End With
 		With Panel13
-			.BackColor = Color.FromArgb(CType(111, Integer), CType(222, Integer), CType(111, Integer))
+			.BackColor = Color.FromArgb(111, 222, 111)
 		End With
 		With Panel14
-			.BackColor = Color.FromArgb(CType(222, Integer), CType(111, Integer), CType(222, Integer))
+			.BackColor = Color.FromArgb(222, 111, 222)
 		End With
 		With Panel15
-			.BackColor = Color.FromArgb(CType(150, Integer), CType(100, Integer), CType(50, Integer))
+			.BackColor = Color.FromArgb(150, 100, 50)
 		End With
 
 		' This runs last in Load, after the swatches are coloured, and keeps the palette above

@@ -335,7 +335,7 @@ Public Class frmDateiAuswahl
                 Exit Sub
             Case Else
 
-                KeyAscii = CInt(Asc(e.KeyChar))
+                KeyAscii = Asc(e.KeyChar)
                 ' Control characters are not added to the search text. A space typed in the
                 ' list joins the search, while the form-level handler treats a space as OK.
                 If KeyAscii > 29 Then

@@ -277,7 +277,7 @@ Public Class frmMeldungsliste
                                 If Myresult.Length > 0 Then
                                     BildIndex = CInt(Myresult(0))
                                     For i = 1 To Myresult.Length - 1
-                                        BildParam = CStr(Myresult(i))
+                                        BildParam = Myresult(i)
                                         If Strings.Left(BildParam, 3) = Tag & "GR" Then
                                             toten = CInt(Strings.Right(BildParam, BildParam.Length - 3))
                                         End If
@@ -471,13 +471,13 @@ Public Class frmMeldungsliste
                     NewText = CStr(drv("Eintrag"))
                     ' For temp rows, the shown text comes from the Eintrag column. GetMeldetext is
                     ' called only to fill Meldung, which decides the picture-link mark.
-                    GetMeldetext(CInt(BitIndex), 0, True, Meldung)
+                    GetMeldetext(BitIndex, 0, True, Meldung)
                 Else
                     If GlbMeldesystemHashmode Then
-                        NewText = GetMeldetext(CInt(BitIndex), 0, True, Meldung)
+                        NewText = GetMeldetext(BitIndex, 0, True, Meldung)
                     Else
 
-                        NewText = GetMeldetext((CInt(BitIndex) * 3) + Projekt.AktuelleSprache, 0, True, Meldung)
+                        NewText = GetMeldetext((BitIndex * 3) + Projekt.AktuelleSprache, 0, True, Meldung)
                     End If
                 End If
                 If Meldung.Length > 0 Then

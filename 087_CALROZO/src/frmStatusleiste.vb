@@ -472,7 +472,7 @@ Public Class frmStatusleiste
             If Me.Visible Then                  'Statusleiste das aktive Fenster
                 Dim tim As Date
                 tim = TimeOfDay
-                lblDatumUhrzeit.Text = Date.Today.ToShortDateString() & " " & CStr(tim.ToShortTimeString())
+                lblDatumUhrzeit.Text = Date.Today.ToShortDateString() & " " & tim.ToShortTimeString()
                 If (Me.lblUserName.Text <> BenutzerVerwaltung.Akt_Benutzer.Benutzername) Then
                     Me.lblUserName.Text = BenutzerVerwaltung.Akt_Benutzer.Benutzername
                 End If

@@ -169,7 +169,7 @@ Module LORBEVEXHandling
         If LORBEVEXResult.Count > 0 Then
             SyncLock LORBEVEXResult
                 For Each obj As structNachricht In LORBEVEXResult
-                    Rec = CType(obj, structNachricht)
+                    Rec = obj
                     If Rec.NR = number Then
                         Return Rec.Status 'Function Result
                     End If
