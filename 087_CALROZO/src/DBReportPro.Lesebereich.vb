@@ -16,7 +16,7 @@ Partial Public Class DBReportPro
         If (pr_DBConnection Is Nothing) Then
             Exit Function
         Else
-            Dim isTotalCountValid As Integer = 0
+            Dim totalCount As Integer = 0
             Select Case pr_DBConnection.DBMS
                 Case DBMS.Firebird
                     Dim sConx As String = Nothing
@@ -45,18 +45,18 @@ Partial Public Class DBReportPro
                             sqlStr = sqlStr & _dateTimeField
                             sqlStr = sqlStr & """ <= '" & _filterEndDate.ToString("yyyy-MM-dd HH:mm:ss") & "'"
                             fbReadComm = New FirebirdSql.Data.FirebirdClient.FbCommand(sqlStr, fbReadCon)
-                            isTotalCountValid = CInt(fbReadComm.ExecuteScalar())
+                            totalCount = CInt(fbReadComm.ExecuteScalar())
                             If ((maxCount > 0) AndAlso (maxCount <= pr_canvas.Width)) Then
-                                If (maxCount < isTotalCountValid) Then
-                                    GetBlockSizeSQL = CInt(System.Math.Ceiling(CDbl(isTotalCountValid) / CDbl(maxCount)))
+                                If (maxCount < totalCount) Then
+                                    GetBlockSizeSQL = CInt(System.Math.Ceiling(CDbl(totalCount) / CDbl(maxCount)))
                                 Else
                                     GetBlockSizeSQL = 1
                                 End If
                             Else
-                                If (isTotalCountValid <= pr_canvas.Width) Then
+                                If (totalCount <= pr_canvas.Width) Then
                                     GetBlockSizeSQL = 1
                                 Else
-                                    GetBlockSizeSQL = CInt(System.Math.Ceiling(CDbl(isTotalCountValid) / CDbl(pr_canvas.Width)))
+                                    GetBlockSizeSQL = CInt(System.Math.Ceiling(CDbl(totalCount) / CDbl(pr_canvas.Width)))
                                 End If
                             End If
                         Else
@@ -66,14 +66,14 @@ Partial Public Class DBReportPro
                             ' startIndex 1000, maxCount 2000 and width 400 give 2000 / 400 = 5. A
                             ' count of 0 gives 0, and any positive count up to the width gives 1.
                             fbReadComm = New FirebirdSql.Data.FirebirdClient.FbCommand("SELECT COUNT(*) FROM """ & pr_DBConnection.Table & """", fbReadCon)
-                            isTotalCountValid = CInt(fbReadComm.ExecuteScalar())
-                            If (startIndex > 0) AndAlso (isTotalCountValid > startIndex) Then
-                                isTotalCountValid = (isTotalCountValid - startIndex)
+                            totalCount = CInt(fbReadComm.ExecuteScalar())
+                            If (startIndex > 0) AndAlso (totalCount > startIndex) Then
+                                totalCount = (totalCount - startIndex)
                             End If
-                            If (isTotalCountValid > maxCount) Then
-                                isTotalCountValid = maxCount
+                            If (totalCount > maxCount) Then
+                                totalCount = maxCount
                             End If
-                            GetBlockSizeSQL = CInt(System.Math.Ceiling(CDbl(isTotalCountValid) / CDbl(pr_canvas.Width)))
+                            GetBlockSizeSQL = CInt(System.Math.Ceiling(CDbl(totalCount) / CDbl(pr_canvas.Width)))
                         End If
                     Catch tae As System.Threading.ThreadAbortException
                     Catch ex As System.Exception
@@ -113,18 +113,18 @@ Partial Public Class DBReportPro
                                 sqlStr = sqlStr & " AND " & pr_DBConnection.Where_Clause
                             End If
                             sqlReadComm = New System.Data.SqlClient.SqlCommand(sqlStr, sqlConx)
-                            isTotalCountValid = CInt(sqlReadComm.ExecuteScalar())
+                            totalCount = CInt(sqlReadComm.ExecuteScalar())
                             If ((maxCount > 0) AndAlso (maxCount <= pr_canvas.Width)) Then
-                                If (maxCount < isTotalCountValid) Then
-                                    GetBlockSizeSQL = CInt(System.Math.Ceiling(CDbl(isTotalCountValid) / CDbl(maxCount)))
+                                If (maxCount < totalCount) Then
+                                    GetBlockSizeSQL = CInt(System.Math.Ceiling(CDbl(totalCount) / CDbl(maxCount)))
                                 Else
                                     GetBlockSizeSQL = 1
                                 End If
                             Else
-                                If (isTotalCountValid <= pr_canvas.Width) Then
+                                If (totalCount <= pr_canvas.Width) Then
                                     GetBlockSizeSQL = 1
                                 Else
-                                    GetBlockSizeSQL = CInt(System.Math.Ceiling(CDbl(isTotalCountValid) / CDbl(pr_canvas.Width)))
+                                    GetBlockSizeSQL = CInt(System.Math.Ceiling(CDbl(totalCount) / CDbl(pr_canvas.Width)))
                                 End If
                             End If
                         Else
@@ -142,18 +142,18 @@ Partial Public Class DBReportPro
                                 End If
                             End If
                             sqlReadComm = New System.Data.SqlClient.SqlCommand(sqlStr, sqlConx)
-                            isTotalCountValid = CInt(sqlReadComm.ExecuteScalar())
+                            totalCount = CInt(sqlReadComm.ExecuteScalar())
                             ' Here startIndex is subtracted only when the count exceeds it;
                             ' otherwise the full count is kept.
                             If (startIndex > 0) Then
-                                If (isTotalCountValid > startIndex) Then
-                                    isTotalCountValid = isTotalCountValid - startIndex
+                                If (totalCount > startIndex) Then
+                                    totalCount = totalCount - startIndex
                                 End If
                             End If
-                            If (isTotalCountValid > maxCount) Then
-                                isTotalCountValid = maxCount
+                            If (totalCount > maxCount) Then
+                                totalCount = maxCount
                             End If
-                            GetBlockSizeSQL = CInt(System.Math.Ceiling(CDbl(isTotalCountValid) / CDbl(pr_canvas.Width)))
+                            GetBlockSizeSQL = CInt(System.Math.Ceiling(CDbl(totalCount) / CDbl(pr_canvas.Width)))
                         End If
                     Catch tae As System.Threading.ThreadAbortException
                     Catch ex As System.Data.SqlClient.SqlException
@@ -192,31 +192,31 @@ Partial Public Class DBReportPro
                             sqlStr = sqlStr & "` >= '" & _filterStartDate.ToString("yyyy-MM-ddTHH:mm:ss") & "' AND `" & _dateTimeField
                             sqlStr = sqlStr & "` <= '" & _filterEndDate.ToString("yyyy-MM-ddTHH:mm:ss") & "'"
                             myReadComm = New MySql.Data.MySqlClient.MySqlCommand(sqlStr, myReadCon)
-                            isTotalCountValid = CInt(myReadComm.ExecuteScalar())
+                            totalCount = CInt(myReadComm.ExecuteScalar())
                             If ((maxCount > 0) AndAlso (maxCount <= pr_canvas.Width)) Then
-                                If (maxCount < isTotalCountValid) Then
-                                    GetBlockSizeSQL = CInt(System.Math.Ceiling(CDbl(isTotalCountValid) / CDbl(maxCount)))
+                                If (maxCount < totalCount) Then
+                                    GetBlockSizeSQL = CInt(System.Math.Ceiling(CDbl(totalCount) / CDbl(maxCount)))
                                 Else
                                     GetBlockSizeSQL = 1
                                 End If
                             Else
-                                If (isTotalCountValid <= pr_canvas.Width) Then
+                                If (totalCount <= pr_canvas.Width) Then
                                     GetBlockSizeSQL = 1
                                 Else
-                                    GetBlockSizeSQL = CInt(System.Math.Ceiling(CDbl(isTotalCountValid) / CDbl(pr_canvas.Width)))
+                                    GetBlockSizeSQL = CInt(System.Math.Ceiling(CDbl(totalCount) / CDbl(pr_canvas.Width)))
                                 End If
                             End If
                         Else
                             myReadCon.Open()
                             myReadComm = New MySql.Data.MySqlClient.MySqlCommand("SELECT COUNT(*) FROM `" & pr_DBConnection.Table & "`", myReadCon)
-                            isTotalCountValid = CInt(myReadComm.ExecuteScalar())
-                            If (startIndex > 0) AndAlso (isTotalCountValid > startIndex) Then
-                                isTotalCountValid = (isTotalCountValid - startIndex)
+                            totalCount = CInt(myReadComm.ExecuteScalar())
+                            If (startIndex > 0) AndAlso (totalCount > startIndex) Then
+                                totalCount = (totalCount - startIndex)
                             End If
-                            If (isTotalCountValid > maxCount) Then
-                                isTotalCountValid = maxCount
+                            If (totalCount > maxCount) Then
+                                totalCount = maxCount
                             End If
-                            GetBlockSizeSQL = CInt(System.Math.Ceiling(CDbl(isTotalCountValid) / CDbl(pr_canvas.Width)))
+                            GetBlockSizeSQL = CInt(System.Math.Ceiling(CDbl(totalCount) / CDbl(pr_canvas.Width)))
                         End If
                     Catch tae As System.Threading.ThreadAbortException
                     Catch ex As MySql.Data.MySqlClient.MySqlException
@@ -554,11 +554,11 @@ Partial Public Class DBReportPro
             ' lastIndex + 1 = Count
             ' read maxCount records from the end
             ' - FB_ReadPro.ReadMaxCount = maximale Anzahl zu limitieren
-            Dim isTotalCountValid As Integer = GetMaxArrayLength()
+            Dim totalCount As Integer = GetMaxArrayLength()
             If (startIndex = -1) Then
                 GetReadOffsetVDF = 0
-                If (isTotalCountValid > maxCount) Then
-                    GetReadOffsetVDF = isTotalCountValid - maxCount
+                If (totalCount > maxCount) Then
+                    GetReadOffsetVDF = totalCount - maxCount
                 End If
             Else
                 Dim tmp As Integer = startIndex - maxCount
@@ -581,18 +581,18 @@ Partial Public Class DBReportPro
     ''' </summary>
     Private Function GetBlockSizeVDF(ByVal maxCount As Integer) As Integer
         Try
-            Dim isTotalCountValid As Integer = GetMaxArrayLength()
+            Dim totalCount As Integer = GetMaxArrayLength()
             If ((maxCount > 0) AndAlso (maxCount <= pr_canvas.Width)) Then
-                If (maxCount < isTotalCountValid) Then
-                    GetBlockSizeVDF = CInt(System.Math.Ceiling(CDbl(isTotalCountValid) / CDbl(maxCount)))
+                If (maxCount < totalCount) Then
+                    GetBlockSizeVDF = CInt(System.Math.Ceiling(CDbl(totalCount) / CDbl(maxCount)))
                 Else
                     GetBlockSizeVDF = 1
                 End If
             Else
-                If (isTotalCountValid <= pr_canvas.Width) Then
+                If (totalCount <= pr_canvas.Width) Then
                     GetBlockSizeVDF = 1
                 Else
-                    GetBlockSizeVDF = CInt(System.Math.Ceiling(CDbl(isTotalCountValid) / CDbl(pr_canvas.Width)))
+                    GetBlockSizeVDF = CInt(System.Math.Ceiling(CDbl(totalCount) / CDbl(pr_canvas.Width)))
                 End If
             End If
         Catch
