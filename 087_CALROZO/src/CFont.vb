@@ -159,10 +159,10 @@ Public Module CFont
             ' A "|" already in m_Text also splits a line, because Split cannot tell it from the
             ' separator.
             Dim Leit As String = "|"
-            Dim Test As String = [Global].WordWrapped_String(m_Text, i, Leit, True)
+            Dim UmbrochenerText As String = [Global].WordWrapped_String(m_Text, i, Leit, True)
 
 
-            txtarray = Split(Test, Leit)
+            txtarray = Split(UmbrochenerText, Leit)
             ' Line spacing uses the height of the full text, measured before the loop. Each line
             ' is then measured again only for its width.
             Dim zheight As Single = sizes.Height

@@ -645,9 +645,9 @@ Public Class CTimeLine
                                     Exit For
                                 Else
 
-                                    Dim testEinagebeX As Integer = nEingabeX - Timeline_Times(i)
+                                    Dim eingabeAbstand As Integer = nEingabeX - Timeline_Times(i)
                                     Dim zeitDiffHalbe As Integer = zeitdiff \ 2
-                                    If (testEinagebeX < zeitDiffHalbe) Then
+                                    If (eingabeAbstand < zeitDiffHalbe) Then
                                         isValidClick = True
                                     Else
                                         EingabeElement = -1
@@ -1894,16 +1894,16 @@ Public Class CTimeLine
 SortVorgang:
 
         Dim bSorted As Boolean = False
-        Dim var As Integer
+        Dim tausch As Integer
         For j As Integer = 1 To Timeline_Times.Length - 2
 
             If Timeline_Times(j) > Timeline_Times(j + 1) Then
-                var = Timeline_Times(j)
+                tausch = Timeline_Times(j)
                 Timeline_Times(j) = Timeline_Times(j + 1)
-                Timeline_Times(j + 1) = var
-                var = Timeline_Value(j)
+                Timeline_Times(j + 1) = tausch
+                tausch = Timeline_Value(j)
                 Timeline_Value(j) = Timeline_Value(j + 1)
-                Timeline_Value(j + 1) = var
+                Timeline_Value(j + 1) = tausch
                 bSorted = True
                 ret = True
             End If

@@ -879,8 +879,8 @@ Public Class Lannetec_TCPIP_Server 'TCP_Server
             If speicher.Length = 0 Then Exit Sub
 
             If Arrayflag Then
-                Dim testitem As String = Format$(adr.GR, "000") & Format$(adr.PV, "000")
-                If ht_ARRAY.ContainsKey(testitem) Then
+                Dim arrayKey As String = Format$(adr.GR, "000") & Format$(adr.PV, "000")
+                If ht_ARRAY.ContainsKey(arrayKey) Then
                     'ok
                 Else
                     Arrayflag = False

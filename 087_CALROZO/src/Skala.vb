@@ -75,7 +75,7 @@ Partial Public Class Skala
 
     Dim pr_lastLanguage As Integer
     Dim pr_valuesVisible As Integer = 0
-    Dim TEST As Boolean = False
+    Dim pr_rightClicked As Boolean = False
 
     Public Property Adresse() As PVADR
         Get
@@ -1449,8 +1449,8 @@ Partial Public Class Skala
                     b = Nothing
                 End If
             End Try
-            If TEST Then
-                TEST = False
+            If pr_rightClicked Then
+                pr_rightClicked = False
             End If
         End If
     End Sub
@@ -2046,7 +2046,7 @@ Partial Public Class Skala
     Private Sub Skala_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
         If e.Button = MouseButtons.Right Then
 
-            TEST = True
+            pr_rightClicked = True
         End If
 
         ' Every button, including the right one, is passed on.

@@ -45,17 +45,17 @@ Public Class CASCIIZeichenkette
     ''' </summary>
     Public ReadOnly Property Text_MDB() As String
         Get
-            Dim teststring As String = ""
+            Dim sichtbarerText As String = ""
             For i As Integer = 1 To m_ascii.Length
                 Dim hex As Integer = Asc(Mid(m_ascii, i, 1))
                 If hex > 29 And hex < 256 Then
 
-                    teststring &= Mid(m_ascii, i, 1)
+                    sichtbarerText &= Mid(m_ascii, i, 1)
                 Else
-                    teststring &= " "
+                    sichtbarerText &= " "
                 End If
             Next
-            Return teststring.Trim
+            Return sichtbarerText.Trim
         End Get
     End Property
 

@@ -167,7 +167,7 @@ Public Class c_MODBUS_TCP_Server
         Dim CntDaten As Integer
         Dim Meldung As String
         Dim BufferPos As Integer
-        Dim TestWert As Integer
+        Dim ByteNr As Integer
         Dim Laenge As Integer
         Try
             If m_bStop Then Exit Sub
@@ -184,8 +184,8 @@ Public Class c_MODBUS_TCP_Server
                 Nchar = Nchar + client.LeseBuffer(5)
             End If
             If DebugTCP Then
-                For TestWert = 0 To client.AnzahlBuffer - 1
-                    Meldung = Meldung & Right("0" & Hex(client.LeseBuffer(TestWert)), 2) & ","
+                For ByteNr = 0 To client.AnzahlBuffer - 1
+                    Meldung = Meldung & Right("0" & Hex(client.LeseBuffer(ByteNr)), 2) & ","
                 Next
                 DebugMeldung("MODBUS <- " & Meldung, 2)
             End If
