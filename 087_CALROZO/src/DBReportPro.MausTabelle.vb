@@ -600,14 +600,14 @@ Partial Public Class DBReportPro
                 ' any other type is written through CLng, which rounds halves to even, so 2.5
                 ' becomes 2.
                 If MinAdresse.BitAnzahl > 0 Then
-                    If ModGlobal.VDF(MinAdresse.GR, MinAdresse.PV).VariablenTyp = 5 Then
+                    If ModGlobal.VDF(MinAdresse.GR, MinAdresse.PV).VariablenTyp = VDF_VarTypen.VDF_REAL Then
                         [Global].SchreibePVReal(pr_minValueBackup, MinAdresse)
                     Else
                         [Global].SchreibePVA(MinAdresse, CLng(pr_minValueBackup))
                     End If
                 End If
                 If MaxAdresse.BitAnzahl > 0 Then
-                    If ModGlobal.VDF(MaxAdresse.GR, MaxAdresse.PV).VariablenTyp = 5 Then
+                    If ModGlobal.VDF(MaxAdresse.GR, MaxAdresse.PV).VariablenTyp = VDF_VarTypen.VDF_REAL Then
                         [Global].SchreibePVReal(pr_maxValueBackup, MaxAdresse)
                     Else
                         [Global].SchreibePVA(MaxAdresse, CLng(pr_maxValueBackup))

@@ -1348,7 +1348,7 @@ Public Module [Global]
         Else
 
             Dim wert1, wert2 As Short
-            If VDF(PVAdresse.GR, PVAdresse.PV).VariablenTyp = 5 Then
+            If VDF(PVAdresse.GR, PVAdresse.PV).VariablenTyp = VDF_VarTypen.VDF_REAL Then
                 SingleToInt16(wert, wert1, wert2)
             Else
                 ' Integer split via hex text: 70000 is "00011170", giving wert2 = 1 (high) and
@@ -2036,7 +2036,7 @@ Public Module [Global]
             Dim myByte() As Byte
             ReDim myByte(2)
 
-            If VDF(PVAdresse.GR, PVAdresse.PV).VariablenTyp = 8 Then
+            If VDF(PVAdresse.GR, PVAdresse.PV).VariablenTyp = VDF_VarTypen.VDF_ARRAY_OF_INTEGER Then
                 ' An array read with BitAnzahl 0 covers the whole array: 16 bits per element,
                 ' Anzahl + 1 elements.
                 If PVAdresse.BitAnzahl = 0 Then PVAdresse.BitAnzahl = 16 * (VDF(PVAdresse.GR, PVAdresse.PV).Anzahl + 1)
@@ -2154,7 +2154,7 @@ Public Module [Global]
             Dim myByte(Zeichenkette.Length) As Byte
 
             'CALROZO 13.12.0 Feature VKK anschluss für Datatrax....//////////////
-            If VDF(PVAdresse.GR, PVAdresse.PV).VariablenTyp = 8 Then
+            If VDF(PVAdresse.GR, PVAdresse.PV).VariablenTyp = VDF_VarTypen.VDF_ARRAY_OF_INTEGER Then
                 ' Array variables always take the array path, starting at element 0 when no
                 ' element was given.
                 If arrayitem = -1 Then
@@ -2182,7 +2182,7 @@ Public Module [Global]
             ''********* ACHTUNG *************
             'Rezepturbaustein schreibt auf ARRAY der Rezept aufbauend durch 16 Dividiert wurde.
             ' Divisionsrest geht verloren ?
-            If VDF(PVAdresse.GR, PVAdresse.PV).VariablenTyp = 6 Then
+            If VDF(PVAdresse.GR, PVAdresse.PV).VariablenTyp = VDF_VarTypen.VDF_STRING Then
                 ' Type 6 variables hold at most (Anzahl + 1) * 2 characters and longer text is
                 ' cut; e.g. Anzahl 4 allows 10.
                 Dim myMaxSize As Integer = (VDF(PVAdresse.GR, PVAdresse.PV).Anzahl + 1) * 2
@@ -2381,7 +2381,7 @@ Public Module [Global]
                 If mykam.GR = PVAdresse.GR Then
 
                     Dim kaanz As Integer = 0
-                    If VDF(mykam.GR, mykam.PV).VariablenTyp <> 8 Then
+                    If VDF(mykam.GR, mykam.PV).VariablenTyp <> VDF_VarTypen.VDF_ARRAY_OF_INTEGER Then
                         kaanz = VDF(mykam.GR, mykam.PV).Anzahl
                     Else
                         kaanz = 0
@@ -2743,7 +2743,7 @@ Public Module [Global]
 
             ' For an array variable at the start, VDF values are not written and the change check
             ' is skipped, so jobs are always built.
-            If VDF(Gruppe, Offset).VariablenTyp = 8 Then
+            If VDF(Gruppe, Offset).VariablenTyp = VDF_VarTypen.VDF_ARRAY_OF_INTEGER Then
             Else
                 Dim uu As Integer
                 SyncLock VDF

@@ -1829,7 +1829,7 @@ Partial Public Class Skala
                 Return LesePVA(pv)
             ElseIf pv.BitAnzahl > 16 Then
                 '32 Bit
-                If VDF(pv.GR, pv.PV).VariablenTyp = 5 OrElse pr_AnzeigeAls = AnzeigeAlsPV.Fließkomma Then
+                If VDF(pv.GR, pv.PV).VariablenTyp = VDF_VarTypen.VDF_REAL OrElse pr_AnzeigeAls = AnzeigeAlsPV.Fließkomma Then
                     Return LesePV32Real(pv)
 
                 Else
@@ -1867,7 +1867,7 @@ Partial Public Class Skala
                 Return LesePV16(pv)
             ElseIf pv.BitAnzahl > 16 Then
                 '32 Bit
-                If VDF(pv.GR, pv.PV).VariablenTyp = 5 OrElse pr_AnzeigeAls = AnzeigeAlsPV.Fließkomma Then
+                If VDF(pv.GR, pv.PV).VariablenTyp = VDF_VarTypen.VDF_REAL OrElse pr_AnzeigeAls = AnzeigeAlsPV.Fließkomma Then
                     Return LesePV32Real(pv)
 
                 Else
@@ -1955,7 +1955,7 @@ Partial Public Class Skala
                     If Me.PVADResse.BitAnzahl <= 16 Then
                         tMinValue = Short.MinValue
                     ElseIf Me.PVADResse.BitAnzahl > 16 Then
-                        If VDF(Me.PVADResse.GR, Me.PVADResse.PV).VariablenTyp = 5 OrElse pr_AnzeigeAls = AnzeigeAlsPV.Fließkomma Then
+                        If VDF(Me.PVADResse.GR, Me.PVADResse.PV).VariablenTyp = VDF_VarTypen.VDF_REAL OrElse pr_AnzeigeAls = AnzeigeAlsPV.Fließkomma Then
                             ' Halving keeps max - min within Single: Single.MaxValue / 2 minus
                             ' Single.MinValue / 2 is Single.MaxValue, not infinity.
                             tMinValue = [Single].MinValue / 2
@@ -1978,7 +1978,7 @@ Partial Public Class Skala
                     If Me.PVADResse.BitAnzahl <= 16 Then
                         tMaxValue = Short.MaxValue
                     ElseIf Me.PVADResse.BitAnzahl > 16 Then
-                        If VDF(Me.PVADResse.GR, Me.PVADResse.PV).VariablenTyp = 5 OrElse pr_AnzeigeAls = AnzeigeAlsPV.Fließkomma Then
+                        If VDF(Me.PVADResse.GR, Me.PVADResse.PV).VariablenTyp = VDF_VarTypen.VDF_REAL OrElse pr_AnzeigeAls = AnzeigeAlsPV.Fließkomma Then
                             tMaxValue = [Single].MaxValue / 2
                         Else
                             If pr_AnzeigeAls = AnzeigeAlsPV.Hexadezimal Then

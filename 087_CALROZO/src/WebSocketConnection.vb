@@ -789,7 +789,7 @@ Public Class WebSocketConnection
             Dim isarray As Boolean
             If pv.BitAnzahl > 0 AndAlso pvValue IsNot Nothing Then
                 isarray = False
-                If VDF(pv.GR, pv.PV).VariablenTyp = 8 Then
+                If VDF(pv.GR, pv.PV).VariablenTyp = VDF_VarTypen.VDF_ARRAY_OF_INTEGER Then
                     isarray = True
                 End If
                 Select Case at
@@ -1290,7 +1290,7 @@ Public Class WebSocketConnection
                         o = _pvList(i).Offset
                         bitanzahl = _pvList(i).BitAnzahl
                         isarray = False
-                        If VDF(gr, pv).VariablenTyp = 8 Then
+                        If VDF(gr, pv).VariablenTyp = VDF_VarTypen.VDF_ARRAY_OF_INTEGER Then
                             isarray = True
                         End If
                         arrayoffset = _pvList(i).ArrayIndex

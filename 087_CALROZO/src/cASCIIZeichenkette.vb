@@ -245,7 +245,7 @@ Public Class CASCIIZeichenkette
             Dim m_ascii As String = ""
             Dim isArray As Boolean = False
             ' Variables of type 8 are read from ht_ARRAY instead of through LeseASCII.
-            If VDF(PVADResse.GR, PVADResse.PV).VariablenTyp = 8 Then isArray = True
+            If VDF(PVADResse.GR, PVADResse.PV).VariablenTyp = VDF_VarTypen.VDF_ARRAY_OF_INTEGER Then isArray = True
             If (isArray) Then
                 ' The key is GR and PV, each padded to three digits, so GR 5 and PV 12 give
                 ' "005012".

@@ -914,7 +914,7 @@ Public Class CAnalogbalken
 
 
     Private Function Lese32(ByVal pv As PVADR) As Double
-        If VDF(pv.GR, pv.PV).VariablenTyp = 5 Then
+        If VDF(pv.GR, pv.PV).VariablenTyp = VDF_VarTypen.VDF_REAL Then
             Lese32 = LesePV32Real(pv)
         Else
             Lese32 = LesePV32(pv)
