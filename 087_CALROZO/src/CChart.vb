@@ -204,10 +204,10 @@ Public Class CChart
                 ' each position counted from ArrayItem, so a change in any word, even of a 32-bit
                 ' value, triggers a recompute.
                 For i = ArrayItem To ArrayItem + CInt(PVADResse.BitAnzahl / 16) - 1
-                    Dim b As Short
-                    b = ReadArrayItem(PVADResse.GR, PVADResse.PV, i)
-                    If vdfBCK(i - ArrayItem) <> b Then
-                        vdfBCK(i - ArrayItem) = b
+                    Dim Wort As Short
+                    Wort = ReadArrayItem(PVADResse.GR, PVADResse.PV, i)
+                    If vdfBCK(i - ArrayItem) <> Wort Then
+                        vdfBCK(i - ArrayItem) = Wort
                         bNuwerte = True
                     End If
                 Next ' i
@@ -232,14 +232,14 @@ Public Class CChart
                         Dim i1 As Integer = 0
                         Dim IntAdrLo As Short
                         Dim IntAdrHi As Short
-                        Dim Int32 As Integer
+                        Dim Wert32 As Integer
                         ' Two words per value, low word first; i counts words and i1 counts
                         ' values.
                         For i = ArrayItem To ArrayItem + CInt(PVADResse.BitAnzahl / 16) - 1 Step 2
                             If i < GetArraylength(PVADResse.GR, PVADResse.PV) - 1 Then
                                 IntAdrLo = ReadArrayItem(PVADResse.GR, PVADResse.PV, i)
                                 IntAdrHi = ReadArrayItem(PVADResse.GR, PVADResse.PV, i + 1)
-                                MessWerte(i1) = Int16ToInt32(Int32, IntAdrLo, IntAdrHi)
+                                MessWerte(i1) = Int16ToInt32(Wert32, IntAdrLo, IntAdrHi)
                             End If
                             If MessWerte(i1) < 0 Then MessWerte(i1) = 0
                             i1 += 1
@@ -259,25 +259,25 @@ Public Class CChart
                         Next i
                 End Select
             Else
-                ' dummyAdr reads one 16-bit PV at a time. PV numbers run 0 to 255 within a GR,
+                ' LeseAdr reads one 16-bit PV at a time. PV numbers run 0 to 255 within a GR,
                 ' then continue in the next GR: PV 255 + 1 becomes PV 0 of GR + 1.
-                Dim dummyAdr As PVADR
-                dummyAdr.GR = PVADResse.GR
-                dummyAdr.PV = PVADResse.PV
-                dummyAdr.Offset = PVADResse.Offset
-                dummyAdr.BitAnzahl = 16
-                Dim b As Short
+                Dim LeseAdr As PVADR
+                LeseAdr.GR = PVADResse.GR
+                LeseAdr.PV = PVADResse.PV
+                LeseAdr.Offset = PVADResse.Offset
+                LeseAdr.BitAnzahl = 16
+                Dim Wort As Short
 
                 For i = 0 To Math.Min(CInt(PVADResse.BitAnzahl / 16), vdfBCK.Length) - 1 'sizeof INT!!!!
-                    b = LesePV16(dummyAdr)
-                    If vdfBCK(i) <> b Then
-                        vdfBCK(i) = b
+                    Wort = LesePV16(LeseAdr)
+                    If vdfBCK(i) <> Wort Then
+                        vdfBCK(i) = Wort
                         bNuwerte = True
                     End If
-                    dummyAdr.PV += 1
-                    If dummyAdr.PV > 255 Then
-                        dummyAdr.PV = 0
-                        dummyAdr.GR += 1
+                    LeseAdr.PV += 1
+                    If LeseAdr.PV > 255 Then
+                        LeseAdr.PV = 0
+                        LeseAdr.GR += 1
                     End If
                 Next ' i
                 ' Same rule as the array path: unchanged words after the first pass leave values,
@@ -287,35 +287,35 @@ Public Class CChart
                 End If
                 ' The address is reset to the start of the block, because the detection loop above
                 ' moved it to the end.
-                dummyAdr.GR = PVADResse.GR
-                dummyAdr.PV = PVADResse.PV
-                dummyAdr.Offset = PVADResse.Offset
+                LeseAdr.GR = PVADResse.GR
+                LeseAdr.PV = PVADResse.PV
+                LeseAdr.Offset = PVADResse.Offset
                 For i = 0 To MesswertAnzahl - 1
                     Select Case DatenTypAnzeige
                         Case 0 'Integer 16 Bit
-                            dummyAdr.BitAnzahl = 16
-                            MessWerte(i) = LesePV16(dummyAdr)
-                            dummyAdr.PV += 1
-                            If dummyAdr.PV > 255 Then
-                                dummyAdr.PV = 0
-                                dummyAdr.GR += 1
+                            LeseAdr.BitAnzahl = 16
+                            MessWerte(i) = LesePV16(LeseAdr)
+                            LeseAdr.PV += 1
+                            If LeseAdr.PV > 255 Then
+                                LeseAdr.PV = 0
+                                LeseAdr.GR += 1
                             End If
                         Case 1 'Integer 32 Bit
-                            dummyAdr.BitAnzahl = 32
-                            MessWerte(i) = LesePV32(dummyAdr)
+                            LeseAdr.BitAnzahl = 32
+                            MessWerte(i) = LesePV32(LeseAdr)
                             ' A 32-bit value occupies two PVs.
-                            dummyAdr.PV += 2
-                            If dummyAdr.PV > 255 Then
-                                dummyAdr.PV = 0
-                                dummyAdr.GR += 1
+                            LeseAdr.PV += 2
+                            If LeseAdr.PV > 255 Then
+                                LeseAdr.PV = 0
+                                LeseAdr.GR += 1
                             End If
                         Case 2 'Real
-                            dummyAdr.BitAnzahl = 32
-                            MessWerte(i) = LesePV32Real(dummyAdr)
-                            dummyAdr.PV += 2
-                            If dummyAdr.PV > 255 Then
-                                dummyAdr.PV = 0
-                                dummyAdr.GR += 1
+                            LeseAdr.BitAnzahl = 32
+                            MessWerte(i) = LesePV32Real(LeseAdr)
+                            LeseAdr.PV += 2
+                            If LeseAdr.PV > 255 Then
+                                LeseAdr.PV = 0
+                                LeseAdr.GR += 1
                             End If
                     End Select
                     ' Negatives become 0, so slice angles, bar lengths and the total stay
