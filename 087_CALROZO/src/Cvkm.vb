@@ -136,10 +136,10 @@ Public Class Cvkm
             If Vkk_STARTDELAY(Kanal) > 1 Then
                 If Write_DRANETRA_Init_LOG_Flag Then Write_DRANETRA_Init_LOG(Kanal + 1, "Tread: DRANETRA_VDF_Bearbeiten Stage 2-1 " & Vkk_STARTDELAY(Kanal).ToString)
                 DebugMeldung("pause channel " & (Kanal + 1).ToString & " for " & Vkk_STARTDELAY(Kanal).ToString & " ms", 0)
-                Dim m1 As DateTime = DateTime.Now
+                Dim pauseStart As DateTime = DateTime.Now
                 Dim delaytime As Long
                 While delaytime <= Vkk_STARTDELAY(Kanal)
-                    delaytime = (DateTime.Now - m1).TotalMilliseconds
+                    delaytime = (DateTime.Now - pauseStart).TotalMilliseconds
                 End While
                 delaytime = delaytime
             End If
@@ -670,34 +670,34 @@ Public Class Cvkm
                                             s_arr(29) = 0
                                         End If
                                         If DRANETRA_LOG_DATA Then s_arr(29) = 1
-                                        Dim i1 As Int16
+                                        Dim anzahlWerte As Int16
 
                                         ' VB "/" divides as floating point and rounds to even on
                                         ' assignment. 24 bits gives 1.5, which becomes 2. 8 bits
                                         ' gives 0.5, which becomes 0 and is then raised to 1.
-                                        i1 = S.VDF.BitAnzahl / 16
+                                        anzahlWerte = S.VDF.BitAnzahl / 16
 
-                                        If i1 < 1 Then
-                                            i1 = 1
+                                        If anzahlWerte < 1 Then
+                                            anzahlWerte = 1
                                         End If
                                         s_arr(1) = 3        ' write
 
                                         ' The count is never larger than the number of values
                                         ' actually supplied.
-                                        If i1 > S.Werte.Length Then
-                                            i1 = S.Werte.Length
+                                        If anzahlWerte > S.Werte.Length Then
+                                            anzahlWerte = S.Werte.Length
                                         End If
-                                        If i1 > s_arr.Length - 30 Then
-                                            ReDim Preserve s_arr(i1 + 29)
+                                        If anzahlWerte > s_arr.Length - 30 Then
+                                            ReDim Preserve s_arr(anzahlWerte + 29)
                                         End If
-                                        s_arr(25) = i1
+                                        s_arr(25) = anzahlWerte
 
                                         Dim iTmp As String = ""
                                         Try
                                             Dim i As Int16
-                                            ' Values go into slots 30..29+i1. The buffer is grown
+                                            ' Values go into slots 30..29+anzahlWerte. The buffer is grown
                                             ' above so that they fit.
-                                            For i = 1 To i1
+                                            For i = 1 To anzahlWerte
                                                 s_arr(29 + i) = S.Werte(i - 1)
                                                 If DRANETRA_LOG And DRANETRA_LOG_JOB_CREATE > 0 Then
                                                     iTmp = iTmp & S.Werte(i - 1).ToString & " , "
