@@ -44,7 +44,7 @@ Partial Public Class CMeldeSystem
                 End If
                 Dim tTempMeldung As New TempMeldungStructure
                 tTempMeldung.Status = 0
-                Dim str As String = ""
+                Dim bildLink As String = ""
                 ' Maps the caller's event code to the stored Status: 0 came → 0, 1 went
                 ' unacknowledged → 2, 2 acknowledged → 1, 3 went after acknowledgement → 3.
                 ' Sorting by Quittiert then lists new, acknowledged, gone, gone-acknowledged.
@@ -65,9 +65,9 @@ Partial Public Class CMeldeSystem
                 ' three consecutive text slots, one per language. Example: alarm 5, language 2
                 ' gives slot 17.
                 If GlbMeldesystemHashmode = True Then
-                    txt = GetMeldetext(meldung.Bit, ModGlobal.Projekt.MeldeLanguage, True,str)
+                    txt = GetMeldetext(meldung.Bit, ModGlobal.Projekt.MeldeLanguage, True,bildLink)
                 Else
-                    txt = GetMeldetext((meldung.Bit * 3) + ModGlobal.Projekt.AktuelleSprache, 0, True,str)
+                    txt = GetMeldetext((meldung.Bit * 3) + ModGlobal.Projekt.AktuelleSprache, 0, True,bildLink)
                 End If
                 tTempMeldung.Eintrag = txt
                 TempMeldungen.Enqueue(tTempMeldung)
@@ -1002,24 +1002,24 @@ Partial Public Class CMeldeSystem
                 sekunden += "<td " & td_col1 & ">" & CType(tEnumerator.Value, stcMeldung).Zeitpunkt & "</td>"
                 sekunden += "<td " & td_col1 & ">" & (xBit + 1).ToString & "</td>"
                 Dim meldungText As String = ""
-                Dim str As String = ""
+                Dim bildLink As String = ""
                 ' Uses the hash-mode argument form (alarm number, language 0) regardless of
                 ' GlbMeldesystemHashmode.
-                meldungText = GetMeldetext(xBit, 0, True, str)
+                meldungText = GetMeldetext(xBit, 0, True, bildLink)
                 sekunden += "<td " & td_col1 & ">" & meldungText & "</td>"
 
-                str = ""
-                If str IsNot Nothing AndAlso str.Length > 0 Then
-                    If InStr(1, str, "Picture ") <> 0 Then
-                        str = str.Replace("Picture ", "")
+                bildLink = ""
+                If bildLink IsNot Nothing AndAlso bildLink.Length > 0 Then
+                    If InStr(1, bildLink, "Picture ") <> 0 Then
+                        bildLink = bildLink.Replace("Picture ", "")
                         Dim bBild As Boolean = False
                         Dim nummer As Integer = -1
                         Dim zW As String = "|"
-                        If InStr(1, str, "BiB") <> 0 Then
-                            str = str.Replace("BiB", "")
+                        If InStr(1, bildLink, "BiB") <> 0 Then
+                            bildLink = bildLink.Replace("BiB", "")
                             bBild = True
                         End If
-                        Dim teile() As String = Split(str, zW)
+                        Dim teile() As String = Split(bildLink, zW)
                         Try
                             If teile.Length > 0 Then
                                 nummer = CInt(teile(0))
@@ -1360,11 +1360,11 @@ Partial Public Class CMeldeSystem
             msg += (meldung.Bit + 1).ToString("D4")
             msg += ", "
             Dim meldungText As String = ""
-            Dim str As String = ""
+            Dim bildLink As String = ""
             If GlbMeldesystemHashmode = True Then
-                meldungText = GetMeldetext(meldung.Bit, 0, True, str)
+                meldungText = GetMeldetext(meldung.Bit, 0, True, bildLink)
             Else
-                meldungText = GetMeldetext(meldung.Bit * 3 + ModGlobal.Projekt.AktuelleSprache, 0, True, str)
+                meldungText = GetMeldetext(meldung.Bit * 3 + ModGlobal.Projekt.AktuelleSprache, 0, True, bildLink)
             End If
 
             msg += meldungText
