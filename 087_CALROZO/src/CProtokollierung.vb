@@ -1605,18 +1605,18 @@ Public Class CProtokollierung
                         For i As Integer = 0 To parts.Length - 1
                             If Not parts(i) Is Nothing AndAlso parts(i) <> String.Empty Then
                                 ' get Protokollsegment
-                                Dim tmp As Integer
+                                Dim posDoppelpunkt As Integer
                                 Dim ProtSegNr As Integer
-                                tmp = parts(i).IndexOf(":")
-                                ' tmp > 0 requires at least one digit before the colon. Lines
+                                posDoppelpunkt = parts(i).IndexOf(":")
+                                ' posDoppelpunkt > 0 requires at least one digit before the colon. Lines
                                 ' without a colon or with an empty number are skipped.
-                                If tmp > 0 Then
-                                    If Global.CALROZO.Global.IntegerTryParse(parts(i).Substring(0, tmp), ProtSegNr) Then
+                                If posDoppelpunkt > 0 Then
+                                    If Global.CALROZO.Global.IntegerTryParse(parts(i).Substring(0, posDoppelpunkt), ProtSegNr) Then
                                         ' Numbers outside 0 to 15 are ignored rather than
                                         ' reported.
                                         If ProtSegNr >= 0 AndAlso ProtSegNr < Me.m_DBProtokollsegmente.Length Then
-                                            If parts(i).Length > tmp + 1 Then
-                                                Dim connKey As String = parts(i).Substring(tmp + 1).Trim
+                                            If parts(i).Length > posDoppelpunkt + 1 Then
+                                                Dim connKey As String = parts(i).Substring(posDoppelpunkt + 1).Trim
                                                 If Not connKey Is Nothing AndAlso connKey <> String.Empty Then
                                                     If Projekt.DB_Connections IsNot Nothing AndAlso Projekt.DB_Connections.Count > 0 Then
                                                         For x As Integer = 0 To Projekt.DB_Connections.Count - 1
@@ -1958,13 +1958,13 @@ Public Class CProtokollierung
             Throw
         Finally
             Try
-                Dim tmp As Integer = CInt(m_fsProto.Length)
+                Dim dateiLaenge As Integer = CInt(m_fsProto.Length)
                 If Not m_fsProto Is Nothing Then
                     m_fsProto.Close()
                 End If
                 ' A file left at zero length (for example, when the header write failed) is
                 ' deleted, so the next call writes the header again.
-                If tmp = 0 Then File.Delete(m_fsProto.Name)
+                If dateiLaenge = 0 Then File.Delete(m_fsProto.Name)
             Catch ex2 As Exception
             End Try
 
