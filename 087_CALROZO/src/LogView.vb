@@ -1483,14 +1483,14 @@ Partial Public Class LogView
     ''' </summary>
     Private Function GetNotificationBackColor(ByVal notificationIndex As Integer) As Color
         Dim clr As Color = Color.White
-        Dim i, a, b As Integer
+        Dim i, vonZeile, bisZeile As Integer
 
         Try
             For i = 0 To 15
-                a = Projekt.MeldeVonZeile(i)
-                b = Projekt.MeldeBisZeile(i)
-                If a > 0 AndAlso b > 0 Then
-                    If notificationIndex >= a AndAlso notificationIndex <= b Then
+                vonZeile = Projekt.MeldeVonZeile(i)
+                bisZeile = Projekt.MeldeBisZeile(i)
+                If vonZeile > 0 AndAlso bisZeile > 0 Then
+                    If notificationIndex >= vonZeile AndAlso notificationIndex <= bisZeile Then
                         clr = Projekt.MeldeHGFarbe(i)
                         Exit For
                     End If
@@ -1509,14 +1509,14 @@ Partial Public Class LogView
     ''' </summary>
     Private Function GetNotificationForeColor(ByVal notificationIndex As Integer) As Color
         Dim clr As Color = Color.Black
-        Dim i, a, b As Integer
+        Dim i, vonZeile, bisZeile As Integer
 
         Try
             For i = 0 To 15
-                a = Projekt.MeldeVonZeile(i)
-                b = Projekt.MeldeBisZeile(i)
-                If a > 0 AndAlso b > 0 Then
-                    If notificationIndex >= a AndAlso notificationIndex <= b Then
+                vonZeile = Projekt.MeldeVonZeile(i)
+                bisZeile = Projekt.MeldeBisZeile(i)
+                If vonZeile > 0 AndAlso bisZeile > 0 Then
+                    If notificationIndex >= vonZeile AndAlso notificationIndex <= bisZeile Then
                         clr = Projekt.MeldeVGFarbe(i)
                     End If
                 End If
