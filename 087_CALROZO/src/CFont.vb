@@ -444,7 +444,7 @@ Public Module CFont
             MsgBox("DrawText Exception " + ex.ToString)
         End Try
     End Function
-    Dim bb As Int32
+    Dim SetTextAlignFehler As Int32
     Private Function SetTextAlign(ByVal hdc As IntPtr,
                                ByVal Align As Integer) As Integer
         Try
@@ -456,11 +456,11 @@ Public Module CFont
         Catch ex As Exception
             Dim s1 As String
             s1 = ex.ToString
-            ' Only the first failure shows a message. bb counts the later failures silently.
-            If bb = 0 Then
+            ' Only the first failure shows a message. SetTextAlignFehler counts the later failures silently.
+            If SetTextAlignFehler = 0 Then
                 MsgBox("Error" + s1)
             End If
-            bb = bb + 1
+            SetTextAlignFehler = SetTextAlignFehler + 1
         End Try
     End Function
 
