@@ -208,7 +208,7 @@ End Enum
         Dim laenge As Long
         Dim i As Long
         Dim myChar As String
-        Dim z1, z2 As Long
+        Dim anzahlPunkte, anzahlMinus As Long
 
         'variablen zuweisen mit Bereinigung der Zeichenfolge
         bearbeitung = Trim(Zeichenkette)
@@ -216,7 +216,7 @@ End Enum
         laenge = bearbeitung.Length
         'Arbeitsvariablen löschen
         myChar = ""
-        z1 = 0 : z2 = 0
+        anzahlPunkte = 0 : anzahlMinus = 0
         'laufschleife schrittweise
         For i = 1 To laenge
             'Zeichenreihenfolge schreitend auslesen
@@ -235,22 +235,22 @@ End Enum
                 Case "9"
                 Case "."
                     'punkt wird als trennzeichen für tausender gewertet (1.000.000,12) dezimalpunkt wird als komma gewertet auch nach amerikanischem standard
-                    z1 = z1 + 1
+                    anzahlPunkte = anzahlPunkte + 1
                 ' The position of "-" is not checked, so "5-3" also gives False.
                 Case "-"
                     'minus kann nur als erstes zeichen vorhanden sein, wird als positiv/negativ zahlenvorzeichen gewertet
                     'hier erst mal so gewertet wie das punktzeichen
-                    z2 = z2 + 1
+                    anzahlMinus = anzahlMinus + 1
                 ' Commas have no counter, so several commas still count as a number.
                 Case "," 'komma wird als dezimaltrenner am ende gewertet
                 Case Else
                     Return True
             End Select
             'weitere hilfsübergriffsicherung
-            If z1 > 1 Then
+            If anzahlPunkte > 1 Then
                 Return True
             End If
-            If z2 > 1 Then
+            If anzahlMinus > 1 Then
                 Return True
             End If
         Next
