@@ -462,16 +462,16 @@ Public Class Lannetec_TCPIP_Server 'TCP_Server
                                         LeseAntwortAdresse.BitAnzahl = Convert.ToInt32(aAdr(3))
                                     End If
                                     '-----------------------------------
-                                    Dim xx As Integer = LeseAntwortAdresse.BitAnzahl \ 16
+                                    Dim anzahlWorte As Integer = LeseAntwortAdresse.BitAnzahl \ 16
                                     Dim ExpectedText As Integer = 0
 
                                     tmps1 = ""
                                     client.Empfangspuffer = Right(client.Empfangspuffer, client.Empfangspuffer.Length - Doppelpunktposition)
-                                    Dim yy As Integer
-                                    For yy = 1 To client.Empfangspuffer.Length
-                                        Select Case Mid(client.Empfangspuffer, yy, 1)
+                                    Dim zeichenPos As Integer
+                                    For zeichenPos = 1 To client.Empfangspuffer.Length
+                                        Select Case Mid(client.Empfangspuffer, zeichenPos, 1)
                                             Case "!", "?"
-                                                ExpectedText = yy
+                                                ExpectedText = zeichenPos
                                                 Exit For
                                         End Select
                                     Next
