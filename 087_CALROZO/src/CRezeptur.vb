@@ -787,7 +787,7 @@ Partial Public Class CRezeptur
                 Dim frmQuestion As frmRezeptSicherheitsAbfrage = Nothing
                 Dim recipeNames() As String = Nothing
                 Dim result As DialogResult
-                Dim tmp As ModGlobal.PVADR
+                Dim recipeAdr As ModGlobal.PVADR
                 Dim index As Integer
                 Dim recipeName As String = Nothing
                 Dim recipeExists As Boolean = False
@@ -800,13 +800,13 @@ Partial Public Class CRezeptur
                     index = segment - 1
                     ' The address comes from Projekt.Rezept1 to Rezept3, while PrüfeSegmente uses
                     ' m_Segmente. Both must describe the same segment.
-                    tmp.GR = Projekt.Rezept1(index)
-                    tmp.PV = Projekt.Rezept2(index) + 2
-                    tmp.Offset = Projekt.Rezept3(index)
+                    recipeAdr.GR = Projekt.Rezept1(index)
+                    recipeAdr.PV = Projekt.Rezept2(index) + 2
+                    recipeAdr.Offset = Projekt.Rezept3(index)
                     ' 160 bits are 20 bytes, the same 20 used for the input limit, PadRight(20)
                     ' and the VARCHAR(20) Name column.
-                    tmp.BitAnzahl = 160
-                    recipeName = [Global].LeseASCII(tmp, -1, True)
+                    recipeAdr.BitAnzahl = 160
+                    recipeName = [Global].LeseASCII(recipeAdr, -1, True)
                     If recipeName Is Nothing Then
                         recipeName = String.Empty
                     Else
@@ -852,10 +852,10 @@ Partial Public Class CRezeptur
                                 ' The name must be in place before the command word is written,
                                 ' because PrüfeSegmente reads the name as soon as it sees the
                                 ' command.
-                                [Global].SchreibeASCII(recipeName.PadRight(20), tmp, -1)
-                                tmp.PV = Projekt.Rezept2(index)
-                                tmp.BitAnzahl = 16
-                                [Global].SchreibePV16(21328, tmp, -1)
+                                [Global].SchreibeASCII(recipeName.PadRight(20), recipeAdr, -1)
+                                recipeAdr.PV = Projekt.Rezept2(index)
+                                recipeAdr.BitAnzahl = 16
+                                [Global].SchreibePV16(21328, recipeAdr, -1)
                                 Call SysLog(2, "SAVE RECEPT " & recipeName, bildIndex, feldNummer, feldName, "", "", "")
                             End If
                         End If
@@ -882,7 +882,7 @@ Partial Public Class CRezeptur
                 Dim recipeNames() As String = Nothing
                 Dim result As DialogResult
                 Dim recipeName As String = Nothing
-                Dim tmp As ModGlobal.PVADR
+                Dim recipeAdr As ModGlobal.PVADR
                 Dim index As Integer
                 Try
                     recipeNames = GetRecipeNames(segment)
@@ -897,16 +897,16 @@ Partial Public Class CRezeptur
                             If Not (recipeName Is Nothing) AndAlso recipeName <> String.Empty Then
                                 'Rezeptname ins PV schreiben, und anschließend laden
                                 index = segment - 1
-                                tmp.GR = Projekt.Rezept1(index)
-                                tmp.PV = Projekt.Rezept2(index) + 2
-                                tmp.Offset = Projekt.Rezept3(index)
-                                tmp.BitAnzahl = 160
+                                recipeAdr.GR = Projekt.Rezept1(index)
+                                recipeAdr.PV = Projekt.Rezept2(index) + 2
+                                recipeAdr.Offset = Projekt.Rezept3(index)
+                                recipeAdr.BitAnzahl = 160
                                 ' Same order as for save: the name first, then the 19521 load
                                 ' command.
-                                [Global].SchreibeASCII(recipeName.PadRight(20), tmp, -1)
-                                tmp.PV = Projekt.Rezept2(index)
-                                tmp.BitAnzahl = 16
-                                [Global].SchreibePV16(19521, tmp, -1)
+                                [Global].SchreibeASCII(recipeName.PadRight(20), recipeAdr, -1)
+                                recipeAdr.PV = Projekt.Rezept2(index)
+                                recipeAdr.BitAnzahl = 16
+                                [Global].SchreibePV16(19521, recipeAdr, -1)
                                 Call SysLog(2, "LOAD RECEPT " & recipeName, bildIndex, feldNummer, feldName, "", "", "")
                             End If
                         End If
