@@ -343,18 +343,18 @@ Public Class CSchalter
             Else
                 fontParam = Me.FieldFontEx(ModGlobal.Projekt.AktuelleSprache).FontParameter
             End If
-            Dim temp As Integer, sfs As System.Drawing.FontStyle
+            Dim stilBit As Integer, sfs As System.Drawing.FontStyle
             ' Style bits: &H1 bold, &H2 italic, &H4 strikeout, &H8 underline. For example, 5 gives
             ' Bold plus Strikeout.
             Dim iP As Integer = fontParam
-            temp = iP And &H1
-            If temp Then sfs = FontStyle.Bold
-            temp = iP And &H2
-            If temp Then sfs = sfs Or FontStyle.Italic
-            temp = iP And &H4
-            If temp Then sfs = sfs Or FontStyle.Strikeout
-            temp = iP And &H8
-            If temp Then sfs = sfs Or FontStyle.Underline
+            stilBit = iP And &H1
+            If stilBit Then sfs = FontStyle.Bold
+            stilBit = iP And &H2
+            If stilBit Then sfs = sfs Or FontStyle.Italic
+            stilBit = iP And &H4
+            If stilBit Then sfs = sfs Or FontStyle.Strikeout
+            stilBit = iP And &H8
+            If stilBit Then sfs = sfs Or FontStyle.Underline
             Return sfs
         End Get
     End Property
@@ -390,17 +390,17 @@ Public Class CSchalter
         Dim FontName As String = "Microsoft Sans Serif"
         Dim ebene As Integer
         Dim FontStyle As System.Drawing.FontStyle
-        Dim temp As Integer
+        Dim stilBit As Integer
         ebene = ModGlobal.Projekt.AktuelleSprache
         If ebene > 2 Then ebene = 2
-        temp = Me.m_TextParameter(ebene) And &H1
-        If temp Then FontStyle = System.Drawing.FontStyle.Bold
-        temp = Me.m_TextParameter(ebene) And &H2
-        If temp Then FontStyle = FontStyle Or System.Drawing.FontStyle.Italic
-        temp = Me.m_TextParameter(ebene) And &H4
-        If temp Then FontStyle = FontStyle Or System.Drawing.FontStyle.Strikeout
-        temp = Me.m_TextParameter(ebene) And &H8
-        If temp Then FontStyle = FontStyle Or System.Drawing.FontStyle.Underline
+        stilBit = Me.m_TextParameter(ebene) And &H1
+        If stilBit Then FontStyle = System.Drawing.FontStyle.Bold
+        stilBit = Me.m_TextParameter(ebene) And &H2
+        If stilBit Then FontStyle = FontStyle Or System.Drawing.FontStyle.Italic
+        stilBit = Me.m_TextParameter(ebene) And &H4
+        If stilBit Then FontStyle = FontStyle Or System.Drawing.FontStyle.Strikeout
+        stilBit = Me.m_TextParameter(ebene) And &H8
+        If stilBit Then FontStyle = FontStyle Or System.Drawing.FontStyle.Underline
         Return New Font(FontName, m_Schriftgrößen(ebene), FontStyle)
     End Function
 
@@ -410,7 +410,7 @@ Public Class CSchalter
     ''' </summary>
     Public Function HoleSchriftart() As Font
         Dim FontName As String
-        Dim FontStyle As System.Drawing.FontStyle, temp As Integer
+        Dim FontStyle As System.Drawing.FontStyle, stilBit As Integer
         Dim ebene As Integer
         Dim useExtended As Boolean = False
 
@@ -431,14 +431,14 @@ Public Class CSchalter
 
                 FontName = m_Schriftarten(ebene)
 
-                temp = m_TextParameter(ebene) And &H1
-                If temp Then FontStyle = System.Drawing.FontStyle.Bold
-                temp = m_TextParameter(ebene) And &H2
-                If temp Then FontStyle = FontStyle Or System.Drawing.FontStyle.Italic
-                temp = m_TextParameter(ebene) And &H4
-                If temp Then FontStyle = FontStyle Or System.Drawing.FontStyle.Strikeout
-                temp = m_TextParameter(ebene) And &H8
-                If temp Then FontStyle = FontStyle Or System.Drawing.FontStyle.Underline
+                stilBit = m_TextParameter(ebene) And &H1
+                If stilBit Then FontStyle = System.Drawing.FontStyle.Bold
+                stilBit = m_TextParameter(ebene) And &H2
+                If stilBit Then FontStyle = FontStyle Or System.Drawing.FontStyle.Italic
+                stilBit = m_TextParameter(ebene) And &H4
+                If stilBit Then FontStyle = FontStyle Or System.Drawing.FontStyle.Strikeout
+                stilBit = m_TextParameter(ebene) And &H8
+                If stilBit Then FontStyle = FontStyle Or System.Drawing.FontStyle.Underline
 
                 Return New Font(FontName, m_Schriftgrößen(ebene), FontStyle)
             Else
@@ -447,14 +447,14 @@ Public Class CSchalter
 
                 iP = Me.FieldFontEx(ModGlobal.Projekt.AktuelleSprache).FontParameter
 
-                temp = iP And &H1
-                If temp Then FontStyle = System.Drawing.FontStyle.Bold
-                temp = iP And &H2
-                If temp Then FontStyle = FontStyle Or System.Drawing.FontStyle.Italic
-                temp = iP And &H4
-                If temp Then FontStyle = FontStyle Or System.Drawing.FontStyle.Strikeout
-                temp = iP And &H8
-                If temp Then FontStyle = FontStyle Or System.Drawing.FontStyle.Underline
+                stilBit = iP And &H1
+                If stilBit Then FontStyle = System.Drawing.FontStyle.Bold
+                stilBit = iP And &H2
+                If stilBit Then FontStyle = FontStyle Or System.Drawing.FontStyle.Italic
+                stilBit = iP And &H4
+                If stilBit Then FontStyle = FontStyle Or System.Drawing.FontStyle.Strikeout
+                stilBit = iP And &H8
+                If stilBit Then FontStyle = FontStyle Or System.Drawing.FontStyle.Underline
 
                 Return New Font(FontName, Me.FieldFontEx(ModGlobal.Projekt.AktuelleSprache).Fontsize, FontStyle)
             End If
