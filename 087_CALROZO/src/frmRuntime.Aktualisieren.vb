@@ -578,7 +578,7 @@ Partial Public Class frmRuntime
             m_FeldEingabe = CType(Eingabefeldliste.Item(i), EingabeFeldType)
             If m_FeldEingabe.NR = FeldNr Then
                 Me.m_FeldAlt = CType(Eingabefeldliste.GetByIndex(Me.AktuellesEingabeFeld), EingabeFeldType)
-                m_iAktuellesFeld = CInt(i)
+                m_iAktuellesFeld = i
                 Me.Invalidate(New Rectangle(m_FeldAlt.X - 3, m_FeldAlt.Y - 3, m_FeldAlt.W + 6, m_FeldAlt.H + 6))
                 Me.Invalidate(New Rectangle(m_FeldEingabe.X - 3, m_FeldEingabe.Y - 3, m_FeldEingabe.W + 6, m_FeldEingabe.H + 6))
                 Exit For
@@ -594,7 +594,7 @@ Partial Public Class frmRuntime
             If m_FeldEingabe.NR = FeldNr Then
                 'neues Eingabefeld
                 Me.m_FeldAlt = CType(Eingabefeldliste.GetByIndex(Me.AktuellesEingabeFeld), EingabeFeldType)
-                m_iAktuellesFeld = CInt(i)
+                m_iAktuellesFeld = i
                 Me.Invalidate(New Rectangle(m_FeldAlt.X - 3, m_FeldAlt.Y - 3, m_FeldAlt.W + 6, m_FeldAlt.H + 6))
                 Me.Invalidate(New Rectangle(m_FeldEingabe.X - 3, m_FeldEingabe.Y - 3, m_FeldEingabe.W + 6, m_FeldEingabe.H + 6))
                 Exit For

@@ -30,7 +30,7 @@ Partial Public Class frmRuntime
 
         ' The info text number is split over two parameters, with TextPara(5) as the high byte and
         ' TextPara(4) as the low byte. For example, 1 and 44 give 1 * 256 + 44 = 300.
-        DummySchalter.InfoText = CInt(CInt(ctl.TextPara(5)) * 256 + CInt(ctl.TextPara(4)))
+        DummySchalter.InfoText = CInt(ctl.TextPara(5)) * 256 + CInt(ctl.TextPara(4))
 
         If ctl.FieldFontEx Is Nothing Then
             '--------------------
@@ -297,7 +297,7 @@ Partial Public Class frmRuntime
         With Anzeige
             ' Same two-byte info text number as for the bit switch: TextPara(5) * 256 +
             ' TextPara(4).
-            .InfoText = CInt(CInt(ctl.TextPara(5)) * 256 + CInt(ctl.TextPara(4)))
+            .InfoText = CInt(ctl.TextPara(5)) * 256 + CInt(ctl.TextPara(4))
             .PVADResse = Adresse
             .MinAdresse = MinAdr
             .MaxAdresse = MaxAdr
@@ -468,7 +468,7 @@ Partial Public Class frmRuntime
         End If
 
         ' Same two-byte info text number: TextPara(5) * 256 + TextPara(4).
-        SS.InfoText = CInt(CInt(ctl.TextPara(5)) * 256 + CInt(ctl.TextPara(4)))
+        SS.InfoText = CInt(ctl.TextPara(5)) * 256 + CInt(ctl.TextPara(4))
 
         SS.Feldname = ctl.FeldNam.Trim()
 

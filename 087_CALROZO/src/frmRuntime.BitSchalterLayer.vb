@@ -449,7 +449,7 @@ Partial Public Class frmRuntime
 
     Public Sub Mediafeld_Click(ByVal sender As CMediaFeld, ByVal x As Integer, ByVal y As Integer)
 
-        Dim cs As CMediaFeld = CType(sender, CMediaFeld)
+        Dim cs As CMediaFeld = sender
 
         ' A media field has no value. The click only makes it the current field, reports the input
         ' and logs it.

@@ -325,7 +325,7 @@ Partial Public Class frmRuntime
                         End If
                         If CType(iWertVorbereitung, Single) > cDez.Wert + CType(MaxGrenzwert, Single) Or CType(iWertVorbereitung, Single) < cDez.Wert - CType(MinGrenzwert, Single) Then
                             Dim MeldungMaxÄnd As New frmMaxÄnd(iWertVorbereitung)
-                            bilstExist = CType(MeldungMaxÄnd.ShowDialog, DialogResult)
+                            bilstExist = MeldungMaxÄnd.ShowDialog
                             MeldungMaxÄnd.Dispose()
                             If bilstExist <> DialogResult.OK Then
                                 KeyStateTimer.Enabled = True

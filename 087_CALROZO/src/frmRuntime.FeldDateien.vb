@@ -450,7 +450,7 @@ Partial Public Class frmRuntime
         '4 Bytes lesen
         P = ms.Read(B, 0, 4)
         X = BitConverter.ToInt32(B, 0)
-        Return CInt(X)
+        Return X
     End Function
 
     ''' <summary>

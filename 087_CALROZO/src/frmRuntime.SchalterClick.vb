@@ -123,13 +123,13 @@ Partial Public Class frmRuntime
                     i = aht_item_structure.INT_ARRAY(idx)
                     ' XOR flips just the bit at Offset. For example, word 5 with Offset 1 becomes
                     ' 7, and 7 becomes 5 again.
-                    i = i Xor (CInt(CInt(1) << b.PVADResse.Offset))
+                    i = i Xor (1 << b.PVADResse.Offset)
 
                 End If
 
             Else
                 Dim iCalc As Integer
-                iCalc = (CLng(VDF(b.PVADResse.GR, b.PVADResse.PV).Wert) Xor (CInt(CInt(1) << b.PVADResse.Offset)))
+                iCalc = (CLng(VDF(b.PVADResse.GR, b.PVADResse.PV).Wert) Xor (1 << b.PVADResse.Offset))
 
                 i = iCalc
             End If
@@ -147,7 +147,7 @@ Partial Public Class frmRuntime
             PVADResse.BitAnzahl = 16
 
             If bInternalArray Then
-                cScriptVdf.WriteArrayItem(b.PVADResse.GR, b.PVADResse.PV, b.ArrayItem, CInt(CInt((iOutValue))))
+                cScriptVdf.WriteArrayItem(b.PVADResse.GR, b.PVADResse.PV, b.ArrayItem, CInt(iOutValue))
             Else
                 SchreibePV16(iOutValue, PVADResse, -1)
             End If
@@ -272,7 +272,7 @@ Partial Public Class frmRuntime
                 ioutvalue = CShort(ioutvalue - b.Offset)
 
                 If bInternalArray Then
-                    cScriptVdf.WriteArrayItem(b.PVADResse.GR, b.PVADResse.PV, b.ArrayItem, CInt(CInt((ioutvalue))))
+                    cScriptVdf.WriteArrayItem(b.PVADResse.GR, b.PVADResse.PV, b.ArrayItem, CInt(ioutvalue))
                     ' Internal arrays return here, so for them this path logs nothing, does not
                     ' call EingabeErfolgt and updates no group lists.
                     Return
@@ -281,7 +281,7 @@ Partial Public Class frmRuntime
                 SchreibePV16(ioutvalue, b.PVADResse, -1)
 
                 Dim c As CSteuerelement = CType(sender, CSteuerelement)
-                SysLog(LogType.SwitchClick, "SWITCH CLICK", m_iBildIndex, c.Feldnummer, c.Feldname, CStr(akt_wert), CStr(ioutvalue), "")
+                SysLog(LogType.SwitchClick, "SWITCH CLICK", m_iBildIndex, c.Feldnummer, c.Feldname, akt_wert, CStr(ioutvalue), "")
 
 
                 Call ModGlobal.EingabeErfolgt(b.Feldnummer)
@@ -320,13 +320,13 @@ Partial Public Class frmRuntime
 
             'Adjusting for Screen resize of Screen 240x320
 
-            Dim iOldDestopXAdj As Integer = CInt(glb_DesktopX)
-            Dim iOldDestopYAdj As Integer = CInt(glb_DesktopY)
+            Dim iOldDestopXAdj As Integer = glb_DesktopX
+            Dim iOldDestopYAdj As Integer = glb_DesktopY
 
             ' The desktop origin is set to this form's position while the picker is placed and is
             ' restored after the dialog closes.
-            glb_DesktopX = CInt(Me.Left)
-            glb_DesktopY = CInt(Me.Top)
+            glb_DesktopX = Me.Left
+            glb_DesktopY = Me.Top
 
             Dim screenfactor As Single
             ' The scale factor is clamped to 1..4, so popups never shrink below the base layout
@@ -363,7 +363,7 @@ Partial Public Class frmRuntime
                     ypos = (Me.Top + Me.Height) - CInt(iEintraege * (32.0F * screenfactor) + 8.0F) - iBorderAdjustY
                 End If
 
-                xpos = Me.Left + CInt(b.Left)
+                xpos = Me.Left + b.Left
                 'nicht ganz in der X Richtung ausführen ?
                 If xpos + iBorderAdjustX < Me.Left + Me.Width Then
                 Else
@@ -497,13 +497,13 @@ Partial Public Class frmRuntime
                         ' The chosen value is mapped back to raw as (Wert - Offset) / Faktor, with
                         ' Faktor 0 meaning unscaled. Math.Round on Decimal rounds halves to even
                         ' (2.5 gives 2), and the conversion to Short throws outside -32768..32767.
-                        newPvValue = CType(Math.Round(CType(dblNewPvValue - CDec(b.Offset), Decimal), 0), Short)
+                        newPvValue = CType(Math.Round(dblNewPvValue - CDec(b.Offset), 0), Short)
                     Else
-                        newPvValue = CType(Math.Round(CType((dblNewPvValue - CDec(b.Offset)) / CDec(b.Faktor), Decimal), 0), Short)
+                        newPvValue = CType(Math.Round((dblNewPvValue - CDec(b.Offset)) / b.Faktor, 0), Short)
                     End If
 
                     If bInternalArray Then
-                        cScriptVdf.WriteArrayItem(b.PVADResse.GR, b.PVADResse.PV, b.ArrayItem, CInt(CInt((newPvValue))))
+                        cScriptVdf.WriteArrayItem(b.PVADResse.GR, b.PVADResse.PV, b.ArrayItem, CInt(newPvValue))
                     Else
                         SchreibePV16(newPvValue, b.PVADResse, -1)
                     End If
@@ -527,7 +527,7 @@ Partial Public Class frmRuntime
 
 
                 'Hoehe anhand der Anzahl Eintraege
-                frm_height = CInt((MaxItems * 24) + 8)
+                frm_height = (MaxItems * 24) + 8
 
                 'fuer jeden Eintrag 12 Punkte
                 'immer am Schalter oberen Rand orientieren
@@ -544,7 +544,7 @@ Partial Public Class frmRuntime
                 If ypos < 0 Then ypos = 1
 
                 iBorderAdjustX = 140
-                xpos = Me.Left + CInt(b.Left)
+                xpos = Me.Left + b.Left
                 'nicht ganz in der X Richtung ausführen ?
                 If xpos + iBorderAdjustX < Me.Left + Me.Width Then
                 Else
@@ -714,13 +714,13 @@ Partial Public Class frmRuntime
 
                     Dim newPvValue As Short
                     If b.Faktor = 0 Then
-                        newPvValue = CType(Math.Round(CType(dblNewPvValue - CDec(b.Offset), Decimal), 0), Short)
+                        newPvValue = CType(Math.Round(dblNewPvValue - CDec(b.Offset), 0), Short)
                     Else
-                        newPvValue = CType(Math.Round(CType((dblNewPvValue - CDec(b.Offset)) / CDec(b.Faktor), Decimal), 0), Short)
+                        newPvValue = CType(Math.Round((dblNewPvValue - CDec(b.Offset)) / b.Faktor, 0), Short)
                     End If
 
                     If bInternalArray Then
-                        cScriptVdf.WriteArrayItem(b.PVADResse.GR, b.PVADResse.PV, b.ArrayItem, CInt(CInt((newPvValue))))
+                        cScriptVdf.WriteArrayItem(b.PVADResse.GR, b.PVADResse.PV, b.ArrayItem, CInt(newPvValue))
                     Else
                         SchreibePV16(newPvValue, b.PVADResse, -1)
                     End If
@@ -741,8 +741,8 @@ Partial Public Class frmRuntime
             'The glb_Desktop position will might go out of reference since it is not 100% reconstrcuted,
             'further updates within the code may alter a new default position
             'it is not alterable but users moving on screen forms - see Textelement and Fixbildelement)
-            glb_DesktopX = CInt(iOldDestopXAdj)
-            glb_DesktopY = CInt(iOldDestopYAdj)
+            glb_DesktopX = iOldDestopXAdj
+            glb_DesktopY = iOldDestopYAdj
 
 
         End If

@@ -474,7 +474,7 @@ Partial Public Class frmRuntime
                 Dim FeldCounter As Integer
                 For FeldCounter = 0 To 15
                     'Prüfen ob Protokollfeld aktiv ist
-                    If IsBit16(CType(Projekt.Protok5(4) Or Projekt.Protok5(1) Or Projekt.Protok5(2) Or Projekt.Protok5(0) Or Projekt.Protok5(6), Int16), CType(FeldCounter, Byte)) Then
+                    If IsBit16(Projekt.Protok5(4) Or Projekt.Protok5(1) Or Projekt.Protok5(2) Or Projekt.Protok5(0) Or Projekt.Protok5(6), CType(FeldCounter, Byte)) Then
                         Dim FeldNummer As Integer
                         Dim xBitzeile As Int16
                         FeldNummer = Projekt.Protok1(FeldCounter)
@@ -883,7 +883,7 @@ Partial Public Class frmRuntime
         ctlFE.Textparameter(2) = ctl.TextPara(2)
 
         ctlFE.Darstellung_3D = Not (ctl.D3Darst = 0)
-        ctlFE.Faktor = CType(ConvertString2Double(CType(ctl.Formel.Trim(), String)), Decimal)
+        ctlFE.Faktor = CType(ConvertString2Double(ctl.Formel.Trim()), Decimal)
 
         If ctlFE.Faktor = 0 Then ctlFE.Faktor = 1 'Sicherheitsnetz.....zum entwickeln
         ctlFE.Offset = ctl.Offset

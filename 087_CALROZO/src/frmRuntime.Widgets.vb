@@ -27,7 +27,7 @@ Partial Public Class frmRuntime
 
         ' Info text number is TextPara(5) as high byte and TextPara(4) as low byte, e.g. 2 and 5
         ' give 2*256+5 = 517.
-        SymbolArray.InfoText = CInt(ctl.TextPara(5) * &H100I) + CInt(ctl.TextPara(4))
+        SymbolArray.InfoText = ctl.TextPara(5) * &H100I + CInt(ctl.TextPara(4))
 
         SymbolArray.LayerNR = ctl.LayerNR
         SymbolArray.Effects = ctl.Effect
@@ -155,7 +155,7 @@ Partial Public Class frmRuntime
         Dim ZeitArray As CZeit
         ZeitArray = New CZeit
 
-        ZeitArray.InfoText = CInt(ctl.TextPara(5) * &H100I) + CInt(ctl.TextPara(4))
+        ZeitArray.InfoText = ctl.TextPara(5) * &H100I + CInt(ctl.TextPara(4))
 
         ZeitArray.LayerNR = ctl.LayerNR
 
@@ -165,8 +165,8 @@ Partial Public Class frmRuntime
 
         ' No status bar offset is added here, unlike symbol animations. CShort throws when a
         ' position or size lies outside -32768..32767.
-        ZeitArray.Location = New Point(CShort(ctl.Position1), CShort(ctl.Position2))
-        ZeitArray.Size = New Size(CShort(ctl.Position3), CShort(ctl.Position4))
+        ZeitArray.Location = New Point(ctl.Position1, ctl.Position2)
+        ZeitArray.Size = New Size(ctl.Position3, ctl.Position4)
 
         ZeitArray.Passwort = ctl.Passwort
 
@@ -259,7 +259,7 @@ Partial Public Class frmRuntime
         Dim DatumArray As CDatum
         DatumArray = New CDatum
 
-        DatumArray.InfoText = CInt(ctl.TextPara(5) * &H100I) + CInt(ctl.TextPara(4))
+        DatumArray.InfoText = ctl.TextPara(5) * &H100I + CInt(ctl.TextPara(4))
 
         DatumArray.Feldnummer = ctl.FeldNum
         DatumArray.LayerNR = ctl.LayerNR
@@ -267,8 +267,8 @@ Partial Public Class frmRuntime
         DatumArray.Effects = ctl.Effect
         DatumArray.Feldname = ctl.FeldNam.Trim
 
-        DatumArray.Location = New Point(CShort(ctl.Position1), CShort(ctl.Position2))
-        DatumArray.Size = New Size(CShort(ctl.Position3), CShort(ctl.Position4))
+        DatumArray.Location = New Point(ctl.Position1, ctl.Position2)
+        DatumArray.Size = New Size(ctl.Position3, ctl.Position4)
 
         DatumArray.Passwort = ctl.Passwort
 
@@ -367,7 +367,7 @@ Partial Public Class frmRuntime
         Dim RezeptSchalterArray As CRezeptSchalter
         RezeptSchalterArray = New CRezeptSchalter
 
-        RezeptSchalterArray.InfoText = CInt(ctl.TextPara(5) * &H100I) + CInt(ctl.TextPara(4))
+        RezeptSchalterArray.InfoText = ctl.TextPara(5) * &H100I + CInt(ctl.TextPara(4))
 
         ' Nothing or an empty array leaves the button's own FieldFontEx unchanged.
         If ctl.FieldFontEx Is Nothing Then
@@ -406,8 +406,8 @@ Partial Public Class frmRuntime
             Case Else : RezeptSchalterArray.Überschreiben = OverwriteRecipeMode.Ask
         End Select
 
-        RezeptSchalterArray.Location = New Point(CShort(ctl.Position1), CShort(ctl.Position2))
-        RezeptSchalterArray.Size = New Size(CShort(ctl.Position3), CShort(ctl.Position4))
+        RezeptSchalterArray.Location = New Point(ctl.Position1, ctl.Position2)
+        RezeptSchalterArray.Size = New Size(ctl.Position3, ctl.Position4)
 
         If (ctl.TextPara(0) \ &H40I And &H1) Then
             RezeptSchalterArray.Transparent = True
@@ -528,7 +528,7 @@ Partial Public Class frmRuntime
         ' Bit 1 of Protok8(0) routes every action to the SQL recipe store and skips the file
         ' handling below.
         If (Projekt.Protok8(0) And 2I) Then
-            Rezeptur.RezeptSchalterClick_SQL(CType(Aktion, CRezeptSchalter.SchalterFunktion), Segment + 1, m_iBildIndex, sender.Feldnummer, sender.Feldname, sender.Überschreiben)
+            Rezeptur.RezeptSchalterClick_SQL(Aktion, Segment + 1, m_iBildIndex, sender.Feldnummer, sender.Feldname, sender.Überschreiben)
 
         Else
 
