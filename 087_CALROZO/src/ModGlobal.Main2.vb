@@ -99,7 +99,7 @@ Partial Public Module ModGlobal
         ' gesetzt ist.
         fr = New frmRuntime
         glbMenüBildWechsel = Projekt.Startbild
-        MainTimer.Interval = Math.Max(10, CInt(Projekt.Systemtakt))
+        MainTimer.Interval = Math.Max(10, Projekt.Systemtakt)
         AddHandler MainTimer.Tick, AddressOf MainTimerTick
         MainTimer.Enabled = True
         ' VB_Engine_Threaded=1: die Skripte laufen in ihrem eigenen Thread, sobald das Fenster steht

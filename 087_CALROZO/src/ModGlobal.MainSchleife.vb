@@ -559,7 +559,7 @@ Partial Public Module ModGlobal
                                             ' Each group takes 512 bytes, two per variable, so 256
                                             ' variables per group. For example, GR 3 and PV 10
                                             ' give 3*2*256 + 10*2 = 1556.
-                                            Dim RemanentPos As Integer = CInt(aktauftrag.VDF.GR * 2 * 256 + (aktauftrag.VDF.PV + j) * 2)
+                                            Dim RemanentPos As Integer = aktauftrag.VDF.GR * 2 * 256 + (aktauftrag.VDF.PV + j) * 2
                                             Dim ba(1) As Byte
                                             ba = BitConverter.GetBytes(aktauftrag.Werte(j))
                                             VDFSav.Seek(RemanentPos, SeekOrigin.Begin)
