@@ -44,7 +44,7 @@ Partial Public Class SCRIPTHost
                     AnzArray = akt_GRPV.INT_ARRAY.Length
                     If AnzArray > 0 Then
                         Dim X1ArrayResult(AnzArray - 1) As Integer
-                        For Cnt = Offset To CType(akt_GRPV.INT_ARRAY.Length - 1, Integer)
+                        For Cnt = Offset To akt_GRPV.INT_ARRAY.Length - 1
                             If X1ArrayResult.Length > Cnt1 Then
                                 X1ArrayResult(Cnt1) = akt_GRPV.INT_ARRAY(Cnt)
                             End If
@@ -70,7 +70,7 @@ Partial Public Class SCRIPTHost
                         End If
                         Try
                             Dim X1ArrayResult(AnzArray - 1) As Integer
-                            For Cnt = Offset To CType(Offset + AnzArray - 1, Integer)
+                            For Cnt = Offset To Offset + AnzArray - 1
                                 If Cnt < akt_GRPV.INT_ARRAY.Length Then
                                     If Cnt1 < X1ArrayResult.Length Then
                                         X1ArrayResult(Cnt1) = akt_GRPV.INT_ARRAY(Cnt)
@@ -250,7 +250,7 @@ Partial Public Class SCRIPTHost
                         Dim hlpc As Byte() = {0, 0, 0}
                         Dim hlpcLen As Integer
 
-                        hlpcLen = CType(AsciiLength, Integer)
+                        hlpcLen = AsciiLength
                         ' AsciiLength is rounded up to whole items of two characters, so 5 gives 3
                         ' items and a 6-character result. The characters come from the two low
                         ' bytes of each item, in BitConverter order.
@@ -470,7 +470,7 @@ Partial Public Class SCRIPTHost
             GRPV = Format(Gr, "000") & Format(PV, "000")
             If ht_ARRAY.ContainsKey(GRPV) Then
                 Dim anz As Integer
-                For anz = 0 To CType(Values.Length - 1, Integer)
+                For anz = 0 To Values.Length - 1
                     ' Each value is cut to its low 16 bits with sign before anything is stored. On
                     ' a little-endian device 70000 (&H11170) becomes 4464 (&H1170) and 65535
                     ' becomes -1. The caller's array is changed in place as well.
@@ -523,7 +523,7 @@ Kanal_alle_ausser_componenta_screg_1:
 
 Kanal_alle_ausser_componenta_screg:
                     ' alle ausser componenta und screg
-                    For anz = 0 To CType(Values.Length - 1, Integer)
+                    For anz = 0 To Values.Length - 1
                         WriteArrayItem(Gr, PV, Offset + anz, Values(anz))
                     Next
 

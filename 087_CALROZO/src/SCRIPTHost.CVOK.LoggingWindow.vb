@@ -352,7 +352,7 @@ Partial Public Class SCRIPTHost
             ' G=&H22 and B=&H33, and comes back as &HFF332211, which as an Integer is negative
             ' (-13426159).
             c1 = Drawing.Color.FromArgb(CInt(c1.B), CInt(c1.G), CInt(c1.R))
-            Return CInt(c1.ToArgb)
+            Return c1.ToArgb
         End Function
 
         Public Function LW_GetLineColor(ByVal fieldNo As Integer, ByVal lineNo As Integer) As Integer Implements FB_Interfaces.Lannetec.IVOK.LW_GetLineColor, ScriptingInterfaces.Lannetec.IVOK.LW_GetLineColor

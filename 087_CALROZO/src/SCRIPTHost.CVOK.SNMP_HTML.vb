@@ -72,15 +72,15 @@ Partial Public Class SCRIPTHost
                ' Prefixes are matched case-insensitively and removed from the original text,
                ' which keeps its case. The three checks run in sequence, so a later prefix is
                ' still recognised after an earlier one was removed.
-               If CStr(Strings.Left(Command.ToLower, Len("trap:"))) = "trap:" Then
+               If Strings.Left(Command.ToLower, Len("trap:")) = "trap:" Then
                    istrap = True
                    Command = Strings.Right(Command, Command.Length - Len("trap:"))
                End If
-               If CStr(Strings.Left(Command.ToLower, Len("notification:"))) = "notification:" Then
+               If Strings.Left(Command.ToLower, Len("notification:")) = "notification:" Then
                    notification = True
                    Command = Strings.Right(Command, Command.Length - Len("notification:"))
                End If
-               If CStr(Strings.Left(Command.ToLower, Len("information:"))) = "information:" Then
+               If Strings.Left(Command.ToLower, Len("information:")) = "information:" Then
                    information = True
                    Command = Strings.Right(Command, Command.Length - Len("information:"))
                End If
