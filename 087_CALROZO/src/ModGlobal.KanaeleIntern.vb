@@ -251,7 +251,7 @@ Partial Public Module ModGlobal
 	End Function
 
 	Public Sub Kanäle_intern_Bearbeiten()
-		Dim i1 As Byte
+		Dim Kanal As Byte
 		Dim Anzahl As Integer
 
 		Dim mux As Integer
@@ -303,30 +303,30 @@ Partial Public Module ModGlobal
 		Dim mux_offset As Integer
 
 		Try
-			For i1 = 10 To 11
+			For Kanal = 10 To 11
 
 
 				' Pending writes take priority: copy jobs run only when the write queue of this
 				' channel is empty, and each call handles at most one write per channel.
-				If ModGlobal.Schreibauftrag(i1).Count = 0 Then
-					Anzahl = Kanal_Info(i1).AnzahlAufträge - 1
+				If ModGlobal.Schreibauftrag(Kanal).Count = 0 Then
+					Anzahl = Kanal_Info(Kanal).AnzahlAufträge - 1
 
 					' Channel 10 rescans its job list from the first job on every call, while
 					' channel 11 resumes where the last call stopped.
-					If i1 = 10 Then Kanal_Info(i1).AuftragsListe = -1
+					If Kanal = 10 Then Kanal_Info(Kanal).AuftragsListe = -1
 
 					For zu = 0 To Anzahl
-						If SucheNächstenAuftragIntern(i1) Then
-							Kanal_Info(i1).Auftragzähler += 1
-							If Kanal_Info(i1).Auftragzähler > 32000 Then Kanal_Info(i1).Auftragzähler = 0
+						If SucheNächstenAuftragIntern(Kanal) Then
+							Kanal_Info(Kanal).Auftragzähler += 1
+							If Kanal_Info(Kanal).Auftragzähler > 32000 Then Kanal_Info(Kanal).Auftragzähler = 0
 							tk1 = Environment.TickCount
 
 
-							GR = Kanal_Info(i1).GR
-							PV = Kanal_Info(i1).PV
+							GR = Kanal_Info(Kanal).GR
+							PV = Kanal_Info(Kanal).PV
 							StationsNR = VDF(GR, PV).StationsNR
 
-							Select Case i1
+							Select Case Kanal
 								Case 10
 
 									Select Case VDF(GR, PV).VariablenTyp
@@ -435,7 +435,7 @@ Partial Public Module ModGlobal
 												' the counter starts over.
 												If ht_ARRAY_Content.Gelesen < ht_ARRAY_Content.Anzahl Then
 												Else
-													Kanal_Info(i1).Array_InBearbeitung = False
+													Kanal_Info(Kanal).Array_InBearbeitung = False
 													VDF(GR, PV).GeändertFlag = True
 													ht_ARRAY_Content.Gelesen = 0
 												End If
@@ -491,25 +491,25 @@ Partial Public Module ModGlobal
 
 						' Channel 10 sets -1 at the end of its list or on timeout, which ends this
 						' pass early.
-						If Kanal_Info(i1).AuftragsListe = -1 Then Exit For
+						If Kanal_Info(Kanal).AuftragsListe = -1 Then Exit For
 					Next
 
 
 				Else
 
 					Schreibauftrag = Nothing
-					SyncLock ModGlobal.Schreibauftrag(i1)
-						Schreibauftrag = ModGlobal.Schreibauftrag(i1).Dequeue
+					SyncLock ModGlobal.Schreibauftrag(Kanal)
+						Schreibauftrag = ModGlobal.Schreibauftrag(Kanal).Dequeue
 					End SyncLock
-					Kanal_Info(i1).Auftragzähler += 1
-					If Kanal_Info(i1).Auftragzähler > 32000 Then Kanal_Info(i1).Auftragzähler = 0
+					Kanal_Info(Kanal).Auftragzähler += 1
+					If Kanal_Info(Kanal).Auftragzähler > 32000 Then Kanal_Info(Kanal).Auftragzähler = 0
 
 					' CInt rounds half to even, so BitAnzahl 8 gives 0 (raised to 1), 24 gives 2
 					' and 40 gives 2.5, which becomes 2.
 					AnzahlintoWord = CInt(Schreibauftrag.VDF.BitAnzahl / 16)
 					If AnzahlintoWord < 1 Then AnzahlintoWord = 1
 
-					Select Case i1
+					Select Case Kanal
 						Case 10 '--SPS
 
 							AuftragsGR = Schreibauftrag.VDF.GR
