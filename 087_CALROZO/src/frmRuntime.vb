@@ -182,8 +182,8 @@ Partial Public Class frmRuntime
             ' The value is read first as a field number and only then as a list index. With
             ' fields numbered 5, 7 and 9, a value of 7 selects index 1, and a value of 1 also
             ' selects index 1, because no field is numbered 1.
-            Dim i1 As Integer = Me.EingabeFeldNR2Index(value)
-            If i1 > -1 Then value = i1
+            Dim iIndex As Integer = Me.EingabeFeldNR2Index(value)
+            If iIndex > -1 Then value = iIndex
 
             ' This static local is kept per instance across calls and hides the public field
             ' OldEingabeFeld. It holds the index of the last selected field, or -1 before the
