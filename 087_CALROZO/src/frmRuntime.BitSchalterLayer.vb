@@ -90,7 +90,7 @@ Partial Public Class frmRuntime
                 [Global].SchreibePV16(nValue, pePVAddress, -1)
 
                 Dim c As CSteuerelement = CType(cs, CSteuerelement)
-                ModLOGGING.SysLog(2, "BITSWITCH CLICK", Me.m_iBildIndex, c.Feldnummer, c.Feldname, strOldValue, nValue.ToString, "")
+                ModLOGGING.SysLog(LogType.SwitchClick, "BITSWITCH CLICK", Me.m_iBildIndex, c.Feldnummer, c.Feldname, strOldValue, nValue.ToString, "")
 
                 If ModGlobal.glb_GroupActiveMode Then
                     If cs.FieldgroupableBlocked Then
@@ -241,7 +241,7 @@ Partial Public Class frmRuntime
                         Next
 
                         Dim c As CSteuerelement = CType(sender, CSteuerelement)
-                        ModLOGGING.SysLog(2, "BITSWITCH CLICK", Me.m_iBildIndex, c.Feldnummer, c.Feldname, strOldValue, PVWert.ToString, "")
+                        ModLOGGING.SysLog(LogType.SwitchClick, "BITSWITCH CLICK", Me.m_iBildIndex, c.Feldnummer, c.Feldname, strOldValue, PVWert.ToString, "")
                         End If
                     End If
                     dt.Dispose()
@@ -415,7 +415,7 @@ Partial Public Class frmRuntime
                         Next
 
                         Dim c As CSteuerelement = CType(sender, CSteuerelement)
-                        ModLOGGING.SysLog(2, "BITSWITCH CLICK", Me.m_iBildIndex, c.Feldnummer, c.Feldname, strOldValue, PVWert.ToString, "")
+                        ModLOGGING.SysLog(LogType.SwitchClick, "BITSWITCH CLICK", Me.m_iBildIndex, c.Feldnummer, c.Feldname, strOldValue, PVWert.ToString, "")
                         End If
                     End If
                     dt.Dispose()
