@@ -453,8 +453,7 @@ Partial Public Class SCRIPTHost
 
             Adresse.GR = Gruppe
             Adresse.PV = PVNR
-            Dim a As Long = LesePV64(Adresse)
-            Return a
+            Return LesePV64(Adresse)
         End Function
 
         Public Sub WriteWord(ByVal GlobalName As String, ByVal Wert As Integer, Optional ByVal Writemode As Integer = 0) Implements ScriptingInterfaces.Lannetec.IVDF.WriteWord, FB_Interfaces.Lannetec.IVDF.WriteWord

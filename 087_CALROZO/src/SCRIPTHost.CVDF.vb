@@ -171,8 +171,7 @@ Partial Public Class SCRIPTHost
         End Sub
 
         Public Function ReadBitName(ByVal gr As Integer, ByVal pv As Integer, ByVal offset As Integer) As String Implements ScriptingInterfaces.Lannetec.IVDF.ReadBitName, FB_Interfaces.Lannetec.IVDF.ReadBitName
-            Dim result As String = ""
-            Return result
+            Return ""
         End Function
 
         ''' <summary>
@@ -265,8 +264,7 @@ Partial Public Class SCRIPTHost
         ''' und beim Schreiben von Arrays) in Ticks.
         ''' </summary>
         Public Function GetLastChangeDate(ByVal GR As Integer, ByVal PV As Integer) As Long Implements ScriptingInterfaces.Lannetec.IVDF.GetLastChangeDate, FB_Interfaces.Lannetec.IVDF.GetLastChangeDate
-            Dim result As Long = VDF(GR, PV).LastChangeDate.Ticks
-            Return result
+            Return VDF(GR, PV).LastChangeDate.Ticks
         End Function
 
         Public Sub SetLastChangeDate(ByVal GR As Integer, ByVal PV As Integer, ByVal Value As Long) Implements ScriptingInterfaces.Lannetec.IVDF.SetLastChangeDate, FB_Interfaces.Lannetec.IVDF.SetLastChangeDate
@@ -274,8 +272,7 @@ Partial Public Class SCRIPTHost
         End Sub
 
         Public Function GetLastChangeDateString(ByVal GR As Integer, ByVal PV As Integer) As String Implements ScriptingInterfaces.Lannetec.IVDF.GetLastChangeDateString, FB_Interfaces.Lannetec.IVDF.GetLastChangeDateString
-            Dim result As String = VDF(GR, PV).LastChangeDate.ToString
-            Return result
+            Return VDF(GR, PV).LastChangeDate.ToString
         End Function
 
         Public Sub SetLastChangeDateString(ByVal GR As Integer, ByVal PV As Integer, ByVal Value As String) Implements ScriptingInterfaces.Lannetec.IVDF.SetLastChangeDateString, FB_Interfaces.Lannetec.IVDF.SetLastChangeDateString
@@ -360,8 +357,7 @@ Partial Public Class SCRIPTHost
         ''' </summary>
         Public Function BCD2INT(ByVal iZahl As Integer) As Integer Implements ScriptingInterfaces.Lannetec.IVDF.BCD2INT, FB_Interfaces.Lannetec.IVDF.BCD2INT
             Dim hexText As String = Hex(iZahl)
-            Dim result As Integer = Convert.ToInt32(Val(hexText))
-            Return result
+            Return Convert.ToInt32(Val(hexText))
         End Function
 
         ''' <summary>
@@ -369,8 +365,7 @@ Partial Public Class SCRIPTHost
         ''' </summary>
         Public Function Int2BCD(ByVal iZahl As Integer) As Integer Implements ScriptingInterfaces.Lannetec.IVDF.Int2BCD, FB_Interfaces.Lannetec.IVDF.Int2BCD
             Dim dezText As String = iZahl.ToString()
-            Dim result As Integer = Convert.ToInt32(Val("&H" & dezText))
-            Return result
+            Return Convert.ToInt32(Val("&H" & dezText))
         End Function
 
         ''' <summary>

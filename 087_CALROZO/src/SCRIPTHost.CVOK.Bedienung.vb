@@ -395,8 +395,7 @@ Partial Public Class SCRIPTHost
                 ' In threaded mode, Invoke waits for the form thread because the text must be
                 ' returned. Any failure returns "".
                 If Not ScriptEngine_Threaded = True AndAlso Projekt.FB = 0 Then
-                    Dim txt As String = DG_SClipbGetText()
-                    Return txt
+                    Return DG_SClipbGetText()
                 Else
                     Return fr.Invoke(New DG_TYPE_SClipbGetText(AddressOf DG_SClipbGetText)).ToString
                 End If

@@ -287,8 +287,7 @@ Partial Public Class SCRIPTHost
             End If
         End Function
         Public Function DG_LW_ReadyToPrint(ByVal fieldNo As Integer) As Boolean
-            Dim res As Boolean = False
-            Return res
+            Return False
         End Function
 
         Public Sub LW_SetSelectString(ByVal fieldNo As Integer, ByVal SelectString As String) Implements FB_Interfaces.Lannetec.IVOK.LW_SetSelectString, ScriptingInterfaces.Lannetec.IVOK.LW_SetSelectString
