@@ -468,8 +468,7 @@ Partial Public Module ModGlobal
     End Sub
 
     Public Function CheckDesktopDimensions() As Boolean
-        Dim check As Boolean = False
-        Return check
+        Return False
     End Function
 
     Public Sub AllWatchDog(ByVal Status As Boolean)
