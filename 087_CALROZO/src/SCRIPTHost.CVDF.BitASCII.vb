@@ -356,8 +356,7 @@ Partial Public Class SCRIPTHost
         Public Function ReadSiT(ByVal Gruppe As Integer, ByVal PVNR As Integer) As Single Implements ScriptingInterfaces.Lannetec.IVDF.ReadSiT, FB_Interfaces.Lannetec.IVDF.ReadSiT
             Dim Rueckgabe As Single
             Try
-                Dim Wert As Single = SiTtoReal(VDF(Gruppe, PVNR).Wert)
-                Rueckgabe = Wert
+                Rueckgabe = SiTtoReal(VDF(Gruppe, PVNR).Wert)
             Catch ex As Exception
                 ' A failed read or conversion returns 0.
                 Rueckgabe = 0

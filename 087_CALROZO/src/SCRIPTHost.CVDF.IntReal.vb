@@ -715,12 +715,10 @@ Partial Public Class SCRIPTHost
                         If Kanal_Info(indx - 1).Vkk32B_HL Then
                             wert = Int16ToSingle(VDF(Gruppe, PVNR + 1).Wert, VDF(Gruppe, PVNR).Wert)
                         Else
-                            Dim wert1 As Single = Int16ToSingle(VDF(Gruppe, PVNR).Wert, VDF(Gruppe, PVNR + 1).Wert)
-                            wert = wert1
+                            wert = Int16ToSingle(VDF(Gruppe, PVNR).Wert, VDF(Gruppe, PVNR + 1).Wert)
                         End If
                     Else
-                        Dim wert1 As Single = Int16ToSingle(VDF(Gruppe, PVNR).Wert, VDF(Gruppe, PVNR + 1).Wert)
-                        wert = wert1
+                        wert = Int16ToSingle(VDF(Gruppe, PVNR).Wert, VDF(Gruppe, PVNR + 1).Wert)
                     End If
 
                 Else

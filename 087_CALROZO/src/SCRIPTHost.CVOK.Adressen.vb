@@ -80,8 +80,7 @@ Partial Class SCRIPTHost
                 ' Only exceptions from queueing or from the direct call reach this handler, and
                 ' they go to the script debug output. Exceptions inside the queued
                 ' delegate are raised on fr's thread, not here.
-                Dim X = ex.ToString
-                DebugMeldung("ERR Goto_Picture:" & X, 1)
+                DebugMeldung("ERR Goto_Picture:" & ex.ToString, 1)
             End Try
         End Sub
 
@@ -109,9 +108,7 @@ Partial Class SCRIPTHost
                     DG1_Call_Picture(PictureNumber, X, Y, Offset_GR, Offset_pv, Offset_Array, Offset_Remote1, Offset_Remote2, Offset_Remote3)
                 End If
             Catch ex As Exception
-                ' Named X1 because X is already a parameter.
-                Dim X1 = ex.ToString
-                DebugMeldung("ERR Call_Picture:" & X1, 1)
+                DebugMeldung("ERR Call_Picture:" & ex.ToString, 1)
             End Try
         End Sub
 
