@@ -555,7 +555,7 @@ Partial Public Module ModGlobal
                                         ' Only words of variables with Kopplung 13 are written.
                                         ' Other words of the same job are skipped, so the file
                                         ' keeps their earlier contents.
-                                        If VDF(aktauftrag.VDF.GR, aktauftrag.VDF.PV + j).Kopplung = 13 Then
+                                        If VDF(aktauftrag.VDF.GR, aktauftrag.VDF.PV + j).Kopplung = ModVar.Kopplung.remanent Then
                                             ' Each group takes 512 bytes, two per variable, so 256
                                             ' variables per group. For example, GR 3 and PV 10
                                             ' give 3*2*256 + 10*2 = 1556.

@@ -467,7 +467,7 @@ Partial Public Module ModGlobal
                         For j As Short = 0 To ScriptAnzahlMax
                             ' Only entries whose Kopplung is 13 are restored. All other entries
                             ' keep their current values.
-                            If VDF(i, j).Kopplung = 13 Then
+                            If VDF(i, j).Kopplung = ModVar.Kopplung.remanent Then
                                 ' Vdf_Sav.BIN holds 256 groups of 256 two-byte values, group after
                                 ' group, so entry (i, j) starts at byte i * 512 + j * 2. For
                                 ' example, (1, 3) starts at byte 518. A file shorter than 131072
@@ -494,7 +494,7 @@ Partial Public Module ModGlobal
                 ' The array files are loaded even when Vdf_Sav.BIN does not exist.
                 For i As Short = 0 To ScriptAnzahlMax
                     For j As Short = 0 To ScriptAnzahlMax
-                        If VDF(i, j).Kopplung = 13 Then
+                        If VDF(i, j).Kopplung = ModVar.Kopplung.remanent Then
                             If VDF(i, j).VariablenTyp = 8 Then
 
                                 Dim key As String

@@ -427,7 +427,7 @@ Partial Public Class SCRIPTHost
                             SyncLock (ht_ARRAY)
                                 ht_ARRAY.Item(GPV) = akt_GRPV
                             End SyncLock
-                            If VDF(Gr, PV).Kopplung = 13 Then
+                            If VDF(Gr, PV).Kopplung = ModVar.Kopplung.remanent Then
                                 WriteArrayRemanentComplete(Gr, PV)
                             End If
                         End If
@@ -570,7 +570,7 @@ Kanal_componenta_screg_vdf:
                     End SyncLock
 
                     Try
-                        If VDF(Gr, PV).Kopplung = 13 Then
+                        If VDF(Gr, PV).Kopplung = ModVar.Kopplung.remanent Then
 Write_Array_Item_Remanent:
                             WriteArrayRemanentComplete(Gr, PV)
                         End If

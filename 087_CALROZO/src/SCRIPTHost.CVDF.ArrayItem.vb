@@ -64,7 +64,7 @@ Partial Public Class SCRIPTHost
 
 
                             'Remanenter Bereich:
-                            If VDF(Gr, PV).Kopplung = 13 Then
+                            If VDF(Gr, PV).Kopplung = ModVar.Kopplung.remanent Then
                                 WriteArrayRemanent(Gr, PV, ArrayOffset, Value)
                             Else
                                 '**** Wert schreiben als Auftrag ******
@@ -171,7 +171,7 @@ Partial Public Class SCRIPTHost
                     End SyncLock
 
                     'Remanenter Bereich:
-                    If VDF(Gr, PV).Kopplung = 13 Then
+                    If VDF(Gr, PV).Kopplung = ModVar.Kopplung.remanent Then
                         WriteArrayRemanent(Gr, PV, ArrayOffset, Value)
                     Else
                         '**** Wert schreiben als Auftrag ******
@@ -292,7 +292,7 @@ Partial Public Class SCRIPTHost
                         ' remanent write or in queueing is swallowed here and does not undo it.
                         Try
                             'Remanenter Bereich:
-                            If VDF(Gr, PV).Kopplung = 13 Then
+                            If VDF(Gr, PV).Kopplung = ModVar.Kopplung.remanent Then
                                 'cmd nicht borken....22.8.11 30
                                 WriteArrayRemanent(Gr, PV, ArrayOffset, MSB)
                                 WriteArrayRemanent(Gr, PV, ArrayOffset + 1, LSB)
@@ -424,7 +424,7 @@ Partial Public Class SCRIPTHost
 
                         Try
                             'Remanenter Bereich:
-                            If VDF(Gr, PV).Kopplung = 13 Then
+                            If VDF(Gr, PV).Kopplung = ModVar.Kopplung.remanent Then
                                 'cmd nicht borken....22.8.11 30
                                 WriteArrayRemanent(Gr, PV, ArrayOffset, MSB)
                                 WriteArrayRemanent(Gr, PV, ArrayOffset + 1, LSB)
@@ -641,7 +641,7 @@ Partial Public Class SCRIPTHost
 
                         Try
                             'Remanenter Bereich:
-                            If VDF(Gr, PV).Kopplung = 13 Then
+                            If VDF(Gr, PV).Kopplung = ModVar.Kopplung.remanent Then
                                 'cmd nicht borken....22.8.11 30
                                 WriteArrayRemanent(Gr, PV, ArrayItemOffset, Wort0)
                                 WriteArrayRemanent(Gr, PV, ArrayItemOffset + 1, Wort1)

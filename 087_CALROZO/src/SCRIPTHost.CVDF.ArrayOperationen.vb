@@ -111,7 +111,7 @@ Partial Public Class SCRIPTHost
                         ht_ARRAY(ArrayName_Destination) = Array_Destination
                     End SyncLock
                     Try
-                        If VDF(GR_Destination, PV_Destination).Kopplung = 13 Then
+                        If VDF(GR_Destination, PV_Destination).Kopplung = ModVar.Kopplung.remanent Then
                             WriteArrayRemanentComplete(GR_Destination, PV_Destination)
                         End If
                     Catch ex As Exception

@@ -105,7 +105,7 @@ Partial Public Class SCRIPTHost
                             ' ArrayItemOffset to ArrayItemOffset + 3. Any other positive Kopplung
                             ' queues a controller write job. Zero or less leaves the change in
                             ' memory only.
-                            If VDF(Gr, PV).Kopplung = 13 Then
+                            If VDF(Gr, PV).Kopplung = ModVar.Kopplung.remanent Then
                                 WriteArrayRemanent(Gr, PV, ArrayItemOffset, Wert0)
                                 WriteArrayRemanent(Gr, PV, ArrayItemOffset + 1, Wert1)
                                 WriteArrayRemanent(Gr, PV, ArrayItemOffset + 2, Wert2)
@@ -230,7 +230,7 @@ Partial Public Class SCRIPTHost
 
                 'Direkt in den Remanenzbereich schreiben
                 Try
-                    If VDF(Gr, Pv).Kopplung = 13 Then
+                    If VDF(Gr, Pv).Kopplung = ModVar.Kopplung.remanent Then
                         ' The whole array is rewritten to retentive storage, since every position
                         ' has moved.
                         WriteArrayRemanentComplete(Gr, Pv)
