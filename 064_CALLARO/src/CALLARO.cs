@@ -251,22 +251,22 @@ namespace CALLARO
             try
             {
                 int r = default(int);
-                int I = default(int);
-                string Strng = default(string);
+                int replyValue = default(int);
+                string captureFile = default(string);
                 long property = default(long);
-                double property2 = default(double);
-                double fvalue = default(double);
-                string m_sDir = default(string);
+                double temperature = default(double);
+                double integrationTime = default(double);
+                string calibrationFile = default(string);
                 string PathOfFileToLoad = default(string);
                 string PathOfFolderToLoad = default(string);
                 int selectedColourModeVal = default(int);
                 String PathOfFileToSave = default(string);
                 int nOnOff = default(int);
-                double dVal = default(double);
-                double dVal2 = default(double);
-                int iVal3 = default(int);
-                double dVal3 = default(double);
-                double dVal4 = default(double);
+                double sensVin = default(double);
+                double sensVref = default(double);
+                int frameRate = default(int);
+                double adcVin = default(double);
+                double adcVref = default(double);
                 int start = default(int);
                 string propName = default(string);
                 double value = default(double);
@@ -322,15 +322,15 @@ namespace CALLARO
 
                         try
                         {
-                            m_camera.GetPropertyValueF("Temperature", ref property2);
-                            I = System.Convert.ToInt32(Math.Round(property2));
+                            m_camera.GetPropertyValueF("Temperature", ref temperature);
+                            replyValue = System.Convert.ToInt32(Math.Round(temperature));
                         }
 
                         catch (Exception exc)
                         {
                         }
 
-                        returnValue = Conversions.ToString(I);
+                        returnValue = Conversions.ToString(replyValue);
                         return returnValue;
                     }
 
@@ -340,10 +340,10 @@ namespace CALLARO
 
                 if ((Strings.InStr(1, sString, "setintegrationtime=", Microsoft.VisualBasic.CompareMethod.Binary) != 0))
                 {
-                    fvalue = Conversions.ToDouble(getNetto(sString));
+                    integrationTime = Conversions.ToDouble(getNetto(sString));
                     try
                     {
-                        m_camera.SetPropertyValueF("IntegrationTime", fvalue, ("us"));
+                        m_camera.SetPropertyValueF("IntegrationTime", integrationTime, ("us"));
                     }
 
                     catch (Exception exc)
@@ -359,10 +359,10 @@ namespace CALLARO
                 // through to the outer catch, which returns "False".
                 if ((Strings.InStr(1, sString, "loadcalibrationpack", Microsoft.VisualBasic.CompareMethod.Binary) != 0))
                 {
-                    m_sDir = getNetto(sString);
-                    if (System.IO.File.Exists(m_sDir))
+                    calibrationFile = getNetto(sString);
+                    if (System.IO.File.Exists(calibrationFile))
                     {
-                        m_camera.LoadCalibration(m_sDir, default(global::Talnezo.Xeneth.XLoadCalibrationFlags));
+                        m_camera.LoadCalibration(calibrationFile, default(global::Talnezo.Xeneth.XLoadCalibrationFlags));
                         returnValue = "True";
                         return returnValue;
                     }
@@ -460,23 +460,23 @@ namespace CALLARO
                         // The reply to setfan is the _CAM_SER property, not the fan state. If the
                         // read fails, the reply is "0".
                         m_camera.GetPropertyValueL("_CAM_SER", ref property);
-                        I = System.Convert.ToInt32(property);
+                        replyValue = System.Convert.ToInt32(property);
                     }
 
                     catch (Exception exc)
                     {
                     }
 
-                    returnValue = Conversions.ToString(I);
+                    returnValue = Conversions.ToString(replyValue);
                     return returnValue;
                 }
 
                 if ((Strings.InStr(1, sString, "setsensvin=", Microsoft.VisualBasic.CompareMethod.Binary) != 0))
                 {
-                    dVal = Conversions.ToDouble(getNetto(sString));
+                    sensVin = Conversions.ToDouble(getNetto(sString));
                     try
                     {
-                        m_camera.SetPropertyValueF("SensVIN", dVal, "v");
+                        m_camera.SetPropertyValueF("SensVIN", sensVin, "v");
                     }
                     catch (Exception exc)
                     {
@@ -487,10 +487,10 @@ namespace CALLARO
                 }
                 if ((Strings.InStr(1, sString, "setsensvref=", Microsoft.VisualBasic.CompareMethod.Binary) != 0))
                 {
-                    dVal2 = Conversions.ToDouble(getNetto(sString));
+                    sensVref = Conversions.ToDouble(getNetto(sString));
                     try
                     {
-                        m_camera.SetPropertyValueF("SensVREF", dVal2, ("v"));
+                        m_camera.SetPropertyValueF("SensVREF", sensVref, ("v"));
                     }
 
                     catch (Exception exc)
@@ -503,10 +503,10 @@ namespace CALLARO
 
                 if ((Strings.InStr(1, sString, "setframerate=", Microsoft.VisualBasic.CompareMethod.Binary) != 0))
                 {
-                    iVal3 = Conversions.ToInteger(getNetto(sString));
+                    frameRate = Conversions.ToInteger(getNetto(sString));
                     try
                     {
-                        m_camera.SetPropertyValueL("SensFrameRate", iVal3, "hz");
+                        m_camera.SetPropertyValueL("SensFrameRate", frameRate, "hz");
                     }
 
                     catch (Exception exc)
@@ -519,10 +519,10 @@ namespace CALLARO
 
                 if ((Strings.InStr(1, sString, "setadcvin=", Microsoft.VisualBasic.CompareMethod.Binary) != 0))
                 {
-                    dVal3 = Conversions.ToDouble((getNetto(sString)));
+                    adcVin = Conversions.ToDouble((getNetto(sString)));
                     try
                     {
-                        m_camera.SetPropertyValueF("ADCVIN", dVal3, ("v"));
+                        m_camera.SetPropertyValueF("ADCVIN", adcVin, ("v"));
                     }
 
                     catch (Exception exc)
@@ -535,10 +535,10 @@ namespace CALLARO
 
                 if ((Strings.InStr(1, sString, "setadcvref=", Microsoft.VisualBasic.CompareMethod.Binary) != 0))
                 {
-                    dVal4 = Conversions.ToDouble((getNetto(sString)));
+                    adcVref = Conversions.ToDouble((getNetto(sString)));
                     try
                     {
-                        m_camera.SetPropertyValueF("ADCVREF", dVal4, ("v"));
+                        m_camera.SetPropertyValueF("ADCVREF", adcVref, ("v"));
                     }
 
                     catch (Exception exc)
@@ -550,8 +550,8 @@ namespace CALLARO
                 }
                 if ((Strings.InStr(1, sString, "capture=", Microsoft.VisualBasic.CompareMethod.Binary) != 0))
                 {
-                    Strng = getNetto(sString);
-                    m_camera.SaveData(Strng, 0);
+                    captureFile = getNetto(sString);
+                    m_camera.SaveData(captureFile, 0);
                     returnValue = "true";
                     return returnValue;
                 }
