@@ -192,8 +192,8 @@ Module Mod_XLSX_CSV
                 For Each row In sheetData.Elements()
                     For Each cell In row.Elements()
                         If cell IsNot Nothing Then
-                            If CType(cell, DocumentFormat.OpenXml.Spreadsheet.CellType).CellReference IsNot Nothing Then
-                                myReference = CType(cell, DocumentFormat.OpenXml.Spreadsheet.CellType).CellReference
+                            If cell.CellReference IsNot Nothing Then
+                                myReference = cell.CellReference
                                 If GetCellXY(myReference.Value, zelleX, zelleY) = True Then
                                     If zelleX > maximum_X Then maximum_X = zelleX
                                     If zelleY > maximum_Y Then maximum_Y = zelleY
@@ -341,7 +341,7 @@ Module Mod_XLSX_CSV
 
                             End Try
 
-                            myReference = CType(Cellelement, DocumentFormat.OpenXml.Spreadsheet.CellType).CellReference
+                            myReference = Cellelement.CellReference
                             If myReference IsNot Nothing AndAlso GetCellXY(myReference.Value, posX, posY) = True Then
                                 ' Empty results are not written, so those cells stay Nothing, and
                                 ' WriteCSV writes them as empty fields.
