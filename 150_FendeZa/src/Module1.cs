@@ -32,11 +32,9 @@ namespace FendeZa
 				}
 				catch (Exception ex)
 				{
-					var ex2 = ex;
-					ProjectData.SetProjectError(ex2);
-					var ex1 = ex2;
+					ProjectData.SetProjectError(ex);
 					Console.Error.WriteLine("ERROR: failed to set environment-variable!");
-					Console.WriteLine(ex1.ToString());
+					Console.WriteLine(ex.ToString());
 					ProjectData.ClearProjectError();
 				}
 			}
