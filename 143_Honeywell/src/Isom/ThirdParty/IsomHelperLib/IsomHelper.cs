@@ -587,9 +587,9 @@ namespace Honeywell.Isom.ThirdParty.IsomHelperLib
                     {
                         int ContentLength;
 
-                        bool b = GetAnswer(AnswerTimeout, out rc, out ContentLength, out ContentType, out Content);
+                        bool answered = GetAnswer(AnswerTimeout, out rc, out ContentLength, out ContentType, out Content);
 
-                        if (b)
+                        if (answered)
                         {
                             if (rc / 100 == 2)
                             {
@@ -681,9 +681,9 @@ namespace Honeywell.Isom.ThirdParty.IsomHelperLib
                             int RetCode, ContentLength;
                             string ContentType;
                             byte[] Content;
-                            bool b1 = false;
+                            bool answered = false;
                             bool OutOfOrderData;
-                            if (ProcessFrame(out RetCode, out ContentLength, out ContentType, out Content, ref b1, block, out OutOfOrderData))
+                            if (ProcessFrame(out RetCode, out ContentLength, out ContentType, out Content, ref answered, block, out OutOfOrderData))
                             {
                                 s = "";
                                 if (OutOfOrderData)
