@@ -214,7 +214,7 @@ Public Class MBSec
         'z. B. alle verfügbaren Partitions 1001 +48 
 
         Dim Antwort As String = ""            'Rückgabewert als String 
-        Dim ABC As Byte()                     'Rückgabewert als Byte() 
+        Dim AntwortBytes As Byte()            'Rückgabewert als Byte() 
 
         Dim IdOriginal As String
 
@@ -239,13 +239,13 @@ Public Class MBSec
             encoded = HttpUtility.UrlEncode(String.Format(IsomParameterNew, id))
             Dim uri As String = IsomUriPartitionState + encoded
 
-            Dim Strans As String = ""
+            Dim Inhaltstyp As String = ""
 
-            If ISOM.ExecSimple(ReqCmd.GET, "Get partition states", uri, Nothing, Strans, ABC, True) Then
+            If ISOM.ExecSimple(ReqCmd.GET, "Get partition states", uri, Nothing, Inhaltstyp, AntwortBytes, True) Then
 
                 'String Bearbeitung 
                 'Byte() -> String übernehmen für Debug MSG und JSON to String
-                Antwort = System.Text.Encoding.ASCII.GetString(ABC)  'Rohdaten zur Debug
+                Antwort = System.Text.Encoding.ASCII.GetString(AntwortBytes)  'Rohdaten zur Debug
                 ' Kept for the debug and release logs in DoWork. The bytes are read as ASCII.
                 lastMBSAnswer = Antwort
 
@@ -287,7 +287,7 @@ Public Class MBSec
         'z. B. alle verfügbaren Partitions 1001 +8 
 
         Dim Antwort As String = ""            'Rückgabewert als String 
-        Dim ABC As Byte()                     'Rückgabewert als Byte() 
+        Dim AntwortBytes As Byte()            'Rückgabewert als Byte() 
 
         Dim IdOriginal As String
 
@@ -310,13 +310,13 @@ Public Class MBSec
             encoded = HttpUtility.UrlEncode(String.Format(IsomParameterNew, id))
             Dim uri As String = IsomUriGroupState + encoded
 
-            Dim Strans As String = ""
+            Dim Inhaltstyp As String = ""
 
-            If ISOM.ExecSimple(ReqCmd.GET, "Get group states", uri, Nothing, Strans, ABC, True) Then
+            If ISOM.ExecSimple(ReqCmd.GET, "Get group states", uri, Nothing, Inhaltstyp, AntwortBytes, True) Then
 
                 'String Bearbeitung 
                 'Byte() -> String übernehmen für Debug MSG und JSON to String
-                Antwort = System.Text.Encoding.ASCII.GetString(ABC)  'Rohdaten zur Debug
+                Antwort = System.Text.Encoding.ASCII.GetString(AntwortBytes)  'Rohdaten zur Debug
                 lastMBSAnswer = Antwort
 
                 'Umwandlung in JSONDaTA
@@ -366,13 +366,13 @@ Public Class MBSec
             If myObjects.states IsNot Nothing Then
                 Try
                     'Group State 
-                    Dim QString111(Anzahl - 1) As UInt16
+                    Dim Datenworte(Anzahl - 1) As UInt16
                     For Each group As State In myObjects.states
                         Try
                             ' Each group lands at word group.id - ID. A group outside 0 to Anzahl
                             ' - 1 throws and is logged as error 8, and the loop goes on with the
                             ' next group. Ids missing from the answer leave their word at 0.
-                            QString111(group.id - ID) = GroupJSONtoWord(group)(0)
+                            Datenworte(group.id - ID) = GroupJSONtoWord(group)(0)
                         Catch ex As Exception
                             'Fehler in der INIT Phase der ISOM Komponenten ISOM Komponenten Fehler 8    
                             EXLog = Date.Now.ToLongTimeString & ": EX JSONToVDF - " & ex.ToString & vbCrLf & EXLog
@@ -383,7 +383,7 @@ Public Class MBSec
                     Next
                     ' The array is returned even when single items failed, so the caller can get
                     ' data while errorFlag and errornumber are set, and DoWork stops retrying.
-                    Return QString111
+                    Return Datenworte
                 Catch ex As Exception
                     'Fehler in der INIT Phase der ISOM Komponenten ISOM Komponenten Fehler 9  
                     EXLog = Date.Now.ToLongTimeString & ": EX JSONToVDF - " & ex.ToString & vbCrLf & EXLog
@@ -396,7 +396,7 @@ Public Class MBSec
             If myObjects.state IsNot Nothing Then
                 Try
                     'Partition state 
-                    Dim QString111(Anzahl - 1) As UInt16
+                    Dim Datenworte(Anzahl - 1) As UInt16
                     ' Anzahl counts 16-bit words, not partitions. Each partition fills three words
                     ' starting at (id - ID) * 3. Example: ID 1001 with Anzahl 6 puts partition
                     ' 1001 in words 0 to 2 and partition 1002 in words 3 to 5. A partition whose
@@ -405,14 +405,14 @@ Public Class MBSec
                     For Each Partition As State In myObjects.state
                         Try
                             'addieren der Wert um die Daten zu erhalten 
-                            QString111((Partition.id - ID) * 3) = PartitionJSONtoWord(Partition)(0)
+                            Datenworte((Partition.id - ID) * 3) = PartitionJSONtoWord(Partition)(0)
                             ' This line and the next call PartitionJSONtoWord again and rebuild
                             ' the whole block each time, so it runs three times per partition and
                             ' any field error is logged three times.
-                            QString111((Partition.id - ID) * 3 + 1) = PartitionJSONtoWord(Partition)(1)
+                            Datenworte((Partition.id - ID) * 3 + 1) = PartitionJSONtoWord(Partition)(1)
                             ' Element 2 of the returned array is always 0, so the third word of
                             ' every partition block stays 0.
-                            QString111((Partition.id - ID) * 3 + 2) = PartitionJSONtoWord(Partition)(2)
+                            Datenworte((Partition.id - ID) * 3 + 2) = PartitionJSONtoWord(Partition)(2)
                         Catch ex As Exception
                             'Fehler in der INIT Phase der ISOM Komponenten ISOM Komponenten Fehler 10 
                             EXLog = Date.Now.ToLongTimeString & ": EX JSONToVDF - " & ex.ToString & vbCrLf & EXLog
@@ -421,7 +421,7 @@ Public Class MBSec
                         End Try
 
                     Next
-                    Return QString111
+                    Return Datenworte
                 Catch ex As Exception
                     'Fehler in der INIT Phase der ISOM Komponenten ISOM Komponenten Fehler 11 
                     EXLog = Date.Now.ToLongTimeString & ": EX JSONToVDF - " & ex.ToString & vbCrLf & EXLog
