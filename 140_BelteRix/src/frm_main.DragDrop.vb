@@ -227,26 +227,26 @@ Partial Public Class frm_main
                                 ' service. The parent therefore gives the service type and the
                                 ' grandparent gives the room, replacing the room read at the start
                                 ' of this Case.
-                                Dim type1 As String = node.ParentNode.Item(10)
+                                Dim serviceType As String = node.ParentNode.Item(10)
                                 room = node.ParentNode.ParentNode.Item(2)
                                 ' The inner table matches the Case 5 sub-function table, so live
                                 ' trees and imported scans produce the same addresses.
                                 Select Case True
-                                    Case type1.ToUpper = "SCENE" : transferString &= DragDropData("/zones/" & room & "/services/" & type1.ToLower & "/store", VDF.VAR_Typ.VDFAbsolut, VDF_Kanal, 0, 0, 0, 1, VDF.Modus.NurSchreiben, VDF.Intervall.sek1)
-                                    Case type1.ToUpper = "LIGHTING" : transferString &= DragDropData("/zones/" & room & "/services/" & type1.ToLower & "/dimmable", VDF.VAR_Typ.VDFAbsolut, VDF_Kanal, 0, 2, 0, 1, VDF.Modus.NurSchreiben, VDF.Intervall.sek1)
-                                    Case type1.ToUpper = "TUNABLE_WHITE" : transferString &= DragDropData("/zones/" & room & "/services" & "/tunableWhite/dimmable", VDF.VAR_Typ.VDFAbsolut, VDF_Kanal, 0, 4, 0, 1, VDF.Modus.NurSchreiben, VDF.Intervall.sek1)
-                                    Case type1.ToUpper = "BLIND" : transferString &= DragDropData("/zones/" & room & "/services/" & type1.ToLower & "/dimmable", VDF.VAR_Typ.VDFAbsolut, VDF_Kanal, 0, 7, 0, 1, VDF.Modus.NurSchreiben, VDF.Intervall.sek1)
-                                    Case type1.ToUpper = "SLAT" : transferString &= DragDropData("/zones/" & room & "/services/" & type1.ToLower & "/dimmable", VDF.VAR_Typ.VDFAbsolut, VDF_Kanal, 0, 7, 0, 1, VDF.Modus.NurSchreiben, VDF.Intervall.sek1)
-                                    Case type1.ToUpper = "SCREEN" : transferString &= DragDropData("/zones/" & room & "/services/" & type1.ToLower & "/dimmable", VDF.VAR_Typ.VDFAbsolut, VDF_Kanal, 0, 7, 0, 1, VDF.Modus.NurSchreiben, VDF.Intervall.sek1)
-                                    Case type1.ToUpper = "WINDOW" : transferString &= DragDropData("/zones/" & room & "/services/" & type1.ToLower & "/dimmable", VDF.VAR_Typ.VDFAbsolut, VDF_Kanal, 0, 7, 0, 1, VDF.Modus.NurSchreiben, VDF.Intervall.sek1)
+                                    Case serviceType.ToUpper = "SCENE" : transferString &= DragDropData("/zones/" & room & "/services/" & serviceType.ToLower & "/store", VDF.VAR_Typ.VDFAbsolut, VDF_Kanal, 0, 0, 0, 1, VDF.Modus.NurSchreiben, VDF.Intervall.sek1)
+                                    Case serviceType.ToUpper = "LIGHTING" : transferString &= DragDropData("/zones/" & room & "/services/" & serviceType.ToLower & "/dimmable", VDF.VAR_Typ.VDFAbsolut, VDF_Kanal, 0, 2, 0, 1, VDF.Modus.NurSchreiben, VDF.Intervall.sek1)
+                                    Case serviceType.ToUpper = "TUNABLE_WHITE" : transferString &= DragDropData("/zones/" & room & "/services" & "/tunableWhite/dimmable", VDF.VAR_Typ.VDFAbsolut, VDF_Kanal, 0, 4, 0, 1, VDF.Modus.NurSchreiben, VDF.Intervall.sek1)
+                                    Case serviceType.ToUpper = "BLIND" : transferString &= DragDropData("/zones/" & room & "/services/" & serviceType.ToLower & "/dimmable", VDF.VAR_Typ.VDFAbsolut, VDF_Kanal, 0, 7, 0, 1, VDF.Modus.NurSchreiben, VDF.Intervall.sek1)
+                                    Case serviceType.ToUpper = "SLAT" : transferString &= DragDropData("/zones/" & room & "/services/" & serviceType.ToLower & "/dimmable", VDF.VAR_Typ.VDFAbsolut, VDF_Kanal, 0, 7, 0, 1, VDF.Modus.NurSchreiben, VDF.Intervall.sek1)
+                                    Case serviceType.ToUpper = "SCREEN" : transferString &= DragDropData("/zones/" & room & "/services/" & serviceType.ToLower & "/dimmable", VDF.VAR_Typ.VDFAbsolut, VDF_Kanal, 0, 7, 0, 1, VDF.Modus.NurSchreiben, VDF.Intervall.sek1)
+                                    Case serviceType.ToUpper = "WINDOW" : transferString &= DragDropData("/zones/" & room & "/services/" & serviceType.ToLower & "/dimmable", VDF.VAR_Typ.VDFAbsolut, VDF_Kanal, 0, 7, 0, 1, VDF.Modus.NurSchreiben, VDF.Intervall.sek1)
 
                                 End Select
                             Case type.ToUpper = "STORE"
                                 ' STORE always gets a "/store" address of the parent's type,
                                 ' whatever that type is.
                                 room = node.ParentNode.ParentNode.Item(2)
-                                Dim type1 As String = node.ParentNode.Item(10)
-                                transferString &= DragDropData("/zones/" & room & "/services/" & type1.ToLower & "/store", VDF.VAR_Typ.VDFAbsolut, VDF_Kanal, 0, 0, 0, 1, VDF.Modus.NurSchreiben, VDF.Intervall.sek1)
+                                Dim serviceType As String = node.ParentNode.Item(10)
+                                transferString &= DragDropData("/zones/" & room & "/services/" & serviceType.ToLower & "/store", VDF.VAR_Typ.VDFAbsolut, VDF_Kanal, 0, 0, 0, 1, VDF.Modus.NurSchreiben, VDF.Intervall.sek1)
                             Case type.ToUpper = "STATE"
                                 transferString &= DragDropData("/zones/" & room, VDF.VAR_Typ.VDFAbsolut, VDF_Kanal, 0, 8, 0, 1, VDF.Modus.Zyklisch, VDF.Intervall.min10)
                         End Select

@@ -15,7 +15,7 @@ Partial Public Class frm_main
         Dim response_ As HttpResponseMessage
         Dim responseString_ As String
         ' the queue to handle the tree
-        Dim q As Queue(Of Zone)
+        Dim zoneQueue As Queue(Of Zone)
 
         ' This outer handler also covers the debug lines written outside the inner handlers.
         ' When it catches, the reset of scanIsImported below is skipped.
@@ -52,27 +52,27 @@ Partial Public Class frm_main
                     ' The non-generic Deserialize returns Object, so this assignment depends
                     ' on an implicit conversion to Queue(Of Zone). Without options, JSON names
                     ' must match the Zone members exactly, case included. The queue keeps the
-                    ' array order. A body of null leaves q as Nothing, and q.Count then throws
+                    ' array order. A body of null leaves zoneQueue as Nothing, and zoneQueue.Count then throws
                     ' into the handler at 524.
-                    q = JsonSerializer.Deserialize(responseString_, GetType(Queue(Of Zone)))
-                    ' q.Count is read before the loop, while the queue holds each zone exactly
+                    zoneQueue = JsonSerializer.Deserialize(responseString_, GetType(Queue(Of Zone)))
+                    ' zoneQueue.Count is read before the loop, while the queue holds each zone exactly
                     ' once. Later re-queues do not change this total.
-                    PBChange(0, 0, q.Count)
+                    PBChange(0, 0, zoneQueue.Count)
 
                     Dim tree_node As DevExpress.XtraTreeList.Nodes.TreeListNode = New TreeListNode
 
-                    If q.Count > 0 Then
+                    If zoneQueue.Count > 0 Then
                         ' A zone whose parent is not yet in the tree goes back to the tail of
                         ' the queue, so zones may arrive in any order. The loop ends when every
                         ' zone has been placed, or dropped after a full pass placed none.
                         Dim requeued_ As Integer = 0
-                        Do While q.Count > 0
+                        Do While zoneQueue.Count > 0
                             ' The zone is dequeued before this Try. An exception while
                             ' handling it drops the zone for good, though any node already
                             ' added for it stays in the tree.
                             Try
 
-                                Dim zona As Zone = q.Dequeue
+                                Dim zona As Zone = zoneQueue.Dequeue
                                 ' check if the zone has a parent zone
                                 Dim index_ As Integer = zona.links.FindIndex(Function(coll_ As Link) coll_.rel = "parent")
                                 ' FindIndex returns -1 when no link has rel "parent". Such a
@@ -394,8 +394,8 @@ Partial Public Class frm_main
                                         ' tried again after the zones now ahead of it. PBAdd
                                         ' is not called for it yet.
                                         requeued_ += 1
-                                        If requeued_ <= q.Count Then
-                                            q.Enqueue(zona)
+                                        If requeued_ <= zoneQueue.Count Then
+                                            zoneQueue.Enqueue(zona)
                                         Else
                                             writeDebug("parent zone " & parent_id & " not found for zone " & zona.id)
                                         End If

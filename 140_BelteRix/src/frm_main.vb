@@ -238,10 +238,10 @@ Partial Public Class frm_main
 
         TreeList1.Nodes.Clear()
 
-        Dim f1 As Auftrag = New Auftrag
-        f1.ID = 1
+        Dim nAuftrag As Auftrag = New Auftrag
+        nAuftrag.ID = 1
         SyncLock AuftragsQLock
-            AuftragsQ.Enqueue(f1)
+            AuftragsQ.Enqueue(nAuftrag)
         End SyncLock
 
     End Sub
