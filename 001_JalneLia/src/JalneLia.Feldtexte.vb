@@ -455,7 +455,7 @@ Partial Public Class JalneLia
                                             ElseIf (resultValue Is Nothing) Then
                                                 dt.Rows.Item(i - 1).Item(k - 1) = "NOTHING"
                                             Else
-                                                dt.Rows.Item(i - 1).Item(k - 1) = CStr(" ")
+                                                dt.Rows.Item(i - 1).Item(k - 1) = " "
                                             End If
                                         Catch ex As System.IndexOutOfRangeException
                                             WriteErrorLog(errorLogPath, "Row " & i.ToString & ", column " & k.ToString & ": " & ex.Message)
@@ -604,7 +604,7 @@ Partial Public Class JalneLia
                                     If Not resultValue.Equals("") Then
                                         tempLang(i - 1).Add(resultValue)
                                     Else    'add Space if text = ""
-                                        tempLang(i - 1).Add(CStr(" "))
+                                        tempLang(i - 1).Add(" ")
                                     End If
                                 Next
 
