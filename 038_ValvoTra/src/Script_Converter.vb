@@ -1235,24 +1235,24 @@ Public Class Script_Converter
 
                     If strZeile IsNot Nothing AndAlso strZeile.Length > 1 Then
 
-                        Dim cas As String = strZeile.ToLower
+                        Dim zeileKlein As String = strZeile.ToLower
                         Dim rem_gefunden As Boolean = False
 
                         ' A line starting with the word rem is passed through unchanged as a
                         ' comment, along with lines starting with an apostrophe.
-                        If Left(cas, 1) = "'" Or Left(cas, 4) = "rem " Or cas = "rem" Then
+                        If Left(zeileKlein, 1) = "'" Or Left(zeileKlein, 4) = "rem " Or zeileKlein = "rem" Then
 
                             Code_As_String = Code_As_String & strZeile & " " & vbCrLf
 
-                            If InStr(1, cas, "'debugmode=on") <> 0 Then
+                            If InStr(1, zeileKlein, "'debugmode=on") <> 0 Then
                                 booldebugmode = True
                             End If
 
-                            If InStr(1, cas, "'linenr=on") <> 0 Then
+                            If InStr(1, zeileKlein, "'linenr=on") <> 0 Then
                                 boollinenr = True
                             End If
 
-                            If InStr(1, cas, "'linenr=off") <> 0 Then
+                            If InStr(1, zeileKlein, "'linenr=off") <> 0 Then
                                 boollinenr = False
                             End If
 
@@ -1260,7 +1260,7 @@ Public Class Script_Converter
                             ' A leading ! is dropped. The line then skips local type inference and
                             ' the keyword rewrites below; only the call parenthesising still
                             ' applies.
-                            If Left(cas, 1) = "!" Then
+                            If Left(zeileKlein, 1) = "!" Then
                                 strZeile = Right(strZeile, Len(strZeile) - 1)
                                 rem_gefunden = True
                             End If
@@ -1269,17 +1269,17 @@ Public Class Script_Converter
                             ' Dim lines are kept as written and are not added to SkriptVarlist, so
                             ' no second Dim is prepended for them. A Dim without As becomes a
                             ' lower-case line ending in As Integer.
-                            If Left(cas, 4) = "dim " Then
+                            If Left(zeileKlein, 4) = "dim " Then
                                 'hier die DIM-Anweisung "dim xxx As integer" von xxx trennen und extra in die Variablenliste eintragen
-                                If InStr(cas, " as ") <> 0 Then
-                                    Dim typ As String = Trim(Right(cas, Len(cas) - 3 - InStr(cas, " as ")))
-                                    Dim vname As String = Trim(Right(cas, Len(cas) - 4))
+                                If InStr(zeileKlein, " as ") <> 0 Then
+                                    Dim typ As String = Trim(Right(zeileKlein, Len(zeileKlein) - 3 - InStr(zeileKlein, " as ")))
+                                    Dim vname As String = Trim(Right(zeileKlein, Len(zeileKlein) - 4))
                                     Dim pos As Integer = InStr(vname, " as ")
                                     vname = Trim(Left(vname, pos - 1))
                                     VarNamenList.Add(vname)
                                 Else
-                                    strZeile = cas & " As Integer"
-                                    Dim vname As String = Trim(Right(cas, Len(cas) - 4))
+                                    strZeile = zeileKlein & " As Integer"
+                                    Dim vname As String = Trim(Right(zeileKlein, Len(zeileKlein) - 4))
                                     VarNamenList.Add(vname)
                                 End If
                                 rem_gefunden = True
@@ -1296,8 +1296,8 @@ Public Class Script_Converter
                                 Dim in_string_zaehler As Integer
                                 Dim D As String
 
-                                For i = 1 To cas.Length
-                                    D = Mid(cas, i, 1)
+                                For i = 1 To zeileKlein.Length
+                                    D = Mid(zeileKlein, i, 1)
                                     If D = """" Then
                                         in_string_zaehler = in_string_zaehler + 1
                                         If in_string_zaehler = 2 Then in_string_zaehler = 0
@@ -1308,8 +1308,8 @@ Public Class Script_Converter
                                     ElseIf D = "=" OrElse D = "<" OrElse D = ">" OrElse D = ">=" OrElse D = "<=" OrElse D = "<>" Then
                                         If in_string_zaehler = 0 Then
                                             Dim part1, part2 As String
-                                            part1 = Trim(Left(cas, i - 1))
-                                            part2 = Trim(Right(cas, Len(cas) - i))
+                                            part1 = Trim(Left(zeileKlein, i - 1))
+                                            part2 = Trim(Right(zeileKlein, Len(zeileKlein) - i))
 
                                             ' A parenthesis anywhere on the left side marks an
                                             ' array element or a call, which is not declared.
@@ -1607,7 +1607,7 @@ Public Class Script_Converter
                                                     If InStr(1, part2, "calrozo.") > 0 Or InStr(1, part2, "vdf.") > 0 Or InStr(1, part2, "debug.") > 0 Then
 
                                                     Else
-                                                        Dim sss As Single
+                                                        Dim zahl As Single
                                                         Try
                                                             If IsNumeric(part2) Then
                                                                 If InStr(part2, ".") <> 0 Then
@@ -1620,8 +1620,8 @@ Public Class Script_Converter
                                                                     ' Integer.
                                                                     Mid(part2, InStr(part2, "."), 1) = ","
                                                                 End If
-                                                                sss = Convert.ToSingle(part2)
-                                                                If Fix(sss) <> sss Then
+                                                                zahl = Convert.ToSingle(part2)
+                                                                If Fix(zahl) <> zahl Then
                                                                     varstruct.Typ = "Single"
                                                                 End If
                                                             End If
