@@ -88,8 +88,7 @@ namespace SetCompatibility {
                 }
                 Console.WriteLine("UnSet Compatibility for " + FileName);
             } catch (Exception ex) {
-                Exception eErr = ex;
-                Console.WriteLine("exception at " + FileName + " " + eErr.ToString());
+                Console.WriteLine("exception at " + FileName + " " + ex.ToString());
             }
         }
 
@@ -110,7 +109,6 @@ namespace SetCompatibility {
                 }
                 Console.WriteLine("Set Compatibility for " + FileName);
             } catch (Exception ex) {
-                Exception eErr = ex;
 
             }
         }
