@@ -188,7 +188,6 @@ Module Module1
                     End While
 
                 Catch ex As Exception
-                    Dim test As String = ex.Message
                 End Try
 
                 ' This runs after the Try block, so the snapshot is closed even when the walk
