@@ -13,86 +13,86 @@ namespace ValvoTra
 	{
 		private void Gruppe_Einzel_EditingControlShowing(object sender, DataGridViewEditingControlShowingEventArgs e)
 		{
-			int num = 0;
+			int dropDownWidth = 0;
 			if (e.Control != null && e.Control is DataGridViewComboBoxEditingControl)
 			{
 				int columnIndex = Gruppe_Einzel.CurrentCell.ColumnIndex;
 				if (columnIndex == 1)
 				{
-					string b = Conversions.ToString(Gruppe_Einzel.CurrentCell.Value);
-					if (Operators.CompareString(b, "VDF Absolut", false) == 0)
+					string cellText = Conversions.ToString(Gruppe_Einzel.CurrentCell.Value);
+					if (Operators.CompareString(cellText, "VDF Absolut", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 0;
 					}
-					else if (Operators.CompareString(b, "BOOLEAN", false) == 0)
+					else if (Operators.CompareString(cellText, "BOOLEAN", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 1;
 					}
-					else if (Operators.CompareString(b, "BYTE", false) == 0)
+					else if (Operators.CompareString(cellText, "BYTE", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 2;
 					}
-					else if (Operators.CompareString(b, "INTEGER", false) == 0)
+					else if (Operators.CompareString(cellText, "INTEGER", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 3;
 					}
-					else if (Operators.CompareString(b, "DINT", false) == 0)
+					else if (Operators.CompareString(cellText, "DINT", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 4;
 					}
-					else if (Operators.CompareString(b, "REAL", false) == 0)
+					else if (Operators.CompareString(cellText, "REAL", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 5;
 					}
-					else if (Operators.CompareString(b, "STRING", false) == 0)
+					else if (Operators.CompareString(cellText, "STRING", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 6;
 					}
-					else if (Operators.CompareString(b, "WORD", false) == 0)
+					else if (Operators.CompareString(cellText, "WORD", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 7;
 					}
-					else if (Operators.CompareString(b, "QUAD", false) == 0)
+					else if (Operators.CompareString(cellText, "QUAD", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 10;
 					}
-					else if (Operators.CompareString(b, "DOUBLE", false) == 0)
+					else if (Operators.CompareString(cellText, "DOUBLE", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 11;
 					}
-					else if (Operators.CompareString(b, "ARRAY OF BIT", false) == 0)
+					else if (Operators.CompareString(cellText, "ARRAY OF BIT", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 12;
 					}
-					else if (Operators.CompareString(b, "ARRAY OF BYTE", false) == 0)
+					else if (Operators.CompareString(cellText, "ARRAY OF BYTE", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 13;
 					}
-					else if (Operators.CompareString(b, "ARRAY OF INTEGER", false) == 0)
+					else if (Operators.CompareString(cellText, "ARRAY OF INTEGER", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 8;
 					}
-					else if (Operators.CompareString(b, "ARRAY OF WORD", false) == 0)
+					else if (Operators.CompareString(cellText, "ARRAY OF WORD", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 9;
 					}
-					else if (Operators.CompareString(b, "ARRAY OF DINT", false) == 0)
+					else if (Operators.CompareString(cellText, "ARRAY OF DINT", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 14;
 					}
-					else if (Operators.CompareString(b, "ARRAY OF REAL", false) == 0)
+					else if (Operators.CompareString(cellText, "ARRAY OF REAL", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 15;
 					}
-					else if (Operators.CompareString(b, "ARRAY OF STRING", false) == 0)
+					else if (Operators.CompareString(cellText, "ARRAY OF STRING", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 16;
 					}
-					else if (Operators.CompareString(b, "ARRAY OF QUAD", false) == 0)
+					else if (Operators.CompareString(cellText, "ARRAY OF QUAD", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 17;
 					}
-					else if (Operators.CompareString(b, "ARRAY OF DOUBLE", false) == 0)
+					else if (Operators.CompareString(cellText, "ARRAY OF DOUBLE", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 18;
 					}
@@ -101,42 +101,42 @@ namespace ValvoTra
 				{
 					if (Gruppe_Einzel.CurrentCell.Value != null)
 					{
-						string b2 = Gruppe_Einzel.CurrentCell.Value.ToString();
-						if (Operators.CompareString(b2, GlobalFile.Language.GetString("*Channelname_Offline"), false) == 0)
+						string cellText = Gruppe_Einzel.CurrentCell.Value.ToString();
+						if (Operators.CompareString(cellText, GlobalFile.Language.GetString("*Channelname_Offline"), false) == 0)
 						{
 							((ComboBox)e.Control).SelectedIndex = 0;
 						}
-						else if (Operators.CompareString(b2, GlobalFile.Language.GetString("*Channelname_VOKTCP/IPClient"), false) == 0)
+						else if (Operators.CompareString(cellText, GlobalFile.Language.GetString("*Channelname_VOKTCP/IPClient"), false) == 0)
 						{
 							((ComboBox)e.Control).SelectedIndex = 9;
 						}
-						else if (Operators.CompareString(b2, GlobalFile.Language.GetString("*Channelname_DDE-DirektClient"), false) == 0)
+						else if (Operators.CompareString(cellText, GlobalFile.Language.GetString("*Channelname_DDE-DirektClient"), false) == 0)
 						{
 							((ComboBox)e.Control).SelectedIndex = 10;
 						}
-						else if (Operators.CompareString(b2, GlobalFile.Language.GetString("*Channelname_VDF-Intern"), false) == 0)
+						else if (Operators.CompareString(cellText, GlobalFile.Language.GetString("*Channelname_VDF-Intern"), false) == 0)
 						{
 							((ComboBox)e.Control).SelectedIndex = 11;
 						}
-						else if (Operators.CompareString(b2, GlobalFile.Language.GetString("*Channelname_Remanent"), false) == 0)
+						else if (Operators.CompareString(cellText, GlobalFile.Language.GetString("*Channelname_Remanent"), false) == 0)
 						{
 							((ComboBox)e.Control).SelectedIndex = 13;
 						}
-						else if (Operators.CompareString(b2, GlobalFile.Language.GetString("*Channelname_DBConnection"), false) == 0)
+						else if (Operators.CompareString(cellText, GlobalFile.Language.GetString("*Channelname_DBConnection"), false) == 0)
 						{
 							((ComboBox)e.Control).SelectedIndex = 14;
 						}
 						else
 						{
-							int num2 = Strings.InStr(1, Conversions.ToString(Gruppe_Einzel.CurrentCell.Value), " -", CompareMethod.Binary);
-							if (num2 > 0)
+							int dashPosition = Strings.InStr(1, Conversions.ToString(Gruppe_Einzel.CurrentCell.Value), " -", CompareMethod.Binary);
+							if (dashPosition > 0)
 							{
 								try
 								{
-									int num3 = Conversions.ToInteger(Strings.Left(Conversions.ToString(Gruppe_Einzel.CurrentCell.Value), num2 - 1).Trim());
-									if (num3 > -1 & num3 < 256)
+									int channelNumber = Conversions.ToInteger(Strings.Left(Conversions.ToString(Gruppe_Einzel.CurrentCell.Value), dashPosition - 1).Trim());
+									if (channelNumber > -1 & channelNumber < 256)
 									{
-										((ComboBox)e.Control).SelectedIndex = num3;
+										((ComboBox)e.Control).SelectedIndex = channelNumber;
 									}
 									else
 									{
@@ -162,76 +162,76 @@ namespace ValvoTra
 				}
 				else if (columnIndex == 7)
 				{
-					string b3 = Gruppe_Einzel.CurrentCell.Value.ToString();
-					if (Operators.CompareString(b3, "Zyklisch", false) == 0)
+					string cellText = Gruppe_Einzel.CurrentCell.Value.ToString();
+					if (Operators.CompareString(cellText, "Zyklisch", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 0;
 					}
-					else if (Operators.CompareString(b3, "Bildbezogen Zyklisch", false) == 0)
+					else if (Operators.CompareString(cellText, "Bildbezogen Zyklisch", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 1;
 					}
-					else if (Operators.CompareString(b3, "Ereignis", false) == 0)
+					else if (Operators.CompareString(cellText, "Ereignis", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 2;
 					}
-					else if (Operators.CompareString(b3, "FiFo Tabelle", false) == 0)
+					else if (Operators.CompareString(cellText, "FiFo Tabelle", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 3;
 					}
-					else if (Operators.CompareString(b3, "Nur Schreiben", false) == 0)
+					else if (Operators.CompareString(cellText, "Nur Schreiben", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 4;
 					}
-					else if (Operators.CompareString(b3, "Schreiben,1x Lesen", false) == 0)
+					else if (Operators.CompareString(cellText, "Schreiben,1x Lesen", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 5;
 					}
-					else if (Operators.CompareString(b3, "DDE-Block", false) == 0)
+					else if (Operators.CompareString(cellText, "DDE-Block", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 6;
 					}
 				}
 				else if (columnIndex == 8)
 				{
-					string b4 = Gruppe_Einzel.CurrentCell.Value.ToString();
-					if (Operators.CompareString(b4, "max.", false) == 0)
+					string cellText = Gruppe_Einzel.CurrentCell.Value.ToString();
+					if (Operators.CompareString(cellText, "max.", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 0;
 					}
-					else if (Operators.CompareString(b4, "1 sek", false) == 0)
+					else if (Operators.CompareString(cellText, "1 sek", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 1;
 					}
-					else if (Operators.CompareString(b4, "5 sek", false) == 0)
+					else if (Operators.CompareString(cellText, "5 sek", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 2;
 					}
-					else if (Operators.CompareString(b4, "10 sek", false) == 0)
+					else if (Operators.CompareString(cellText, "10 sek", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 3;
 					}
-					else if (Operators.CompareString(b4, "30 sek", false) == 0)
+					else if (Operators.CompareString(cellText, "30 sek", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 4;
 					}
-					else if (Operators.CompareString(b4, "1 min", false) == 0)
+					else if (Operators.CompareString(cellText, "1 min", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 5;
 					}
-					else if (Operators.CompareString(b4, "5 min", false) == 0)
+					else if (Operators.CompareString(cellText, "5 min", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 6;
 					}
-					else if (Operators.CompareString(b4, "10 min", false) == 0)
+					else if (Operators.CompareString(cellText, "10 min", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 7;
 					}
-					else if (Operators.CompareString(b4, "30 min", false) == 0)
+					else if (Operators.CompareString(cellText, "30 min", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 8;
 					}
-					else if (Operators.CompareString(b4, "60 min", false) == 0)
+					else if (Operators.CompareString(cellText, "60 min", false) == 0)
 					{
 						((ComboBox)e.Control).SelectedIndex = 9;
 					}
@@ -241,27 +241,24 @@ namespace ValvoTra
 					IntPtr hwnd = default(IntPtr);
 					Graphics graphics = Graphics.FromHwnd(hwnd);
 					DataGridViewComboBoxEditingControl dataGridViewComboBoxEditingControl = (DataGridViewComboBoxEditingControl)e.Control;
-					int num4 = 0;
-					int num5 = checked(dataGridViewComboBoxEditingControl.Items.Count - 1);
-					int num6 = num4;
+					int lastItem = checked(dataGridViewComboBoxEditingControl.Items.Count - 1);
+					int itemIndex = 0;
 					for (;;)
 					{
-						int num7 = num6;
-						int num8 = num5;
-						if (num7 > num8)
+						if (itemIndex > lastItem)
 						{
 							break;
 						}
-						if (dataGridViewComboBoxEditingControl.Items[num6] != null)
+						if (dataGridViewComboBoxEditingControl.Items[itemIndex] != null)
 						{
-							SizeF sizeF = graphics.MeasureString(dataGridViewComboBoxEditingControl.Items[num6].ToString(), dataGridViewComboBoxEditingControl.Font);
-							int num9 = checked((int)Math.Round((double)sizeF.Width));
-							if (num9 > num)
+							SizeF sizeF = graphics.MeasureString(dataGridViewComboBoxEditingControl.Items[itemIndex].ToString(), dataGridViewComboBoxEditingControl.Font);
+							int textWidth = checked((int)Math.Round((double)sizeF.Width));
+							if (textWidth > dropDownWidth)
 							{
-								num = num9;
+								dropDownWidth = textWidth;
 							}
 						}
-						num6 = checked(num6 + 1);
+						itemIndex = checked(itemIndex + 1);
 					}
 					dataGridViewComboBoxEditingControl = null;
 					graphics.Dispose();
@@ -274,9 +271,9 @@ namespace ValvoTra
 					GlobalFile.WriteToErrorLog(ex4.ToString());
 					ProjectData.ClearProjectError();
 				}
-				if (num > 0)
+				if (dropDownWidth > 0)
 				{
-					((DataGridViewComboBoxCell)Gruppe_Einzel.CurrentCell).DropDownWidth = num;
+					((DataGridViewComboBoxCell)Gruppe_Einzel.CurrentCell).DropDownWidth = dropDownWidth;
 				}
 				((DataGridViewComboBoxEditingControl)e.Control).DropDownHeight = 300;
 				((DataGridViewComboBoxEditingControl)e.Control).DropDownClosed -= new EventHandler(ComboBox_DropDownClosed);
@@ -318,37 +315,35 @@ namespace ValvoTra
 					}
 					else if (dataGridViewComboBoxEditingControl.SelectedItem != null)
 					{
-						string text = "";
-						text = dataGridViewComboBoxEditingControl.SelectedItem.ToString();
-						if (dataGridViewComboBoxEditingControl.SelectedIndex == 6 & Operators.CompareString(text, VarTyp_Stringfield[6], false) == 0)
+						string selectedText = dataGridViewComboBoxEditingControl.SelectedItem.ToString();
+						if (dataGridViewComboBoxEditingControl.SelectedIndex == 6 & Operators.CompareString(selectedText, VarTyp_Stringfield[6], false) == 0)
 						{
-							int num = 1;
+							int charCount = 1;
 							if (Gruppe_Einzel[6, rowIndex].Value != null && Gruppe_Einzel[6, rowIndex].Value is int)
 							{
-								num = checked((int)Gruppe_Einzel[6, rowIndex].Value * 2);
+								charCount = checked((int)Gruppe_Einzel[6, rowIndex].Value * 2);
 							}
 							this.dgvGroups.CurrentCellChanged -= new EventHandler(dgvGroups_CurrentCellChanged);
-							frmVDFString frmVDFString = new frmVDFString(checked((256 - Gruppe_Einzel.CurrentRow.Index) * 2), num);
+							frmVDFString frmVDFString = new frmVDFString(checked((256 - Gruppe_Einzel.CurrentRow.Index) * 2), charCount);
 							if (frmVDFString.ShowDialog() == DialogResult.OK)
 							{
 								Gruppe_Einzel.CellValueChanged -= new DataGridViewCellEventHandler(CellValueChanged);
-								int num2 = checked(this.CheckFollowingPVAddresses((byte)rowIndex, (int)Math.Round(Math.Ceiling((double)frmVDFString.CharCount / 2.0))));
-								Gruppe_Einzel[6, rowIndex].Value = num2;
-								this.VDF_Backup[this.dgvGroups.CurrentCell.RowIndex, rowIndex].Anzahl = checked((short)(num2 - 1));
+								int pvCount = checked(this.CheckFollowingPVAddresses((byte)rowIndex, (int)Math.Round(Math.Ceiling((double)frmVDFString.CharCount / 2.0))));
+								Gruppe_Einzel[6, rowIndex].Value = pvCount;
+								this.VDF_Backup[this.dgvGroups.CurrentCell.RowIndex, rowIndex].Anzahl = checked((short)(pvCount - 1));
 								if (this.MultiPVEnabled)
 								{
-									this.setMultiPV(rowIndex, num2);
+									this.setMultiPV(rowIndex, pvCount);
 								}
-								if (num2 >= 2)
+								if (pvCount >= 2)
 								{
-									int num3 = checked(rowIndex + 1);
-									int num4 = checked(rowIndex + num2 - 1);
-									int num5 = num3;
-									while (num5 <= num4)
+									int blockRow = checked(rowIndex + 1);
+									int lastBlockRow = checked(rowIndex + pvCount - 1);
+									while (blockRow <= lastBlockRow)
 									{
-										Gruppe_Einzel[Gruppe_Einzel.Columns["clmGlbName"].Index, num5].Value = "\"\"";
-										this.VDF_Backup[this.dgvGroups.CurrentCell.RowIndex, num5].GlobalName = "\"\"";
-										num5 = checked(num5 + 1);
+										Gruppe_Einzel[Gruppe_Einzel.Columns["clmGlbName"].Index, blockRow].Value = "\"\"";
+										this.VDF_Backup[this.dgvGroups.CurrentCell.RowIndex, blockRow].GlobalName = "\"\"";
+										blockRow = checked(blockRow + 1);
 									}
 								}
 								Gruppe_Einzel.CellValueChanged += new DataGridViewCellEventHandler(CellValueChanged);
@@ -431,14 +426,14 @@ namespace ValvoTra
 
 		public void StartFile(string Filename)
 		{
-			string text = System.IO.Path.Combine(GlobalFile.AppPath, Filename);
-			if (System.IO.File.Exists(text))
+			string filePath = System.IO.Path.Combine(GlobalFile.AppPath, Filename);
+			if (System.IO.File.Exists(filePath))
 			{
 				try
 				{
 					System.Diagnostics.Process process = new System.Diagnostics.Process();
 					ProcessStartInfo startInfo = process.StartInfo;
-					startInfo.FileName = text;
+					startInfo.FileName = filePath;
 					startInfo.Arguments = "\\a=" + GlobalFile.glbProject.Path;
 					startInfo.UseShellExecute = true;
 					startInfo.RedirectStandardOutput = false;
@@ -470,22 +465,22 @@ namespace ValvoTra
 				int index2 = Name_List.Columns["clmNameList_PV"].Index;
 				int index3 = Name_List.Columns["clmNameList_Offset"].Index;
 				int index4 = Name_List.Columns["clmNameList_BitAnzahl"].Index;
-				int num = Name_List.RowCount;
+				int firstRow = Name_List.RowCount;
 				foreach (DataGridViewRow dataGridViewRow in Name_List.SelectedRows)
 				{
 					if (Conversion.Val(RuntimeHelpers.GetObjectValue(Name_List[index4, dataGridViewRow.Index].Value)) != 1.0)
 					{
 						return;
 					}
-					if (dataGridViewRow.Index < num)
+					if (dataGridViewRow.Index < firstRow)
 					{
-						num = dataGridViewRow.Index;
+						firstRow = dataGridViewRow.Index;
 					}
 				}
 				PVADR actualPV = this.ActualPV;
 				actualPV.GR = checked((short)Math.Round(Conversion.Val(RuntimeHelpers.GetObjectValue(Name_List[index, e.RowIndex].Value))));
 				actualPV.PV = checked((short)Math.Round(Conversion.Val(RuntimeHelpers.GetObjectValue(Name_List[index2, e.RowIndex].Value))));
-				actualPV.Offset = checked((short)Math.Round(Conversion.Val(RuntimeHelpers.GetObjectValue(Name_List[index3, num].Value))));
+				actualPV.Offset = checked((short)Math.Round(Conversion.Val(RuntimeHelpers.GetObjectValue(Name_List[index3, firstRow].Value))));
 				actualPV.BitAnzahl = checked((short)Name_List.SelectedRows.Count);
 				actualPV = null;
 				base.DialogResult = DialogResult.OK;
@@ -521,22 +516,21 @@ namespace ValvoTra
 
 		private void txtSearchVDF_TextChanged(object sender, EventArgs e)
 		{
-			int num = Gruppe_Einzel.RowCount;
-			int num2 = 0;
-			int num3 = checked(Gruppe_Einzel.RowCount - 1);
-			int num4 = num2;
-			while (num4 <= num3)
+			int visibleRows = Gruppe_Einzel.RowCount;
+			int lastRow = checked(Gruppe_Einzel.RowCount - 1);
+			int row = 0;
+			while (row <= lastRow)
 			{
-				if (!Gruppe_Einzel[0, num4].Value.ToString().ToLower().Contains(this.txtSearchVDF.Text.ToLower()))
+				if (!Gruppe_Einzel[0, row].Value.ToString().ToLower().Contains(this.txtSearchVDF.Text.ToLower()))
 				{
-					Gruppe_Einzel.Rows[num4].Visible = false;
-					num = checked(num - 1);
+					Gruppe_Einzel.Rows[row].Visible = false;
+					visibleRows = checked(visibleRows - 1);
 				}
 				else
 				{
-					Gruppe_Einzel.Rows[num4].Visible = true;
+					Gruppe_Einzel.Rows[row].Visible = true;
 				}
-				num4 = checked(num4 + 1);
+				row = checked(row + 1);
 			}
 		}
 
@@ -551,19 +545,19 @@ namespace ValvoTra
 				}
 				else
 				{
-					bool flag = false;
+					bool confirmed = false;
 					if (Conversions.ToInteger(Gruppe_Einzel[Gruppe_Einzel.Columns["clmAnzahl"].Index, Gruppe_Einzel.CurrentRow.Index].Value) > 1)
 					{
 						if (Interaction.MsgBox(GlobalFile.Language.GetString("*ConfirmResetBlock"), MsgBoxStyle.Question | MsgBoxStyle.YesNo, null) == MsgBoxResult.Yes)
 						{
-							flag = true;
+							confirmed = true;
 						}
 					}
 					else if (Interaction.MsgBox(GlobalFile.Language.GetString("*ConfirmResetLine"), MsgBoxStyle.Question | MsgBoxStyle.YesNo, null) == MsgBoxResult.Yes)
 					{
-						flag = true;
+						confirmed = true;
 					}
-					if (flag)
+					if (confirmed)
 					{
 						Gruppe_Einzel.CellValueChanged -= new DataGridViewCellEventHandler(CellValueChanged);
 						this.resetPV(this.dgvGroups.CurrentRow.Index, Gruppe_Einzel.CurrentRow.Index, true);
