@@ -788,14 +788,14 @@ namespace ValvoTra
         /// </summary>
         private int MoveSinglePV(PVADR oldPV, PVADR newPV)
         {
-            int num = 0;
+            int movedCount = 0;
             try
             {
                 if (oldPV is null || newPV is null)
                 {
                     _notification = GlobalFile.Language.GetString("*frmMovePV_NoPV") + "\r\n";
                     OnThreadSetOutput();
-                    return num;
+                    return movedCount;
                 }
 
                 // An identical source and target are logged and ignored. Block rows reject this
@@ -804,7 +804,7 @@ namespace ValvoTra
                 {
                     _notification = GlobalFile.Language.GetString("*frmMovePV_PVEqual") + "\r\n";
                     OnThreadSetOutput();
-                    return num;
+                    return movedCount;
                 }
 
                 foreach (Feld fld in GlobalFile.glbProject.fieldProperties)
@@ -824,7 +824,7 @@ namespace ValvoTra
                                     // The same newPV object is assigned to every matching field.
                                     // Each field ends up holding that one instance.
                                     property.SetValue(fld, newPV);
-                                    num += 1;
+                                    movedCount += 1;
                                 }
                             }
                         }
@@ -840,7 +840,7 @@ namespace ValvoTra
 
                 if (!Chk_Project.Checked)
                 {
-                    return num;
+                    return movedCount;
                 }
 
                 for (int i = 0; i <= 15; i++)
@@ -849,7 +849,7 @@ namespace ValvoTra
                     {
                         _notification = GlobalFile.Language.GetString("*frmMovePV_ReplacingPV") + ": " + oldPV.ToString() + " -> " + newPV.ToString() + " (" + GlobalFile.Language.GetString("*RezeptSegment") + " " + i.ToString() + ")\r\n";
                         OnThreadSetOutput();
-                        num += 1;
+                        movedCount += 1;
                         GlobalFile.glbProject.Rezept1[i] = (byte)newPV.GR;
                         GlobalFile.glbProject.Rezept2[i] = (byte)newPV.PV;
                         GlobalFile.glbProject.Rezept3[i] = (byte)newPV.Offset;
@@ -863,7 +863,7 @@ namespace ValvoTra
                 {
                     _notification = GlobalFile.Language.GetString("*frmMovePV_ReplacingPV") + ": " + oldPV.ToString() + " -> " + newPV.ToString() + " (" + GlobalFile.Language.GetString("*frmMovePV_ProtokollPV") + ")\r\n";
                     OnThreadSetOutput();
-                    num += 1;
+                    movedCount += 1;
                     GlobalFile.glbProject.ProtokollPV.GR = newPV.GR;
                     GlobalFile.glbProject.ProtokollPV.PV = newPV.PV;
                     GlobalFile.glbProject.ProtokollPV.Offset = newPV.Offset;
@@ -874,7 +874,7 @@ namespace ValvoTra
                 {
                     _notification = GlobalFile.Language.GetString("*frmMovePV_ReplacingPV") + ": " + oldPV.ToString() + " -> " + newPV.ToString() + " (" + GlobalFile.Language.GetString("*frmOption_MeldeSystem_lblMeldeBits") + ")\r\n";
                     OnThreadSetOutput();
-                    num += 1;
+                    movedCount += 1;
                     GlobalFile.glbProject.MeldeBits_PV.GR = newPV.GR;
                     GlobalFile.glbProject.MeldeBits_PV.PV = newPV.PV;
                     GlobalFile.glbProject.MeldeBits_PV.Offset = newPV.Offset;
@@ -885,7 +885,7 @@ namespace ValvoTra
                 {
                     _notification = GlobalFile.Language.GetString("*frmMovePV_ReplacingPV") + ": " + oldPV.ToString() + " -> " + newPV.ToString() + " (" + GlobalFile.Language.GetString("*frmOption_MeldeSystem_lblQuittBits") + ")\r\n";
                     OnThreadSetOutput();
-                    num += 1;
+                    movedCount += 1;
                     GlobalFile.glbProject.MeldeQuittierung_PV.GR = newPV.GR;
                     GlobalFile.glbProject.MeldeQuittierung_PV.PV = newPV.PV;
                     GlobalFile.glbProject.MeldeQuittierung_PV.Offset = newPV.Offset;
@@ -896,7 +896,7 @@ namespace ValvoTra
                 {
                     _notification = GlobalFile.Language.GetString("*frmMovePV_ReplacingPV") + ": " + oldPV.ToString() + " -> " + newPV.ToString() + " (" + GlobalFile.Language.GetString("*frmOption_MeldeSystem_lblRückBits") + ")\r\n";
                     OnThreadSetOutput();
-                    num += 1;
+                    movedCount += 1;
                     GlobalFile.glbProject.MeldeRückmeldung_PV.GR = newPV.GR;
                     GlobalFile.glbProject.MeldeRückmeldung_PV.PV = newPV.PV;
                     GlobalFile.glbProject.MeldeRückmeldung_PV.Offset = newPV.Offset;
@@ -907,7 +907,7 @@ namespace ValvoTra
                 {
                     _notification = GlobalFile.Language.GetString("*frmMovePV_ReplacingPV") + ": " + oldPV.ToString() + " -> " + newPV.ToString() + " (" + GlobalFile.Language.GetString("*frmOption_MeldeSystem_lblSammelAddrVon") + ")\r\n";
                     OnThreadSetOutput();
-                    num += 1;
+                    movedCount += 1;
                     GlobalFile.glbProject.MeldeSammelMeldung_PV.GR = newPV.GR;
                     GlobalFile.glbProject.MeldeSammelMeldung_PV.PV = newPV.PV;
                     GlobalFile.glbProject.MeldeSammelMeldung_PV.Offset = newPV.Offset;
@@ -918,7 +918,7 @@ namespace ValvoTra
                 {
                     _notification = GlobalFile.Language.GetString("*frmMovePV_ReplacingPV") + ": " + oldPV.ToString() + " -> " + newPV.ToString() + " (" + GlobalFile.Language.GetString("*frmOption_MeldeSystem_lblFernSammel") + ")\r\n";
                     OnThreadSetOutput();
-                    num += 1;
+                    movedCount += 1;
                     GlobalFile.glbProject.MeldeFernSammelquittierung_PV.GR = newPV.GR;
                     GlobalFile.glbProject.MeldeFernSammelquittierung_PV.PV = newPV.PV;
                     GlobalFile.glbProject.MeldeFernSammelquittierung_PV.Offset = newPV.Offset;
@@ -929,7 +929,7 @@ namespace ValvoTra
                 {
                     _notification = GlobalFile.Language.GetString("*frmMovePV_ReplacingPV") + ": " + oldPV.ToString() + " -> " + newPV.ToString() + " (" + GlobalFile.Language.GetString("*frmOption_MeldeSystem_lblBildMeld") + ")\r\n";
                     OnThreadSetOutput();
-                    num += 1;
+                    movedCount += 1;
                     GlobalFile.glbProject.MeldeBildMeldung_PV.GR = newPV.GR;
                     GlobalFile.glbProject.MeldeBildMeldung_PV.PV = newPV.PV;
                     GlobalFile.glbProject.MeldeBildMeldung_PV.Offset = newPV.Offset;
@@ -940,7 +940,7 @@ namespace ValvoTra
                 {
                     _notification = GlobalFile.Language.GetString("*frmMovePV_ReplacingPV") + ": " + oldPV.ToString() + " -> " + newPV.ToString() + " (" + GlobalFile.Language.GetString("*frmOption_MeldeSystem_lblAkMeld") + ")\r\n";
                     OnThreadSetOutput();
-                    num += 1;
+                    movedCount += 1;
                     GlobalFile.glbProject.MeldeAkustikMeldung_PV.GR = newPV.GR;
                     GlobalFile.glbProject.MeldeAkustikMeldung_PV.PV = newPV.PV;
                     GlobalFile.glbProject.MeldeAkustikMeldung_PV.Offset = newPV.Offset;
@@ -950,7 +950,7 @@ namespace ValvoTra
                 {
                     _notification = GlobalFile.Language.GetString("*frmMovePV_ReplacingPV") + ": " + oldPV.ToString() + " -> " + newPV.ToString() + " (" + GlobalFile.Language.GetString("*Project_Properties_Sprachsteuerung") + ")\r\n";
                     OnThreadSetOutput();
-                    num += 1;
+                    movedCount += 1;
                     GlobalFile.glbProject.Sprache_PV.GR = newPV.GR;
                     GlobalFile.glbProject.Sprache_PV.PV = newPV.PV;
                     GlobalFile.glbProject.Sprache_PV.Offset = newPV.Offset;
@@ -961,7 +961,7 @@ namespace ValvoTra
                 {
                     _notification = GlobalFile.Language.GetString("*frmMovePV_ReplacingPV") + ": " + oldPV.ToString() + " -> " + newPV.ToString() + " (" + GlobalFile.Language.GetString("*Project_Properties_Projekt_Zeit_Tag_Monat") + ")\r\n";
                     OnThreadSetOutput();
-                    num += 1;
+                    movedCount += 1;
                     GlobalFile.glbProject.TagMon.GR = newPV.GR;
                     GlobalFile.glbProject.TagMon.PV = newPV.PV;
                     GlobalFile.glbProject.TagMon.Offset = newPV.Offset;
@@ -972,7 +972,7 @@ namespace ValvoTra
                 {
                     _notification = GlobalFile.Language.GetString("*frmMovePV_ReplacingPV") + ": " + oldPV.ToString() + " -> " + newPV.ToString() + " (" + GlobalFile.Language.GetString("*Project_Properties_Projekt_Zeit_Stunde_Minute") + ")\r\n";
                     OnThreadSetOutput();
-                    num += 1;
+                    movedCount += 1;
                     GlobalFile.glbProject.StdMin.GR = newPV.GR;
                     GlobalFile.glbProject.StdMin.PV = newPV.PV;
                     GlobalFile.glbProject.StdMin.Offset = newPV.Offset;
@@ -983,7 +983,7 @@ namespace ValvoTra
                 {
                     _notification = GlobalFile.Language.GetString("*frmMovePV_ReplacingPV") + ": " + oldPV.ToString() + " -> " + newPV.ToString() + " (" + GlobalFile.Language.GetString("*Project_Properties_Steuerwort_BildNR") + ")\r\n";
                     OnThreadSetOutput();
-                    num += 1;
+                    movedCount += 1;
                     GlobalFile.glbProject.BildNr_PV.GR = newPV.GR;
                     GlobalFile.glbProject.BildNr_PV.PV = newPV.PV;
                     GlobalFile.glbProject.BildNr_PV.Offset = newPV.Offset;
@@ -994,7 +994,7 @@ namespace ValvoTra
                 {
                     _notification = GlobalFile.Language.GetString("*frmMovePV_ReplacingPV") + ": " + oldPV.ToString() + " -> " + newPV.ToString() + " (" + GlobalFile.Language.GetString("*Project_Properties_Steuerwort_RemoteBild") + ")\r\n";
                     OnThreadSetOutput();
-                    num += 1;
+                    movedCount += 1;
                     GlobalFile.glbProject.RemoteBildNr_PV.GR = newPV.GR;
                     GlobalFile.glbProject.RemoteBildNr_PV.PV = newPV.PV;
                     GlobalFile.glbProject.RemoteBildNr_PV.Offset = newPV.Offset;
@@ -1005,7 +1005,7 @@ namespace ValvoTra
                 {
                     _notification = GlobalFile.Language.GetString("*frmMovePV_ReplacingPV") + ": " + oldPV.ToString() + " -> " + newPV.ToString() + " (" + GlobalFile.Language.GetString("*Project_Properties_Steuerwort_FeldNR") + ")\r\n";
                     OnThreadSetOutput();
-                    num += 1;
+                    movedCount += 1;
                     GlobalFile.glbProject.FeldNR_PV.GR = newPV.GR;
                     GlobalFile.glbProject.FeldNR_PV.PV = newPV.PV;
                     GlobalFile.glbProject.FeldNR_PV.Offset = newPV.Offset;
@@ -1016,7 +1016,7 @@ namespace ValvoTra
                 {
                     _notification = GlobalFile.Language.GetString("*frmMovePV_ReplacingPV") + ": " + oldPV.ToString() + " -> " + newPV.ToString() + " (" + GlobalFile.Language.GetString("*Project_Properties_Steuerwort_SystemTimer") + ")\r\n";
                     OnThreadSetOutput();
-                    num += 1;
+                    movedCount += 1;
                     GlobalFile.glbProject.SystemTimer_PV.GR = newPV.GR;
                     GlobalFile.glbProject.SystemTimer_PV.PV = newPV.PV;
                     GlobalFile.glbProject.SystemTimer_PV.Offset = newPV.Offset;
@@ -1027,7 +1027,7 @@ namespace ValvoTra
                 {
                     _notification = GlobalFile.Language.GetString("*frmMovePV_ReplacingPV") + ": " + oldPV.ToString() + " -> " + newPV.ToString() + " (" + GlobalFile.Language.GetString("*Project_Properties_Steuerwort_VDFRefresh") + ")\r\n";
                     OnThreadSetOutput();
-                    num += 1;
+                    movedCount += 1;
                     GlobalFile.glbProject.VDF_Auffrischen_PV.GR = newPV.GR;
                     GlobalFile.glbProject.VDF_Auffrischen_PV.PV = newPV.PV;
                     GlobalFile.glbProject.VDF_Auffrischen_PV.Offset = newPV.Offset;
@@ -1038,7 +1038,7 @@ namespace ValvoTra
                 {
                     _notification = GlobalFile.Language.GetString("*frmMovePV_ReplacingPV") + ": " + oldPV.ToString() + " -> " + newPV.ToString() + " (" + GlobalFile.Language.GetString("*Project_Properties_Steuerwort_SystemEreignisse") + ")\r\n";
                     OnThreadSetOutput();
-                    num += 1;
+                    movedCount += 1;
                     GlobalFile.glbProject.Systemereignisse_PV.GR = newPV.GR;
                     GlobalFile.glbProject.Systemereignisse_PV.PV = newPV.PV;
                     GlobalFile.glbProject.Systemereignisse_PV.Offset = newPV.Offset;
@@ -1048,7 +1048,7 @@ namespace ValvoTra
                 {
                     _notification = GlobalFile.Language.GetString("*frmMovePV_ReplacingPV") + ": " + oldPV.ToString() + " -> " + newPV.ToString() + " (" + GlobalFile.Language.GetString("*Project_Properties_Steuerwort_Layer") + ")\r\n";
                     OnThreadSetOutput();
-                    num += 1;
+                    movedCount += 1;
                     GlobalFile.glbProject.Layer_PV.GR = newPV.GR;
                     GlobalFile.glbProject.Layer_PV.PV = newPV.PV;
                     GlobalFile.glbProject.Layer_PV.Offset = newPV.Offset;
@@ -1068,7 +1068,7 @@ namespace ValvoTra
                                 {
                                     _notification = GlobalFile.Language.GetString("*frmMovePV_ReplacingPV") + ": " + oldPV.ToString() + " -> " + newPV.ToString() + " (" + GlobalFile.Language.GetString("*NotificationTextNr") + " " + Conversions.ToString(j + 1) + ", " + GlobalFile.Language.GetString("*VDFPV") + " " + Conversions.ToString(i + 1) + ")\r\n";
                                     OnThreadSetOutput();
-                                    num += 1;
+                                    movedCount += 1;
                                     pv.GR = newPV.GR;
                                     pv.PV = newPV.PV;
                                     pv.Offset = newPV.Offset;
@@ -1109,7 +1109,7 @@ namespace ValvoTra
                                             strMessage = strMessage + " -[ " + ((structFB)GlobalFile.GLB_FB_LIST[i1]).In_Parameter_Description[i] + " ] ";
                                             _notification = GlobalFile.Language.GetString("*frmMovePV_ReplacingPV") + ": " + strMessage + " -> " + newPV.GR + "/" + newPV.PV + ", " + GlobalFile.Language.GetString("*VDFPV") + " " + Conversions.ToString(i1 + 1) + ")\r\n";
                                             OnThreadSetOutput();
-                                            num += 1;
+                                            movedCount += 1;
                                             projektChanged = true;
                                         }
                                     }
@@ -1129,7 +1129,7 @@ namespace ValvoTra
                                             strMessage = strMessage + " -[ " + ((structFB)GlobalFile.GLB_FB_LIST[i1]).Out_Parameter_Description[i] + " ] ";
                                             _notification = GlobalFile.Language.GetString("*frmMovePV_ReplacingPV") + ": " + strMessage + " -> " + newPV.GR + "/" + newPV.PV + ", " + GlobalFile.Language.GetString("*VDFPV") + " " + Conversions.ToString(i1 + 1) + ")\r\n";
                                             OnThreadSetOutput();
-                                            num += 1;
+                                            movedCount += 1;
                                             projektChanged = true;
                                         }
                                     }
@@ -1147,7 +1147,7 @@ namespace ValvoTra
                     }
                 }
 
-                if (num <= 0)
+                if (movedCount <= 0)
                 {
                     _notification = GlobalFile.Language.GetString("*frmMovePV_PVNotInUse") + ": " + oldPV.ToString() + "\r\n";
                     OnThreadSetOutput();
@@ -1163,10 +1163,10 @@ namespace ValvoTra
                 Interaction.MsgBox(ex.ToString(), MsgBoxStyle.OkOnly);
                 // On any other error the address counts as not moved, so the row shows the failure
                 // icon.
-                num = 0;
+                movedCount = 0;
             }
 
-            return num;
+            return movedCount;
         }
 
         public void OnThreadSetOutput()
