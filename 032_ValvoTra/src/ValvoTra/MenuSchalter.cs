@@ -761,16 +761,15 @@ namespace ValvoTra
                 }
             }
 
-            int l1 = 0;
-            int i2 = checked(this.pr_SymbolNR.Length - 1);
-            int k2 = l1;
-            for (; k2 <= i2; k2 = checked(k2 + 1))
+            int lastSymbol = checked(this.pr_SymbolNR.Length - 1);
+            int symbolIndex = 0;
+            for (; symbolIndex <= lastSymbol; symbolIndex = checked(symbolIndex + 1))
             {
                 // Symbol numbers split into a folder and a file by hundreds: 1234 gives "12\34"
                 // under SymbolPath, and 7 gives "00\07".
-                int num = this[k2] / 100;
-                int num2 = this[k2] % 100;
-                this.set_SymbolName(k2, string.Concat(GlobalFile.SymbolPath, Strings.Right("00" + num, 2), "\\", Strings.Right("00" + num2, 2)));
+                int folderNr = this[symbolIndex] / 100;
+                int fileNr = this[symbolIndex] % 100;
+                this.set_SymbolName(symbolIndex, string.Concat(GlobalFile.SymbolPath, Strings.Right("00" + folderNr, 2), "\\", Strings.Right("00" + fileNr, 2)));
             }
 
             // Bit 6 of the first text parameter marks the background as transparent.
@@ -1436,36 +1435,36 @@ namespace ValvoTra
                 // the slots that have a symbol.
                 if (this.pr_AnzeigeAls == 0)
                 {
-                    int num = 0;
+                    int slot = 0;
                     do
                     {
                         textList = GlobalFile.glbProject.FieldTextList;
                         // The text key uses the web language as it stands, which counts from 1.
                         // OnPaint builds the same kind of key from AktuelleSprache + 1.
-                        key = new TextKey(this.pr_TextNr[num], GlobalFile.glbProject.webRemoteSettings.language);
+                        key = new TextKey(this.pr_TextNr[slot], GlobalFile.glbProject.webRemoteSettings.language);
                         // The text is placed between single quotes in the script, with backslashes,
                         // quotes and line breaks escaped.
-                        stringBuilder2.AppendLine("           fieldList[" + fieldIndex + "].anzeige[" + num + "] = '" + Convert.ToString(textList[key]).Replace("\\", "\\\\").Replace("'", "\\'").Replace("\r", "\\r").Replace("\n", "\\n") + "';");
-                        num = checked(num + 1);
+                        stringBuilder2.AppendLine("           fieldList[" + fieldIndex + "].anzeige[" + slot + "] = '" + Convert.ToString(textList[key]).Replace("\\", "\\\\").Replace("'", "\\'").Replace("\r", "\\r").Replace("\n", "\\n") + "';");
+                        slot = checked(slot + 1);
                     }
-                    while (num <= 7);
+                    while (slot <= 7);
                 }
                 else
                 {
-                    int num = 0;
+                    int slot = 0;
                     do
                     {
-                        if (this.pr_SymbolNR[num] >= 0)
+                        if (this.pr_SymbolNR[slot] >= 0)
                         {
                             // Symbol number 1234 becomes 'Symbols/12/34.png', or
                             // 'Symbols/12/34_90.png' when rotated. A negative number leaves its
                             // slot unset in the script.
-                            stringBuilder2.AppendLine("           fieldList[" + fieldIndex + "].anzeige[" + num + "] = 'Symbols/" + Strings.Format(this.pr_SymbolNR[num] / 100, "00") + "/" + Strings.Format(this.pr_SymbolNR[num] % 100, "00") + suffix + ".png';");
+                            stringBuilder2.AppendLine("           fieldList[" + fieldIndex + "].anzeige[" + slot + "] = 'Symbols/" + Strings.Format(this.pr_SymbolNR[slot] / 100, "00") + "/" + Strings.Format(this.pr_SymbolNR[slot] % 100, "00") + suffix + ".png';");
                         }
 
-                        num = checked(num + 1);
+                        slot = checked(slot + 1);
                     }
-                    while (num <= 7);
+                    while (slot <= 7);
                 }
                 // Without aufrufOK the script never navigates or asks for authorisation, because
                 // mouseEvent tests for 'invalid'.
@@ -1475,7 +1474,7 @@ namespace ValvoTra
                 }
                 else if (this.pr_Bildaufruf != null && string.Compare(this.pr_Bildaufruf, string.Empty) != 0)
                 {
-                    int num;
+                    int pageNumber;
                     string value = this.pr_Bildaufruf.Trim();
                     // A "bib" prefix marks the target as a library screen. "bib7" sets bib =
                     // 'true' and then links to bild_008.html. "bib" on its own, with nothing after
@@ -1486,7 +1485,7 @@ namespace ValvoTra
                         stringBuilder2.AppendLine("           fieldList[" + fieldIndex + "].bib = 'true';");
                     }
 
-                    if (int.TryParse(value, out num) && num >= 0)
+                    if (int.TryParse(value, out pageNumber) && pageNumber >= 0)
                     {
                         // Screen numbers are stored zero-based but the exported page files are
                         // one-based. 4 becomes bild_005.html, 998 becomes bild_999.html, and 999
@@ -1494,14 +1493,14 @@ namespace ValvoTra
                         // 1000. A value that does not parse, or is negative, emits no bildaufruf
                         // line, so the script keeps its default of -1 and goes back in the browser
                         // history.
-                        num = checked(num + 1);
-                        if (num >= 1000)
+                        pageNumber = checked(pageNumber + 1);
+                        if (pageNumber >= 1000)
                         {
-                            stringBuilder2.AppendLine("           fieldList[" + fieldIndex + "].bildaufruf = 'bild_" + num + ".html';");
+                            stringBuilder2.AppendLine("           fieldList[" + fieldIndex + "].bildaufruf = 'bild_" + pageNumber + ".html';");
                         }
                         else
                         {
-                            stringBuilder2.AppendLine("           fieldList[" + fieldIndex + "].bildaufruf = 'bild_" + Strings.Format(num, "000") + ".html';");
+                            stringBuilder2.AppendLine("           fieldList[" + fieldIndex + "].bildaufruf = 'bild_" + Strings.Format(pageNumber, "000") + ".html';");
                         }
                     }
 
@@ -1580,16 +1579,15 @@ namespace ValvoTra
                         this.Height = f.Height;
                         this.pr_AnzeigeAls = f.AnzeigeAls;
                         this.pr_Winkel = f.Winkel;
-                        int i = 0;
-                        int v = checked(this.pr_SymbolNR.Length - 1);
-                        int l = i;
-                        for (; l <= v; l = checked(l + 1))
+                        int lastSymbol = checked(this.pr_SymbolNR.Length - 1);
+                        int l = 0;
+                        for (; l <= lastSymbol; l = checked(l + 1))
                         {
                             this.pr_SymbolNR[l] = f[l];
                             this.pr_TextNr[l] = f.get_TextNr(l);
-                            int num = this[l] / 100;
-                            int num2 = this[l] % 100;
-                            this.set_SymbolName(l, string.Concat(GlobalFile.SymbolPath, Strings.Right("00" + num, 2), "\\", Strings.Right("00" + num2, 2)));
+                            int folderNr = this[l] / 100;
+                            int fileNr = this[l] % 100;
+                            this.set_SymbolName(l, string.Concat(GlobalFile.SymbolPath, Strings.Right("00" + folderNr, 2), "\\", Strings.Right("00" + fileNr, 2)));
                         }
 
                     }
