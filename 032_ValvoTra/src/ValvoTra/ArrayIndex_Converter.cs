@@ -32,34 +32,34 @@ namespace ValvoTra
             {
                 int WertText = Conversions.ToInteger(value);
 
-                object obj;
+                object Auswahl;
                 Feld Feld = null;
                 int GR=0, PV=0;
                 // Only the first selected object is looked at. With nothing selected, Feld stays
                 // null and the plain number is shown.
                 if (GlobalFile.frmProperties0.PropertyGrid.SelectedObjects.Length > 0)
                 {
-                    obj = GlobalFile.frmProperties0.PropertyGrid.SelectedObjects[0];
-                    if (obj is ValvoTra.CustomPropertyGrid.cPropertyDescriptorWrapper)
+                    Auswahl = GlobalFile.frmProperties0.PropertyGrid.SelectedObjects[0];
+                    if (Auswahl is ValvoTra.CustomPropertyGrid.cPropertyDescriptorWrapper)
                     {
                         // Late binding resolves member names without regard to case, so "unwrap"
                         // and "Unwrap" reach the same member. The checks are separate ifs, so if
                         // several match, the last one sets Feld and the address.
-                        if (NewLateBinding.LateGet(obj, null, "unwrap", new object[0], null, null, null) is Feld_Schalter)
+                        if (NewLateBinding.LateGet(Auswahl, null, "unwrap", new object[0], null, null, null) is Feld_Schalter)
                         {
-                            Feld = (Feld_Schalter)NewLateBinding.LateGet(obj, null, "Unwrap", new object[0], null, null, null);
+                            Feld = (Feld_Schalter)NewLateBinding.LateGet(Auswahl, null, "Unwrap", new object[0], null, null, null);
                             GR = ((Feld_Schalter)Feld).Adresse.GR;
                             PV = ((Feld_Schalter)Feld).Adresse.PV;
                         }
-                        if (NewLateBinding.LateGet(obj, null, "unwrap", new object[0], null, null, null) is Feld_Dezimal)
+                        if (NewLateBinding.LateGet(Auswahl, null, "unwrap", new object[0], null, null, null) is Feld_Dezimal)
                         {
-                            Feld = (Feld_Dezimal)NewLateBinding.LateGet(obj, null, "Unwrap", new object[0], null, null, null);
+                            Feld = (Feld_Dezimal)NewLateBinding.LateGet(Auswahl, null, "Unwrap", new object[0], null, null, null);
                             GR = ((Feld_Dezimal)Feld).Adresse.GR;
                             PV = ((Feld_Dezimal)Feld).Adresse.PV;
                         }
-                        if (NewLateBinding.LateGet(obj, null, "unwrap", new object[0], null, null, null) is Feld_AnalogBalken)
+                        if (NewLateBinding.LateGet(Auswahl, null, "unwrap", new object[0], null, null, null) is Feld_AnalogBalken)
                         {
-                            Feld = (Feld_AnalogBalken)NewLateBinding.LateGet(obj, null, "Unwrap", new object[0], null, null, null);
+                            Feld = (Feld_AnalogBalken)NewLateBinding.LateGet(Auswahl, null, "Unwrap", new object[0], null, null, null);
                             GR = ((Feld_AnalogBalken)Feld).Adresse.GR;
                             PV = ((Feld_AnalogBalken)Feld).Adresse.PV;
                         }
@@ -188,29 +188,29 @@ namespace ValvoTra
             // block.
             try
                 {
-                    object obj;
+                    object Auswahl;
                 Feld Feld = null;
                 int GR =0, PV =0;
                 if (GlobalFile.frmProperties0.PropertyGrid.SelectedObjects.Length > 0)
                 {
-                    obj = GlobalFile.frmProperties0.PropertyGrid.SelectedObjects[0];
-                    if (obj is ValvoTra.CustomPropertyGrid.cPropertyDescriptorWrapper)
+                    Auswahl = GlobalFile.frmProperties0.PropertyGrid.SelectedObjects[0];
+                    if (Auswahl is ValvoTra.CustomPropertyGrid.cPropertyDescriptorWrapper)
                     {
-                        if (NewLateBinding.LateGet(obj, null, "unwrap", new object[0], null, null, null) is Feld_Schalter)
+                        if (NewLateBinding.LateGet(Auswahl, null, "unwrap", new object[0], null, null, null) is Feld_Schalter)
                         {
-                            Feld = (Feld_Schalter)NewLateBinding.LateGet(obj, null, "Unwrap", new object[0], null, null, null);
+                            Feld = (Feld_Schalter)NewLateBinding.LateGet(Auswahl, null, "Unwrap", new object[0], null, null, null);
                             GR = ((Feld_Schalter)Feld).Adresse.GR;
                             PV = ((Feld_Schalter)Feld).Adresse.PV;
                         }
-                        if (NewLateBinding.LateGet(obj, null, "unwrap", new object[0], null, null, null) is Feld_Dezimal)
+                        if (NewLateBinding.LateGet(Auswahl, null, "unwrap", new object[0], null, null, null) is Feld_Dezimal)
                         {
-                            Feld = (Feld_Dezimal)NewLateBinding.LateGet(obj, null, "Unwrap", new object[0], null, null, null);
+                            Feld = (Feld_Dezimal)NewLateBinding.LateGet(Auswahl, null, "Unwrap", new object[0], null, null, null);
                             GR = ((Feld_Dezimal)Feld).Adresse.GR;
                             PV = ((Feld_Dezimal)Feld).Adresse.PV;
                         }
-                        if (NewLateBinding.LateGet(obj, null, "unwrap", new object[0], null, null, null) is Feld_AnalogBalken)
+                        if (NewLateBinding.LateGet(Auswahl, null, "unwrap", new object[0], null, null, null) is Feld_AnalogBalken)
                         {
-                            Feld = (Feld_AnalogBalken)NewLateBinding.LateGet(obj, null, "Unwrap", new object[0], null, null, null);
+                            Feld = (Feld_AnalogBalken)NewLateBinding.LateGet(Auswahl, null, "Unwrap", new object[0], null, null, null);
                             GR = ((Feld_AnalogBalken)Feld).Adresse.GR;
                             PV = ((Feld_AnalogBalken)Feld).Adresse.PV;
                         }
