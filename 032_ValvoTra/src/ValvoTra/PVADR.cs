@@ -216,24 +216,23 @@ namespace ValvoTra
                 this.Offset = 0;
             }
             string txt;
-            string[] textArray1 = new string[7];
-            short num = this.GR;
-            textArray1[0] = num.ToString();
-            textArray1[1] = "/";
-            num = this.PV;
-            textArray1[2] = num.ToString();
-            textArray1[3] = "/";
-            num = this.Offset;
-            textArray1[4] = num.ToString();
-            textArray1[5] = "/";
-            num = this.BitAnzahl;
-            textArray1[6] = num.ToString();
-            txt = string.Concat(textArray1);
+            string[] parts = new string[7];
+            short part = this.GR;
+            parts[0] = part.ToString();
+            parts[1] = "/";
+            part = this.PV;
+            parts[2] = part.ToString();
+            parts[3] = "/";
+            part = this.Offset;
+            parts[4] = part.ToString();
+            parts[5] = "/";
+            part = this.BitAnzahl;
+            parts[6] = part.ToString();
+            txt = string.Concat(parts);
             // Type 8 marks an array variable, so its index is appended after " -".
             if (GlobalFile.glbProject.VDF[this.GR, (int)this.PV].VariablenTyp == 8)
             {
-                string text1 = txt;
-                txt = (text1 + " -" + this.ArrayIndex.ToString());
+                txt = (txt + " -" + this.ArrayIndex.ToString());
             }
             if (BildOffset_Verwenden)
             {
