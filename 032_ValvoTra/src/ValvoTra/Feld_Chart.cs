@@ -896,8 +896,8 @@ namespace ValvoTra
 							// non-transparent chart.
 							if (!Transparent && Effect == 0)
 							    pe.Graphics.Clear(Farbe_Hintergrund.ToColor());
-							float s1 = 0;
-							float s2 = 0;
+							float startWinkel = 0;
+							float sektorWinkel = 0;
 							int C1 = 0;
 							// First pass draws each slice in its colour with every channel halved,
 							// offset below the centre, as a shadow. Example: (200, 100, 50)
@@ -906,7 +906,7 @@ namespace ValvoTra
 							{
 								// Slice angle in degrees is 360 times the share. Example: 25 %
 								// gives 90 degrees.
-								s2 = Convert.ToSingle(360 * (PercentValues[C1] / 100));
+								sektorWinkel = Convert.ToSingle(360 * (PercentValues[C1] / 100));
 								// Only 14 value colours exist in slots 2 to 15, so the 15th value
 								// reuses slot 2.
 								int Index = C1 % 14;
@@ -924,52 +924,52 @@ namespace ValvoTra
 									Yb = Convert.ToInt32(System.Math.Round((this.Height / 2.0) + 2));
 									hB = Convert.ToInt32(System.Math.Round((this.Width / 2.0) - 5));
 								}
-								this.FillPie(ref gr, new SolidBrush(col), Xa, Yb, hB, s1, s1 + s2, false);
+								this.FillPie(ref gr, new SolidBrush(col), Xa, Yb, hB, startWinkel, startWinkel + sektorWinkel, false);
 								// Each slice starts 0.1 degree before the previous one ended, so
 								// neighbouring polygons overlap and no gap shows between them.
-								s1 = s1 + (s2 - 0.1f);
+								startWinkel = startWinkel + (sektorWinkel - 0.1f);
 							}
 
-							s1 = 0;
-							s2 = 0;
+							startWinkel = 0;
+							sektorWinkel = 0;
 							// Second pass draws the full-colour slices 1 px above the centre, over
 							// the shadow.
 							for (C1 = 0; C1 <= MesswertAnzahl - 1; C1 += 1)
 							{
-								s2 = Convert.ToSingle(360 * (PercentValues[C1] / 100));
+								sektorWinkel = Convert.ToSingle(360 * (PercentValues[C1] / 100));
 								int Index = C1 % 14;
 								Color col = pr_Farbwahl[2 + Index].ToColor();
 
 								int Xa = Convert.ToInt32(System.Math.Round(this.Width / 2.0));
 								int Yb = Convert.ToInt32(System.Math.Round((this.Height / 2.0) - 1));
 								int hB = Convert.ToInt32(System.Math.Round((this.Width / 2.0) - 5));
-								this.FillPie(ref gr, new SolidBrush(col), Xa, Yb, hB, s1, s1 + s2, false);
+								this.FillPie(ref gr, new SolidBrush(col), Xa, Yb, hB, startWinkel, startWinkel + sektorWinkel, false);
 
-								s1 = s1 + (s2 - 0.1f);
+								startWinkel = startWinkel + (sektorWinkel - 0.1f);
 							}
 
 							if (Legende > 0)
 							{
-								s1 = 0;
-								s2 = 0;
+								startWinkel = 0;
+								sektorWinkel = 0;
 								for (C1 = 0; C1 <= MesswertAnzahl - 1; C1 += 1)
 								{
-									s2 = Convert.ToSingle(360 * (PercentValues[C1] / 100));
-									string s3 = "";
+									sektorWinkel = Convert.ToSingle(360 * (PercentValues[C1] / 100));
+									string beschriftung = "";
 									if (Legende == 1)
-										s3 = Strings.Format(PercentValues[C1], "0.0");
+										beschriftung = Strings.Format(PercentValues[C1], "0.0");
 									if (Legende == 2)
 									{
 										// Only data type 2 can hold fractions, so only it gets
 										// decimals. The pie shows two decimals; the other charts
 										// show one.
 										if (pr_DatenTyp == 2)
-											s3 = Strings.Format(MessWerte[C1], "0.00");
+											beschriftung = Strings.Format(MessWerte[C1], "0.00");
 										else
-											s3 = Strings.Format(MessWerte[C1], "0");
+											beschriftung = Strings.Format(MessWerte[C1], "0");
 									}
 
-									s3 = s3 + Strings.RTrim(Einheit);
+									beschriftung = beschriftung + Strings.RTrim(Einheit);
 
 									int Xa = Convert.ToInt32(System.Math.Round(this.Width / 2.0));
 									int Yb = Convert.ToInt32(System.Math.Round((this.Height / 2.0) - 1));
@@ -978,13 +978,13 @@ namespace ValvoTra
 									// angle of its slice, centred horizontally on the text width.
 									// The 8 px lift roughly centres it vertically. Example: radius
 									// 40 puts the anchor 30 px from the centre.
-									int lRX = Convert.ToInt32(System.Math.Round(Xa + (System.Math.Cos(((s1 + (s2 / 2)) * ((System.Math.PI * 2) / 360))) * ((hB / 4.0) * 3))));
-									SizeF sF = pe.Graphics.MeasureString(s3, FeldFont);
+									int lRX = Convert.ToInt32(System.Math.Round(Xa + (System.Math.Cos(((startWinkel + (sektorWinkel / 2)) * ((System.Math.PI * 2) / 360))) * ((hB / 4.0) * 3))));
+									SizeF sF = pe.Graphics.MeasureString(beschriftung, FeldFont);
 									lRX = Convert.ToInt32(System.Math.Round((double)(lRX - (sF.Width / 2))));
-									int lRY = Convert.ToInt32(System.Math.Round(Yb + (System.Math.Sin(((s1 + (s2 / 2)) * ((System.Math.PI * 2) / 360))) * ((hB / 4.0) * 3) - 8)));
-                                    pe.Graphics.DrawString(s3, FeldFont, new SolidBrush(pr_Farbwahl[1].ToColor()), (float)lRX, (float)lRY); 
+									int lRY = Convert.ToInt32(System.Math.Round(Yb + (System.Math.Sin(((startWinkel + (sektorWinkel / 2)) * ((System.Math.PI * 2) / 360))) * ((hB / 4.0) * 3) - 8)));
+                                    pe.Graphics.DrawString(beschriftung, FeldFont, new SolidBrush(pr_Farbwahl[1].ToColor()), (float)lRX, (float)lRY); 
 
-									s1 = s1 + (s2 - 0.1f);
+									startWinkel = startWinkel + (sektorWinkel - 0.1f);
 								}
 							}
 						}
@@ -994,12 +994,12 @@ namespace ValvoTra
 						{
 							if (!Transparent && Effect == 0)
 							    pe.Graphics.Clear(Farbe_Hintergrund.ToColor());
-							float s1 = 0;
-							float s2 = 0;
+							float startWinkel = 0;
+							float sektorWinkel = 0;
 							int C1 = 0;
 							for (C1 = 0; C1 <= MesswertAnzahl - 1; C1 += 1)
 							{
-								s2 = Convert.ToSingle(360 * (PercentValues[C1] / 100));
+								sektorWinkel = Convert.ToSingle(360 * (PercentValues[C1] / 100));
 								int Index = C1 % 14;
 								Color col = pr_Farbwahl[2 + Index].ToColor();
 								col = Color.FromArgb(255, Convert.ToInt32(System.Math.Round(col.R / 2.0)), Convert.ToInt32(System.Math.Round(col.G / 2.0)), Convert.ToInt32(System.Math.Round(col.B / 2.0)));
@@ -1014,45 +1014,45 @@ namespace ValvoTra
 								}
 								// Same two-pass shadow layout as the pie, but drawn with
 								// FillRingPie.
-								this.FillRingPie(ref gr, new SolidBrush(col), Xa, Yb, hB, s1, s1 + s2, false);
-								s1 = s1 + (s2 - 0.1f);
+								this.FillRingPie(ref gr, new SolidBrush(col), Xa, Yb, hB, startWinkel, startWinkel + sektorWinkel, false);
+								startWinkel = startWinkel + (sektorWinkel - 0.1f);
 							}
 
-							s1 = 0;
-							s2 = 0;
+							startWinkel = 0;
+							sektorWinkel = 0;
 							for (C1 = 0; C1 <= MesswertAnzahl - 1; C1 += 1)
 							{
-								s2 = Convert.ToSingle(360 * (PercentValues[C1] / 100));
+								sektorWinkel = Convert.ToSingle(360 * (PercentValues[C1] / 100));
 								int Index = C1 % 14;
 								Color col = pr_Farbwahl[2 + Index].ToColor();
 
 								int Xa = Convert.ToInt32(System.Math.Round(this.Width / 2.0));
 								int Yb = Convert.ToInt32(System.Math.Round(this.Height / 2.0));
 								int hB = Convert.ToInt32(System.Math.Round((this.Width / 2.0) - 5));
-								this.FillRingPie(ref gr, new SolidBrush(col), Xa, Yb, hB, s1, s1 + s2, false);
+								this.FillRingPie(ref gr, new SolidBrush(col), Xa, Yb, hB, startWinkel, startWinkel + sektorWinkel, false);
 
-								s1 = s1 + (s2 - 0.1f);
+								startWinkel = startWinkel + (sektorWinkel - 0.1f);
 							}
 
 							if (Legende > 0)
 							{
-								s1 = 0;
-								s2 = 0;
+								startWinkel = 0;
+								sektorWinkel = 0;
 								for (C1 = 0; C1 <= MesswertAnzahl - 1; C1 += 1)
 								{
-									s2 = Convert.ToSingle(360 * (PercentValues[C1] / 100));
-									string s3 = "";
+									sektorWinkel = Convert.ToSingle(360 * (PercentValues[C1] / 100));
+									string beschriftung = "";
 									if (Legende == 1)
-										s3 = Strings.Format(PercentValues[C1], "0.0");
+										beschriftung = Strings.Format(PercentValues[C1], "0.0");
 									if (Legende == 2)
 									{
 										if (pr_DatenTyp == 2)
-											s3 = Strings.Format(MessWerte[C1], "0.0");
+											beschriftung = Strings.Format(MessWerte[C1], "0.0");
 										else
-											s3 = Strings.Format(MessWerte[C1], "0");
+											beschriftung = Strings.Format(MessWerte[C1], "0");
 									}
 
-									s3 = s3 + Strings.RTrim(Einheit);
+									beschriftung = beschriftung + Strings.RTrim(Einheit);
 
 									int Xa = Convert.ToInt32(System.Math.Round(this.Width / 2.0));
 									int Yb = Convert.ToInt32(System.Math.Round((this.Height / 2.0) - 1));
@@ -1060,12 +1060,12 @@ namespace ValvoTra
 									// The ring label lies at 0.75 of the outer radius. Inner edge
 									// is 0.5 and outer edge is 1.0, so this is the middle of the
 									// band.
-									int lRX = Convert.ToInt32(System.Math.Round(Xa + (System.Math.Cos(((s1 + (s2 / 2)) * ((System.Math.PI * 2) / 360))) * (hB / 4.0) * 3)));
-									SizeF sF = pe.Graphics.MeasureString(s3, FeldFont);
+									int lRX = Convert.ToInt32(System.Math.Round(Xa + (System.Math.Cos(((startWinkel + (sektorWinkel / 2)) * ((System.Math.PI * 2) / 360))) * (hB / 4.0) * 3)));
+									SizeF sF = pe.Graphics.MeasureString(beschriftung, FeldFont);
 									lRX = Convert.ToInt32(System.Math.Round((double)(lRX - (sF.Width / 2))));
-									int lRY = Convert.ToInt32(System.Math.Round(Yb + (System.Math.Sin(((s1 + (s2 / 2)) * ((System.Math.PI * 2) / 360))) * (hB / 4.0) * 3) - 5));
-                                    pe.Graphics.DrawString(s3, FeldFont, new SolidBrush(pr_Farbwahl[1].ToColor()), (float)lRX, (float)lRY); 
-									s1 = s1 + (s2 - 0.1f);
+									int lRY = Convert.ToInt32(System.Math.Round(Yb + (System.Math.Sin(((startWinkel + (sektorWinkel / 2)) * ((System.Math.PI * 2) / 360))) * (hB / 4.0) * 3) - 5));
+                                    pe.Graphics.DrawString(beschriftung, FeldFont, new SolidBrush(pr_Farbwahl[1].ToColor()), (float)lRX, (float)lRY); 
+									startWinkel = startWinkel + (sektorWinkel - 0.1f);
 								}
 							}
 						}
@@ -1132,20 +1132,20 @@ namespace ValvoTra
 								int tY = 0;
 								for (int C1 = 0; C1 <= MesswertAnzahl - 1; C1 += 1)
 								{
-									string s3 = "";
+									string beschriftung = "";
 									if (Legende == 1)
-										s3 = Strings.Format(PercentValues[C1], "0.0");
+										beschriftung = Strings.Format(PercentValues[C1], "0.0");
 									if (Legende == 2)
 									{
 										if (pr_DatenTyp == 2)
-											s3 = Strings.Format(MessWerte[C1], "0.0");
+											beschriftung = Strings.Format(MessWerte[C1], "0.0");
 										else
-											s3 = Strings.Format(MessWerte[C1], "0");
+											beschriftung = Strings.Format(MessWerte[C1], "0");
 									}
 
-									s3 = s3 + Strings.RTrim(Einheit);
+									beschriftung = beschriftung + Strings.RTrim(Einheit);
 
-									SizeF sF = pe.Graphics.MeasureString(s3, FeldFont);
+									SizeF sF = pe.Graphics.MeasureString(beschriftung, FeldFont);
 									switch (CHART_TYP - 2)
 									{
 										case 0: //Bar_One_Vertical
@@ -1214,14 +1214,14 @@ namespace ValvoTra
 
 
 									if (Winkel == 0)
-                                        pe.Graphics.DrawString(s3, FeldFont, new SolidBrush(pr_Farbwahl[1].ToColor()), (float)tX, (float)tY);
+                                        pe.Graphics.DrawString(beschriftung, FeldFont, new SolidBrush(pr_Farbwahl[1].ToColor()), (float)tX, (float)tY);
 									else
 									{
 										// DrawStringRotated takes the font by ref, and the
 										// possibly replaced font is written back to the current
 										// language slot.
 										Font RotFont = pr_Sprache[GlobalFile.glbProject.AktuelleSprache];
-										DrawStringRotated(ref gr, s3, tX, tY, pr_Farbwahl[1].ToColor(), ref RotFont, Winkel);
+										DrawStringRotated(ref gr, beschriftung, tX, tY, pr_Farbwahl[1].ToColor(), ref RotFont, Winkel);
 										pr_Sprache[GlobalFile.glbProject.AktuelleSprache] = RotFont;
 									}
 								}
@@ -1306,19 +1306,19 @@ namespace ValvoTra
 									if (bH > this.Height - 2)
 										bH = this.Height - 2;
 
-									string s3 = "";
+									string beschriftung = "";
 									if (Legende == 1)
-										s3 = Strings.Format(PercentValues[C1], "0.0");
+										beschriftung = Strings.Format(PercentValues[C1], "0.0");
 									if (Legende == 2)
 									{
 										if (pr_DatenTyp == 2)
-											s3 = Strings.Format(MessWerte[C1], "0.0");
+											beschriftung = Strings.Format(MessWerte[C1], "0.0");
 										else
-											s3 = Strings.Format(MessWerte[C1], "0");
+											beschriftung = Strings.Format(MessWerte[C1], "0");
 									}
 
-									s3 = s3 + Strings.RTrim(Einheit);
-									SizeF sF = pe.Graphics.MeasureString(s3, FeldFont);
+									beschriftung = beschriftung + Strings.RTrim(Einheit);
+									SizeF sF = pe.Graphics.MeasureString(beschriftung, FeldFont);
 								
 									if (Winkel != 0)
 									{
@@ -1377,7 +1377,7 @@ namespace ValvoTra
 												break;
 										}
 										Font RotFont = pr_Sprache[GlobalFile.glbProject.AktuelleSprache];
-                                        DrawStringRotated(ref gr, s3, tX, tY, pr_Farbwahl[1].ToColor(), ref RotFont, Winkel);
+                                        DrawStringRotated(ref gr, beschriftung, tX, tY, pr_Farbwahl[1].ToColor(), ref RotFont, Winkel);
 										pr_Sprache[GlobalFile.glbProject.AktuelleSprache] = RotFont;
                                     }
 									else
@@ -1396,7 +1396,7 @@ namespace ValvoTra
 										if (ly > this.Height - (FeldFont.Size + 10))
 											ly = Convert.ToInt32(System.Math.Round(this.Height - (FeldFont.Size + 10)));
 										int lx = Convert.ToInt32(System.Math.Round(lRX + (Breite - sF.Width) / 2.0));
-										pe.Graphics.DrawString(s3, FeldFont, new SolidBrush(pr_Farbwahl[1].ToColor()), lx, ly);
+										pe.Graphics.DrawString(beschriftung, FeldFont, new SolidBrush(pr_Farbwahl[1].ToColor()), lx, ly);
 									}
 									lRX = lRX + Breite;
 								}
@@ -1467,19 +1467,19 @@ namespace ValvoTra
 											break;
 									}
 
-									string s3 = "";
+									string beschriftung = "";
 									if (Legende == 1)
-										s3 = Strings.Format(PercentValues[C1], "0.0");
+										beschriftung = Strings.Format(PercentValues[C1], "0.0");
 									if (Legende == 2)
 									{
 										if (pr_DatenTyp == 2)
-											s3 = Strings.Format(MessWerte[C1], "0.0");
+											beschriftung = Strings.Format(MessWerte[C1], "0.0");
 										else
-											s3 = Strings.Format(MessWerte[C1], "0");
+											beschriftung = Strings.Format(MessWerte[C1], "0");
 									}
 
-									s3 = s3 + Strings.RTrim(Einheit);
-									SizeF sF = pe.Graphics.MeasureString(s3, FeldFont);
+									beschriftung = beschriftung + Strings.RTrim(Einheit);
+									SizeF sF = pe.Graphics.MeasureString(beschriftung, FeldFont);
 									int ly = Convert.ToInt32(System.Math.Round(lRY + (Hoehe - sF.Height) / 2.0));
 
 									// Left-to-right labels end at the bar's end. Right-to-left
@@ -1499,7 +1499,7 @@ namespace ValvoTra
 									if (tX < 0)
 										tX = 0;
 
-                                    pe.Graphics.DrawString(s3, FeldFont, new SolidBrush(pr_Farbwahl[1].ToColor()), (float)tX, (float)ly); 
+                                    pe.Graphics.DrawString(beschriftung, FeldFont, new SolidBrush(pr_Farbwahl[1].ToColor()), (float)tX, (float)ly); 
 									lRY = lRY + Hoehe;
 								}
 							}
