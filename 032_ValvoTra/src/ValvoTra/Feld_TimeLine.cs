@@ -1582,14 +1582,14 @@ namespace ValvoTra
 							// here. Each segment therefore reaches past its end, and the next
 							// segment paints over the overhang. This only works because the
 							// segments are drawn from left to right.
-							Rectangle rect2 = new Rectangle(itm, barTop, end_, barHeight);
+							Rectangle segmentRect = new Rectangle(itm, barTop, end_, barHeight);
 							if (Effect == FieldEffect.None)
 							{
-								pe.Graphics.FillRectangle(new SolidBrush(col), rect2);
+								pe.Graphics.FillRectangle(new SolidBrush(col), segmentRect);
 							}
 							else
 							{
-								FillEffectRectangle(pe.Graphics, rect2, col, col, Effect);
+								FillEffectRectangle(pe.Graphics, segmentRect, col, col, Effect);
 							}
 						}
 					}
@@ -1667,9 +1667,9 @@ namespace ValvoTra
 								// Legend text uses the upper half of the palette. Colour index n
 								// takes Farbwahl[8 + n], so n is clamped to 0..7 to stay inside
 								// the 16 entries.
-								var col2 = Farbwahl[checked(8 + iBereich1)];
+								var legendColor = Farbwahl[checked(8 + iBereich1)];
 								// Start minutes become hh:mm. Example: 740 gives 12:20.
-								int h1 = timeData[item] / 60;
+								int hours = timeData[item] / 60;
 								int min = timeData[item] % 60;
 								frmstr = "";
 								if (Winkel == 0)
@@ -1689,9 +1689,9 @@ namespace ValvoTra
 									case 2 // Zeiten und Symbole
 									:
 										{
-											frmstr = "" + Strings.Format(h1, "00") + ":" + Strings.Format(min, "00");
-											SizeF size1 = pe.Graphics.MeasureString(frmstr, fFont);
-											textTop = checked((int)Math.Round(textTop - size1.Height / 2f));
+											frmstr = "" + Strings.Format(hours, "00") + ":" + Strings.Format(min, "00");
+											SizeF textSize = pe.Graphics.MeasureString(frmstr, fFont);
+											textTop = checked((int)Math.Round(textTop - textSize.Height / 2f));
 											break;
 										}
 
@@ -1705,8 +1705,8 @@ namespace ValvoTra
 												// current language. A missing entry leaves the text
 												// empty.
 												frmstr = Conversions.ToString(GlobalFile.glbProject.FieldTextList[new TextKey(this[iBereich1], checked(GlobalFile.glbProject.AktuelleSprache + 1))]);
-												SizeF size2 = pe.Graphics.MeasureString(frmstr, fFont);
-												textTop = checked((int)Math.Round(textTop - size2.Height / 2f));
+												SizeF textSize = pe.Graphics.MeasureString(frmstr, fFont);
+												textTop = checked((int)Math.Round(textTop - textSize.Height / 2f));
 											}
 											catch (Exception ex)
 											{
@@ -1730,11 +1730,11 @@ namespace ValvoTra
 											textTop = checked((int)Math.Round(Height - textdim.Height * 2f));
 											textTop = checked((int)Math.Round(textTop / 2d));
 											textTop = checked(textTop - 1);
-											pe.Graphics.DrawString(frmstr, fFont, new SolidBrush(col2), itm, textTop);
+											pe.Graphics.DrawString(frmstr, fFont, new SolidBrush(legendColor), itm, textTop);
 
 											textTop = checked((int)Math.Round(textTop + (textdim.Height + 2f)));
 											frmstr = Conversions.ToString(GlobalFile.glbProject.FieldTextList[new TextKey(this[iBereich1], checked(GlobalFile.glbProject.AktuelleSprache + 1))]);
-											pe.Graphics.DrawString(frmstr, fFont, new SolidBrush(col2), itm, textTop);
+											pe.Graphics.DrawString(frmstr, fFont, new SolidBrush(legendColor), itm, textTop);
 
 											textTop = 0;
 											break;
@@ -1742,7 +1742,7 @@ namespace ValvoTra
 
 									default:
 										{
-											pe.Graphics.DrawString(frmstr, fFont, new SolidBrush(col2), itm, textTop);
+											pe.Graphics.DrawString(frmstr, fFont, new SolidBrush(legendColor), itm, textTop);
 
 											textTop = 0;
 											break;
@@ -1913,8 +1913,7 @@ namespace ValvoTra
 
 					var now = (float)(DateAndTime.Hour(DateAndTime.Now) * 60 + DateAndTime.Minute(DateAndTime.Now));
 
-					int abstand1 = Width;
-					float xPos = (float)(abstand1 / 1440d * now);
+					float xPos = (float)(Width / 1440d * now);
 					// Each marker is three nested triangles, black, grey and white, that point
 					// from the top and bottom edges towards the middle. The fourth point closes
 					// the polygon.
@@ -2490,13 +2489,13 @@ namespace ValvoTra
 						}
 					}
 
-					int index1 = 0;
+					int slot = 0;
 					do
 					{
-						pr_TextNR[index1] = tmpField[index1];
-						index1 = checked(index1 + 1);
+						pr_TextNR[slot] = tmpField[slot];
+						slot = checked(slot + 1);
 					}
-					while (index1 <= 7);
+					while (slot <= 7);
 					tmpField = null;
 				}
 				else
