@@ -145,9 +145,9 @@ namespace ValvoTra
 				frmLayerProperties.getInstance().Close();
 			else
 			{
-				frmLayerProperties f1 = frmLayerProperties.getInstance();
-				f1.Show(dockPanel);
-				f1.loadLayers();
+				frmLayerProperties layerProperties = frmLayerProperties.getInstance();
+				layerProperties.Show(dockPanel);
+				layerProperties.loadLayers();
 			}
 		}
 
@@ -218,8 +218,7 @@ namespace ValvoTra
 			// The radio checks are rebuilt from the stored spacing each time the menu is entered.
 			// Spacing minus 5 maps 5, 10, 15, 20 and 25 to cases 0, 5, 10, 15 and 20; for example,
 			// 15 becomes case 10. Any other value leaves the checks as they were.
-			int num = GlobalFile.RasterAbstand;
-			switch (num - 5)
+			switch (GlobalFile.RasterAbstand - 5)
 			{
 				case 0:
 					RasterAbstand5ToolStripMenuItem.Checked = true;
@@ -298,11 +297,11 @@ namespace ValvoTra
 			object instance = frmLanneTecPaint.HasInstance();
 			
 			Appearance_Raster.Enabled = instance == null;
-			foreach(object obj in Appearance_Raster.DropDownItems)
+			foreach(object item in Appearance_Raster.DropDownItems)
 			{
-				if (obj is ToolStripMenuItem)
+				if (item is ToolStripMenuItem)
 				{
-					(obj as ToolStripMenuItem).Enabled = instance == null;
+					(item as ToolStripMenuItem).Enabled = instance == null;
 				}
 			}
 		}
@@ -330,7 +329,7 @@ namespace ValvoTra
 
 		private void SaveGridSettings()
 		{
-			string str1 = Path.Combine(GlobalFile.SysPath, "VSettings.xml");
+			string settingsFile = Path.Combine(GlobalFile.SysPath, "VSettings.xml");
 			XmlDocument doc = new XmlDocument();			
 			// A null resolver stops the document from loading external entities or DTDs referenced
 			// in the settings file.
@@ -342,9 +341,9 @@ namespace ValvoTra
 				// An existing file is loaded and updated in place, so elements other than the
 				// three grid values are kept. A missing file gets a fresh root and EditorSettings
 				// element.
-				if (File.Exists(str1))
+				if (File.Exists(settingsFile))
 				{
-					doc.Load(str1);
+					doc.Load(settingsFile);
 					XmlNode xmlNode3 = doc["ValvoTra_Settings"];
 					// If the file exists but has no ValvoTra_Settings root, xmlNode1 stays null.
 					// The next access then throws, and the general catch reports it, so nothing is
@@ -376,7 +375,7 @@ namespace ValvoTra
 				if (xmlNode2 == null)
 					xmlNode2 = xmlNode1.AppendChild(doc.CreateElement("SnapToGrid"));
 				xmlNode2.InnerText = Conversions.ToString(GlobalFile.SnapToGrid ? -1 : 0);
-				doc.Save(str1);
+				doc.Save(settingsFile);
 			}
 			catch (UnauthorizedAccessException ex)
 			{
@@ -479,11 +478,11 @@ namespace ValvoTra
 					frmDeleteDialog = null;
 					if (dr == DialogResult.Yes)
 					{
-						string upper1 = GlobalFile.VorhandeneDatei(frmProjektDialog.FullName);
+						string projectFile = GlobalFile.VorhandeneDatei(frmProjektDialog.FullName);
 						// The chosen file is compared with the open project without regard to
 						// case. The file's own name is the key for the recent-projects list and
 						// names the files to delete.
-						if (Operators.CompareString(upper1.ToLower(), GlobalFile.glbProject.Filename.ToLower(), false) == 0)
+						if (Operators.CompareString(projectFile.ToLower(), GlobalFile.glbProject.Filename.ToLower(), false) == 0)
 						{
 							// The change flag is cleared before the files are removed and the
 							// picture windows are closed.
@@ -517,9 +516,9 @@ namespace ValvoTra
 							disableMenuItems();
 							picList = null;
 							GlobalFile.glbProject.fieldProperties.Clear();
-							if (GlobalFile.recentProjects.Contains(upper1))
+							if (GlobalFile.recentProjects.Contains(projectFile))
 							{
-								GlobalFile.recentProjects.remove(GlobalFile.recentProjects.getProject(upper1));
+								GlobalFile.recentProjects.remove(GlobalFile.recentProjects.getProject(projectFile));
 								ToolStripMenuItem menuItem = ProjectGenerellToolStripMenuItem;
 								// UpdateListInMenu takes the menu item by ref, so it goes through
 								// a local and is written back afterwards.
@@ -532,14 +531,14 @@ namespace ValvoTra
 							// The project folder sits next to the file and is named after it
 							// without the extension. For example, "D:\P\HALL1.PRJ" gives the
 							// folder "D:\P\HALL1".
-							string directoryName = Path.Combine(frmProjektDialog.FilePath, Path.GetFileNameWithoutExtension(upper1));
-							if (File.Exists(upper1))
-								File.Delete(upper1);
+							string directoryName = Path.Combine(frmProjektDialog.FilePath, Path.GetFileNameWithoutExtension(projectFile));
+							if (File.Exists(projectFile))
+								File.Delete(projectFile);
 							if (Directory.Exists(directoryName))
 								Directory.Delete(directoryName, true);
-							if (GlobalFile.recentProjects.Contains(upper1))
+							if (GlobalFile.recentProjects.Contains(projectFile))
 							{
-								GlobalFile.recentProjects.remove(GlobalFile.recentProjects.getProject(upper1));
+								GlobalFile.recentProjects.remove(GlobalFile.recentProjects.getProject(projectFile));
 								ToolStripMenuItem menuItem = ProjectGenerellToolStripMenuItem;
 								GlobalFile.recentProjects.UpdateListInMenu(ref menuItem);
 								ProjectGenerellToolStripMenuItem = menuItem;
@@ -549,11 +548,11 @@ namespace ValvoTra
 						// Removing the handler before adding it keeps exactly one subscription,
 						// even if an entry already had one. An entry with empty text would throw
 						// here.
-						foreach(object obj in ProjectGenerellToolStripMenuItem.DropDownItems)
+						foreach(object item in ProjectGenerellToolStripMenuItem.DropDownItems)
 						{
-							if (obj is ToolStripMenuItem)
+							if (item is ToolStripMenuItem)
 							{
-								ToolStripMenuItem menuItem = (ToolStripMenuItem)obj;
+								ToolStripMenuItem menuItem = (ToolStripMenuItem)item;
 								if (char.IsNumber(menuItem.Text[0]))
 								{
 									menuItem.Click -= loadRecentProject;
