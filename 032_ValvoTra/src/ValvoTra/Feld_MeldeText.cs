@@ -872,12 +872,11 @@ namespace ValvoTra
             {
                 // Winkel 0, and any value other than 1–3, draws the text unrotated.
                 default:
-                    int center = Height;
                     // The designer shows the localized type name from ToString(), not the live
                     // message text.
                     SizeF textSize = pe.Graphics.MeasureString(ToString(), font);
                     // Vertical centring: with Height 20 and a text height of 14, centerY = 3.
-                    int centerY = (int)Math.Round((center - textSize.Height) / 2);
+                    int centerY = (int)Math.Round((Height - textSize.Height) / 2);
                     switch (Ausrichtung)
                     {
                         //0=l 1=center 2=r
@@ -885,17 +884,15 @@ namespace ValvoTra
                             posX = 2;
                             break;
                         case (1):	//center
-                            float center1 = Width;
                             textSize = pe.Graphics.MeasureString(ToString(), font);
                             // Centring: with Width 100 and a text width of 60, posX = 20.
-                            posX = (int)System.Math.Round((center1 - textSize.Width) / 2);
+                            posX = (int)System.Math.Round((Width - textSize.Width) / 2);
                             break;
                         case (2):	//r
-                            float center2 = Width;
                             textSize = pe.Graphics.MeasureString(ToString(), font);
                             // Right alignment leaves a 2 px margin. With Width 100 and a text
                             // width of 60, posX = 38.
-                            posX = (int)Math.Round(center2 - textSize.Width - 2.0);
+                            posX = (int)Math.Round(Width - textSize.Width - 2.0);
                             break;
                     }
 
@@ -903,11 +900,10 @@ namespace ValvoTra
                     break;
                 case (1):
                     //270°
-                    float center12 = Width;
                     textSize = pe.Graphics.MeasureString(ToString(), font);
                     // Measured against Width, because after the 270° rotation the field's width
                     // becomes the text's vertical extent.
-                    centerY = (int)Math.Round((center12 - textSize.Height) / 2);
+                    centerY = (int)Math.Round((Width - textSize.Height) / 2);
                     switch ((short)Ausrichtung)
                     {
                         //0=l 1=center 2=r
@@ -915,14 +911,12 @@ namespace ValvoTra
                             posX = 2;
                             break;
                         case (1):	//center
-                            float center13 = Height;
                             textSize = pe.Graphics.MeasureString(ToString(), font);
-                            posX = (int)System.Math.Round((center13 - textSize.Width) / 2);
+                            posX = (int)System.Math.Round((Height - textSize.Width) / 2);
                             break;
                         case (2):	//r
-                            float center14 = Height;
                             textSize = pe.Graphics.MeasureString(ToString(), font);
-                            posX = (int)Math.Round(center14 - textSize.Width - 2.0);
+                            posX = (int)Math.Round(Height - textSize.Width - 2.0);
                             break;
                     }
 
@@ -940,9 +934,8 @@ namespace ValvoTra
                     break;
                 case (2):
                     //180°
-                    float center3 = Height;
                     textSize = pe.Graphics.MeasureString(ToString(), font);
-                    centerY = (int)Math.Round((center3 - textSize.Height) / 2);
+                    centerY = (int)Math.Round((Height - textSize.Height) / 2);
                     switch ((short)Ausrichtung)
                     {
                         //0=l 1=center 2=r
@@ -950,14 +943,12 @@ namespace ValvoTra
                             posX = 2;
                             break;
                         case (1):	//center
-                            float center4 = Width;
                             textSize = pe.Graphics.MeasureString(ToString(), font);
-                            posX = (int)System.Math.Round((center4 - textSize.Width) / 2);
+                            posX = (int)System.Math.Round((Width - textSize.Width) / 2);
                             break;
                         case (2):	//r
-                            float center5 = Width;
                             textSize = pe.Graphics.MeasureString(ToString(), font);
-                            posX = (int)Math.Round(center5 - textSize.Width - 2.0);
+                            posX = (int)Math.Round(Width - textSize.Width - 2.0);
                             break;
                     }
 
@@ -975,9 +966,8 @@ namespace ValvoTra
                 case (3):
                     //90°
 
-                    float center6 = Width;
                     textSize = pe.Graphics.MeasureString(ToString(), font);
-                    centerY = (int)Math.Round((center6 - textSize.Height) / 2);
+                    centerY = (int)Math.Round((Width - textSize.Height) / 2);
                     switch ((short)Ausrichtung)
                     {
                         //0=l 1=center 2=r
@@ -985,14 +975,12 @@ namespace ValvoTra
                             posX = 2;
                             break;
                         case (1):	//center
-                            float center7 = Height;
                             textSize = pe.Graphics.MeasureString(ToString(), font);
-                            posX = (int)System.Math.Round((center7 - textSize.Width) / 2);
+                            posX = (int)System.Math.Round((Height - textSize.Width) / 2);
                             break;
                         case (2):	//r
-                            float center8 = Height;
                             textSize = pe.Graphics.MeasureString(ToString(), font);
-                            posX = (int)Math.Round(center8 - textSize.Width - 2.0);
+                            posX = (int)Math.Round(Height - textSize.Width - 2.0);
                             break;
                     }
 
@@ -1604,43 +1592,43 @@ namespace ValvoTra
             {
                 if (tmp != null && tmp is Feld_MeldeText)
                 {
-                    var tmp2 = (Feld_MeldeText)tmp;
+                    var template = (Feld_MeldeText)tmp;
                     // For a new field the template's size and angle are applied. An existing field
                     // keeps its own.
                     if (!existingField)
                     {
-                        Width = tmp2.Width;
-                        Height = tmp2.Height;
-                        pr_winkel = tmp2.Winkel;
+                        Width = template.Width;
+                        Height = template.Height;
+                        pr_winkel = template.Winkel;
                     }
-                    pr_Ausrichtung = tmp2.Ausrichtung;
-                    pr_Mode3D = tmp2.Mode3D;
-                    pr_transparent = tmp2.Transparent;
-                    RoundCorners = tmp2.RoundCorners;
-                    Effect = tmp2.Effect;
+                    pr_Ausrichtung = template.Ausrichtung;
+                    pr_Mode3D = template.Mode3D;
+                    pr_transparent = template.Transparent;
+                    RoundCorners = template.RoundCorners;
+                    Effect = template.Effect;
 
                     // Exactly six colours are copied into a new list, so later edits to the
                     // template do not affect this field.
                     pr_Farbwahl = new List<Color>();
                     for (int i = 0; i <= 5; i++)
                     {
-                        pr_Farbwahl.Add(tmp2.Farbwahl[i]);
+                        pr_Farbwahl.Add(template.Farbwahl[i]);
                     }
 
                     BackColor = Farbwahl[0];
 
                     //Sprache
                     pr_Sprache = new List<Font>();
-                    for (int i = 0; i <= tmp2.Sprache.Count - 1; i++)
+                    for (int i = 0; i <= template.Sprache.Count - 1; i++)
                     {
-                        pr_Sprache.Add(tmp2.Sprache[i]);
+                        pr_Sprache.Add(template.Sprache[i]);
                     }
 
                     // Languages beyond the template's fonts use the remote font named for that
                     // language when one is given, otherwise 10 pt sans-serif.
-                    if (GlobalFile.glbProject.LanguageCount > (tmp2.Sprache.Count))
+                    if (GlobalFile.glbProject.LanguageCount > (template.Sprache.Count))
                     {
-                        for (int i = tmp2.Sprache.Count; i <= GlobalFile.glbProject.LanguageCount - 1; i++)
+                        for (int i = template.Sprache.Count; i <= GlobalFile.glbProject.LanguageCount - 1; i++)
                         {
                             if (GlobalFile.glbProject.RemoteZusatz[i] != null && GlobalFile.glbProject.RemoteZusatz[i] != string.Empty)
                             {
