@@ -77,14 +77,13 @@ namespace ValvoTra
 			foreach (Control control in Controls)
 			{
 				control.Text = GlobalFile.Language.GetString(control.Text);
-				foreach (Control control2 in control.Controls)
+				foreach (Control childControl in control.Controls)
 				{
-					control2.Text = GlobalFile.Language.GetString(control2.Text);
+					childControl.Text = GlobalFile.Language.GetString(childControl.Text);
 				}
 			}
-			int num = 0;
-			int num2 = dgvMatches.ColumnCount - 1;
-			for (int i = num; i <= num2; i++)
+			int lastColumn = dgvMatches.ColumnCount - 1;
+			for (int i = 0; i <= lastColumn; i++)
 			{
 				dgvMatches.Columns[i].HeaderCell.Value = GlobalFile.Language.GetString(Conversions.ToString(dgvMatches.Columns[i].HeaderCell.Value));
 			}
@@ -166,15 +165,15 @@ namespace ValvoTra
 					if (((byName && fieldProperty.FeldName != null && fieldProperty.FeldName.ToLower().Contains(txtName.Text.ToLower())) || (byNumber && fieldProperty.FeldNummer == Conversion.Val(txtNumber.Text))) || (Conversions.ToBoolean(byType) && Conversions.ToBoolean(Operators.CompareObjectEqual(fieldProperty.ToString(), cmbType.SelectedItem, TextCompare: false))))
 					{
 						dgvMatches.Rows.Add();
-						string text = string.Concat(checked(GlobalFile.Language.GetString("*Picture_Generell") + ": " + fieldProperty.BildNr.ToString() + ", " + GlobalFile.Language.GetString("*Feldnummer") + ": " + fieldProperty.FeldNummer.ToString()));
+						string rowText = string.Concat(checked(GlobalFile.Language.GetString("*Picture_Generell") + ": " + fieldProperty.BildNr.ToString() + ", " + GlobalFile.Language.GetString("*Feldnummer") + ": " + fieldProperty.FeldNummer.ToString()));
 						if (fieldProperty.FeldName != null && fieldProperty.FeldName.Length > 0)
 						{
 							// The name is appended right after the number with no separator; the
 							// click handler relies on the first quote to strip it off again.
-							text = text + "\"" + fieldProperty.FeldName + "\"";
+							rowText = rowText + "\"" + fieldProperty.FeldName + "\"";
 						}
 						// Rows are only ever appended, so the new row is always Rows.Count - 1.
-						dgvMatches[0, checked(dgvMatches.Rows.Count - 1)].Value = text;
+						dgvMatches[0, checked(dgvMatches.Rows.Count - 1)].Value = rowText;
 						if (byName)
 						{
 							// The mark shows an exact match only, so a row found by substring can
@@ -225,12 +224,12 @@ namespace ValvoTra
 					if ((byName && control.FeldName != null && Operators.CompareString(control.FeldName.ToLower(), txtName.Text.ToLower(), TextCompare: false) == 0) || (byNumber && control.FeldNummer == Conversion.Val(txtNumber.Text)) || (Conversions.ToBoolean(byType) && Conversions.ToBoolean(Operators.CompareObjectEqual(control.ToString(), cmbType.SelectedItem, TextCompare: false))))
 					{
 						dgvMatches.Rows.Add();
-						string text2 = string.Concat(checked(GlobalFile.Language.GetString("*Picture_Generell") + ": " + control.BildNr.ToString() + ", " + GlobalFile.Language.GetString("*Feldnummer") + ": " + control.FeldNummer.ToString()));
+						string rowText = string.Concat(checked(GlobalFile.Language.GetString("*Picture_Generell") + ": " + control.BildNr.ToString() + ", " + GlobalFile.Language.GetString("*Feldnummer") + ": " + control.FeldNummer.ToString()));
 						if (control.FeldName != null && control.FeldName.Length > 0)
 						{
-							text2 = text2 + "\"" + control.FeldName + "\"";
+							rowText = rowText + "\"" + control.FeldName + "\"";
 						}
-						dgvMatches[0, checked(dgvMatches.Rows.Count - 1)].Value = text2;
+						dgvMatches[0, checked(dgvMatches.Rows.Count - 1)].Value = rowText;
 						if (byName)
 						{
 							if (control.FeldName != null && Operators.CompareString(control.FeldName.ToLower(), txtName.Text.ToLower(), TextCompare: false) == 0)
@@ -312,25 +311,25 @@ namespace ValvoTra
 			{
 				return;
 			}
-			string text = Conversions.ToString(dgvMatches[0, e.RowIndex].Value);
-			if (text == null)
+			string rowText = Conversions.ToString(dgvMatches[0, e.RowIndex].Value);
+			if (rowText == null)
 			{
 				return;
 			}
-			// The page number is the text between the first ":" and the first ",", for example
+			// The page number is the rowText between the first ":" and the first ",", for example
 			// "Picture: 12, Field number: 3" yields " 12"; Conversions.ToInteger trims the spaces.
 			// A localized label holding ":" or "," before the number would break this parse.
-			int num = Conversions.ToInteger(checked(text.Substring(checked(text.IndexOf(":") + 1), text.IndexOf(",") - text.IndexOf(":"))));
-			if (text.Contains("\""))
+			int bildNr = Conversions.ToInteger(checked(rowText.Substring(checked(rowText.IndexOf(":") + 1), rowText.IndexOf(",") - rowText.IndexOf(":"))));
+			if (rowText.Contains("\""))
 			{
 				// Drops the quoted field name so the last ":" below is the one before the field
 				// number; a name containing ":" would otherwise be parsed instead.
-				text = Strings.Left(text, checked(Strings.InStr(1, text, "\"", CompareMethod.Binary) - 1));
+				rowText = Strings.Left(rowText, checked(Strings.InStr(1, rowText, "\"", CompareMethod.Binary) - 1));
 			}
 			int feldNr = 0;
 			try
 			{
-				feldNr = Conversions.ToInteger(checked(text.Substring(checked(text.LastIndexOf(":") + 1), checked(text.Length - text.LastIndexOf(":") - 1))));
+				feldNr = Conversions.ToInteger(checked(rowText.Substring(checked(rowText.LastIndexOf(":") + 1), checked(rowText.Length - rowText.LastIndexOf(":") - 1))));
 			}
 			catch (Exception projectError)
 			{
@@ -339,7 +338,7 @@ namespace ValvoTra
 			}
 			// Returns null when the screen cannot be loaded, so SetFeld is only called on a real
 			// result.
-			FrmBild frmBild = GlobalFile.frmMain0.Load_Existing_Picture(GlobalFile.glbProject.Filename, num);
+			FrmBild frmBild = GlobalFile.frmMain0.Load_Existing_Picture(GlobalFile.glbProject.Filename, bildNr);
 			frmBild?.SetFeld(feldNr, autoscroll: true);
 		}
 
