@@ -80,28 +80,27 @@ namespace ValvoTra
             if (value is string)
             {
                 string text = Conversions.ToString(value);
-                string text2 = text;
-                if (Operators.CompareString(text2, GlobalFile.Language.GetString("*AppEnde_NoShutDown"), false) == 0)
+                if (Operators.CompareString(text, GlobalFile.Language.GetString("*AppEnde_NoShutDown"), false) == 0)
                 {
                     return 0;
                 }
-                else if (Operators.CompareString(text2, GlobalFile.Language.GetString("*AppEnde_ShutDown"), false) == 0)
+                else if (Operators.CompareString(text, GlobalFile.Language.GetString("*AppEnde_ShutDown"), false) == 0)
                 {
                     return 1;
                 }
-                else if (Operators.CompareString(text2, GlobalFile.Language.GetString("*AppEnde_ShutDown_with_MSGBOX"), false) == 0)
+                else if (Operators.CompareString(text, GlobalFile.Language.GetString("*AppEnde_ShutDown_with_MSGBOX"), false) == 0)
                 {
                     return 5;
                 }
-                else if (Operators.CompareString(text2, GlobalFile.Language.GetString("*AppEnde_with_MSGBOX"), false) == 0)
+                else if (Operators.CompareString(text, GlobalFile.Language.GetString("*AppEnde_with_MSGBOX"), false) == 0)
                 {
                     return 3;
                 }
-                else if (Operators.CompareString(text2, GlobalFile.Language.GetString("*AppEnde_ShutDown_with_MSGBOX_ShutDown"), false) == 0)
+                else if (Operators.CompareString(text, GlobalFile.Language.GetString("*AppEnde_ShutDown_with_MSGBOX_ShutDown"), false) == 0)
                 {
                     return 2;
                 }
-                else if (Operators.CompareString(text2, GlobalFile.Language.GetString("*AppEnde_RestartCALLARO"), false) == 0)
+                else if (Operators.CompareString(text, GlobalFile.Language.GetString("*AppEnde_RestartCALLARO"), false) == 0)
                 {
                     return 4;
                 }
