@@ -117,36 +117,34 @@ namespace ValvoTra
 		{
 			BackColor = Color.FromArgb(255, 192, 192, 192);
 			Font font = new Font(FontFamily.GenericSansSerif, 10f);
-			float num = Height;
 			SizeF sizeF = pe.Graphics.MeasureString(ToString(), font);
 			// Centres the label: height 30 with text height 14 gives a top offset of 8.
-			int num2 = (int)Math.Round((num - sizeF.Height) / 2f);
-			float num3 = Width;
+			int textTop = (int)Math.Round((Height - sizeF.Height) / 2f);
 			sizeF = pe.Graphics.MeasureString(ToString(), font);
-			int num4 = (int)Math.Round((num3 - sizeF.Width) / 2f);
-			pe.Graphics.DrawString(ToString(), font, new SolidBrush(Color.Black), num4, num2);
-			Pen pen = new Pen(GlobalFile.BorderColorDark, 1f);
-			Pen pen2 = new Pen(GlobalFile.BorderColorLight, 1f);
-			Pen pen3 = new Pen(GlobalFile.BorderColorDarkDark, 1f);
-			Pen pen4 = new Pen(GlobalFile.BorderColorLightLight, 1f);
+			int textLeft = (int)Math.Round((Width - sizeF.Width) / 2f);
+			pe.Graphics.DrawString(ToString(), font, new SolidBrush(Color.Black), textLeft, textTop);
+			Pen penDark = new Pen(GlobalFile.BorderColorDark, 1f);
+			Pen penLight = new Pen(GlobalFile.BorderColorLight, 1f);
+			Pen penDarkDark = new Pen(GlobalFile.BorderColorDarkDark, 1f);
+			Pen penLightLight = new Pen(GlobalFile.BorderColorLightLight, 1f);
 			// Dark lines on top and left, light lines on bottom and right give the sunken bevel;
 			// each edge is two pixels wide.
-			pe.Graphics.DrawLine(pen, 0, 0, 0, Height);
-			pe.Graphics.DrawLine(pen3, 1, 0, 1, Height - 1);
-			pe.Graphics.DrawLine(pen, 0, 0, Width, 0);
-			pe.Graphics.DrawLine(pen3, 1, 1, Width, 1);
-			pe.Graphics.DrawLine(pen2, Width - 2, 1, Width - 2, Height);
-			pe.Graphics.DrawLine(pen4, Width - 1, 0, Width - 1, Height);
-			pe.Graphics.DrawLine(pen2, 1, Height - 2, Width - 2, Height - 2);
-			pe.Graphics.DrawLine(pen4, 0, Height - 1, Width, Height - 1);
-			pen.Dispose();
-			pen2.Dispose();
-			pen3.Dispose();
-			pen4.Dispose();
-			pen = null;
-			pen2 = null;
-			pen3 = null;
-			pen4 = null;
+			pe.Graphics.DrawLine(penDark, 0, 0, 0, Height);
+			pe.Graphics.DrawLine(penDarkDark, 1, 0, 1, Height - 1);
+			pe.Graphics.DrawLine(penDark, 0, 0, Width, 0);
+			pe.Graphics.DrawLine(penDarkDark, 1, 1, Width, 1);
+			pe.Graphics.DrawLine(penLight, Width - 2, 1, Width - 2, Height);
+			pe.Graphics.DrawLine(penLightLight, Width - 1, 0, Width - 1, Height);
+			pe.Graphics.DrawLine(penLight, 1, Height - 2, Width - 2, Height - 2);
+			pe.Graphics.DrawLine(penLightLight, 0, Height - 1, Width, Height - 1);
+			penDark.Dispose();
+			penLight.Dispose();
+			penDarkDark.Dispose();
+			penLightLight.Dispose();
+			penDark = null;
+			penLight = null;
+			penDarkDark = null;
+			penLightLight = null;
 			base.OnPaint(pe);
 		}
 
