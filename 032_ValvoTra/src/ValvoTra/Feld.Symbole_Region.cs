@@ -477,14 +477,14 @@ namespace ValvoTra
 						int lastIndex = this.RegionPoints[Radius].Count - 1;
 						for (int index = 0; index <= lastIndex; index++)
 						{
-							object obj = this.RegionPoints[Radius][index];
-							if (obj == null)
+							object entry = this.RegionPoints[Radius][index];
+							if (entry == null)
 							{
 								// A missing point becomes (0,0). That cuts a zero-width strip, so
 								// the row is left unchanged.
-								obj = point;
+								entry = point;
 							}
-							Point value = (Point)obj;
+							Point value = (Point)entry;
 							int y = value.Y;
 							int x = value.X;
 							IntPtr nBottomRect = this.CreateRectRgn(0, y, x, y + 1);
@@ -589,22 +589,21 @@ namespace ValvoTra
 			{
 				return;
 			}
-			IntPtr intPtr = this.pGetHwnd(c);
+			IntPtr hwnd = this.pGetHwnd(c);
 			// Passing a zero region gives the window back its full rectangle. A redraw flag of 0
 			// means no repaint is forced.
-			this.SetWindowRgn(intPtr, IntPtr.Zero, 0);
+			this.SetWindowRgn(hwnd, IntPtr.Zero, 0);
 			RGN1 = IntPtr.Zero;
 		}
 
 		private IntPtr pGetHwnd(Control control)
 		{
-			IntPtr handle = control.Handle;
-			return handle;
+			return control.Handle;
 		}
 
 		public void SetRegion()
 		{
-			bool flag = false;
+			bool dropRegion = false;
 			// Corners are rounded only for settings 1 to 4 that RoundingInvalid accepts. Any other
 			// setting drops an existing region.
 			if (this.pr_RoundCorners > 0 && this.pr_RoundCorners <= 4 && !this.RoundingInvalid(this.RoundCorners))
@@ -615,9 +614,9 @@ namespace ValvoTra
 			}
 			else
 			{
-				flag = true;
+				dropRegion = true;
 			}
-			if (flag && this._region != IntPtr.Zero)
+			if (dropRegion && this._region != IntPtr.Zero)
 			{
 				this.DeleteRegion(this, ref this._region);
 			}
