@@ -1453,7 +1453,7 @@ namespace ValvoTra
 					int quarter = (int)Math.Round((double)rect.Height / 4.0);
 					int threeQuarters = quarter * 3;
 					int half = (int)Math.Round((double)rect.Height / 2.0);
-					Point[] array = new Point[10]
+					Point[] curvePoints = new Point[10]
 					{
 						new Point(0, (int)Math.Round((double)quarter * 0.5)),
 						new Point(stepX, (int)Math.Round((double)quarter * 0.25)),
@@ -1466,33 +1466,33 @@ namespace ValvoTra
 						new Point(stepX * 8, (int)Math.Round((double)quarter * 1.25)),
 						new Point(rect.Width, quarter)
 					};
-					pe.Graphics.DrawLines(curvePen, array);
-					// The same point array is reused for each curve: only the Y values are
+					pe.Graphics.DrawLines(curvePen, curvePoints);
+					// The same point curvePoints is reused for each curve: only the Y values are
 					// overwritten, and the X positions stay as set above.
-					array[0].Y = half;
-					array[1].Y = (int)Math.Round((double)half + (double)quarter * 0.15);
-					array[2].Y = half;
-					array[3].Y = (int)Math.Round((double)half - (double)quarter * 0.25);
-					array[4].Y = (int)Math.Round((double)half + (double)quarter * 0.4);
-					array[5].Y = (int)Math.Round((double)half + (double)quarter * 0.4);
-					array[6].Y = (int)Math.Round((double)half - (double)quarter * 0.9);
-					array[7].Y = (int)Math.Round((double)half - (double)quarter * 0.5);
-					array[8].Y = (int)Math.Round((double)half - (double)quarter * 0.3);
-					array[9].Y = half;
+					curvePoints[0].Y = half;
+					curvePoints[1].Y = (int)Math.Round((double)half + (double)quarter * 0.15);
+					curvePoints[2].Y = half;
+					curvePoints[3].Y = (int)Math.Round((double)half - (double)quarter * 0.25);
+					curvePoints[4].Y = (int)Math.Round((double)half + (double)quarter * 0.4);
+					curvePoints[5].Y = (int)Math.Round((double)half + (double)quarter * 0.4);
+					curvePoints[6].Y = (int)Math.Round((double)half - (double)quarter * 0.9);
+					curvePoints[7].Y = (int)Math.Round((double)half - (double)quarter * 0.5);
+					curvePoints[8].Y = (int)Math.Round((double)half - (double)quarter * 0.3);
+					curvePoints[9].Y = half;
 					// Pens.Yellow and Pens.Green are shared system pens. They are not created
 					// here, so they are left out of the disposal in the finally block.
-					pe.Graphics.DrawLines(Pens.Yellow, array);
-					array[0].Y = (int)Math.Round((double)threeQuarters + (double)quarter * 0.15);
-					array[1].Y = (int)Math.Round((double)threeQuarters - (double)quarter * 0.15);
-					array[2].Y = threeQuarters;
-					array[3].Y = (int)Math.Round((double)threeQuarters - (double)quarter * 0.25);
-					array[4].Y = (int)Math.Round((double)threeQuarters - (double)quarter * 0.4);
-					array[5].Y = (int)Math.Round((double)threeQuarters + (double)quarter * 0.4);
-					array[6].Y = (int)Math.Round((double)threeQuarters + (double)quarter * 0.9);
-					array[7].Y = (int)Math.Round((double)threeQuarters - (double)quarter * 0.5);
-					array[8].Y = (int)Math.Round((double)threeQuarters - (double)quarter * 0.3);
-					array[9].Y = (int)Math.Round((double)threeQuarters - (double)quarter * 0.5);
-					pe.Graphics.DrawLines(Pens.Green, array);
+					pe.Graphics.DrawLines(Pens.Yellow, curvePoints);
+					curvePoints[0].Y = (int)Math.Round((double)threeQuarters + (double)quarter * 0.15);
+					curvePoints[1].Y = (int)Math.Round((double)threeQuarters - (double)quarter * 0.15);
+					curvePoints[2].Y = threeQuarters;
+					curvePoints[3].Y = (int)Math.Round((double)threeQuarters - (double)quarter * 0.25);
+					curvePoints[4].Y = (int)Math.Round((double)threeQuarters - (double)quarter * 0.4);
+					curvePoints[5].Y = (int)Math.Round((double)threeQuarters + (double)quarter * 0.4);
+					curvePoints[6].Y = (int)Math.Round((double)threeQuarters + (double)quarter * 0.9);
+					curvePoints[7].Y = (int)Math.Round((double)threeQuarters - (double)quarter * 0.5);
+					curvePoints[8].Y = (int)Math.Round((double)threeQuarters - (double)quarter * 0.3);
+					curvePoints[9].Y = (int)Math.Round((double)threeQuarters - (double)quarter * 0.5);
+					pe.Graphics.DrawLines(Pens.Green, curvePoints);
 					// Smoothing is switched back off after the curves, so the limit lines and the
 					// 3D frame are drawn unsmoothed.
 					if (this.pr_antialiasing)
