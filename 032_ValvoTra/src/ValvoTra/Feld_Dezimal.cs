@@ -1685,7 +1685,7 @@ namespace ValvoTra {
 		public override void setViewSettings(Feld tmp, bool existingField = false) {
 			try {
 				if (null != tmp && tmp is ValvoTra.Feld_Dezimal) {
-					Feld_Dezimal tmpField = (Feld_Dezimal)((tmp as Feld_Dezimal));
+					Feld_Dezimal tmpField = tmp as Feld_Dezimal;
 					if (!existingField) {
 						this.Width = tmpField.Width;
 						this.Height = tmpField.Height;
