@@ -9,8 +9,8 @@ using Microsoft.VisualBasic.CompilerServices;
 namespace ValvoTra {
     public partial class frmOption_Recipe : System.Windows.Forms.Form {
 
-        private DataGridViewCellStyle chainedstyle1;
-        private DataGridViewCellStyle chainedstyle2;
+        private DataGridViewCellStyle chainedStyleBlue;
+        private DataGridViewCellStyle chainedStyleGreen;
 
         public frmOption_Recipe() {
             FormClosing += new FormClosingEventHandler(frmOption_Recipe_FormClosing);
@@ -70,14 +70,14 @@ namespace ValvoTra {
                 column.HeaderCell.Value = GlobalFile.Language.GetString(Conversions.ToString(column.HeaderCell.Value));
             }
 
-            chainedstyle1 = new DataGridViewCellStyle();
-            chainedstyle2 = new DataGridViewCellStyle();
-            chainedstyle1.BackColor = Color.LightBlue;
-            chainedstyle1.SelectionBackColor = Color.LightBlue;
-            chainedstyle1.SelectionForeColor = Color.Black;
-            chainedstyle2.BackColor = Color.LightGreen;
-            chainedstyle2.SelectionBackColor = Color.LightGreen;
-            chainedstyle2.SelectionForeColor = Color.Black;
+            chainedStyleBlue = new DataGridViewCellStyle();
+            chainedStyleGreen = new DataGridViewCellStyle();
+            chainedStyleBlue.BackColor = Color.LightBlue;
+            chainedStyleBlue.SelectionBackColor = Color.LightBlue;
+            chainedStyleBlue.SelectionForeColor = Color.Black;
+            chainedStyleGreen.BackColor = Color.LightGreen;
+            chainedStyleGreen.SelectionBackColor = Color.LightGreen;
+            chainedStyleGreen.SelectionForeColor = Color.Black;
 
             dgvSegments.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter;
             dgvSegments.RowCount = 16;
@@ -253,9 +253,9 @@ namespace ValvoTra {
             foreach (DataGridViewRow row in dgvSegments.Rows) {
                 DataGridViewCellStyle style;
                 if (Operators.ConditionalCompareObjectEqual(row.Cells[chainedIndex].Value, true, false)) {
-                    style = alternate ? chainedstyle2 : chainedstyle1;
+                    style = alternate ? chainedStyleGreen : chainedStyleBlue;
                 } else if (Operators.ConditionalCompareObjectEqual(row.Cells[chainedIndex].Value, false, false) && row.Index > 0 && Operators.ConditionalCompareObjectEqual(dgvSegments[chainedIndex, row.Index - 1].Value, true, false)) {
-                    style = alternate ? chainedstyle2 : chainedstyle1;
+                    style = alternate ? chainedStyleGreen : chainedStyleBlue;
                     alternate = !alternate;
                 } else {
                     style = dgvSegments.DefaultCellStyle;
