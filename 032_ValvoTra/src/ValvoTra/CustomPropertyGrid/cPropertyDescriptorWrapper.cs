@@ -22,51 +22,51 @@ namespace ValvoTra.CustomPropertyGrid {
         /// Each "_ArrayIndex" name and its "_ArrayIndexOffset_Verwenden" partner map to the same
         /// address, so both always get the same answer.
         /// </summary>
-        private bool ArrayIndexAllowed(object obj, string propertyName) {
+        private bool ArrayIndexAllowed(object element, string propertyName) {
 
             PVADR adr = null;
-            // The cases switch on the runtime type, but the `when obj is X` guards decide which
+            // The cases switch on the runtime type, but the `when element is X` guards decide which
             // case matches, and the first matching case wins. If one element type derives from
             // another, the base-type case must come after it, or the base case takes it. A null
-            // obj throws at GetType.
-            switch (obj.GetType()) {
+            // element throws at GetType.
+            switch (element.GetType()) {
                 // Only the element types listed below are handled. For any other type adr stays
                 // null and the method returns false.
-                case Type expression when obj is Feld_Schalter:
+                case Type expression when element is Feld_Schalter:
                 {
                     switch (propertyName) {
                                 case "Hauptadresse_ArrayIndex":
                                 case "Hauptadresse_ArrayIndexOffset_Verwenden":
                                 {
-                                    adr = ((Feld_Schalter)obj).Adresse;
+                                    adr = ((Feld_Schalter)element).Adresse;
                                     break;
                                 }
 
                             case "DarstellungAdresse_ArrayIndex":
                             case "DarstellungAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_Schalter)obj).DarstellungAdresse;
+                                adr = ((Feld_Schalter)element).DarstellungAdresse;
                                 break;
                             }
 
                             case "MinWertAdresse_ArrayIndex":
                             case "MinWertAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_Schalter)obj).MinWertAdresse;
+                                adr = ((Feld_Schalter)element).MinWertAdresse;
                                 break;
                             }
 
                             case "MaxWertAdresse_ArrayIndex":
                             case "MaxWertAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_Schalter)obj).MaxWertAdresse;
+                                adr = ((Feld_Schalter)element).MaxWertAdresse;
                                 break;
                             }
 
                             case "StatusAdresse_ArrayIndex":
                             case "StatusAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_Schalter)obj).StatusAdresse;
+                                adr = ((Feld_Schalter)element).StatusAdresse;
                                 break;
                             }
                     
@@ -75,49 +75,49 @@ namespace ValvoTra.CustomPropertyGrid {
                     break;
                 }
 
-                    case Type expression1 when obj is Feld_Dezimal:
+                    case Type expression1 when element is Feld_Dezimal:
                     {
                         {
                     switch (propertyName) {
                                 case "Hauptadresse_ArrayIndex":
                                 case "Hauptadresse_ArrayIndexOffset_Verwenden":
                                 {
-                                    adr = ((Feld_Dezimal)obj).Adresse;
+                                    adr = ((Feld_Dezimal)element).Adresse;
                                     break;
                                 }
 
                             case "MinWertAdresse_ArrayIndex":
                             case "MinWertAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_Dezimal)obj).MinWertAdresse;
+                                adr = ((Feld_Dezimal)element).MinWertAdresse;
                                 break;
                             }
 
                             case "MaxWertAdresse_ArrayIndex":
                             case "MaxWertAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_Dezimal)obj).MaxWertAdresse;
+                                adr = ((Feld_Dezimal)element).MaxWertAdresse;
                                 break;
                             }
 
                             case "MinGWAdresse_ArrayIndex":
                             case "MinGWAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_Dezimal)obj).MinGWAdresse;
+                                adr = ((Feld_Dezimal)element).MinGWAdresse;
                                 break;
                             }
 
                             case "MaxGWAdresse_ArrayIndex":
                             case "MaxGWAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_Dezimal)obj).MaxGWAdresse;
+                                adr = ((Feld_Dezimal)element).MaxGWAdresse;
                                 break;
                             }
 
                             case "StatusAdresse_ArrayIndex":
                             case "StatusAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_Dezimal)obj).StatusAdresse;
+                                adr = ((Feld_Dezimal)element).StatusAdresse;
                                 break;
                             }
                     }
@@ -127,73 +127,49 @@ namespace ValvoTra.CustomPropertyGrid {
                                     
                     }
 
-                    case Type expression2 when obj is Feld_MeldeText:
+                    case Type expression2 when element is Feld_MeldeText:
                     {
                         {
                     switch (propertyName) {
                                 case "Hauptadresse_ArrayIndex":
                                 case "Hauptadresse_ArrayIndexOffset_Verwenden":
                                 {
-                                    adr = ((Feld_MeldeText)obj).Adresse;
+                                    adr = ((Feld_MeldeText)element).Adresse;
                                     break;
                                 }
 
                             case "MinWertAdresse_ArrayIndex":
                             case "MinWertAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_MeldeText)obj).MinWertAdresse;
+                                adr = ((Feld_MeldeText)element).MinWertAdresse;
                                 break;
                             }
 
                             case "MaxWertAdresse_ArrayIndex":
                             case "MaxWertAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_MeldeText)obj).MaxWertAdresse;
+                                adr = ((Feld_MeldeText)element).MaxWertAdresse;
                                 break;
                             }
 
                             case "MinGWAdresse_ArrayIndex":
                             case "MinGWAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_MeldeText)obj).MinGWAdresse;
+                                adr = ((Feld_MeldeText)element).MinGWAdresse;
                                 break;
                             }
 
                             case "MaxGWAdresse_ArrayIndex":
                             case "MaxGWAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_MeldeText)obj).MaxGWAdresse;
+                                adr = ((Feld_MeldeText)element).MaxGWAdresse;
                                 break;
                             }
 
                             case "StatusAdresse_ArrayIndex":
                             case "StatusAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_MeldeText)obj).StatusAdresse;
-                                break;
-                            }
-                    }
-
-                    break;
-                        }
-                                    
-                    }
-
-                    case Type expression3 when obj is Feld_Menü:
-                    {
-                        {
-                    switch (propertyName) {
-                                case "Hauptadresse_ArrayIndex":
-                                case "Hauptadresse_ArrayIndexOffset_Verwenden":
-                                {
-                                    adr = ((Feld_Menü)obj).Adresse;
-                                    break;
-                                }
-
-                            case "StatusAdresse_ArrayIndex":
-                            case "StatusAdresse_ArrayIndexOffset_Verwenden":
-                            {
-                                adr = ((Feld_Menü)obj).StatusAdresse;
+                                adr = ((Feld_MeldeText)element).StatusAdresse;
                                 break;
                             }
                     }
@@ -203,21 +179,45 @@ namespace ValvoTra.CustomPropertyGrid {
                                     
                     }
 
-                    case Type expression4 when obj is Feld_MenüSchalter:
+                    case Type expression3 when element is Feld_Menü:
                     {
                         {
                     switch (propertyName) {
                                 case "Hauptadresse_ArrayIndex":
                                 case "Hauptadresse_ArrayIndexOffset_Verwenden":
                                 {
-                                    adr = ((Feld_MenüSchalter)obj).Adresse;
+                                    adr = ((Feld_Menü)element).Adresse;
                                     break;
                                 }
 
                             case "StatusAdresse_ArrayIndex":
                             case "StatusAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_MenüSchalter)obj).StatusAdresse;
+                                adr = ((Feld_Menü)element).StatusAdresse;
+                                break;
+                            }
+                    }
+
+                    break;
+                        }
+                                    
+                    }
+
+                    case Type expression4 when element is Feld_MenüSchalter:
+                    {
+                        {
+                    switch (propertyName) {
+                                case "Hauptadresse_ArrayIndex":
+                                case "Hauptadresse_ArrayIndexOffset_Verwenden":
+                                {
+                                    adr = ((Feld_MenüSchalter)element).Adresse;
+                                    break;
+                                }
+
+                            case "StatusAdresse_ArrayIndex":
+                            case "StatusAdresse_ArrayIndexOffset_Verwenden":
+                            {
+                                adr = ((Feld_MenüSchalter)element).StatusAdresse;
                                 break;
                             }
                     }
@@ -230,49 +230,49 @@ namespace ValvoTra.CustomPropertyGrid {
                     // For Feld_SymbolAnimation the usual limit property names point to other
                     // addresses: MinWert to XPosition, MaxWert to YPosition, MinGW to Breite and
                     // MaxGW to Höhe. Renaming either side breaks this mapping.
-                    case Type expression5 when obj is Feld_SymbolAnimation:
+                    case Type expression5 when element is Feld_SymbolAnimation:
                     {
                         {
                     switch (propertyName) {
                                 case "Hauptadresse_ArrayIndex":
                                 case "Hauptadresse_ArrayIndexOffset_Verwenden":
                                 {
-                                    adr = ((Feld_SymbolAnimation)obj).Adresse;
+                                    adr = ((Feld_SymbolAnimation)element).Adresse;
                                     break;
                                 }
 
                             case "MinWertAdresse_ArrayIndex":
                             case "MinWertAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_SymbolAnimation)obj).XPosition;
+                                adr = ((Feld_SymbolAnimation)element).XPosition;
                                 break;
                             }
 
                             case "MaxWertAdresse_ArrayIndex":
                             case "MaxWertAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_SymbolAnimation)obj).YPosition;
+                                adr = ((Feld_SymbolAnimation)element).YPosition;
                                 break;
                             }
 
                             case "MinGWAdresse_ArrayIndex":
                             case "MinGWAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_SymbolAnimation)obj).Breite;
+                                adr = ((Feld_SymbolAnimation)element).Breite;
                                 break;
                             }
 
                             case "MaxGWAdresse_ArrayIndex":
                             case "MaxGWAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_SymbolAnimation)obj).Höhe;
+                                adr = ((Feld_SymbolAnimation)element).Höhe;
                                 break;
                             }
 
                             case "StatusAdresse_ArrayIndex":
                             case "StatusAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_SymbolAnimation)obj).StatusAdresse;
+                                adr = ((Feld_SymbolAnimation)element).StatusAdresse;
                                 break;
                             }
                     }
@@ -282,21 +282,21 @@ namespace ValvoTra.CustomPropertyGrid {
                                     
                     }
 
-                    case Type expression6 when obj is Feld_Tabelle:
+                    case Type expression6 when element is Feld_Tabelle:
                     {
                         {
                     switch (propertyName) {
                                 case "Hauptadresse_ArrayIndex":
                                 case "Hauptadresse_ArrayIndexOffset_Verwenden":
                                 {
-                                    adr = ((Feld_Tabelle)obj).Adresse;
+                                    adr = ((Feld_Tabelle)element).Adresse;
                                     break;
                                 }
 
                             case "StatusAdresse_ArrayIndex":
                             case "StatusAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_Tabelle)obj).StatusAdresse;
+                                adr = ((Feld_Tabelle)element).StatusAdresse;
                                 break;
                             }
                     }
@@ -306,21 +306,21 @@ namespace ValvoTra.CustomPropertyGrid {
                                     
                     }
 
-                    case Type expression7 when obj is Feld_Tastentransfer:
+                    case Type expression7 when element is Feld_Tastentransfer:
                     {
                         {
                     switch (propertyName) {
                                 case "Hauptadresse_ArrayIndex":
                                 case "Hauptadresse_ArrayIndexOffset_Verwenden":
                                 {
-                                    adr = ((Feld_Tastentransfer)obj).Adresse;
+                                    adr = ((Feld_Tastentransfer)element).Adresse;
                                     break;
                                 }
 
                             case "StatusAdresse_ArrayIndex":
                             case "StatusAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_Tastentransfer)obj).StatusAdresse;
+                                adr = ((Feld_Tastentransfer)element).StatusAdresse;
                                 break;
                             }
                     }
@@ -330,21 +330,21 @@ namespace ValvoTra.CustomPropertyGrid {
                                     
                     }
 
-                    case Type expression8 when obj is Feld_TextReport:
+                    case Type expression8 when element is Feld_TextReport:
                     {
                         {
                     switch (propertyName) {
                                 case "Hauptadresse_ArrayIndex":
                                 case "Hauptadresse_ArrayIndexOffset_Verwenden":
                                 {
-                                    adr = ((Feld_TextReport)obj).Adresse;
+                                    adr = ((Feld_TextReport)element).Adresse;
                                     break;
                                 }
 
                             case "StatusAdresse_ArrayIndex":
                             case "StatusAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_TextReport)obj).StatusAdresse;
+                                adr = ((Feld_TextReport)element).StatusAdresse;
                                 break;
                             }
                     }
@@ -354,21 +354,21 @@ namespace ValvoTra.CustomPropertyGrid {
                                     
                     }
 
-                    case Type expression9 when obj is Feld_Aufruf:
+                    case Type expression9 when element is Feld_Aufruf:
                     {
                         {
                     switch (propertyName) {
                                 case "Hauptadresse_ArrayIndex":
                                 case "Hauptadresse_ArrayIndexOffset_Verwenden":
                                 {
-                                    adr = ((Feld_Aufruf)obj).Adresse;
+                                    adr = ((Feld_Aufruf)element).Adresse;
                                     break;
                                 }
 
                             case "StatusAdresse_ArrayIndex":
                             case "StatusAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_Aufruf)obj).StatusAdresse;
+                                adr = ((Feld_Aufruf)element).StatusAdresse;
                                 break;
                             }
                     }
@@ -378,21 +378,21 @@ namespace ValvoTra.CustomPropertyGrid {
                                     
                     }
 
-                    case Type expression10 when obj is Feld_DBReport:
+                    case Type expression10 when element is Feld_DBReport:
                     {
                         {
                     switch (propertyName) {
                                 case "Hauptadresse_ArrayIndex":
                                 case "Hauptadresse_ArrayIndexOffset_Verwenden":
                                 {
-                                    adr = ((Feld_DBReport)obj).Adresse;
+                                    adr = ((Feld_DBReport)element).Adresse;
                                     break;
                                 }
 
                             case "StatusAdresse_ArrayIndex":
                             case "StatusAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_DBReport)obj).StatusAdresse;
+                                adr = ((Feld_DBReport)element).StatusAdresse;
                                 break;
                             }
                     }
@@ -402,21 +402,21 @@ namespace ValvoTra.CustomPropertyGrid {
                                     
                     }
 
-                    case Type expression11 when obj is Feld_MeldeStatistik:
+                    case Type expression11 when element is Feld_MeldeStatistik:
                     {
                         {
                     switch (propertyName) {
                                 case "Hauptadresse_ArrayIndex":
                                 case "Hauptadresse_ArrayIndexOffset_Verwenden":
                                 {
-                                    adr = ((Feld_MeldeStatistik)obj).Adresse;
+                                    adr = ((Feld_MeldeStatistik)element).Adresse;
                                     break;
                                 }
 
                             case "StatusAdresse_ArrayIndex":
                             case "StatusAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_MeldeStatistik)obj).StatusAdresse;
+                                adr = ((Feld_MeldeStatistik)element).StatusAdresse;
                                 break;
                             }
                     }
@@ -426,21 +426,21 @@ namespace ValvoTra.CustomPropertyGrid {
                                     
                     }
 
-                    case Type expression12 when obj is Feld_ApplikationEnde:
+                    case Type expression12 when element is Feld_ApplikationEnde:
                     {
                         {
                     switch (propertyName) {
                                 case "Hauptadresse_ArrayIndex":
                                 case "Hauptadresse_ArrayIndexOffset_Verwenden":
                                 {
-                                    adr = ((Feld_ApplikationEnde)obj).Adresse;
+                                    adr = ((Feld_ApplikationEnde)element).Adresse;
                                     break;
                                 }
 
                             case "StatusAdresse_ArrayIndex":
                             case "StatusAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_ApplikationEnde)obj).StatusAdresse;
+                                adr = ((Feld_ApplikationEnde)element).StatusAdresse;
                                 break;
                             }
                     }
@@ -450,21 +450,21 @@ namespace ValvoTra.CustomPropertyGrid {
                                     
                     }
 
-                    case Type expression13 when obj is Feld_BildFormat:
+                    case Type expression13 when element is Feld_BildFormat:
                     {
                         {
                     switch (propertyName) {
                                 case "Hauptadresse_ArrayIndex":
                                 case "Hauptadresse_ArrayIndexOffset_Verwenden":
                                 {
-                                    adr = ((Feld_BildFormat)obj).Adresse;
+                                    adr = ((Feld_BildFormat)element).Adresse;
                                     break;
                                 }
 
                             case "StatusAdresse_ArrayIndex":
                             case "StatusAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_BildFormat)obj).StatusAdresse;
+                                adr = ((Feld_BildFormat)element).StatusAdresse;
                                 break;
                             }
                     }
@@ -474,97 +474,35 @@ namespace ValvoTra.CustomPropertyGrid {
                                     
                     }
 
-                    case Type expression14 when obj is Feld_TimeLine:
+                    case Type expression14 when element is Feld_TimeLine:
                     {
                         {
                     switch (propertyName) {
                                 case "Hauptadresse_ArrayIndex":
                                 case "Hauptadresse_ArrayIndexOffset_Verwenden":
                                 {
-                                    adr = ((Feld_TimeLine)obj).Adresse;
-                                    break;
-                                }
-
-                            case "MinWertAdresse_ArrayIndex":
-                            case "MinWertAdresse_ArrayIndexOffset_Verwenden":
-                            {
-                                adr = ((Feld_TimeLine)obj).MinWertAdresse;
-                                break;
-                            }
-
-                            case "MaxWertAdresse_ArrayIndex":
-                            case "MaxWertAdresse_ArrayIndexOffset_Verwenden":
-                            {
-                                adr = ((Feld_TimeLine)obj).MaxWertAdresse;
-                                break;
-                            }
-
-                            case "StatusAdresse_ArrayIndex":
-                            case "StatusAdresse_ArrayIndexOffset_Verwenden":
-                            {
-                                adr = ((Feld_TimeLine)obj).StatusAdresse;
-                                break;
-                            }
-                    }
-
-                    break;
-                        }
-                                    
-                    }
-
-                    case Type expression15 when obj is Feld_ASCII:
-                    {
-                        {
-                    switch (propertyName) {
-                                case "Hauptadresse_ArrayIndex":
-                                case "Hauptadresse_ArrayIndexOffset_Verwenden":
-                                {
-                                    adr = ((Feld_ASCII)obj).Adresse;
-                                    break;
-                                }
-
-                            case "StatusAdresse_ArrayIndex":
-                            case "StatusAdresse_ArrayIndexOffset_Verwenden":
-                            {
-                                adr = ((Feld_ASCII)obj).StatusAdresse;
-                                break;
-                            }
-                    }
-
-                    break;
-                        }
-                                    
-                    }
-
-                    case Type expression16 when obj is Feld_KreisZeiger:
-                    {
-                        {
-                    switch (propertyName) {
-                                case "Hauptadresse_ArrayIndex":
-                                case "Hauptadresse_ArrayIndexOffset_Verwenden":
-                                {
-                                    adr = ((Feld_KreisZeiger)obj).Adresse;
+                                    adr = ((Feld_TimeLine)element).Adresse;
                                     break;
                                 }
 
                             case "MinWertAdresse_ArrayIndex":
                             case "MinWertAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_KreisZeiger)obj).MinWertAdresse;
+                                adr = ((Feld_TimeLine)element).MinWertAdresse;
                                 break;
                             }
 
                             case "MaxWertAdresse_ArrayIndex":
                             case "MaxWertAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_KreisZeiger)obj).MaxWertAdresse;
+                                adr = ((Feld_TimeLine)element).MaxWertAdresse;
                                 break;
                             }
 
                             case "StatusAdresse_ArrayIndex":
                             case "StatusAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_KreisZeiger)obj).StatusAdresse;
+                                adr = ((Feld_TimeLine)element).StatusAdresse;
                                 break;
                             }
                     }
@@ -574,21 +512,21 @@ namespace ValvoTra.CustomPropertyGrid {
                                     
                     }
 
-                    case Type expression17 when obj is Feld_Chart:
+                    case Type expression15 when element is Feld_ASCII:
                     {
                         {
                     switch (propertyName) {
                                 case "Hauptadresse_ArrayIndex":
                                 case "Hauptadresse_ArrayIndexOffset_Verwenden":
                                 {
-                                    adr = ((Feld_Chart)obj).Adresse;
+                                    adr = ((Feld_ASCII)element).Adresse;
                                     break;
                                 }
 
                             case "StatusAdresse_ArrayIndex":
                             case "StatusAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_Chart)obj).StatusAdresse;
+                                adr = ((Feld_ASCII)element).StatusAdresse;
                                 break;
                             }
                     }
@@ -598,73 +536,35 @@ namespace ValvoTra.CustomPropertyGrid {
                                     
                     }
 
-                    case Type expression18 when obj is Feld_Zeit:
+                    case Type expression16 when element is Feld_KreisZeiger:
                     {
                         {
                     switch (propertyName) {
                                 case "Hauptadresse_ArrayIndex":
                                 case "Hauptadresse_ArrayIndexOffset_Verwenden":
                                 {
-                                    adr = ((Feld_Zeit)obj).Adresse;
-                                    break;
-                                }
-
-                            case "MinWertAdresse_ArrayIndex":
-                            case "MinWertAdresse_ArrayIndexOffset_Verwenden":
-                            {
-                                adr = ((Feld_Zeit)obj).MinWertAdresse;
-                                break;
-                            }
-
-                            case "MaxWertAdresse_ArrayIndex":
-                            case "MaxWertAdresse_ArrayIndexOffset_Verwenden":
-                            {
-                                adr = ((Feld_Zeit)obj).MaxWertAdresse;
-                                break;
-                            }
-
-                            case "StatusAdresse_ArrayIndex":
-                            case "StatusAdresse_ArrayIndexOffset_Verwenden":
-                            {
-                                adr = ((Feld_Zeit)obj).StatusAdresse;
-                                break;
-                            }
-                    }
-
-                    break;
-                        }
-                                    
-                    }
-
-                    case Type expression19 when obj is Feld_Datum:
-                    {
-                        {
-                    switch (propertyName) {
-                                case "Hauptadresse_ArrayIndex":
-                                case "Hauptadresse_ArrayIndexOffset_Verwenden":
-                                {
-                                    adr = ((Feld_Datum)obj).Adresse;
+                                    adr = ((Feld_KreisZeiger)element).Adresse;
                                     break;
                                 }
 
                             case "MinWertAdresse_ArrayIndex":
                             case "MinWertAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_Datum)obj).MinWertAdresse;
+                                adr = ((Feld_KreisZeiger)element).MinWertAdresse;
                                 break;
                             }
 
                             case "MaxWertAdresse_ArrayIndex":
                             case "MaxWertAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_Datum)obj).MaxWertAdresse;
+                                adr = ((Feld_KreisZeiger)element).MaxWertAdresse;
                                 break;
                             }
 
                             case "StatusAdresse_ArrayIndex":
                             case "StatusAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_Datum)obj).StatusAdresse;
+                                adr = ((Feld_KreisZeiger)element).StatusAdresse;
                                 break;
                             }
                     }
@@ -674,49 +574,149 @@ namespace ValvoTra.CustomPropertyGrid {
                                     
                     }
 
-                    case Type expression20 when obj is Feld_AnalogBalken:
+                    case Type expression17 when element is Feld_Chart:
                     {
                         {
                     switch (propertyName) {
                                 case "Hauptadresse_ArrayIndex":
                                 case "Hauptadresse_ArrayIndexOffset_Verwenden":
                                 {
-                                    adr = ((Feld_AnalogBalken)obj).Adresse;
+                                    adr = ((Feld_Chart)element).Adresse;
+                                    break;
+                                }
+
+                            case "StatusAdresse_ArrayIndex":
+                            case "StatusAdresse_ArrayIndexOffset_Verwenden":
+                            {
+                                adr = ((Feld_Chart)element).StatusAdresse;
+                                break;
+                            }
+                    }
+
+                    break;
+                        }
+                                    
+                    }
+
+                    case Type expression18 when element is Feld_Zeit:
+                    {
+                        {
+                    switch (propertyName) {
+                                case "Hauptadresse_ArrayIndex":
+                                case "Hauptadresse_ArrayIndexOffset_Verwenden":
+                                {
+                                    adr = ((Feld_Zeit)element).Adresse;
                                     break;
                                 }
 
                             case "MinWertAdresse_ArrayIndex":
                             case "MinWertAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_AnalogBalken)obj).MinWertAdresse;
+                                adr = ((Feld_Zeit)element).MinWertAdresse;
                                 break;
                             }
 
                             case "MaxWertAdresse_ArrayIndex":
                             case "MaxWertAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_AnalogBalken)obj).MaxWertAdresse;
+                                adr = ((Feld_Zeit)element).MaxWertAdresse;
+                                break;
+                            }
+
+                            case "StatusAdresse_ArrayIndex":
+                            case "StatusAdresse_ArrayIndexOffset_Verwenden":
+                            {
+                                adr = ((Feld_Zeit)element).StatusAdresse;
+                                break;
+                            }
+                    }
+
+                    break;
+                        }
+                                    
+                    }
+
+                    case Type expression19 when element is Feld_Datum:
+                    {
+                        {
+                    switch (propertyName) {
+                                case "Hauptadresse_ArrayIndex":
+                                case "Hauptadresse_ArrayIndexOffset_Verwenden":
+                                {
+                                    adr = ((Feld_Datum)element).Adresse;
+                                    break;
+                                }
+
+                            case "MinWertAdresse_ArrayIndex":
+                            case "MinWertAdresse_ArrayIndexOffset_Verwenden":
+                            {
+                                adr = ((Feld_Datum)element).MinWertAdresse;
+                                break;
+                            }
+
+                            case "MaxWertAdresse_ArrayIndex":
+                            case "MaxWertAdresse_ArrayIndexOffset_Verwenden":
+                            {
+                                adr = ((Feld_Datum)element).MaxWertAdresse;
+                                break;
+                            }
+
+                            case "StatusAdresse_ArrayIndex":
+                            case "StatusAdresse_ArrayIndexOffset_Verwenden":
+                            {
+                                adr = ((Feld_Datum)element).StatusAdresse;
+                                break;
+                            }
+                    }
+
+                    break;
+                        }
+                                    
+                    }
+
+                    case Type expression20 when element is Feld_AnalogBalken:
+                    {
+                        {
+                    switch (propertyName) {
+                                case "Hauptadresse_ArrayIndex":
+                                case "Hauptadresse_ArrayIndexOffset_Verwenden":
+                                {
+                                    adr = ((Feld_AnalogBalken)element).Adresse;
+                                    break;
+                                }
+
+                            case "MinWertAdresse_ArrayIndex":
+                            case "MinWertAdresse_ArrayIndexOffset_Verwenden":
+                            {
+                                adr = ((Feld_AnalogBalken)element).MinWertAdresse;
+                                break;
+                            }
+
+                            case "MaxWertAdresse_ArrayIndex":
+                            case "MaxWertAdresse_ArrayIndexOffset_Verwenden":
+                            {
+                                adr = ((Feld_AnalogBalken)element).MaxWertAdresse;
                                 break;
                             }
 
                             case "MinGWAdresse_ArrayIndex":
                             case "MinGWAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_AnalogBalken)obj).MinGWAdresse;
+                                adr = ((Feld_AnalogBalken)element).MinGWAdresse;
                                 break;
                             }
 
                             case "MaxGWAdresse_ArrayIndex":
                             case "MaxGWAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_AnalogBalken)obj).MaxGWAdresse;
+                                adr = ((Feld_AnalogBalken)element).MaxGWAdresse;
                                 break;
                             }
 
                             case "StatusAdresse_ArrayIndex":
                             case "StatusAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_AnalogBalken)obj).StatusAdresse;
+                                adr = ((Feld_AnalogBalken)element).StatusAdresse;
                                 break;
                             }
                     }
@@ -726,35 +726,35 @@ namespace ValvoTra.CustomPropertyGrid {
                                     
                     }
 
-                    case Type expression21 when obj is Feld_BitSchalter:
+                    case Type expression21 when element is Feld_BitSchalter:
                     {
                         {
                     switch (propertyName) {
                                 case "Hauptadresse_ArrayIndex":
                                 case "Hauptadresse_ArrayIndexOffset_Verwenden":
                                 {
-                                    adr = ((Feld_BitSchalter)obj).Adresse;
+                                    adr = ((Feld_BitSchalter)element).Adresse;
                                     break;
                                 }
 
                             case "MinWertAdresse_ArrayIndex":
                             case "MinWertAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_BitSchalter)obj).MinWertAdresse;
+                                adr = ((Feld_BitSchalter)element).MinWertAdresse;
                                 break;
                             }
 
                             case "MaxWertAdresse_ArrayIndex":
                             case "MaxWertAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_BitSchalter)obj).MaxWertAdresse;
+                                adr = ((Feld_BitSchalter)element).MaxWertAdresse;
                                 break;
                             }
 
                             case "StatusAdresse_ArrayIndex":
                             case "StatusAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_BitSchalter)obj).StatusAdresse;
+                                adr = ((Feld_BitSchalter)element).StatusAdresse;
                                 break;
                             }
                     }
@@ -764,21 +764,21 @@ namespace ValvoTra.CustomPropertyGrid {
                                     
                     }
 
-                    case Type expression22 when obj is Feld_LinienAnimation:
+                    case Type expression22 when element is Feld_LinienAnimation:
                     {
                         {
                     switch (propertyName) {
                                 case "Hauptadresse_ArrayIndex":
                                 case "Hauptadresse_ArrayIndexOffset_Verwenden":
                                 {
-                                    adr = ((Feld_LinienAnimation)obj).Adresse;
+                                    adr = ((Feld_LinienAnimation)element).Adresse;
                                     break;
                                 }
 
                             case "StatusAdresse_ArrayIndex":
                             case "StatusAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_LinienAnimation)obj).StatusAdresse;
+                                adr = ((Feld_LinienAnimation)element).StatusAdresse;
                                 break;
                             }
                     }
@@ -788,28 +788,28 @@ namespace ValvoTra.CustomPropertyGrid {
                                     
                     }
 
-                    case Type expression23 when obj is Feld_LinienDiagramm:
+                    case Type expression23 when element is Feld_LinienDiagramm:
                     {
                         {
                     switch (propertyName) {
                                 case "Hauptadresse_ArrayIndex":
                                 case "Hauptadresse_ArrayIndexOffset_Verwenden":
                                 {
-                                    adr = ((Feld_LinienDiagramm)obj).Adresse;
+                                    adr = ((Feld_LinienDiagramm)element).Adresse;
                                     break;
                                 }
 
                             case "MinWertAdresse_ArrayIndex":
                             case "MinWertAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_LinienDiagramm)obj).MinWertAdresse;
+                                adr = ((Feld_LinienDiagramm)element).MinWertAdresse;
                                 break;
                             }
 
                             case "MaxWertAdresse_ArrayIndex":
                             case "MaxWertAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_LinienDiagramm)obj).MaxWertAdresse;
+                                adr = ((Feld_LinienDiagramm)element).MaxWertAdresse;
                                 break;
                             }
 
@@ -818,14 +818,14 @@ namespace ValvoTra.CustomPropertyGrid {
                             case "AnzahlMesswerte_ArrayIndex":
                             case "AnzahlMesswerte_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_LinienDiagramm)obj).AnzahlMesswerte;
+                                adr = ((Feld_LinienDiagramm)element).AnzahlMesswerte;
                                 break;
                             }
 
                             case "StatusAdresse_ArrayIndex":
                             case "StatusAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_LinienDiagramm)obj).StatusAdresse;
+                                adr = ((Feld_LinienDiagramm)element).StatusAdresse;
                                 break;
                             }
                     }
@@ -835,35 +835,35 @@ namespace ValvoTra.CustomPropertyGrid {
                                     
                     }
 
-                    case Type expression24 when obj is Feld_FormFarbSchalter:
+                    case Type expression24 when element is Feld_FormFarbSchalter:
                     {
                         {
                     switch (propertyName) {
                                 case "Hauptadresse_ArrayIndex":
                                 case "Hauptadresse_ArrayIndexOffset_Verwenden":
                                 {
-                                    adr = ((Feld_FormFarbSchalter)obj).Adresse;
+                                    adr = ((Feld_FormFarbSchalter)element).Adresse;
                                     break;
                                 }
 
                             case "MinWertAdresse_ArrayIndex":
                             case "MinWertAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_FormFarbSchalter)obj).MinWertAdresse;
+                                adr = ((Feld_FormFarbSchalter)element).MinWertAdresse;
                                 break;
                             }
 
                             case "MaxWertAdresse_ArrayIndex":
                             case "MaxWertAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_FormFarbSchalter)obj).MaxWertAdresse;
+                                adr = ((Feld_FormFarbSchalter)element).MaxWertAdresse;
                                 break;
                             }
 
                             case "StatusAdresse_ArrayIndex":
                             case "StatusAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_FormFarbSchalter)obj).StatusAdresse;
+                                adr = ((Feld_FormFarbSchalter)element).StatusAdresse;
                                 break;
                             }
                     }
@@ -873,28 +873,28 @@ namespace ValvoTra.CustomPropertyGrid {
                                     
                     }
 
-                    case Type expression25 when obj is Feld_Taster:
+                    case Type expression25 when element is Feld_Taster:
                     {
                         {
                     switch (propertyName) {
                                 case "Hauptadresse_ArrayIndex":
                                 case "Hauptadresse_ArrayIndexOffset_Verwenden":
                                 {
-                                    adr = ((Feld_Taster)obj).Adresse;
+                                    adr = ((Feld_Taster)element).Adresse;
                                     break;
                                 }
 
                             case "DarstellungAdresse_ArrayIndex":
                             case "DarstellungAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_Taster)obj).DarstellungAdresse;
+                                adr = ((Feld_Taster)element).DarstellungAdresse;
                                 break;
                             }
 
                             case "StatusAdresse_ArrayIndex":
                             case "StatusAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_Taster)obj).StatusAdresse;
+                                adr = ((Feld_Taster)element).StatusAdresse;
                                 break;
                             }
                     }
@@ -907,14 +907,14 @@ namespace ValvoTra.CustomPropertyGrid {
                     // Feld_Bezeichnung, Feld_Media, LogView, DBDataProvider, the recipe fields and
                     // Feld_ProFormat expose only a status address. Their Hauptadresse names
                     // therefore leave adr null.
-                    case Type expression26 when obj is Feld_Bezeichnung:
+                    case Type expression26 when element is Feld_Bezeichnung:
                     {
                         {
                     switch (propertyName) {
                             case "StatusAdresse_ArrayIndex":
                             case "StatusAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_Bezeichnung)obj).StatusAdresse;
+                                adr = ((Feld_Bezeichnung)element).StatusAdresse;
                                 break;
                             }
                     }
@@ -924,21 +924,21 @@ namespace ValvoTra.CustomPropertyGrid {
                                     
                     }
 
-                    case Type expression27 when obj is Systemfeld:
+                    case Type expression27 when element is Systemfeld:
                     {
                         {
                     switch (propertyName) {
                                 case "Hauptadresse_ArrayIndex":
                                 case "Hauptadresse_ArrayIndexOffset_Verwenden":
                                 {
-                                    adr = ((Systemfeld)obj).Adresse;
+                                    adr = ((Systemfeld)element).Adresse;
                                     break;
                                 }
 
                             case "StatusAdresse_ArrayIndex":
                             case "StatusAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Systemfeld)obj).StatusAdresse;
+                                adr = ((Systemfeld)element).StatusAdresse;
                                 break;
                             }
                     }
@@ -948,14 +948,14 @@ namespace ValvoTra.CustomPropertyGrid {
                                     
                     }
 
-                    case Type expression28 when obj is Feld_Media:
+                    case Type expression28 when element is Feld_Media:
                     {
                         {
                     switch (propertyName) {
                             case "StatusAdresse_ArrayIndex":
                             case "StatusAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_Media)obj).StatusAdresse;
+                                adr = ((Feld_Media)element).StatusAdresse;
                                 break;
                             }
                     }
@@ -965,14 +965,14 @@ namespace ValvoTra.CustomPropertyGrid {
                                     
                     }
 
-                    case Type expression29 when obj is LogView:
+                    case Type expression29 when element is LogView:
                     {
                         {
                     switch (propertyName) {
                             case "StatusAdresse_ArrayIndex":
                             case "StatusAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((LogView)obj).StatusAdresse;
+                                adr = ((LogView)element).StatusAdresse;
                                 break;
                             }
                     }
@@ -982,101 +982,49 @@ namespace ValvoTra.CustomPropertyGrid {
                                     
                     }
 
-                    case Type expression30 when obj is Skala:
+                    case Type expression30 when element is Skala:
                     {
                         {
                     switch (propertyName) {
                                 case "Hauptadresse_ArrayIndex":
                                 case "Hauptadresse_ArrayIndexOffset_Verwenden":
                                 {
-                                    adr = ((Skala)obj).Adresse;
-                                    break;
-                                }
-
-                            case "MinWertAdresse_ArrayIndex":
-                            case "MinWertAdresse_ArrayIndexOffset_Verwenden":
-                            {
-                                adr = ((Skala)obj).MinWertAdresse;
-                                break;
-                            }
-
-                            case "MaxWertAdresse_ArrayIndex":
-                            case "MaxWertAdresse_ArrayIndexOffset_Verwenden":
-                            {
-                                adr = ((Skala)obj).MaxWertAdresse;
-                                break;
-                            }
-
-                            case "MinGWAdresse_ArrayIndex":
-                            case "MinGWAdresse_ArrayIndexOffset_Verwenden":
-                            {
-                                adr = ((Skala)obj).MinGWAdresse;
-                                break;
-                            }
-
-                            case "MaxGWAdresse_ArrayIndex":
-                            case "MaxGWAdresse_ArrayIndexOffset_Verwenden":
-                            {
-                                adr = ((Skala)obj).MaxGWAdresse;
-                                break;
-                            }
-
-                            case "StatusAdresse_ArrayIndex":
-                            case "StatusAdresse_ArrayIndexOffset_Verwenden":
-                            {
-                                adr = ((Skala)obj).StatusAdresse;
-                                break;
-                            }
-                    }
-
-                    break;
-                        }
-                                    
-                    }
-
-                    case Type expression31 when obj is DBReportPro:
-                    {
-                        {
-                    switch (propertyName) {
-                                case "Hauptadresse_ArrayIndex":
-                                case "Hauptadresse_ArrayIndexOffset_Verwenden":
-                                {
-                                    adr = ((DBReportPro)obj).Adresse;
+                                    adr = ((Skala)element).Adresse;
                                     break;
                                 }
 
                             case "MinWertAdresse_ArrayIndex":
                             case "MinWertAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((DBReportPro)obj).MinWertAdresse;
+                                adr = ((Skala)element).MinWertAdresse;
                                 break;
                             }
 
                             case "MaxWertAdresse_ArrayIndex":
                             case "MaxWertAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((DBReportPro)obj).MaxWertAdresse;
+                                adr = ((Skala)element).MaxWertAdresse;
                                 break;
                             }
 
                             case "MinGWAdresse_ArrayIndex":
                             case "MinGWAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((DBReportPro)obj).MinGWAdresse;
+                                adr = ((Skala)element).MinGWAdresse;
                                 break;
                             }
 
                             case "MaxGWAdresse_ArrayIndex":
                             case "MaxGWAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((DBReportPro)obj).MaxGWAdresse;
+                                adr = ((Skala)element).MaxGWAdresse;
                                 break;
                             }
 
                             case "StatusAdresse_ArrayIndex":
                             case "StatusAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((DBReportPro)obj).StatusAdresse;
+                                adr = ((Skala)element).StatusAdresse;
                                 break;
                             }
                     }
@@ -1086,89 +1034,49 @@ namespace ValvoTra.CustomPropertyGrid {
                                     
                     }
 
-                    case Type expression32 when obj is DBDataProvider:
-                    {
-                        {
-                    switch (propertyName) {
-                            case "StatusAdresse_ArrayIndex":
-                            case "StatusAdresse_ArrayIndexOffset_Verwenden":
-                            {
-                                adr = ((DBDataProvider)obj).StatusAdresse;
-                                break;
-                            }
-                    }
-
-                    break;
-                        }
-                                    
-                    }
-
-                    case Type expression33 when obj is Feld_RezeptLaden:
-                    {
-                        {
-                    switch (propertyName) {
-                            case "StatusAdresse_ArrayIndex":
-                            case "StatusAdresse_ArrayIndexOffset_Verwenden":
-                            {
-                                adr = ((Feld_RezeptLaden)obj).StatusAdresse;
-                                break;
-                            }
-                    }
-
-                    break;
-                        }
-                                    
-                    }
-
-                    case Type expression34 when obj is Feld_RezeptSpeichern:
-                    {
-                        {
-                    switch (propertyName) {
-                            case "StatusAdresse_ArrayIndex":
-                            case "StatusAdresse_ArrayIndexOffset_Verwenden":
-                            {
-                                adr = ((Feld_RezeptSpeichern)obj).StatusAdresse;
-                                break;
-                            }
-                    }
-
-                    break;
-                        }
-                                    
-                    }
-
-                    case Type expression35 when obj is Feld_RezeptLöschen:
-                    {
-                        {
-                    switch (propertyName) {
-                            case "StatusAdresse_ArrayIndex":
-                            case "StatusAdresse_ArrayIndexOffset_Verwenden":
-                            {
-                                adr = ((Feld_RezeptLöschen)obj).StatusAdresse;
-                                break;
-                            }
-                    }
-
-                    break;
-                        }
-                                    
-                    }
-
-                    case Type expression36 when obj is Feld_Protokollblock:
+                    case Type expression31 when element is DBReportPro:
                     {
                         {
                     switch (propertyName) {
                                 case "Hauptadresse_ArrayIndex":
                                 case "Hauptadresse_ArrayIndexOffset_Verwenden":
                                 {
-                                    adr = ((Feld_Protokollblock)obj).Adresse;
+                                    adr = ((DBReportPro)element).Adresse;
                                     break;
                                 }
+
+                            case "MinWertAdresse_ArrayIndex":
+                            case "MinWertAdresse_ArrayIndexOffset_Verwenden":
+                            {
+                                adr = ((DBReportPro)element).MinWertAdresse;
+                                break;
+                            }
+
+                            case "MaxWertAdresse_ArrayIndex":
+                            case "MaxWertAdresse_ArrayIndexOffset_Verwenden":
+                            {
+                                adr = ((DBReportPro)element).MaxWertAdresse;
+                                break;
+                            }
+
+                            case "MinGWAdresse_ArrayIndex":
+                            case "MinGWAdresse_ArrayIndexOffset_Verwenden":
+                            {
+                                adr = ((DBReportPro)element).MinGWAdresse;
+                                break;
+                            }
+
+                            case "MaxGWAdresse_ArrayIndex":
+                            case "MaxGWAdresse_ArrayIndexOffset_Verwenden":
+                            {
+                                adr = ((DBReportPro)element).MaxGWAdresse;
+                                break;
+                            }
 
                             case "StatusAdresse_ArrayIndex":
                             case "StatusAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_Protokollblock)obj).StatusAdresse;
+                                adr = ((DBReportPro)element).StatusAdresse;
                                 break;
                             }
                     }
@@ -1178,14 +1086,106 @@ namespace ValvoTra.CustomPropertyGrid {
                                     
                     }
 
-                    case Type expression37 when obj is Feld_ProFormat:
+                    case Type expression32 when element is DBDataProvider:
                     {
                         {
                     switch (propertyName) {
                             case "StatusAdresse_ArrayIndex":
                             case "StatusAdresse_ArrayIndexOffset_Verwenden":
                             {
-                                adr = ((Feld_ProFormat)obj).StatusAdresse;
+                                adr = ((DBDataProvider)element).StatusAdresse;
+                                break;
+                            }
+                    }
+
+                    break;
+                        }
+                                    
+                    }
+
+                    case Type expression33 when element is Feld_RezeptLaden:
+                    {
+                        {
+                    switch (propertyName) {
+                            case "StatusAdresse_ArrayIndex":
+                            case "StatusAdresse_ArrayIndexOffset_Verwenden":
+                            {
+                                adr = ((Feld_RezeptLaden)element).StatusAdresse;
+                                break;
+                            }
+                    }
+
+                    break;
+                        }
+                                    
+                    }
+
+                    case Type expression34 when element is Feld_RezeptSpeichern:
+                    {
+                        {
+                    switch (propertyName) {
+                            case "StatusAdresse_ArrayIndex":
+                            case "StatusAdresse_ArrayIndexOffset_Verwenden":
+                            {
+                                adr = ((Feld_RezeptSpeichern)element).StatusAdresse;
+                                break;
+                            }
+                    }
+
+                    break;
+                        }
+                                    
+                    }
+
+                    case Type expression35 when element is Feld_RezeptLöschen:
+                    {
+                        {
+                    switch (propertyName) {
+                            case "StatusAdresse_ArrayIndex":
+                            case "StatusAdresse_ArrayIndexOffset_Verwenden":
+                            {
+                                adr = ((Feld_RezeptLöschen)element).StatusAdresse;
+                                break;
+                            }
+                    }
+
+                    break;
+                        }
+                                    
+                    }
+
+                    case Type expression36 when element is Feld_Protokollblock:
+                    {
+                        {
+                    switch (propertyName) {
+                                case "Hauptadresse_ArrayIndex":
+                                case "Hauptadresse_ArrayIndexOffset_Verwenden":
+                                {
+                                    adr = ((Feld_Protokollblock)element).Adresse;
+                                    break;
+                                }
+
+                            case "StatusAdresse_ArrayIndex":
+                            case "StatusAdresse_ArrayIndexOffset_Verwenden":
+                            {
+                                adr = ((Feld_Protokollblock)element).StatusAdresse;
+                                break;
+                            }
+                    }
+
+                    break;
+                        }
+                                    
+                    }
+
+                    case Type expression37 when element is Feld_ProFormat:
+                    {
+                        {
+                    switch (propertyName) {
+                            case "StatusAdresse_ArrayIndex":
+                            case "StatusAdresse_ArrayIndexOffset_Verwenden":
+                            {
+                                adr = ((Feld_ProFormat)element).StatusAdresse;
                                 break;
                             }
                     }
@@ -1221,14 +1221,14 @@ namespace ValvoTra.CustomPropertyGrid {
 
 
             //Auslesen der PropertyDescriptorsn des Objektes, sowie der PictureBox um die Verzerrungseffekte zu deaktivieren
-            PropertyDescriptorCollection src = TypeDescriptor.GetProperties(obj, true);
+            PropertyDescriptorCollection elementProperties = TypeDescriptor.GetProperties(obj, true);
             // These are PictureBox descriptors. Any of the element's properties found in this set
             // is left out when it falls through to the shared step.
-            PropertyDescriptorCollection src2 = TypeDescriptor.GetProperties(typeof(PictureBox));
+            PropertyDescriptorCollection pictureBoxProperties = TypeDescriptor.GetProperties(typeof(PictureBox));
 
 
             //Und diese in PropertyDescriptors umwandeln und an die Sammlung anfügen (GARNICHT Appearance!)
-            foreach (PropertyDescriptor p in src) {
+            foreach (PropertyDescriptor p in elementProperties) {
 
 
                 // The names are joined with the non-short-circuit `|`, so every comparison runs.
@@ -1727,7 +1727,7 @@ p.Name == "DarstellungAdresse_ArrayIndexOffset_Verwenden" && !ArrayIndexAllowed(
 
                 // This is the shared step for every property that did not `continue` above.
                 // Properties that PictureBox also has are left out here.
-                if(!src2.Contains(p)) {
+                if(!pictureBoxProperties.Contains(p)) {
                     _propsCollection.Add(new cCustomPropertyDescriptor(p));
                 }
             }
