@@ -75,11 +75,11 @@ public class CScript : ScriptingInterfaces.Lannetec.IScript
         }
 
         //Zufallszahlen-Generator
-        int a;
-        int sa; int sb; int sc; int sd; int se; int sf;
+        int endbefuellung;
+        int anteilOS; int befuellung; int anteilAS; int anteilUS; int anteilAbfall; int anzeige;
         int i;
         int k;
-        int l;
+        int zeitzaehler;
         int m;
         int n;
 
@@ -175,21 +175,21 @@ public class CScript : ScriptingInterfaces.Lannetec.IScript
         //*******************TANKAUSWERTUNG**********************
 
         i = VDF.ReadInt(7, 6); //Schritt
-        sb = VDF.ReadInt(7, 9); //Befüllung
+        befuellung = VDF.ReadInt(7, 9); //Befüllung
 
         // These are the fixed shares for OS, AS, US and waste. Their sum is 10+20+30+50 = 110.
-        sa = 10; //OS
-        sc = 20; //AS
-        sd = 30; //US
-        se = 50; //Abfall
+        anteilOS = 10; //OS
+        anteilAS = 20; //AS
+        anteilUS = 30; //US
+        anteilAbfall = 50; //Abfall
 
-        a = VDF.ReadInt(1, 30); //Endbefüllung
-        sf = VDF.ReadInt(7, 5); // WAN PV(3,2) WAN PV(1,1) GEF Anzeige
+        endbefuellung = VDF.ReadInt(1, 30); //Endbefüllung
+        anzeige = VDF.ReadInt(7, 5); // WAN PV(3,2) WAN PV(1,1) GEF Anzeige
         k = VDF.ReadInt(7, 2); // WAN PV(2,0) WAN PV(1,2) GEF
         // neuraumz is reused here for a different value. Its earlier position value has already
         // been written at (3,82).
         neuraumz = VDF.ReadInt(0, 19); // WAN PV(0,15) TAN PV(0,11)
-        l = VDF.ReadInt(7, 10); // WAN PV(0,19) WAN PV(1,5) GEF Zeitzähler Wasserausstoß
+        zeitzaehler = VDF.ReadInt(7, 10); // WAN PV(0,19) WAN PV(1,5) GEF Zeitzähler Wasserausstoß
         n = VDF.ReadInt(7, 11); // WAN PV(0,20) WAN PV(1,6) GEF Zeit für Wasserausstoß          
 
         raumx = VDF.ReadInt(0, 13); //TAN PV(0,9)
@@ -207,10 +207,10 @@ public class CScript : ScriptingInterfaces.Lannetec.IScript
             switch (i)
             {
                 case 0:
-                    // With the shares above, a is 110, and the fill target in case 1 is a*100 =
-                    // 11000.
-                    a = sa + sc + sd + se;
-                    if (a == 0) // RETURN
+                    // With the shares above, endbefuellung is 110, and the fill target in case 1 is
+                    // endbefuellung*100 = 11000.
+                    endbefuellung = anteilOS + anteilAS + anteilUS + anteilAbfall;
+                    if (endbefuellung == 0) // RETURN
                     {
                         if (neuraumz != 3)
                         {
@@ -220,31 +220,31 @@ public class CScript : ScriptingInterfaces.Lannetec.IScript
                     }
                     else
                     {
-                        VDF.WriteInt(1, 30, a, 0);
+                        VDF.WriteInt(1, 30, endbefuellung, 0);
                         VDF.WriteInt(7, 6, 1, 0);
                     }
                     break;
                 case 1:// TANKBERECHNUNG
                     DEBUG.DPrint("Tank");
                     // The fill level rises by 100 each cycle. Step 2 is reached only on an exact
-                    // match with a*100, so the fill level must start at a multiple of 100 at or
-                    // below the target.
-                    sb += 100;
-                    VDF.WriteInt(7, 9, sb, 0);
+                    // match with endbefuellung*100, so the fill level must start at a multiple of 100 at
+                    // or below the target.
+                    befuellung += 100;
+                    VDF.WriteInt(7, 9, befuellung, 0);
                     // The display value is refreshed only once the fill level is 1000 above the
                     // last shown value, so it updates every 10 cycles.
-                    if (sb == sf + 1000)
+                    if (befuellung == anzeige + 1000)
                     {
-                        VDF.WriteInt(7, 5, sb, 0);
+                        VDF.WriteInt(7, 5, befuellung, 0);
                     }
-                    if (sb == (a * 100))
+                    if (befuellung == (endbefuellung * 100))
                     {
                         VDF.WriteInt(7, 6, 2, 0);
                         VDF.WriteInt(7, 1, 0, 0);
                         // The water counter is preset to 60 when filling ends. Step 4 is chosen
-                        // only if sa is 0, which skips the OS juice steps.
+                        // only if anteilOS is 0, which skips the OS juice steps.
                         VDF.WriteInt(7, 10, 60, 0);
-                        if (sa == 0)
+                        if (anteilOS == 0)
                         {
                             VDF.WriteInt(7, 6, 4, 0);
                         }
@@ -252,7 +252,7 @@ public class CScript : ScriptingInterfaces.Lannetec.IScript
                     break;
                 case 2:// SAFTBERECHNUNG OS    
                     DEBUG.DPrint("OSaft");
-                    if (sa > 0 & k != 1)
+                    if (anteilOS > 0 & k != 1)
                     {
                         VDF.WriteInt(7, 2, 1, 0);
                         VDF.WriteInt(7, 15, 1, 0);
@@ -260,7 +260,7 @@ public class CScript : ScriptingInterfaces.Lannetec.IScript
                     }
                     // n is not reset between juice steps, so the limits add up: 500 for OS, then
                     // 1500, 3000 and 5500 cycles in total.
-                    if (n < sa * 50)
+                    if (n < anteilOS * 50)
                     {
                         n = n + 1;
                         VDF.WriteInt(7, 11, n, 0);
@@ -272,7 +272,7 @@ public class CScript : ScriptingInterfaces.Lannetec.IScript
                         VDF.WriteInt(7, 19, 2, 0);
                         // Output 5 is set only if it is not already active, which avoids rewriting
                         // the same value every cycle.
-                        if (sa > 0 & k != 5)
+                        if (anteilOS > 0 & k != 5)
                         {
                             VDF.WriteInt(7, 2, 5, 0);
                         }
@@ -282,14 +282,14 @@ public class CScript : ScriptingInterfaces.Lannetec.IScript
                     DEBUG.DPrint("wasser zu o");
                     // The level drops by 1 per cycle. From 11000 down to (110-10)*100 = 10000 this
                     // takes 1000 cycles.
-                    sb = sb - 1;
-                    VDF.WriteInt(7, 9, sb, 0);
+                    befuellung = befuellung - 1;
+                    VDF.WriteInt(7, 9, befuellung, 0);
                     // The display follows in steps of 100 while the level falls.
-                    if (sb == sf - 100)
+                    if (befuellung == anzeige - 100)
                     {
-                        VDF.WriteInt(7, 5, sb, 0);
+                        VDF.WriteInt(7, 5, befuellung, 0);
                     }
-                    if (sb == (a - sa) * 100)
+                    if (befuellung == (endbefuellung - anteilOS) * 100)
                     {
                         VDF.WriteInt(7, 6, 4, 0);
                         VDF.WriteInt(7, 15, 0, 0);
@@ -299,14 +299,14 @@ public class CScript : ScriptingInterfaces.Lannetec.IScript
                     break;
                 case 4:// SAFTBERECHNUNG AS    
                     DEBUG.DPrint("A-saft");
-                    if (sc > 0 & k != 2)
+                    if (anteilAS > 0 & k != 2)
                     {
                         VDF.WriteInt(7, 2, 2, 0);
                         VDF.WriteInt(7, 16, 1, 0);
                         VDF.WriteInt(7, 20, 1, 0);
                     }
-                    // The limit includes sa, because n continues counting from the OS phase.
-                    if (n < (sa + sc) * 50)
+                    // The limit includes anteilOS, because n continues counting from the OS phase.
+                    if (n < (anteilOS + anteilAS) * 50)
                     {
                         n = n + 1;
                         VDF.WriteInt(7, 11, n, 0);
@@ -317,7 +317,7 @@ public class CScript : ScriptingInterfaces.Lannetec.IScript
                         VDF.WriteInt(7, 2, 0, 0);
                         VDF.WriteInt(7, 20, 2, 0);
                         VDF.WriteInt(7, 23, 2, 0);
-                        if (sc > 0 & k != 5)
+                        if (anteilAS > 0 & k != 5)
                         {
                             VDF.WriteInt(7, 2, 5, 0);
                         }
@@ -326,19 +326,19 @@ public class CScript : ScriptingInterfaces.Lannetec.IScript
                 case 5:// WASSERBERECHNUNG
                     // When the AS share is 0, the flush is skipped and the step jumps to the US
                     // juice step. This returns 0 at once without setting Fehlerstring.
-                    if (sc == 0)
+                    if (anteilAS == 0)
                     {
                         VDF.WriteInt(7, 6, 7, 0);
                         return 0;
                     }
-                    sb = sb - 1;
-                    VDF.WriteInt(7, 9, sb, 0);
-                    if (sb == sf - 100)
+                    befuellung = befuellung - 1;
+                    VDF.WriteInt(7, 9, befuellung, 0);
+                    if (befuellung == anzeige - 100)
                     {
-                        VDF.WriteInt(7, 5, sb, 0);
+                        VDF.WriteInt(7, 5, befuellung, 0);
                     }
                     // The flush target after AS is (110-10-20)*100 = 8000.
-                    if (sb == (a - sa - sc) * 100)
+                    if (befuellung == (endbefuellung - anteilOS - anteilAS) * 100)
                     {
                         VDF.WriteInt(7, 6, 6, 0);
                         VDF.WriteInt(7, 16, 0, 0);
@@ -347,13 +347,13 @@ public class CScript : ScriptingInterfaces.Lannetec.IScript
                     }
                     break;
                 case 6:// SAFTBERECHNUNG US    
-                    if (sd > 0 & k != 3)
+                    if (anteilUS > 0 & k != 3)
                     {
                         VDF.WriteInt(7, 2, 3, 0);
                         VDF.WriteInt(7, 17, 1, 0);
                         VDF.WriteInt(7, 21, 1, 0);
                     }
-                    if (n < (sa + sc + sd) * 50)
+                    if (n < (anteilOS + anteilAS + anteilUS) * 50)
                     {
                         n = n + 1;
                         VDF.WriteInt(7, 11, n, 0);
@@ -364,7 +364,7 @@ public class CScript : ScriptingInterfaces.Lannetec.IScript
                         VDF.WriteInt(7, 2, 0, 0);
                         VDF.WriteInt(7, 21, 2, 0);
                         VDF.WriteInt(7, 23, 4, 0);
-                        if (sd > 0 & k != 5)
+                        if (anteilUS > 0 & k != 5)
                         {
                             VDF.WriteInt(7, 2, 5, 0);
                         }
@@ -373,19 +373,19 @@ public class CScript : ScriptingInterfaces.Lannetec.IScript
                 case 7:// WASSERBERECHNUNG
                     // When the US share is 0, the flush is skipped and the step jumps to the waste
                     // flush.
-                    if (sd == 0)
+                    if (anteilUS == 0)
                     {
                         VDF.WriteInt(7, 6, 9, 0);
                         return 0;
                     }
-                    sb = sb - 1;
-                    VDF.WriteInt(7, 9, sb, 0);
-                    if (sb == sf - 100)
+                    befuellung = befuellung - 1;
+                    VDF.WriteInt(7, 9, befuellung, 0);
+                    if (befuellung == anzeige - 100)
                     {
-                        VDF.WriteInt(7, 5, sb, 0);
+                        VDF.WriteInt(7, 5, befuellung, 0);
                     }
                     // The flush target after US is (110-60)*100 = 5000.
-                    if (sb == (a - sa - sc - sd) * 100)
+                    if (befuellung == (endbefuellung - anteilOS - anteilAS - anteilUS) * 100)
                     {
                         VDF.WriteInt(7, 6, 8, 0);
                         VDF.WriteInt(7, 17, 0, 0);
@@ -394,13 +394,13 @@ public class CScript : ScriptingInterfaces.Lannetec.IScript
                     }
                     break;
                 case 8:// SAFTBERECHNUNG ABFALL    
-                    if (se > 0 & k != 4)
+                    if (anteilAbfall > 0 & k != 4)
                     {
                         VDF.WriteInt(7, 2, 4, 0);
                         VDF.WriteInt(7, 18, 1, 0);
                         VDF.WriteInt(7, 22, 1, 0);
                     }
-                    if (n < (sa + sc + sd + se) * 50)
+                    if (n < (anteilOS + anteilAS + anteilUS + anteilAbfall) * 50)
                     {
                         n = n + 1;
                         VDF.WriteInt(7, 11, n, 0);
@@ -411,7 +411,7 @@ public class CScript : ScriptingInterfaces.Lannetec.IScript
                         VDF.WriteInt(7, 2, 0, 0);
                         VDF.WriteInt(7, 22, 2, 0);
                         VDF.WriteInt(7, 23, 6, 0);
-                        if (se > 0 & k != 5)
+                        if (anteilAbfall > 0 & k != 5)
                         {
                             VDF.WriteInt(7, 2, 5, 0);
                         }
@@ -419,20 +419,20 @@ public class CScript : ScriptingInterfaces.Lannetec.IScript
                     break;
                 case 9:// WASSERBERECHNUNG
                     // When the waste share is 0, the step goes straight to the end step.
-                    if (se == 0)
+                    if (anteilAbfall == 0)
                     {
                         VDF.WriteInt(7, 6, 10, 0);
                         return 0;
                     }
-                    sb = sb - 1;
-                    VDF.WriteInt(7, 9, sb, 0);
-                    if (sb == sf - 100)
+                    befuellung = befuellung - 1;
+                    VDF.WriteInt(7, 9, befuellung, 0);
+                    if (befuellung == anzeige - 100)
                     {
-                        VDF.WriteInt(7, 5, sb, 0);
+                        VDF.WriteInt(7, 5, befuellung, 0);
                     }
-                    // The target is (a - all shares)*100, which is 0 with the shares above, so the
-                    // tank is fully emptied.
-                    if (sb == (a - sa - sc - sd - se) * 100)
+                    // The target is (endbefuellung - all shares)*100, which is 0 with the shares above,
+                    // so the tank is fully emptied.
+                    if (befuellung == (endbefuellung - anteilOS - anteilAS - anteilUS - anteilAbfall) * 100)
                     {
                         VDF.WriteInt(7, 6, 10, 0);
                         VDF.WriteInt(7, 18, 0, 0);
