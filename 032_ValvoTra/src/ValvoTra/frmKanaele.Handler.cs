@@ -1107,51 +1107,51 @@ namespace ValvoTra
             {
                 if (c.Datenformat == 8)
                 {
-                    ch_type.Kanal[currentChannel, 6] = (short)GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 6], 0);
+                    ch_type.Kanal[currentChannel, 6] = GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 6], 0);
                 }
                 else if (c.Datenformat == 7)
                 {
-                    ch_type.Kanal[currentChannel, 6] = (short)GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 6], 0);
+                    ch_type.Kanal[currentChannel, 6] = GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 6], 0);
                 }
             }
             else if (Operators.CompareString(prp, GlobalFile.Language.GetString("*frmChannels_StopBit"), false) == 0)
             {
                 if (c.StopBit == 1)
                 {
-                    ch_type.Kanal[currentChannel, 6] = (short)GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 6], 1);
+                    ch_type.Kanal[currentChannel, 6] = GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 6], 1);
                 }
                 else if (c.StopBit == 2)
                 {
-                    ch_type.Kanal[currentChannel, 6] = (short)GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 6], 1);
+                    ch_type.Kanal[currentChannel, 6] = GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 6], 1);
                 }
             }
             else if (Operators.CompareString(prp, GlobalFile.Language.GetString("*frmChannels_Parity"), false) == 0)
             {
                 if (c.Parität == 0)
                 {
-                    ch_type.Kanal[currentChannel, 6] = (short)GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 6], 2);
-                    ch_type.Kanal[currentChannel, 6] = (short)GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 6], 3);
+                    ch_type.Kanal[currentChannel, 6] = GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 6], 2);
+                    ch_type.Kanal[currentChannel, 6] = GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 6], 3);
                 }
                 else if (c.Parität == 1)
                 {
-                    ch_type.Kanal[currentChannel, 6] = (short)GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 6], 2);
-                    ch_type.Kanal[currentChannel, 6] = (short)GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 6], 3);
+                    ch_type.Kanal[currentChannel, 6] = GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 6], 2);
+                    ch_type.Kanal[currentChannel, 6] = GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 6], 3);
                 }
                 else if (c.Parität == 2)
                 {
-                    ch_type.Kanal[currentChannel, 6] = (short)GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 6], 2);
-                    ch_type.Kanal[currentChannel, 6] = (short)GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 6], 3);
+                    ch_type.Kanal[currentChannel, 6] = GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 6], 2);
+                    ch_type.Kanal[currentChannel, 6] = GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 6], 3);
                 }
             }
             else if (Operators.CompareString(prp, GlobalFile.Language.GetString("*frmChannels_Checksum"), false) == 0)
             {
                 if (c.Checksumme)
                 {
-                    ch_type.Kanal[currentChannel, 7] = (short)GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 7], 0);
+                    ch_type.Kanal[currentChannel, 7] = GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 7], 0);
                 }
                 else if (!c.Checksumme)
                 {
-                    ch_type.Kanal[currentChannel, 7] = (short)GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 7], 0);
+                    ch_type.Kanal[currentChannel, 7] = GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 7], 0);
                 }
             }
             else if (Operators.CompareString(prp, GlobalFile.Language.GetString("*frmChannels_ProtokollFormat"), false) == 0)
@@ -1162,11 +1162,11 @@ namespace ValvoTra
                         {
                             if (c.ProtokollFormat == 1)
                             {
-                                ch_type.Kanal[currentChannel, 7] = (short)GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 7], 1);
+                                ch_type.Kanal[currentChannel, 7] = GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 7], 1);
                             }
                             else if (c.ProtokollFormat == 2)
                             {
-                                ch_type.Kanal[currentChannel, 7] = (short)GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 7], 1);
+                                ch_type.Kanal[currentChannel, 7] = GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 7], 1);
                             }
 
                             break;
@@ -1176,11 +1176,11 @@ namespace ValvoTra
                         {
                             if (c.ProtokollFormat == 0)
                             {
-                                ch_type.Kanal[currentChannel, 7] = (short)GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 7], 0);
+                                ch_type.Kanal[currentChannel, 7] = GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 7], 0);
                             }
                             else
                             {
-                                ch_type.Kanal[currentChannel, 7] = (short)GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 7], 0);
+                                ch_type.Kanal[currentChannel, 7] = GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 7], 0);
                             }
 
                             break;
@@ -1258,24 +1258,24 @@ namespace ValvoTra
             {
                 if (c.ÜbertragungsProtokoll == 0)
                 {
-                    ch_type.Kanal[currentChannel, 7] = (short)GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 7], 0);
+                    ch_type.Kanal[currentChannel, 7] = GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 7], 0);
                 }
                 else
                 {
-                    ch_type.Kanal[currentChannel, 7] = (short)GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 7], 0);
+                    ch_type.Kanal[currentChannel, 7] = GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 7], 0);
                 }
             }
             else if (Operators.CompareString(prp, GlobalFile.Language.GetString("*frmChannels_KNXAdressierung"), false) == 0)
             {
                 if (c.ÜbertragungsProtokoll == 0)
                 {
-                    ch_type.Kanal[currentChannel, 7] = (short)GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 7], 0);
+                    ch_type.Kanal[currentChannel, 7] = GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 7], 0);
                     c.RemoteName = "224.0.23.12";
                     ch_type.RemoteName[currentChannel] = c.RemoteName;
                 }
                 else
                 {
-                    ch_type.Kanal[currentChannel, 7] = (short)GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 7], 0);
+                    ch_type.Kanal[currentChannel, 7] = GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 7], 0);
                     c.RemoteName = string.Empty;
                     ch_type.RemoteName[currentChannel] = c.RemoteName;
                 }
@@ -1286,11 +1286,11 @@ namespace ValvoTra
             {
                 if (c.ÜbertragungsProtokoll == 0)
                 {
-                    ch_type.Kanal[currentChannel, 7] = (short)GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 7], 0);
+                    ch_type.Kanal[currentChannel, 7] = GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 7], 0);
                 }
                 else
                 {
-                    ch_type.Kanal[currentChannel, 7] = (short)GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 7], 0);
+                    ch_type.Kanal[currentChannel, 7] = GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 7], 0);
                 }
 
                 switch (ch_type.Kanal[currentChannel, 0])
@@ -1373,11 +1373,11 @@ namespace ValvoTra
             {
                 if (c.FXTyp == 0)
                 {
-                    ch_type.Kanal[currentChannel, 7] = (short)GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 7], 1);
+                    ch_type.Kanal[currentChannel, 7] = GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 7], 1);
                 }
                 else if (c.FXTyp == 1)
                 {
-                    ch_type.Kanal[currentChannel, 7] = (short)GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 7], 1);
+                    ch_type.Kanal[currentChannel, 7] = GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 7], 1);
                 }
             }
             else if (Operators.CompareString(prp, GlobalFile.Language.GetString("*frmChannels_MTCPTyp"), false) == 0)
@@ -1386,13 +1386,13 @@ namespace ValvoTra
                 {
                     case 0:
                         {
-                            ch_type.Kanal[currentChannel, 7] = (short)GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 7], 1);
+                            ch_type.Kanal[currentChannel, 7] = GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 7], 1);
                             break;
                         }
 
                     default:
                         {
-                            ch_type.Kanal[currentChannel, 7] = (short)GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 7], 1);
+                            ch_type.Kanal[currentChannel, 7] = GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 7], 1);
                             break;
                         }
                 }
@@ -1467,26 +1467,26 @@ namespace ValvoTra
                 {
                     case 0:
                         {
-                            ch_type.Kanal[currentChannel, 7] = (short)GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 7], 0);
-                            ch_type.Kanal[currentChannel, 7] = (short)GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 7], 1);
+                            ch_type.Kanal[currentChannel, 7] = GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 7], 0);
+                            ch_type.Kanal[currentChannel, 7] = GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 7], 1);
                             break;
                         }
                     case 1:
                         {
-                            ch_type.Kanal[currentChannel, 7] = (short)GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 7], 0);
-                            ch_type.Kanal[currentChannel, 7] = (short)GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 7], 1);
+                            ch_type.Kanal[currentChannel, 7] = GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 7], 0);
+                            ch_type.Kanal[currentChannel, 7] = GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 7], 1);
                             break;
                         }
                     case 2:
                         {
-                            ch_type.Kanal[currentChannel, 7] = (short)GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 7], 0);
-                            ch_type.Kanal[currentChannel, 7] = (short)GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 7], 1);
+                            ch_type.Kanal[currentChannel, 7] = GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 7], 0);
+                            ch_type.Kanal[currentChannel, 7] = GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 7], 1);
                             break;
                         }
                     case 3:
                         {
-                            ch_type.Kanal[currentChannel, 7] = (short)GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 7], 0);
-                            ch_type.Kanal[currentChannel, 7] = (short)GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 7], 1);
+                            ch_type.Kanal[currentChannel, 7] = GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 7], 0);
+                            ch_type.Kanal[currentChannel, 7] = GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 7], 1);
                             break;
                         }
 
@@ -1503,26 +1503,26 @@ namespace ValvoTra
                 {
                     case 0:
                         {
-                            ch_type.Kanal[currentChannel, 7] = (short)GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 7], 2);
-                            ch_type.Kanal[currentChannel, 7] = (short)GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 7], 3);
+                            ch_type.Kanal[currentChannel, 7] = GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 7], 2);
+                            ch_type.Kanal[currentChannel, 7] = GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 7], 3);
                             break;
                         }
                     case 1:
                         {
-                            ch_type.Kanal[currentChannel, 7] = (short)GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 7], 2);
-                            ch_type.Kanal[currentChannel, 7] = (short)GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 7], 3);
+                            ch_type.Kanal[currentChannel, 7] = GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 7], 2);
+                            ch_type.Kanal[currentChannel, 7] = GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 7], 3);
                             break;
                         }
                     case 2:
                         {
-                            ch_type.Kanal[currentChannel, 7] = (short)GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 7], 2);
-                            ch_type.Kanal[currentChannel, 7] = (short)GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 7], 3);
+                            ch_type.Kanal[currentChannel, 7] = GlobalFile.ClearBit16(ref ch_type.Kanal[currentChannel, 7], 2);
+                            ch_type.Kanal[currentChannel, 7] = GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 7], 3);
                             break;
                         }
                     case 3:
                         {
-                            ch_type.Kanal[currentChannel, 7] = (short)GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 7], 2);
-                            ch_type.Kanal[currentChannel, 7] = (short)GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 7], 3);
+                            ch_type.Kanal[currentChannel, 7] = GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 7], 2);
+                            ch_type.Kanal[currentChannel, 7] = GlobalFile.SetBit16(ref ch_type.Kanal[currentChannel, 7], 3);
                             break;
                         }
                 }
