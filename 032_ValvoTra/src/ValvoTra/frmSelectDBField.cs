@@ -459,15 +459,15 @@ namespace ValvoTra
     {
       if (this._dbConn == null)
         return;
-      string errorText = (string) null;
+      string errorText = null;
       switch (this._dbConn.DBMS)
       {
         case DBMS.Firebird:
-          string connectionString1 = (string) null;
-          FbConnection fbConnection = (FbConnection) null;
-          FbCommand fbCommand = (FbCommand) null;
-          FbDataReader fbDataReader = (FbDataReader) null;
-          DataTable fbSchemaTable = (DataTable) null;
+          string connectionString1 = null;
+          FbConnection fbConnection = null;
+          FbCommand fbCommand = null;
+          FbDataReader fbDataReader = null;
+          DataTable fbSchemaTable = null;
           try
           {
             connectionString1 = this._dbConn.getConnectString();
@@ -519,37 +519,37 @@ namespace ValvoTra
           }
           finally
           {
-            connectionString1 = (string) null;
+            connectionString1 = null;
             if (fbConnection != null)
             {
               if (fbConnection.State == ConnectionState.Open)
                 fbConnection.Close();
               fbConnection.Dispose();
-              fbConnection = (FbConnection) null;
+              fbConnection = null;
             }
             if (fbCommand != null)
             {
               fbCommand.Dispose();
-              fbCommand = (FbCommand) null;
+              fbCommand = null;
             }
             if (fbDataReader != null)
             {
               if (!fbDataReader.IsClosed)
                 fbDataReader.Close();
-              fbDataReader = (FbDataReader) null;
+              fbDataReader = null;
             }
             if (fbSchemaTable != null)
             {
               fbSchemaTable.Dispose();
-              fbSchemaTable = (DataTable) null;
+              fbSchemaTable = null;
             }
           }
         case DBMS.Microsoft_SQL_Server:
-          string connectionString2 = (string) null;
-          SqlConnection cnnMSSQL = (SqlConnection) null;
-          SqlCommand sqlCommand = (SqlCommand) null;
-          SqlDataReader sqlDataReader = (SqlDataReader) null;
-          DataTable sqlSchemaTable = (DataTable) null;
+          string connectionString2 = null;
+          SqlConnection cnnMSSQL = null;
+          SqlCommand sqlCommand = null;
+          SqlDataReader sqlDataReader = null;
+          DataTable sqlSchemaTable = null;
           try
           {
             connectionString2 = this._dbConn.getConnectString();
@@ -591,37 +591,37 @@ namespace ValvoTra
           }
           finally
           {
-            connectionString2 = (string) null;
+            connectionString2 = null;
             if (cnnMSSQL != null)
             {
               if (cnnMSSQL.State == ConnectionState.Open)
                 cnnMSSQL.Close();
               cnnMSSQL.Dispose();
-              cnnMSSQL = (SqlConnection) null;
+              cnnMSSQL = null;
             }
             if (sqlCommand != null)
             {
               sqlCommand.Dispose();
-              sqlCommand = (SqlCommand) null;
+              sqlCommand = null;
             }
             if (sqlDataReader != null)
             {
               if (!sqlDataReader.IsClosed)
                 sqlDataReader.Close();
-              sqlDataReader = (SqlDataReader) null;
+              sqlDataReader = null;
             }
             if (sqlSchemaTable != null)
             {
               sqlSchemaTable.Dispose();
-              sqlSchemaTable = (DataTable) null;
+              sqlSchemaTable = null;
             }
           }
         case DBMS.MySQL:
-          string connectionString3 = (string) null;
-          MySqlConnection mySqlConnection = (MySqlConnection) null;
-          MySqlCommand mySqlCommand = (MySqlCommand) null;
-          MySqlDataReader mySqlDataReader = (MySqlDataReader) null;
-          DataTable mySqlSchemaTable = (DataTable) null;
+          string connectionString3 = null;
+          MySqlConnection mySqlConnection = null;
+          MySqlCommand mySqlCommand = null;
+          MySqlDataReader mySqlDataReader = null;
+          DataTable mySqlSchemaTable = null;
           try
           {
             connectionString3 = this._dbConn.getConnectString();
@@ -663,29 +663,29 @@ namespace ValvoTra
           }
           finally
           {
-            connectionString3 = (string) null;
+            connectionString3 = null;
             if (mySqlConnection != null)
             {
               if (mySqlConnection.State == ConnectionState.Open)
                 mySqlConnection.Close();
               mySqlConnection.Dispose();
-              mySqlConnection = (MySqlConnection) null;
+              mySqlConnection = null;
             }
             if (mySqlCommand != null)
             {
               mySqlCommand.Dispose();
-              mySqlCommand = (MySqlCommand) null;
+              mySqlCommand = null;
             }
             if (mySqlDataReader != null)
             {
               if (!mySqlDataReader.IsClosed)
                 mySqlDataReader.Close();
-              mySqlDataReader = (MySqlDataReader) null;
+              mySqlDataReader = null;
             }
             if (mySqlSchemaTable != null)
             {
               mySqlSchemaTable.Dispose();
-              mySqlSchemaTable = (DataTable) null;
+              mySqlSchemaTable = null;
             }
           }
       }
@@ -708,10 +708,10 @@ namespace ValvoTra
 
     private void AnalyzeSQLString(string sqlString)
     {
-      string selectList = (string) null;
-      string[] columnNames = (string[]) null;
-      string columnName = (string) null;
-      char[] quoteChars = (char[]) null;
+      string selectList = null;
+      string[] columnNames = null;
+      string columnName = null;
+      char[] quoteChars = null;
       try
       {
         if (sqlString != null && VB.CompilerServices.Operators.CompareString(sqlString, string.Empty, false) != 0)
@@ -813,10 +813,10 @@ namespace ValvoTra
       }
       finally
       {
-        selectList = (string) null;
-        columnNames = (string[]) null;
-        columnName = (string) null;
-        quoteChars = (char[]) null;
+        selectList = null;
+        columnNames = null;
+        columnName = null;
+        quoteChars = null;
       }
     }
   }
