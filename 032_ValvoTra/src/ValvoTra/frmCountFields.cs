@@ -197,161 +197,161 @@ namespace ValvoTra
         {
             if (f is Feld_FormFarbSchalter)
             {
-                FormFarbSchalter = (int)(FormFarbSchalter + 1);
+                FormFarbSchalter = FormFarbSchalter + 1;
             }
             else if (f is Feld_Schalter)
             {
-                Schalter = (int)(Schalter + 1);
+                Schalter = Schalter + 1;
             }
             else if (f is Feld_Dezimal)
             {
-                Dezimal = (int)(Dezimal + 1);
+                Dezimal = Dezimal + 1;
             }
             else if (f is Feld_AnalogBalken)
             {
-                Analog_Balken = (int)(Analog_Balken + 1);
+                Analog_Balken = Analog_Balken + 1;
             }
             else if (f is Feld_MeldeText)
             {
-                MeldeText = (int)(MeldeText + 1);
+                MeldeText = MeldeText + 1;
             }
             else if (f is Feld_Menü)
             {
-                Menü = (int)(Menü + 1);
+                Menü = Menü + 1;
             }
             else if (f is Feld_Aufruf)
             {
-                Aufruf = (int)(Aufruf + 1);
+                Aufruf = Aufruf + 1;
             }
             else if (f is Feld_ApplikationEnde)
             {
-                Applikation_Ende = (int)(Applikation_Ende + 1);
+                Applikation_Ende = Applikation_Ende + 1;
             }
             else if (f is Feld_TextReport)
             {
-                TextReport = (int)(TextReport + 1);
+                TextReport = TextReport + 1;
             }
             else if (f is Feld_RezeptSpeichern)
             {
-                Rezept_Speichern = (int)(Rezept_Speichern + 1);
+                Rezept_Speichern = Rezept_Speichern + 1;
             }
             else if (f is Feld_RezeptLaden)
             {
-                Rezept_Laden = (int)(Rezept_Laden + 1);
+                Rezept_Laden = Rezept_Laden + 1;
             }
             else if (f is Feld_RezeptLöschen)
             {
-                Rezept_Löschen = (int)(Rezept_Löschen + 1);
+                Rezept_Löschen = Rezept_Löschen + 1;
             }
             else if (f is Feld_Zeit)
             {
-                Zeit = (int)(Zeit + 1);
+                Zeit = Zeit + 1;
             }
             else if (f is Feld_Datum)
             {
-                Datum = (int)(Datum + 1);
+                Datum = Datum + 1;
             }
             else if (f is Feld_ASCII)
             {
-                Ascii = (int)(Ascii + 1);
+                Ascii = Ascii + 1;
             }
             else if (f is Feld_LinienAnimation)
             {
-                Linien_Animation = (int)(Linien_Animation + 1);
+                Linien_Animation = Linien_Animation + 1;
             }
             else if (f is Feld_Taster)
             {
-                Taster = (int)(Taster + 1);
+                Taster = Taster + 1;
             }
             else if (f is Feld_ProFormat)
             {
-                ProFormat = (int)(ProFormat + 1);
+                ProFormat = ProFormat + 1;
             }
             else if (f is Feld_LinienDiagramm)
             {
-                Linien_Diagramm = (int)(Linien_Diagramm + 1);
+                Linien_Diagramm = Linien_Diagramm + 1;
             }
             else if (f is Feld_SymbolAnimation)
             {
-                Symbol_animation = (int)(Symbol_animation + 1);
+                Symbol_animation = Symbol_animation + 1;
             }
             else if (f is Feld_BildFormat)
             {
-                BildFormat = (int)(BildFormat + 1);
+                BildFormat = BildFormat + 1;
             }
             else if (f is Feld_Tastentransfer)
             {
-                Tastentransfer = (int)(Tastentransfer + 1);
+                Tastentransfer = Tastentransfer + 1;
             }
             else if (f is Feld_DBReport)
             {
-                DBReport = (int)(DBReport + 1);
+                DBReport = DBReport + 1;
             }
             else if (f is Feld_Protokollblock)
             {
-                ProtokollBlock = (int)(ProtokollBlock + 1);
+                ProtokollBlock = ProtokollBlock + 1;
             }
             else if (f is Feld_KreisZeiger)
             {
-                KreisZeiger = (int)(KreisZeiger + 1);
+                KreisZeiger = KreisZeiger + 1;
             }
             else if (f is Feld_Tabelle)
             {
-                Tabelle = (int)(Tabelle + 1);
+                Tabelle = Tabelle + 1;
             }
             else if (f is Feld_Bezeichnung)
             {
-                Bezeichnung = (int)(Bezeichnung + 1);
+                Bezeichnung = Bezeichnung + 1;
             }
             else if (f is Feld_MenüSchalter)
             {
-                MenüSchalter = (int)(MenüSchalter + 1);
+                MenüSchalter = MenüSchalter + 1;
             }
             else if (f is Feld_Media)
             {
-                MediaFeld = (int)(MediaFeld + 1);
+                MediaFeld = MediaFeld + 1;
             }
             else if (f is Feld_BitSchalter)
             {
-                BitSchalter = (int)(BitSchalter + 1);
+                BitSchalter = BitSchalter + 1;
             }
             else if (f is Feld_MeldeStatistik)
             {
-                MeldeStatistik = (int)(MeldeStatistik + 1);
+                MeldeStatistik = MeldeStatistik + 1;
             }
             else if (f is DBReportPro)
             {
-                Linienschreiber = (int)(Linienschreiber + 1);
+                Linienschreiber = Linienschreiber + 1;
             }
             else if (f is Skala)
             {
-                Skala = (int)(Skala + 1);
+                Skala = Skala + 1;
             }
             else if (f is DBDataProvider)
             {
-                DBSteuerung = (int)(DBSteuerung + 1);
+                DBSteuerung = DBSteuerung + 1;
             }
             else if (f is Systemfeld)
             {
-                Systemfeld = (int)(Systemfeld + 1);
+                Systemfeld = Systemfeld + 1;
             }
             else if (f is LogView)
             {
-                ReportFeld = (int)(ReportFeld + 1);
+                ReportFeld = ReportFeld + 1;
             }
             else if (f is Makro)
             {
-                Makro = (int)(Makro + 1);
+                Makro = Makro + 1;
             }
             else if (f is Container)
             {
-                fContainer = (int)(fContainer + 1);
+                fContainer = fContainer + 1;
             }
 
             // The total is recomputed from all counters on every call rather than incremented. It
             // therefore always equals the sum of the per-kind counts, and unmatched fields are
             // left out.
-            fields_total = (int)(FormFarbSchalter + Schalter + Dezimal + Analog_Balken + MeldeText + Menü + Aufruf + Applikation_Ende + TextReport + Rezept_Speichern + Rezept_Laden + Rezept_Löschen + Zeit + Datum + Ascii + Linien_Animation + Taster + ProFormat + Linien_Diagramm + Symbol_animation + BildFormat + Tastentransfer + DBReport + ProtokollBlock + KreisZeiger + Tabelle + Bezeichnung + MenüSchalter + MediaFeld + BitSchalter + MeldeStatistik + Linienschreiber + Skala + DBSteuerung + Systemfeld + ReportFeld + Makro + fContainer);
+            fields_total = FormFarbSchalter + Schalter + Dezimal + Analog_Balken + MeldeText + Menü + Aufruf + Applikation_Ende + TextReport + Rezept_Speichern + Rezept_Laden + Rezept_Löschen + Zeit + Datum + Ascii + Linien_Animation + Taster + ProFormat + Linien_Diagramm + Symbol_animation + BildFormat + Tastentransfer + DBReport + ProtokollBlock + KreisZeiger + Tabelle + Bezeichnung + MenüSchalter + MediaFeld + BitSchalter + MeldeStatistik + Linienschreiber + Skala + DBSteuerung + Systemfeld + ReportFeld + Makro + fContainer;
         }
 
         /// <summary>
