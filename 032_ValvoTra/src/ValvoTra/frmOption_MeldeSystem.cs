@@ -519,41 +519,41 @@ namespace ValvoTra
             // Colours are stored as numbers and turned into colours by Int2Color. The button's
             // BackColor is itself the colour being edited, so btnColor_Click reads it and writes
             // it back.
-            btnVg1.BackColor = GlobalFile.Int2Color((int)GlobalFile.glbProject.MeldeVGFarbe[0]);
-            btnVg2.BackColor = GlobalFile.Int2Color((int)GlobalFile.glbProject.MeldeVGFarbe[1]);
-            btnVg3.BackColor = GlobalFile.Int2Color((int)GlobalFile.glbProject.MeldeVGFarbe[2]);
-            btnVg4.BackColor = GlobalFile.Int2Color((int)GlobalFile.glbProject.MeldeVGFarbe[3]);
-            btnHg1.BackColor = GlobalFile.Int2Color((int)GlobalFile.glbProject.MeldeHGFarbe[0]);
-            btnHg2.BackColor = GlobalFile.Int2Color((int)GlobalFile.glbProject.MeldeHGFarbe[1]);
-            btnHg3.BackColor = GlobalFile.Int2Color((int)GlobalFile.glbProject.MeldeHGFarbe[2]);
-            btnHg4.BackColor = GlobalFile.Int2Color((int)GlobalFile.glbProject.MeldeHGFarbe[3]);
+            btnVg1.BackColor = GlobalFile.Int2Color(GlobalFile.glbProject.MeldeVGFarbe[0]);
+            btnVg2.BackColor = GlobalFile.Int2Color(GlobalFile.glbProject.MeldeVGFarbe[1]);
+            btnVg3.BackColor = GlobalFile.Int2Color(GlobalFile.glbProject.MeldeVGFarbe[2]);
+            btnVg4.BackColor = GlobalFile.Int2Color(GlobalFile.glbProject.MeldeVGFarbe[3]);
+            btnHg1.BackColor = GlobalFile.Int2Color(GlobalFile.glbProject.MeldeHGFarbe[0]);
+            btnHg2.BackColor = GlobalFile.Int2Color(GlobalFile.glbProject.MeldeHGFarbe[1]);
+            btnHg3.BackColor = GlobalFile.Int2Color(GlobalFile.glbProject.MeldeHGFarbe[2]);
+            btnHg4.BackColor = GlobalFile.Int2Color(GlobalFile.glbProject.MeldeHGFarbe[3]);
 
-            btnVg5.BackColor = GlobalFile.Int2Color((int)GlobalFile.glbProject.MeldeVGFarbe[4]);
-            btnVg6.BackColor = GlobalFile.Int2Color((int)GlobalFile.glbProject.MeldeVGFarbe[5]);
-            btnVg7.BackColor = GlobalFile.Int2Color((int)GlobalFile.glbProject.MeldeVGFarbe[6]);
-            btnVg8.BackColor = GlobalFile.Int2Color((int)GlobalFile.glbProject.MeldeVGFarbe[7]);
-            btnHg5.BackColor = GlobalFile.Int2Color((int)GlobalFile.glbProject.MeldeHGFarbe[4]);
-            btnHg6.BackColor = GlobalFile.Int2Color((int)GlobalFile.glbProject.MeldeHGFarbe[5]);
-            btnHg7.BackColor = GlobalFile.Int2Color((int)GlobalFile.glbProject.MeldeHGFarbe[6]);
-            btnHg8.BackColor = GlobalFile.Int2Color((int)GlobalFile.glbProject.MeldeHGFarbe[7]);
+            btnVg5.BackColor = GlobalFile.Int2Color(GlobalFile.glbProject.MeldeVGFarbe[4]);
+            btnVg6.BackColor = GlobalFile.Int2Color(GlobalFile.glbProject.MeldeVGFarbe[5]);
+            btnVg7.BackColor = GlobalFile.Int2Color(GlobalFile.glbProject.MeldeVGFarbe[6]);
+            btnVg8.BackColor = GlobalFile.Int2Color(GlobalFile.glbProject.MeldeVGFarbe[7]);
+            btnHg5.BackColor = GlobalFile.Int2Color(GlobalFile.glbProject.MeldeHGFarbe[4]);
+            btnHg6.BackColor = GlobalFile.Int2Color(GlobalFile.glbProject.MeldeHGFarbe[5]);
+            btnHg7.BackColor = GlobalFile.Int2Color(GlobalFile.glbProject.MeldeHGFarbe[6]);
+            btnHg8.BackColor = GlobalFile.Int2Color(GlobalFile.glbProject.MeldeHGFarbe[7]);
 
-            btnVg9.BackColor = GlobalFile.Int2Color((int)GlobalFile.glbProject.MeldeVGFarbe[8]);
-            btnVg10.BackColor = GlobalFile.Int2Color((int)GlobalFile.glbProject.MeldeVGFarbe[9]);
-            btnVg11.BackColor = GlobalFile.Int2Color((int)GlobalFile.glbProject.MeldeVGFarbe[10]);
-            btnVg12.BackColor = GlobalFile.Int2Color((int)GlobalFile.glbProject.MeldeVGFarbe[11]);
-            btnHg9.BackColor = GlobalFile.Int2Color((int)GlobalFile.glbProject.MeldeHGFarbe[8]);
-            btnHg10.BackColor = GlobalFile.Int2Color((int)GlobalFile.glbProject.MeldeHGFarbe[9]);
-            btnHg11.BackColor = GlobalFile.Int2Color((int)GlobalFile.glbProject.MeldeHGFarbe[10]);
-            btnHg12.BackColor = GlobalFile.Int2Color((int)GlobalFile.glbProject.MeldeHGFarbe[11]);
+            btnVg9.BackColor = GlobalFile.Int2Color(GlobalFile.glbProject.MeldeVGFarbe[8]);
+            btnVg10.BackColor = GlobalFile.Int2Color(GlobalFile.glbProject.MeldeVGFarbe[9]);
+            btnVg11.BackColor = GlobalFile.Int2Color(GlobalFile.glbProject.MeldeVGFarbe[10]);
+            btnVg12.BackColor = GlobalFile.Int2Color(GlobalFile.glbProject.MeldeVGFarbe[11]);
+            btnHg9.BackColor = GlobalFile.Int2Color(GlobalFile.glbProject.MeldeHGFarbe[8]);
+            btnHg10.BackColor = GlobalFile.Int2Color(GlobalFile.glbProject.MeldeHGFarbe[9]);
+            btnHg11.BackColor = GlobalFile.Int2Color(GlobalFile.glbProject.MeldeHGFarbe[10]);
+            btnHg12.BackColor = GlobalFile.Int2Color(GlobalFile.glbProject.MeldeHGFarbe[11]);
 
-            btnVg13.BackColor = GlobalFile.Int2Color((int)GlobalFile.glbProject.MeldeVGFarbe[12]);
-            btnVg14.BackColor = GlobalFile.Int2Color((int)GlobalFile.glbProject.MeldeVGFarbe[13]);
-            btnVg15.BackColor = GlobalFile.Int2Color((int)GlobalFile.glbProject.MeldeVGFarbe[14]);
-            btnVg16.BackColor = GlobalFile.Int2Color((int)GlobalFile.glbProject.MeldeVGFarbe[15]);
-            btnHg13.BackColor = GlobalFile.Int2Color((int)GlobalFile.glbProject.MeldeHGFarbe[12]);
-            btnHg14.BackColor = GlobalFile.Int2Color((int)GlobalFile.glbProject.MeldeHGFarbe[13]);
-            btnHg15.BackColor = GlobalFile.Int2Color((int)GlobalFile.glbProject.MeldeHGFarbe[14]);
-            btnHg16.BackColor = GlobalFile.Int2Color((int)GlobalFile.glbProject.MeldeHGFarbe[15]);
+            btnVg13.BackColor = GlobalFile.Int2Color(GlobalFile.glbProject.MeldeVGFarbe[12]);
+            btnVg14.BackColor = GlobalFile.Int2Color(GlobalFile.glbProject.MeldeVGFarbe[13]);
+            btnVg15.BackColor = GlobalFile.Int2Color(GlobalFile.glbProject.MeldeVGFarbe[14]);
+            btnVg16.BackColor = GlobalFile.Int2Color(GlobalFile.glbProject.MeldeVGFarbe[15]);
+            btnHg13.BackColor = GlobalFile.Int2Color(GlobalFile.glbProject.MeldeHGFarbe[12]);
+            btnHg14.BackColor = GlobalFile.Int2Color(GlobalFile.glbProject.MeldeHGFarbe[13]);
+            btnHg15.BackColor = GlobalFile.Int2Color(GlobalFile.glbProject.MeldeHGFarbe[14]);
+            btnHg16.BackColor = GlobalFile.Int2Color(GlobalFile.glbProject.MeldeHGFarbe[15]);
         }
         #endregion
     }
