@@ -843,27 +843,27 @@ namespace ValvoTra
                 {
                     switch (e.KeyChar)
                     {
-                        case (char)('\b'):
-                        case (char)('-'):
-                        case (char)('.'):
-                        case (char)('0'):
-                        case (char)('1'):
-                        case (char)('2'):
-                        case (char)('3'):
-                        case (char)('4'):
-                        case (char)('5'):
-                        case (char)('6'):
-                        case (char)('7'):
-                        case (char)('8'):
-                        case (char)('9'):
-                        case (char)('A'):
-                        case (char)('B'):
-                        case (char)('C'):
-                        case (char)('D'):
-                        case (char)('E'):
-                        case (char)('F'):
-                        case (char)('`'):
-                        case (char)('a'):
+                        case '\b':
+                        case '-':
+                        case '.':
+                        case '0':
+                        case '1':
+                        case '2':
+                        case '3':
+                        case '4':
+                        case '5':
+                        case '6':
+                        case '7':
+                        case '8':
+                        case '9':
+                        case 'A':
+                        case 'B':
+                        case 'C':
+                        case 'D':
+                        case 'E':
+                        case 'F':
+                        case '`':
+                        case 'a':
                             {
                                 e.Handled = false;
                                 break;
