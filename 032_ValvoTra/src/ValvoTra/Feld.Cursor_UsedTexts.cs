@@ -280,7 +280,7 @@ namespace ValvoTra
                                 // every one is checked.
                                 for (int i = 0; i <= 7; i++)
                                 {
-                                    int TNr = (int)v.get_TextNr(i);
+                                    int TNr = v.get_TextNr(i);
                                     // A text number of 0 or below marks an unused slot and is
                                     // skipped. The Contains check keeps duplicates out. For
                                     // example, slots {4, 0, 4, 9, 0, 0, 0, 0} add 4 and 9.
@@ -302,7 +302,7 @@ namespace ValvoTra
                                 // switch field.
                                 for (int i = 0; i <= 7; i++)
                                 {
-                                    int TNr = (int)v.get_TextNr(i);
+                                    int TNr = v.get_TextNr(i);
                                     if (TNr > 0 && !RS.Contains(TNr))
                                     {
                                         RS.Add(TNr);
@@ -329,7 +329,7 @@ namespace ValvoTra
                                 // A menu field has only two text slots, indices 0 and 1.
                                 for (int i = 0; i <= 1; i++)
                                 {
-                                    int TNr = (int)v.get_TextNr(i);
+                                    int TNr = v.get_TextNr(i);
                                     if (TNr > 0 && !RS.Contains(TNr))
                                     {
                                         RS.Add(TNr);
@@ -348,7 +348,7 @@ namespace ValvoTra
                                 // 1, under the same AnzeigeAls rule.
                                 for (int i = 0; i <= 1; i++)
                                 {
-                                    int TNr = (int)v.get_TextNr(i);
+                                    int TNr = v.get_TextNr(i);
                                     if (TNr > 0 && !RS.Contains(TNr))
                                     {
                                         RS.Add(TNr);
@@ -365,7 +365,7 @@ namespace ValvoTra
                             {
                                 for (int i = 0; i <= 1; i++)
                                 {
-                                    int TNr = (int)v.get_TextNr(i);
+                                    int TNr = v.get_TextNr(i);
                                     if (TNr > 0 && !RS.Contains(TNr))
                                     {
                                         RS.Add(TNr);
@@ -382,7 +382,7 @@ namespace ValvoTra
                             {
                                 for (int i = 0; i <= 1; i++)
                                 {
-                                    int TNr = (int)v.get_TextNr(i);
+                                    int TNr = v.get_TextNr(i);
                                     if (TNr > 0 && !RS.Contains(TNr))
                                     {
                                         RS.Add(TNr);
@@ -399,7 +399,7 @@ namespace ValvoTra
                             {
                                 for (int i = 0; i <= 1; i++)
                                 {
-                                    int TNr = (int)v.get_TextNr(i);
+                                    int TNr = v.get_TextNr(i);
                                     if (TNr > 0 && !RS.Contains(TNr))
                                     {
                                         RS.Add(TNr);
@@ -416,7 +416,7 @@ namespace ValvoTra
                             {
                                 for (int i = 0; i <= 1; i++)
                                 {
-                                    int TNr = (int)v.get_TextNr(i);
+                                    int TNr = v.get_TextNr(i);
                                     if (TNr > 0 && !RS.Contains(TNr))
                                     {
                                         RS.Add(TNr);
@@ -433,7 +433,7 @@ namespace ValvoTra
                             {
                                 for (int i = 0; i <= 1; i++)
                                 {
-                                    int TNr = (int)v.get_TextNr(i);
+                                    int TNr = v.get_TextNr(i);
                                     if (TNr > 0 && !RS.Contains(TNr))
                                     {
                                         RS.Add(TNr);
@@ -452,7 +452,7 @@ namespace ValvoTra
                                 // types.
                                 for (int i = 0; i <= 7; i++)
                                 {
-                                    int TNr = (int)v.get_TextNr(i);
+                                    int TNr = v.get_TextNr(i);
                                     if (TNr > 0 && !RS.Contains(TNr))
                                     {
                                         RS.Add(TNr);
@@ -469,7 +469,7 @@ namespace ValvoTra
                             {
                                 for (int i = 0; i <= 1; i++)
                                 {
-                                    int TNr = (int)v.get_TextNr(i);
+                                    int TNr = v.get_TextNr(i);
                                     if (TNr > 0 && !RS.Contains(TNr))
                                     {
                                         RS.Add(TNr);
@@ -486,7 +486,7 @@ namespace ValvoTra
                             {
                                 for (int i = 0; i <= 1; i++)
                                 {
-                                    int TNr = (int)v.get_TextNr(i);
+                                    int TNr = v.get_TextNr(i);
                                     if (TNr > 0 && !RS.Contains(TNr))
                                     {
                                         RS.Add(TNr);
@@ -503,7 +503,7 @@ namespace ValvoTra
                             {
                                 for (int i = 0; i <= 1; i++)
                                 {
-                                    int TNr = (int)v.get_TextNr(i);
+                                    int TNr = v.get_TextNr(i);
                                     if (TNr > 0 && !RS.Contains(TNr))
                                     {
                                         RS.Add(TNr);
@@ -523,7 +523,7 @@ namespace ValvoTra
                             {
                                 // The cast to int is applied only when adding; the checks above
                                 // use the property as it stands.
-                                RS.Add((int)v.TextNr);
+                                RS.Add(v.TextNr);
                             }
                             break;
                         }
@@ -536,7 +536,7 @@ namespace ValvoTra
                                 // A menu switch checks eight slots, 0 through 7.
                                 for (int i = 0; i <= 7; i++)
                                 {
-                                    int TNr = (int)v.get_TextNr(i);
+                                    int TNr = v.get_TextNr(i);
                                     if (TNr > 0 && !RS.Contains(TNr))
                                     {
                                         RS.Add(TNr);
@@ -552,7 +552,7 @@ namespace ValvoTra
                             // A scale field also has a single TextNr with no AnzeigeAls check.
                             if (v.TextNr > 0 && !RS.Contains(v.TextNr))
                             {
-                                RS.Add((int)v.TextNr);
+                                RS.Add(v.TextNr);
                             }
                             break;
                         }
@@ -564,7 +564,7 @@ namespace ValvoTra
                             {
                                 for (int i = 0; i <= 1; i++)
                                 {
-                                    int TNr = (int)v.get_TextNr(i);
+                                    int TNr = v.get_TextNr(i);
                                     if (TNr > 0 && !RS.Contains(TNr))
                                     {
                                         RS.Add(TNr);
@@ -582,7 +582,7 @@ namespace ValvoTra
                                 // A system field checks three slots, 0 through 2.
                                 for (int i = 0; i <= 2; i++)
                                 {
-                                    int TNr = (int)v.get_TextNr(i);
+                                    int TNr = v.get_TextNr(i);
                                     if (TNr > 0 && !RS.Contains(TNr))
                                     {
                                         RS.Add(TNr);
