@@ -163,11 +163,11 @@ namespace ValvoTra
 			}
 			set
 			{
-				if (((PVADR)value).isValid(new PVRestrictions(this, AdressTyp.Nebenadresse)))
+				if (value.isValid(new PVRestrictions(this, AdressTyp.Nebenadresse)))
 				{
 					if (this.pr_MinWertAdresse != null)
 					{
-						((PVADR)value).ArrayIndex = this.pr_MinWertAdresse.ArrayIndex;
+						value.ArrayIndex = this.pr_MinWertAdresse.ArrayIndex;
 					}
 					this.pr_MinWertAdresse = value;
 					GlobalFile.SetChangeFlag(true);
@@ -245,11 +245,11 @@ namespace ValvoTra
 			}
 			set
 			{
-				if (((PVADR)value).isValid(new PVRestrictions(this, AdressTyp.Nebenadresse)))
+				if (value.isValid(new PVRestrictions(this, AdressTyp.Nebenadresse)))
 				{
 					if (this.pr_MaxWertAdresse != null)
 					{
-						((PVADR)value).ArrayIndex = this.pr_MaxWertAdresse.ArrayIndex;
+						value.ArrayIndex = this.pr_MaxWertAdresse.ArrayIndex;
 					}
 					this.pr_MaxWertAdresse = value;
 					GlobalFile.SetChangeFlag(true);
@@ -623,11 +623,11 @@ namespace ValvoTra
 			// The info text number is rebuilt from a high byte in parameter 5 and a low byte in
 			// parameter 4. Example: 1 and 44 give 300.
 			base.InfoText = 256 * f.get_TextPara(5) + f.get_TextPara(4);
-			this.Position = new Rectangle((int)f.Position1, f.Position2, f.Position3, f.Position4);
+			this.Position = new Rectangle(f.Position1, f.Position2, f.Position3, f.Position4);
 			base.isMarkiert = false;
 			base.BildNr = f.BildNr;
 			// Layers outside 0..15 are reset to 0.
-			if (f.Layer >= 0 && (int)f.Layer <= 15)
+			if (f.Layer >= 0 && f.Layer <= 15)
 			{
 				this.Layer = f.Layer;
 			}
@@ -649,9 +649,9 @@ namespace ValvoTra
 			this.AnzeigeAls = (int)((int)f.get_TextPara(0) & 128u);
 			this.MinWertAdresse = new PVADR((int)f.MinAdr1, (int)f.MinAdr2, (int)f.MinAdr3, f.MinAdr4, 0);
 			this.MaxWertAdresse = new PVADR((int)f.MaxAdr1, (int)f.MaxAdr2, (int)f.MaxAdr3, f.MaxAdr4, 0);
-			this.Adresse.ArrayIndex = (int)f.ArrayItem;
-			this.MinWertAdresse.ArrayIndex = (int)f.MinAdr_ArrayIndex;
-			this.MaxWertAdresse.ArrayIndex = (int)f.MaxAdr_ArrayIndex;
+			this.Adresse.ArrayIndex = f.ArrayItem;
+			this.MinWertAdresse.ArrayIndex = f.MinAdr_ArrayIndex;
+			this.MaxWertAdresse.ArrayIndex = f.MaxAdr_ArrayIndex;
 			this.Eingabefeld = (f.EinFeld != 0);
 			this.Passwort = (int)f.PassWort;
 			this.Mode3D = (f.D3Darst != 0);
@@ -690,7 +690,7 @@ namespace ValvoTra
 				int endIndex = this.pr_TextNR.Length - 1;
 				for (int i = 0; i <= endIndex; i++)
 				{
-					this.set_TextNr(i, (int)f.get_TextVote(i));
+					this.set_TextNr(i, f.get_TextVote(i));
 				}
 			}
 			else
@@ -698,7 +698,7 @@ namespace ValvoTra
 				int endIndex = this.pr_SymbolNR.Length - 1;
 				for (int i = 0; i <= endIndex; i++)
 				{
-					this[i] = (int)f.get_TextVote(i);
+					this[i] = f.get_TextVote(i);
 				}
 			}
 			int endIndex2 = this.pr_SymbolNR.Length - 1;
@@ -718,7 +718,7 @@ namespace ValvoTra
 			this.BildOffsetVerwenden = (short)f.Bild_Offset_verwenden;
 			// Set through the property so SetArrayGrenzen can apply the array bounds. This runs
 			// after Adresse has been assigned.
-			this.Hauptadresse_ArrayIndex = (int)f.Offset_Array;
+			this.Hauptadresse_ArrayIndex = f.Offset_Array;
 			this.pr_Autosize = f.Auto_Size;
 		}
 		protected override void OnPaint(PaintEventArgs pe)
