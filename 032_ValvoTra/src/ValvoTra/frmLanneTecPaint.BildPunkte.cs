@@ -558,11 +558,11 @@ namespace ValvoTra
                     // Width 1 sets one pixel through a SetPixel looked up at run time, so the
                     // image must be a Bitmap. The coordinates are not bounds-checked, and the call
                     // throws outside the image.
-                    _pic.MyPicture.Image.GetType().GetMethod("SetPixel").Invoke(_pic.MyPicture.Image, new object[] { (int)(x / _zoomfactor), (int)(y / _zoomfactor), c });
+                    _pic.MyPicture.Image.GetType().GetMethod("SetPixel").Invoke(_pic.MyPicture.Image, new object[] { x / _zoomfactor, y / _zoomfactor, c });
                 }
                 else
                 {
-                    _pic.MyPicture.Image.GetType().GetMethod("SetPixel").Invoke(_pic.MyPicture.Image, new object[] { (int)x, (int)y, c });
+                    _pic.MyPicture.Image.GetType().GetMethod("SetPixel").Invoke(_pic.MyPicture.Image, new object[] { x, y, c });
                     _pic.MyPicture.Invalidate(new Rectangle(x - 2, y - 2, 4, 4), false);
                 }
             }
@@ -605,11 +605,11 @@ namespace ValvoTra
                             {
                                 _zoomedImg.Invalidate(new Rectangle(x - _zoomfactor / 2, y - _zoomfactor / 2, _zoomfactor, _zoomfactor), false);
                             }
-                            _pic.MyPicture.Image.GetType().GetMethod("SetPixel").Invoke(_pic.MyPicture.Image, new object[] { (int)(x / _zoomfactor), (int)(y / _zoomfactor), lblSecondaryColor.BackColor });
+                            _pic.MyPicture.Image.GetType().GetMethod("SetPixel").Invoke(_pic.MyPicture.Image, new object[] { x / _zoomfactor, y / _zoomfactor, lblSecondaryColor.BackColor });
                         }
                         else
                         {
-                            _pic.MyPicture.Image.GetType().GetMethod("SetPixel").Invoke(_pic.MyPicture.Image, new object[] { (int)x, (int)y, lblSecondaryColor.BackColor });
+                            _pic.MyPicture.Image.GetType().GetMethod("SetPixel").Invoke(_pic.MyPicture.Image, new object[] { x, y, lblSecondaryColor.BackColor });
                             _pic.MyPicture.Invalidate(new Rectangle(x - 2, y - 2, 4, 4), false);
                         }
                     }

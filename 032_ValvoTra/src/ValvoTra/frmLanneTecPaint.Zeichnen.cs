@@ -735,7 +735,7 @@ namespace ValvoTra
                     ExtFloodFill(MemDC2, Pt.X, Pt.Y, GetPixel(MemDC2, Pt.X, Pt.Y), 1);
 
                     // Copy MemDC2 DIBSection instance to the Original Bitmap mbmp
-                    mbmp = (Bitmap)Image.FromHbitmap(DibSec);
+                    mbmp = Image.FromHbitmap(DibSec);
 
                     // Clean Up
                     SelectObject(MemDC2, Ptr3);
