@@ -80,15 +80,15 @@ namespace ValvoTra
 							pr_Autosize = false;
 						}
 						//Offsets an Adresse übertragen
-						((PVADR)pr_statusAdresse).BildOffset_Verwenden = BildOffsetVerwenden.HighByte();
-						((PVADR)pr_statusAdresse).ArrayIndexOffset_Verwenden = BildOffsetVerwenden.LowByte();
+						pr_statusAdresse.BildOffset_Verwenden = BildOffsetVerwenden.HighByte();
+						pr_statusAdresse.ArrayIndexOffset_Verwenden = BildOffsetVerwenden.LowByte();
 
 						// Base of the array-index section: the status address index sits at bytes
 						// 20 to 23, and the per-kind address indexes follow in 4-byte groups from
 						// byte 24, up to byte 39 at most.
 						int dummyint = 20;
 						//ARRAY
-						((PVADR)pr_statusAdresse).ArrayIndex = GlobalFile.B2L(ba[offset + dummyint],ba[offset + dummyint + 1],ba[offset + dummyint + 2],ba[offset + dummyint + 3]);
+						pr_statusAdresse.ArrayIndex = GlobalFile.B2L(ba[offset + dummyint],ba[offset + dummyint + 1],ba[offset + dummyint + 2],ba[offset + dummyint + 3]);
 
 						//enthält das aktuelle Feld noch weitere Adressen?
 						if (this is Feld_Dezimal)

@@ -391,7 +391,7 @@ namespace ValvoTra {
             get {
                 short outp = 0;
                 try {
-                    for (int i = 0; i <= (int)(pr_Bild_Offset_verwenden.Length - 1); i++) {
+                    for (int i = 0; i <= pr_Bild_Offset_verwenden.Length - 1; i++) {
                         // Bit 15 would make 32768, which does not fit in a short. The checked cast
                         // then throws, the catch swallows it, and the getter returns 0 for the
                         // whole mask.
@@ -411,7 +411,7 @@ namespace ValvoTra {
             set {
 
                 try {
-                    for (int i = 0; i <= (int)(pr_Bild_Offset_verwenden.Length - 1); i++) {
+                    for (int i = 0; i <= pr_Bild_Offset_verwenden.Length - 1; i++) {
                         // A negative short has bit 15 set after widening to long, so flag 15
                         // becomes true.
                         if ((value & ((long)Math.Round(Math.Pow(2, i)))) != 0) {

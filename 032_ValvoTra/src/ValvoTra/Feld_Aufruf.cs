@@ -494,7 +494,7 @@ namespace ValvoTra
 
         public int get_TextNr(int index)
         {
-            return (int)(pr_TextNR[index]);
+            return pr_TextNR[index];
         }
         public void set_TextNr(int index, int value)
         {

@@ -114,7 +114,7 @@ namespace ValvoTra
             Mode3D = f.D3Darst != 0;
             // Bit 7 of TextPara(0) selects symbol display. The result is either 0 (text) or 128
             // (symbol), and all code elsewhere only tests for "> 0".
-            AnzeigeAls = (int)(f.get_TextPara(0) & 128);
+            AnzeigeAls = f.get_TextPara(0) & 128;
             Funktionstaste = f.HotKey.TrimEnd();
             AufrufParameter = f.Aufruf.TrimEnd();
 
@@ -170,8 +170,8 @@ namespace ValvoTra
             // last two digits of each part.
             for (i = 0; i <= unchecked(pr_SymbolNR.Length - 1); i++)
             {
-                int nr = (int)((long)(int)this[i] / 100);
-                int nr2 = (int)((long)(int)this[i] % 100);
+                int nr = (int)((long)this[i] / 100);
+                int nr2 = (int)((long)this[i] % 100);
                 set_SymbolName(i, GlobalFile.SymbolPath + Strings.Right("00" + nr.ToString(), 2) + @"\" +
                     Strings.Right("00" + nr2.ToString(), 2));
             }
@@ -809,8 +809,8 @@ namespace ValvoTra
                             // import.
                             pr_SymbolNR[i] = n[i];
                             pr_TextNR[i] = n.get_TextNr(i);
-                            int nr = (int)((long)(int)this[i] / 100);
-                            int nr2 = (int)((long)(int)this[i] % 100);
+                            int nr = (int)((long)this[i] / 100);
+                            int nr2 = (int)((long)this[i] % 100);
                             set_SymbolName(i, GlobalFile.SymbolPath + Strings.Right("00" + nr.ToString(), 2) +
                                 @"\" + Strings.Right("00" + nr2.ToString(), 2));
                         }

@@ -686,7 +686,7 @@ namespace ValvoTra
             this.BildOffsetVerwenden = (short)f.Bild_Offset_verwenden;
             // The array index from the legacy offset field goes through the range-checked setter
             // and is applied last, after the address and its index are in place.
-            this.Hauptadresse_ArrayIndex = (int)f.Offset_Array;
+            this.Hauptadresse_ArrayIndex = f.Offset_Array;
         }
 
         protected override void OnPaint(PaintEventArgs pe)

@@ -439,7 +439,7 @@ namespace ValvoTra
             Mode3D = f.D3Darst != 0;
             // Only bit 7 of text parameter 0 is kept, so AnzeigeAls is either 0 (text) or 128
             // (symbol); every check elsewhere tests "> 0", not a specific value.
-            AnzeigeAls = (int)(f.get_TextPara(0) & 128);
+            AnzeigeAls = f.get_TextPara(0) & 128;
             Funktionstaste = f.HotKey.TrimEnd();
             Winkel = f.Winkel;
             Ausrichtung = 1;
@@ -469,7 +469,7 @@ namespace ValvoTra
             // The legacy record supplies fonts for three languages only; further project languages
             // get a default 10 pt sans-serif font so pr_Sprache can be indexed by every language
             // number.
-            for (int i = 0, loopTo = (int)2; i <= loopTo; i++)
+            for (int i = 0, loopTo = 2; i <= loopTo; i++)
                 pr_Sprache.Add(f.getFont(i));
             if (GlobalFile.glbProject.LanguageCount > 3)
             {
@@ -660,7 +660,7 @@ namespace ValvoTra
                     pr_Farbwahl = new List<Color>();
                     // Copies exactly four colours (background, frame, text, bar); the source must
                     // hold at least four.
-                    for (int i = 0, loopTo1 = (int)3; i <= loopTo1; i++)
+                    for (int i = 0, loopTo1 = 3; i <= loopTo1; i++)
                         pr_Farbwahl.Add(source.Farbwahl[i]);
                     BackColor = Farbwahl[0];
                     // The source's fonts replace the field's font list.
@@ -673,9 +673,9 @@ namespace ValvoTra
                     {
                         for (int i = source.Sprache.Count, loopTo2 = GlobalFile.glbProject.LanguageCount - 1; i <= loopTo2; i++)
                         {
-                            if (GlobalFile.glbProject.RemoteZusatz[i] is not null && (string)GlobalFile.glbProject.RemoteZusatz[i] != string.Empty)
+                            if (GlobalFile.glbProject.RemoteZusatz[i] is not null && GlobalFile.glbProject.RemoteZusatz[i] != string.Empty)
                             {
-                                pr_Sprache.Add(GlobalFile.GetFontWithSupportedFontStyle((string)GlobalFile.glbProject.RemoteZusatz[i]));
+                                pr_Sprache.Add(GlobalFile.GetFontWithSupportedFontStyle(GlobalFile.glbProject.RemoteZusatz[i]));
                             }
                             else
                             {

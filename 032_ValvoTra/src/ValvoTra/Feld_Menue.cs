@@ -456,7 +456,7 @@ namespace ValvoTra
             Mode3D = f.D3Darst != 0;
             // Only bit 7 of text parameter 0 is kept, so AnzeigeAls is either 0 (text) or 128
             // (symbol); any value above 0 means symbol.
-            AnzeigeAls = unchecked((int)(f.get_TextPara(0) & 128));
+            AnzeigeAls = unchecked(f.get_TextPara(0) & 128);
             Bildaufruf = f.Aufruf.TrimEnd();
             // An empty screen call becomes "0", the first screen.
             if (Operators.CompareString(Bildaufruf, string.Empty, false) == 0)

@@ -392,7 +392,7 @@ namespace ValvoTra
 			this.Mode3D = f.D3Darst != 0;
 			// Only bit 0x80 of text parameter 0 is kept, so AnzeigeAls is either 0 (text) or 128
 			// (symbol).
-			this.AnzeigeAls = checked((int)((long)((uint)f.get_TextPara(0) & 0x80L)));
+			this.AnzeigeAls = checked((int)((uint)f.get_TextPara(0) & 0x80L));
 			this.Funktionstaste = f.HotKey.TrimEnd(new char[0]);
 			// The legacy address is zero-based and the segment is one-based. Through the range
 			// check, only Adresse1 0..15 is taken. Any other value leaves the segment at 0,

@@ -844,13 +844,13 @@ namespace ValvoTra
             BildOffsetVerwenden = (short)f.Bild_Offset_verwenden;
             // The array index is set through the property, which runs SetArrayGrenzen. The earlier
             // direct assignment of ArrayIndex is therefore replaced by the range-checked value.
-            Hauptadresse_ArrayIndex = (int)f.Offset_Array;
-            DarstellungAdresse_ArrayIndex = (int)f.MinGrenz_ArrayIndex;
+            Hauptadresse_ArrayIndex = f.Offset_Array;
+            DarstellungAdresse_ArrayIndex = f.MinGrenz_ArrayIndex;
 
 
 
 
-            pr_Autosize = (bool)f.Auto_Size;
+            pr_Autosize = f.Auto_Size;
         }
 
         /// <summary>

@@ -516,7 +516,7 @@ namespace ValvoTra
             : base()
         {
             pr_Feldnummer = f.FeldNum;
-            FeldName = ((string)f.FeldNam).TrimEnd();
+            FeldName = f.FeldNam.TrimEnd();
             // The info text number is stored little-endian in two text parameters: high byte in 5,
             // low in 4. For example 2*256 + 3 = 515.
             InfoText = 256 * f.get_TextPara(5) + f.get_TextPara(4);
@@ -561,7 +561,7 @@ namespace ValvoTra
             else
                 Mode3D = false;
 
-            Funktionstaste = ((string)f.HotKey).TrimEnd();
+            Funktionstaste = f.HotKey.TrimEnd();
 
             var tmpColor = Color.FromArgb((int)f[0]);
             // The stored colour is read back with R and B swapped into the CustomColor argument

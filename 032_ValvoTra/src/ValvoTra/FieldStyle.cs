@@ -307,7 +307,7 @@ namespace ValvoTra
 		/// </summary>
 		public static bool operator != (FieldStyle style1, FieldStyle style2)
 		{
-			return (bool)(style1 == style2 == false);
+			return style1 == style2 == false;
 		}
 
 		/// <summary>

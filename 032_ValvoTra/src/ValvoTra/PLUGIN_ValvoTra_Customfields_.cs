@@ -243,7 +243,7 @@ namespace ValvoTra
             // instead.
             this.pr_Adresse = new PVADR(0, 0, 0, 0, 0);
             this.Adresse = new PVADR((int)f.Adresse1, (int)f.Adresse2, (int)f.Adresse3, f.Adresse4, 0);
-            this.Adresse.ArrayIndex = (int)f.ArrayItem;
+            this.Adresse.ArrayIndex = f.ArrayItem;
             this.Mode3D = (f.D3Darst != 0);
 
             // Color.FromArgb(int) puts the low byte of the stored value into blue. Passing B, G, R
@@ -559,7 +559,7 @@ namespace ValvoTra
             str = pr_VariableZeichenkette;
 
             OuterHeight = this.Height;
-            MySize = (SizeF)pe.Graphics.MeasureString(str, MyFont);
+            MySize = pe.Graphics.MeasureString(str, MyFont);
             // The text is centred vertically and placed 2 pixels from the left. For example, a
             // height of 30 and a text height of 16 give Y = 7.
             Y = (int)Math.Round((OuterHeight - MySize.Height) / 2.0f);
@@ -882,7 +882,7 @@ namespace ValvoTra
             // overwrite the index with that of the previous address.
             this.pr_Adresse = new PVADR(0, 0, 0, 0, 0);
             this.Adresse = new PVADR((int)f.Adresse1, (int)f.Adresse2, (int)f.Adresse3, f.Adresse4, 0);
-            this.Adresse.ArrayIndex = (int)f.ArrayItem;
+            this.Adresse.ArrayIndex = f.ArrayItem;
 
             // The picture offset and size are read from text-vote slots 4 to 7 of the old record,
             // in the order X, Y, width, height.
@@ -910,11 +910,11 @@ namespace ValvoTra
             OuterHeight = this.Height;
             // The caption is centred in both directions. For example, a 100 x 40 field with text
             // measuring 60 x 16 gives X = 20 and Y = 12.
-            MySize = (SizeF)pe.Graphics.MeasureString(ToString(), MyFont);
+            MySize = pe.Graphics.MeasureString(ToString(), MyFont);
             Y = (int)Math.Round((OuterHeight - MySize.Height) / 2.0f);
 
             OuterWidth = this.Width;
-            MySize = (SizeF)pe.Graphics.MeasureString(ToString(), MyFont);
+            MySize = pe.Graphics.MeasureString(ToString(), MyFont);
             X = (int)Math.Round((OuterWidth - MySize.Width) / 2.0f);
             pe.Graphics.DrawString(ToString(), MyFont, new SolidBrush(Color.Black), X, Y);
 
