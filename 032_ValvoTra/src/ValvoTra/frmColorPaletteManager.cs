@@ -298,15 +298,15 @@ namespace ValvoTra
                             try
                             {
                                 // Create data to save
-                                byte[] database = new byte[(int)(colors.Length * 4 - 1 + 1)];
+                                byte[] database = new byte[colors.Length * 4 - 1 + 1];
                                 for (int i = 0; i <= colors.Length - 1; i++)
                                 {
                                     // Layout must stay A, R, G, B per colour so that GetPalette
                                     // reads it back in the same order.
-                                    database[(int)(i * 4 + 0)] = colors[i].A;
-                                    database[(int)(i * 4 + 1)] = colors[i].R;
-                                    database[(int)(i * 4 + 2)] = colors[i].G;
-                                    database[(int)(i * 4 + 3)] = colors[i].B;
+                                    database[i * 4 + 0] = colors[i].A;
+                                    database[i * 4 + 1] = colors[i].R;
+                                    database[i * 4 + 2] = colors[i].G;
+                                    database[i * 4 + 3] = colors[i].B;
                                 }
 
                                 // Save file

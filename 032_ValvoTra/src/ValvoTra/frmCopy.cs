@@ -455,7 +455,7 @@ namespace ValvoTra
 								// When bit 128 is set, the eight numbers are symbol numbers
 								// instead of text numbers, so the else branch below remaps symbol
 								// images rather than texts.
-								isRot = (int)(feldB[cur + 294] & 128);
+								isRot = feldB[cur + 294] & 128;
 								// Type 40 is always handled as a text field and type 22 always as
 								// a symbol field, whatever bit 128 says.
 								if (Type == 40) {
@@ -1273,7 +1273,7 @@ namespace ValvoTra
 									textnrs[j] = GlobalFile.B2I(feldC[cur + 300 + j * 2], feldC[cur + 301 + j * 2]);
 								}
 								int isRot = 0;
-								isRot = (int)(feldC[cur + 294] & 128);
+								isRot = feldC[cur + 294] & 128;
 								switch (Type) {
 									case 1:
 									case 2:

@@ -40,23 +40,23 @@ namespace ValvoTra
 
         private void frmDBConnections_Import_Load(object sender, EventArgs e) 
         {
-            this.Text = GlobalFile.Language.GetString((string)this.Text);
+            this.Text = GlobalFile.Language.GetString(this.Text);
 
             // Translation walks exactly four levels of nesting so that labels inside the
             // SplitContainer panels' group boxes are reached; controls nested deeper keep their
             // untranslated key text.
             foreach (Control item in this.Controls)                                 // alle Controls der Form
             {
-                item.Text = GlobalFile.Language.GetString((string)item.Text);
+                item.Text = GlobalFile.Language.GetString(item.Text);
                 foreach (Control item_1 in item.Controls)                           // alle Controls der GroupBoxen
                 {
-                    item_1.Text = GlobalFile.Language.GetString((string)item_1.Text);
+                    item_1.Text = GlobalFile.Language.GetString(item_1.Text);
                     foreach (Control item_2 in item_1.Controls)                     // alle Controls der GroupBoxen
                     {
-                        item_2.Text = GlobalFile.Language.GetString((string)item_2.Text);
+                        item_2.Text = GlobalFile.Language.GetString(item_2.Text);
                         foreach (Control item_3 in item_2.Controls)                 // alle Controls der GroupBoxen
                         {
-                            item_3.Text = GlobalFile.Language.GetString((string)item_3.Text);
+                            item_3.Text = GlobalFile.Language.GetString(item_3.Text);
                         }
                     }
                 }

@@ -928,7 +928,7 @@ namespace ValvoTra
 			int result;
 			if (pos == 16) {
 				if (val >= 0) {
-					val = (int)(-32768 + val);
+					val = -32768 + val;
 				}
 			} else {
 				val = (int)((long)Math.Round(Math.Pow(2, pos - 1)) | val);

@@ -690,7 +690,7 @@ namespace ValvoTra
                                         // pages. It is set outside this method before printing
                                         // starts, and it is a one-based picture number here,
                                         // unlike the zero-based index in step 2.
-                                        for (int pictureNr = (int)AnzahlBilderAusdrucken3; pictureNr <= pictureTo; pictureNr++)
+                                        for (int pictureNr = AnzahlBilderAusdrucken3; pictureNr <= pictureTo; pictureNr++)
                                         {
                                             // The cursor moves past every number it examines,
                                             // including missing ones. The next page therefore

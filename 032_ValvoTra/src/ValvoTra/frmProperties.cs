@@ -1335,7 +1335,7 @@ namespace ValvoTra
                             if (ec < 16)
                             {
                                 string s;
-                                s = (string)PropertyGrid.SelectedGridItem.Value.ToString();
+                                s = PropertyGrid.SelectedGridItem.Value.ToString();
                                 if (Operators.CompareString(s, "0", false) == 0)
                                 {
                                     qt = 4;
@@ -1348,7 +1348,7 @@ namespace ValvoTra
                             else if (ec >= 16 && ec <= 31)
                             {
                                 string s;
-                                s = (string)PropertyGrid.SelectedGridItem.Value.ToString();
+                                s = PropertyGrid.SelectedGridItem.Value.ToString();
                                 if (Operators.CompareString(s, "0", false) == 0)
                                 {
                                     qt = 1;
@@ -1365,7 +1365,7 @@ namespace ValvoTra
                             else if (ec >= 32 && ec <= 59)
                             {
                                 string s;
-                                s = (string)PropertyGrid.SelectedGridItem.Value.ToString();
+                                s = PropertyGrid.SelectedGridItem.Value.ToString();
                                 if (Operators.CompareString(s, "0", false) == 0)
                                 {
                                     qt = 1;
@@ -1386,7 +1386,7 @@ namespace ValvoTra
                             else
                             {
                                 string s;
-                                s = (string)PropertyGrid.SelectedGridItem.Value.ToString();
+                                s = PropertyGrid.SelectedGridItem.Value.ToString();
                                 if (Operators.CompareString(s, "0", false) == 0)
                                 {
                                     qt = 1;

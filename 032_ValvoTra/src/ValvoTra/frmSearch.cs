@@ -594,7 +594,7 @@ namespace ValvoTra
 
         private void btnSearch_Click(object sender, System.EventArgs e)
         {
-            searchText = (string)txtSearch.Text;
+            searchText = txtSearch.Text;
             // The cursor is seeded from the selected cell only after a reset to -1. Repeated
             // clicks therefore continue where the last search stopped instead of restarting at the
             // selection.
@@ -678,7 +678,7 @@ namespace ValvoTra
                 // EndEdit commits a cell that is still being edited, so the counts and
                 // replacements below read its typed value.
                 dgv.EndEdit();
-                searchText = (string)txtSearch.Text;
+                searchText = txtSearch.Text;
                 int numSelected = dgv.SelectedCells.Count;
                 if (searchText != null && searchText != string.Empty)
                 {

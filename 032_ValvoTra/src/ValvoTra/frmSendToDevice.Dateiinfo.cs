@@ -34,7 +34,7 @@ namespace ValvoTra
 								if (wRequest != null)
 									{
 										System.Net.FtpWebRequest es = wRequest;
-										es.Proxy = (System.Net.IWebProxy)GetProxy();
+										es.Proxy = GetProxy();
 										es.Credentials = new System.Net.NetworkCredential(_ftpUser, _ftpPwd);
 										// KeepAlive off closes the control connection after each
 										// transfer, so every call logs in again.
@@ -113,7 +113,7 @@ namespace ValvoTra
 								if (wRequest != null)
 									{
 										System.Net.FtpWebRequest es = wRequest;
-										es.Proxy = (System.Net.IWebProxy)GetProxy();
+										es.Proxy = GetProxy();
 										es.Credentials = new System.Net.NetworkCredential(_ftpUser, _ftpPwd);
 										es.KeepAlive = false;
 										es.Method = System.Net.WebRequestMethods.Ftp.ListDirectoryDetails;

@@ -199,8 +199,8 @@ namespace ValvoTra
                         // Both images are cleared first so a failed load does not leave the
                         // previous symbol visible. Image.FromFile keeps the file open while the
                         // image lives.
-                        PictureBox1.Image = (Image)null;
-                        PictureBox1.BackgroundImage = (Image)null;
+                        PictureBox1.Image = null;
+                        PictureBox1.BackgroundImage = null;
                         // Original size shows the image unscaled, with its size in the caption
                         // instead of the label. It returns early, so the timer is not started and
                         // no repaint is requested.

@@ -656,7 +656,7 @@ namespace ValvoTra
                         if (_List != null && _List.Count > 0)
                         {
                             Gruppe_Einzel[clmIndex, pvNumber] = new DataGridViewComboBoxCell();
-                            ((DataGridViewComboBoxCell)Gruppe_Einzel[clmIndex, pvNumber]).DropDownWidth = (int)MaxTextLength(ref _List, Gruppe_Einzel.DefaultCellStyle.Font);
+                            ((DataGridViewComboBoxCell)Gruppe_Einzel[clmIndex, pvNumber]).DropDownWidth = MaxTextLength(ref _List, Gruppe_Einzel.DefaultCellStyle.Font);
                             ((DataGridViewComboBoxCell)Gruppe_Einzel[clmIndex, pvNumber]).DisplayStyleForCurrentCellOnly = true;
                             Gruppe_Einzel[clmIndex, pvNumber].Tag = new List<string>();
                             foreach (var o in _List)

@@ -278,7 +278,7 @@ namespace ValvoTra
                     if (c >= 256) break;
                     if (Operators.ConditionalCompareObjectNotEqual(Gruppe_Einzel[Gruppe_Einzel.Columns["clmKanal"].Index, c].Value, Kanal_Stringfield[0], false))
                     {
-                        return (int) (c - pv);
+                        return c - pv;
                     }
                 }
             }

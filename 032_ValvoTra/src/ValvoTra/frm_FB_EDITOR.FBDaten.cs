@@ -200,7 +200,7 @@ namespace ValvoTra
                                                 // which also ends the save.
                                                 glbFB.In_Parameter[schluss].GR = checked((byte)tPV.GR);
                                                 glbFB.In_Parameter[schluss].PV = checked((byte)tPV.PV);
-                                                glbFB.In_Parameter[schluss].Offset = (short)tPV.Offset;
+                                                glbFB.In_Parameter[schluss].Offset = tPV.Offset;
                                                 glbFB.In_Parameter[schluss].Anzahl = tPV.BitAnzahl;
                                                 glbFB.In_Parameter[schluss].sVorgabe = "";
                                             }
@@ -228,7 +228,7 @@ namespace ValvoTra
                                                 var tPV = GlobalFile.MakePVFromString(txt);
                                                 glbFB.Out_Parameter[schluss].GR = checked((byte)tPV.GR);
                                                 glbFB.Out_Parameter[schluss].PV = checked((byte)tPV.PV);
-                                                glbFB.Out_Parameter[schluss].Offset = (short)tPV.Offset;
+                                                glbFB.Out_Parameter[schluss].Offset = tPV.Offset;
                                                 glbFB.Out_Parameter[schluss].Anzahl = tPV.BitAnzahl;
                                                 glbFB.Out_Parameter[schluss].sVorgabe = "";
                                             }
