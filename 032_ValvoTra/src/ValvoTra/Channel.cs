@@ -123,13 +123,13 @@ namespace ValvoTra
             // Signal is the two lowest bits of column 7, giving a value from 0 to 3. setValue
             // writes the same two bits back from Signal.
             int Signal = (int)GlobalFile.GetBits16(ref ch_type.Kanal[channelNr, 7], ref Position, ref Anzahl);
-            this.Signal = (int)Signal;
+            this.Signal = Signal;
             Anzahl = 2;
             Position = 2;
             // setValue stores Handshake as bits 2 and 3 of column 7, each value 0 to 3 mapping to
             // one bit pair.
             int Handshake = (int)GlobalFile.GetBits16(ref ch_type.Kanal[channelNr, 7], ref Anzahl, ref Position);
-            this.Handshake = (int)Handshake;
+            this.Handshake = Handshake;
             // Driver 45 keeps its last MPI address in column 6, because its column 3 already holds
             // the IRQ. Every other driver uses column 3. setValue writes to the matching column.
             if ((this.dranetraNr == 45))

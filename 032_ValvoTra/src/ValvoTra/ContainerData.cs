@@ -49,7 +49,7 @@ namespace ValvoTra
             {
                 for (int i = (_fieldList.Count - 1); i >= 0; i--)
                 {
-                    Feld f = (Feld)_fieldList[i];  // local variable
+                    Feld f = _fieldList[i];  // local variable
                     f.Dispose();
                     f = null; // set to null!
                 }
@@ -143,7 +143,7 @@ namespace ValvoTra
                     // 10305 becomes 5.
                     if (f.FeldNummer >= 10000)
                     {
-                        int tmp = (int)f.FeldNummer;
+                        int tmp = f.FeldNummer;
                         tmp %= 100;
                         f.FeldNummer = (UInt16)tmp;
                     }
@@ -302,8 +302,8 @@ namespace ValvoTra
 
                 foreach (Feld f in _fieldList)
                 {
-                    int feldNo = (int)f.FeldNummer;
-                    int bildNr = (int)f.BildNr;
+                    int feldNo = f.FeldNummer;
+                    int bildNr = f.BildNr;
 
                     // field properties
                     data = GlobalFile.getFieldProperties(f);

@@ -544,7 +544,7 @@ namespace ValvoTra
             // 10 pt sans serif font for each extra language, so pr_Sprache has one entry per
             // language.
             for (int i = 0; i <= 2; i++)
-                pr_Sprache.Add((Font)f.getFont(i));
+                pr_Sprache.Add(f.getFont(i));
 
 
 

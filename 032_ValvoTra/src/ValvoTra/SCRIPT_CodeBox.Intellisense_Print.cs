@@ -631,8 +631,8 @@ namespace ValvoTra
 			if (PDFirstLoad)
 			{
                 var toolStrip = (System.Windows.Forms.ToolStrip)Prev.Controls[1];
-                var printButton = (System.Windows.Forms.ToolStripItem)toolStrip.Items["printToolStripButton"];
-                var tempPrintButton = (System.Windows.Forms.ToolStripItem)(printButton);
+                var printButton = toolStrip.Items["printToolStripButton"];
+                var tempPrintButton = printButton;
                 var newButton = toolStrip.Items.Add(tempPrintButton.Text, tempPrintButton.Image, new System.EventHandler(PrintDialog_Show));
                 newButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image;
                 toolStrip.Items.Insert(0, newButton);

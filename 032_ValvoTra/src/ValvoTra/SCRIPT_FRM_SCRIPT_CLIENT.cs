@@ -1064,7 +1064,7 @@ namespace ValvoTra
                             Speichern(GlobalFile.glbProject.Path + Path.DirectorySeparatorChar + this.Filename + ".sci");
                             if (Compilieren(GlobalFile.glbProject.Path + Path.DirectorySeparatorChar + this.Filename + ".sci", ref refLinenumber, ref Meldung) == false)
                             {
-                                MsgBoxResult Antwort1 = (MsgBoxResult)Interaction.MsgBox(GlobalFile.Language.GetString("*frmScriptEditor_Main_Script_Exit_with_Compile_Error") + "\r\n\r\n" + GlobalFile.Language.GetString("*frmScriptEditor_Main_Script_Line") + "=" + refLinenumber + ": " + Meldung, MsgBoxStyle.Critical | MsgBoxStyle.YesNo, GlobalFile.Language.GetString("*frmScriptEditor_Main_Script_Compile_Error"));
+                                MsgBoxResult Antwort1 = Interaction.MsgBox(GlobalFile.Language.GetString("*frmScriptEditor_Main_Script_Exit_with_Compile_Error") + "\r\n\r\n" + GlobalFile.Language.GetString("*frmScriptEditor_Main_Script_Line") + "=" + refLinenumber + ": " + Meldung, MsgBoxStyle.Critical | MsgBoxStyle.YesNo, GlobalFile.Language.GetString("*frmScriptEditor_Main_Script_Compile_Error"));
                                 if ((Antwort1 == MsgBoxResult.Yes))
                                 {
                                     // Schließen

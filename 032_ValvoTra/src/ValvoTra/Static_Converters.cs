@@ -91,7 +91,7 @@ namespace ValvoTra
                     // the number. A value typed with "index=" but no trailing character loses its
                     // last digit here.
                     STR = Strings.Left(STR, STR.Length - 1);
-                    return (int)Conversions.ToInteger(STR);
+                    return Conversions.ToInteger(STR);
                 }
                 // Input without an index tag, such as the "0" entry of the list, must be a plain
                 // integer. Any other text makes ToInteger throw.

@@ -47,8 +47,8 @@ namespace ValvoTra.CustomPropertyGrid {
             if (intvalue >= 0)
             {
                 // 1207 splits into folder 12 and file 7; any value below 0 leaves both at -1.
-                spalte = (int)((intvalue / 100));
-                zeile = (int)((intvalue % 100));
+                spalte = intvalue / 100;
+                zeile = intvalue % 100;
             }
 
             frmSymbolManager frm = new frmSymbolManager(true, spalte, zeile);
