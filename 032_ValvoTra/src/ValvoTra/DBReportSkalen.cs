@@ -70,44 +70,37 @@ namespace ValvoTra
 
         public AttributeCollection GetAttributes()
 		{
-			AttributeCollection result = TypeDescriptor.GetAttributes(this, true);
-			return result;
+			return TypeDescriptor.GetAttributes(this, true);
 		}
 
 		public string GetClassName()
 		{
-			string result = TypeDescriptor.GetClassName(this, true);
-			return result;
+			return TypeDescriptor.GetClassName(this, true);
 		}
 
 		public string GetComponentName()
 		{
-			string result = TypeDescriptor.GetComponentName(this, true);
-			return result;
+			return TypeDescriptor.GetComponentName(this, true);
 		}
 
 		public EventDescriptor GetDefaultEvent()
 		{
-			EventDescriptor result = TypeDescriptor.GetDefaultEvent(this, true);
-			return result;
+			return TypeDescriptor.GetDefaultEvent(this, true);
 		}
 
 		public PropertyDescriptor GetDefaultProperty()
 		{
-			PropertyDescriptor result = TypeDescriptor.GetDefaultProperty(this, true);
-			return result;
+			return TypeDescriptor.GetDefaultProperty(this, true);
 		}
 
 		public EventDescriptorCollection GetEvents()
 		{
-			EventDescriptorCollection result = TypeDescriptor.GetEvents(this, true);
-			return result;
+			return TypeDescriptor.GetEvents(this, true);
 		}
 
 		public EventDescriptorCollection GetEvents(Attribute[] attributes)
 		{
-			EventDescriptorCollection result = TypeDescriptor.GetEvents(this, attributes, true);
-			return result;
+			return TypeDescriptor.GetEvents(this, attributes, true);
 		}
 
 		/// <summary>
@@ -120,8 +113,7 @@ namespace ValvoTra
 
 		public TypeConverter GetConverter()
 		{
-			TypeConverter result = TypeDescriptor.GetConverter(this, true);
-			return result;
+			return TypeDescriptor.GetConverter(this, true);
 		}
 
 		public PropertyDescriptorCollection GetProperties()
@@ -139,8 +131,7 @@ namespace ValvoTra
 
 		public object GetEditor(Type editorBaseType)
 		{
-			object result = TypeDescriptor.GetEditor(this, editorBaseType, true);
-			return result;
+			return TypeDescriptor.GetEditor(this, editorBaseType, true);
 		}
 
         /// <summary>
