@@ -155,28 +155,24 @@ namespace ValvoTra
 
         public static CustomColor FromArgb(int argb)
         {
-            CustomColor c = new CustomColor(Color.FromArgb(argb));
-            return c;
+            return new CustomColor(Color.FromArgb(argb));
         }
 
         public static CustomColor FromArgb(byte A, byte R, byte G, byte B)
         {
-            CustomColor a = new CustomColor(A, R, G, B);
-            return a;
+            return new CustomColor(A, R, G, B);
         }
 
         public override string ToString()
         {
             // The string form is "A;R;G;B" in decimal, for example "255;0;0;0" for the default
             // colour.
-            string str = _A.ToString() + ";" + _R.ToString() + ";" + _G.ToString() + ";" + _B.ToString();
-            return str;
+            return _A.ToString() + ";" + _R.ToString() + ";" + _G.ToString() + ";" + _B.ToString();
         }
 
         public string ToString_RGB()
         {
-            string str = _R.ToString() + ";" + _G.ToString() + ";" + _B.ToString();
-            return str;
+            return _R.ToString() + ";" + _G.ToString() + ";" + _B.ToString();
         }
 
         public CustomColor Darken()

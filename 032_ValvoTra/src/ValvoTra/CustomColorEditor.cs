@@ -2061,10 +2061,9 @@ namespace ValvoTra
             // The sine term is subtracted because screen Y grows downward; this mirrors
             // CalcDegrees, so 90° is above the center. Each offset is floored before rounding, so
             // points always land on whole pixels toward the lower coordinate.
-            Point p = checked(new Point(
+            return checked(new Point(
                 (int)Math.Round(centerPoint.X + Math.Floor(radius * Math.Cos(radianAngle))),
                 (int)Math.Round(centerPoint.Y - Math.Floor(radius * Math.Sin(radianAngle)))));
-            return p;
         }
 
         private Point GetColorCirclePointFromHSV()
