@@ -151,8 +151,7 @@ namespace ValvoTra
             int diffHeight = rect.Height % _zoomfactor;
             if (diffLeft + diffTop + diffWidth + diffHeight > 0)
             {
-                Rectangle r = new Rectangle(rect.X - diffLeft, rect.Y - diffTop, rect.Width - diffWidth, rect.Height - diffHeight);
-                return r;
+                return new Rectangle(rect.X - diffLeft, rect.Y - diffTop, rect.Width - diffWidth, rect.Height - diffHeight);
             }
             else
             {

@@ -402,9 +402,8 @@ namespace ValvoTra
             {
                 resY = pt.Y;
             }
-            Point p = new Point(resX, resY);
 
-            return p;
+            return new Point(resX, resY);
         }
 
         private System.Drawing.Point NormalizeZoomPoint(System.Drawing.Point pt)
@@ -451,9 +450,8 @@ namespace ValvoTra
             {
                 resY = pt.Y + 2;
             }
-            Point p = new Point(resX, resY);
 
-            return p;
+            return new Point(resX, resY);
         }
 
         private System.Drawing.Point NormalizePoint_neu(System.Drawing.Point pt)
@@ -502,9 +500,8 @@ namespace ValvoTra
             {
                 resY = pt.Y;
             }
-            Point p = new Point(resX, resY);
 
-            return p;
+            return new Point(resX, resY);
         }
 
         private void SetSinglePointPen(System.Windows.Forms.MouseButtons btn, int x, int y)

@@ -566,8 +566,7 @@ namespace ValvoTra
                 top = p1.Y;
                 height = (p2.Y - p1.Y);
             }
-            Rectangle rect = new Rectangle(left, top, width, height);
-            return rect;
+            return new Rectangle(left, top, width, height);
         }
 
         /// <summary>
@@ -603,8 +602,7 @@ namespace ValvoTra
             int width = Math.Abs(finalPoint.X);
             int height = Math.Abs(finalPoint.Y);
 
-            Rectangle rect = new Rectangle(left, top, width, height);
-            return rect;
+            return new Rectangle(left, top, width, height);
         }
 
         /// <summary>
