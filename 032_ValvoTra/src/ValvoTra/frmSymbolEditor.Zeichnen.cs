@@ -458,8 +458,7 @@ namespace ValvoTra
 
 			int W = System.Math.Abs(R1.X);
 			int H = System.Math.Abs(R1.Y);
-			var res = new System.Drawing.Rectangle(X, Y, W, H);
-			return res;
+			return new System.Drawing.Rectangle(X, Y, W, H);
 		}
 		public void DrawReversibleEllipse(System.Drawing.Rectangle rectangle, System.Drawing.Color backColor, System.Windows.Forms.FrameStyle style)
 		{

@@ -568,8 +568,7 @@ namespace ValvoTra
 			int diffH = rect.Height % _zoomfactor;
 			if (checked(diffX + diffY + diffW + diffH) > 0)
 			{
-				var newRect = checked(new Rectangle(rect.X - diffX, rect.Y - diffY, rect.Width - diffW, rect.Height - diffH));
-				return newRect;
+				return checked(new Rectangle(rect.X - diffX, rect.Y - diffY, rect.Width - diffW, rect.Height - diffH));
 			}
 
 			return rect;
@@ -618,8 +617,7 @@ namespace ValvoTra
 				y = pt.Y;
 			}
 
-			var newPt = new Point(x, y);
-			return newPt;
+			return new Point(x, y);
 		}
 
 		private void PreparePolygonImage()
