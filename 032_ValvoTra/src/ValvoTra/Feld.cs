@@ -309,8 +309,7 @@ namespace ValvoTra {
         [Browsable(false)]
         public virtual Rectangle Position {
             get {
-                Rectangle Position = new Rectangle(Left, Top, Width, Height);
-                return Position;
+                return new Rectangle(Left, Top, Width, Height);
             }
             // The bounds are set one by one, so a resize runs after each of the four assignments.
             set {

@@ -65,8 +65,7 @@ namespace ValvoTra
         {
             get
             {
-                Rectangle r = new Rectangle(Left, Top, Width, Height);
-                return r;
+                return new Rectangle(Left, Top, Width, Height);
             }
             set
             {

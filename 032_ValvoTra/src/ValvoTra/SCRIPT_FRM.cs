@@ -603,8 +603,7 @@ namespace ValvoTra
 		private SCRIPT_FRM_SCRIPT_CLIENT GetActiveFRM()
 		{
 			try {
-				var A = ScriptClient;
-				return A;
+				return ScriptClient;
 			} catch (Exception) {
 				return null;
 			}

@@ -1376,8 +1376,7 @@ namespace ValvoTra
                             XmlNode xForm = xWindowSettings[frm.Name];
                             if (xForm != null && xForm["ExportPath"] != null && xForm["ExportPath"]["path"] != null)
                             {
-                                var path = xForm["ExportPath"]["path"].InnerText;
-                                return path;
+                                return xForm["ExportPath"]["path"].InnerText;
                             }
                         }
                     }

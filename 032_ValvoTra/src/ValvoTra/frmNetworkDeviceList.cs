@@ -254,8 +254,7 @@ namespace ValvoTra
 			}
 
 			// Two hex digits per byte, joined by hyphens. Six bytes give 17 characters.
-			string PhyAddrs = BitConverter.ToString(PhyAddr, 0, PhyAddrLen);
-			return PhyAddrs;
+			return BitConverter.ToString(PhyAddr, 0, PhyAddrLen);
 		}
 
 		private void TreeView1_AfterSelect(object sender, TreeViewEventArgs e)
