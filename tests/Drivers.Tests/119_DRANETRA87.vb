@@ -18,7 +18,16 @@ Public Class DRANETRA_87_Tests
         i.EnvironmentVariables("SNMP_PERSISTENT_DIR") = Dir
         Using a As Process = Process.Start(i)
             Try
-                Threading.Thread.Sleep(1000)
+                ' The agent is ready once it holds its port; on a busy machine that takes more than a second.
+                Assert.True(TreiberC.Bis(Function()
+                                             Try
+                                                 Using u As New Net.Sockets.UdpClient(New Net.IPEndPoint(Net.IPAddress.Loopback, Port))
+                                                 End Using
+                                                 Return False
+                                             Catch ex As Net.Sockets.SocketException
+                                                 Return True
+                                             End Try
+                                         End Function))
                 Laufzeit.Kanal(0, 87, "127.0.0.1:" & Port, "public")
                 Laufzeit.Auftrag(0, 2, 6, 20, 0, 0, 1, "1.3.6.1.2.1.1.7.0", 0)
                 Assert.Equal(72, Laufzeit.Warte(6, 20, 72))
