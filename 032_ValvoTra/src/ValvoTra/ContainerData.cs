@@ -157,13 +157,13 @@ namespace ValvoTra
             if (File.Exists(pPath + "Cntr_" + numStr + ".bmp"))
             {
                 fl = new FileStream(pPath + "Cntr_" + numStr + ".bmp", FileMode.Open, FileAccess.Read);
-                _BackgrndImg = Image.FromStream(fl);
+                _BackgrndImg = new Bitmap(Image.FromStream(fl));
                 fl.Close();
             }
             else if (File.Exists(pPath + "tmpImg/Cntr_" + numStr + ".bmp"))
             {
                 fl = new FileStream(pPath + "/tmpImg/Cntr_" + numStr + ".bmp", FileMode.Open, FileAccess.Read);
-                _BackgrndImg = Image.FromStream(fl);
+                _BackgrndImg = new Bitmap(Image.FromStream(fl));
                 fl.Close();
             }
             else
@@ -196,13 +196,13 @@ namespace ValvoTra
             if (File.Exists(pPath + "CntrV" + numStr + ".bmp"))
             {
                 fl = new FileStream(pPath + "CntrV" + numStr + ".bmp", FileMode.Open, FileAccess.Read);
-                _fieldImg = Image.FromStream(fl);
+                _fieldImg = new Bitmap(Image.FromStream(fl));
                 fl.Close();
             }
             else if (File.Exists(pPath + "tmpImg/CntrV" + numStr + ".bmp"))
             {
                 fl = new FileStream(pPath + "tmpImg/CntrV" + numStr + ".bmp", FileMode.Open, FileAccess.Read);
-                _fieldImg = Image.FromStream(fl);
+                _fieldImg = new Bitmap(Image.FromStream(fl));
                 fl.Close();
             }
             else
