@@ -1566,8 +1566,8 @@ namespace ValvoTra
 
                                 if (Strings.InStr(1, Fields[1], "DB", CompareMethod.Binary) > 0)
 								{
-                                    ClipTxt += val + ";";
                                     val = Strings.Right(Fields[1], Fields[1].Length - 1);
+                                    ClipTxt += val + ";";
                                 }
 
 
