@@ -677,8 +677,8 @@ Partial Public Class frmRuntime
                 SysLog(20, " ", 0, 0, "", "", "", Nutzername)
             End If
         ElseIf Nutzername = BenutzerVerwaltung.Akt_Benutzer.Benutzername Then
-            'passwort ändern (selber nutzer)
-            If Nutzername <> BenutzerVerwaltung(0).Benutzername Then
+            'passwort ändern (selber nutzer), nur mit dem bisherigen Passwort
+            If Nutzername <> BenutzerVerwaltung(0).Benutzername AndAlso BenutzerVerwaltung.Login(Nutzername, Code) Then
                 For i As Integer = 1 To 32
                     If BenutzerVerwaltung(i).Benutzername.ToUpper = Nutzername.ToUpper Then
                         If BenutzerVerwaltung(i).BenutzerDarfCodeÄndern Then

@@ -249,6 +249,15 @@ Public Class BenutzerTests
             Hinweis()
             Assert.Equal("HUBER", BenutzerVerwaltung.Akt_Benutzer.Benutzername)
 
+            ' HUBER ändert sein Passwort an der Statusleiste nur mit dem bisherigen: ein falsches wird abgewiesen
+            ModGlobal.fr.BeginInvoke(New MethodInvoker(Sub() ModGlobal.fr.OnBenutzerClick()))
+            Anmelden(Nothing, "99")
+            Hinweis()
+            ModGlobal.fr.BeginInvoke(New MethodInvoker(Sub() ModGlobal.fr.OnBenutzerClick()))
+            Anmelden(Nothing, "11")
+            Anmelden(Nothing, "22")
+            Assert.True(Warten(Function() BenutzerVerwaltung(2).Passwort = "22", 10), "Passwort nicht geändert: " & BenutzerVerwaltung(2).Passwort)
+
             ' Anmeldezeit 5 s: nach dem Abmelden fragt das Feld, danach nicht mehr, bis die Zeit um ist
             BenutzerVerwaltung.UserLoginTime = 5
             Klicken(Feld(Of Systemfeld)(5))
