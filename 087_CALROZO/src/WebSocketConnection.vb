@@ -626,7 +626,8 @@ Public Class WebSocketConnection
                                 Dim pv() As String = Nothing
                                 Dim displayType As Integer = 0
                                 Dim arrayoffset As Integer
-                                If wsServer.AllowInput Then
+                                ' nur eine angemeldete Verbindung (LOGIN oder angenommene SESSIONID) schreibt
+                                If wsServer.AllowInput AndAlso _sessionID IsNot Nothing AndAlso _sessionID <> String.Empty Then
                                     If buffer.Length = 2 Then
                                         If buffer(1) IsNot Nothing AndAlso buffer(1) <> String.Empty Then
                                             pvValue = buffer(1).Split(CChar("="))

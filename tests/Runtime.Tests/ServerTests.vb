@@ -239,9 +239,12 @@ Public Class ServerTests
                 ' jede Zeile der Antwort endet mit CRLF, wie ein Browser es verlangt
                 Assert.DoesNotMatch("[^\r]\n", b.Handshake)
                 Assert.EndsWith(vbCrLf & vbCrLf, b.Handshake)
+                ' vor der Anmeldung schreibt SETPV nichts
+                b.Senden("SETPV$7/205/0/16/0/FPmitVZ=77")
                 b.Senden("LOGIN$admin$<DEFAULT-PASSWORD>")
                 Dim sitzung As String = b.Empfangen()
                 Assert.StartsWith("LOGIN_OK$", sitzung)
+                Assert.NotEqual(77S, ModGlobal.VDF(7, 205).Wert)
                 b.Senden("SESSIONID$" & sitzung.Split("$"c)(1))
                 ' Der neue Schlüssel ist alles nach dem ersten "$" (er kann selbst "$" enthalten, wie im Skript der Webseiten)
                 Dim verifiziert As String = b.Empfangen()
