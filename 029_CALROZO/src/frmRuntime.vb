@@ -657,11 +657,11 @@ Partial Public Class frmRuntime
     End Function
 
     Public Function BerechtigungVorhanden(ByVal Berechtigung As Integer) As Boolean
-        Return True
+        Return BenutzerVerwaltung.BerechtigungVorhanden(Berechtigung)
     End Function
 
     Public Function BerechtigungVorhandenOhneDialog(ByVal Berechtigung As Integer) As Boolean
-        Return True
+        Return Not BenutzerVerwaltung.PasswortNotwendig AndAlso BenutzerVerwaltung.BerechtigungVorhanden(Berechtigung)
     End Function
 
 #End Region

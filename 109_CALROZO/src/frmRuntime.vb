@@ -467,11 +467,11 @@ Partial Public Class frmRuntime
     End Function
 
     Public Function BerechtigungVorhanden(ByVal Berechtigung As Integer) As Boolean
-        Return True
+        Return BenutzerVerwaltung.BerechtigungVorhanden(Berechtigung)
     End Function
 
     Public Function BerechtigungVorhandenOhneDialog(ByVal Berechtigung As Integer) As Boolean
-        Return True
+        Return Not BenutzerVerwaltung.PasswortNotwendig AndAlso BenutzerVerwaltung.BerechtigungVorhanden(Berechtigung)
     End Function
 
     Public Sub Schalter_Click(ByVal sender As Object, ByVal e As System.EventArgs)
