@@ -241,8 +241,6 @@ namespace DRANETRA_86
                 if (Fehlertoleranz > 0)
                     m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "Fehlertoleranz = " + Fehlertoleranz.ToString(), 0, ref MyArray);
 
-                ServicePointManager.ServerCertificateValidationCallback = AcceptAllCertifications;
-
                 m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "init " + DRANETRA_Version + " ok", 0, ref MyArray);
             }
             catch (Exception ex)
@@ -415,6 +413,7 @@ namespace DRANETRA_86
             }
 
             Request = (HttpWebRequest) WebRequest.Create(uriString);
+            Request.ServerCertificateValidationCallback = AcceptAllCertifications;
 
 
             if (Request != null)
@@ -449,6 +448,7 @@ namespace DRANETRA_86
             uriString = "https://" + adress + "/json/system/logout";
 
             Request = (HttpWebRequest)WebRequest.Create(uriString);
+            Request.ServerCertificateValidationCallback = AcceptAllCertifications;
 
 
             System.IO.Stream Answer = Request.GetResponse().GetResponseStream();
@@ -482,6 +482,7 @@ namespace DRANETRA_86
             uriString = "https://" + adress + "/json/system/requestApplicationToken?applicationName=CALLARO";
 
             Request = (HttpWebRequest) WebRequest.Create(uriString);
+            Request.ServerCertificateValidationCallback = AcceptAllCertifications;
 
 
             System.IO.Stream Answer = Request.GetResponse().GetResponseStream();
@@ -508,6 +509,7 @@ namespace DRANETRA_86
             uriString = "https://" + adress + "/json/system/login?user=" + Uri.EscapeDataString(User) + "&password=" + Uri.EscapeDataString(Pass);
 
             Request = (HttpWebRequest) WebRequest.Create(uriString);
+            Request.ServerCertificateValidationCallback = AcceptAllCertifications;
 
 
             Answer = Request.GetResponse().GetResponseStream();
@@ -540,6 +542,7 @@ namespace DRANETRA_86
                         ApplicationToken + @"&token=" + PreToken;
 
             Request = (HttpWebRequest) WebRequest.Create(uriString);
+            Request.ServerCertificateValidationCallback = AcceptAllCertifications;
 
 
             Answer = Request.GetResponse().GetResponseStream();
@@ -558,6 +561,7 @@ namespace DRANETRA_86
             uriString = "https://" + adress + "/json/system/loginApplication?loginToken=" + ApplicationToken;
 
             Request = (HttpWebRequest) WebRequest.Create(uriString);
+            Request.ServerCertificateValidationCallback = AcceptAllCertifications;
 
 
             Answer = Request.GetResponse().GetResponseStream();

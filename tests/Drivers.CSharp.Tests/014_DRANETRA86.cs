@@ -125,6 +125,8 @@ namespace Drivers.CSharp.Tests
                     Laufzeit.Auftrag(0, 3, 6, 25, 0, 0, 1, "device/getOutputValue?dsid=D1", 1, 77);
                     Assert.True(TreiberC.Bis(() => ds.Ausgaenge["D1/0"] == 77));
                     Laufzeit.Beenden(0);
+                    // The driver takes the device's certificate for its own requests alone: another HTTPS request of the process still checks it.
+                    Assert.Throws<WebException>(() => WebRequest.Create("https://127.0.0.1:" + ds.Port + "/json/system/logout").GetResponse());
                 }
                 finally
                 {
