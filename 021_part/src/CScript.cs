@@ -47,14 +47,14 @@ public class CScript : ScriptingInterfaces.Lannetec.IScript
 
         if (VDF.ReadBitB(0, 1, 0, 1) == 1) // Neues ENS > für Tankauswertung * muss*
         {
-            // This sets bit 8 while bit 0 of the same word is set; the following check reads both
-            // bits again.
+            // Bit 8 follows bit 0 of the same word: set while bit 0 is set, cleared below when it
+            // is not.
             VDF.WriteBitB(0, 1, 8, 1, 1, 0);
         }
 
         // Negating the 0/1 comparison gives 0 or -1, and -1 has every bit set, so the AND passes
-        // the read bit unchanged only when bit (0,1,0) is 1.
-        if (((-(VDF.ReadBitB(0, 1, 0, 1) == 1 ? 1 : 0)) & VDF.ReadBitB(0, 1, 8, 1)) != 0)
+        // the read bit unchanged only when bit (0,1,0) is 0.
+        if (((-(VDF.ReadBitB(0, 1, 0, 1) == 0 ? 1 : 0)) & VDF.ReadBitB(0, 1, 8, 1)) != 0)
         {
             VDF.WriteBitB(0, 1, 8, 1, 0, 0);
         }

@@ -42,14 +42,17 @@ Partial Public Class ScriptConverterTests
         ModGlobal.VDF(0, 17).Wert = 1 : ModGlobal.VDF(0, 18).Wert = 1 : ModGlobal.VDF(0, 19).Wert = 0 : ModGlobal.VDF(0, 6).Wert = 0
 
         Assert.Equal(2, Laden(Ordner))
+        ' Bit 8 von (0,1) folgt Bit 0
+        ModGlobal.VDF(0, 1).Wert = 1
         ModGlobal.Scripte_Ausführen()
 
+        Assert.Equal(257S, ModGlobal.VDF(0, 1).Wert)
         Assert.Equal({7S, 7S, 95S}, {ModGlobal.VDF(3, 3).Wert, ModGlobal.VDF(1, 1).Wert, ModGlobal.VDF(3, 80).Wert})
         Assert.Equal({0S, 2S}, {ModGlobal.VDF(0, 17).Wert, ModGlobal.VDF(0, 6).Wert})
         ' (0,18) = 0 schaltet die externe Reservetankanzeige (0,6 Bit 1) wieder aus
-        ModGlobal.VDF(0, 17).Wert = 1 : ModGlobal.VDF(0, 18).Wert = 0
+        ModGlobal.VDF(0, 17).Wert = 1 : ModGlobal.VDF(0, 18).Wert = 0 : ModGlobal.VDF(0, 1).Wert = 256
         ModGlobal.Scripte_Ausführen()
-        Assert.Equal(0S, ModGlobal.VDF(0, 6).Wert)
+        Assert.Equal({0S, 0S}, {ModGlobal.VDF(0, 6).Wert, ModGlobal.VDF(0, 1).Wert})
     End Sub
 
     <Fact>
