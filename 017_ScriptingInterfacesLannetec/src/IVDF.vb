@@ -347,7 +347,7 @@ Public Interface IVDF
     ''' </summary>
     Sub Real2Int(ByRef iZahl0 As Single, ByRef iZahl1 As Int32, ByRef iZahl2 As Int32)
     Function GetRealLow(ByVal iZahl1 As Single) As Int32
-    Function GetRealHigh(ByVal iZahl1 As Int32) As Int32
+    Function GetRealHigh(ByVal iZahl1 As Single) As Int32
 
     'ONLY ARRAY
     Function ReadArrayItemDint(ByVal Gr As Int32, ByVal PV As Int32, ByVal Offset As Int32) As Int32

@@ -331,7 +331,7 @@ Partial Public Class SCRIPTHost
             Return low
         End Function
 
-        Public Function GetRealHigh(ByVal iZahl1 As Integer) As Integer Implements ScriptingInterfaces.Lannetec.IVDF.GetRealHigh, FB_Interfaces.Lannetec.IVDF.GetRealHigh
+        Public Function GetRealHigh(ByVal iZahl1 As Single) As Integer Implements ScriptingInterfaces.Lannetec.IVDF.GetRealHigh, FB_Interfaces.Lannetec.IVDF.GetRealHigh
             Dim low, high As Integer
             [Global].SingleToInt16(iZahl1, low, high)
             Return high

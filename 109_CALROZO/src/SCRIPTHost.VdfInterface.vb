@@ -356,7 +356,7 @@ Partial Public Class SCRIPTHost
         ''' </summary>
         ''' <param name="iZahl1">Die ZAHL</param>
         ''' <returns>Gibt den Wert high aus einer REAL Zahl zurück</returns>
-        Function GetRealHigh(ByVal iZahl1 As Integer) As Integer Implements ScriptingInterfaces.Lannetec.IVDF.GetRealHigh, FB_Interfaces.Lannetec.IVDF.GetRealHigh
+        Function GetRealHigh(ByVal iZahl1 As Single) As Integer Implements ScriptingInterfaces.Lannetec.IVDF.GetRealHigh, FB_Interfaces.Lannetec.IVDF.GetRealHigh
 
         End Function
 

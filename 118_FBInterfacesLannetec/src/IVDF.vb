@@ -334,7 +334,7 @@ Public Interface IVDF
     Function Int2Real(ByVal iZahl1 As Integer, ByVal iZahl2 As Integer) As Single
     Sub Real2Int(ByRef iZahl0 As Single, ByRef iZahl1 As Integer, ByRef iZahl2 As Integer)
     Function GetRealLow(ByVal iZahl1 As Single) As Integer
-    Function GetRealHigh(ByVal iZahl1 As Integer) As Integer
+    Function GetRealHigh(ByVal iZahl1 As Single) As Integer
 
 #End Region
 

@@ -103,6 +103,13 @@ Partial Public Class ScriptConverterTests
     End Sub
 
     <Fact>
+    Public Sub Laufzeit_HohesUndNiedrigesWortEinerReal()
+        Dim vdf As ScriptingInterfaces.Lannetec.IVDF = ModGlobal.cScriptVdf
+        ' 1,5 ist &H3FC00000
+        Assert.Equal({0, &H3FC0}, {vdf.GetRealLow(1.5F), vdf.GetRealHigh(1.5F)})
+    End Sub
+
+    <Fact>
     Public Sub Laufzeit_ZeitgeberUndDateiMitHandle()
         Dim vok As New SCRIPTHost.CVOK
         ' Ein Zeitgeber, der nie lief, steht auf dem Höchstwert
