@@ -689,6 +689,7 @@ Public Class WebSocketServer
                             Next j
                         End If
                         If foundindex >= 0 Then
+                            _acceptedConnections.Item(foundindex).SessionID = Nothing
                             _acceptedConnections.RemoveAt(foundindex)
                             Return True
                         End If

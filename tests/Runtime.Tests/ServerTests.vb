@@ -257,6 +257,16 @@ Public Class ServerTests
                 ' eine Adresse aus vier Teilen, ohne Array-Index; jeder Wert einmal
                 b.Senden("REGPV$3$7/200/0/16")
                 Assert.Equal("UPDATEPV$3$$7/200/0/16/0=1234", b.Empfangen())
+                ' nach LOGOUT schreibt SETPV nichts, bis die Verbindung sich wieder anmeldet
+                b.Senden("LOGOUT$" & sitzung.Split("$"c)(1))
+                Assert.Equal("LOGOUT_OK", b.Empfangen())
+                b.Senden("SETPV$7/205/0/16/0/FPmitVZ=55")
+                b.Senden("LOGIN$admin$<DEFAULT-PASSWORD>")
+                sitzung = b.Empfangen()
+                Assert.Equal(321S, ModGlobal.VDF(7, 205).Wert)
+                b.Senden("SESSIONID$" & sitzung.Split("$"c)(1))
+                verifiziert = b.Empfangen()
+                b.Schluessel = verifiziert.Substring(verifiziert.IndexOf("$"c) + 1)
 
                 Schreibschutz(ordner, "WEBREMOTE_READONLY")
                 b.Senden("SETPV$7/205/0/16/0/FPmitVZ=9")
