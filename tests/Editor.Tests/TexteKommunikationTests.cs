@@ -547,18 +547,19 @@ namespace Editor.Tests
 		}
 	
 
-		// Kommunikation -> Whitelist, SNMP-Eigenschaften: eine SNMP-Variable für GR 7 PV 200; der
-		// SNMP-Server der Laufzeit liest DotNet/SNMP_VARS.CSV (und SNMP_CFG.CSV mit seinem Port) und
-		// gibt snmpget den Wert der PV. Der Port des SNMP-Trap-Servers kommt in die Projektdatei.
+		// Kommunikation -> Whitelist, SNMP-Eigenschaften: eine SNMP-Variable für GR 7 PV 200 und ein anderer
+		// Port des Servers; der SNMP-Server der Laufzeit liest DotNet/SNMP_VARS.CSV (und SNMP_CFG.CSV mit dem
+		// neuen Port) und gibt snmpget den Wert der PV. Der Port des SNMP-Trap-Servers kommt in die Projektdatei.
 		[Fact]
 		public void SNMP_Variable_gibt_der_Server_der_Laufzeit()
 		{
 			Getrennt(ordner =>
 			{
-				int port = FreierUdpPort();
+				int alt = FreierUdpPort(), port;
+				do port = FreierUdpPort(); while (port == alt);
 				string dotnet = Path.Combine(ordner, "Beispiel", "DotNet");
 				Directory.CreateDirectory(dotnet);
-				File.WriteAllText(Path.Combine(dotnet, "SNMP_CFG.CSV"), "Port;Version;Name;Description;Contact;Location;ObjectID\r\n" + port + ";3;Anlage26;Editor;Leitstand;Heizraum;1.3.6.1.4.1.26\r\n");
+				File.WriteAllText(Path.Combine(dotnet, "SNMP_CFG.CSV"), "Port;Version;Name;Description;Contact;Location;ObjectID\r\n" + alt + ";3;Anlage26;Editor;Leitstand;Heizraum;1.3.6.1.4.1.26\r\n");
 				ImFenster(() => { Haupt.FrmWhitelistToolStripMenuItem_Click(Haupt, EventArgs.Empty); return true; });
 				frmSnmpKonfigurator snmp = Dialog<frmSnmpKonfigurator>(Offen<frmWhitelistEditor>(), "btn_SNMP_Eigenschaften_Click");
 				ImFenster(() =>
@@ -568,6 +569,7 @@ namespace Editor.Tests
 					snmp.txtVarOid.Text = "1.3.6.1.4.1.26.7.200";
 					snmp.txtVarType.Text = "INT";
 					snmp.txtVarPV.Text = "7/200/0/16";
+					snmp.txtPort400.Text = port.ToString();
 					Klick(snmp, "btnOK_Click");
 					return true;
 				});

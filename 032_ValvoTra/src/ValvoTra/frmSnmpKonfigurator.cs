@@ -2021,11 +2021,31 @@ namespace ValvoTra
         /// </summary>
         private void btnOK_Click(object sender, EventArgs e)
         {
-            // Der Benutzer und die Variable, die gerade bearbeitet werden, gehen mit in die Dateien.
+            // Der Benutzer und die Variable, die gerade bearbeitet werden, gehen mit in die Dateien,
+            // ebenso die Felder beider Server (Eintrag 1 IPv4, 2 IPv6).
             SaveUserData();
             SaveVariData();
+            lclaClientSnmp.GetServer()[1] = ServerData(txtPort400, chkVersion1_4, chkVersion2_4, chkVersion3_4, txtName4, txtDescription4, txtContact4, txtLocation4, txtObjID4);
+            lclaClientSnmp.GetServer()[2] = ServerData(txtPort66, chkVersion1_6, chkVersion2_6, chkVersion3_6, txtName6, txtDescription6, txtContact6, txtLocation6, txtObjID6);
             lclaClientSnmp.WriteSnmpData();
             Close();
+        }
+
+        /// <summary>
+        /// One server entry from its fields. The versions go back into the bit mask that Load
+        /// shows: bit 0 is version 1, bit 1 version 2 and bit 2 version 3.
+        /// </summary>
+        private claClientSnmp.snmp_Server ServerData(MaskedTextBox port, CheckBox version1, CheckBox version2, CheckBox version3, TextBox name, TextBox description, TextBox contact, TextBox location, TextBox objectID)
+        {
+            claClientSnmp.snmp_Server server = new claClientSnmp.snmp_Server();
+            server.iPort = (int)Math.Round(Conversion.Val(port.Text));
+            server.iVersion = (version1.Checked ? 1 : 0) + (version2.Checked ? 2 : 0) + (version3.Checked ? 4 : 0);
+            server.strName = name.Text.Trim();
+            server.strDescription = description.Text.Trim();
+            server.strContact = contact.Text.Trim();
+            server.strLocation = location.Text.Trim();
+            server.strObjectID = objectID.Text.Trim();
+            return server;
         }
 
         private void ShowUser(int ID)
