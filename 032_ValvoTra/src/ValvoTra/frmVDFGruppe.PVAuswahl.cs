@@ -187,7 +187,7 @@ namespace ValvoTra
                 // Warning on LineAnimation
                 if (PV > 253)
                 {
-                    if (pvRes.getField is Feld_LinienAnimation)
+                    if (pvRes != null && pvRes.getField is Feld_LinienAnimation)
                     {
                         Interaction.MsgBox(GlobalFile.Language.GetString("*LineAnimationPVError"), MsgBoxStyle.Exclamation, GlobalFile.Language.GetString("*InvalidPVSelection"));
                         return;
@@ -491,7 +491,7 @@ namespace ValvoTra
                     }
                 }
 
-                if (pvRes.getBitCount == BitCountMode.PV_Only)
+                if (pvRes != null && pvRes.getBitCount == BitCountMode.PV_Only)
                 {
                     if (i_type == 8)
                     {
@@ -521,7 +521,7 @@ namespace ValvoTra
                 if (offSetDialog.ShowDialog() == DialogResult.OK)
                 {
                     ActualPV = offSetDialog.PV;
-                    if (pvRes.getField is Feld_Dezimal)
+                    if (pvRes != null && pvRes.getField is Feld_Dezimal)
                     {
                         if (ActualPV.BitAnzahl < 32)
                             ((Feld_Dezimal)pvRes.getField).Anzeige = 0;
