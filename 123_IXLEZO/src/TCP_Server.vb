@@ -13,6 +13,7 @@ Public Class TCP_Server
     Dim ListenerThread As Thread
     Dim BeendenFlag As Boolean
     Dim ThreadEnded As Boolean
+    Dim ListenerError As Exception
 
     Public Event NewConnectionEstablished As EventHandler(Of NewConnectionEventArgs)
 
@@ -26,6 +27,12 @@ Public Class TCP_Server
         ' connections accepted before they were attached.
         ListenerThread = New Thread(AddressOf ListenForConnections)
         ListenerThread.Start()
+        ' Waits until the listener runs or its thread has ended, so a listener that cannot start
+        ' (e.g. the port is in use) throws here for the caller.
+        Do Until active Or ThreadEnded
+            Thread.Sleep(5)
+        Loop
+        If ListenerError IsNot Nothing Then Throw ListenerError
     End Sub
 
     ''' <summary>
@@ -89,6 +96,7 @@ Public Class TCP_Server
                 Thread.Sleep(50)
             Loop
         Catch ex As Exception
+            ListenerError = ex
             If DebugFlag = True Then
                 DebugString = "ex9: " & ex.ToString & vbCrLf & DebugString
             End If
