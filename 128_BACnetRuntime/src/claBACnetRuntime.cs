@@ -1579,11 +1579,12 @@ namespace BACnetRuntime
 
         private void HandleUpdateData()
         {
-            // The queue is drained until it is empty. Dequeue runs without taking the lock that
+            // The queue is drained until it is empty. Dequeue takes the lock that
             // OnCOVNotification uses for Enqueue.
             while (lqSubscripeData.Count > 0)
             {
-                SubscripeData lsrSubData = lqSubscripeData.Dequeue();
+                SubscripeData lsrSubData;
+                lock (lqSubscripeData) lsrSubData = lqSubscripeData.Dequeue();
                 string DictName = lsrSubData.SubKey;
                 ICollection<BacnetPropertyValue> values = lsrSubData.Value;
                 // The key is looked up in both dictionaries without a lock and without a presence
