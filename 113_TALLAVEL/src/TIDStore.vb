@@ -140,8 +140,11 @@ Public Class TIDStore
                     Throw New ArgumentException("TID already exists", "TID")
                 End If
                 ' Only the time of day is stored, with no date. For example, 14:05:09.123 gives
-                ' 140509.123, where "." in the custom format is the culture's decimal separator.
-                ExecuteSQLNonQuery("INSERT INTO TIDStore (TID,Status,Created) VALUES (@TID," & CByte(TIDStatus.Created) & "," & Date.Now.ToString("HHmmss.fff") & ");", TIDParameter(TID))
+                ' 140509.123, where "." in the custom format is the culture's decimal separator;
+                ' it is quoted as SetStatus quotes its times. A failed insert throws.
+                If ExecuteSQLNonQuery("INSERT INTO TIDStore (TID,Status,Created) VALUES (@TID," & CByte(TIDStatus.Created) & ",'" & Date.Now.ToString("HHmmss.fff") & "');", TIDParameter(TID)) = False Then
+                    Throw New ArgumentException("invalid TID", "TID")
+                End If
                 ret = 1
             Case TIDUnderlyingImplementation.TXT
                 Throw New NotImplementedException
