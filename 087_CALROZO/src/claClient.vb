@@ -9,7 +9,7 @@ Public Class claClient
     Public Kennwort As String = ""
     Public Name As String = ""
     Public Username As String = ""
-    ' MAC-Adressen: Schlüssel je 1 Zeichen, Wert 1 Zeichen (Whitelist.CFG "MAC_Adresse" in 3er-Gruppen)
+    ' MAC-Adressen: Schlüssel je 2 Zeichen, Wert 1 Zeichen (Whitelist.CFG "MAC_Adresse" in 3er-Gruppen)
     Public MAC_Adress As New Dictionary(Of String, Char)
     ' MAC, mit der der Client zuletzt eingecheckt hat
     Public AktMac As String = ""

@@ -180,7 +180,7 @@ Public Class cWhiteList
             Do While l > 0
                 sLiTmp2 = Left(sLiTmp, 3)
                 sLiTmp = Right(sLiTmp, Len(sLiTmp) - 3)
-                c.MAC_Adress.Add(Left(sLiTmp2, 1), Right(sLiTmp2, 1))
+                c.MAC_Adress.Add(Left(sLiTmp2, 2), Right(sLiTmp2, 1))
                 l = Len(sLiTmp)
             Loop
 

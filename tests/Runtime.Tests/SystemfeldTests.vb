@@ -116,6 +116,10 @@ Public Class SystemfeldTests
             File.WriteAllText(liste, "<WhiteList>" & String.Format(client, "A", "127.0.0.2") & "</WhiteList>")
             Klicken(51)
             Assert.Equal(1, ModGlobal.WhiteList.ClientCount)
+            ' MAC-Adressen in 3er-Gruppen, zwei davon mit demselben ersten Zeichen
+            File.WriteAllText(liste, "<WhiteList>" & String.Format(client, "A", "127.0.0.2").Replace("MAC_Adresse=""""", "MAC_Adresse=""AB1AC2""") & "</WhiteList>")
+            Klicken(51)
+            Assert.Equal(1, ModGlobal.WhiteList.ClientCount)
         End Sub)
     End Sub
 
