@@ -81,10 +81,10 @@ Partial Public Class frmDBReportStatistics
 
             addFields()
 
-            cells(0) = CDBReportTable.generateFieldStatistic(_fieldName, _table, _dgvSkalierung, _activeconditions, _unit, iSYSDBReportTable_entryStatistics.TABLE_ENTRIES_ALL)
-            cells(1) = CDBReportTable.generateFieldStatistic(_fieldName, _table, _dgvSkalierung, _activeconditions, _unit, iSYSDBReportTable_entryStatistics.TABLE_ENTRIES_ALL)
-            cells(2) = CDBReportTable.generateFieldStatistic(_fieldName, _table, _dgvSkalierung, _activeconditions, _unit, iSYSDBReportTable_entryStatistics.TABLE_ENTRIES_ALL)
-            cells(3) = CDBReportTable.generateFieldStatistic(_fieldName, _table, _dgvSkalierung, _activeconditions, _unit, iSYSDBReportTable_entryStatistics.TABLE_ENTRIES_ALL)
+            cells(0) = _tableEntryMEAN(iSYSDBReportTable_entryStatistics.TABLE_ENTRIES_ALL)
+            cells(1) = _tableEntryMIN(iSYSDBReportTable_entryStatistics.TABLE_ENTRIES_ALL)
+            cells(2) = _tableEntryMAX(iSYSDBReportTable_entryStatistics.TABLE_ENTRIES_ALL)
+            cells(3) = _tableEntrySUM(iSYSDBReportTable_entryStatistics.TABLE_ENTRIES_ALL)
 
             dgvStatistics.Rows.Add(cells)
 
