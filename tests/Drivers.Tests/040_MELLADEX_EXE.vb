@@ -21,4 +21,36 @@ Public Class DRANETRA_76_EXE_Tests
             Laufzeit.Beenden(11)
         End Using
     End Sub
+
+    ' The debug window's timer cuts a log box past 80000 characters to its newest 20000. The window runs in a
+    ' domain of its own, as in its EXE: the DLL half bears the same assembly name.
+    <Fact>
+    Public Sub DebugFensterBehaeltNeuesteMeldungen()
+        Dim d As AppDomain = AppDomain.CreateDomain("DRANETRA_76.EXE", Nothing, New AppDomainSetup With {.ApplicationBase = Laufzeit.Ordner, .ConfigurationFile = Laufzeit.Ordner & "DRANETRA_76.EXE.config"})
+        Try
+            Dim f As DebugFenster = CType(d.CreateInstanceFromAndUnwrap(GetType(DebugFenster).Assembly.Location, GetType(DebugFenster).FullName), DebugFenster)
+            Dim Text As String = f.Takt(New String("a"c, 80000) & "neu")
+            Assert.Equal(20000, Text.Length)
+            Assert.EndsWith("neu", Text)
+        Finally
+            AppDomain.Unload(d)
+        End Try
+    End Sub
+End Class
+
+Public Class DebugFenster
+    Inherits MarshalByRefObject
+
+    ''' <summary>
+    ''' Puts Text into frm_Debug's driver log box, lets the window's timer tick once, and gives the box's text then.
+    ''' </summary>
+    Public Function Takt(ByVal Text As String) As String
+        Dim t As Type = Reflection.Assembly.LoadFrom(AppDomain.CurrentDomain.BaseDirectory & "DRANETRA_76.EXE").GetType("MELLADEX.frm_Debug")
+        Using f As Windows.Forms.Form = CType(Activator.CreateInstance(t), Windows.Forms.Form)
+            Dim tb As Windows.Forms.Control = f.Controls.Find("TB_DRANETRA_Debug", True)(0)
+            tb.Text = Text
+            t.GetMethod("Timer1_Tick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f, EventArgs.Empty})
+            Return tb.Text
+        End Using
+    End Function
 End Class
