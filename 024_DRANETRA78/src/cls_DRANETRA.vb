@@ -130,7 +130,7 @@ Public Class DRANETRA_Type
                     Case 3
                         ' A write order copies the whole host array, so iVKKDat needs at least 286
                         ' elements (30 plus 256 data values) and at most 301 to fit MyArray.
-                        ' Otherwise the exception is swallowed and no completion is sent.
+                        ' Otherwise the order fails with code &H2760 and the driver takes the next one.
                         For i = 0 To CShort(UBound(iVKKDat))
                             MyArray(i) = iVKKDat(i)
                         Next
@@ -142,7 +142,8 @@ Public Class DRANETRA_Type
             End If
             BinNochDran = False
         Catch ex As Exception
-
+            BinNochDran = False
+            m_DRANETRA_Status.DRANETRA_Fehler(m_KanalNR, "PV " & gAuftrag.GR.ToString & "/" & gAuftrag.PV.ToString & " Error:" & ex.ToString, &H2760, MyArray)
         End Try
     End Sub
 

@@ -19,6 +19,14 @@ Public Class DRANETRA_80_Tests
         Assert.Equal(Wort, Laufzeit.Warte(6, 6, Wort))
         Laufzeit.Auftrag(0, 3, 6, 7, 5, 0, 1, "", 0, 1)
         Assert.Equal("1", IO.File.ReadAllText(Pins).Substring(5, 1))
+        ' A write order from a host array too short for its 256 data words fails as a job; the next order still runs.
+        Dim Schlecht As Integer = CALROZO.ModGlobal.Kanal_Info(0).SchlechteAufträge
+        Dim Kurz(40) As Short
+        Kurz(1) = 3 : Kurz(13) = 6 : Kurz(14) = 8
+        CALROZO.ModGlobal.RemoteKanal(0).DRANETRA_Auftrag(1, Kurz, "", "", "")
+        Assert.True(TreiberC.Bis(Function() CALROZO.ModGlobal.Kanal_Info(0).SchlechteAufträge > Schlecht))
+        Laufzeit.Auftrag(0, 2, 6, 8, 1, 0, 1, "", 0)
+        Assert.Equal(1, Laufzeit.Warte(6, 8, 1))
         Laufzeit.Beenden(0)
     End Sub
 End Class
