@@ -480,7 +480,7 @@ Public Class DRANETRA_Type : Implements iDRANETRA_Type
 
                             Case 5 'Float
                                 If sErg IsNot Nothing AndAlso sErg.Length > 0 Then
-                                    fTemp = Convert.ToInt32(sErg)
+                                    fTemp = Val(sErg)
                                 End If
                                 SingleToInt16(fTemp, zr1, zr2)
                                 MyArray(30) = zr1

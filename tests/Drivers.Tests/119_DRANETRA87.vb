@@ -13,7 +13,7 @@ Public Class DRANETRA_87_Tests
         End Using
         Dim Dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "snmpd" & Port)
         IO.Directory.CreateDirectory(Dir)
-        IO.File.WriteAllText(IO.Path.Combine(Dir, "snmpd.conf"), "rwcommunity public 127.0.0.1" & vbLf & "sysServices 72" & vbLf)
+        IO.File.WriteAllText(IO.Path.Combine(Dir, "snmpd.conf"), "rwcommunity public 127.0.0.1" & vbLf & "sysServices 72" & vbLf & "sysLocation 21.37" & vbLf)
         Dim i As New ProcessStartInfo("/usr/sbin/snmpd", "-f -Lf /dev/null -C -c " & IO.Path.Combine(Dir, "snmpd.conf") & " udp:127.0.0.1:" & Port) With {.UseShellExecute = False}
         i.EnvironmentVariables("SNMP_PERSISTENT_DIR") = Dir
         Using a As Process = Process.Start(i)
@@ -34,6 +34,11 @@ Public Class DRANETRA_87_Tests
                 Laufzeit.Auftrag(0, 3, 6, 21, 0, 0, 1, "1.3.6.1.2.1.1.4.0", 0, 815)
                 Laufzeit.Auftrag(0, 2, 6, 21, 0, 0, 1, "1.3.6.1.2.1.1.4.0", 0)
                 Assert.Equal(815, Laufzeit.Warte(6, 21, 815))
+                ' A float variable takes the agent's decimal fraction: the low word of 21.37 as a Single.
+                VDF(6, 32).VariablenTyp = 5
+                Dim Wort As Short = BitConverter.ToInt16(BitConverter.GetBytes(21.37F), 0)
+                Laufzeit.Auftrag(0, 2, 6, 32, 0, 0, 1, "1.3.6.1.2.1.1.6.0", 0)
+                Assert.Equal(Wort, Laufzeit.Warte(6, 32, Wort))
                 ' An object the agent lacks (noSuchName) is a failed job, which the runtime counts.
                 Dim Schlecht As Integer = Kanal_Info(0).SchlechteAufträge
                 Laufzeit.Auftrag(0, 2, 6, 22, 0, 0, 1, "1.3.6.1.2.1.1.99.0", 0)
