@@ -195,15 +195,12 @@ namespace CALLARO
                                     }
                                 }
 
-                                catch (Talnezo.Xeneth.XenethException ex)
+                                catch (Talnezo.Xeneth.XenethException)
                                 {
-                                    // E_NO_FRAME ends the draining loop. Any other XenethException
-                                    // is swallowed and the loop retries while GetFrameCount stays
-                                    // above zero.
-                                    if ((int)ex.ErrorCode == (int)Talnezo.Xeneth.XErrorCodes.NoFrame) //This error will be given when a frame request times out -> not a fatal error
-                                    {
-                                        WaitForPossibleNextFrame = true;
-                                    }
+                                    // Any XenethException ends the draining loop, and the frame
+                                    // fetched above is still returned. E_NO_FRAME is given when a
+                                    // frame request times out -> not a fatal error.
+                                    WaitForPossibleNextFrame = true;
                                 }
                             }
                         }
