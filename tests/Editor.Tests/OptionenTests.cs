@@ -380,7 +380,7 @@ namespace Editor.Tests
 		}
 
 		// Optionen -> Editoreinstellungen (Markergröße, IntelliVDF, ein Tastenkürzel über frmShortcuts
-		// gelöscht), Druckschriften (Breite der Zeilenköpfe) und Schriftersetzung: gespeichert, liest der
+		// gelöscht), Druckschriften (Spalte Proportional, Breite der Zeilenköpfe) und Schriftersetzung: gespeichert, liest der
 		// Editor sie wieder, wie beim nächsten Start (danach stellt die Einstellungen wieder her).
 		[Fact]
 		public void Schriften_und_Editoreinstellungen_gespeichert_und_wieder_gelesen()
@@ -405,6 +405,10 @@ namespace Editor.Tests
 				Assert.Equal(Keys.None, ImFenster(() => Feld<ToolStripMenuItem>(Haupt, "ProjectPrintToolStripMenuItem").ShortcutKeys));
 
 				Form f = Dialog<ValvoTra.frmFonts>(Haupt, "OptionPrintFontsToolStripMenuItem_Click");
+				// Spalte Proportional: Liberation Mono (feste Breite) hat das Kreuz, Liberation Sans den Haken
+				Func<string, bool> haken = n => ImFenster(() => Feld<DataGridView>(f, "dgvFonts").Rows.Cast<DataGridViewRow>().First(r => (string)r.Cells[0].Value == n).Cells[1].Value == Feld<object>(f, "m_imgProportional"));
+				Assert.False(haken("Liberation Mono"));
+				Assert.True(haken("Liberation Sans"));
 				ImFenster(() => { Feld<DataGridView>(f, "dgvFonts").RowHeadersWidth = 77; f.Close(); return true; });
 				f = Dialog<ValvoTra.frmFonts>(Haupt, "OptionPrintFontsToolStripMenuItem_Click");
 				Assert.Equal(77, ImFenster(() => { int b = Feld<DataGridView>(f, "dgvFonts").RowHeadersWidth; f.Close(); return b; }));

@@ -134,8 +134,8 @@ namespace ValvoTra
 
         /// <summary>
         /// Measures the widths of "M" and "I", each rounded to whole pixels, and returns
-        /// m_imgProportional only when they match. For example, 9.6 and 9.4 both round to 10 and
-        /// count as equal, while 12 and 4 do not.
+        /// m_imgNotProportional when they match (a fixed-width font). For example, 9.6 and 9.4 both
+        /// round to 10 and count as equal, while 12 and 4 do not.
         /// </summary>
         private Image isFontProportional(Font f)
         {
@@ -150,9 +150,9 @@ namespace ValvoTra
             g.Dispose();
             bitmap.Dispose();
             if (i == p)
-                return this.m_imgProportional;
-            else
                 return this.m_imgNotProportional;
+            else
+                return this.m_imgProportional;
         }
 
         private void dgvFonts_CellMouseClick(object sender, DataGridViewCellMouseEventArgs e)
