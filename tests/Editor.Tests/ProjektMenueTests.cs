@@ -289,7 +289,8 @@ namespace Editor.Tests
 		}
 		// Projekt -> Neu (frmProjectWizard) nach einem Start mit dem Projekt auf der Befehlszeile (ohne Eintrag in den
 		// zuletzt geöffneten Projekten) und mit offenem Bild: Name, Ordner (getippt), Zielsystem, Feldstil, Kanal; der Editor
-		// öffnet das neue Projekt aus dem gewählten Ordner, die Laufzeit baut sein Startbild.
+		// öffnet das neue Projekt aus dem gewählten Ordner, die Laufzeit baut sein Startbild; ein weiteres Neu, abgebrochen,
+		// öffnet es wieder mit seinen offenen Bildern.
 		[Fact]
 		public void Neu_Assistent_legt_Projekt_an_das_die_Laufzeit_laedt()
 		{
@@ -311,6 +312,12 @@ namespace Editor.Tests
 				Assert.True(Warten(() => Titel().EndsWith("Neu"), 60), "Neues Projekt ist nicht offen: " + Titel());
 				Assert.True(Warten(() => ImFenster(() => Haupt.dockPanel.Documents.OfType<ValvoTra.FrmBild>().Any(b => b.Nr == 1)), 60), "Startbild öffnet nicht");
 				Assert.StartsWith("BILD Start 1\nBILD 1: ", LaufzeitZeigt(Directory.GetFiles(ordner, "Neu.*").Single()));
+				// noch einmal Neu, im Assistenten Abbrechen: das Projekt öffnet wieder mit dem Bild, das offen war
+				Klicken("ProjectNewToolStripMenuItem");
+				assistent = Fenster<ValvoTra.frmProjectWizard>();
+				Drücken(assistent, "btnCancel");
+				Assert.True(Zu(assistent), "Assistent schließt nicht");
+				Assert.True(Warten(() => ImFenster(() => Haupt.dockPanel.Documents.OfType<ValvoTra.FrmBild>().Any(b => b.Nr == 1)), 60), "Das offene Bild öffnet nach Abbrechen nicht wieder");
 			}, befehlszeile: true);
 		}
 

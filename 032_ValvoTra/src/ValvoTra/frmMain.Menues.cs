@@ -402,6 +402,9 @@ namespace ValvoTra
 			{
 				
 			}
+			// The open-picture list is updated before the pictures are closed, so
+			// recentProjects[0] records what was open.
+			UpdateOpenPictureList();
 			// The current project's entry and its list of open pictures are copied before the
 			// project is closed. If the wizard is cancelled, this copy is used to restore the
 			// previous state.
@@ -416,9 +419,6 @@ namespace ValvoTra
 
 			// The active picture number is also captured now, for the same reason.
 			int activePic=rP0.ActivePicture;
-			// The open-picture list is updated before the pictures are closed, so
-			// recentProjects[0] records what was open.
-			UpdateOpenPictureList();
 			closeOpenPictures();
 			closeCurrentProject(true);
 			//Bildreihenfolge leeren, bevor Infos überschrieben werden
