@@ -422,12 +422,17 @@ namespace Editor.Tests
 			});
 		}
 
-		// Projekt -> Bildgröße ändern (frmPictureSize): alle Bilder auf 320x240, die Felder mit;
-		// gespeichert zeigt die Laufzeit die Felder an den halben Stellen.
+		// Projekt -> Bildgröße ändern (frmPictureSize): eine Breite, die keine Zahl ist, lässt den Dialog offen und das
+		// Projekt unverändert; dann alle Bilder auf 320x240, die Felder mit; gespeichert zeigt die Laufzeit die Felder an
+		// den halben Stellen.
 		static void BildgrößeHalb()
 		{
 			Klicken("Project_ChangePicSizeToolStripMenuItem");
 			Form größe = Fenster<ValvoTra.frmPictureSize>();
+			ImFenster(() => { Teil<RadioButton>(größe, "rdbFormatUser").Checked = true; return Teil<TextBox>(größe, "txtFormatWidth").Text = "abc"; });
+			Drücken(größe, "btnCreatePicture");
+			Assert.False(Warten(() => ImFenster(() => größe.IsDisposed || !größe.Visible), 3), "frmPictureSize schließt bei falscher Breite");
+			Assert.False(Titel().EndsWith("*"), "Projekt gilt als geändert");
 			ImFenster(() =>
 			{
 				Teil<RadioButton>(größe, "rdbFormatUser").Checked = true;

@@ -138,7 +138,7 @@ namespace ValvoTra {
             // btnCreatePicture
             // 
             this.btnCreatePicture.Anchor = ((System.Windows.Forms.AnchorStyles)((System.Windows.Forms.AnchorStyles.Bottom | System.Windows.Forms.AnchorStyles.Right)));
-            this.btnCreatePicture.DialogResult = System.Windows.Forms.DialogResult.OK;
+            this.btnCreatePicture.DialogResult = System.Windows.Forms.DialogResult.None;
             this.btnCreatePicture.Image = global::ValvoTra.My.Resources.Resources.btnOK_24;
             this.btnCreatePicture.Location = new System.Drawing.Point(109, 361);
             this.btnCreatePicture.Name = "btnCreatePicture";

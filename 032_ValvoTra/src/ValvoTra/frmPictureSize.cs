@@ -70,13 +70,9 @@ namespace ValvoTra
 
         private void btnCreatePicture_Click(object sender, EventArgs e)
         {
-            // The change flag is set before parsing, so it is raised even when the size stays
-            // unchanged.
-            GlobalFile.SetChangeFlag(true);
-
-            // Any parse failure, or standard mode with no list item selected, is swallowed here.
-            // newSize then keeps whatever it held before, and the dialog still closes with the OK
-            // result from the button.
+            // Any parse failure, or standard mode with no list item selected, keeps the dialog
+            // open: no OK result and no change flag, and the entry can be corrected. Only a
+            // complete size closes it with OK (the button itself sets no result).
             try
             {
                 if (rdbFormatUser.Checked == true)
@@ -102,8 +98,13 @@ namespace ValvoTra
             }
             catch (Exception ex)
             {
+                return;
             }
 
+            // The change flag is set after parsing, so it is raised even when the size stays
+            // unchanged.
+            GlobalFile.SetChangeFlag(true);
+            DialogResult = System.Windows.Forms.DialogResult.OK;
             Close();
         }
 
