@@ -240,14 +240,14 @@ Public Class CMenü
     End Sub
 
     ''' <summary>
-    ''' Only -1 passes through unchanged here. -2 becomes -1, unlike in OnClick. This method does
-    ''' not check m_bGesperrt itself.
+    ''' -1, -2 and -3 pass through unchanged, as in OnClick. This method does not check
+    ''' m_bGesperrt itself.
     ''' </summary>
     Public Sub ExtClick()
         Dim MenüClickEventArgs As CMenüKlickEventArgs = Nothing
         Try
             MenüClickEventArgs = New CMenüKlickEventArgs
-            If m_Aufruf <> -1 Then MenüClickEventArgs.BildIndex = m_Aufruf + 1 Else MenüClickEventArgs.BildIndex = -1
+            If m_Aufruf < -3 Or m_Aufruf > -1 Then MenüClickEventArgs.BildIndex = m_Aufruf + 1 Else MenüClickEventArgs.BildIndex = m_Aufruf
             ' The Catch swallows exceptions thrown by MenüClick handlers.
             RaiseEvent MenüClick(Me, MenüClickEventArgs)
         Catch
@@ -270,7 +270,7 @@ End Class
 #Region "Baustelle-Menü"
 
 ''' <summary>
-''' Same Aufruf parsing and index shift as CMenü, without the lock. Only -1 passes through
+''' Same Aufruf parsing and index shift as CMenü, without the lock. -1, -2 and -3 pass through
 ''' unchanged. BildImBild can only be set through the "BIB" prefix.
 ''' </summary>
 Public Class CMenüSchalter
@@ -364,7 +364,7 @@ Public Class CMenüSchalter
     'Overrides --> Click
     Protected Overrides Sub OnClick(ByVal e As EventArgs)
         Dim MenüClickEventArgs As CMenüKlickEventArgs = New CMenüKlickEventArgs
-        If m_Aufruf <> -1 Then MenüClickEventArgs.BildIndex = m_Aufruf + 1 Else MenüClickEventArgs.BildIndex = -1
+        If m_Aufruf < -3 Or m_Aufruf > -1 Then MenüClickEventArgs.BildIndex = m_Aufruf + 1 Else MenüClickEventArgs.BildIndex = m_Aufruf
         RaiseEvent MenüClick(Me, MenüClickEventArgs)
     End Sub
 

@@ -202,8 +202,27 @@ Public Class FelderTests
             Assert.True(Warten(Function() ImFenster(Function() ModGlobal.fr.BildIndex) = 11, 10), "Menü führt nicht zu Bild 11")
             Klick(Feld(Of CMenü)(40))
             Assert.True(Warten(Function() ImFenster(Function() ModGlobal.fr.BildIndex) = 10, 10), "Menü führt nicht zurück zu Bild 10")
+            ' Aufruf -3 (nächstes Bild) mit der Maus wie mit OnClick: von Bild 10 nach 11, zurück nach 10
+            Dim menü As CMenü = Feld(Of CMenü)(41)
+            ImFenster(Function()
+                          menü.Aufruf = "-3"
+                          menü.ProcessDownEvent(Maus(5, 5))
+                          menü.ProcessUpEvent(Maus(5, 5))
+                          Return True
+                      End Function)
+            Assert.True(Warten(Function() ImFenster(Function() ModGlobal.fr.BildIndex) = 11, 10), "Mausklick mit Aufruf -3 führt nicht zum nächsten Bild")
+            Klick(Feld(Of CMenü)(40))
+            Assert.True(Warten(Function() ImFenster(Function() ModGlobal.fr.BildIndex) = 10, 10), "Menü führt nicht zurück zu Bild 10")
             Klick(Feld(Of CMenüSchalter)(32))
             Assert.True(Warten(Function() ImFenster(Function() ModGlobal.fr.BildIndex) = 12, 10), "Menüschalter führt nicht zu Bild 12")
+            Bild(10)
+            Dim schalter As CMenüSchalter = Feld(Of CMenüSchalter)(32)
+            ImFenster(Function()
+                          schalter.Aufruf = "-3"
+                          Return True
+                      End Function)
+            Klick(schalter)
+            Assert.True(Warten(Function() ImFenster(Function() ModGlobal.fr.BildIndex) = 11, 10), "Menüschalter mit Aufruf -3 führt nicht zum nächsten Bild")
         End Sub)
     End Sub
 
