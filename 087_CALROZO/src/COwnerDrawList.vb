@@ -235,12 +235,14 @@ Public MustInherit Class COwnerDrawnList
             Case Keys.Down
                 '20.02.2008
                 If Me.SelectedIndex < vs.Maximum Then
-                    EnsureVisible(System.Threading.Interlocked.Increment(CInt(Me.SelectedIndex)))
+                    Me.SelectedIndex += 1S
+                    EnsureVisible(Me.SelectedIndex)
                     Refresh()
                 End If
             Case Keys.Up
                 If Me.SelectedIndex > vs.Minimum Then
-                    EnsureVisible(System.Threading.Interlocked.Decrement(CInt(Me.SelectedIndex)))
+                    Me.SelectedIndex -= 1S
+                    EnsureVisible(Me.SelectedIndex)
                     Refresh()
                 End If
         End Select

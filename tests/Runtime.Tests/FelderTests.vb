@@ -388,6 +388,18 @@ Public Class FelderTests
                           Return True
                       End Function)
             Assert.True(Warten(Function() Wert(4, 153) = 2, 5), "Klick auf Zeile 2 schreibt die PV nicht")
+            ' Pfeil ab und auf bewegen die Auswahl
+            ImFenster(Function()
+                          Aufrufen(tabelle, "OnKeyDown", New KeyEventArgs(Keys.Down))
+                          Return True
+                      End Function)
+            Assert.Equal(3S, ImFenster(Function() tabelle.SelectedIndex))
+            ImFenster(Function()
+                          Aufrufen(tabelle, "OnKeyDown", New KeyEventArgs(Keys.Up))
+                          Aufrufen(tabelle, "OnKeyDown", New KeyEventArgs(Keys.Up))
+                          Return True
+                      End Function)
+            Assert.Equal(1S, ImFenster(Function() tabelle.SelectedIndex))
         End Sub)
     End Sub
 
