@@ -130,11 +130,6 @@ Partial Public Class DBReportPro
                                         If (newvalue < 0) AndAlso (newvalue < maxvalues(j)) Then
                                             maxvalues(j) = newvalue
                                         End If
-                                        ' A reading of exactly 0 sets the block value back to 0.
-                                        ' Example: 5, 0, 3 leaves 3.
-                                        If newvalue = 0 Then
-                                            maxvalues(j) = newvalue
-                                        End If
                                         ' Counts rows in which this column parsed without an
                                         ' exception; empty cells count too. The counter is not
                                         ' reset between blocks, so once a column has parsed it
@@ -513,8 +508,7 @@ Partial Public Class DBReportPro
                                             newvalue = Single.Parse(replacedString, System.Globalization.CultureInfo.InvariantCulture.NumberFormat())
                                             replacedString = Nothing
                                         End If
-                                        ' Same rule as in _readRecordsSQL_neu, except that a 0
-                                        ' reading leaves the stored value unchanged.
+                                        ' Same rule as in _readRecordsSQL_neu.
                                         If (newvalue > 0) AndAlso (newvalue > maxvalues(j)) Then
                                             maxvalues(j) = newvalue
                                         End If
