@@ -677,6 +677,9 @@ Partial Public Module ModGlobal
         Dim Dat As DateTime
         Dim Wert As Int16, _Wert As Int16
         Try
+            ' The seconds marker is taken once per pass, so every tick timer counts down once a second.
+            Dim Sekunde As Integer = Date.Now.Second, NeueSekunde As Boolean = (pTimerseconds <> Sekunde)
+            pTimerseconds = Sekunde
 
             ' If ScriptTimer is Nothing, the exception is written to the system log instead.
             For idx = 0 To ScriptTimer.Length - 1
@@ -714,8 +717,7 @@ Partial Public Module ModGlobal
                         '/*****************************************************************************************
                         '/* Tick - Timer werden mit jedem Thread der Im modThread.vb laeuft aktualisiert
                         '/*****************************************************************************************
-                        If pTimerseconds <> Date.Now.Second Then
-                            pTimerseconds = Date.Now.Second
+                        If NeueSekunde Then
                             ScriptTimer(idx).Counter -= 1
                             ' The timer fires when the decremented Counter reaches 1. A timer
                             ' started at 3 therefore fires on the second tick (3 to 2, then 2 to
