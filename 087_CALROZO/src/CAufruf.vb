@@ -627,6 +627,7 @@ Public Class CAufruf
                 End If
 
                 e.Graphics.DrawImage(m_bmpOff, 0, 0)
+                grfx.Dispose()
                 Exit Sub
             End If
 
@@ -650,6 +651,7 @@ Public Class CAufruf
                     e.Graphics.DrawImage(m_bmpOff, 0, 0)
 
                     CFont.DrawTextExt(grfx, hwnd, strText, GetFontName, GetFontSize, GetFontStyle, GetForeColor, TextWinkel * 90, X, Y, b, h, Ausrichtung)
+                    grfx.Dispose()
                     Exit Sub
                 Else
                     Dim fNeu As Font = HoleSchriftart()
@@ -679,6 +681,7 @@ Public Class CAufruf
                     e.Graphics.DrawImage(m_bmpOff, 0, 0)
 
                     CFont.DrawTextExt(grfx, hwnd, strText, GetFontName, GetFontSize, GetFontStyle, GetForeColor, TextWinkel * 90, X, Y, b, h, Ausrichtung)
+                    grfx.Dispose()
 
                     Exit Sub
                 Else
@@ -758,6 +761,7 @@ Public Class CAufruf
 
         ' Everything is composed in m_bmpOff and copied to the screen in one step.
         e.Graphics.DrawImage(m_bmpOff, 0, 0)
+        grfx.Dispose()
 
     End Sub
 
