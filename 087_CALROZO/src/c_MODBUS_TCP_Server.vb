@@ -86,6 +86,7 @@ Public Class c_MODBUS_TCP_Server
                         End SyncLock
                     End If
                 End If
+                If Not Me.MODBUS_TCP_Server_Clients.ContainsValue(client) Then client.CloseConnection()
                 If BeendenFlag Then m_bStop = True
                 If DebugTCP Then DebugMeldung("MODBUS new connection accepted ID=" & client.ID, 2)
                 'alle Connections prüfen ob letztes Telegram über 92sec her ist

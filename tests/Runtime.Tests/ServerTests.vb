@@ -173,6 +173,12 @@ Public Class ServerTests
     Public Sub ModbusTcpServer_Treiber167LiestUndSchreibt_ModbusReadonly_Aus()
         Getrennt(Befehlszeile, Sub(ordner)
             WhitelistNeuLesen()
+            ' Einen Client, den die Whitelist nicht kennt, schließt der Server sofort
+            Using fremd As New TcpClient(New Net.IPEndPoint(Net.IPAddress.Parse("127.0.0.2"), 0))
+                fremd.Connect("127.0.0.1", 502)
+                fremd.ReceiveTimeout = 15000
+                Assert.Equal(0, fremd.GetStream.Read(New Byte(11) {}, 0, 12))
+            End Using
             ' Treiber 167 (Port 502): Holding-Register GR * 256 + PV
             Treiber.Kanal(2, 41, "127.0.0.1", "502")
             Treiber.Auftrag(2, 2, 7, 212, 6, 7 * 256 + 200, 1, "", 0)
