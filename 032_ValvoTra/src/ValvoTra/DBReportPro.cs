@@ -1467,7 +1467,7 @@ namespace ValvoTra
 						new Point(rect.Width, quarter)
 					};
 					pe.Graphics.DrawLines(curvePen, curvePoints);
-					// The same point curvePoints is reused for each curve: only the Y values are
+					// The same point array is reused for each curve: only the Y values are
 					// overwritten, and the X positions stay as set above.
 					curvePoints[0].Y = half;
 					curvePoints[1].Y = (int)Math.Round((double)half + (double)quarter * 0.15);

@@ -316,7 +316,7 @@ namespace ValvoTra
 			{
 				return;
 			}
-			// The page number is the rowText between the first ":" and the first ",", for example
+			// The page number is the text between the first ":" and the first ",", for example
 			// "Picture: 12, Field number: 3" yields " 12"; Conversions.ToInteger trims the spaces.
 			// A localized label holding ":" or "," before the number would break this parse.
 			int bildNr = Conversions.ToInteger(checked(rowText.Substring(checked(rowText.IndexOf(":") + 1), rowText.IndexOf(",") - rowText.IndexOf(":"))));
