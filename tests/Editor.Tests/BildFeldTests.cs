@@ -781,6 +781,22 @@ namespace Editor.Tests
 			});
 		}
 
+		// Die Vorschau des Linientyps im Eigenschaftsfenster (LinienTypSelector) in einem Kasten, der nicht an der linken
+		// oberen Ecke steht: die langen Striche liegen in ihm, mit der Lücke in seiner Mitte, und nichts links von ihm.
+		[Fact]
+		public void Linientyp_Vorschau_liegt_im_Kasten()
+		{
+			using (var bmp = new System.Drawing.Bitmap(120, 40))
+			using (var g = System.Drawing.Graphics.FromImage(bmp))
+			{
+				g.Clear(System.Drawing.Color.White);
+				new ValvoTra.CustomPropertyGrid.LinienTypSelector().PaintValue(new System.Drawing.Design.PaintValueEventArgs(null, 1, g, new System.Drawing.Rectangle(50, 20, 40, 10)));
+				Func<int, bool> schwarz = x => bmp.GetPixel(x, 25).ToArgb() == System.Drawing.Color.Black.ToArgb();
+				Assert.True(schwarz(55) && schwarz(85), "keine Striche im Kasten");
+				Assert.False(schwarz(30) || schwarz(70) || schwarz(71), "Striche außerhalb des Kastens oder ohne Lücke");
+			}
+		}
+
 		// Bild -> Liste und Container -> Liste zeigen frmPictureListe mit den Bildern und dem neuen Container;
 		// Container -> Name ändern, Spiegeln (horizontal), Größe ändern und Hintergrund bearbeiten (frmLanneTecPaint)
 		// auf dem offenen Container, gespeichert in Container.txt, FeldCnnn und CntrVnnn.bmp; Container -> Löschen

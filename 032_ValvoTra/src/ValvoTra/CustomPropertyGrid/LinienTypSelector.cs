@@ -58,21 +58,21 @@ namespace ValvoTra.CustomPropertyGrid
                     break;
                 // Long dashes: two halves with a three-pixel gap around the middle.
                 case 1: //große Linie
-                    e.Graphics.DrawLine(Pens.Black, e.Bounds.Left, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d), (int)Math.Round(e.Bounds.Width / 2d) - 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d));
-                    e.Graphics.DrawLine(Pens.Black, (int)Math.Round(e.Bounds.Width / 2d) + 2, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d), e.Bounds.Right - 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d));
+                    e.Graphics.DrawLine(Pens.Black, e.Bounds.Left, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d), e.Bounds.Left + (int)Math.Round(e.Bounds.Width / 2d) - 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d));
+                    e.Graphics.DrawLine(Pens.Black, e.Bounds.Left + (int)Math.Round(e.Bounds.Width / 2d) + 2, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d), e.Bounds.Right - 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d));
                     break;
                 // Short dashes: four quarter-length pieces with two-pixel gaps.
                 case 2: //kleine Linie
-                    e.Graphics.DrawLine(Pens.Black, e.Bounds.Left, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d), (int)Math.Round(e.Bounds.Width / 4d) - 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d));
-                    e.Graphics.DrawLine(Pens.Black, (int)Math.Round(e.Bounds.Width / 4d) + 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d), (int)Math.Round(e.Bounds.Width / 2d) - 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d));
-                    e.Graphics.DrawLine(Pens.Black, (int)Math.Round(e.Bounds.Width / 2d) + 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d), e.Bounds.Width - (int)Math.Round(e.Bounds.Width / 4d) - 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d));
-                    e.Graphics.DrawLine(Pens.Black, e.Bounds.Width - (int)Math.Round(e.Bounds.Width / 4d) + 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d), e.Bounds.Right - 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d));
+                    e.Graphics.DrawLine(Pens.Black, e.Bounds.Left, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d), e.Bounds.Left + (int)Math.Round(e.Bounds.Width / 4d) - 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d));
+                    e.Graphics.DrawLine(Pens.Black, e.Bounds.Left + (int)Math.Round(e.Bounds.Width / 4d) + 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d), e.Bounds.Left + (int)Math.Round(e.Bounds.Width / 2d) - 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d));
+                    e.Graphics.DrawLine(Pens.Black, e.Bounds.Left + (int)Math.Round(e.Bounds.Width / 2d) + 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d), e.Bounds.Right - (int)Math.Round(e.Bounds.Width / 4d) - 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d));
+                    e.Graphics.DrawLine(Pens.Black, e.Bounds.Right - (int)Math.Round(e.Bounds.Width / 4d) + 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d), e.Bounds.Right - 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d));
                     break;
                 // Every value from 3 up is drawn as three pieces: quarter, half, quarter.
                 default: //gemischte Linie
-                    e.Graphics.DrawLine(Pens.Black, e.Bounds.Left, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d), (int)Math.Round(e.Bounds.Width / 4d) - 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d));
-                    e.Graphics.DrawLine(Pens.Black, (int)Math.Round(e.Bounds.Width / 4d) + 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d), e.Bounds.Width - (int)Math.Round(e.Bounds.Width / 4d) - 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d));
-                    e.Graphics.DrawLine(Pens.Black, e.Bounds.Width - (int)Math.Round(e.Bounds.Width / 4d) + 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d), e.Bounds.Right - 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d));
+                    e.Graphics.DrawLine(Pens.Black, e.Bounds.Left, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d), e.Bounds.Left + (int)Math.Round(e.Bounds.Width / 4d) - 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d));
+                    e.Graphics.DrawLine(Pens.Black, e.Bounds.Left + (int)Math.Round(e.Bounds.Width / 4d) + 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d), e.Bounds.Right - (int)Math.Round(e.Bounds.Width / 4d) - 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d));
+                    e.Graphics.DrawLine(Pens.Black, e.Bounds.Right - (int)Math.Round(e.Bounds.Width / 4d) + 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d), e.Bounds.Right - 1, e.Bounds.Top + (int)Math.Round(e.Bounds.Height / 2d));
                     break;
             }
         }
