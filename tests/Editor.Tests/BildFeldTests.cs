@@ -781,6 +781,23 @@ namespace Editor.Tests
 			});
 		}
 
+		// Die Zusatzdaten (FELDE) eines Liniendiagramms, dessen Anzahl der Messwerte den Array-Offset nimmt und dessen
+		// Maximalwert nicht (Byte 21, wie beim Schalter Maximalwert und Darstellung): geladen trägt jede Adresse ihre Angabe.
+		[Fact]
+		public void Liniendiagramm_liest_den_Array_Offset_der_Anzahl()
+		{
+			Getrennt(ordner => ImFenster(() =>
+			{
+				var f = new ValvoTra.Feld_LinienDiagramm();
+				byte[] e = new byte[128];
+				e[21] = 1;
+				f.SetExtendedFieldProperties(ref e, 0);
+				Assert.True(f.AnzahlMesswerte.ArrayIndexOffset_Verwenden);
+				Assert.False(f.MaxWertAdresse.ArrayIndexOffset_Verwenden);
+				return true;
+			}));
+		}
+
 		// Die Vorschau des Linientyps im Eigenschaftsfenster (LinienTypSelector) in einem Kasten, der nicht an der linken
 		// oberen Ecke steht: die langen Striche liegen in ihm, mit der Lücke in seiner Mitte, und nichts links von ihm.
 		[Fact]

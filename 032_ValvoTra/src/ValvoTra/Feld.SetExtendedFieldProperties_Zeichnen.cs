@@ -255,7 +255,7 @@ namespace ValvoTra
 							f.MinWertAdresse.ArrayIndexOffset_Verwenden = OffsetHlp.LowByte();
 							OffsetHlp = ba[offset + dummyint + 1];
 							f.MaxWertAdresse.ArrayIndexOffset_Verwenden = OffsetHlp.HighByte();
-							f.AnzahlMesswerte.ArrayIndexOffset_Verwenden = OffsetHlp.HighByte();
+							f.AnzahlMesswerte.ArrayIndexOffset_Verwenden = OffsetHlp.LowByte();
 
 							// The image offset flags of the diagram addresses are taken from the
 							// first four entries of f, not from the record.
