@@ -703,6 +703,8 @@ Public Class CCallBack
 
                                 VDF(ZW_Datei, ZW_Pos).Wert = _ht.INT_ARRAY(0)
 
+                            Else
+                                KL += 1 + ZW_Anzahl
                             End If
 
                         Case Else
@@ -720,6 +722,8 @@ Public Class CCallBack
                             Next
 
                     End Select
+                Else
+                    KL += ZW_Anzahl
                 End If
 
             End While

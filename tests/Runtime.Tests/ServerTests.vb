@@ -145,6 +145,13 @@ Public Class ServerTests
             Treiber.Auftrag(8, 3, 7, 220, 7, 201, 1, "", 1, 77)
             Assert.True(Warten(Function() ModGlobal.VDF(7, 201).Wert = 77, 5), "Schreiben über den TCP/IP-Server kommt nicht an")
             Treiber.Beenden(8)
+
+            ' Ein Ereignis des Treibers: die Werte eines Satzes außerhalb der VDF und eines Array-Satzes
+            ' ohne Tabelle (mit Offset-Wort) werden übersprungen, der letzte Satz schreibt 42 nach GR 7 PV 211
+            ModGlobal.VDF(7, 212).VariablenTyp = 8
+            Dim saetze As Short() = {15, 300, 1, 1, 99, 7, 212, 2, 0, 5, 6, 7, 211, 1, 42}
+            Call New CCallBack().DRANETRA_Ereignis(8, saetze)
+            Assert.Equal(42S, ModGlobal.VDF(7, 211).Wert)
         End Sub)
     End Sub
 
