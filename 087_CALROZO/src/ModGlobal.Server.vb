@@ -484,7 +484,7 @@ Partial Public Module ModGlobal
                 Catch ex As Exception
 
                 Finally
-                    fs.Close()
+                    If fs IsNot Nothing Then fs.Close()
                     fs = Nothing
                 End Try
             End If
@@ -542,7 +542,7 @@ Partial Public Module ModGlobal
                                         Catch ex As Exception
 
                                         Finally
-                                            fs.Close()
+                                            If fs IsNot Nothing Then fs.Close()
                                             fs = Nothing
                                         End Try
                                     End If
@@ -606,7 +606,7 @@ Partial Public Module ModGlobal
                 Catch ex As Exception
 
                 Finally
-                    fs.Close()
+                    If fs IsNot Nothing Then fs.Close()
                     fs = Nothing
                 End Try
             End If

@@ -243,6 +243,17 @@ Public Class FelderTests
     <Fact>
     Public Sub ApplikationEnde_beendetUndSichertVdf()
         Getrennt(Befehlszeile, Sub(ordner)
+            ' Gesicherte Arrays (GR 7 PV 150 und 151): eine gesperrte Datei hält das Laden der folgenden nicht auf
+            For Each pv As Integer In {150, 151}
+                ModGlobal.VDF(7, pv).Kopplung = ModVar.Kopplung.remanent
+                ModGlobal.VDF(7, pv).VariablenTyp = 8
+                ModGlobal.ht_ARRAY("007" & pv) = New ModGlobal.ht_ARRAY_Content_Structure With {.GR = 7, .PV = pv, .INT_ARRAY = {0, 0}}
+                File.WriteAllBytes(Path.Combine(ordner, "Beispiel", "Vdf_Sav_007" & pv & ".BIN"), {5, 0, 6, 0})
+            Next
+            Using New FileStream(Path.Combine(ordner, "Beispiel", "Vdf_Sav_007150.BIN"), FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+                ModGlobal.VDF_Laden_Remanent()
+            End Using
+            Assert.Equal({5, 6}, CType(ModGlobal.ht_ARRAY("007151"), ModGlobal.ht_ARRAY_Content_Structure).INT_ARRAY)
             Bild(12)
             Zahleneingabe(Feld(Of CDezimal)(10001), "CLR", "7", "7", "OK")
             Assert.True(Warten(Function() Wert(4, 150) = 77, 5), "Sollwert kommt nicht in die PV")
