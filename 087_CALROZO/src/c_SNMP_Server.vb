@@ -759,7 +759,7 @@ Public Class c_SNMP_Server
             If resp.ErrorStatus > 0 Then
                 If DebugMode Then DebugMeldung("ERR SNMP Get Response:" & resp.Id.ToString & " : " & resp.ErrorStatus.ToString, 1)
             Else
-                slave.Manager.Marshal(New Dart.Snmp.MessageBase() {resp}, Nothing)
+                slave.Manager.Marshal(New Dart.Snmp.MessageBase() {resp}, request.Agent)
             End If
         Catch ex As Exception
             slave.Manager.Marshal(ex)
@@ -775,7 +775,7 @@ Public Class c_SNMP_Server
 
                 DebugMeldung("incoming message: " & value, 0)
                 If value.Length > 0 Then
-                    Dim vdf As PV_Struct = Get_VDF_ListEntry(e.Messages(i).Origin.Address.ToString & ":" & value)
+                    Dim vdf As PV_Struct = Get_VDF_ListEntry(e.State & ":" & value)
 
                     If vdf.GR > -1 AndAlso vdf.PV > -1 Then
                         If TypeOf e.Messages(i) Is Dart.Snmp.ResponseMessage Then

@@ -226,6 +226,12 @@ Public Class ServerTests
             Assert.True(Warten(Function() ModGlobal.cScriptCALROZO.SNMP_Get_Trap_Count() = 1, 5), "Trap kommt nicht an")
             Assert.StartsWith("127.0.0.1;30-", ModGlobal.cScriptCALROZO.SNMP_Get_Trap_Messages()(0))
             Assert.Equal(1, ModGlobal.SNMP_Trap_Server.GetSumTraps)
+
+            ' Ein Get an eine Agenten-Adresse mit Port: die Antwort (1234 aus GR 7 PV 200) kommt nach GR 7 PV 210
+            Dim pv As ModGlobal.PV_Struct = ModGlobal.VDF(7, 210)
+            pv.GlobalName = "1.3.6.1.4.1.4711.7.200"
+            ModGlobal.SNMP_Server.snmp_Get(New c_SNMP_Server.GETSET_Security_struct With {.Adresse = "127.0.0.1:20161", .Username = ""}, pv)
+            Assert.True(Warten(Function() ModGlobal.VDF(7, 210).Wert = 1234, 5), "Die Antwort des Get kommt nicht in die PV")
         End Sub)
     End Sub
 
