@@ -475,6 +475,7 @@ Public Class c_MODBUS_TCP_Server
 
             End While
             MODBUS_TCP_Server_Clients.Clear()
+            TCP_Server.Stop()
         Catch ex As Exception
 
         End Try

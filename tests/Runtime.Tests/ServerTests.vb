@@ -206,6 +206,20 @@ Public Class ServerTests
             ModGlobal.Server_On_Off(ModGlobal.Server_Features.MODBUS_TCP, False)
             Assert.Equal(0, ModGlobal.GetServerRunning(3))
             Assert.Throws(Of SocketException)(Sub() Senden(502, "127.0.0.1"))
+
+            ' Dispose gibt den Port frei wie StopServer
+            Dim server As New c_MODBUS_TCP_Server
+            Assert.True(Warten(Function()
+                                   Try
+                                       Using c As New TcpClient("127.0.0.1", 502)
+                                       End Using
+                                       Return True
+                                   Catch ex As SocketException
+                                       Return False
+                                   End Try
+                               End Function, 5), "Der Modbus-Server hört nicht")
+            server.Dispose()
+            Assert.Throws(Of SocketException)(Sub() Senden(502, "127.0.0.1"))
         End Sub)
     End Sub
 
