@@ -123,7 +123,7 @@ Public Class frmDateiAuswahl
 
 #End Region
 #Region "Automatisch Generierter code"
-    Private Sub btnESC_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnESC_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnESC.Click
         Me.Close()
     End Sub
 
