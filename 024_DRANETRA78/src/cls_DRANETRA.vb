@@ -452,11 +452,11 @@ Module GFTempAPI
                             ' separator, "1.2" parses as 12, so the text is built with a comma;
                             ' otherwise a dot is used.
                             If Convert.ToSingle("1.2") > 1.2F Then
-                                ' The fraction count is appended as decimal digits, so integer 25
-                                ' with fraction 64 gives 25.64.
-                                ret = Convert.ToSingle(myINT.ToString & "," & myFRACT.ToString)
+                                ' The fraction counts 128ths, written as seven decimal digits
+                                ' (1/128 = 0.0078125), so integer 25 with fraction 64 gives 25.5.
+                                ret = Convert.ToSingle(myINT.ToString & "," & (myFRACT * 78125).ToString("0000000"))
                             Else
-                                ret = Convert.ToSingle(myINT.ToString & "." & myFRACT.ToString)
+                                ret = Convert.ToSingle(myINT.ToString & "." & (myFRACT * 78125).ToString("0000000"))
                             End If
 
                         Case Else

@@ -1,6 +1,7 @@
 /* Stand-in for the panel PC's temperature library GFTempApi.dll (a vendor DLL, not to be had): the
    calls that 024_DRANETRA78 (DRANETRA_80) makes. Sensor 1 is the file that the environment setting
-   GFTEMPAPI names, holding the temperature in degrees Celsius as text; without it no sensor opens.
+   GFTEMPAPI names, holding the temperature in degrees Celsius as text, or Q and the raw word of the
+   fixed-point format Q8.7 (Q3264 is 25.5); without it no sensor opens.
    Build: gcc -shared -fPIC -o out/CALROZO/GFTempApi.dll stubs/GFTempApi/GFTempApi.c */
 #include <stdio.h>
 #include <stdlib.h>
@@ -9,6 +10,7 @@ typedef struct { int unit; int format; union { float f32; double f64; short s16;
 
 #define CELSIUS 1
 #define FP_FLOAT32 5889
+#define FP_FIXED_Q8P7 17303296
 
 int TempGetNumSensors(int *numSensors) { *numSensors = getenv("GFTEMPAPI") ? 1 : 0; return 0; }
 
@@ -25,10 +27,18 @@ int TempCloseSensor(void *handle) { return handle ? fclose((FILE *)handle) : -1;
 int TempGetCurrentTemperature(void *handle, GF_TEMPERATURE *t)
 {
     float c;
+    int q;
     if (!handle) return -1;
     rewind((FILE *)handle);
-    if (fscanf((FILE *)handle, "%f", &c) != 1) return -1;
     t->unit = CELSIUS;
+    if (fscanf((FILE *)handle, "Q%d", &q) == 1) {
+        t->format = FP_FIXED_Q8P7;
+        t->data.f64 = 0;
+        t->data.s16 = (short)q;
+        return 0;
+    }
+    rewind((FILE *)handle);
+    if (fscanf((FILE *)handle, "%f", &c) != 1) return -1;
     t->format = FP_FLOAT32;
     t->data.f64 = 0;
     t->data.f32 = c;
