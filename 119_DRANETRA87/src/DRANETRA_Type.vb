@@ -144,7 +144,7 @@ Public Class DRANETRA_Type : Implements iDRANETRA_Type
                                             If myTempArray(zz).Length > 0 Then
                                                 EqualsPos = InStr(1, myTempArray(zz), "=")
                                                 If EqualsPos > 0 Then
-                                                    myTempArray(zz) = Right(myTempArray(zz), myTempArray(zz).Length - EqualsPos - 1)
+                                                    myTempArray(zz) = Right(myTempArray(zz), myTempArray(zz).Length - EqualsPos)
                                                 End If
                                                 If myTempArray(zz) IsNot Nothing Then
                                                     If myTempArray(zz).Length > 0 Then

@@ -28,7 +28,11 @@ Public Class DRANETRA_87_Tests
                                                  Return True
                                              End Try
                                          End Function))
+                ' Station 3 takes its address and user from the driver's INI file, its items in the form key=value.
+                IO.File.WriteAllText(Laufzeit.Ordner & "Dranetra_snmp.ini", "3=adr=127.0.0.1:" & Port & ";user=none;auth=md5;authpw=geheim;priv=des;privpw=geheim // Agent" & vbLf)
                 Laufzeit.Kanal(0, 87, "127.0.0.1:" & Port, "public")
+                Laufzeit.Auftrag(0, 2, 6, 33, 0, 0, 1, "1.3.6.1.2.1.1.7.0", 3)
+                Assert.Equal(72, Laufzeit.Warte(6, 33, 72))
                 Laufzeit.Auftrag(0, 2, 6, 20, 0, 0, 1, "1.3.6.1.2.1.1.7.0", 0)
                 Assert.Equal(72, Laufzeit.Warte(6, 20, 72))
                 Laufzeit.Auftrag(0, 3, 6, 21, 0, 0, 1, "1.3.6.1.2.1.1.4.0", 0, 815)
@@ -45,6 +49,7 @@ Public Class DRANETRA_87_Tests
                 Assert.True(TreiberC.Bis(Function() Kanal_Info(0).SchlechteAufträge > Schlecht))
                 Laufzeit.Beenden(0)
             Finally
+                IO.File.Delete(Laufzeit.Ordner & "Dranetra_snmp.ini")
                 a.Kill()
                 a.WaitForExit()
                 IO.Directory.Delete(Dir, True)
