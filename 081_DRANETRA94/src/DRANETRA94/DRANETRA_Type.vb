@@ -2010,16 +2010,30 @@ Public Class DRANETRA_Type
                 Threading.Thread.Sleep(10)
                 cnt += 1
             End While
-            ' Reading stops as soon as no more bytes are buffered. The answer holds only what had
-            ' arrived by that moment, at most 32001 bytes per Read call and appended chunk by
-            ' chunk.
-            While Stream.DataAvailable
-                Dim len As Integer = Stream.Read(Buffer, 0, Buffer.Length)
-                totallen += len
-                If len > 0 Then
-                    answer += System.Text.Encoding.UTF8.GetString(Buffer, 0, len)
+            ' Reading goes on until the head and as many body bytes as its Content-Length names
+            ' have arrived, so an answer in several segments is read whole; pauses between them
+            ' are waited out within the same 50 rounds. Without Content-Length it stops as soon as
+            ' no more bytes are buffered. At most 32001 bytes per Read call, appended chunk by chunk.
+            Dim sollLen As Integer = Integer.MaxValue
+            While Stream.DataAvailable Or (totallen > 0 And totallen < sollLen And cnt < 50)
+                If Stream.DataAvailable Then
+                    Dim len As Integer = Stream.Read(Buffer, 0, Buffer.Length)
+                    totallen += len
+                    If len > 0 Then
+                        answer += System.Text.Encoding.UTF8.GetString(Buffer, 0, len)
+                    End If
+                    Dim kopfEnde As Integer = answer.IndexOf(vbCrLf & vbCrLf)
+                    Dim lenPos As Integer = answer.ToLower.IndexOf("content-length:")
+                    If kopfEnde > -1 Then sollLen = kopfEnde + 4 + If(lenPos > -1 And lenPos < kopfEnde, CInt(Val(answer.Substring(lenPos + 15, answer.IndexOf(vbCr, lenPos) - lenPos - 15))), 0)
+                Else
+                    Threading.Thread.Sleep(10)
+                    cnt += 1
                 End If
             End While
+            ' An answer that has not begun or not ended by then is given up and the connection
+            ' closed, so that its late bytes are not read as the answer to the next request; the
+            ' next job reconnects.
+            If totallen < sollLen Then tcpConnection.Close()
 
             ' With three bytes or fewer received, ecode stays "200". In that case errorCode
             ' reports success and the body is empty, so callers cannot tell a silent controller
