@@ -458,6 +458,9 @@ Module GFTempAPI
                             Else
                                 ret = Convert.ToSingle(myINT.ToString & "." & (myFRACT * 78125).ToString("0000000"))
                             End If
+                            ' The raw word is two's complement: a set sign bit stands for -256,
+                            ' so raw -64 (integer 255, fraction 64) gives -0.5.
+                            If mySign = 1 Then ret -= 256
 
                         Case Else
                             ret = -1101

@@ -22,6 +22,11 @@ Public Class DRANETRA_80_Tests
         Laufzeit.Auftrag(0, 2, 6, 6, 32000, 0, 2, "", 0)
         Wort = BitConverter.ToInt16(BitConverter.GetBytes(25.9921875F), 0)
         Assert.Equal(Wort, Laufzeit.Warte(6, 6, Wort))
+        ' Below zero the word is two's complement: raw -257 is -2.0078125 degrees, not 253.99.
+        IO.File.WriteAllText(Sensor, "Q-257")
+        Laufzeit.Auftrag(0, 2, 6, 6, 32000, 0, 2, "", 0)
+        Wort = BitConverter.ToInt16(BitConverter.GetBytes(-2.0078125F), 0)
+        Assert.Equal(Wort, Laufzeit.Warte(6, 6, Wort))
         Laufzeit.Auftrag(0, 3, 6, 7, 5, 0, 1, "", 0, 1)
         Assert.Equal("1", IO.File.ReadAllText(Pins).Substring(5, 1))
         ' A write order from a host array too short for its 256 data words fails as a job; the next order still runs.
