@@ -1072,7 +1072,7 @@ Public Class AB_Logix5000_EIP
                 ' / divides as Double and the Short assignment rounds half to even. Offset 3 of a
                 ' DINT member gives 3 / 4 * 2 = 1.5, sent as element 2.
                 If MemberLength > 2 Then Offset = Offset / MemberLength * 2
-                Dim CIPMessage(0 + 15 + MemberBytes.Length + MemberBytes.Length Mod 2 + MemberLength + 1) As Byte
+                Dim CIPMessage(0 + 15 + MemberBytes.Length + MemberLength + 2) As Byte
                 Pos = 6
                 CIPMessage(0) = &H4D 'Write Tag
                 CIPMessage(1) = &H8
