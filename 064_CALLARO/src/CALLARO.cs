@@ -570,8 +570,9 @@ namespace CALLARO
                     return returnValue;
                 }
 
-                // Generic set: this shows a modal message box with the name and value before
-                // applying it, which blocks the calling thread until it is dismissed.
+                // Generic set: in debug mode ("debug=1") this shows a modal message box with the
+                // name and value before applying it, which blocks the calling thread until it is
+                // dismissed.
                 if ((Strings.Left(sString, 3) == "set"))
                 {
                     start = 0;
@@ -582,7 +583,7 @@ namespace CALLARO
                         propName = Strings.Mid(sString, 4, (start - 4));
                     }
                     value = Conversions.ToDouble(getNetto(sString));
-                    Interaction.MsgBox(propName + "" + (((char)(13))).ToString() + "" + (((char)(10))).ToString() + "" + value, Microsoft.VisualBasic.MsgBoxStyle.OkOnly, null);
+                    if (Debugmode) Interaction.MsgBox(propName + "" + (((char)(13))).ToString() + "" + (((char)(10))).ToString() + "" + value, Microsoft.VisualBasic.MsgBoxStyle.OkOnly, null);
                     try
                     {
                         m_camera.SetPropertyValueF(propName, value, "");

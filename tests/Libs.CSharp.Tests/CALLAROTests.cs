@@ -32,9 +32,14 @@ namespace Libs.CSharp.Tests
                 Assert.Equal("21", cam.MediaExecute("gettemperature=/"));
                 Assert.Equal("false", cam.MediaExecute("gettemperature=1"));
                 Assert.Equal("true", cam.MediaExecute("setintegrationtime=250"));
+                // A generic set outside debug mode shows no message box that would hold the caller.
+                var setzen = System.Threading.Tasks.Task.Run(() => cam.MediaExecute("setGain=2"));
+                Assert.True(setzen.Wait(5000));
+                Assert.Equal("True", setzen.Result);
                 string settings = Path.Combine(dir, "cam.xcf");
                 Assert.Equal("true", cam.MediaExecute("savesettings=" + settings));
                 Assert.Contains("IntegrationTime=250", File.ReadAllText(settings));
+                Assert.Contains("Gain=2", File.ReadAllText(settings));
                 Assert.Equal("False", cam.MediaExecute("loadcalibrationpack=" + Path.Combine(dir, "fehlt.xca")));
                 string bild = Path.Combine(dir, "bild.pgm");
                 Assert.Equal("true", cam.MediaExecute("capture=" + bild));
