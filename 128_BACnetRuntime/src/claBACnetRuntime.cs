@@ -1587,11 +1587,11 @@ namespace BACnetRuntime
                 lock (lqSubscripeData) lsrSubData = lqSubscripeData.Dequeue();
                 string DictName = lsrSubData.SubKey;
                 ICollection<BacnetPropertyValue> values = lsrSubData.Value;
-                // The key is looked up in both dictionaries without a lock and without a presence
-                // check. A subscription removed by UnSubscribe after its notification was queued
-                // makes this throw KeyNotFoundException on the update thread, and that ends the
-                // loop for good.
-                SubscriptionData lsdSubData = ldicSubscriptionList[ldicSubscriptionName[DictName]];
+                // The key is looked up in both dictionaries without a lock. A notification whose
+                // subscription was removed by UnSubscribe after it was queued is skipped.
+                uint SubId;
+                SubscriptionData lsdSubData;
+                if (!ldicSubscriptionName.TryGetValue(DictName, out SubId) || !ldicSubscriptionList.TryGetValue(SubId, out lsdSubData)) continue;
                 string[] lstrAdrParts;
                 DataRow[] rows;
 

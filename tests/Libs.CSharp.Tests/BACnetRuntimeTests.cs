@@ -40,9 +40,16 @@ namespace Libs.CSharp.Tests
                     Assert.True(rt.WriteValue(1234, ai, BacnetPropertyIds.PROP_PRESENT_VALUE, "23.5", 8));
                     Assert.Equal(23.5f, geraet.Objekte[ai][BacnetPropertyIds.PROP_PRESENT_VALUE][0].Value);
 
-                    Assert.True(rt.Subscribe(new BacnetAddress(BacnetAddressTypes.IP, "127.0.0.2"), 1234, ai));
+                    var adr = new BacnetAddress(BacnetAddressTypes.IP, "127.0.0.2");
+                    Assert.True(rt.Subscribe(adr, 1234, ai));
                     Assert.True(rt.WriteValue(1234, ai, BacnetPropertyIds.PROP_PRESENT_VALUE, "24", 8));
                     Warten(() => (string)rt.GetDevicesObjectPropertyValues().Rows.Find(new object[] { 1234u, 0u, 1, 85 })["PropertyValue"] == "24");
+                    // A notification still queued when its subscription ends is dropped; later ones still reach the table.
+                    Assert.True(rt.WriteValue(1234, ai, BacnetPropertyIds.PROP_PRESENT_VALUE, "25", 8));
+                    Assert.True(rt.UnSubscribe(adr, 1234, ai));
+                    Thread.Sleep(300); // the update thread takes up the queue every 100 ms
+                    Assert.True(rt.Subscribe(adr, 1234, ai));
+                    Warten(() => (string)rt.GetDevicesObjectPropertyValues().Rows.Find(new object[] { 1234u, 0u, 1, 85 })["PropertyValue"] == "25");
                     Assert.False(rt.WriteValue(1234, new BacnetObjectId(BacnetObjectTypes.OBJECT_ANALOG_INPUT, 9), BacnetPropertyIds.PROP_PRESENT_VALUE, "1", 8));
                 }
                 finally
