@@ -95,7 +95,7 @@ namespace SetCompatibility {
         private static void CreateCompatibilityEntry(string FileName) {
 
             // Writing under HKLM needs administrator rights. Any failure here, including a denied
-            // write, is caught and prints nothing.
+            // write, is caught and reported as in DeleteKey.
             try {
                 RegistryKey Sk = Registry.LocalMachine.OpenSubKey(@"Software\Microsoft\Windows NT\CurrentVersion\AppCompatFlags\Layers", true);
                 if (Sk != null) {
@@ -109,7 +109,7 @@ namespace SetCompatibility {
                 }
                 Console.WriteLine("Set Compatibility for " + FileName);
             } catch (Exception ex) {
-
+                Console.WriteLine("exception at " + FileName + " " + ex.ToString());
             }
         }
     }

@@ -47,6 +47,18 @@ namespace Tools.CSharp.Tests
 		}
 
 		[Fact]
+		public void Setzen_SchreibenScheitert_MeldetDenFehler()
+		{
+			var (Ordner, Umgebung) = Vorbereiten();
+			// A file where the Layers key would go: the key can be neither opened nor created.
+			File.WriteAllText(Path.Combine(Ordner, "reg", Layers, "layers"), "");
+			var r = Programm.Starten("SetCompatibility.exe", "CALLARO", Ordner, Umgebung);
+
+			Assert.DoesNotContain("Set Compatibility for", r.Aus);
+			Assert.Equal(5, Regex.Matches(r.Aus, "exception at ").Count);
+		}
+
+		[Fact]
 		public void Setzen_FehlenderOrdner_SchreibtNichts()
 		{
 			var (Ordner, Umgebung) = Vorbereiten();
