@@ -2561,7 +2561,7 @@ Public Class Script_Converter
                 End If
 
                 'Zeichen nach dem Token prüfen
-                If sw.Length > i + Len(Token) Then
+                If sw.Length >= i + Len(Token) Then
                     strOne = Mid(sw, i + Len(Token), 1)
                     Select Case strOne
                         Case " "

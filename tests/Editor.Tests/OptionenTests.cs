@@ -44,6 +44,7 @@ namespace Editor.Tests
 
 		// Skript-Editor (Optionen -> Skript-Editor): ein neues Skript schreiben und speichern übersetzt
 		// es nach DotNet\Name.SCC; Projekt -> Speichern gibt es der Laufzeit, die es lädt und ausführt.
+		// sin1 am Zeilenende bleibt eine Variable (kein Aufruf von Sin).
 		[Fact]
 		public void Skript_wird_uebersetzt_und_von_der_Laufzeit_ausgefuehrt()
 		{
@@ -52,7 +53,7 @@ namespace Editor.Tests
 				ValvoTra.SCRIPT_FRM se = SkriptEditor();
 				string status = ImFenster(() =>
 				{
-					Feld<Control>(se.ScriptClient, "CodeBox1").Text = "wert = vdf.ReadInt(1, 2)\r\nvdf.WriteInt 1, 3, wert + 1, 0\r\n";
+					Feld<Control>(se.ScriptClient, "CodeBox1").Text = "sin1 = vdf.ReadInt(1, 2)\r\nwert = sin1\r\nvdf.WriteInt 1, 3, wert + 1, 0\r\n";
 					Klick(se, "SpeichernToolStripButton_Click");
 					return Feld<ToolStripStatusLabel>(se, "ToolStripStatusLabel2").Text;
 				});

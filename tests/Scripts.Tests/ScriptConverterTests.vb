@@ -52,10 +52,11 @@ Public Class ScriptConverterTests
         End Function
     End Class
 
+    ' sin1 am Zeilenende ist eine Variable, kein Aufruf von Sin.
     <Fact>
     Public Sub Konvertieren_SchreibtSkriptAssembly()
         Dim Ordner As String = NeuerProjektordner()
-        Dim Datei As String = SkriptSchreiben(Ordner, "Zaehler", "wert = vdf.ReadInt(1, 2)" & vbCrLf & "vdf.WriteInt 1, 3, wert + 1, 0" & vbCrLf)
+        Dim Datei As String = SkriptSchreiben(Ordner, "Zaehler", "sin1 = vdf.ReadInt(1, 2)" & vbCrLf & "wert = sin1" & vbCrLf & "vdf.WriteInt 1, 3, wert + 1, 0" & vbCrLf)
 
         Starten("ValvoTra.exe", Datei)
 

@@ -2960,8 +2960,8 @@ namespace ValvoTra
         /// <summary>
         /// Returns the 1-based position of Token starting at Start when it lies outside quotes and
         /// is bounded on both sides by a space, comma, parenthesis, "=", "&amp;", "+", "-", "/" or
-        /// the line edge. Otherwise returns 0. The character after the token is checked only when
-        /// at least one more character follows it.
+        /// the line edge. Otherwise returns 0. The character after the token is checked whenever one
+        /// follows it.
         /// </summary>
         protected static int IsToken(string strZeile, string Token, int Start)
         {
@@ -3039,7 +3039,7 @@ namespace ValvoTra
                     }
 
                     //' Ist das Zeichen nach dem Token ein Trenner?
-                    if (m_Test.Length > (m_Position + Strings.Len(Token)))
+                    if (m_Test.Length >= (m_Position + Strings.Len(Token)))
                     {
                         string r_Rightstr;
                         r_Rightstr = Strings.Mid(m_Test, checked(m_Position + Strings.Len(Token)), 1);
