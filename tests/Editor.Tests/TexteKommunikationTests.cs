@@ -691,6 +691,17 @@ namespace Editor.Tests
 				frmVDFGruppe vdf = Dialog<frmVDFGruppe>("CommunicationVDFToolStripMenuItem_Click");
 				Assert.Equal(new[] { "1/2/3|Heizung.Kessel|Kesselpumpe|EIS 1 'Schalten' (1 Bit) Low", "1/2/4|Heizung.Kessel|Vorlauf|Uncertain (2 Byte) Low" }, Importieren<frm_textimport_knx>(vdf, "FrmVDFGruppeKNXToolStripMenuItem_Click", esf));
 				Assert.Equal(new[] { "GLOBAL.Temperatur|%MW10|INT|Kesseltemperatur", "GLOBAL.Kesselpumpe|%QX0.1|BOOL|Pumpe Heizung" }, Importieren<Frm_CodeSys_TextImport>(vdf, "CodeSysToolStripMenuItem1_Click", exp));
+				// in die VDF gezogen (VDF_INSERT;CODESYS;Name;Typ;Kanal;Adresse;) wird TIME eine PV VDF Absolut, INT eine INTEGER-PV, DINT eine DINT-PV über zwei Zeilen
+				string[] typen = ImFenster(() =>
+				{
+					DataGridView einzel = vdf.Gruppe_Einzel;
+					int zeile = einzel.FirstDisplayedScrollingRowIndex;
+					System.Drawing.Point p = einzel.PointToScreen(einzel.GetCellDisplayRectangle(1, zeile, false).Location + new System.Drawing.Size(2, 2));
+					DataObject daten = new DataObject(DataFormats.Text, "VDF_INSERT;CODESYS;GLOBAL.Zeit;TIME;1;%MW10;\rVDF_INSERT;CODESYS;GLOBAL.Temperatur;INT;1;%MW12;\rVDF_INSERT;CODESYS;GLOBAL.Zaehler;DINT;1;%MW14;\r");
+					Klick(vdf, "Gruppe_Einzel_DragDrop", new DragEventArgs(daten, 0, p.X, p.Y, DragDropEffects.Copy, DragDropEffects.Copy));
+					return Enumerable.Range(zeile, 4).Select(z => Convert.ToString(einzel[1, z].Value)).ToArray();
+				});
+				Assert.Equal(new[] { "VDF Absolut", "INTEGER", "DINT", "DINT" }, typen);
 			});
 		}
 

@@ -481,7 +481,7 @@ namespace ValvoTra
 
                                                         default:
                                                             {
-                                                                Gruppe_Einzel[1, Line].Value = "VDF ABSOLUT";
+                                                                Gruppe_Einzel[1, Line].Value = "VDF Absolut";
                                                                 x = 1;
                                                                 try
                                                                 {
@@ -492,7 +492,7 @@ namespace ValvoTra
                                                                         tAnzahl = 0;
                                                                     }
 
-                                                                    // For "VDF ABSOLUT" the row span comes from the
+                                                                    // For "VDF Absolut" the row span comes from the
                                                                     // count in field 7, with negatives clamped to 0. A
                                                                     // span of 0 means Line does not advance, so the next
                                                                     // item overwrites this row.
@@ -511,7 +511,7 @@ namespace ValvoTra
                                                 }
                                                 else
                                                 {
-                                                    Gruppe_Einzel[1, Line].Value = "VDF ABSOLUT";
+                                                    Gruppe_Einzel[1, Line].Value = "VDF Absolut";
                                                     x = 1;
                                                     try
                                                     {
@@ -802,7 +802,7 @@ namespace ValvoTra
                                         }
                                         else
                                         {
-                                            Gruppe_Einzel[1, Line].Value = "VDF ABSOLUT";
+                                            Gruppe_Einzel[1, Line].Value = "VDF Absolut";
                                             x = 1;
                                         }
                                         setVarTyp(VDFRowIndex, Line);
@@ -926,14 +926,15 @@ namespace ValvoTra
                                         // Each one only succeeds if its key is still contained in
                                         // what the earlier checks left, and the last successful
                                         // check decides the result. Any text containing "BOOL"
-                                        // becomes "BOOL", for example. Source[3] throws here when
-                                        // a line has fewer than four fields.
+                                        // becomes "BOOL", for example; the INT check leaves a type
+                                        // containing "DINT" to the DINT check. Source[3] throws
+                                        // here when a line has fewer than four fields.
                                         if (Strings.InStr(1, Source[3], "BOOL", CompareMethod.Binary) > 0)
                                         {
                                             Source[3] = "BOOL";
                                         }
 
-                                        if (Strings.InStr(1, Source[3], "INT", CompareMethod.Binary) > 0)
+                                        if (Strings.InStr(1, Source[3], "INT", CompareMethod.Binary) > 0 && Strings.InStr(1, Source[3], "DINT", CompareMethod.Binary) == 0)
                                         {
                                             Source[3] = "INT";
                                         }
@@ -1083,11 +1084,11 @@ namespace ValvoTra
                                                         Gruppe_Einzel[1, Line].Value = "BYTE";
                                                         Gruppe_Einzel[6, Line].Value = 1;
                                                     }
-                                                    else if (Operators.CompareString(tAnzahl, "INT16", false) == 0 || Operators.CompareString(tAnzahl, "SBYTE", false) == 0)
+                                                    else if (Operators.CompareString(tAnzahl, "INT16", false) == 0 || Operators.CompareString(tAnzahl, "SBYTE", false) == 0 || Operators.CompareString(tAnzahl, "INT", false) == 0)
                                                     {
                                                         Gruppe_Einzel[1, Line].Value = "INTEGER";
                                                     }
-                                                    else if (Operators.CompareString(tAnzahl, "INT32", false) == 0 || Operators.CompareString(tAnzahl, "UINT32", false) == 0 || Operators.CompareString(tAnzahl, "INT64", false) == 0 || Operators.CompareString(tAnzahl, "UINT64", false) == 0)
+                                                    else if (Operators.CompareString(tAnzahl, "INT32", false) == 0 || Operators.CompareString(tAnzahl, "UINT32", false) == 0 || Operators.CompareString(tAnzahl, "INT64", false) == 0 || Operators.CompareString(tAnzahl, "UINT64", false) == 0 || Operators.CompareString(tAnzahl, "DINT", false) == 0)
                                                     {
                                                         Gruppe_Einzel[1, Line].Value = "DINT";
                                                         Gruppe_Einzel[1, Line + 1].Value = "DINT";
@@ -1131,7 +1132,7 @@ namespace ValvoTra
 
                                                     else
                                                     {
-                                                        Gruppe_Einzel[1, Line].Value = "VDF ABSOLUT";
+                                                        Gruppe_Einzel[1, Line].Value = "VDF Absolut";
                                                         x = 0;
                                                         Gruppe_Einzel[6, Line].Value = 1;
                                                     }
