@@ -295,7 +295,8 @@ Public Class cFB
 
             ' ReDim clears all row states, so a reload resends every bit that is still high.
             ReDim iMsgStatus(iAnzZeilen)
-            ReDim iMsgID(iAnzZeilen)
+            ' iMsgID is indexed by the message number, which iPV_Adr holds as Int16.
+            ReDim iMsgID(Int16.MaxValue)
             ReDim iPV_Adr(iAnzZeilen, 4)
             For i As Integer = 2 To iAnzZeilen
                 ' Column 0 of iPV_Adr is the message number; 0 disables the row. Rows 0 and 1 are
@@ -631,9 +632,8 @@ Public Class cFB
         ' Debug mode 99 sends nothing, and MSG_ID keeps the ID of the previous send.
         If DebMode <> 99 Then
             MSG_ID = CALROZO.MSGSend(FrameTyp, FromSrvc, ToSrvc, MSG)
-            ' iMsgID is indexed by the message number from column 0, not by the row, so every
-            ' message number must lie between 0 and the row upper bound or this store throws;
-            ' untracked rows all write to slot 0.
+            ' iMsgID is indexed by the message number from column 0, not by the row; untracked
+            ' rows all write to slot 0.
             iMsgID(Melde_ID) = MSG_ID
             If m_Out(3).Anzahl > 15 Then VDF.WriteInt(m_Out(3).GR, m_Out(3).PV, MSG_ID, 0)
             If FrameTyp = "GSMSMS" Then

@@ -1066,7 +1066,7 @@ Public Class Bausteine
         IO.File.WriteAllLines(projekt & "CALLARO_MSG_List.csv", {
             "No;PV_Gr;PV_No;PV_AP;PV_Offs;;;;;;;;;;sender;destination_S1" & leer,
             "Anlage;;;;;;;;;Meldung;" & projekt & ";;;;anlage@example.org;wart@example.org" & leer,
-            "1;3;0;0;0;;;;;Pumpe;true;;;;;" & leer})
+            "1;3;0;0;0;;;;;Pumpe;true;;;;;" & leer, "9;3;0;0;1;;;;;Ventil;true;;;;;" & leer})
         m_ProjectFolder = projekt
         Bit(1, 0, 0, 1) : Bit(3, 0, 0, 1)
         Lauf()
@@ -1079,9 +1079,12 @@ Public Class Bausteine
             Lauf()
             If cScriptVdf.ReadInt(2, 5) <> 0 Then Exit For
         Next
-        IO.Directory.Delete(projekt, True)
         Assert.True(cScriptVdf.ReadInt(2, 5) > 2)
         Assert.Equal(id, cScriptVdf.ReadInt(2, 6))
+        ' Message number 9 lies above the list's last row (3): its ID is kept and polled as well.
+        Bit(3, 0, 1, 1)
+        LaufBis(Function() cScriptVdf.ReadInt(2, 1) = 9 AndAlso cScriptVdf.ReadInt(2, 2) <> id AndAlso cScriptVdf.ReadInt(2, 6) = cScriptVdf.ReadInt(2, 2), 100, 100)
+        IO.Directory.Delete(projekt, True)
     End Sub
     <Fact>
     Public Sub B067_SendOut_Notific_GibtEineMeldungDemMeldeserver()
