@@ -35,8 +35,8 @@ namespace CALLARO
 
         /// <summary>
         /// Runs on the background thread from Init, so construction does not block while the camera
-        /// opens. IsInited is set only after StartCapture succeeds; if opening fails the exception
-        /// is swallowed and IsInited stays false.
+        /// opens. IsInited is set only after StartCapture succeeds; if opening or starting fails,
+        /// the camera is closed and dropped, so Aktualisieren gives false and GetBitmap null.
         /// </summary>
         public void ThreadInit()
         {
@@ -52,6 +52,9 @@ namespace CALLARO
 
             catch (Exception exc)
             {
+                if (m_camera != null)
+                    m_camera.Close();
+                m_camera = null;
             }
         }
 

@@ -2,6 +2,7 @@
  * had here. It plays one infrared camera "cam://..." of 320x256 pixels that delivers 25 frames a
  * second while capturing, keeps its properties in a table and writes frames and settings to files.
  * Only the entry points that 078_TalnezoXeneth calls on the 064_CALLARO path are here.
+ * While the environment variable XENETH_STARTFEHLER is set, the camera opens but refuses to start capturing.
  * Build: gcc -shared -fPIC -o libXeneth.so Xeneth.c (next to TalnezoXeneth.dll; Mono finds it by that name). */
 #include <stdio.h>
 #include <stdlib.h>
@@ -64,6 +65,7 @@ uint32_t XC_GetWidth(uint32_t h) { return gueltig(h) ? W : 0; }
 uint32_t XC_GetHeight(uint32_t h) { return gueltig(h) ? H : 0; }
 int XC_StartCapture(uint32_t h) {
     if (!gueltig(h)) return E_INVALID_HANDLE;
+    if (getenv("XENETH_STARTFEHLER")) return E_NO_INIT;
     aufnahme = 1; start_ms = jetzt_ms(); geholt = 0;
     return E_OK;
 }

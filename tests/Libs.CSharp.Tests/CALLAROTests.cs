@@ -51,6 +51,15 @@ namespace Libs.CSharp.Tests
                 Directory.Delete(dir, true);
             }
             Assert.False(cam.Aktualisieren());
+
+            // A camera that opens but does not start capturing is no camera, as one that does not open.
+            Environment.SetEnvironmentVariable("XENETH_STARTFEHLER", "1");
+            cam = new CALLARO.CALLARO();
+            Thread.Sleep(500);
+            Environment.SetEnvironmentVariable("XENETH_STARTFEHLER", null);
+            Assert.False(cam.Aktualisieren());
+            Assert.Null(cam.GetBitmap());
+            cam.Close();
         }
     }
 }
