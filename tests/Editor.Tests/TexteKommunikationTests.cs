@@ -560,10 +560,14 @@ namespace Editor.Tests
 				string dotnet = Path.Combine(ordner, "Beispiel", "DotNet");
 				Directory.CreateDirectory(dotnet);
 				File.WriteAllText(Path.Combine(dotnet, "SNMP_CFG.CSV"), "Port;Version;Name;Description;Contact;Location;ObjectID\r\n" + alt + ";3;Anlage26;Editor;Leitstand;Heizraum;1.3.6.1.4.1.26\r\n");
+				// Benutzer 1 gelöscht, die Nummern beginnen bei 2: der Dialog zeigt Benutzer 2, und OK schreibt ihn mit dem neuen Benutzer 3.
+				File.WriteAllText(Path.Combine(dotnet, "SNMP_USERS.CSV"), "0;Name;AuthMethod;AuthPassword;PrivMethod;PrivPassword;Level;Decription\r\n2;Leser;MD5;geheim12;DES;geheim12;1;\r\n");
 				ImFenster(() => { Haupt.FrmWhitelistToolStripMenuItem_Click(Haupt, EventArgs.Empty); return true; });
 				frmSnmpKonfigurator snmp = Dialog<frmSnmpKonfigurator>(Offen<frmWhitelistEditor>(), "btn_SNMP_Eigenschaften_Click");
+				Assert.Equal("Leser", ImFenster(() => snmp.txtUsername.Text));
 				ImFenster(() =>
 				{
+					Klick(snmp, "btnNewUser_Click");
 					Klick(snmp, "btnSnmpConfNewVariable_Click");
 					snmp.txtVarName.Text = "Kessel";
 					snmp.txtVarOid.Text = "1.3.6.1.4.1.26.7.200";
@@ -573,6 +577,7 @@ namespace Editor.Tests
 					Klick(snmp, "btnOK_Click");
 					return true;
 				});
+				Assert.Equal(new[] { "2;Leser;MD5;geheim12;DES;geheim12;1;", "3;User_3;;;;;0;" }, File.ReadAllText(Path.Combine(dotnet, "SNMP_USERS.CSV"), System.Text.Encoding.Unicode).Split(new[] { "\r\n", "\n" }, StringSplitOptions.None).Skip(1));
 
 				CALROZO.ModGlobal.m_ProjectFolder = dotnet + Path.DirectorySeparatorChar;
 				CALROZO.ModGlobal.VDF[7, 200].Wert = 2626;

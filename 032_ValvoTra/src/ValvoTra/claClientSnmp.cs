@@ -729,8 +729,8 @@ namespace ValvoTra
         }
 
         /// <summary>
-        /// User nr values must run 1 through Count without gaps, because entries are fetched by
-        /// index. A gap makes the lookup throw, and the method returns false.
+        /// Users are written in the order of their nr, which may have gaps, e.g. after a user
+        /// was removed: nr 2 and 5 give two lines.
         /// </summary>
         private bool Write_SNMP_Users()
         {
@@ -749,9 +749,11 @@ namespace ValvoTra
                 strBuilder.Append("0;Name;AuthMethod;AuthPassword;PrivMethod;PrivPassword;Level;Decription");
                 strBuilder.Append(Environment.NewLine);
                 var loopTo = ldicUsers.Count;
+                var keys = new List<int>(ldicUsers.Keys);
+                keys.Sort();
                 for (i = 1; i <= loopTo; i++)
                 {
-                    strsnmp = ldicUsers[i];
+                    strsnmp = ldicUsers[keys[i - 1]];
                     strBuilder.Append(strsnmp.nr.ToString());
                     strBuilder.Append(lstrTrennzeichen);
                     strBuilder.Append(strsnmp.Name);

@@ -1918,15 +1918,13 @@ namespace ValvoTra
                     txtObjID6.Text = "1.1";
                     txtContact6.Text = "";
                 }
-                // Users are read by key 1 to Count, so the keys must run without gaps. A missing
-                // key throws, and the catch at the end of this method then ends loading without a
-                // message, leaving the remaining setup undone.
-                int count = lclaClientSnmp.GetUsers().Count;
-                for (int i = 1; i <= count; i++)
+                // Users are listed in the order they were read; their numbers may have gaps, e.g.
+                // after a user was deleted.
+                foreach (claClientSnmp.snmp_User user in lclaClientSnmp.GetUsers().Values)
                 {
                     DataRow row = ldtUsers.NewRow();
-                    row["ID"] = lclaClientSnmp.GetUsers()[i].nr;
-                    row["Name"] = lclaClientSnmp.GetUsers()[i].Name;
+                    row["ID"] = user.nr;
+                    row["Name"] = user.Name;
                     ldtUsers.Rows.Add(row);
                 }
                 dgvUser.DataSource = ldtUsers;
@@ -1938,9 +1936,9 @@ namespace ValvoTra
                 if (dgvUser.RowCount > 0)
                 {
                     dgvUser.CurrentCell = dgvUser.Rows[0].Cells[1];
-                    // The first row's ID is taken to be 1 (row index 0 plus 1), not read from the
-                    // cell. This matches only while user keys start at 1.
-                    iOldIdUser = dgvUser.CurrentCell.RowIndex + 1;
+                    // The first row's ID is read from its cell, so a list starting at user 2 shows
+                    // user 2.
+                    iOldIdUser = Convert.ToInt32(RuntimeHelpers.GetObjectValue(dgvUser.Rows[dgvUser.CurrentCell.RowIndex].Cells[0].Value));
                     ShowUser(iOldIdUser);
                 }
 
