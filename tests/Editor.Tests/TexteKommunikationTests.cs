@@ -562,9 +562,12 @@ namespace Editor.Tests
 				File.WriteAllText(Path.Combine(dotnet, "SNMP_CFG.CSV"), "Port;Version;Name;Description;Contact;Location;ObjectID\r\n" + alt + ";3;Anlage26;Editor;Leitstand;Heizraum;1.3.6.1.4.1.26\r\n");
 				// Benutzer 1 gelöscht, die Nummern beginnen bei 2: der Dialog zeigt Benutzer 2, und OK schreibt ihn mit dem neuen Benutzer 3.
 				File.WriteAllText(Path.Combine(dotnet, "SNMP_USERS.CSV"), "0;Name;AuthMethod;AuthPassword;PrivMethod;PrivPassword;Level;Decription\r\n2;Leser;MD5;geheim12;DES;geheim12;1;\r\n");
+				// ebenso Variable 1 gelöscht: der Dialog zeigt Variable 2, und die neue Variable wird 3.
+				File.WriteAllText(Path.Combine(dotnet, "SNMP_VARS.CSV"), "0;Name;OID;Typ;PV;RW;Level;Description\r\n2;Brenner;1.3.6.1.4.1.26.7.201;INT;7/201/0/16;0;0;\r\n");
 				ImFenster(() => { Haupt.FrmWhitelistToolStripMenuItem_Click(Haupt, EventArgs.Empty); return true; });
 				frmSnmpKonfigurator snmp = Dialog<frmSnmpKonfigurator>(Offen<frmWhitelistEditor>(), "btn_SNMP_Eigenschaften_Click");
 				Assert.Equal("Leser", ImFenster(() => snmp.txtUsername.Text));
+				Assert.Equal("Brenner", ImFenster(() => snmp.txtVarName.Text));
 				ImFenster(() =>
 				{
 					Klick(snmp, "btnNewUser_Click");
@@ -581,11 +584,13 @@ namespace Editor.Tests
 
 				CALROZO.ModGlobal.m_ProjectFolder = dotnet + Path.DirectorySeparatorChar;
 				CALROZO.ModGlobal.VDF[7, 200].Wert = 2626;
+				CALROZO.ModGlobal.VDF[7, 201].Wert = 26;
 				var server = new CALROZO.c_SNMP_Server();
 				try
 				{
 					string wert = null;
 					Assert.True(Warten(() => (wert = SnmpGet(port, "1.3.6.1.4.1.26.7.200")) == "2626", 15), wert);
+					Assert.Equal("26", SnmpGet(port, "1.3.6.1.4.1.26.7.201"));
 				}
 				finally
 				{

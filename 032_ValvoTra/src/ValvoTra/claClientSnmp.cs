@@ -793,7 +793,7 @@ namespace ValvoTra
         }
 
         /// <summary>
-        /// Like the user file, the variable nr values must run 1 through Count without gaps.
+        /// Like the users, the variables are written in the order of their nr, gaps and all.
         /// </summary>
         private bool Write_SNMP_VARS()
         {
@@ -812,9 +812,11 @@ namespace ValvoTra
                 strBuilder.Append("0;Name;OID;Typ;PV;RW;Level;Description");
                 strBuilder.Append(Environment.NewLine);
                 var loopTo = ldicVariablen.Count;
+                var keys = new List<int>(ldicVariablen.Keys);
+                keys.Sort();
                 for (i = 1; i <= loopTo; i++)
                 {
-                    strsnmp = ldicVariablen[i];
+                    strsnmp = ldicVariablen[keys[i - 1]];
                     strBuilder.Append(strsnmp.nr.ToString());
                     strBuilder.Append(lstrTrennzeichen);
                     strBuilder.Append(strsnmp.Name);

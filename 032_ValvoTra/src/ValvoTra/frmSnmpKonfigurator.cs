@@ -1942,15 +1942,14 @@ namespace ValvoTra
                     ShowUser(iOldIdUser);
                 }
 
-                // Variables use the same 1-to-Count key rule as users.
-                int variableCount = lclaClientSnmp.GetVariablen().Count;
-                for (int j = 1; j <= variableCount; j++)
+                // Variables are listed as users are, gaps in their numbers and all.
+                foreach (claClientSnmp.snmp_variable variable in lclaClientSnmp.GetVariablen().Values)
                 {
                     DataRow row2 = dtVariables.NewRow();
-                    row2["ID"] = lclaClientSnmp.GetVariablen()[j].nr;
-                    row2["Name"] = lclaClientSnmp.GetVariablen()[j].Name;
-                    row2["OID"] = lclaClientSnmp.GetVariablen()[j].OID;
-                    row2["SPV"] = lclaClientSnmp.GetVariablen()[j].sPV;
+                    row2["ID"] = variable.nr;
+                    row2["Name"] = variable.Name;
+                    row2["OID"] = variable.OID;
+                    row2["SPV"] = variable.sPV;
                     dtVariables.Rows.Add(row2);
                 }
                 dgvVariablen.DataSource = dtVariables;
@@ -1962,8 +1961,8 @@ namespace ValvoTra
                 if (dgvVariablen.RowCount > 0)
                 {
                     dgvVariablen.CurrentCell = dgvVariablen.Rows[0].Cells[1];
-                    // As with users, the first variable is assumed to have ID 1.
-                    iOldIdVari = dgvVariablen.CurrentCell.RowIndex + 1;
+                    // As with users, the first row's ID is read from its cell.
+                    iOldIdVari = Convert.ToInt32(RuntimeHelpers.GetObjectValue(dgvVariablen.Rows[dgvVariablen.CurrentCell.RowIndex].Cells[0].Value));
                     ShowVari(iOldIdVari);
                 }
                 // Columns are auto-sized after the headers are set so the translated header text
