@@ -430,14 +430,14 @@ namespace ValvoTra
 
         private void ComboBox2_SelectedIndexChanged(object sender, EventArgs e)
         {
-            // Index 1 maps to InfoTexte and 2 to MeldeTexte, but the lists are filled only with
-            // the texts whose files exist, so an index names a type only when all earlier files
-            // are present.
-            if (ComboBox2.SelectedIndex == 1)
+            // The list holds only the texts whose files exist, under their translated names, so
+            // the type is taken from the chosen name, not from its index: without FeldTexte.txt
+            // the first item is the info texts.
+            if (Conversions.ToString(ComboBox2.SelectedItem) == GlobalFile.Language.GetString("*InfoTexte"))
                 selectedTextTyp = TextTypen.InfoTexte;
-            else if (ComboBox2.SelectedIndex == 2)
+            else if (Conversions.ToString(ComboBox2.SelectedItem) == GlobalFile.Language.GetString("*MeldeTexte"))
                 selectedTextTyp = TextTypen.MeldeTexte;
-            else if (ComboBox2.SelectedIndex == 0)
+            else if (Conversions.ToString(ComboBox2.SelectedItem) == GlobalFile.Language.GetString("*FeldTexte"))
                 selectedTextTyp = TextTypen.FeldTexte;
         }
 
