@@ -851,7 +851,7 @@ Public Class Script_Converter
                                                     VarType = 1
                                                     varoffset = 15
                                                 Case ".bl"
-                                                    VarType = 1
+                                                    VarType = 2
                                                     varoffset = 0
                                                 Case ".bh"
                                                     VarType = 2

@@ -44,7 +44,7 @@ namespace Editor.Tests
 
 		// Skript-Editor (Optionen -> Skript-Editor): ein neues Skript schreiben und speichern übersetzt
 		// es nach DotNet\Name.SCC; Projekt -> Speichern gibt es der Laufzeit, die es lädt und ausführt.
-		// sin1 am Zeilenende bleibt eine Variable (kein Aufruf von Sin).
+		// sin1 am Zeilenende bleibt eine Variable (kein Aufruf von Sin); ##lampe##.bl schreibt das untere Byte.
 		[Fact]
 		public void Skript_wird_uebersetzt_und_von_der_Laufzeit_ausgefuehrt()
 		{
@@ -53,7 +53,8 @@ namespace Editor.Tests
 				ValvoTra.SCRIPT_FRM se = SkriptEditor();
 				string status = ImFenster(() =>
 				{
-					Feld<Control>(se.ScriptClient, "CodeBox1").Text = "sin1 = vdf.ReadInt(1, 2)\r\nwert = sin1\r\nvdf.WriteInt 1, 3, wert + 1, 0\r\n";
+					ValvoTra.GlobalFile.glbProject.VDF[1, 4].GlobalName = "lampe";
+					Feld<Control>(se.ScriptClient, "CodeBox1").Text = "sin1 = vdf.ReadInt(1, 2)\r\nwert = sin1\r\nvdf.WriteInt 1, 3, wert + 1, 0\r\n##lampe##.bl = wert\r\n";
 					Klick(se, "SpeichernToolStripButton_Click");
 					return Feld<ToolStripStatusLabel>(se, "ToolStripStatusLabel2").Text;
 				});
@@ -72,6 +73,7 @@ namespace Editor.Tests
 				ModGlobal.VDF[1, 2].Wert = 41;
 				ModGlobal.Scripte_Ausführen();
 				Assert.Equal(42, ModGlobal.VDF[1, 3].Wert);
+				Assert.Equal(41, ModGlobal.VDF[1, 4].Wert);
 			});
 		}
 

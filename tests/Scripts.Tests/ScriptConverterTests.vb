@@ -52,11 +52,12 @@ Public Class ScriptConverterTests
         End Function
     End Class
 
-    ' sin1 am Zeilenende ist eine Variable, kein Aufruf von Sin.
+    ' sin1 am Zeilenende ist eine Variable, kein Aufruf von Sin; eine Zuweisung an einen
+    ' Globalnamen mit .bl schreibt das untere Byte.
     <Fact>
     Public Sub Konvertieren_SchreibtSkriptAssembly()
         Dim Ordner As String = NeuerProjektordner()
-        Dim Datei As String = SkriptSchreiben(Ordner, "Zaehler", "sin1 = vdf.ReadInt(1, 2)" & vbCrLf & "wert = sin1" & vbCrLf & "vdf.WriteInt 1, 3, wert + 1, 0" & vbCrLf)
+        Dim Datei As String = SkriptSchreiben(Ordner, "Zaehler", "sin1 = vdf.ReadInt(1, 2)" & vbCrLf & "wert = sin1" & vbCrLf & "vdf.WriteInt 1, 3, wert + 1, 0" & vbCrLf & "##picture_number##.bl = wert" & vbCrLf)
 
         Starten("ValvoTra.exe", Datei)
 
@@ -65,7 +66,7 @@ Public Class ScriptConverterTests
         Dim vdf As New VDFAufzeichnung
         Skript.VDF = CType(vdf.GetTransparentProxy(), IVDF)
         Skript.ExecuteScript(4711, "")
-        Assert.Equal({"ReadInt(1,2)", "WriteInt(1,3,42,0)"}, vdf.Aufrufe)
+        Assert.Equal({"ReadInt(1,2)", "WriteInt(1,3,42,0)", "WriteBitB(999,990,0,8,41,0)"}, vdf.Aufrufe)
     End Sub
 
     <Fact>

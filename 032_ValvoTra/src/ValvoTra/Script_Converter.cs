@@ -793,14 +793,14 @@ namespace ValvoTra
                                     }
                                     else if (Operators.CompareString(SpecAttrib, ".bl", false) == 0)
                                     {
-                                        PreviewGNRead = 1;
+                                        PreviewGNRead = 2;
                                         GNOffset = 0;
                                     }
                                     else if (Operators.CompareString(SpecAttrib, ".bh", false) == 0)
                                     {
                                         // ".bh" selects the high byte, which is a byte read at bit
-                                        // offset 8. ".bl" sets bit type 1 with offset 0 in this
-                                        // write path, while the read path uses byte type 2 for it.
+                                        // offset 8. ".bl" is the low byte, at offset 0, as in the
+                                        // read path.
                                         PreviewGNRead = 2;
                                         GNOffset = 8;
                                     }
