@@ -17,7 +17,7 @@ Partial Public Class SMTP ' v1.63 d
     Dim mvarCCRecipient As String
     Dim mvarFrom As String
     Dim mvarFromName As String
-    Dim mvarTimeOut As Integer
+    Dim mvarTimeOut As Integer = 30
     Dim mvarSubject As String
     Dim mvarMessageText As String
     Dim mvarMessageHTML As String
