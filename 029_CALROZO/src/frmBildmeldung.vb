@@ -35,8 +35,8 @@ Public Class frmBildmeldung
 
     Private Sub frmBildmeldung_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If pbBildmeldung.Image Is Nothing Then pbBildmeldung_ParentChanged(pbBildmeldung, EventArgs.Empty)
-        ' The timer closes the form on its first tick, so the notice stays open for about 250 ms
-        ' unless clicked sooner.
+        ' The timer polls glbEingabeDialogeSchliessen every 250 ms, so other code can close the
+        ' notice; else it stays open until clicked.
         VonAussenSchliessenUeberwachung.Interval = 250
         VonAussenSchliessenUeberwachung.Start()
     End Sub
@@ -51,7 +51,7 @@ Public Class frmBildmeldung
     End Sub
 
     Private Sub VonAussenSchliessenUeberwachung_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles VonAussenSchliessenUeberwachung.Tick
-        Me.Close()
+        If glbEingabeDialogeSchliessen Then Me.Close()
     End Sub
 
 End Class
