@@ -1075,7 +1075,7 @@ Public Class AB_Logix5000_EIP
                 Dim CIPMessage(0 + 15 + MemberBytes.Length + MemberLength + 2) As Byte
                 Pos = 6
                 CIPMessage(0) = &H4D 'Write Tag
-                CIPMessage(1) = &H8
+                CIPMessage(1) = 6 + (MemberBytes.Length + 1) \ 2 'Path size in words, the name padded to even
                 CIPMessage(2) = &H20
                 CIPMessage(3) = &H6B 'Class
                 CIPMessage(4) = &H25
