@@ -311,13 +311,16 @@ Public Class DRANETRA_Type
                                     Dim myByte1(2), myByte2(2) As Byte
                                     Dim myByteFull(4) As Byte
                                     ' Rebuilds the Single from two words, low word in MyArray(30),
-                                    ' the inverse of the read path: 0 and 16812 give 21.5.
+                                    ' the inverse of the read path: 0 and 16812 give 21.5. Type 4
+                                    ' is a DINT from the same two words: 21 and 0 give 21.
                                     If gAuftrag.VarTyp = 5 Then ' Single-Werte werden in 2 Short-Werte zerlegt
                                         myByte1 = BitConverter.GetBytes(myIntval1)
                                         myByte2 = BitConverter.GetBytes(myIntval2)
                                         myByte1.CopyTo(myByteFull, 0)
                                         myByte2.CopyTo(myByteFull, 2)
                                         myFloatvalue = BitConverter.ToSingle(myByteFull, 0)
+                                    Else
+                                        myFloatvalue = myIntval2 * 65536 + (myIntval1 And &HFFFF)
                                     End If
                             End Select
                             setTemperaturMode(TempVarTyp, myFloatvalue, Station)

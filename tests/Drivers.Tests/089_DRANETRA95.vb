@@ -1,6 +1,7 @@
 ' 089_DRANETRA95 (MAX! Cube): a cube stand-in on TCP port 62910. On connect it sends what a cube
 ' sends: H: (cube data), M: (rooms and devices), C: (configuration of the cube and of each device)
-' and L: (device states), the last three Base64, for one room with one radiator thermostat.
+' and L: (device states), the last three Base64, for one room with one radiator thermostat. It answers
+' an s: command (a setpoint) with S:.
 
 Imports Xunit
 
@@ -9,6 +10,18 @@ Public Class MaxCubeGeraet
     Public Sollwert As Single = 20
     Private ReadOnly Rf() As Byte = {&HA, &H1B, &H2C}
     Private Const Seriennr As String = "KEQ0123456"
+    Public Sollbyte As Integer = -1
+
+    ''' <summary>Keeps byte 10 of an s: command (setpoint in half degrees, mode in bits 6 and 7) and answers S:.</summary>
+    Public Function Antwort(ByVal p As List(Of Byte)) As Byte()
+        Dim s As String = Text.Encoding.ASCII.GetString(p.ToArray)
+        Dim e As Integer = s.IndexOf(vbLf)
+        If e < 0 Then Return Nothing
+        p.RemoveRange(0, e + 1)
+        If Not s.StartsWith("s:") Then Return New Byte() {}
+        Sollbyte = Convert.FromBase64String(s.Substring(2, e - 3))(10)
+        Return Text.Encoding.ASCII.GetBytes("S:00,0,31" & vbCrLf)
+    End Function
 
     Public Function Begruessung() As String
         Dim m As New List(Of Byte) From {&H56, 2, 1, 1, 3}
@@ -37,6 +50,19 @@ Public Class DRANETRA_95_Tests
             Laufzeit.Kanal(0, 95, "127.0.0.1")
             Laufzeit.Auftrag(0, 2, 6, 27, 3, 0, 1, "", 1)
             Assert.Equal(40, Laufzeit.Warte(6, 27, 40))
+            Laufzeit.Beenden(0)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SchreibtSollwert()
+        Dim g As New MaxCubeGeraet
+        Using New TcpGeraet(AddressOf g.Antwort, 0, 62910, Text.Encoding.ASCII.GetBytes(g.Begruessung()))
+            Laufzeit.Kanal(0, 95, "127.0.0.1")
+            ' A DINT variable: 21 degrees in words 30 (low) and 31 go out as 42 half degrees.
+            CALROZO.ModGlobal.VDF(6, 36).VariablenTyp = 4
+            Laufzeit.Auftrag(0, 3, 6, 36, 0, 0, 2, "", 1, 21, 0)
+            Assert.True(TreiberC.Bis(Function() g.Sollbyte = 42))
             Laufzeit.Beenden(0)
         End Using
     End Sub
