@@ -1540,7 +1540,7 @@ Public Class DRANETRA_Type : Implements iDRANETRA_Type
                 If listener.Client.Available > 0 Then
                     RecvData = Me.listener.Receive(RemoteIpEndPoint)
                     If IsExpectedSender(RemoteIpEndPoint) Then
-                        ZS = System.Text.Encoding.Default.GetString(RecvData, 0, RecvData.Length)
+                        ZS = System.Text.Encoding.GetEncoding(Globalization.CultureInfo.CurrentCulture.TextInfo.ANSICodePage).GetString(RecvData, 0, RecvData.Length)
                         Dim RetFromDecode() As String = DecodePacket(ZS)
                         If RetFromDecode(0) = 255 Then
                             If CDbl(RetFromDecode(1)) = ExpectedReqID Then
@@ -1607,7 +1607,8 @@ Public Class DRANETRA_Type : Implements iDRANETRA_Type
         '-------------------------------------------------------------------------------
 
 
-        Dim SendBuf() As Byte = System.Text.Encoding.Default.GetBytes(iGetRequest)
+        ' The code page of Chr and Asc, which build and read the packet: one byte a character.
+        Dim SendBuf() As Byte = System.Text.Encoding.GetEncoding(Globalization.CultureInfo.CurrentCulture.TextInfo.ANSICodePage).GetBytes(iGetRequest)
 
         ReceiveThread = New Threading.Thread(AddressOf MyThreadRoutine)
         ReceiveThread.IsBackground = True
@@ -2167,6 +2168,8 @@ SendError:
         Select Case SnmpValueType
             Case &H2
                 ConvertSnmpValue = ConvertNumber(SnmpValueString)
+                ' An INTEGER is two's complement: a first byte of &H80 or more makes it negative, FB gives -5.
+                If Asc(SnmpValueString) >= &H80 Then ConvertSnmpValue = CDbl(ConvertSnmpValue) - 2 ^ (8 * Len(SnmpValueString))
             Case &H4
                 ConvertSnmpValue = ConvertOctetString(SnmpValueString)
             Case &H5

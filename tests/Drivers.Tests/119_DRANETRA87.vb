@@ -1,5 +1,5 @@
 ' 119_DRANETRA87 (SNMP client): Debian's snmpd on a loopback port is the agent; the driver speaks
-' through the SnmpSharpNet stand-in (stubs/SnmpSharpNet).
+' through the SnmpSharpNet stand-in (stubs/SnmpSharpNet), or, with useplainvb in its INI file, codes a V1 get itself.
 
 Imports Xunit
 Imports CALROZO.ModGlobal
@@ -13,7 +13,7 @@ Public Class DRANETRA_87_Tests
         End Using
         Dim Dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "snmpd" & Port)
         IO.Directory.CreateDirectory(Dir)
-        IO.File.WriteAllText(IO.Path.Combine(Dir, "snmpd.conf"), "rwcommunity public 127.0.0.1" & vbLf & "sysServices 72" & vbLf & "sysLocation 21.37" & vbLf)
+        IO.File.WriteAllText(IO.Path.Combine(Dir, "snmpd.conf"), "rwcommunity public 127.0.0.1" & vbLf & "sysServices 72" & vbLf & "sysLocation 21.37" & vbLf & "override .1.3.6.1.4.1.8072.9999.1.0 integer -5" & vbLf)
         Dim i As New ProcessStartInfo("/usr/sbin/snmpd", "-f -Lf /dev/null -C -c " & IO.Path.Combine(Dir, "snmpd.conf") & " udp:127.0.0.1:" & Port) With {.UseShellExecute = False}
         i.EnvironmentVariables("SNMP_PERSISTENT_DIR") = Dir
         Using a As Process = Process.Start(i)
@@ -47,6 +47,12 @@ Public Class DRANETRA_87_Tests
                 Dim Schlecht As Integer = Kanal_Info(0).SchlechteAufträge
                 Laufzeit.Auftrag(0, 2, 6, 22, 0, 0, 1, "1.3.6.1.2.1.1.99.0", 0)
                 Assert.True(TreiberC.Bis(Function() Kanal_Info(0).SchlechteAufträge > Schlecht))
+                Laufzeit.Beenden(0)
+                ' The driver's own V1 get (useplainvb): a negative INTEGER stays negative.
+                IO.File.WriteAllText(Laufzeit.Ordner & "Dranetra_snmp.ini", "useplainvb" & vbLf)
+                Laufzeit.Kanal(0, 87, "127.0.0.1:" & Port, "public")
+                Laufzeit.Auftrag(0, 2, 6, 37, 0, 0, 1, "1.3.6.1.4.1.8072.9999.1.0", 0)
+                Assert.Equal(-5, Laufzeit.Warte(6, 37, -5))
                 Laufzeit.Beenden(0)
             Finally
                 IO.File.Delete(Laufzeit.Ordner & "Dranetra_snmp.ini")
