@@ -2,8 +2,8 @@ Imports Schnittstellen
 ''' <summary>
 ''' Driver for one host channel. It keeps one TCP slot per station, indexed by the station number
 ''' from job word 22. It also keeps the named jobs that replies are mapped back to (lAuftrag) and
-''' the #AUTO commands already sent (lAuto). Every result goes to the host through the shared word
-''' block MyArray.
+''' the #AUTO commands already sent (lAuto). Every result goes to the host through a word block
+''' (MyArray).
 ''' </summary>
 Public Class DRANETRA_Type : Implements iDRANETRA_Type
     ''' <summary>
@@ -79,9 +79,10 @@ Public Class DRANETRA_Type : Implements iDRANETRA_Type
 
     Dim m_DRANETRA_Status As iDRANETRA_Status
     ''' <summary>
-    ''' This block is passed to every host callback and reused for every report, so each report
-    ''' overwrites the last. Word 1 holds the reported job type, 13 and 14 hold GR and PV, 25 holds
-    ''' the count, and 30 onward hold the value words.
+    ''' The job path passes this block to every host callback and reuses it for every report, so
+    ''' each report overwrites the last; GetTCPBuffer and ConnectionFailed report through blocks of
+    ''' their own. Word 1 holds the reported job type, 13 and 14 hold GR and PV, 25 holds the count,
+    ''' and 30 onward hold the value words.
     ''' </summary>
     Dim MyArray(300) As Short
     Dim m_AuftragNR As Short
@@ -1208,6 +1209,9 @@ AutoEnde2:
         Static GetTCPbufferflag As Boolean
         Static sekzaehler As Integer
         Static sekold As Integer
+        ' Reports from here go through a block of their own: the poll thread runs this while the
+        ' job thread fills the class's MyArray for its own reports.
+        Dim MyArray(300) As Short
 
         ' This is a re-entry guard shared by the polling thread and the job path. A call that
         ' finds the flag set is rejected. Each rejected call that sees a new value of Now.Second
@@ -1610,6 +1614,8 @@ AutoEnde2:
     ''' else 0, under job number 0. Status 0 then makes the next job create a new client.
     ''' </summary>
     Sub ConnectionFailed()
+        ' A block of its own, as in GetTCPBuffer: this also runs on the status thread.
+        Dim MyArray(300) As Short
         If StatusGR > -1 And Statuspv > -1 Then
             MyArray(1) = 2
             MyArray(25) = 1

@@ -27,6 +27,26 @@ Public Class LitenetGeraet
     End Function
 End Class
 
+''' <summary>Hands the driver's reports on to the runtime's; the report of value 9 for PV 45 waits there until Weiter is set.</summary>
+Public Class LangsamerHost
+    Implements Schnittstellen.iDRANETRA_Status
+    Public Host As Schnittstellen.iDRANETRA_Status
+    Public ImRueckruf As New Threading.ManualResetEvent(False), Weiter As New Threading.ManualResetEvent(False)
+
+    Public Sub DRANETRA_AuftragFertig(ByVal KanalNR As Short, ByVal AuftragNR As Short, ByRef iVKKDat() As Short) Implements Schnittstellen.iDRANETRA_Status.DRANETRA_AuftragFertig
+        If iVKKDat(14) = 45 AndAlso iVKKDat(30) = 9 Then ImRueckruf.Set() : Weiter.WaitOne(5000)
+        Host.DRANETRA_AuftragFertig(KanalNR, AuftragNR, iVKKDat)
+    End Sub
+
+    Public Sub DRANETRA_Fehler(ByVal KanalNR As Short, ByVal sFehler As String, ByVal iFehlerNR As Short, ByRef iVKKDat() As Short) Implements Schnittstellen.iDRANETRA_Status.DRANETRA_Fehler
+        Host.DRANETRA_Fehler(KanalNR, sFehler, iFehlerNR, iVKKDat)
+    End Sub
+
+    Public Sub DRANETRA_Ereignis(ByVal KanalNR As Short, ByRef iVDF() As Short) Implements Schnittstellen.iDRANETRA_Status.DRANETRA_Ereignis
+        Host.DRANETRA_Ereignis(KanalNR, iVDF)
+    End Sub
+End Class
+
 Public Class DRANETRA_77_Tests
     <Fact>
     Public Sub LiestUndSetztWert()
@@ -61,6 +81,28 @@ Public Class DRANETRA_77_Tests
             Threading.Thread.Sleep(300)
             t.Senden(Text.Encoding.ASCII.GetBytes(" Licht.Level=7" & vbLf & "END" & vbLf))
             Assert.Equal(7, Laufzeit.Warte(6, 29, 7))
+            Laufzeit.Beenden(0)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MeldetEreignisWaehrendEinesAuftrags()
+        Dim g As New LitenetGeraet
+        g.Werte("Raum5 Licht.Level") = "5"
+        Using t As New TcpGeraet(AddressOf g.Antwort, Port:=6860)
+            Dim k As Schnittstellen.iDRANETRA_Type = Laufzeit.Kanal(0, 77, "127.0.0.1")
+            Assert.True(TreiberC.Bis(Function()
+                                         Laufzeit.Auftrag(0, 2, 6, 45, 0, 0, 1, "Raum5 Licht.Level", 0)
+                                         Return CALROZO.ModGlobal.VDF(6, 45).Wert = 5
+                                     End Function))
+            ' The runtime is still taking the report of an event from the poll thread while a write job runs on this one.
+            Dim h As New LangsamerHost With {.Host = k.HostCallBack}
+            k.HostCallBack = h
+            t.Senden(Text.Encoding.ASCII.GetBytes("#EVENT" & vbLf & "Raum5 Licht.Level=9" & vbLf & "END" & vbLf))
+            Assert.True(h.ImRueckruf.WaitOne(5000))
+            Laufzeit.Auftrag(0, 3, 6, 46, 0, 0, 1, "Raum6 Licht.Level", 0, 77)
+            h.Weiter.Set()
+            Assert.Equal(9, Laufzeit.Warte(6, 45, 9))
             Laufzeit.Beenden(0)
         End Using
     End Sub
