@@ -620,10 +620,10 @@ Public Class CTabelle
         '                       relativ: Zeilenzuweisung
         Try
 
-            ' The position is clamped to 1..Items.Count, so the header row 0 is never selected
-            ' here.
+            ' The position is clamped to the rows 1..Items.Count - 1, so the header row 0 is
+            ' selected only in a table without rows.
             If vaPosition < 1 Then vaPosition = 1
-            If vaPosition > Me.Items.Count Then vaPosition = Me.Items.Count
+            If vaPosition > Me.Items.Count - 1 Then vaPosition = Me.Items.Count - 1
 
             If TopRowModus < 0 Then TopRowModus = 0
             If TopRowModus = 0 Then

@@ -411,6 +411,13 @@ Public Class FelderTests
                           Return True
                       End Function)
             Assert.Equal(1S, ImFenster(Function() tabelle.SelectedIndex))
+            ' Eine Position hinter der letzten Zeile wählt die letzte
+            Dim letzte As Integer = ImFenster(Function() tabelle.Items.Count) - 1
+            ImFenster(Function()
+                          skript.TabSetCursPos(31, 99)
+                          Return True
+                      End Function)
+            Assert.True(Warten(Function() ImFenster(Function() skript.TabGetCursPos(31)) = letzte, 5), "TabSetCursPos 99 wählt " & ImFenster(Function() skript.TabGetCursPos(31)) & " statt " & letzte)
         End Sub)
     End Sub
 
