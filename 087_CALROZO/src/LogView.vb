@@ -2730,8 +2730,9 @@ Partial Public Class LogView
                             sw.WriteLine("SysLogEnabled=" & CByte(_showSysLog).ToString)
                             sw.WriteLine("UserLogEnabled=" & CByte(_showUserLog).ToString)
 
-                            If Not _tsSyslog Is Nothing Then
-                                With _tsSyslog
+                            ' Die Breiten der Tabelle, die DataLoaded gebunden hat und die der Bediener zieht
+                            If Not _tableStyle Is Nothing Then
+                                With _tableStyle
                                     If Not .GridColumnStyles Is Nothing AndAlso .GridColumnStyles.Count > 0 Then
                                         sw.Write("SysLog_ColumnWidths=")
 
@@ -3415,8 +3416,9 @@ Partial Public Class LogView
     End Sub
 
     ''' <summary>
-    ''' Liest, was SaveSettings in LOGVIEW_Bild_Feld.ini schreibt: Menüposition, sichtbare Protokolle
-    ''' und Meldungsansicht. Die Spaltenbreiten setzen die Tabellen selbst.
+    ''' Liest, was SaveSettings in LOGVIEW_Bild_Feld.ini schreibt: Menüposition, sichtbare Protokolle,
+    ''' Meldungsansicht und die Spaltenbreiten des System-Logs, die nach dem Laden (DataLoaded) an die
+    ''' Tabelle gehen, wenn sie so viele Spalten hat. Die Breiten der Meldeansicht setzen ihre Tabellen selbst.
     ''' </summary>
     Private Sub LoadSettings()
         Try
@@ -3439,6 +3441,13 @@ Partial Public Class LogView
                         _notificationView = CType(CInt(wert), NotificationView)
                     Case "NotificationDetails"
                         _notificationStatisticDetails = (CInt(wert) <> 0)
+                    Case "SysLog_ColumnWidths"
+                        Dim breiten() As String = wert.TrimEnd(";"c).Split(";"c)
+                        If _tableStyle IsNot Nothing AndAlso breiten.Length = _tableStyle.GridColumnStyles.Count Then
+                            For i As Integer = 0 To breiten.Length - 1
+                                _tableStyle.GridColumnStyles(i).Width = CInt(breiten(i))
+                            Next
+                        End If
                 End Select
             Next
         Catch ex As Exception

@@ -132,6 +132,25 @@ Public Class ProtokollTests
                                End Function, 10), "Filter blendet das Benutzerprotokoll nicht aus")
             Assert.All(zeilen, Sub(z) Assert.Equal("11", z.Split("|"c)(1)))
 
+            ' Eine mit der Maus gezogene Spaltenbreite kommt beim Loslassen in LOGVIEW_41_2.ini und bleibt beim Neuladen
+            ' (Monos DataGrid setzt sie erst nach dem Ereignis MouseUp: das nächste Loslassen speichert sie)
+            Assert.True(Warten(Function() Not CBool(laedt.GetValue(ansicht)), 10), "Protokollansicht lädt weiter")
+            Dim gitter As DataGrid = ImFenster(Function() ansicht.Controls.OfType(Of DataGrid).First)
+            Dim breiten As Func(Of String) = Function() ImFenster(Function() String.Concat(gitter.TableStyles(0).GridColumnStyles.Cast(Of DataGridColumnStyle).Select(Function(c) c.Width & ";")))
+            Dim anfang As String = breiten()
+            ImFenster(Function()
+                          Dim rand As Drawing.Point = Enumerable.Range(0, 60).SelectMany(Function(y) Enumerable.Range(0, gitter.Width).Select(Function(x) New Drawing.Point(x, y))).First(Function(p) gitter.HitTest(p).Type = DataGrid.HitTestType.ColumnResize)
+                          For Each schritt As String In {"OnMouseDown", "OnMouseMove", "OnMouseUp", "OnMouseUp"}
+                              GetType(Control).GetMethod(schritt, Alle).Invoke(gitter, New Object() {New MouseEventArgs(MouseButtons.Left, 1, rand.X + If(schritt = "OnMouseDown", 0, 40), rand.Y, 0)})
+                          Next
+                          Return True
+                      End Function)
+            Dim gezogen As String = breiten()
+            Assert.NotEqual(anfang, gezogen)
+            Assert.Contains("SysLog_ColumnWidths=" & gezogen, File.ReadAllLines(Path.Combine(projekt, "LOGVIEW_41_2.ini")))
+            ImFenster(Function() GetType(LogView).GetMethod("DataLoaded", Alle).Invoke(ansicht, New Object() {Nothing, EventArgs.Empty}))
+            Assert.Equal(gezogen, breiten())
+
             ' Text-Report der Log-Datei; Zurück zeigt die ältere Log-Datei, Vor wieder die des Tages
             Dim aelter As String = Path.Combine(projekt, "01_01_20.VLO")
             File.WriteAllText(aelter, "01.01.20|08:00:00|11|SYSTEM|1|0|Aeltere Log-Datei|" & vbCrLf, Text.Encoding.Unicode)
