@@ -75,6 +75,8 @@ Public Class c_MODBUS_TCP_Server
                 If DebugTCP Then DebugMeldung("MODBUS waiting for new connection..", 2)
                 'Client-Verbindung auswerten, Session-Klasse instanzieren und auflisten
                 client = New Lannetec_MODBUS_TCP_Client(TCP_Server.AcceptTcpClient())
+                ' Scheitert die Prüfung eines Clients, wird nur er abgewiesen; der Server wartet weiter
+                Try
                 If ModGlobal.WhiteList.ClientCount > 0 Then
                     If ModGlobal.WhiteList.IsValid(Me.client.IPAdresseOnly) Then
                         SyncLock Me.MODBUS_TCP_Server_Clients
@@ -86,6 +88,8 @@ Public Class c_MODBUS_TCP_Server
                         End SyncLock
                     End If
                 End If
+                Catch ex As Exception
+                End Try
                 If Not Me.MODBUS_TCP_Server_Clients.ContainsValue(client) Then client.CloseConnection()
                 If BeendenFlag Then m_bStop = True
                 If DebugTCP Then DebugMeldung("MODBUS new connection accepted ID=" & client.ID, 2)

@@ -179,13 +179,18 @@ Public Class ServerTests
     <Fact>
     Public Sub ModbusTcpServer_Treiber167LiestUndSchreibt_ModbusReadonly_Aus()
         Getrennt(Befehlszeile, Sub(ordner)
+            ' 127.0.0.3 mit MAC-Adresse: deren Prüfung (SendARP aus iphlpapi.dll) wirft hier
+            Dim whitelist As String = Path.Combine(ordner, "Server", "Whitelist.CFG")
+            File.WriteAllText(whitelist, File.ReadAllText(whitelist).Replace("</WHITELIST>", "<Client Name=""Mac"" IP4=""127.0.0.3"" Enabled=""True"" AccessLevel=""WWWWWWWWWW"" MAC_Adresse=""AB1"" /></WHITELIST>"))
             WhitelistNeuLesen()
-            ' Einen Client, den die Whitelist nicht kennt, schließt der Server sofort
-            Using fremd As New TcpClient(New Net.IPEndPoint(Net.IPAddress.Parse("127.0.0.2"), 0))
-                fremd.Connect("127.0.0.1", 502)
-                fremd.ReceiveTimeout = 15000
-                Assert.Equal(0, fremd.GetStream.Read(New Byte(11) {}, 0, 12))
-            End Using
+            ' Einen Client, den die Whitelist nicht kennt oder dessen Prüfung scheitert, schließt der Server sofort
+            For Each absender As String In {"127.0.0.2", "127.0.0.3"}
+                Using fremd As New TcpClient(New Net.IPEndPoint(Net.IPAddress.Parse(absender), 0))
+                    fremd.Connect("127.0.0.1", 502)
+                    fremd.ReceiveTimeout = 15000
+                    Assert.Equal(0, fremd.GetStream.Read(New Byte(11) {}, 0, 12))
+                End Using
+            Next
             ' Treiber 167 (Port 502): Holding-Register GR * 256 + PV
             Treiber.Kanal(2, 41, "127.0.0.1", "502")
             Treiber.Auftrag(2, 2, 7, 212, 6, 7 * 256 + 200, 1, "", 0)
