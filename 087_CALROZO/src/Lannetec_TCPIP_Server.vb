@@ -172,6 +172,8 @@ Public Class Lannetec_TCPIP_Server 'TCP_Server
 
                 client = New Lannetec_TCPIP_Client(TCP_Server.AcceptTcpClient)
 
+                ' Scheitert die Prüfung eines Clients, wird nur er abgewiesen; der Server wartet weiter
+                Try
                 If Not WhiteList Is Nothing Then
                     If WhiteList.ClientCount > 0 Then
                         If WhiteList.IsValid(client.IPAdresseOnly) Then
@@ -254,6 +256,9 @@ Public Class Lannetec_TCPIP_Server 'TCP_Server
                     Catch ex As Exception
                     End Try
                 End If
+                Catch ex As Exception
+                    client.CloseConnection()
+                End Try
 
 
                 If BeendenFlag Then m_bStop = True

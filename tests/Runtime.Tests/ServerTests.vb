@@ -25,6 +25,12 @@ Public Class ServerTests
                   End Function)
     End Sub
 
+    ''' <summary>Trägt 127.0.0.3 mit MAC-Adresse in Whitelist.CFG ein: deren Prüfung (SendARP aus iphlpapi.dll) wirft hier.</summary>
+    Private Shared Sub MacEintragen(ByVal ordner As String)
+        Dim whitelist As String = Path.Combine(ordner, "Server", "Whitelist.CFG")
+        File.WriteAllText(whitelist, File.ReadAllText(whitelist).Replace("</WHITELIST>", "<Client Name=""Mac"" IP4=""127.0.0.3"" Enabled=""True"" AccessLevel=""WWWWWWWWWW"" MAC_Adresse=""AB1"" /></WHITELIST>"))
+    End Sub
+
     ''' <summary>
     ''' Liest die VisAMVOK.ini des Projekts mit einem Schreibschutz (Schluessel=1) neu, als andere Datei:
     ''' LeseINIWert liest dieselbe Datei nur einmal.
@@ -131,9 +137,12 @@ Public Class ServerTests
             Dim version As Version = GetType(ModGlobal).Assembly.GetName.Version
             Dim frage As Byte()() = {Ansi.GetBytes("!V126Z"), Ansi.GetBytes("?VZ")}
             Assert.Empty(Senden(20100, "127.0.0.1", frage))
+            MacEintragen(ordner)
             WhitelistNeuLesen()
             Assert.Equal("§V" & (version.Major * 100 + version.Minor * 10 + version.Revision) & "Z", Ansi.GetString(Senden(20100, "127.0.0.1", frage)))
             Assert.Empty(Senden(20100, "127.0.0.2", frage))
+            ' Scheitert die Prüfung eines Clients, wird nur er abgewiesen
+            Assert.Empty(Senden(20100, "127.0.0.3", frage))
             ' Ein Array-Auftrag liest ab dem Index der Anfrage: GR 7 PV 230 hält 10, 11, 12, 13, ab Index 2 zwei Werte
             ModGlobal.ht_ARRAY("007230") = New ModGlobal.ht_ARRAY_Content_Structure With {.GR = 7, .PV = 230, .INT_ARRAY = {10, 11, 12, 13}}
             Assert.Equal("§7/230/0/32#A12;13;Z", Ansi.GetString(Senden(20100, "127.0.0.1", Ansi.GetBytes("?A7/230/2/32§7/230/0/32"))))
@@ -179,9 +188,7 @@ Public Class ServerTests
     <Fact>
     Public Sub ModbusTcpServer_Treiber167LiestUndSchreibt_ModbusReadonly_Aus()
         Getrennt(Befehlszeile, Sub(ordner)
-            ' 127.0.0.3 mit MAC-Adresse: deren Prüfung (SendARP aus iphlpapi.dll) wirft hier
-            Dim whitelist As String = Path.Combine(ordner, "Server", "Whitelist.CFG")
-            File.WriteAllText(whitelist, File.ReadAllText(whitelist).Replace("</WHITELIST>", "<Client Name=""Mac"" IP4=""127.0.0.3"" Enabled=""True"" AccessLevel=""WWWWWWWWWW"" MAC_Adresse=""AB1"" /></WHITELIST>"))
+            MacEintragen(ordner)
             WhitelistNeuLesen()
             ' Einen Client, den die Whitelist nicht kennt oder dessen Prüfung scheitert, schließt der Server sofort
             For Each absender As String In {"127.0.0.2", "127.0.0.3"}
