@@ -57,7 +57,8 @@ Public Class c_ISO_TCP_Server : Implements IDisposable
             TCP_Server.Start()
             Do
                 client = New Lannetec_ISO_TCP_Client(TCP_Server.AcceptTcpClient())
-                ' nur Clients der Whitelist, wie beim MODBUS-Server
+                ' nur Clients der Whitelist, wie beim MODBUS-Server; scheitert die Prüfung, wird nur dieser Client abgewiesen
+                Try
                 If WhiteList.ClientCount > 0 AndAlso WhiteList.IsValid(client.IPAdresseOnly) Then
                     SyncLock ISO_TCP_Server_Clients
                         AddHandler client.Disconnected, AddressOf OnDisconnected
@@ -70,6 +71,9 @@ Public Class c_ISO_TCP_Server : Implements IDisposable
                     If DebugTCP Then DebugMeldung("ISO: NOT in WHITELIST, " & client.IPAdresseOnly & " declined", 2)
                     client.CloseConnection()
                 End If
+                Catch ex As Exception
+                    client.CloseConnection()
+                End Try
                 If BeendenFlag Then m_bStop = True
             Loop Until m_bStop
         Catch ex As Exception

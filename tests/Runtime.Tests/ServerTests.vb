@@ -167,7 +167,10 @@ Public Class ServerTests
     <Fact>
     Public Sub IsoTcpServer_Treiber145LiestUndSchreibt_S7IsoReadonly()
         Getrennt(Befehlszeile, Sub(ordner)
+            MacEintragen(ordner)
             WhitelistNeuLesen()
+            ' Scheitert die Prüfung eines Clients, wird nur er abgewiesen
+            Assert.Empty(Senden(102, "127.0.0.3"))
             ' Treiber 145 (S7, Port 102): DB 7 Byte 400 ist GR 7 PV 200, Byte 404 ist PV 202
             Treiber.Kanal(1, 65, "127.0.0.1")
             Treiber.Auftrag(1, 2, 7, 211, 7, 400, 1, "", 0)
